@@ -1,0 +1,5 @@
+Imports System
+''' <package name="Collections">
+'''
+''' The Collections namespace provides many common classes in the .NET system.namespace
+''' </package>

@@ -1,0 +1,12 @@
+Imports System.Collections.Generic
+
+Public Interface ICollection(Of T)
+    Inherits System.Collections.Generic.ICollection(Of T), IReadOnlyCollection(Of T)
+
+    ''' <summary>
+    ''' Redeclared so Contains(item) through this interface is not ambiguous between its two
+    ''' bases.
+    ''' </summary>
+    Overloads Function Contains(ByVal item As T) As Boolean
+
+End Interface

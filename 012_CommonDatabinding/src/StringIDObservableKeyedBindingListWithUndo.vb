@@ -1,0 +1,79 @@
+Imports Common.Collections
+Imports Common.Identified
+
+''' <summary>
+''' Undo-tracking keyed list whose key for each item is its StringID. Its constructors mirror
+''' StringIDObservableKeyedBindingList one for one.
+''' </summary>
+<Serializable()>
+    Public Class StringIDObservableKeyedBindingListWithUndo(Of T As IStringIdentified)
+        Inherits ObservableKeyedBindingListWithUndo(Of String, T)
+
+        ''' <summary>
+        ''' The key is read from StringID on every call and is not stored here. If item is Nothing,
+        ''' reading StringID throws.
+        ''' </summary>
+        Protected Overrides Function GetKeyForItem(item As T) As String
+            Return item.StringID
+        End Function
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        ''' <summary>
+        ''' threshold defaults to 0 and sortType to Quicksort. Both pass to the base unchanged, as
+        ''' in every constructor below.
+        ''' </summary>
+        Public Sub New(keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(keyCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(itemCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(keyCompare, itemCompare, threshold, sortType)
+        End Sub
+
+        ''' <summary>
+        ''' Items from copy are handed to the base without any comparer. Each one still gets its key
+        ''' from StringID.
+        ''' </summary>
+        Public Sub New(copy As IEnumerable(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, threshold, sortType)
+        End Sub
+
+        ''' <summary>
+        ''' The source only has to be a plain ObservableKeyedBindingList with String keys, so a list
+        ''' without undo can seed one with undo.
+        ''' </summary>
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, keyCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As IEnumerable(Of T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, itemCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, keyCompare, itemCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, keyCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, itemCompare, threshold, sortType)
+        End Sub
+
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+            MyBase.New(copy, keyCompare, itemCompare, threshold, sortType)
+        End Sub
+    End Class

@@ -1,0 +1,61 @@
+/// <summary>
+/// Property access by name. Any failure, such as a missing or ambiguous property, a wrong type or a
+/// throwing accessor, is swallowed.
+/// </summary>
+internal static class ReflectionExtensions
+{
+    public static void SetPropertyValue(this object obj1, string name, object Value)
+    {
+        try
+        {
+            var prop = obj1.GetType()
+               .GetProperty(name);
+
+            prop?.SetValue(obj1, Value);
+        }
+        catch {
+
+        }
+
+    }
+
+    /// <summary>
+    /// Only a property whose type is exactly T is matched.
+    /// </summary>
+    public static void SetTypedProperty<T>(this object obj1, string name, T Value)
+    {
+        try
+        {
+            var prop = obj1.GetType()
+                   .GetProperty(name, typeof(T));
+
+            prop?.SetValue(obj1, Value);
+        }
+        catch
+        {
+
+        }
+    }
+    
+    /// <summary>
+    /// Returns default(T) when the property is missing, unreadable or not castable to T.
+    /// </summary>
+    public static T GetPropertyValue<T>(this object obj1, string name)
+    {
+        try
+        {
+            var prop = obj1.GetType()
+            .GetProperty(name);
+            if (prop != null)
+            {
+                return (T)prop.GetValue(obj1);
+            }
+        }
+        catch {
+
+        }
+
+        return default(T);
+        
+    }
+}

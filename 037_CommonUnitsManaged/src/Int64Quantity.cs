@@ -1,0 +1,90 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Common.Units.Managed
+{
+  /// <summary>
+  /// Mutable wrapper over a native signed 64-bit quantity; compound operators and unit methods
+  /// change this instance in place.
+  /// </summary>
+  [Serializable]
+  public class Int64Quantity : Int64QuantityBase
+  {
+    /// <summary>
+    /// Changes the units of this native object and returns this, so calls can be chained.
+    /// </summary>
+    public unsafe Int64Quantity ReduceUnits()
+    {
+      Module1.wx(manifest_np());
+      // Keeps the wrapper alive until the native call returns, so its native object is not
+      // released early.
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    public unsafe Int64Quantity FlattenUnits()
+    {
+      Module1.ww(manifest_np());
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator ==(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      // Both operands are dereferenced, so null on either side throws rather than comparing false.
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      return Module1.ux(lhs.manifest_np(), rhsPtr);
+    }
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator !=(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      return Module1.ux(lhs.manifest_np(), rhsPtr) == false;
+    }
+    /// <summary>
+    /// Changes the left operand in place and returns it; aliases of it see the result.
+    /// </summary>
+    [SpecialName]
+    public static unsafe Int64Quantity op_MultiplicationAssignment(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      Module1.uy(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe Int64Quantity op_DivisionAssignment(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      Module1.uz(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe Int64Quantity op_AdditionAssignment(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      Module1.va(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe Int64Quantity op_SubtractionAssignment(Int64Quantity lhs, Int64Quantity rhs)
+    {
+      units.NativeInt64* rhsPtr = rhs.manifest_np();
+      Module1.vb(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+
+    /// <summary>
+    /// Hides rather than overrides the base method, so a base-typed call does not reach it.
+    /// </summary>
+    protected new void call_down()
+    {
+      base.call_down();
+    }
+    public Int64Quantity(Unit unit) : base(unit) {}
+    public Int64Quantity() : base() {} // default
+    #region Constructors
+    #endregion
+  }
+} // namespace Common.Units.Managed

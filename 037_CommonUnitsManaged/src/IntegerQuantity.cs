@@ -1,0 +1,94 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Common.Units.Managed
+{
+  /// <summary>
+  /// Mutable wrapper over a native signed 32-bit quantity; every compound operator and unit method
+  /// changes this instance in place and hands it back.
+  /// </summary>
+  [Serializable]
+  public class IntegerQuantity : IntegerQuantityBase
+  {
+    /// <summary>
+    /// Rewrites the units of this same native object and returns this, so calls chain without
+    /// allocating a new wrapper.
+    /// </summary>
+    public unsafe IntegerQuantity ReduceUnits()
+    {
+      Module1.wz(manifest_np());
+      // Keeps this wrapper reachable until the native call returns, so finalization cannot release
+      // the native object mid-call.
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    public unsafe IntegerQuantity FlattenUnits()
+    {
+      Module1.wy(manifest_np());
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator ==(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      // Dereferences both operands, so a null on either side throws rather than comparing as
+      // unequal.
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      return Module1.um(lhs.manifest_np(), rhsPtr);
+    }
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator !=(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      return Module1.um(lhs.manifest_np(), rhsPtr) == false;
+    }
+    /// <summary>
+    /// The left operand is changed in place and returned, so any other reference to it sees the new
+    /// value.
+    /// </summary>
+    [SpecialName]
+    public static unsafe IntegerQuantity op_MultiplicationAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      Module1.un(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe IntegerQuantity op_DivisionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      Module1.uo(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe IntegerQuantity op_AdditionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      Module1.up(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe IntegerQuantity op_SubtractionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
+    {
+      units.NativeInt32* rhsPtr = rhs.manifest_np();
+      Module1.uq(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+
+    /// <summary>
+    /// Hides the base method rather than overriding it; a call through a base reference skips this
+    /// one.
+    /// </summary>
+    protected new void call_down()
+    {
+      base.call_down();
+    }
+    public IntegerQuantity(Unit unit) : base(unit) {}
+    public IntegerQuantity() : base() {} // default
+    #region Constructors
+    #endregion
+  }
+} // namespace Common.Units.Managed

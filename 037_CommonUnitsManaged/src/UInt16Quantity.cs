@@ -1,0 +1,92 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Common.Units.Managed
+{
+  /// <summary>
+  /// Mutable wrapper over a native unsigned 16-bit quantity; operators and unit methods change this
+  /// instance in place.
+  /// </summary>
+  [Serializable]
+  public class UInt16Quantity : UInt16QuantityBase
+  {
+    /// <summary>
+    /// Changes the units of this instance and returns it for chaining.
+    /// </summary>
+    public unsafe UInt16Quantity ReduceUnits()
+    {
+      Module1.wv(manifest_np());
+      // Keeps the wrapper reachable until the native call returns.
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    public unsafe UInt16Quantity FlattenUnits()
+    {
+      Module1.wu(manifest_np());
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator ==(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      // Null on either side throws, because both are dereferenced.
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      return Module1.vj(lhs.manifest_np(), rhsPtr);
+    }
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator !=(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      return Module1.vj(lhs.manifest_np(), rhsPtr) == false;
+    }
+    /// <summary>
+    /// Changes the left operand in place and returns it; aliases see the result.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UInt16Quantity op_MultiplicationAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      Module1.vk(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UInt16Quantity op_DivisionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      Module1.vl(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UInt16Quantity op_AdditionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      Module1.vm(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    /// <summary>
+    /// Unsigned 16-bit operands; any result outside 0 to 65535 is left to the native call.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UInt16Quantity op_SubtractionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
+    {
+      units.NativeUInt16* rhsPtr = rhs.manifest_np();
+      Module1.vn(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+
+    /// <summary>
+    /// Hides the base member, so base-typed calls bypass it.
+    /// </summary>
+    protected new void call_down()
+    {
+      base.call_down();
+    }
+    public UInt16Quantity(Unit unit) : base(unit) {}
+    public UInt16Quantity() : base() {} // default
+    #region Constructors
+    #endregion
+  }
+} // namespace Common.Units.Managed

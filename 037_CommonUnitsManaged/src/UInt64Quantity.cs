@@ -1,0 +1,92 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Common.Units.Managed
+{
+  /// <summary>
+  /// Mutable wrapper over a native unsigned 64-bit quantity; operators and unit methods change this
+  /// instance in place.
+  /// </summary>
+  [Serializable]
+  public class UInt64Quantity : UInt64QuantityBase
+  {
+    /// <summary>
+    /// Changes the units of this instance and returns it, so calls can be chained.
+    /// </summary>
+    public unsafe UInt64Quantity ReduceUnits()
+    {
+      Module1.wr(manifest_np());
+      // Keeps the wrapper alive until the native call has finished with its pointer.
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    public unsafe UInt64Quantity FlattenUnits()
+    {
+      Module1.wq(manifest_np());
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator ==(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      // Both operands are dereferenced, so null on either side throws.
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      return Module1.wf(lhs.manifest_np(), rhsPtr);
+    }
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator !=(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      return Module1.wf(lhs.manifest_np(), rhsPtr) == false;
+    }
+    /// <summary>
+    /// The left operand is changed in place and returned; aliases see the change.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UInt64Quantity op_MultiplicationAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      Module1.wg(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UInt64Quantity op_DivisionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      Module1.wh(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UInt64Quantity op_AdditionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      Module1.wi(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    /// <summary>
+    /// Unsigned operands; how a result below zero is handled is left to the native call.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UInt64Quantity op_SubtractionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
+    {
+      units.NativeUInt64* rhsPtr = rhs.manifest_np();
+      Module1.wj(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+
+    /// <summary>
+    /// Hides the base method, so a call through a base reference runs the base version.
+    /// </summary>
+    protected new void call_down()
+    {
+      base.call_down();
+    }
+    public UInt64Quantity(Unit unit) : base(unit) {}
+    public UInt64Quantity() : base() {} // default
+    #region Constructors
+    #endregion
+  }
+} // namespace Common.Units.Managed

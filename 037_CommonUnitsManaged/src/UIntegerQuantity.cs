@@ -1,0 +1,92 @@
+using System;
+using System.Runtime.CompilerServices;
+using System.Runtime.InteropServices;
+
+namespace Common.Units.Managed
+{
+  /// <summary>
+  /// Mutable wrapper over a native unsigned 32-bit quantity; operators and unit methods change this
+  /// instance in place.
+  /// </summary>
+  [Serializable]
+  public class UIntegerQuantity : UIntegerQuantityBase
+  {
+    /// <summary>
+    /// Changes the units of this instance and returns it for chaining.
+    /// </summary>
+    public unsafe UIntegerQuantity ReduceUnits()
+    {
+      Module1.wt(manifest_np());
+      // Keeps the wrapper alive so the native pointer stays valid during the call.
+      GC.KeepAlive(this);
+      return this;
+    }
+
+    public unsafe UIntegerQuantity FlattenUnits()
+    {
+      Module1.ws(manifest_np());
+      GC.KeepAlive(this);
+      return this;
+    }
+    
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator ==(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      // Both operands are dereferenced, so null on either side throws.
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      return Module1.vu(lhs.manifest_np(), rhsPtr);
+    }
+    [return: MarshalAs(UnmanagedType.U1)]
+    public static unsafe bool operator !=(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      return Module1.vu(lhs.manifest_np(), rhsPtr) == false;
+    }
+    /// <summary>
+    /// Changes the left operand in place and returns it; other references see the change.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UIntegerQuantity op_MultiplicationAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      Module1.vv(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UIntegerQuantity op_DivisionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      Module1.vw(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    [SpecialName]
+    public static unsafe UIntegerQuantity op_AdditionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      Module1.vx(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+    /// <summary>
+    /// Unsigned operands; how a result below zero is handled is left to the native call.
+    /// </summary>
+    [SpecialName]
+    public static unsafe UIntegerQuantity op_SubtractionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
+    {
+      units.NativeUInt32* rhsPtr = rhs.manifest_np();
+      Module1.vy(lhs.manifest_np(), rhsPtr);
+      return lhs;
+    }
+
+    /// <summary>
+    /// Hides rather than overrides, so a base reference calls the base version.
+    /// </summary>
+    protected new void call_down()
+    {
+      base.call_down();
+    }
+    public UIntegerQuantity(Unit unit) : base(unit) {}
+    public UIntegerQuantity() : base() {} // default
+    #region Constructors
+    #endregion
+  }
+} // namespace Common.Units.Managed

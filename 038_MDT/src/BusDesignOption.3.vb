@@ -1,0 +1,9 @@
+Imports Common.Events
+Imports Common.Events.UtilFuncs
+Imports Common.Databinding
+
+Partial Public Class BusDesignOption
+    Inherits BusEntity
+
+
+End Class

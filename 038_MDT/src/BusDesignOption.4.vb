@@ -1,0 +1,7 @@
+Imports Common.Events
+Imports Common.Databinding
+
+Partial Public Class BusDesignOption
+    Inherits BusEntity
+
+End Class

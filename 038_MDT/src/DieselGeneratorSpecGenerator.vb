@@ -1,0 +1,54 @@
+''' <summary>
+''' Represents a <see cref="Generation.SpecificationGenerator"/> that generates a range of <see cref="DieselGeneratorSpec">diesel generator specifications</see> 
+''' that vary based on an adjustable capacity value.
+''' </summary>
+''' <seealso cref="CapacitatedSpecGenerator"/>
+''' <seealso cref="GeneratorSpecGenerator"/>
+''' <seealso cref="LineSpecGenerator"/>
+''' <seealso cref="BatchSpecGenerator"/>
+''' <seealso cref="TransmissionLineSpecGenerator"/>
+Public Class DieselGeneratorSpecGenerator
+  Inherits GeneratorSpecGenerator
+
+#Region "Overrides"
+
+  ''' <summary>
+  ''' Overridden.  Decodes the given name and makes a specification based on the pattern and specified capacity value at the time.
+  ''' </summary>
+  ''' <param name="name">The name to convert.</param>
+  ''' <param name="forSpec">The <see cref="Specification"/> that the name is being used for (may be Nothing).</param>
+  ''' <returns>Returns the fully qualified name for the given <paramref name="forSpec"/>, based on the given name pattern.</returns>
+  Public Overrides Function DecodeNamePattern(ByVal name As String, ByVal forSpec As Specification) As String
+    Dim newName As String = MyBase.DecodeNamePattern(name, forSpec)
+    Dim conflictCt As Integer = 1
+    ' Only the driver's diesel generator list is consulted, so diesel tank names do not affect
+    ' the result.
+    Return Global.Common.Identified.UtilFuncs.GenerateTempName(newName, conflictCt, Driver.INSTANCE.DieselGeneratorSpecifications, True, False)
+  End Function
+
+  ''' <summary>
+  ''' Overridden.  Gets the name of the specification - which is "diesel generator specification".
+  ''' </summary>
+  ''' <value><see cref="String"/></value>
+  Public Overrides ReadOnly Property SpecificationTypeName() As String
+    Get
+      ' Since this comes from the same lookup MakeSpecs uses, the undo pack title shows the same
+      ' name.
+      Return Global.Common.Util.GetTypeName(Of DieselGeneratorSpec)("Name")
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' Overridden.  Generates a range of diesel generator specifications based off the capacity value.  These generator specifications are specified by
+  ''' the generator's low and high limits, as well as the increment to generate by.
+  ''' </summary>
+  ''' <exception cref="InvalidOperationException">If performed when <see cref="VerifyUsability()">IsUsable</see> returns False.</exception>
+  Public Overrides Sub Generate()
+    ' MakeSpecs does its own guarding, so invalid bounds or increment produce nothing instead of
+    ' throwing.
+    MakeSpecs(Of DieselGeneratorSpec)()
+  End Sub
+
+#End Region ' Overrides
+
+End Class

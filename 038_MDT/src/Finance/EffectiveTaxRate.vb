@@ -1,0 +1,7 @@
+Imports MDT.Finance
+Imports Common.Logging
+
+Namespace Finance
+	Partial Public Class EffectiveTaxRate
+    End Class
+End Namespace

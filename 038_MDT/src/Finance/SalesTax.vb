@@ -1,0 +1,10 @@
+Imports MDT.Finance
+Imports Common.Logging
+
+Namespace Finance
+	Partial Public Class SalesTax
+    End Class
+
+	Partial Public Class BadSalesTaxKey
+    End Class
+End Namespace

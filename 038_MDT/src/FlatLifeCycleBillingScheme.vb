@@ -1,0 +1,5 @@
+Imports Common.Logging
+Imports MDT.WaterManagement
+
+Partial Public Class FlatLifeCycleBilling
+End Class

@@ -1,0 +1,4 @@
+Partial Public Class Market
+    Inherits MSCEntity
+
+End Class

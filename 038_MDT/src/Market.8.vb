@@ -1,0 +1,7 @@
+Imports MDT.Common.Databinding
+Imports MDT.Common.Events
+
+Partial Public Class Market
+    Inherits MSCEntity
+
+End Class

@@ -1,0 +1,11 @@
+Partial Public Class Market
+    Inherits MSCEntity
+
+#Region "Events"
+
+
+
+#End Region
+
+
+End Class

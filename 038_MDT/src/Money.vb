@@ -1,0 +1,4 @@
+Imports Common.Logging
+
+Partial Public Class Money
+   End Class

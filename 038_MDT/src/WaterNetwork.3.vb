@@ -1,0 +1,123 @@
+Imports Common.Databinding
+Imports Common.Events
+Partial Public Class WaterNetwork
+    Inherits DRANONO.Model
+    Implements ISiteEntity
+
+#Region "Fields"
+
+#End Region
+
+#Region " Events "
+
+#Region " AddingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in AddingWaterPump events. </summary>
+
+    Public Event AddingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AfterAddingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in AfterAddingWaterPump events. </summary>
+
+    Public Event AfterAddingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AddedWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in AddedWaterPump events. </summary>
+
+    Public Event AddedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AddWaterPumpCanceledEvent "
+
+    ''' <summary> Event queue for all listeners interested in AddWaterPumpCanceled events. </summary>
+
+    Public Event AddWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " RemovingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in RemovingWaterPump events. </summary>
+
+    Public Event RemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AfterRemovingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in AfterRemovingWaterPump events. </summary>
+
+    Public Event AfterRemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " RemovedWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in RemovedWaterPump events. </summary>
+
+    Public Event RemovedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " RemoveWaterPumpCanceledEvent "
+
+    ''' <summary> Event queue for all listeners interested in RemoveWaterPumpCanceled events. </summary>
+
+    Public Event RemoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " MovingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in MovingWaterPump events. </summary>
+
+    Public Event MovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AfterMovingWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in AfterMovingWaterPump events. </summary>
+
+    Public Event AfterMovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " MovedWaterPumpEvent "
+
+    ''' <summary> Event queue for all listeners interested in MovedWaterPump events. </summary>
+
+    Public Event MovedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovedListItemWithUndoEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " MoveWaterPumpCanceledEvent "
+
+    ''' <summary> Event queue for all listeners interested in MoveWaterPumpCanceled events. </summary>
+
+    Public Event MoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, MoveListItemCanceledEventArgs(Of WaterPump))
+
+#End Region
+
+#Region " AddingWaterStorageTankEvent "
+
+    ''' <summary> Event queue for all listeners interested in AddingWaterStorageTank events. </summary>
+
+    Public Event AddingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
+
+#End Region
+
+#End Region
+
+#Region "Properties"
+
+#End Region
+
+End Class

@@ -1,0 +1,59 @@
+Imports System.ComponentModel.DataAnnotations
+Imports Common
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Events
+Imports Common.Logging
+Imports Common.Undoing
+Imports Common.Reflection
+Imports Common.Tuples
+Imports Common.Units.Managed
+Imports MDT.ComputationCore
+
+<Common.Util.TypeName("water network")>
+Partial Public Class WaterNetwork
+    Inherits DRANONO.Model
+    Implements ISiteEntity
+
+#Region " Events "
+    Public Event ChangingUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
+    Public Event AfterChangingUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
+    ''' <summary>
+    ''' Unlike the two events above, this one's arguments are of an undo-aware type,
+    ''' ModifiedValueWithUndoEventArgs rather than ModifyingValueEventArgs.
+    ''' </summary>
+    Public Event ChangedUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
+#End Region ' Events
+
+#Region "Logging"
+
+#End Region ' Logging
+
+    Private Const UNIT_SYS_TAG As String = "UnitSystem"
+
+    Private Const PUMP_IDS_TAG As String = "PumpIDs"
+    ''' <summary>
+    ''' ReadOnly, so it can only be assigned in a constructor, and the network keeps the same
+    ''' constraint instance for its whole lifetime.
+    ''' </summary>
+    Private ReadOnly myCostConstraint As MDTWaterNetworkCostConstraint
+
+    ''' <summary>
+    ''' Because these are WithEvents fields, assigning a new list to one of them moves its
+    ''' Handles-clause handlers from the old list to the new one.
+    ''' </summary>
+    Friend WithEvents myPipes As UIDObservableKeyedBindingListWithUndo(Of WaterPipe)
+    Friend WithEvents myTanks As UIDObservableKeyedBindingListWithUndo(Of WaterStorageTank)
+    Friend WithEvents myValves As UIDObservableKeyedBindingListWithUndo(Of WaterValve)
+    Friend WithEvents myReservoirs As UIDObservableKeyedBindingListWithUndo(Of WaterReservoir)
+    Private _systemEnt As WaterSystemEntity
+    Dim _lStatCache As Common.Tuples.Tuple(Of Double, Double, Double)
+    Private _TemporaryJunctions As Common.Collections.IList(Of TemporaryWaterJunction)
+
+    Private _resDat As ResolveData
+
+    Dim _unitSys As Common.Units.Managed.System
+
+    Dim _FreezePipeNames As Boolean
+
+End Class

@@ -1,0 +1,21 @@
+Imports TMO, TMO.GUI, TMO.GUI.Controls
+
+''' <summary>
+''' Opens a frmMSCBaselineOutput bound to this proxy's view manager. No response set extractor is
+''' used, so Nothing is passed.
+''' </summary>
+Public Class MSCBaselineOutputProxy
+   Inherits BasicProgressChartProxyImpl
+
+   Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, Optional ByVal initVisible As Boolean = False)
+      MyBase.New(title, vs, Nothing, initVisible)
+   End Sub
+
+   Public Overrides Function ShowChart(ByVal mdiParent As System.Windows.Forms.Form) As System.Windows.Forms.Form
+      Dim f As New frmMSCBaselineOutput(mdiParent, MyBase.ViewManager)     ' Create a new empty Form
+      MyBase.SetChartForm(f)                                              ' Assign the form to the proxy
+      f.Show()                                         ' Show the form.
+      Return f
+   End Function
+
+End Class

@@ -1,0 +1,55 @@
+Partial Class frmPRMSettings
+    Inherits MDT.GUI.MDTSiteForm
+
+    Protected Friend WithEvents labSimYrs As System.Windows.Forms.Label
+    Protected Friend WithEvents txtSimYrs As System.Windows.Forms.TextBox
+    Protected Friend WithEvents PRMSettingsBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents gridDieselTanks As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents DieselTankBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents tcControllers As System.Windows.Forms.TabControl
+    Protected Friend WithEvents tpStartup As System.Windows.Forms.TabPage
+    Protected Friend WithEvents tpMicrogrid As System.Windows.Forms.TabPage
+    Protected Friend WithEvents SettingRowWrapperBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents gridMicrogridSettings As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents tpDieselRefueler As System.Windows.Forms.TabPage
+    Protected Friend WithEvents txtDieselPeriod As System.Windows.Forms.TextBox
+    Protected Friend WithEvents txtDieselTofD As System.Windows.Forms.TextBox
+    Protected Friend WithEvents labDieselPeriod As System.Windows.Forms.Label
+    Protected Friend WithEvents labDieselTofD As System.Windows.Forms.Label
+    Protected Friend WithEvents DieselRefuelingStrategySettingsBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents PropaneRefuelingStrategySettingsBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents ilErrors As System.Windows.Forms.ImageList
+    Protected Friend WithEvents txtDieselMaxQty As System.Windows.Forms.TextBox
+    Protected Friend WithEvents labDieselMaxQty As System.Windows.Forms.Label
+    Protected Friend WithEvents cscMGSettings As C1.Win.C1SplitContainer.C1SplitContainer
+    Protected Friend WithEvents cspMicrogrids As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents cspSettings As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents gridMicrogrids As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents MicrogridBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents gbSimSets As System.Windows.Forms.GroupBox
+    Protected Friend WithEvents txtApproxOuts As System.Windows.Forms.TextBox
+    Protected Friend WithEvents labApproxOuts As System.Windows.Forms.Label
+    Protected Friend WithEvents gridStartupSettings As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents tpGridTied As System.Windows.Forms.TabPage
+    Protected Friend WithEvents ckbTrackLineFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackTransFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackSolarFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackBatFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackWindFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackSwFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackUPSFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbTrackAllFailures As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents labDesc As System.Windows.Forms.Label
+    Protected Friend WithEvents GridTiedControllerSettingsBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents ckbTrackInvFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents splitTanksControllers As System.Windows.Forms.SplitContainer
+    Protected Friend WithEvents comboMGController As System.Windows.Forms.ComboBox
+    Protected Friend WithEvents labMGControllerChoice As System.Windows.Forms.Label
+    Protected Friend WithEvents MicrogridControllerSettingsBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents labPowerflow As System.Windows.Forms.Label
+    Protected Friend WithEvents comboPFType As System.Windows.Forms.ComboBox
+    Protected Friend WithEvents ckbTrackHydroFails As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents tcTankSettings As System.Windows.Forms.TabControl
+    Protected Friend WithEvents tpDieselTanks As System.Windows.Forms.TabPage
+    Protected Friend WithEvents tpPropaneTanks As System.Windows.Forms.TabPage
+End Class

@@ -1,0 +1,246 @@
+Imports System.ComponentModel
+Imports System.Windows.Forms
+Imports C1.Win.C1FlexGrid
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmPropaneGenSpecs
+    Inherits MDTForm
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmPropaneGenSpecs))
+        Me.cddcStartProbs = New C1.Win.C1Input.C1DropDownControl()
+        Me.cddcDistEdit = New C1.Win.C1Input.C1DropDownControl()
+        Me.cddcPerfVals = New C1.Win.C1Input.C1DropDownControl()
+        Me.cddcFailModes = New C1.Win.C1Input.C1DropDownControl()
+        Me.gridSpecs = New C1.Win.C1FlexGrid.C1FlexGrid()
+        Me.cmsSpecs = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.cmsItemCopyDown = New System.Windows.Forms.ToolStripMenuItem()
+        Me.tsMenuItemResetPerf = New System.Windows.Forms.ToolStripMenuItem()
+        Me.tsMenuSepCopyReset = New System.Windows.Forms.ToolStripSeparator()
+        Me.PropaneGeneratorSpecBindingSource = New System.Windows.Forms.BindingSource(Me.components)
+        Me.tsGenerator = New System.Windows.Forms.ToolStrip()
+        Me.tsbGenerateSpecs = New System.Windows.Forms.ToolStripButton()
+        Me.tsbResetPerf = New System.Windows.Forms.ToolStripButton()
+        Me.tspTop.SuspendLayout()
+        CType(Me.cddcStartProbs, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.cddcDistEdit, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.cddcPerfVals, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.cddcFailModes, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.gridSpecs, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.cmsSpecs.SuspendLayout()
+        CType(Me.PropaneGeneratorSpecBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.tsGenerator.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'tspLeft
+        '
+        Me.tspLeft.Size = New System.Drawing.Size(0, 577)
+        '
+        'tspBottom
+        '
+        Me.tspBottom.Location = New System.Drawing.Point(0, 577)
+        Me.tspBottom.Size = New System.Drawing.Size(1283, 0)
+        '
+        'tspRight
+        '
+        Me.tspRight.Location = New System.Drawing.Point(1283, 0)
+        Me.tspRight.Size = New System.Drawing.Size(0, 577)
+        '
+        'tspTop
+        '
+        Me.tspTop.Controls.Add(Me.tsGenerator)
+        Me.tspTop.Size = New System.Drawing.Size(1283, 55)
+        Me.tspTop.Controls.SetChildIndex(Me.tsGenerator, 0)
+        '
+        'cddcStartProbs
+        '
+        Me.cddcStartProbs.ImagePadding = New System.Windows.Forms.Padding(0)
+        Me.cddcStartProbs.Location = New System.Drawing.Point(611, 95)
+        Me.cddcStartProbs.Name = "cddcStartProbs"
+        Me.cddcStartProbs.Size = New System.Drawing.Size(97, 20)
+        Me.cddcStartProbs.TabIndex = 15
+        Me.cddcStartProbs.Tag = Nothing
+        Me.cddcStartProbs.VisibleButtons = C1.Win.C1Input.DropDownControlButtonFlags.DropDown
+        '
+        'cddcDistEdit
+        '
+        Me.cddcDistEdit.ImagePadding = New System.Windows.Forms.Padding(0)
+        Me.cddcDistEdit.Location = New System.Drawing.Point(708, 95)
+        Me.cddcDistEdit.Name = "cddcDistEdit"
+        Me.cddcDistEdit.Size = New System.Drawing.Size(123, 20)
+        Me.cddcDistEdit.TabIndex = 14
+        Me.cddcDistEdit.Tag = Nothing
+        Me.cddcDistEdit.VisibleButtons = C1.Win.C1Input.DropDownControlButtonFlags.DropDown
+        '
+        'cddcPerfVals
+        '
+        Me.cddcPerfVals.ImagePadding = New System.Windows.Forms.Padding(0)
+        Me.cddcPerfVals.Location = New System.Drawing.Point(315, 95)
+        Me.cddcPerfVals.Name = "cddcPerfVals"
+        Me.cddcPerfVals.Size = New System.Drawing.Size(126, 20)
+        Me.cddcPerfVals.TabIndex = 13
+        Me.cddcPerfVals.Tag = Nothing
+        Me.cddcPerfVals.VisibleButtons = C1.Win.C1Input.DropDownControlButtonFlags.DropDown
+        '
+        'cddcFailModes
+        '
+        Me.cddcFailModes.ImagePadding = New System.Windows.Forms.Padding(0)
+        Me.cddcFailModes.Location = New System.Drawing.Point(447, 95)
+        Me.cddcFailModes.Name = "cddcFailModes"
+        Me.cddcFailModes.Size = New System.Drawing.Size(88, 20)
+        Me.cddcFailModes.TabIndex = 12
+        Me.cddcFailModes.Tag = Nothing
+        Me.cddcFailModes.VisibleButtons = C1.Win.C1Input.DropDownControlButtonFlags.DropDown
+        '
+        'gridSpecs
+        '
+        Me.gridSpecs.AllowAddNew = True
+        Me.gridSpecs.AllowDelete = True
+        Me.gridSpecs.AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.None
+        Me.gridSpecs.AllowFiltering = True
+        Me.gridSpecs.AllowMerging = C1.Win.C1FlexGrid.AllowMergingEnum.Custom
+        Me.gridSpecs.AutoClipboard = True
+        Me.gridSpecs.AutoGenerateColumns = False
+        Me.gridSpecs.ColumnInfo = resources.GetString("gridSpecs.ColumnInfo")
+        Me.gridSpecs.ContextMenuStrip = Me.cmsSpecs
+        Me.gridSpecs.DataSource = Me.PropaneGeneratorSpecBindingSource
+        Me.gridSpecs.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.gridSpecs.ExtendLastCol = True
+        Me.gridSpecs.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!)
+        Me.gridSpecs.KeyActionTab = C1.Win.C1FlexGrid.KeyActionEnum.MoveAcross
+        Me.gridSpecs.Location = New System.Drawing.Point(0, 55)
+        Me.gridSpecs.Name = "gridSpecs"
+        Me.gridSpecs.NewRowWatermark = "double-click or type to add new"
+        Me.gridSpecs.Rows.Count = 2
+        Me.gridSpecs.Rows.DefaultSize = 19
+        Me.gridSpecs.Rows.Fixed = 2
+        Me.gridSpecs.Size = New System.Drawing.Size(1283, 522)
+        Me.gridSpecs.StyleInfo = resources.GetString("gridSpecs.StyleInfo")
+        Me.gridSpecs.TabIndex = 11
+        '
+        'cmsSpecs
+        '
+        Me.cmsSpecs.ImageScalingSize = New System.Drawing.Size(24, 24)
+        Me.cmsSpecs.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cmsItemCopyDown, Me.tsMenuSepCopyReset, Me.tsMenuItemResetPerf})
+        Me.cmsSpecs.Name = "cmsLines"
+        Me.cmsSpecs.Size = New System.Drawing.Size(211, 86)
+        '
+        'cmsItemCopyDown
+        '
+        Me.cmsItemCopyDown.Name = "cmsItemCopyDown"
+        Me.cmsItemCopyDown.Size = New System.Drawing.Size(210, 24)
+        Me.cmsItemCopyDown.Text = "Copy Down"
+        '
+        'tsMenuItemResetPerf
+        '
+        Me.tsMenuItemResetPerf.Name = "tsMenuItemResetPerf"
+        Me.tsMenuItemResetPerf.Size = New System.Drawing.Size(210, 24)
+        Me.tsMenuItemResetPerf.Text = "Reset Performance"
+        '
+        'tsMenuSepCopyReset
+        '
+        Me.tsMenuSepCopyReset.Name = "tsMenuSepCopyReset"
+        Me.tsMenuSepCopyReset.Size = New System.Drawing.Size(207, 6)
+        '
+        'PropaneGeneratorSpecBindingSource
+        '
+        Me.PropaneGeneratorSpecBindingSource.DataSource = GetType(MDT.PropaneGeneratorSpec)
+        '
+        'tsGenerator
+        '
+        Me.tsGenerator.Dock = System.Windows.Forms.DockStyle.None
+        Me.tsGenerator.ImageScalingSize = New System.Drawing.Size(24, 24)
+        Me.tsGenerator.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsbGenerateSpecs, Me.tsbResetPerf})
+        Me.tsGenerator.Location = New System.Drawing.Point(349, 0)
+        Me.tsGenerator.Name = "tsGenerator"
+        Me.tsGenerator.Size = New System.Drawing.Size(222, 27)
+        Me.tsGenerator.TabIndex = 16
+        '
+        'tsbGenerateSpecs
+        '
+        Me.tsbGenerateSpecs.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsbGenerateSpecs.Image = CType(resources.GetObject("tsbGenerateSpecs.Image"), System.Drawing.Image)
+        Me.tsbGenerateSpecs.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsbGenerateSpecs.Name = "tsbGenerateSpecs"
+        Me.tsbGenerateSpecs.Size = New System.Drawing.Size(73, 24)
+        Me.tsbGenerateSpecs.Text = "Generate"
+        Me.tsbGenerateSpecs.ToolTipText = "Generate a range of propane generator specifications"
+        '
+        'tsbResetPerf
+        '
+        Me.tsbResetPerf.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsbResetPerf.Image = CType(resources.GetObject("tsbResetPerf.Image"), System.Drawing.Image)
+        Me.tsbResetPerf.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.tsbResetPerf.Name = "tsbResetPerf"
+        Me.tsbResetPerf.Size = New System.Drawing.Size(136, 24)
+        Me.tsbResetPerf.Text = "Reset Performance"
+        Me.tsbResetPerf.ToolTipText = "Reset all Fuel Use and Efficiency Values to Defaults"
+        '
+        'frmPropaneGenSpecs
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(1283, 599)
+        Me.Controls.Add(Me.cddcStartProbs)
+        Me.Controls.Add(Me.cddcDistEdit)
+        Me.Controls.Add(Me.cddcPerfVals)
+        Me.Controls.Add(Me.cddcFailModes)
+        Me.Controls.Add(Me.gridSpecs)
+        Me.Margin = New System.Windows.Forms.Padding(9, 12, 9, 12)
+        Me.Name = "frmPropaneGenSpecs"
+        Me.Text = "Manage Available Propane Generator Specifications"
+        Me.Controls.SetChildIndex(Me.tspLeft, 0)
+        Me.Controls.SetChildIndex(Me.tspBottom, 0)
+        Me.Controls.SetChildIndex(Me.tspRight, 0)
+        Me.Controls.SetChildIndex(Me.tspTop, 0)
+        Me.Controls.SetChildIndex(Me.gridSpecs, 0)
+        Me.Controls.SetChildIndex(Me.cddcFailModes, 0)
+        Me.Controls.SetChildIndex(Me.cddcPerfVals, 0)
+        Me.Controls.SetChildIndex(Me.cddcDistEdit, 0)
+        Me.Controls.SetChildIndex(Me.cddcStartProbs, 0)
+        Me.tspTop.ResumeLayout(False)
+        Me.tspTop.PerformLayout()
+        CType(Me.cddcStartProbs, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.cddcDistEdit, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.cddcPerfVals, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.cddcFailModes, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.gridSpecs, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.cmsSpecs.ResumeLayout(False)
+        CType(Me.PropaneGeneratorSpecBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.tsGenerator.ResumeLayout(False)
+        Me.tsGenerator.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Protected Friend WithEvents cddcStartProbs As C1.Win.C1Input.C1DropDownControl
+    Protected Friend WithEvents cddcDistEdit As C1.Win.C1Input.C1DropDownControl
+    Protected Friend WithEvents cddcPerfVals As C1.Win.C1Input.C1DropDownControl
+    Protected Friend WithEvents cddcFailModes As C1.Win.C1Input.C1DropDownControl
+    Protected Friend WithEvents gridSpecs As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents cmsSpecs As ContextMenuStrip
+    Protected Friend WithEvents cmsItemCopyDown As ToolStripMenuItem
+    Friend WithEvents PropaneGeneratorSpecBindingSource As BindingSource
+    Protected Friend WithEvents tsGenerator As ToolStrip
+    Protected Friend WithEvents tsbGenerateSpecs As ToolStripButton
+    Friend WithEvents tsbResetPerf As ToolStripButton
+    Friend WithEvents tsMenuItemResetPerf As ToolStripMenuItem
+    Friend WithEvents tsMenuSepCopyReset As ToolStripSeparator
+End Class

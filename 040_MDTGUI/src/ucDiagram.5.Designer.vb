@@ -1,0 +1,50 @@
+Partial Class ucDiagram
+    Inherits MDTUserControl
+
+    Protected Friend WithEvents tsbHighlightThermLoads As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents CreateComplexOptionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents RemoveComplexOptionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents tsbZoomFull As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cdtpGroupBoxProps As C1.Win.C1Command.C1DockingTabPage
+    Protected Friend WithEvents panNodeBoxes As System.Windows.Forms.Panel
+    Protected Friend WithEvents tsbHighlightHydro As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbResetLayout As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents ilErrors As System.Windows.Forms.ImageList
+    Protected Friend WithEvents cdtpVoltageAreas As C1.Win.C1Command.C1DockingTabPage
+    Protected Friend WithEvents gridVoltageAreas As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents VoltageAreaBindingSource As System.Windows.Forms.BindingSource
+    Protected Friend WithEvents btnRefreshVoltageAreas As System.Windows.Forms.Button
+    Protected Friend WithEvents cdtpFindNodes As C1.Win.C1Command.C1DockingTabPage
+    Protected Friend WithEvents ucNodeFinder As ucFindNode
+    Protected Friend WithEvents ckbRTScroll As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents tsbHighlightWaterPumps As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbHighlightWaterTanks As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbHighlightWaterValves As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbHighlightWaterReservoirs As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbHighlightWaterJunctions As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbZoomWaterNet As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbZoomMicrogrid As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsComboWaterNetUnits As System.Windows.Forms.ToolStripComboBox
+    Protected Friend WithEvents ToolStripSeparator13 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents tsbHighlightPipes As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents tsWaterNodes As System.Windows.Forms.ToolStrip
+    Protected Friend WithEvents cstHints As C1.Win.C1SuperTooltip.C1SuperTooltip
+    Protected Friend WithEvents btnShowGrid As ToolStripButton
+    Protected Friend WithEvents tslPower As System.Windows.Forms.ToolStripLabel
+    Protected Friend WithEvents tslWater As System.Windows.Forms.ToolStripLabel
+    Protected Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Protected Friend WithEvents tsbInsertFeeder As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbInsertLBSystem As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsMenuTreeLayout As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents tsMenuDirectedLayout As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents tsMenuLayeredLayout As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents tsbZoomSelection As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents ToolStripSeparator15 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents tsbSimplifyNetwork As System.Windows.Forms.ToolStripButton
+    Protected Friend WithEvents tsbSelect As System.Windows.Forms.ToolStripSplitButton
+    Protected Friend WithEvents tsMenuItemSelectAll As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents tsMenuItemSelectPower As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,109 @@
+Imports C1.Win.C1FlexGrid
+Imports DRANONO.GUI.Controls
+
+Public Class ucPipeSpecSelector
+
+#Region "Private Methods"
+
+    ''' <summary>
+    ''' Binds the grid to the shared catalogue in place of the designer's binding source. Columns
+    ''' StringID and UnitSystem must exist in the ColumnInfo.
+    ''' </summary>
+    Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
+
+        ' Initialize the grid 
+        Call DRANONO.GUI.Controls.UtilFuncs.DefaultInitializeGrid(gridSpecs, True, True)
+
+        ' Populate the grid with the list of water pipe specs
+        gridSpecs.DataSource = Driver.INSTANCE.WaterPipeSpecifications
+
+        ' Auto size the water pipe spcification id column 
+        gridSpecs.AutoSizeCol(gridSpecs.Cols("StringID").Index)
+
+        ' Set the UnitSystem DataMap to the DataMap in WaterNetwork
+        With gridSpecs.Cols("UnitSystem")
+            ' Cells keep the stored unit system value and display it through the map shared with
+            ' WaterNetwork.
+            .DataMap = WaterNetwork.UnitSystemDataMap
+        End With
+
+    End Sub
+
+    Protected Overrides Sub onFormClosed(ByVal e As System.Windows.Forms.FormClosedEventArgs)
+        MyBase.OnFormClosed(e)
+        '       Hates the whole thing if I UnBind From the DataSource - but 
+        '       the selected value just flows if I don't.
+        gridSpecs.DataSource = Nothing
+    End Sub
+
+
+    ''' <summary>
+    ''' The Selected column has no field on the spec. Each cell is computed from _wPipe and
+    ''' _selBaseline, so it changes with them.
+    ''' </summary>
+    Private Sub gridSpecs_GetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
+        UtilFuncs.GetUnboundSpecSelectorValue(gridSpecs, e, _wPipe, _selBaseline, "Selected")
+    End Sub
+
+    Private Sub gridSpecs_SetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridSpecs.SetUnboundValue
+        UtilFuncs.SetUnboundSpecSelectorValue(gridSpecs, e, _wPipe, _selBaseline, Driver.INSTANCE.NullWaterPipeSpec, "Selected")
+    End Sub
+
+#End Region
+
+#Region "Public Properties"
+
+    Private _selBaseline As Boolean = False
+    Public Property SelectBaselineSpec As Boolean
+        Get
+            Return _selBaseline
+        End Get
+        Set(value As Boolean)
+            _selBaseline = value
+            ' Unbound cells are only re-read when painted, so without this the ticks would still
+            ' show the previous mode.
+            gridSpecs.Invalidate()
+        End Set
+    End Property
+
+    Private _wPipe As WaterPipe
+    Public Property WaterPipe As WaterPipe
+        Get
+            Return _wPipe
+        End Get
+        Set(value As WaterPipe)
+            _wPipe = value
+            ' Repaint so the ticks reflect the newly assigned pipe.
+            gridSpecs.Invalidate()
+        End Set
+    End Property
+
+    Public ReadOnly Property Grid As C1.Win.C1FlexGrid.C1FlexGrid
+        Get
+            Return gridSpecs
+        End Get
+    End Property
+
+#End Region
+
+#Region "Public Methods"
+
+    Public Sub GrabFocus()
+        gridSpecs.Focus()
+    End Sub
+
+#End Region
+
+    Public Sub New(Optional ByVal selectBaseline As Boolean = False)
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+        ' Add any initialization after the InitializeComponent() call.
+        _selBaseline = selectBaseline
+
+    End Sub
+
+
+End Class

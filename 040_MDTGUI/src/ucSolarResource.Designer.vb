@@ -1,0 +1,421 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+Partial Class ucSolarResource
+    Inherits MDT.GUI.MDTUserControl
+
+    'UserControl overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()>
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim SeriesAttributes1 As ChartFX.WinForms.SeriesAttributes = New ChartFX.WinForms.SeriesAttributes()
+        Dim TitleDockable1 As ChartFX.WinForms.TitleDockable = New ChartFX.WinForms.TitleDockable()
+        Dim TitleDockable2 As ChartFX.WinForms.TitleDockable = New ChartFX.WinForms.TitleDockable()
+        Dim TitleDockable3 As ChartFX.WinForms.TitleDockable = New ChartFX.WinForms.TitleDockable()
+        Me.tierGridColumnContextMenu = New System.Windows.Forms.ContextMenuStrip(Me.components)
+        Me.RenameColHeaderToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.gridData = New C1.Win.C1FlexGrid.C1FlexGrid()
+        Me.SolarDataRowBindingSource = New System.Windows.Forms.BindingSource(Me.components)
+        Me.cscMain = New C1.Win.C1SplitContainer.C1SplitContainer()
+        Me.cspTiers = New C1.Win.C1SplitContainer.C1SplitterPanel()
+        Me.comboPeriodUnits = New System.Windows.Forms.ComboBox()
+        Me.SolarResourceBindingSource = New System.Windows.Forms.BindingSource(Me.components)
+        Me.txtPeriod = New System.Windows.Forms.TextBox()
+        Me.comboIntervalUnits = New System.Windows.Forms.ComboBox()
+        Me.labPeriod = New System.Windows.Forms.Label()
+        Me.txtInterval = New System.Windows.Forms.TextBox()
+        Me.labInterval = New System.Windows.Forms.Label()
+        Me.cspData = New C1.Win.C1SplitContainer.C1SplitterPanel()
+        Me.cscCharts = New C1.Win.C1SplitContainer.C1SplitContainer()
+        Me.cspPlots = New C1.Win.C1SplitContainer.C1SplitterPanel()
+        Me.chrtDayView = New ChartFX.WinForms.Chart()
+        Me.C1SplitterPanel2 = New C1.Win.C1SplitContainer.C1SplitterPanel()
+        Me.chrtWeekView = New ChartFX.WinForms.Chart()
+        Me.C1SplitterPanel3 = New C1.Win.C1SplitContainer.C1SplitterPanel()
+        Me.chrtRecData = New ChartFX.WinForms.Chart()
+        Me.cspDataBtns = New System.Windows.Forms.Panel()
+        Me.btnSaveData = New System.Windows.Forms.Button()
+        Me.cddcGenData = New C1.Win.C1Input.C1DropDownControl()
+        Me.btnImportCsv = New System.Windows.Forms.Button()
+        Me.toolTip = New C1.Win.C1SuperTooltip.C1SuperTooltip(Me.components)
+        Me.tierGridColumnContextMenu.SuspendLayout()
+        CType(Me.gridData, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SolarDataRowBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.cscMain, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.cscMain.SuspendLayout()
+        Me.cspTiers.SuspendLayout()
+        CType(Me.SolarResourceBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.cspData.SuspendLayout()
+        CType(Me.cscCharts, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.cscCharts.SuspendLayout()
+        Me.cspPlots.SuspendLayout()
+        CType(Me.chrtDayView, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.C1SplitterPanel2.SuspendLayout()
+        CType(Me.chrtWeekView, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.C1SplitterPanel3.SuspendLayout()
+        CType(Me.chrtRecData, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.cspDataBtns.SuspendLayout()
+        CType(Me.cddcGenData, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'tierGridColumnContextMenu
+        '
+        Me.tierGridColumnContextMenu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RenameColHeaderToolStripMenuItem, Me.ToolStripSeparator1})
+        Me.tierGridColumnContextMenu.Name = "tierGridColumnContextMenu"
+        Me.tierGridColumnContextMenu.Size = New System.Drawing.Size(195, 32)
+        '
+        'RenameColHeaderToolStripMenuItem
+        '
+        Me.RenameColHeaderToolStripMenuItem.Name = "RenameColHeaderToolStripMenuItem"
+        Me.RenameColHeaderToolStripMenuItem.Size = New System.Drawing.Size(194, 22)
+        Me.RenameColHeaderToolStripMenuItem.Text = "Change Tier Number..."
+        '
+        'ToolStripSeparator1
+        '
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+        Me.ToolStripSeparator1.Size = New System.Drawing.Size(191, 6)
+        '
+        'gridData
+        '
+        Me.gridData.AllowAddNew = True
+        Me.gridData.AllowDelete = True
+        Me.gridData.AllowDragging = C1.Win.C1FlexGrid.AllowDraggingEnum.None
+        Me.gridData.AllowSorting = C1.Win.C1FlexGrid.AllowSortingEnum.None
+        Me.gridData.AutoClipboard = True
+        Me.gridData.AutoGenerateColumns = False
+        Me.gridData.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.Light3D
+        Me.gridData.ColumnInfo = "2,1,1,0,0,95,Columns:0{Width:50;Style:""Font:Microsoft Sans Serif, 8.25pt;"";}" &
+    vbTab & "1{Name:""TimePeriod"";Caption:""Time Period"";AllowEditing:False;}" & vbTab
+        Me.gridData.DataSource = Me.SolarDataRowBindingSource
+        Me.gridData.Dock = System.Windows.Forms.DockStyle.Left
+        Me.gridData.Location = New System.Drawing.Point(0, 31)
+        Me.gridData.Name = "gridData"
+        Me.gridData.Rows.Count = 1
+        Me.gridData.Rows.DefaultSize = 19
+        Me.gridData.Size = New System.Drawing.Size(280, 609)
+        Me.gridData.TabIndex = 19
+        '
+        'SolarDataRowBindingSource
+        '
+        Me.SolarDataRowBindingSource.DataSource = GetType(ucSolarResource.SolarDataRow)
+        '
+        'cscMain
+        '
+        Me.cscMain.AutoSizeElement = C1.Framework.AutoSizeElement.Both
+        Me.cscMain.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
+        Me.cscMain.CollapsingCueColor = System.Drawing.Color.FromArgb(CType(CType(133, Byte), Integer), CType(CType(133, Byte), Integer), CType(CType(150, Byte), Integer))
+        Me.cscMain.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cscMain.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.cscMain.Location = New System.Drawing.Point(0, 0)
+        Me.cscMain.Name = "cscMain"
+        Me.cscMain.Panels.Add(Me.cspTiers)
+        Me.cscMain.Panels.Add(Me.cspData)
+        Me.cscMain.Size = New System.Drawing.Size(969, 726)
+        Me.cscMain.TabIndex = 9
+        '
+        'cspTiers
+        '
+        Me.cspTiers.Collapsible = True
+        Me.cspTiers.Controls.Add(Me.comboPeriodUnits)
+        Me.cspTiers.Controls.Add(Me.txtPeriod)
+        Me.cspTiers.Controls.Add(Me.comboIntervalUnits)
+        Me.cspTiers.Controls.Add(Me.labPeriod)
+        Me.cspTiers.Controls.Add(Me.txtInterval)
+        Me.cspTiers.Controls.Add(Me.labInterval)
+        Me.cspTiers.Height = 85
+        Me.cspTiers.KeepRelativeSize = False
+        Me.cspTiers.Location = New System.Drawing.Point(0, 21)
+        Me.cspTiers.MinHeight = 85
+        Me.cspTiers.Name = "cspTiers"
+        Me.cspTiers.Resizable = False
+        Me.cspTiers.Size = New System.Drawing.Size(969, 57)
+        Me.cspTiers.SizeRatio = 11.724R
+        Me.cspTiers.TabIndex = 0
+        Me.cspTiers.Text = "Time Information"
+        '
+        'comboPeriodUnits
+        '
+        Me.comboPeriodUnits.DataBindings.Add(New System.Windows.Forms.Binding("SelectedItem", Me.SolarResourceBindingSource, "PeriodUnits", True))
+        Me.comboPeriodUnits.FormattingEnabled = True
+        Me.comboPeriodUnits.Location = New System.Drawing.Point(174, 30)
+        Me.comboPeriodUnits.Name = "comboPeriodUnits"
+        Me.comboPeriodUnits.Size = New System.Drawing.Size(106, 21)
+        Me.comboPeriodUnits.TabIndex = 7
+        '
+        'SolarResourceBindingSource
+        '
+        Me.SolarResourceBindingSource.DataSource = GetType(SolarResource)
+        '
+        'txtPeriod
+        '
+        Me.txtPeriod.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.SolarResourceBindingSource, "Period", True))
+        Me.txtPeriod.Location = New System.Drawing.Point(62, 30)
+        Me.txtPeriod.Name = "txtPeriod"
+        Me.txtPeriod.Size = New System.Drawing.Size(80, 20)
+        Me.txtPeriod.TabIndex = 5
+        '
+        'comboIntervalUnits
+        '
+        Me.comboIntervalUnits.DataBindings.Add(New System.Windows.Forms.Binding("SelectedItem", Me.SolarResourceBindingSource, "IntervalUnits", True))
+        Me.comboIntervalUnits.FormattingEnabled = True
+        Me.comboIntervalUnits.Location = New System.Drawing.Point(174, 3)
+        Me.comboIntervalUnits.Name = "comboIntervalUnits"
+        Me.comboIntervalUnits.Size = New System.Drawing.Size(106, 21)
+        Me.comboIntervalUnits.TabIndex = 8
+        '
+        'labPeriod
+        '
+        Me.labPeriod.AutoSize = True
+        Me.labPeriod.Location = New System.Drawing.Point(11, 33)
+        Me.labPeriod.Name = "labPeriod"
+        Me.labPeriod.Size = New System.Drawing.Size(40, 13)
+        Me.labPeriod.TabIndex = 3
+        Me.labPeriod.Text = "Period:"
+        Me.toolTip.SetToolTip(Me.labPeriod, "The amount of time between data samples")
+        '
+        'txtInterval
+        '
+        Me.txtInterval.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.SolarResourceBindingSource, "Interval", True))
+        Me.txtInterval.Location = New System.Drawing.Point(62, 3)
+        Me.txtInterval.Name = "txtInterval"
+        Me.txtInterval.Size = New System.Drawing.Size(80, 20)
+        Me.txtInterval.TabIndex = 6
+        '
+        'labInterval
+        '
+        Me.labInterval.AutoSize = True
+        Me.labInterval.Location = New System.Drawing.Point(11, 6)
+        Me.labInterval.Name = "labInterval"
+        Me.labInterval.Size = New System.Drawing.Size(45, 13)
+        Me.labInterval.TabIndex = 4
+        Me.labInterval.Text = "Interval:"
+        Me.toolTip.SetToolTip(Me.labInterval, "The total time over which samples are provided")
+        '
+        'cspData
+        '
+        Me.cspData.Controls.Add(Me.cscCharts)
+        Me.cspData.Controls.Add(Me.gridData)
+        Me.cspData.Controls.Add(Me.cspDataBtns)
+        Me.cspData.Height = 640
+        Me.cspData.Location = New System.Drawing.Point(0, 86)
+        Me.cspData.Name = "cspData"
+        Me.cspData.Size = New System.Drawing.Size(969, 640)
+        Me.cspData.TabIndex = 1
+        '
+        'cscCharts
+        '
+        Me.cscCharts.AutoSizeElement = C1.Framework.AutoSizeElement.Both
+        Me.cscCharts.CollapsingCueColor = System.Drawing.Color.FromArgb(CType(CType(133, Byte), Integer), CType(CType(133, Byte), Integer), CType(CType(150, Byte), Integer))
+        Me.cscCharts.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.cscCharts.Location = New System.Drawing.Point(280, 31)
+        Me.cscCharts.Name = "cscCharts"
+        Me.cscCharts.Panels.Add(Me.cspPlots)
+        Me.cscCharts.Panels.Add(Me.C1SplitterPanel2)
+        Me.cscCharts.Panels.Add(Me.C1SplitterPanel3)
+        Me.cscCharts.Size = New System.Drawing.Size(689, 609)
+        Me.cscCharts.TabIndex = 21
+        '
+        'cspPlots
+        '
+        Me.cspPlots.Collapsible = True
+        Me.cspPlots.Controls.Add(Me.chrtDayView)
+        Me.cspPlots.Height = 202
+        Me.cspPlots.Location = New System.Drawing.Point(0, 21)
+        Me.cspPlots.Name = "cspPlots"
+        Me.cspPlots.Size = New System.Drawing.Size(689, 174)
+        Me.cspPlots.SizeRatio = 33.388R
+        Me.cspPlots.TabIndex = 0
+        Me.cspPlots.Text = "Complete Data Set"
+        '
+        'chrtDayView
+        '
+        Me.chrtDayView.AxisX.Title.Text = "Time"
+        Me.chrtDayView.AxisY.Title.Text = "Resource Values"
+        Me.chrtDayView.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.chrtDayView.LegendBox.Visible = False
+        Me.chrtDayView.Location = New System.Drawing.Point(0, 0)
+        Me.chrtDayView.MainPane.Title.Text = ""
+        Me.chrtDayView.Name = "chrtDayView"
+        Me.chrtDayView.RandomData.Series = 1
+        SeriesAttributes1.Text = "Solar Resource Data"
+        Me.chrtDayView.Series.AddRange(New ChartFX.WinForms.SeriesAttributes() {SeriesAttributes1})
+        Me.chrtDayView.Size = New System.Drawing.Size(689, 174)
+        Me.chrtDayView.TabIndex = 20
+        TitleDockable1.Text = "Day View"
+        Me.chrtDayView.Titles.AddRange(New ChartFX.WinForms.TitleDockable() {TitleDockable1})
+        '
+        'C1SplitterPanel2
+        '
+        Me.C1SplitterPanel2.Collapsible = True
+        Me.C1SplitterPanel2.Controls.Add(Me.chrtWeekView)
+        Me.C1SplitterPanel2.Height = 204
+        Me.C1SplitterPanel2.Location = New System.Drawing.Point(0, 227)
+        Me.C1SplitterPanel2.Name = "C1SplitterPanel2"
+        Me.C1SplitterPanel2.Size = New System.Drawing.Size(689, 176)
+        Me.C1SplitterPanel2.SizeRatio = 51.128R
+        Me.C1SplitterPanel2.TabIndex = 1
+        Me.C1SplitterPanel2.Text = "Week View"
+        '
+        'chrtWeekView
+        '
+        Me.chrtWeekView.AxisX.Title.Text = "Time"
+        Me.chrtWeekView.AxisY.Title.Text = "Resource Values"
+        Me.chrtWeekView.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.chrtWeekView.LegendBox.Visible = False
+        Me.chrtWeekView.Location = New System.Drawing.Point(0, 0)
+        Me.chrtWeekView.MainPane.Title.Text = ""
+        Me.chrtWeekView.Name = "chrtWeekView"
+        Me.chrtWeekView.RandomData.Series = 1
+        Me.chrtWeekView.Size = New System.Drawing.Size(689, 176)
+        Me.chrtWeekView.TabIndex = 21
+        TitleDockable2.Text = "Week View"
+        Me.chrtWeekView.Titles.AddRange(New ChartFX.WinForms.TitleDockable() {TitleDockable2})
+        '
+        'C1SplitterPanel3
+        '
+        Me.C1SplitterPanel3.Collapsible = True
+        Me.C1SplitterPanel3.Controls.Add(Me.chrtRecData)
+        Me.C1SplitterPanel3.Height = 195
+        Me.C1SplitterPanel3.Location = New System.Drawing.Point(0, 435)
+        Me.C1SplitterPanel3.Name = "C1SplitterPanel3"
+        Me.C1SplitterPanel3.Size = New System.Drawing.Size(689, 174)
+        Me.C1SplitterPanel3.TabIndex = 2
+        Me.C1SplitterPanel3.Text = "Day View"
+        '
+        'chrtRecData
+        '
+        Me.chrtRecData.AxisX.Title.Text = "Time"
+        Me.chrtRecData.AxisY.Title.Text = "Resource Values"
+        Me.chrtRecData.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.chrtRecData.LegendBox.Visible = False
+        Me.chrtRecData.Location = New System.Drawing.Point(0, 0)
+        Me.chrtRecData.MainPane.Title.Text = ""
+        Me.chrtRecData.Name = "chrtRecData"
+        Me.chrtRecData.RandomData.Series = 1
+        Me.chrtRecData.Size = New System.Drawing.Size(689, 174)
+        Me.chrtRecData.TabIndex = 22
+        TitleDockable3.Text = "Complete Data Set"
+        Me.chrtRecData.Titles.AddRange(New ChartFX.WinForms.TitleDockable() {TitleDockable3})
+        '
+        'cspDataBtns
+        '
+        Me.cspDataBtns.Controls.Add(Me.btnSaveData)
+        Me.cspDataBtns.Controls.Add(Me.cddcGenData)
+        Me.cspDataBtns.Controls.Add(Me.btnImportCsv)
+        Me.cspDataBtns.Dock = System.Windows.Forms.DockStyle.Top
+        Me.cspDataBtns.Location = New System.Drawing.Point(0, 0)
+        Me.cspDataBtns.Name = "cspDataBtns"
+        Me.cspDataBtns.Size = New System.Drawing.Size(969, 31)
+        Me.cspDataBtns.TabIndex = 2
+        '
+        'btnSaveData
+        '
+        Me.btnSaveData.Location = New System.Drawing.Point(368, 4)
+        Me.btnSaveData.Name = "btnSaveData"
+        Me.btnSaveData.Size = New System.Drawing.Size(111, 23)
+        Me.btnSaveData.TabIndex = 5
+        Me.btnSaveData.Text = "Save Data Profile"
+        Me.btnSaveData.UseVisualStyleBackColor = True
+        '
+        'cddcGenData
+        '
+        Me.cddcGenData.ImagePadding = New System.Windows.Forms.Padding(0)
+        Me.cddcGenData.Location = New System.Drawing.Point(105, 6)
+        Me.cddcGenData.Name = "cddcGenData"
+        Me.cddcGenData.Size = New System.Drawing.Size(113, 18)
+        Me.cddcGenData.TabIndex = 3
+        Me.cddcGenData.Tag = Nothing
+        Me.cddcGenData.VisibleButtons = C1.Win.C1Input.DropDownControlButtonFlags.DropDown
+        '
+        'btnImportCsv
+        '
+        Me.btnImportCsv.Location = New System.Drawing.Point(3, 4)
+        Me.btnImportCsv.Name = "btnImportCsv"
+        Me.btnImportCsv.Size = New System.Drawing.Size(96, 23)
+        Me.btnImportCsv.TabIndex = 0
+        Me.btnImportCsv.Text = "Import CSV File..."
+        Me.btnImportCsv.UseVisualStyleBackColor = True
+        '
+        'toolTip
+        '
+        Me.toolTip.AutoPopDelay = 500000
+        Me.toolTip.Font = New System.Drawing.Font("Tahoma", 8.0!)
+        Me.toolTip.RightToLeft = System.Windows.Forms.RightToLeft.Inherit
+        '
+        'ucSolarResource
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.Controls.Add(Me.cscMain)
+        Me.Name = "ucSolarResource"
+        Me.Size = New System.Drawing.Size(969, 726)
+        Me.tierGridColumnContextMenu.ResumeLayout(False)
+        CType(Me.gridData, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SolarDataRowBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.cscMain, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.cscMain.ResumeLayout(False)
+        Me.cspTiers.ResumeLayout(False)
+        Me.cspTiers.PerformLayout()
+        CType(Me.SolarResourceBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.cspData.ResumeLayout(False)
+        CType(Me.cscCharts, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.cscCharts.ResumeLayout(False)
+        Me.cspPlots.ResumeLayout(False)
+        Me.cspPlots.PerformLayout()
+        CType(Me.chrtDayView, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.C1SplitterPanel2.ResumeLayout(False)
+        Me.C1SplitterPanel2.PerformLayout()
+        CType(Me.chrtWeekView, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.C1SplitterPanel3.ResumeLayout(False)
+        Me.C1SplitterPanel3.PerformLayout()
+        CType(Me.chrtRecData, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.cspDataBtns.ResumeLayout(False)
+        CType(Me.cddcGenData, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Protected Friend WithEvents tierGridColumnContextMenu As ContextMenuStrip
+    Protected Friend WithEvents RenameColHeaderToolStripMenuItem As ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Protected Friend WithEvents gridData As C1.Win.C1FlexGrid.C1FlexGrid
+    Protected Friend WithEvents cscMain As C1.Win.C1SplitContainer.C1SplitContainer
+    Protected Friend WithEvents cspTiers As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents cspData As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents toolTip As C1.Win.C1SuperTooltip.C1SuperTooltip
+    Protected Friend WithEvents SolarResourceBindingSource As BindingSource
+    Protected Friend WithEvents SolarDataRowBindingSource As BindingSource
+    Protected Friend WithEvents cspDataBtns As Panel
+    Protected Friend WithEvents btnImportCsv As Button
+    Protected Friend WithEvents comboPeriodUnits As ComboBox
+    Protected Friend WithEvents txtPeriod As TextBox
+    Protected Friend WithEvents comboIntervalUnits As ComboBox
+    Protected Friend WithEvents labPeriod As Label
+    Protected Friend WithEvents txtInterval As TextBox
+    Protected Friend WithEvents labInterval As Label
+    Protected Friend WithEvents cddcGenData As C1.Win.C1Input.C1DropDownControl
+    Protected Friend WithEvents cscCharts As C1.Win.C1SplitContainer.C1SplitContainer
+    Protected Friend WithEvents cspPlots As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents chrtDayView As ChartFX.WinForms.Chart
+    Protected Friend WithEvents C1SplitterPanel2 As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents chrtWeekView As ChartFX.WinForms.Chart
+    Protected Friend WithEvents C1SplitterPanel3 As C1.Win.C1SplitContainer.C1SplitterPanel
+    Protected Friend WithEvents chrtRecData As ChartFX.WinForms.Chart
+    Protected Friend WithEvents btnSaveData As Button
+End Class

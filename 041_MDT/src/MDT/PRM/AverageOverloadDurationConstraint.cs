@@ -1,0 +1,286 @@
+using MDT.PRM;
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+
+namespace MDT.PRM
+{
+	using Common.Logging;
+	using System.ComponentModel;
+	using DRANONO;
+
+
+	/// <summary>
+	/// Constrains the overload duration that loads experience on a given microgrid for a given experiment.
+	/// This metric is evaluated at the microgrid.
+	/// </summary>
+	[DisplayName("Average Overload Duration")]
+	public class AverageOverloadDurationConstraint : MicrogridPowerflowConstraint
+	{
+		#region Member types
+
+		/// <summary>
+		/// Each value, cast to int, is a sequence number in this type's LOGENTMGR and needs a
+		/// prototype in the static constructor.
+		/// </summary>
+		public new enum ERRS
+		{
+			DUPLICATE_CONS
+		}
+
+		#endregion		// Member types
+		#region Constants
+
+		/// <summary>
+		/// The name of this metric.
+		/// </summary>
+		public const string TYPE_NAME = "average overload duration";
+
+		#endregion		// Constants
+		#region Properties
+
+		/// <summary>
+		/// The typename property.
+		/// </summary>
+		public override string TypeName
+		{
+			get { return TYPE_NAME; }
+		}
+
+		/// <summary>
+		/// Get the preferred display format.
+		/// </summary>
+		public override string PreferredFormat
+		{
+			// " Hrs" is literal text after the number, so 1.5 shows as "1.5 Hrs".
+			get { return "0.## Hrs"; }
+		}
+
+		#endregion	// Properties
+		#region Log entry manager
+
+		public new static LogEntryManager<int>	LOGENTMGR = new LogEntryManager<int>( typeof(AverageOverloadDurationConstraint), false );
+
+		/// <summary>
+		/// Sets up the log entry prototypes for this metric.
+		/// </summary>
+		static AverageOverloadDurationConstraint ()
+		{
+			// These three descriptions match placeholders {0}, {1} and {2} of the message, in that
+			// order.
+			string[]	dupeArgs = new string[] {
+				"The type and name of this metric.",
+				"The type and name of the owner of this metric.",
+				"The type and name of the duplicate of this metric." };
+
+			// Registered as an ERROR under sequence number 0, before any instance exists.
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+				"The average overload duration metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
+				dupeArgs));
+		}
+
+		#endregion	// Log entry manager
+		#region Cloneable interface implementation
+
+		/// <summary>
+		/// This duplicates this entity.
+		/// </summary>
+		/// <param name="forModel">The model that the clone will be for.</param>
+		/// <param name="copyUID">True if the clone should have the same UID as the original
+		/// or false if a new UID should be assigned to the clone.</param>
+		/// <returns>The duplicate entity</returns>
+		public override IModelEntity Clone (
+			Model		forModel,
+			bool		copyUID )
+		{
+			// Model-level cloning goes through Module1. Microgrid-level cloning uses the copy
+			// constructor below.
+			return Module1.CloneAverageOverloadDurationConstraint(this, forModel, copyUID);
+		}
+
+		/// <summary>
+		/// This duplicates this entity.
+		/// </summary>
+		/// <param name="forMG">The MicroGrid that the clone will be for.</param>
+		/// <param name="copyUID">True if the clone should have the same UID as the original
+		/// or false if a new UID should be assigned to the clone.</param>
+		/// <returns>The duplicate entity</returns>
+		public override IMicrogridEntity Clone (
+			Microgrid	forMG,
+			bool		copyUID )
+		{ 
+			return new AverageOverloadDurationConstraint(this, forMG, copyUID);
+		}
+
+		#endregion	// Cloneable interface implementation
+		#region Validatable interface implementation
+
+		/// <summary>
+		/// This English readable list of log entry prototypes that can be returned by the 
+		/// verification process.  This list is used to explain the verification entries
+		/// knowing only the category and sequence number when historical data has been
+		/// purged.  This is used in the display process.
+		/// </summary>
+		/// <param name="into">The list to put them into.</param>
+		public override void GetEntryPrototypes (
+			Common.Collections.List<LogEntryPrototype>		into )
+		{
+			// Base prototypes are added first, then this type's own.
+			base.GetEntryPrototypes(into);
+
+			into.AddRange(LOGENTMGR.AllPrototypes);
+		}
+
+		/// <summary>
+		/// This is called to allow all of the necessary log entry prototypes to be registered
+		/// so that their English form can be displayed.
+		/// </summary>
+		/// <param name="reg"></param>
+		public new static void RegisterAllLogEntries (LogEntryRegistry<int, string> reg)
+		{
+			// Constraint's registration is called directly, then this type's entries are added.
+			Constraint.RegisterAllLogEntries(reg);
+
+			LOGENTMGR.RegisterAllEntries(reg);
+		}
+
+
+		/// <summary>
+		/// Check if this constraint duplicates another constraint on the microgrid or sos level.
+		/// If so, that can cause a logical error, and an error is logged.
+		/// </summary>
+		/// <param name="errLog"></param>
+		public virtual Log CheckForDuplicates (
+			Log		errLog )
+		{
+			// This type's sequence number and manager are passed, so the entry resolves against
+			// this type's prototypes.
+			return Module1.LogAverageOverloadDurationConstraint(errLog, this, (int)AverageOverloadDurationConstraint.ERRS.DUPLICATE_CONS, LOGENTMGR); 
+		}
+
+
+		/// <summary>
+		/// Any test that deals with consistency that can only occur after this has some context can be done here.
+		/// No improvement/objective type validation is needed here.
+		/// </summary>
+		/// <param name="errLog">The log to put any findings into.</param>
+		/// <returns>The Log that was passed in.</returns>
+		public override Log VerifyUsability ( 
+			Log		errLog )
+		{
+			// Base checks run first, and the log they return is passed to the duplicate check.
+			return this.CheckForDuplicates(base.VerifyUsability(errLog)); 
+		}
+
+		#endregion  // Validatable interface implementation
+		#region TMOEvaluator interface implementation
+
+		/// <summary>
+		/// Evaluate the average overload duration for the microgrid.
+		/// </summary>
+		/// <param name="upgConfig">The upgrade configuration that was executed.</param>
+		/// <param name="installResp">Whether or not a valid response is put on the solution evaluation</param>
+		/// <returns>A constructed response from the resources.</returns>
+		public override Response Evaluate ( 
+			SOSUpgradeConfiguration		upgConfig,
+			bool						installResp )
+		{
+			// The cast throws InvalidCastException unless the configuration is a
+			// SiteUpgradeConfiguration.
+			SiteUpgradeConfiguration	siteUpgConfig = (SiteUpgradeConfiguration)upgConfig;
+		
+			// Reads the realization of this constraint's own microgrid, not site-wide statistics.
+			// The value is used as-is, in hours, with no scaling.
+			double	overloadDuration = siteUpgConfig.RealizedSite.get_MicrogridRealization(this.Microgrid).GridStatistics.AverageAssetOverloadDuration;
+			
+			Response	result = Module1.CreateAndInstallResponse(upgConfig, overloadDuration, this, installResp);
+
+			// Keeps this instance reachable until the response has been created.
+			GC.KeepAlive(this);  return result;
+		}
+
+		#endregion      // TMOEvaluator interface implementation
+		#region Construction
+
+		/// <summary>
+		/// This copy constructor is used in the duplication process.  
+		/// </summary>
+		/// <param name="copy"></param>
+		/// <param name="forMG">The microgrid that contains the constraint.</param>
+		/// <param name="copyUID">True to copy the UID (should be only done when it leaves a microgrid).</param>
+		public AverageOverloadDurationConstraint (
+			AverageOverloadDurationConstraint	copy,
+			Microgrid							forMG,
+			bool								copyUID )
+			: base(copy, forMG, copyUID)
+		{}
+
+		/// <summary>
+		/// This copy constructor duplicates an entity that belongs to no microgrid.  It is used in
+		/// the duplication process.
+		/// One can also force the UID to be copied, which only makes sense when it is
+		/// being moved from on microgrid to another microgrid.
+		/// </summary>
+		/// <param name="copy">Another structure that this is a copy of</param>
+		/// <param name="copyUID">True if the UID is to be copied and not regenerated</param>
+		public AverageOverloadDurationConstraint (
+			AverageOverloadDurationConstraint	copy,  
+			bool								copyUID ) 
+			: base(copy, copyUID)
+		{}
+
+		/// <summary>
+		/// Construct this from a prototype we automatically get from the model.
+		/// </summary>
+		/// <param name="forProto"></param>
+		/// <param name="forMG"></param>
+		public AverageOverloadDurationConstraint (
+			MicrogridConstraint.Prototype	forProto,
+			Microgrid						forMG )
+			: base(forProto, forMG)
+		{
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+
+			this.UseCumulativeResponses = false;
+			this.UsePeriodResponses = false;
+			this.UseSingleValueResponse = true;
+			// The limit of 1 hour sits above the objective of half an hour, so lower durations
+			// score better. The named constructor repeats these defaults.
+			this.SingleValueLimit = 1.0;
+			this.SingleValueObjective = 0.5;
+		}
+
+		/// <summary>
+		/// Construct this from the microgrid and name, using this as the default metric when the other stuff
+		/// is missing.
+		/// </summary>
+		/// <param name="forMG"></param>
+		public AverageOverloadDurationConstraint (
+			Microgrid		forMG,
+			string			name )
+			: base(forMG, name, "Hrs")
+		{
+			// Same defaults as the prototype constructor: a single point value, a 1 hour limit and
+			// a 0.5 hour objective.
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+
+			this.UseCumulativeResponses = false;
+			this.UsePeriodResponses = false;
+			this.UseSingleValueResponse = true;
+			this.SingleValueLimit = 1.0;
+			this.SingleValueObjective = 0.5;
+		}
+
+		/// <summary>
+		/// Construct this for the default case.
+		/// </summary>
+		/// <param name="forMG"></param>
+		public AverageOverloadDurationConstraint (
+			Microgrid	forMG )
+			: this(forMG, "Average Overload Duration")
+		{}
+
+		#endregion	// Construction
+	}
+}

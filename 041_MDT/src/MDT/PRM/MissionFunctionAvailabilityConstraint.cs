@@ -1,0 +1,280 @@
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Linq;
+using System.Numerics;
+using Common.Identified;
+using ManagedUnits;
+using DRANONO;
+using Common;
+using PRM;
+using Common.Collections;
+using RENDAVAN_Classes;
+using Common.Logging;
+using TMO.Constraints;
+using Common.Util;
+using Common.Entities;
+
+namespace MDT.PRM
+{
+	[Common.Util.TypeName( "mission function availability metric" ), DisplayName( "Mission Function Availability" )]
+	public class MissionFunctionAvailabilityConstraint : SiteMissionConstraint
+	{
+		#region Logging Logic
+
+		#region Local Vocabulary
+		/// <summary>
+		/// Members are cast to int as log entry keys. Reordering them changes the keys the
+		/// prototypes are stored under.
+		/// </summary>
+		private enum ERRS
+		{
+			DUPLICATE_CONS,
+			BAD_IMP_TYPE
+		}
+		#endregion
+
+		#region Member Variables
+		/// <summary>
+		/// Shared by all instances of this class and filled once by the static constructor.
+		/// </summary>
+		private static Common.Logging.LogEntryManager<int> LOGENTMGR;
+		#endregion
+
+		#region Member Methods
+		public static void RegisterAllLogEntries( LogEntryRegistry<int, string> reg )
+		{
+			// Base entries are registered before this class's own.
+			SiteMissionConstraint.RegisterAllLogEntries( reg );
+			LOGENTMGR.RegisterAllEntries( reg );
+		}
+		#endregion
+		#endregion
+
+		#region Properties
+		public override string TypeName
+		{
+			get { return Common.Util.UtilFuncs.GetTypeName<MissionFunctionAvailabilityConstraint>( this, "Name" ); }
+		}
+
+		public override string PreferredFormat
+		{
+			// The escaped % is a literal character. A bare % in a .NET custom format would
+			// multiply the value by 100.
+			get { return "0.######\\%"; }
+		}
+		#endregion
+
+		#region Methods
+
+		public override DRANONO.ISOSEntity Clone( DRANONO.SystemOfSystems forSOS, bool copyUID )
+		{
+			return CloneForSOS( this, forSOS, copyUID );
+		}
+
+		public override ISiteEntity Clone( Site forSite, bool copyUID )
+		{
+			return new MissionFunctionAvailabilityConstraint( this, forSite, copyUID );
+		}
+
+		/// <summary>
+		/// Copies all log entry prototypes into the given list.
+		/// </summary>
+		/// <param name="into">The list to add the prototypes to.</param>
+		public override void GetEntryPrototypes( Common.Collections.List<Common.Logging.LogEntryPrototype> into )
+		{
+			base.GetEntryPrototypes( into );
+			// Base prototypes go first, then this class's DUPLICATE_CONS and BAD_IMP_TYPE entries.
+			into.AddRange( LOGENTMGR.AllPrototypes );
+			// Keeps this instance reachable until the prototypes have been copied.
+			System.GC.KeepAlive( this );
+		}
+
+		/// <summary>
+		/// Checks for other metrics that target the same load tier as
+		/// this constraint.  Any problems found are logged to the 
+		/// given error log. 
+		/// </summary>
+		/// <param name="errLog">The error log to log all encountered errors to.</param>
+		/// <returns>The given error log.</returns>
+		public virtual Log CheckForDuplicates( Log errLog )
+		{
+			return CheckForDuplicates( errLog, this, ( int )ERRS.DUPLICATE_CONS, LOGENTMGR );
+		}
+
+		public override Log CheckImprovementType( Log errLog )
+		{
+			// MAXIMIZE is passed as the expected direction for this availability metric. Any other
+			// direction is reported through the BAD_IMP_TYPE warning.
+			return CheckImprovementType( errLog, this, ( int )ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR );
+		}
+
+		/// <summary>
+		/// Verifies the validity of the constraint for calculation usage.
+		/// Any problems found are logged to the given error log. 
+		/// </summary>
+		/// <param name="errLog">The error log to log all encountered errors to.</param>
+		/// <returns>The given error log.</returns>
+		public override Log VerifyUsability( Log errLog )
+		{
+			// Base checks run first on the same log, then the duplicate check adds to it before it
+			// is returned.
+			return CheckForDuplicates( base.VerifyUsability( errLog ) );
+		}
+		#endregion
+
+		public override DRANONO.Response Evaluate( DRANONO.SOSUpgradeConfiguration upgConfig, bool installResp )
+		{
+			var sysST = upgConfig.ToSite();
+			var realSite = sysST.RealizedSite;
+
+			System.GC.KeepAlive( this );
+			DRANONO.Response resp = new DRANONO.Response( 0.0 );
+			// The response is stored on the configuration for this constraint only when
+			// installResp is true. Otherwise it is just returned.
+			if ( installResp )
+			{
+				upgConfig.set_Response( this, resp );
+			}
+
+			return resp;
+		}
+
+		public override bool Equals( IEntity other, GUIDMapManager idMap )
+		{
+			if ( object.ReferenceEquals( other, this ) )
+			{
+				return true;
+			}
+
+			if ( !base.Equals( other, idMap ) )
+			{
+				return false;
+			}
+
+			// The base comparison covers all shared state. This class adds no fields, so only the
+			// type is checked.
+			bool returnValue = (other as MissionFunctionAvailabilityConstraint) != null;
+			System.GC.KeepAlive( this );
+			return returnValue;
+		}
+
+		public override bool Equals( object other )
+		{
+			if ( object.ReferenceEquals( other, this ) )
+			{
+				return true;
+			}
+
+			// A null or a different type fails the cast and yields false before == runs.
+			MissionFunctionAvailabilityConstraint comp = other as MissionFunctionAvailabilityConstraint;
+			return object.ReferenceEquals( comp, null ) == false && (this == comp);
+		}
+
+		public override bool NonGUIDEquals( IUniquelyIdentified other )
+		{
+			if ( object.ReferenceEquals( other, this ) )
+			{
+				return true;
+			}
+
+			if ( !(base.NonGUIDEquals( other ) ) )
+			{
+				return false;
+			}
+
+			bool returnValue = (other as MissionFunctionAvailabilityConstraint) != null;
+			System.GC.KeepAlive( this );
+			return returnValue;
+		}
+
+		#region Constructors
+		static MissionFunctionAvailabilityConstraint()
+		{
+			// Runs before any static member is used, so LOGENTMGR is set before either
+			// registration method reads it.
+			LOGENTMGR = new Common.Logging.LogEntryManager<int>( typeof( MissionFunctionAvailabilityConstraint ), false );
+
+			string[] dupArgs = new string[]
+			{
+				"The type and name of this metric.",
+				"The type and name of the owner of this metric.",
+				"The type and name of the duplicate of this metric."
+			};
+			// The placeholders {0} to {2} take dupArgs in order. DUPLICATE_CONS is an error, while
+			// BAD_IMP_TYPE below is only a warning.
+			LOGENTMGR.set_Prototype( ( int )ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype( LogCategories.ERROR,
+				"{0} of {1} targets the same load tier as {2}.",
+				"The energy availability for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
+				dupArgs ) );
+
+			string[] impArgs = new string[]
+			{
+				"The type and name of this metric.",
+				"The type and name of the owner of this metric.",
+				"The specified, unusual improvement type for this metric."
+			};
+			LOGENTMGR.set_Prototype( ( int )ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype( LogCategories.WARNING,
+				"{0} of {1} has the unusual improvement type of {2}.",
+				"The energy availability metric is expected to be a maximization or seek value metric.  A desire to minimize energy availability is unusual.  If this is the intent, then this warning can be safely ignored.",
+				impArgs ) );
+		}
+
+		/// <summary>
+		/// Copies any class of MissionFunctionAvailabilityConstraint
+		/// </summary>
+		/// <param name="copyUID">A boolean indicating if the Global ID of this object should be copied to the new copy</param>
+		public MissionFunctionAvailabilityConstraint( MissionFunctionAvailabilityConstraint copy, Site forSite, bool copyUID )
+			: base( copy, forSite, copyUID )
+		{
+		}
+
+		/// <summary>
+		/// Copies any class of MissionFunctionAvailabilityConstraint
+		/// </summary>
+		/// <param name="copyUID">A boolean indicating if the Global ID of this object should be copied to the new copy</param>
+		public MissionFunctionAvailabilityConstraint( MissionFunctionAvailabilityConstraint copy, bool copyUID )
+			: base( copy, copyUID )
+		{
+		}
+
+		/// <summary>
+		/// Construct from a proto type
+		/// </summary>
+		public MissionFunctionAvailabilityConstraint( SiteConstraint.Prototype forProto, Site forSite )
+			: base( forProto, forSite )
+		{
+			// Set after the base constructor, so these override the prototype's settings: one
+			// binned value per evaluation, with no cumulative or period responses.
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.UseCumulativeResponses = false;
+			this.UsePeriodResponses = false;
+			this.UseSingleValueResponse = true;
+		}
+
+		/// <summary>
+		/// Base constructor
+		/// </summary>
+		/// <param name="forSite">Site this constraint is associated with.</param>
+		/// <param name="name">Name of the constraint.</param>
+		public MissionFunctionAvailabilityConstraint( Site forSite, string name )
+			: base( forSite, name, "%" )
+		{
+			// Same response settings as the prototype constructor, so a metric built by name
+			// behaves like one built from a prototype.
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.UseCumulativeResponses = false;
+			this.UsePeriodResponses = false;
+			this.UseSingleValueResponse = true;
+		}
+
+		/// <summary>
+		/// The default constructor that uses the name "Mission Function Availability"
+		/// </summary>
+		public MissionFunctionAvailabilityConstraint( Site forSite )
+			: this( forSite, "Mission Function Availability" )
+		{
+		}
+		#endregion
+	}
+}

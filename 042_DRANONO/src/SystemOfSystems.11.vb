@@ -1,0 +1,17 @@
+Imports Common
+
+
+Partial Public Class SystemOfSystems
+    Inherits StructureNode
+    Implements ITimeframeProvider, IDisposable
+
+#Region "Events"
+
+
+#End Region
+
+#Region "Properties"
+
+#End Region
+
+End Class

@@ -1,0 +1,21 @@
+Option Explicit On
+Option Infer Off
+Option Strict On
+
+Public Class AreaScheduleChartProxy
+    Inherits BasicProgressChartProxyImpl
+
+	Public Overrides Function ShowChart(ByVal mdiParent As Form) As Form
+		' A new Gantt form per call; the proxy tracks only the latest.
+		Dim chrt As New frmAreaScheduleGantt(mdiParent, ViewManager)
+		SetChartForm(chrt)
+		chrt.Show()
+		Return chrt
+	End Function
+
+    Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, Optional ByVal initVisible As Boolean = False)
+        ' No data extractor is used by this chart.
+        MyBase.New(title, vs, Nothing, initVisible)
+    End Sub
+
+End Class

@@ -1,0 +1,325 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmConfigureJEGASOSOptimizer
+    Inherits DRANONO.GUI.frmConfigureSOLLENIX
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.tpSOS = New System.Windows.Forms.TabPage()
+        Me.txtSOSName = New System.Windows.Forms.TextBox()
+        Me.SOSBindingSource = New System.Windows.Forms.BindingSource(Me.components)
+        Me.gbDesSpace = New System.Windows.Forms.GroupBox()
+        Me.rtbDesSpace = New System.Windows.Forms.RichTextBox()
+        Me.labSOSName = New System.Windows.Forms.Label()
+        Me.tpCrossover.SuspendLayout()
+        Me.tpMutation.SuspendLayout()
+        Me.tpConvergence.SuspendLayout()
+        Me.tpLogging.SuspendLayout()
+        Me.tpInitialization.SuspendLayout()
+        CType(Me.SOLLENIXInterfaceBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.splitMain.Panel1.SuspendLayout()
+        Me.splitMain.Panel2.SuspendLayout()
+        Me.splitMain.SuspendLayout()
+        Me.splitEvalFtns.Panel1.SuspendLayout()
+        Me.splitEvalFtns.Panel2.SuspendLayout()
+        Me.splitEvalFtns.SuspendLayout()
+        CType(Me.SolverInterfaceBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.tcAlgorithmMain.SuspendLayout()
+        Me.tpAlgorithm.SuspendLayout()
+        Me.tpResponseGroups.SuspendLayout()
+        CType(Me.ResponseFunctionGroupBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.gridRFGroups, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ResponseFunctionBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.splitGroupFromResps.Panel1.SuspendLayout()
+        Me.splitGroupFromResps.Panel2.SuspendLayout()
+        Me.splitGroupFromResps.SuspendLayout()
+        Me.splitRespFuncs.Panel1.SuspendLayout()
+        Me.splitRespFuncs.Panel2.SuspendLayout()
+        Me.splitRespFuncs.SuspendLayout()
+        Me.gbGroupRespFuncs.SuspendLayout()
+        Me.gbUnusedRespFuncs.SuspendLayout()
+        Me.gbRespFuncGroups.SuspendLayout()
+        CType(Me.gridUnusedRespFuncs, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.gridGroupFuncs, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.MMInputCheckFailedBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.panFormBtns.SuspendLayout()
+        Me.tpSOS.SuspendLayout()
+        CType(Me.SOSBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.gbDesSpace.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'tpCrossover
+        '
+        Me.tpCrossover.Size = New System.Drawing.Size(862, 297)
+        '
+        'tpMutation
+        '
+        Me.tpMutation.Size = New System.Drawing.Size(862, 297)
+        '
+        'tpConvergence
+        '
+        Me.tpConvergence.Size = New System.Drawing.Size(862, 297)
+        '
+        'tpLogging
+        '
+        Me.tpLogging.Size = New System.Drawing.Size(862, 297)
+        '
+        'tpInitialization
+        '
+        Me.tpInitialization.Size = New System.Drawing.Size(862, 297)
+        '
+        'btnResetEvalConcur
+        '
+        Me.toolTip.SetToolTip(Me.btnResetEvalConcur, "Reset to the number of processors available.")
+        '
+        'splitMain
+        '
+        '
+        'splitMain.Panel2
+        '
+        Me.splitMain.Size = New System.Drawing.Size(874, 434)
+        '
+        'tcAlgorithmMain
+        '
+        Me.tcAlgorithmMain.Controls.Add(Me.tpSOS)
+        Me.tcAlgorithmMain.Size = New System.Drawing.Size(870, 338)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpInitialization, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpResponseGroups, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpSOS, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpLogging, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpConvergence, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpMutation, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpCrossover, 0)
+        Me.tcAlgorithmMain.Controls.SetChildIndex(Me.tpAlgorithm, 0)
+        '
+        'tpAlgorithm
+        '
+        Me.tpAlgorithm.Size = New System.Drawing.Size(862, 312)
+        '
+        'tpResponseGroups
+        '
+        Me.tpResponseGroups.Size = New System.Drawing.Size(862, 297)
+        '
+        'gridRFGroups
+        '
+        Me.gridRFGroups.Rows.Count = 1
+        Me.gridRFGroups.Rows.DefaultSize = 19
+        Me.gridRFGroups.ShowCellLabels = True
+        Me.gridRFGroups.Size = New System.Drawing.Size(285, 249)
+        '
+        'splitGroupFromResps
+        '
+        '
+        'splitGroupFromResps.Panel2
+        '
+        Me.splitGroupFromResps.Size = New System.Drawing.Size(862, 297)
+        '
+        'splitRespFuncs
+        '
+        '
+        'splitRespFuncs.Panel2
+        '
+        Me.splitRespFuncs.Size = New System.Drawing.Size(567, 297)
+        '
+        'btnMoveOutOfGroup
+        '
+        Me.btnMoveOutOfGroup.Location = New System.Drawing.Point(5, 151)
+        '
+        'btnMoveIntoGroup
+        '
+        Me.btnMoveIntoGroup.Location = New System.Drawing.Point(5, 122)
+        '
+        'gbGroupRespFuncs
+        '
+        Me.gbGroupRespFuncs.Size = New System.Drawing.Size(250, 297)
+        '
+        'gbUnusedRespFuncs
+        '
+        Me.gbUnusedRespFuncs.Size = New System.Drawing.Size(274, 294)
+        '
+        'gbRespFuncGroups
+        '
+        Me.gbRespFuncGroups.Size = New System.Drawing.Size(291, 297)
+        '
+        'btnMoveAllOutOfRFGroup
+        '
+        Me.btnMoveAllOutOfRFGroup.Location = New System.Drawing.Point(5, 180)
+        '
+        'btnMoveAllIntoRFGroup
+        '
+        Me.btnMoveAllIntoRFGroup.Location = New System.Drawing.Point(5, 93)
+        '
+        'gridUnusedRespFuncs
+        '
+        Me.gridUnusedRespFuncs.Rows.Count = 1
+        Me.gridUnusedRespFuncs.Rows.DefaultSize = 19
+        Me.gridUnusedRespFuncs.ShowCellLabels = True
+        Me.gridUnusedRespFuncs.Size = New System.Drawing.Size(268, 275)
+        '
+        'gridGroupFuncs
+        '
+        Me.gridGroupFuncs.Rows.Count = 1
+        Me.gridGroupFuncs.Rows.DefaultSize = 19
+        Me.gridGroupFuncs.ShowCellLabels = True
+        Me.gridGroupFuncs.Size = New System.Drawing.Size(244, 278)
+        '
+        'panFormBtns
+        '
+        Me.panFormBtns.Location = New System.Drawing.Point(0, 483)
+        '
+        'tspLeft
+        '
+        Me.tspLeft.Size = New System.Drawing.Size(0, 512)
+        '
+        'tspBottom
+        '
+        Me.tspBottom.Location = New System.Drawing.Point(0, 512)
+        '
+        'tspRight
+        '
+        Me.tspRight.Size = New System.Drawing.Size(0, 512)
+        '
+        'tpSOS
+        '
+        Me.tpSOS.Controls.Add(Me.txtSOSName)
+        Me.tpSOS.Controls.Add(Me.gbDesSpace)
+        Me.tpSOS.Controls.Add(Me.labSOSName)
+        Me.tpSOS.Location = New System.Drawing.Point(4, 22)
+        Me.tpSOS.Name = "tpSOS"
+        Me.tpSOS.Size = New System.Drawing.Size(862, 297)
+        Me.tpSOS.TabIndex = 5
+        Me.tpSOS.Text = "System of Systems"
+        Me.tpSOS.UseVisualStyleBackColor = True
+        '
+        'txtSOSName
+        '
+        Me.txtSOSName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.txtSOSName.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.SOSBindingSource, "StringID", True))
+        Me.txtSOSName.Location = New System.Drawing.Point(147, 6)
+        Me.txtSOSName.Name = "txtSOSName"
+        Me.txtSOSName.ReadOnly = True
+        Me.txtSOSName.Size = New System.Drawing.Size(690, 20)
+        Me.txtSOSName.TabIndex = 5
+        '
+        'SOSBindingSource
+        '
+        Me.SOSBindingSource.DataSource = GetType(SystemOfSystems)
+        '
+        'gbDesSpace
+        '
+        Me.gbDesSpace.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.gbDesSpace.Controls.Add(Me.rtbDesSpace)
+        Me.gbDesSpace.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.gbDesSpace.ForeColor = System.Drawing.Color.Black
+        Me.gbDesSpace.Location = New System.Drawing.Point(5, 32)
+        Me.gbDesSpace.Name = "gbDesSpace"
+        Me.gbDesSpace.Size = New System.Drawing.Size(853, 256)
+        Me.gbDesSpace.TabIndex = 4
+        Me.gbDesSpace.TabStop = False
+        Me.gbDesSpace.Text = "Design Space Summary"
+        '
+        'rtbDesSpace
+        '
+        Me.rtbDesSpace.BackColor = System.Drawing.SystemColors.Info
+        Me.rtbDesSpace.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.rtbDesSpace.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.rtbDesSpace.Location = New System.Drawing.Point(3, 16)
+        Me.rtbDesSpace.Name = "rtbDesSpace"
+        Me.rtbDesSpace.ReadOnly = True
+        Me.rtbDesSpace.ShowSelectionMargin = True
+        Me.rtbDesSpace.Size = New System.Drawing.Size(847, 237)
+        Me.rtbDesSpace.TabIndex = 0
+        Me.rtbDesSpace.Text = ""
+        '
+        'labSOSName
+        '
+        Me.labSOSName.AutoSize = True
+        Me.labSOSName.Location = New System.Drawing.Point(6, 9)
+        Me.labSOSName.Name = "labSOSName"
+        Me.labSOSName.Size = New System.Drawing.Size(126, 13)
+        Me.labSOSName.TabIndex = 3
+        Me.labSOSName.Text = "System of Systems Name"
+        '
+        'frmConfigureJEGASOSOptimizer
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(874, 534)
+        Me.hpMain.SetHelpNavigator(Me, System.Windows.Forms.HelpNavigator.Topic)
+        Me.Name = "frmConfigureJEGASOSOptimizer"
+        Me.hpMain.SetShowHelp(Me, True)
+        Me.tpCrossover.ResumeLayout(False)
+        Me.tpCrossover.PerformLayout()
+        Me.tpMutation.ResumeLayout(False)
+        Me.tpMutation.PerformLayout()
+        Me.tpConvergence.ResumeLayout(False)
+        Me.tpConvergence.PerformLayout()
+        Me.tpLogging.ResumeLayout(False)
+        Me.tpLogging.PerformLayout()
+        Me.tpInitialization.ResumeLayout(False)
+        Me.tpInitialization.PerformLayout()
+        CType(Me.SOLLENIXInterfaceBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.splitMain.Panel1.ResumeLayout(False)
+        Me.splitMain.Panel1.PerformLayout()
+        Me.splitMain.Panel2.ResumeLayout(False)
+        Me.splitMain.ResumeLayout(False)
+        Me.splitEvalFtns.Panel1.ResumeLayout(False)
+        Me.splitEvalFtns.Panel1.PerformLayout()
+        Me.splitEvalFtns.Panel2.ResumeLayout(False)
+        Me.splitEvalFtns.Panel2.PerformLayout()
+        Me.splitEvalFtns.ResumeLayout(False)
+        CType(Me.SolverInterfaceBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.tcAlgorithmMain.ResumeLayout(False)
+        Me.tpAlgorithm.ResumeLayout(False)
+        Me.tpAlgorithm.PerformLayout()
+        Me.tpResponseGroups.ResumeLayout(False)
+        CType(Me.ResponseFunctionGroupBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.gridRFGroups, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ResponseFunctionBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.splitGroupFromResps.Panel1.ResumeLayout(False)
+        Me.splitGroupFromResps.Panel2.ResumeLayout(False)
+        Me.splitGroupFromResps.ResumeLayout(False)
+        Me.splitRespFuncs.Panel1.ResumeLayout(False)
+        Me.splitRespFuncs.Panel2.ResumeLayout(False)
+        Me.splitRespFuncs.ResumeLayout(False)
+        Me.gbGroupRespFuncs.ResumeLayout(False)
+        Me.gbUnusedRespFuncs.ResumeLayout(False)
+        Me.gbRespFuncGroups.ResumeLayout(False)
+        CType(Me.gridUnusedRespFuncs, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.gridGroupFuncs, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.MMInputCheckFailedBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.panFormBtns.ResumeLayout(False)
+        Me.tpSOS.ResumeLayout(False)
+        Me.tpSOS.PerformLayout()
+        CType(Me.SOSBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.gbDesSpace.ResumeLayout(False)
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Protected Friend WithEvents tpSOS As TabPage
+    Protected Friend WithEvents gbDesSpace As GroupBox
+    Protected Friend WithEvents rtbDesSpace As RichTextBox
+    Protected Friend WithEvents labSOSName As Label
+    Protected Friend WithEvents txtSOSName As TextBox
+    Protected Friend WithEvents SOSBindingSource As BindingSource
+End Class

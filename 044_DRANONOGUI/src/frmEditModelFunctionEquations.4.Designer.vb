@@ -1,0 +1,49 @@
+Partial Class frmEditModelFunctionEquations
+    Inherits TMOModelForm
+
+    Protected Friend WithEvents cmsPotPar As ContextMenuStrip
+    Protected Friend WithEvents cmsItemDelPotPar As ToolStripMenuItem
+    Protected Friend WithEvents cmsCurrMofN As ContextMenuStrip
+    Protected Friend WithEvents cmsItemDelCurrMofN As ToolStripMenuItem
+    Protected Friend WithEvents cmsPotMofN As ContextMenuStrip
+    Protected Friend WithEvents cmsItemDelPotMofN As ToolStripMenuItem
+    Protected Friend WithEvents btnDelFuncs As Button
+    Protected Friend WithEvents btnDelCurrSimples As Button
+    Protected Friend WithEvents btnDelPotSimples As Button
+    Protected Friend WithEvents btnDelCurrPars As Button
+    Protected Friend WithEvents btnDelPotPars As Button
+    Protected Friend WithEvents btnDelCurrMofNs As Button
+    Protected Friend WithEvents btnDelPotMofNs As Button
+    Protected Friend WithEvents cmsItemAddFunc As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreateCurrSimpleFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddPotSimple As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreatePotSimpleFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddCurrPar As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreateCurrParFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddPotPar As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreatePotParFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddCurrMofN As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreateCurrMofNFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddPotMofN As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCreatePotMofNFromSel As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemAddCurrSimple As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyFunc As ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem1 As ToolStripSeparator
+    Protected Friend WithEvents ToolStripMenuItem2 As ToolStripSeparator
+    Protected Friend WithEvents ToolStripMenuItem3 As ToolStripSeparator
+    Protected Friend WithEvents ToolStripMenuItem4 As ToolStripSeparator
+    Protected Friend WithEvents tsmi5 As ToolStripSeparator
+    Protected Friend WithEvents tsmi6 As ToolStripSeparator
+    Protected Friend WithEvents ToolStripMenuItem7 As ToolStripSeparator
+    Protected Friend WithEvents cmsItemCopyCurrSimple As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyPotSimple As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyCurrPar As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyPotPar As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyCurrMofN As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyPotMofN As ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator9 As ToolStripSeparator
+    Protected Friend WithEvents cmsItemFuncCopyWithHead As ToolStripMenuItem
+    Protected Friend WithEvents cmsItemFuncCopyWithoutHead As ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Protected Friend WithEvents cmsItemCurrSimpCopyWithHead As ToolStripMenuItem
+End Class

@@ -1,0 +1,51 @@
+Partial Class frmEditSOSFunctionEquations
+    Inherits DRANONO.GUI.TMOSOSForm
+
+    Protected Friend WithEvents cmsItemFuncCopyWithHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemFuncCopyWithoutHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemVisMOPEffects As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemFuncShowAllMsgs As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsPotPar As System.Windows.Forms.ContextMenuStrip
+    Protected Friend WithEvents cmsItemAddPotPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemDelPotPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyPotPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemPotParCopyWithHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemPotParCopyWithoutHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents tss1 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCreatePotParFromSel As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem12 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemPotParShowAllMsgs As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsCurrPar As System.Windows.Forms.ContextMenuStrip
+    Protected Friend WithEvents cmsItemAddCurrPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemDelCurrPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyCurrPar As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCurrParCopyWithHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCurrParCopyWithoutHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCreateCurrParFromSel As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem11 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCurrParShowAllMsgs As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsPotSimple As System.Windows.Forms.ContextMenuStrip
+    Protected Friend WithEvents cmsItemAddPotSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemDelPotSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyPotSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemPotSimpCopyWithHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemPotSimpCopyWithoutHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCreatePotSimpleFromSel As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem10 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemPotSimpleShowAllMsgs As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsCurrSimple As System.Windows.Forms.ContextMenuStrip
+    Protected Friend WithEvents cmsItemAddCurrSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemDelCurrSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCopyCurrSimple As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Protected Friend WithEvents cmsItemCurrSimpCopyWithHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents cmsItemCurrSimpCopyWithoutHead As System.Windows.Forms.ToolStripMenuItem
+    Protected Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+End Class
