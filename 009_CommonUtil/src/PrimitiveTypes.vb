@@ -45,6 +45,10 @@ Partial Public Class Holder(Of T)
         Return Equals(CType(obj, Holder(Of T)))
     End Function
 
+    Public Overloads Function Equals(other As Holder(Of T)) As Boolean Implements IEquatable(Of Holder(Of T)).Equals
+        Return other IsNot Nothing AndAlso Object.Equals(_held, other._held)
+    End Function
+
 #End Region
 
 #Region "Operators"

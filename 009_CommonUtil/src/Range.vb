@@ -131,6 +131,24 @@ Partial Public Class Range(Of T As IComparable(Of T))
         Return OverlapsLow(r) OrElse OverlapsHigh(r)
     End Function
 
+    Private Function OverlapsLow(Of T1 As {T, IComparable(Of T1)})(ByVal r As Range(Of T1)) As Boolean
+        Return Contains(r.Lower)
+    End Function
+    Private Function OverlapsHigh(Of T1 As {T, IComparable(Of T1)})(ByVal r As Range(Of T1)) As Boolean
+        Return _lower.CompareTo(r.Lower) >= 0 AndAlso _lower.CompareTo(r.Upper) <= 0
+    End Function
+    ''' <summary>
+    ''' Swaps the bounds where the lower lies above the upper.
+    ''' </summary>
+    Private Function Normalize() As Range(Of T)
+        If _lower.CompareTo(_upper) > 0 Then
+            Dim tmp As T = _lower
+            _lower = _upper
+            _upper = tmp
+        End If
+        Return Me
+    End Function
+
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         ' TryCast yields Nothing for any other type, which makes the result False.
         Return Equals(TryCast(obj, Range(Of T)))
@@ -138,6 +156,11 @@ Partial Public Class Range(Of T As IComparable(Of T))
     Public Overloads Function Equals(ByVal other As Range(Of T)) As Boolean Implements IEquatable(Of Range(Of T)).Equals
         Return other IsNot Nothing AndAlso Me = other
     End Function
+
+    Public Shared Operator =(ByVal o1 As Range(Of T), ByVal o2 As Range(Of T)) As Boolean
+        If o1 Is Nothing OrElse o2 Is Nothing Then Return o1 Is o2
+        Return o1._lower.CompareTo(o2._lower) = 0 AndAlso o1._upper.CompareTo(o2._upper) = 0
+    End Operator
 
     Public Shared Operator <>(ByVal o1 As Range(Of T), ByVal o2 As Range(Of T)) As Boolean
         Return Not (o1 = o2)

@@ -39,6 +39,9 @@ Partial Public Class ReferenceEqualityComparer(Of T)
     Public Shared Function SharedGetHashCode(ByVal obj As T) As Integer
         Return obj.GetHashCode
     End Function
+    Private Shared Function StructureEquals(ByVal x As T, ByVal y As T) As Boolean
+        Return x.Equals(y)
+    End Function
     Private Shared Function ClassEquals(ByVal x As T, ByVal y As T) As Boolean
         ' Ignores any Equals override on T, and two Nothing values compare equal.
         Return Object.ReferenceEquals(x, y)

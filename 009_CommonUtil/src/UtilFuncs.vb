@@ -684,8 +684,8 @@ Public NotInheritable Class UtilFuncs
         ' This combines left to right, and vals may be empty.
         Dim retVal As Integer = HashCombine(val1, val2)
         retVal = HashCombine(retVal, val3)
-        For Each val In vals
-            retVal = HashCombine(retVal, val)
+        For Each v In vals
+            retVal = HashCombine(retVal, v)
         Next
         Return retVal
     End Function

@@ -1,0 +1,14 @@
+Imports Common.Util
+
+Public Class UtilTests
+    <Fact>
+    Public Sub RangeKeepsItsBoundsInOrderAndOverlaps()
+        Dim r As New Range(Of Integer)(8, 2)
+        Assert.Equal(2, r.Lower)
+        Assert.Equal(8, r.Upper)
+        Assert.True(r.Overlaps(New Range(Of Integer)(7, 12)))
+        Assert.True(New Range(Of Integer)(0, 3).Overlaps(r))
+        Assert.False(r.Overlaps(New Range(Of Integer)(9, 12)))
+        Assert.True(r = New Range(Of Integer)(2, 8))
+    End Sub
+End Class
