@@ -85,6 +85,7 @@ namespace Common.Units.Managed
     public Int64Quantity(Unit unit) : base(unit) {}
     public Int64Quantity() : base() {} // default
     #region Constructors
+    public Int64Quantity(long value, Unit unit) : base(value, unit) {}
     #endregion
   }
 } // namespace Common.Units.Managed

@@ -89,6 +89,7 @@ namespace Common.Units.Managed
     public IntegerQuantity(Unit unit) : base(unit) {}
     public IntegerQuantity() : base() {} // default
     #region Constructors
+    public IntegerQuantity(int value, Unit unit) : base(value, unit) {}
     #endregion
   }
 } // namespace Common.Units.Managed

@@ -87,6 +87,7 @@ namespace Common.Units.Managed
     public UInt16Quantity(Unit unit) : base(unit) {}
     public UInt16Quantity() : base() {} // default
     #region Constructors
+    public UInt16Quantity(ushort value, Unit unit) : base(value, unit) {}
     #endregion
   }
 } // namespace Common.Units.Managed

@@ -87,6 +87,7 @@ namespace Common.Units.Managed
     public UInt64Quantity(Unit unit) : base(unit) {}
     public UInt64Quantity() : base() {} // default
     #region Constructors
+    public UInt64Quantity(ulong value, Unit unit) : base(value, unit) {}
     #endregion
   }
 } // namespace Common.Units.Managed

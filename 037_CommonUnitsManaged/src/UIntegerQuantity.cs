@@ -87,6 +87,7 @@ namespace Common.Units.Managed
     public UIntegerQuantity(Unit unit) : base(unit) {}
     public UIntegerQuantity() : base() {} // default
     #region Constructors
+    public UIntegerQuantity(uint value, Unit unit) : base(value, unit) {}
     #endregion
   }
 } // namespace Common.Units.Managed

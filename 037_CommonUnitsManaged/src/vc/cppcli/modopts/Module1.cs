@@ -1061,6 +1061,11 @@ namespace Common.Units.Managed
         {
         }
 
+        public FloatQuantity(float value, Unit unit)
+            : base(value, unit)
+        {
+        }
+
         static FloatQuantity()
         {
         }
@@ -1274,6 +1279,11 @@ namespace Common.Units.Managed
         }
 
         public DoubleQuantity()
+        {
+        }
+
+        public DoubleQuantity(double value, Unit unit)
+            : base(value, unit)
         {
         }
 
@@ -1491,6 +1501,11 @@ namespace Common.Units.Managed
         }
 
         public Int16Quantity()
+        {
+        }
+
+        public Int16Quantity(short value, Unit unit)
+            : base(value, unit)
         {
         }
 

@@ -1,0 +1,364 @@
+// Stands in for the native unit library behind the C++/CLI wrappers (Module1's native
+// functions), which can't be had: each function the wrappers call gets a managed body that
+// works on the plain unsafe structs of units/Native.cs and the node algebra of units/Node.cs.
+using System;
+using System.Runtime.InteropServices;
+using System.Threading;
+using Common.Units.Managed.units;
+using std = Common.Units.Managed.std;
+using units = Common.Units.Managed.units;
+
+internal static unsafe partial class Module1
+{
+  // ---------- memory (operator new / delete) ----------
+
+  internal static void* NativeNew(ulong size) { return (void*)Marshal.AllocHGlobal(checked((IntPtr)(long)size)); }
+
+  internal static void delete(void* p, ulong size) { if (p != null) Marshal.FreeHGlobal((IntPtr)p); }
+
+  /// <summary>Frees a block that marshalling handed out (UnmanagedPointerOwner).</summary>
+  internal static void zi(void* p) { if (p != null) Marshal.FreeHGlobal((IntPtr)p); }
+
+  // ---------- shared handles (std::shared_ptr) ----------
+
+  private static Node Target(IntPtr handle) { return (Node)GCHandle.FromIntPtr(handle).Target; }
+
+  internal static Node DimensionNode(std.ak* p) { return Target(p->ptr->node); }
+
+  internal static Node UnitNode(std.al* p) { return Target(p->ptr->node); }
+
+  /// <summary>Points an empty handle at a new shared block holding the node.</summary>
+  private static std.ak* Share(std.ak* p, Node n)
+  {
+    p->ptr = (NativeDimension*)NativeNew((ulong)sizeof(NativeDimension));
+    p->ptr->node = GCHandle.ToIntPtr(GCHandle.Alloc(n));
+    p->ptr->refs = 1;
+    p->reserved = IntPtr.Zero;
+    return p;
+  }
+
+  private static std.al* Share(std.al* p, Node n)
+  {
+    p->ptr = (NativeUnit*)NativeNew((ulong)sizeof(NativeUnit));
+    p->ptr->node = GCHandle.ToIntPtr(GCHandle.Alloc(n));
+    p->ptr->refs = 1;
+    p->reserved = IntPtr.Zero;
+    return p;
+  }
+
+  /// <summary>Copy-constructs a dimension handle into mem; both share one block.</summary>
+  internal static std.ak* aah(std.ak* mem, std.ak* from)
+  {
+    mem->ptr = from->ptr;
+    mem->reserved = IntPtr.Zero;
+    if (mem->ptr != null) Interlocked.Increment(ref mem->ptr->refs);
+    return mem;
+  }
+
+  internal static std.al* ahy(std.al* mem, std.al* from)
+  {
+    mem->ptr = from->ptr;
+    mem->reserved = IntPtr.Zero;
+    if (mem->ptr != null) Interlocked.Increment(ref mem->ptr->refs);
+    return mem;
+  }
+
+  /// <summary>Destroys a dimension handle; the last one frees the block.</summary>
+  internal static void xo(std.ak* p)
+  {
+    NativeDimension* b = p->ptr;
+    p->ptr = null;
+    if (b != null && Interlocked.Decrement(ref b->refs) == 0)
+    {
+      GCHandle.FromIntPtr(b->node).Free();
+      delete(b, (ulong)sizeof(NativeDimension));
+    }
+  }
+
+  internal static void xr(std.al* p)
+  {
+    NativeUnit* b = p->ptr;
+    p->ptr = null;
+    if (b != null && Interlocked.Decrement(ref b->refs) == 0)
+    {
+      GCHandle.FromIntPtr(b->node).Free();
+      delete(b, (ulong)sizeof(NativeUnit));
+    }
+  }
+
+  /// <summary>The pointee of a handle (shared_ptr::operator->).</summary>
+  internal static NativeDimension* tc(std.ak* p) { return p->ptr; }
+
+  internal static NativeUnit* tb(std.al* p) { return p->ptr; }
+
+  private static Node Of(NativeDimension* d) { return Target(d->node); }
+
+  private static Node Of(NativeUnit* u) { return Target(u->node); }
+
+  // Values returned by value in the native library land in one slot a thread; the wrappers copy
+  // them at once, before the next call can reuse the slot.
+  [ThreadStatic] private static IntPtr t_dimension, t_unit, t_text;
+
+  internal static std.ak* ReturnDimension(Node n)
+  {
+    if (t_dimension == IntPtr.Zero) { t_dimension = (IntPtr)NativeNew((ulong)sizeof(std.ak)); ((std.ak*)t_dimension)->ptr = null; }
+    var p = (std.ak*)t_dimension;
+    xo(p);
+    return Share(p, n);
+  }
+
+  internal static std.al* ReturnUnit(Node n)
+  {
+    if (t_unit == IntPtr.Zero) { t_unit = (IntPtr)NativeNew((ulong)sizeof(std.al)); ((std.al*)t_unit)->ptr = null; }
+    var p = (std.al*)t_unit;
+    xr(p);
+    return Share(p, n);
+  }
+
+  private static std.az* ReturnText(string s)
+  {
+    if (t_text == IntPtr.Zero)
+    {
+      t_text = (IntPtr)NativeNew((ulong)sizeof(std.az));
+      *(std.az*)t_text = default(std.az);
+    }
+    var t = (std.az*)t_text;
+    ulong need = (ulong)s.Length + 1;
+    if (t->capacity < need)
+    {
+      t->data = (char*)(t->data == null ? Marshal.AllocHGlobal((IntPtr)(long)(need * 2))
+                                        : Marshal.ReAllocHGlobal((IntPtr)t->data, (IntPtr)(long)(need * 2)));
+      t->capacity = need;
+    }
+    for (int i = 0; i < s.Length; i++) t->data[i] = s[i];
+    t->data[s.Length] = '\0';
+    t->size = (ulong)s.Length;
+    return t;
+  }
+
+  // ---------- text (std::wstring) ----------
+
+  internal static char* xu(std.az* s) { return s->data; }
+
+  internal static ulong xt(std.az* s) { return s->size; }
+
+  internal static string pl(char* data, ulong size) { return new string(data, 0, checked((int)size)); }
+
+  // ---------- dimensions ----------
+
+  private static readonly IntPtr s_dimensionless = (IntPtr)Share((std.ak*)NativeNew((ulong)sizeof(std.ak)), Node.Dimensionless);
+
+  internal static std.ak* sv() { return (std.ak*)s_dimensionless; }
+
+  internal static std.az* ss(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+
+  internal static std.ak* st(NativeDimension* d) { return ReturnDimension(Algebra.Flatten(Of(d))); }
+
+  internal static std.ak* su(NativeDimension* d) { return ReturnDimension(Algebra.Reduce(Of(d))); }
+
+  internal static std.az* sw(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+
+  internal static bool sx(NativeDimension* d) { return !Of(d).IsCompound; }
+
+  internal static bool sy(NativeDimension* d) { return Of(d).IsCompound; }
+
+  /// <summary>IsSame: both measure the same base dimensions (Pipe Diameter and Length, say).</summary>
+  internal static bool sz(NativeDimension* d, std.ak* other) { return Algebra.Same(Of(d), DimensionNode(other)); }
+
+  internal static bool sq(std.ak* a, std.ak* b) { return Algebra.Equal(DimensionNode(a), DimensionNode(b)); }
+
+  internal static bool sr(std.ak* a, std.ak* b) { return !sq(a, b); }
+
+  internal static std.ak* DimensionNew(string name, std.ak* definition)
+  {
+    return ReturnDimension(new Node(false, name, name, name, null, definition == null ? null : DimensionNode(definition)));
+  }
+
+  internal static std.ak* DimensionProduct(std.ak* a, std.ak* b, bool divide)
+  {
+    return ReturnDimension(divide ? Algebra.Divide(DimensionNode(a), DimensionNode(b)) : Algebra.Multiply(DimensionNode(a), DimensionNode(b)));
+  }
+
+  internal static std.ak* DimensionPow(NativeDimension* d, int num, uint den)
+  {
+    return ReturnDimension(Algebra.Pow(Of(d), new Ratio(num, den)));
+  }
+
+  internal static std.az* DimensionText(NativeDimension* d, bool html)
+  {
+    return ReturnText(Algebra.Text(Of(d), html ? TextStyle.Html : TextStyle.Name));
+  }
+
+  internal static int DimensionHash(std.ak* d) { return Algebra.Hash(DimensionNode(d)); }
+
+  // ---------- units ----------
+
+  private static readonly IntPtr s_unitless = (IntPtr)Share((std.al*)NativeNew((ulong)sizeof(std.al)), Node.Unitless);
+
+  internal static std.al* ze() { return (std.al*)s_unitless; }
+
+  internal static std.az* sg(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Name)); }
+
+  internal static std.az* sh(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+
+  internal static std.az* si(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Plural)); }
+
+  internal static std.ak* sj(NativeUnit* u) { return ReturnDimension(Algebra.DimensionOf(Of(u))); }
+
+  internal static std.al* sk(NativeUnit* u) { return ReturnUnit(Algebra.Flatten(Of(u))); }
+
+  internal static std.al* sl(NativeUnit* u) { return ReturnUnit(Algebra.Reduce(Of(u))); }
+
+  internal static std.az* sm(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+
+  internal static bool sn(NativeUnit* u) { return !Of(u).IsCompound; }
+
+  internal static bool so(NativeUnit* u) { return Of(u).IsCompound; }
+
+  /// <summary>IsSame: both expand to the same atomic units (m·m and m^2).</summary>
+  internal static bool sp(NativeUnit* u, std.al* other) { return Algebra.Same(Of(u), UnitNode(other)); }
+
+  internal static bool sq(std.al* a, std.al* b) { return Algebra.Equal(UnitNode(a), UnitNode(b)); }
+
+  internal static bool sr(std.al* a, std.al* b) { return !sq(a, b); }
+
+  internal static ulong zf(NativeUnit* u) { Node n = Of(u); return n.IsCompound ? (ulong)n.Terms.Length : 0; }
+
+  internal static ulong zg(NativeUnit* u) { return (ulong)Algebra.CountAll(Of(u)); }
+
+  /// <summary>A named unit measuring a dimension.</summary>
+  internal static std.al* UnitNew(string name, string abbreviation, string plural, std.ak* dimension)
+  {
+    return ReturnUnit(new Node(true, name, abbreviation, plural, DimensionNode(dimension), null));
+  }
+
+  /// <summary>A named unit measuring the dimension of another unit.</summary>
+  internal static std.al* UnitLike(string name, string abbreviation, string plural, std.al* like)
+  {
+    return ReturnUnit(new Node(true, name, abbreviation, plural, Algebra.DimensionOf(UnitNode(like)), null));
+  }
+
+  internal static std.al* UnitProduct(std.al* a, std.al* b, bool divide)
+  {
+    return ReturnUnit(divide ? Algebra.Divide(UnitNode(a), UnitNode(b)) : Algebra.Multiply(UnitNode(a), UnitNode(b)));
+  }
+
+  internal static std.al* UnitPow(NativeUnit* u, int num, uint den)
+  {
+    return ReturnUnit(Algebra.Pow(Of(u), new Ratio(num, den)));
+  }
+
+  internal static std.az* UnitText(NativeUnit* u, bool html)
+  {
+    return ReturnText(Algebra.Text(Of(u), html ? TextStyle.Html : TextStyle.Abbreviation));
+  }
+
+  internal static int UnitHash(std.al* u) { return Algebra.Hash(UnitNode(u)); }
+
+  // ---------- quantities ----------
+
+  /// <summary>Gives a quantity's unit slot a block of its own holding the unit's node.</summary>
+  internal static void InitUnitSlot(std.al* slot, std.al* unit) { Share(slot, UnitNode(unit)); }
+
+  private static void SetUnitNode(std.al* slot, Node n)
+  {
+    GCHandle h = GCHandle.FromIntPtr(slot->ptr->node);
+    h.Target = n;
+  }
+
+  private static bool SameUnits(std.al* l, std.al* r) { return Algebra.Same(UnitNode(l), UnitNode(r)); }
+
+  /// <summary>The left unit becomes left·right (or left/right), unreduced; ReduceUnits combines it.</summary>
+  private static void MultiplyUnits(std.al* l, std.al* r, bool divide)
+  {
+    Node a = UnitNode(l), b = UnitNode(r);
+    SetUnitNode(l, divide ? Algebra.Divide(a, b) : Algebra.Multiply(a, b));
+  }
+
+  /// <summary>Sums and differences need equal units; the library keeps no conversion factors.</summary>
+  private static void RequireSameUnits(std.al* l, std.al* r, string what)
+  {
+    if (!SameUnits(l, r))
+      throw new InvalidOperationException("Cannot " + what + " quantities in " + Algebra.Text(UnitNode(l), TextStyle.Abbreviation) +
+                                          " and " + Algebra.Text(UnitNode(r), TextStyle.Abbreviation) + ".");
+  }
+
+    // ---- Int64Quantity ----
+    internal static long* yi(units.NativeInt64* q) { return &q->value; }
+    internal static bool ux(units.NativeInt64* l, units.NativeInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void uy(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void uz(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void va(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void vb(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void wx(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void ww(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- IntegerQuantity ----
+    internal static int* yl(units.NativeInt32* q) { return &q->value; }
+    internal static bool um(units.NativeInt32* l, units.NativeInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void un(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void uo(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void up(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void uq(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void wz(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void wy(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- UInt16Quantity ----
+    internal static ushort* yf(units.NativeUInt16* q) { return &q->value; }
+    internal static bool vj(units.NativeUInt16* l, units.NativeUInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void vk(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void vl(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void vm(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (ushort)(l->value + r->value); }
+    internal static void vn(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (ushort)(l->value - r->value); }
+    internal static void wv(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void wu(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- UIntegerQuantity ----
+    internal static uint* yc(units.NativeUInt32* q) { return &q->value; }
+    internal static bool vu(units.NativeUInt32* l, units.NativeUInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void vv(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void vw(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void vx(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void vy(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void wt(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void ws(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- UInt64Quantity ----
+    internal static ulong* xz(units.NativeUInt64* q) { return &q->value; }
+    internal static bool wf(units.NativeUInt64* l, units.NativeUInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void wg(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void wh(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void wi(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void wj(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void wr(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void wq(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- FloatQuantity ----
+    internal static float* yu(units.am* q) { return &q->value; }
+    internal static bool te(units.am* l, units.am* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void tf(units.am* l, units.am* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void tg(units.am* l, units.am* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void th(units.am* l, units.am* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void ti(units.am* l, units.am* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void xf(units.am* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xe(units.am* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- DoubleQuantity ----
+    internal static double* yr(units.an* q) { return &q->value; }
+    internal static bool tq(units.an* l, units.an* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void tr(units.an* l, units.an* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void ts(units.an* l, units.an* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void tt(units.an* l, units.an* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void tu(units.an* l, units.an* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void xd(units.an* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xc(units.an* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+
+    // ---- Int16Quantity ----
+    internal static short* yo(units.ao* q) { return &q->value; }
+    internal static bool ub(units.ao* l, units.ao* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void uc(units.ao* l, units.ao* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void ud(units.ao* l, units.ao* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void ue(units.ao* l, units.ao* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
+    internal static void uf(units.ao* l, units.ao* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
+    internal static void xb(units.ao* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xa(units.ao* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}

@@ -1,0 +1,22 @@
+using Common.Units.Managed;
+using Xunit;
+
+namespace Tests.CS
+{
+    public class UnitsTests
+    {
+        [Fact]
+        public void QuantitiesMultiplyAndCompareWithTheirUnits()
+        {
+            Unit m = UnitManager.Meter();
+            var a = new DoubleQuantity(3.0, m);
+            DoubleQuantity.op_MultiplicationAssignment(a, new DoubleQuantity(4.0, m));
+            Assert.True(a == new DoubleQuantity(12.0, m * m));
+            Assert.True(a == new DoubleQuantity(12.0, m.Pow(2)));
+            Assert.False(a == new DoubleQuantity(12.0, UnitManager.Foot().Pow(2)));
+            Assert.False(a == new DoubleQuantity(11.0, m.Pow(2)));
+            a.ReduceUnits();
+            Assert.True(a.Unit.Equals(m.Pow(2)));
+        }
+    }
+}
