@@ -49,7 +49,7 @@ Public Class CollectionBaseView(Of TrueT As BaseT, BaseT)
 
 
     ''' <summary>Gets the number of elements contained in the collection.</summary>
-    Public ReadOnly Property Count() As Integer
+    Public ReadOnly Property Count() As Integer Implements IReadOnlyCollection(Of BaseT).Count
         Get
             Return _guts.Count
         End Get

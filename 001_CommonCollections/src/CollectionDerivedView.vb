@@ -59,7 +59,7 @@ Public Class CollectionDerivedView(Of BaseT, DerivedT As BaseT)
 
 #Region "Properties"
 
-    Public Overloads ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of DerivedT).Count
+    Public Overloads ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of DerivedT).Count, ICollection(Of DerivedT).Count
         Get
             Return _guts.Count
         End Get

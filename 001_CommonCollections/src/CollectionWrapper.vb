@@ -80,7 +80,7 @@ Public Class CollectionWrapper(Of T)
 
 #Region "Properties"
 
-    Public ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of T).Count, IReadOnlyCollection(Of T).Count, System.Collections.ICollection.Count
+    Public ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of T).Count, IReadOnlyCollection(Of T).Count, System.Collections.ICollection.Count, ICollection(Of T).Count
         Get
             Return _guts.Count
         End Get

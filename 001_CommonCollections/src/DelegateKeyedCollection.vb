@@ -64,7 +64,7 @@ Public Class DelegateKeyedCollection(Of KeyT, T)
     ''' cannot be added to this dictionary</exception>
     Public Sub New(ByVal extractor As UnaryFunction(Of KeyT, T), ByVal copy As IEnumerable(Of T), Optional ByVal threshold As Integer = 0)
         ' Passing Nothing as the comparer leaves the key comparer to the base class's default.
-        MyBase.New(Nothing, threshold)
+        MyBase.New(CType(Nothing, IEqualityComparer(Of KeyT)), threshold)
         _extractor = extractor
         If _extractor Is Nothing Then Throw New ArgumentException("The extractor supplied to a DelegateKeyedCollection cannot be a null reference")
         ' The extractor must be assigned and checked before this loop, because each Add derives
@@ -87,9 +87,13 @@ Public Class DelegateKeyedCollection(Of KeyT, T)
     ''' cannot be added to this dictionary</exception>
     Public Sub New(ByVal extractor As UnaryFunction(Of KeyT, T), ByVal copy As IEnumerable(Of T), _
                    ByVal compare As IEqualityComparer(Of KeyT), Optional ByVal threshold As Integer = 0)
-        MyBase.New(copy, compare, threshold)
+        MyBase.New(compare, threshold)
         _extractor = extractor
         If _extractor Is Nothing Then Throw New ArgumentException("The extractor supplied to a DelegateKeyedCollection cannot be a null reference")
+        ' As above, the items go in only once the extractor is set.
+        For Each i In copy
+            MyBase.Add(i)
+        Next
     End Sub
 
 

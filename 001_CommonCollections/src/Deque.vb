@@ -304,7 +304,7 @@ Public Class Deque(Of T)
 		End Set
 	End Property 'Capacity
 
-	Default Public Property Item(index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, IReadOnlyList(Of T).Item
+	Default Public Property Item(index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, IReadOnlyList(Of T).Item, IList(Of T).Item
 		Get
 			Return _guts(Me.ToGutIndex(Me.CheckedIndex(index)))
 		End Get
@@ -313,7 +313,7 @@ Public Class Deque(Of T)
 		End Set
 	End Property 'Item
 
-	Public ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of T).Count, IReadOnlyCollection(Of T).Count
+	Public ReadOnly Property Count As Integer Implements System.Collections.Generic.ICollection(Of T).Count, IReadOnlyCollection(Of T).Count, ICollection(Of T).Count
 		Get
 			Return _size
 		End Get

@@ -10,7 +10,7 @@ Public Class Dictionary(Of KeyT, T)
     Implements IDictionary(Of KeyT, T)
 #Region "ReadOnly Members"
     ''' <summary>Gets an IReadOnlyCollection that contains the keys in the dictionary</summary>
-    Public ReadOnly Property ReadOnlyKeys() As IReadOnlyCollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys
+    Public ReadOnly Property ReadOnlyKeys() As IReadOnlyCollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys, IReadOnlyDictionary(Of KeyT, T).Keys
         Get
             ' Each call allocates a new CollectionWrapper around the base dictionary's Keys.
             Return New CollectionWrapper(Of KeyT)(Keys)
@@ -19,7 +19,7 @@ Public Class Dictionary(Of KeyT, T)
 
 
     ''' <summary>Gets an IReadOnlyCollection that contains the values in the dictionary</summary>
-    Public ReadOnly Property ReadOnlyValues() As IReadOnlyCollection(Of T) Implements IDictionary(Of KeyT, T).Values
+    Public ReadOnly Property ReadOnlyValues() As IReadOnlyCollection(Of T) Implements IDictionary(Of KeyT, T).Values, IReadOnlyDictionary(Of KeyT, T).Values
         Get
             ' Each call allocates a new CollectionWrapper around the base dictionary's Values.
             Return New CollectionWrapper(Of T)(Values)
@@ -93,7 +93,7 @@ Public Class Dictionary(Of KeyT, T)
     ''' <param name="key">The key of the value to find.</param>
     ''' <value>The value associated with that key.</value>
     Private Property KeyedItem(ByVal key As KeyT) As T _
-    Implements IDictionary(Of KeyT, T).Item
+    Implements IDictionary(Of KeyT, T).Item, IReadOnlyDictionary(Of KeyT, T).Item
         Get
             ' A missing key throws KeyNotFoundException.
             Return MyBase.Item(key)

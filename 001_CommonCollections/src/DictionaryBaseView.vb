@@ -23,7 +23,7 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
 
 
     ''' <summary>Gets the number of elements contained in the dictionary.</summary>
-    Public ReadOnly Property Count() As Integer
+    Public ReadOnly Property Count() As Integer Implements IReadOnlyCollection(Of Out.KeyValuePair(Of KeyT, BaseT)).Count
         Get
             Return _guts.Count
         End Get
@@ -31,7 +31,7 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
 
 
     ''' <summary>Gets the entry in the dictionary associated with a given key.</summary>
-    Default Public ReadOnly Property Item(ByVal key As KeyT) As BaseT
+    Default Public ReadOnly Property Item(ByVal key As KeyT) As BaseT Implements IReadOnlyDictionary(Of KeyT, BaseT).Item
         Get
             ' A missing key fails in whatever way the wrapped dictionary's indexer fails.
             Dim tValue As TrueT = _guts(key)
@@ -41,7 +41,7 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
 
 
     ''' <summary>Gets an IReadOnlyCollection that contains the keys of this dictionary.</summary>
-    Public ReadOnly Property Keys() As IReadOnlyCollection(Of KeyT)
+    Public ReadOnly Property Keys() As IReadOnlyCollection(Of KeyT) Implements IReadOnlyDictionary(Of KeyT, BaseT).Keys
         Get
             ' The wrapped dictionary's key collection is returned as is, not wrapped or copied.
             Return _guts.Keys
@@ -59,7 +59,7 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
 
 
     ''' <summary>Gets an IReadOnlyCollection that contains the values in this dictionary.</summary>
-    Public ReadOnly Property Values() As IReadOnlyCollection(Of BaseT)
+    Public ReadOnly Property Values() As IReadOnlyCollection(Of BaseT) Implements IReadOnlyDictionary(Of KeyT, BaseT).Values
         Get
             ' This is the same view instance on every call, built once in the constructor.
             Return _gutValWrap

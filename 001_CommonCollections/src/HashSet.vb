@@ -157,7 +157,7 @@ Public Class HashSet(Of T)
     ''' <summary>
     ''' Returns the number of items in the set.
     ''' </summary>
-    Public Overridable ReadOnly Property Count() As Integer Implements System.Collections.Generic.ICollection(Of T).Count, System.Collections.ICollection.Count
+    Public Overridable ReadOnly Property Count() As Integer Implements System.Collections.Generic.ICollection(Of T).Count, System.Collections.ICollection.Count, IReadOnlyCollection(Of T).Count, ICollection(Of T).Count
         Get
             Return _guts.Count
         End Get

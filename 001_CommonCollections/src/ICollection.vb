@@ -9,4 +9,9 @@ Public Interface ICollection(Of T)
     ''' </summary>
     Overloads Function Contains(ByVal item As T) As Boolean
 
+    ''' <summary>
+    ''' Redeclared so Count through this interface is not ambiguous between its two bases.
+    ''' </summary>
+    Shadows ReadOnly Property Count As Integer
+
 End Interface

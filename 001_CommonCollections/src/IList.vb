@@ -9,4 +9,10 @@ Public Interface IList(Of T)
     ''' </summary>
     Overloads Function IndexOf(ByVal item As T) As Integer
 
+    ''' <summary>
+    ''' Redeclared so the default indexer is not ambiguous between the BCL list and the read-only
+    ''' list.
+    ''' </summary>
+    Shadows Default Property Item(ByVal index As Integer) As T
+
 End Interface

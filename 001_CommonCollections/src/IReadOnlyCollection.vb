@@ -4,7 +4,7 @@ Imports System.Collections.Generic
 ''' Inside Common.Collections this name binds here, not to the BCL interface of the same name.
 ''' </summary>
 Public Interface IReadOnlyCollection(Of T)
-    Inherits IEnumerable(Of T)
+    Inherits IEnumerable(Of T), System.Collections.Generic.IReadOnlyCollection(Of T)
 
     Function Contains(ByVal item As T) As Boolean
 

@@ -10,4 +10,13 @@ Public Interface IReadOnlyDictionary(Of KeyT, T)
 
     Function TryGetValue(ByVal key As KeyT, ByRef value As T) As Boolean
 
+    ''' <summary>
+    ''' Throws KeyNotFoundException for a missing key.
+    ''' </summary>
+    Default ReadOnly Property Item(ByVal key As KeyT) As T
+
+    ReadOnly Property Keys As IReadOnlyCollection(Of KeyT)
+
+    ReadOnly Property Values As IReadOnlyCollection(Of T)
+
 End Interface

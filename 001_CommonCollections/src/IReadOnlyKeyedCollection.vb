@@ -12,4 +12,21 @@ Public Interface IReadOnlyKeyedCollection(Of KeyT, T)
 
     Function TryGetItem(ByVal key As KeyT, ByRef item As T) As Boolean
 
+    ''' <summary>
+    ''' The equality comparer used to match keys.
+    ''' </summary>
+    ReadOnly Property Comparer As IEqualityComparer(Of KeyT)
+
+    ''' <summary>
+    ''' Lookup by key; the positional indexer comes from the read-only list.
+    ''' </summary>
+    Default Overloads ReadOnly Property Item(ByVal key As KeyT) As T
+
+    ''' <summary>
+    ''' Named lookups that stay unambiguous when KeyT is Integer.
+    ''' </summary>
+    ReadOnly Property ItemByKey(ByVal key As KeyT) As T
+
+    ReadOnly Property ItemByIndex(ByVal index As Integer) As T
+
 End Interface

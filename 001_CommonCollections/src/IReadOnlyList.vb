@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 
 Public Interface IReadOnlyList(Of T)
-    Inherits IReadOnlyCollection(Of T)
+    Inherits IReadOnlyCollection(Of T), System.Collections.Generic.IReadOnlyList(Of T)
 
     Function IndexOf(ByVal item As T) As Integer
 

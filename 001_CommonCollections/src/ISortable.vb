@@ -15,4 +15,9 @@ Public Interface ISortable(Of T)
 
     ReadOnly Property Comparer As IComparer(Of T)
 
+    ''' <summary>
+    ''' The kind of sort this collection applies.
+    ''' </summary>
+    Property SortType As SortType
+
 End Interface

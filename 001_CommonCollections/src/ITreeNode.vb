@@ -11,6 +11,22 @@ Imports System.Collections.Generic
 Public Interface ITreeNode(Of T)
     Inherits IList(Of ITreeNode(Of T))
 
+    Property Value As T
+
+    Property ParentNode As ITreeNode(Of T)
+
+    ''' <summary>
+    ''' The root of the tree this node is in; a node without a parent is its own top node.
+    ''' </summary>
+    ReadOnly Property TopNode As ITreeNode(Of T)
+
+    ReadOnly Property ChildNodes As IReadOnlyList(Of ITreeNode(Of T))
+
+    ''' <summary>
+    ''' Compares this node's value and, in order, its child subtrees with valueComp.
+    ''' </summary>
+    Overloads Function Equals(ByVal other As ITreeNode(Of T), ByVal valueComp As IEqualityComparer(Of T)) As Boolean
+
     Function Clone() As ITreeNode(Of T)
 
     ''' <summary>

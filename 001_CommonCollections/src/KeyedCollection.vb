@@ -14,7 +14,7 @@ Public MustInherit Class KeyedCollection(Of KeyT, T)
 #Region " Public Implementations "
 
   Public Shadows ReadOnly Property Count() As Integer _
-  Implements IReadOnlyCollection(Of T).Count
+  Implements ICollection(Of T).Count, IKeyedCollection(Of KeyT, T).Count
     Get
       Return MyBase.Count
     End Get
@@ -76,7 +76,8 @@ Public MustInherit Class KeyedCollection(Of KeyT, T)
 
 #End Region
 
-  Public Shadows Function IndexOf(ByVal key As KeyT) As Integer
+  Public Shadows Function IndexOf(ByVal key As KeyT) As Integer _
+  Implements IReadOnlyKeyedCollection(Of KeyT, T).IndexOf
     ' Uses the same key comparer as the base key lookup; linear scan that returns the first
     ' match, or -1.
     Dim keyComparer As IEqualityComparer(Of KeyT) = Comparer
@@ -89,7 +90,8 @@ Public MustInherit Class KeyedCollection(Of KeyT, T)
   End Function
 
   Public Property ItemByIndex(ByVal index As Integer) As T _
-  Implements IList(Of T).Item, IReadOnlyList(Of T).Item
+  Implements IList(Of T).Item, IKeyedCollection(Of KeyT, T).Item, _
+             IKeyedCollection(Of KeyT, T).ItemByIndex, IReadOnlyKeyedCollection(Of KeyT, T).ItemByIndex
     Get
       Return MyBase.Item(index)
     End Get
@@ -140,7 +142,8 @@ Public MustInherit Class KeyedCollection(Of KeyT, T)
 
   Private Function ReadOnlyContains(ByVal item As T) As Boolean _
   Implements ICollection(Of T).Contains, _
-             IReadOnlyKeyedCollection(Of KeyT, T).Contains
+             IReadOnlyKeyedCollection(Of KeyT, T).Contains, _
+             IKeyedCollection(Of KeyT, T).Contains
     Return MyBase.Contains(item)
   End Function
 
@@ -152,7 +155,7 @@ Public MustInherit Class KeyedCollection(Of KeyT, T)
   End Property
 
   Private Function ReadOnlyIndexOf(ByVal item As T) As Integer _
-  Implements IReadOnlyList(Of T).IndexOf
+  Implements IReadOnlyList(Of T).IndexOf, IList(Of T).IndexOf, IKeyedCollection(Of KeyT, T).IndexOf
     Return MyBase.IndexOf(item)
   End Function
 

@@ -118,7 +118,7 @@ Public Class KeyedCollectionWrapper(Of KeyT, T)
     ''' <summary>
     ''' Returns an item from a collection based on the index.
     ''' </summary>
-    Default Public Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, IKeyedCollection(Of KeyT, T).Item
+    Default Public Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, IKeyedCollection(Of KeyT, T).Item, IList(Of T).Item
         Get
             Return _guts(index)
         End Get

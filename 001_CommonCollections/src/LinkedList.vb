@@ -16,7 +16,7 @@ Public Class LinkedList(Of T)
   Public Overloads Function Contains( _
     ByVal item As T, _
     ByVal comparer As System.Collections.Generic.IEqualityComparer(Of T)) _
-  As Boolean
+  As Boolean Implements IReadOnlyCollection(Of T).Contains
     For Each elem As T In Me
       If comparer.Equals(elem, item) Then Return True
     Next
@@ -29,7 +29,7 @@ Public Class LinkedList(Of T)
 
   Private Overloads Function ReadOnlyContains( _
     ByVal item As T) As Boolean _
-    Implements System.Collections.Generic.ICollection(Of T).Contains
+    Implements System.Collections.Generic.ICollection(Of T).Contains, ICollection(Of T).Contains, IReadOnlyCollection(Of T).Contains
     ' The single-argument form uses the base class's default equality.
     Return MyBase.Contains(item)
   End Function
@@ -40,7 +40,7 @@ Public Class LinkedList(Of T)
   End Sub
 
   Private ReadOnly Property ReadOnlyCount() As Integer _
-    Implements System.Collections.Generic.IReadOnlyCollection(Of T).Count
+    Implements System.Collections.Generic.IReadOnlyCollection(Of T).Count, ICollection(Of T).Count
     Get
       Return Count
     End Get

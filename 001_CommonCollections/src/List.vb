@@ -16,7 +16,7 @@ Public Class List(Of T)
   ''' value as the base.
   ''' </summary>
   Public Shadows ReadOnly Property Count() As Integer _
-  Implements IReadOnlyCollection(Of T).Count
+  Implements IReadOnlyCollection(Of T).Count, ICollection(Of T).Count
     Get
       Return MyBase.Count
     End Get
@@ -25,7 +25,7 @@ Public Class List(Of T)
   Public Overloads Function Contains( _
     ByVal item As T, _
     ByVal comparer As System.Collections.Generic.IEqualityComparer(Of T)) _
-  As Boolean
+  As Boolean Implements IReadOnlyCollection(Of T).Contains
     ' A Nothing comparer falls back to EqualityComparer(Of T).Default.
     If comparer Is Nothing Then comparer = System.Collections.Generic.EqualityComparer(Of T).Default
     For Each elem As T In Me
@@ -45,7 +45,7 @@ Public Class List(Of T)
   Public Shadows Function IndexOf( _
     ByVal item As T, _
     ByVal comparer As IEqualityComparer(Of T)) _
-  As Integer
+  As Integer Implements IReadOnlyList(Of T).IndexOf
     If comparer Is Nothing Then comparer = System.Collections.Generic.EqualityComparer(Of T).Default
     Dim index As Integer = 0
     For Each elem As T In Me
@@ -61,7 +61,7 @@ Public Class List(Of T)
 
   Private Overloads Function ReadOnlyContains( _
     ByVal item As T) As Boolean _
-    Implements IReadOnlyCollection(Of T).Contains
+    Implements IReadOnlyCollection(Of T).Contains, ICollection(Of T).Contains
     Return MyBase.Contains(item)
   End Function
 
@@ -78,7 +78,7 @@ Public Class List(Of T)
   End Property
 
   Private Function ReadOnlyIndexOf(ByVal item As T) As Integer _
-    Implements IReadOnlyList(Of T).IndexOf
+    Implements IReadOnlyList(Of T).IndexOf, IList(Of T).IndexOf
     Return MyBase.IndexOf(item)
   End Function
 

@@ -7,14 +7,14 @@ Public Class ListBaseViewWithRemove(Of TrueT As BaseT, BaseT)
   Implements IList(Of BaseT)
 
   Public Shadows ReadOnly Property Count() As Integer _
-  Implements IList(Of BaseT).Count, IReadOnlyList(Of BaseT).Count
+  Implements System.Collections.Generic.ICollection(Of BaseT).Count, ICollection(Of BaseT).Count, IReadOnlyList(Of BaseT).Count
     Get
       Return MyBase.Count
     End Get
   End Property
 
   Public Shadows Property Item(ByVal index As Integer) As BaseT _
-  Implements IList(Of BaseT).Item, IReadOnlyList(Of BaseT).Item
+  Implements System.Collections.Generic.IList(Of BaseT).Item, IList(Of BaseT).Item, IReadOnlyList(Of BaseT).Item
     Get
       Return MyBase.Item(index)
     End Get
@@ -25,7 +25,7 @@ Public Class ListBaseViewWithRemove(Of TrueT As BaseT, BaseT)
     End Set
   End Property
 
-  Public Overloads Function IndexOf(ByVal item As BaseT) As Integer Implements IList(Of BaseT).IndexOf
+  Public Overloads Function IndexOf(ByVal item As BaseT) As Integer Implements IList(Of BaseT).IndexOf, System.Collections.Generic.IList(Of BaseT).IndexOf
     Return MyBase.IndexOf(item)
   End Function
 
@@ -39,7 +39,7 @@ Public Class ListBaseViewWithRemove(Of TrueT As BaseT, BaseT)
 
   Public Overloads Function Contains( _
     ByVal item As BaseT) As Boolean _
-  Implements ICollection(Of BaseT).Contains
+  Implements ICollection(Of BaseT).Contains, System.Collections.Generic.ICollection(Of BaseT).Contains
     Return MyBase.Contains(item)
   End Function
 
@@ -66,12 +66,18 @@ Public Class ListBaseViewWithRemove(Of TrueT As BaseT, BaseT)
       "Cannot add items into a list base view (with remove).")
   End Sub
 
-  Public Overloads Sub CopyTo(ByVal array() As BaseT, ByVal arrayIndex As Integer) Implements ICollection(Of BaseT).CopyTo
+  Public Overloads Sub CopyTo(ByVal array() As BaseT, ByVal arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of BaseT).CopyTo
     MyBase.CopyTo(array, arrayIndex)
   End Sub
 
   Public Sub New(ByVal wrapped As IList(Of TrueT))
     MyBase.New(wrapped)
+    _guts = wrapped
   End Sub
+
+  ''' <summary>
+  ''' The wrapped list, kept typed as a writable list so removals reach it.
+  ''' </summary>
+  Private ReadOnly _guts As IList(Of TrueT)
 
 End Class

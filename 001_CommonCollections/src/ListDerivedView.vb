@@ -32,7 +32,7 @@ Public Class ListDerivedView(Of BaseT, DerivedT As BaseT)
     ''' Gets or sets the item at the specified index.
     ''' </summary>
     ''' <doc_note>Documentation COMPLETE.</doc_note>
-    Default Public Shadows Property Item(ByVal index As Integer) As DerivedT Implements System.Collections.Generic.IList(Of DerivedT).Item
+    Default Public Shadows Property Item(ByVal index As Integer) As DerivedT Implements System.Collections.Generic.IList(Of DerivedT).Item, IList(Of DerivedT).Item
         Get
             ' Throws InvalidCastException if the stored item is a BaseT that is not a DerivedT.
             Return CType(_guts.Item(index), DerivedT)
@@ -82,7 +82,7 @@ Public Class ListDerivedView(Of BaseT, DerivedT As BaseT)
     ''' Gets the number of elements contained in the collection.
     ''' </summary>
     ''' <doc_note>Documenation COMPLETE.</doc_note>
-    Public Shadows ReadOnly Property Count() As Integer Implements System.Collections.Generic.ICollection(Of DerivedT).Count
+    Public Shadows ReadOnly Property Count() As Integer Implements System.Collections.Generic.ICollection(Of DerivedT).Count, ICollection(Of DerivedT).Count
         Get
             Return _guts.Count
         End Get

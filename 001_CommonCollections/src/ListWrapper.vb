@@ -38,7 +38,7 @@ Public Class ListWrapper(Of T)
     End Property
 
 
-    Default Public Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item
+    Default Public Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, Common.Collections.IList(Of T).Item
         Get
             Return _guts(index)
         End Get
@@ -78,7 +78,7 @@ Public Class ListWrapper(Of T)
     ''' </summary>
     ''' <returns><see cref="IList.IndexOf" /></returns>
     ''' 
-    Public Function IndexOf(ByVal item As T) As Integer Implements System.Collections.Generic.IList(Of T).IndexOf, Common.Collections.IList(Of T).IndexOf
+    Public Overloads Function IndexOf(ByVal item As T) As Integer Implements System.Collections.Generic.IList(Of T).IndexOf, Common.Collections.IList(Of T).IndexOf
         Return _guts.IndexOf(item)
     End Function
 

@@ -186,6 +186,20 @@ Public Class MultiKeyedCollectionView(Of KeyT, T)
 		End Get
 	End Property
 
+	''' <summary>Same lookup as the key indexer, by name.</summary>
+	Public ReadOnly Property ItemByKey(key As KeyT) As T Implements IReadOnlyKeyedCollection(Of KeyT, T).ItemByKey
+		Get
+			Return Item(key)
+		End Get
+	End Property
+
+	''' <summary>Same lookup as the positional indexer, by name.</summary>
+	Public ReadOnly Property ItemByIndex(index As Integer) As T Implements IReadOnlyKeyedCollection(Of KeyT, T).ItemByIndex
+		Get
+			Return Item(index)
+		End Get
+	End Property
+
 	Public Function GetKeyForItem(item As T) As KeyT Implements IReadOnlyKeyedCollection(Of KeyT, T).GetKeyForItem
 
 		' Only the first subcollection is asked, because the loop returns on its first pass. An

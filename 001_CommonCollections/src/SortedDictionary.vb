@@ -55,6 +55,21 @@ Public Class SortedDictionary(Of KeyT, T)
 		End Get
 	End Property
 
+	''' <summary>Returns the keys as a read-only list in key order</summary>
+	Public ReadOnly Property SortedKeys As IReadOnlyList(Of KeyT) Implements IReadOnlySortedDictionary(Of KeyT, T).Keys
+		Get
+			' The base has no positional access, so the keys are copied in order on every access.
+			Return New List(Of KeyT)(DirectCast(Me.Keys, IEnumerable(Of KeyT)))
+		End Get
+	End Property
+
+	''' <summary>Returns the values as a read-only list, in the order of their keys</summary>
+	Public ReadOnly Property SortedValues As IReadOnlyList(Of T) Implements IReadOnlySortedDictionary(Of KeyT, T).Values
+		Get
+			Return New List(Of T)(DirectCast(Me.Values, IEnumerable(Of T)))
+		End Get
+	End Property
+
 	''IReadOnlyCollection Interface (VB bug with explicit prevents effective use of inheritted member requirements)
 	Private Sub IROC_KVPKT_CopyTo(array() As KeyValuePair(Of KeyT, T), arrayIndex As Integer) Implements IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).CopyTo
 		' Resolves to the base CopyTo, so pairs are copied in key order.
@@ -63,7 +78,7 @@ Public Class SortedDictionary(Of KeyT, T)
 
 	Private Function IROC_KVPKT_Contains(item As KeyValuePair(Of KeyT, T)) As Boolean Implements IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).Contains
 		' The base exposes this Contains only through ICollection, hence the cast.
-		Return CType(Me, ICollection(Of KeyValuePair(Of KeyT, T))).Contains(item)
+		Return CType(Me, System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T))).Contains(item)
 	End Function
 
 	Public Function Contains(item As KeyValuePair(Of KeyT, T), comparer As IEqualityComparer(Of KeyValuePair(Of KeyT, T))) As Boolean Implements IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).Contains

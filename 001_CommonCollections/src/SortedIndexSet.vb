@@ -159,7 +159,7 @@ Imports Util
     ''' <summary>
     ''' Returns the number of items in the collection.
     ''' </summary>
-    Public ReadOnly Property Count() As Integer Implements Generic.ICollection(Of T).Count, System.Collections.ICollection.Count
+    Public ReadOnly Property Count() As Integer Implements Generic.ICollection(Of T).Count, System.Collections.ICollection.Count, IReadOnlyCollection(Of T).Count, ICollection(Of T).Count
         Get
             Return _guts.Count
         End Get
@@ -198,7 +198,7 @@ Imports Util
     ''' <summary>
     ''' Returns an item from a collection at index.
     ''' </summary>
-    Default Public Overloads Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item
+    Default Public Overloads Property Item(ByVal index As Integer) As T Implements System.Collections.Generic.IList(Of T).Item, IList(Of T).Item
         Get
             ' Position follows the sort order. For items added as 3, 1, 2 with the default
             ' comparer, index 0 returns 1.

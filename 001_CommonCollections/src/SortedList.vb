@@ -35,12 +35,12 @@ Public Class SortedList(Of KeyT, T)
     ''' Private, so this member is reached only through the interface. The base class's public
     ''' Keys stays the one callers see on the class itself.
     ''' </summary>
-    Private ReadOnly Property ReadOnlyKeysAsCollection As IReadOnlyCollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys
+    Private ReadOnly Property ReadOnlyKeysAsCollection As IReadOnlyCollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys, IReadOnlyDictionary(Of KeyT, T).Keys
         Get
             Return New ListWrapper(Of KeyT)(Me.Keys)
         End Get
     End Property
-    Private ReadOnly Property ReadOnlyValuesAsCollection As IReadOnlyCollection(Of T) Implements IDictionary(Of KeyT, T).Values
+    Private ReadOnly Property ReadOnlyValuesAsCollection As IReadOnlyCollection(Of T) Implements IDictionary(Of KeyT, T).Values, IReadOnlyDictionary(Of KeyT, T).Values
         Get
             Return New ListWrapper(Of T)(Me.Values)
         End Get
@@ -52,10 +52,10 @@ Public Class SortedList(Of KeyT, T)
     ''' this private member.
     ''' </summary>
     Private Sub ReadOnlyCopyTo(array() As KeyValuePair(Of KeyT, T), arrayIndex As Integer) Implements IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).CopyTo
-        CType(Me, ICollection(Of KeyValuePair(Of KeyT, T))).CopyTo(array, arrayIndex)
+        CType(Me, System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T))).CopyTo(array, arrayIndex)
     End Sub
     Private Function ReadOnlyContains(item As KeyValuePair(Of KeyT, T)) As Boolean Implements IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).Contains
-        Return CType(Me, ICollection(Of KeyValuePair(Of KeyT, T))).Contains(item)
+        Return CType(Me, System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T))).Contains(item)
     End Function
     ''' <summary>
     ''' Linear scan in key order over whole key-value pairs, so it cannot use the sorted key
@@ -132,7 +132,7 @@ Public Class SortedList(Of KeyT, T)
         ' Capacity is reserved for all entries up front. Each Add then inserts at its sorted
         ' position, so the source order does not matter.
         MyBase.New(copy.Count)
-        For Each item In copy
+        For Each item As KeyValuePair(Of KeyT, T) In copy
             MyBase.Add(item.Key, item.Value)
         Next
     End Sub
@@ -166,7 +166,7 @@ Public Class SortedList(Of KeyT, T)
     Public Sub New(copy As IReadOnlyDictionary(Of KeyT, T), comparer As Generic.IComparer(Of KeyT))
         ' A duplicate key under this comparer makes Add throw and stops the copy.
         MyBase.New(copy.Count, comparer)
-        For Each item In copy
+        For Each item As KeyValuePair(Of KeyT, T) In copy
             MyBase.Add(item.Key, item.Value)
         Next
     End Sub

@@ -80,7 +80,9 @@ Imports System.Runtime.Serialization
 
     Public ReadOnly Property Count As Integer _
         Implements System.Collections.Generic.ICollection(Of T).Count, _
-                   System.Collections.ICollection.Count
+                   System.Collections.ICollection.Count, _
+                   IReadOnlyCollection(Of T).Count, _
+                   ICollection(Of T).Count
 
         Get
 

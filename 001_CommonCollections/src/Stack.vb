@@ -8,7 +8,7 @@ Public Class Stack(Of T)
     ''' False when the stack is empty.
     ''' </summary>
     Public Overloads Function Contains(item As T, comparer As Generic.IEqualityComparer(Of T)) As Boolean Implements IReadOnlyCollection(Of T).Contains
-        For Each val In Me
+        For Each val As T In Me
             If comparer.Equals(val, item) Then Return True
         Next
         Return False

@@ -46,7 +46,9 @@ Imports System.Runtime.Serialization
 
     Public ReadOnly Property Count As Integer Implements _
         System.Collections.Generic.ICollection(Of T).Count, _
-        System.Collections.ICollection.Count
+        System.Collections.ICollection.Count, _
+        IReadOnlyCollection(Of T).Count, _
+        ICollection(Of T).Count
 
         Get
 
@@ -57,7 +59,8 @@ Imports System.Runtime.Serialization
     End Property
 
     Default Public Property Item(ByVal index As Integer) As T Implements _
-        System.Collections.Generic.IList(Of T).Item
+        System.Collections.Generic.IList(Of T).Item, _
+        IList(Of T).Item
 
         Get
 

@@ -65,6 +65,18 @@
 
     End Property
 
+    ''' <summary>The root of the tree holding this node.</summary>
+    ''' <value>This node when it has no parent, otherwise the parent's top node.</value>
+    Public ReadOnly Property TopNode As ITreeNode(Of T) Implements ITreeNode(Of T).TopNode
+
+        Get
+
+            Return If(_parent Is Nothing, Me, _parent.TopNode)
+
+        End Get
+
+    End Property
+
     ''' <summary>The child nodes of this tree node.</summary>
     ''' <value>The child nodes of this tree node.</value>
     Public ReadOnly Property ChildNodes As IReadOnlyList(Of ITreeNode(Of T)) _
@@ -296,7 +308,9 @@
     End Function
 
     Public ReadOnly Property Count As Integer _
-        Implements System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Count
+        Implements System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Count, _
+                   IReadOnlyCollection(Of ITreeNode(Of T)).Count, _
+                   ICollection(Of ITreeNode(Of T)).Count
 
         Get
 
@@ -403,7 +417,8 @@
     ''' <param name="index">Index of child we'd like to access.</param>
     ''' <value>Get or set the child value at the given index.</value>
     Default Public Property Item(ByVal index As Integer) As ITreeNode(Of T) Implements _
-        System.Collections.Generic.IList(Of ITreeNode(Of T)).Item
+        System.Collections.Generic.IList(Of ITreeNode(Of T)).Item, _
+        IList(Of ITreeNode(Of T)).Item
 
         Get
 
@@ -452,6 +467,31 @@
         Dim retVal As New TreeNode(Of T)(child, Me)
         Insert(index, retVal)
         Return retVal
+
+    End Function
+
+    ''' <summary>Compare this subtree with another one.</summary>
+    ''' <remarks>Order sensitive: the values are compared with valueComp, then the children
+    ''' pairwise in order. Parents are not compared.</remarks>
+    ''' <param name="other">Node to compare with.</param>
+    ''' <param name="valueComp">Comparer for the node values; Nothing means the default comparer.</param>
+    ''' <return>True if both subtrees hold equal values in the same shape.</return>
+    Public Overridable Overloads Function Equals(ByVal other As ITreeNode(Of T), ByVal valueComp As IEqualityComparer(Of T)) As Boolean Implements ITreeNode(Of T).Equals
+
+        If other Is Nothing Then Return False
+        If valueComp Is Nothing Then valueComp = EqualityComparer(Of T).Default
+
+        If Not valueComp.Equals(other.Value, _item) Then Return False
+
+        Dim otherChildren As IReadOnlyList(Of ITreeNode(Of T)) = other.ChildNodes
+        If otherChildren Is _children Then Return True
+        If otherChildren Is Nothing OrElse otherChildren.Count <> _children.Count Then Return False
+
+        For _i As Integer = 0 To _children.Count - 1
+            If Not otherChildren(_i).Equals(_children(_i), valueComp) Then Return False
+        Next
+
+        Return True
 
     End Function
 

@@ -68,7 +68,7 @@ Public NotInheritable Class UtilFuncs
     ''' </summary>
     Public Shared Function First(Of KeyT, T)(ByVal from As Dictionary(Of KeyT, T)) As KeyValuePair(Of KeyT, T)
 
-        Using fromEn = from.GetEnumerator()
+        Using fromEn As IEnumerator(Of KeyValuePair(Of KeyT, T)) = from.GetEnumerator()
 
             If fromEn.MoveNext() Then
                 Return fromEn.Current
@@ -326,7 +326,7 @@ Public NotInheritable Class UtilFuncs
         End If
 
         If comparer Is Nothing Then
-            comparer = Comparer(Of T).Default
+            comparer = System.Collections.Generic.Comparer(Of T).Default
         End If
 
         ' Int32.MaxValue marks an unset upper bound and is replaced by the last index; hi is
@@ -399,7 +399,7 @@ Public NotInheritable Class UtilFuncs
         End If
 
         If comparer Is Nothing Then
-            comparer = Comparer(Of T).Default
+            comparer = System.Collections.Generic.Comparer(Of T).Default
         End If
 
         Dim lowComp As Integer = comparer.Compare(toSearch(lo), toFind)

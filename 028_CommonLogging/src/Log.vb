@@ -416,7 +416,7 @@ End Property
 #Region "Merging."
 Public Function Merge(ParamArray other As Log()) As Log
 	' Nothing elements in the array are skipped by Merge(who, other).
-	For Each l In other : Merge(Nothing, l) : Next
+	For Each l In other : Merge(who:=Nothing, other:=l) : Next
 	Return Me
 End Function
 
@@ -554,7 +554,7 @@ Public Overloads Function ToString(includeTags As Boolean, maxEntries As Integer
 	' More ..." line.
 	If maxEntries = -1 Then maxEntries = Integer.MaxValue
 	If maxEntries < 0 Then Return String.Empty
-	Dim rVal As New Text.StringBuilder
+	Dim rVal As New System.Text.StringBuilder
 	Dim triggeredMax = False
 	Dim remainingEnts = 0
 	_entryLock.EnterReadLock()
@@ -571,8 +571,8 @@ Public Overloads Function ToString(includeTags As Boolean, maxEntries As Integer
 				If cnt >= maxEntries Then _
 				triggeredMax = True : remainingEnts += (_entries(cat).Count - catCount) : Exit For
 				' Each entry is followed by a blank line. The final trim below removes the last
-				' two line breaks, four characters as two CR LF pairs, when nothing is appended
-				' after them.
+				' two line breaks, each Environment.NewLine long, when nothing is appended after
+				' them.
 				rVal.AppendLine(e.ToString(includeTags)).AppendLine()
 				cnt += 1 : catCount += 1
 			Next
@@ -582,8 +582,8 @@ Public Overloads Function ToString(includeTags As Boolean, maxEntries As Integer
 	End Try
 	If remainingEnts > 0 Then
 		rVal.Append(remainingEnts).Append(" More ...")
-	ElseIf rVal.Length > 4 Then
-		rVal.Length -= 4
+	ElseIf rVal.Length > 2 * Environment.NewLine.Length Then
+		rVal.Length -= 2 * Environment.NewLine.Length
 	End If
 	Return rVal.ToString()
 End Function

@@ -875,7 +875,7 @@ Public Class LogEntryManager(Of IIDT)
     End Function
 
     Public Sub AssertEntityType(entType As Type)
-        If UtilFuncs.IsA(_entType, entType, False) Then Return
+        If Common.Reflection.UtilFuncs.IsA(_entType, entType, False) Then Return
         ' A Nothing type is shown as "<None>" so the message can still be built.
         Throw New ApplicationError("Log Entry Manager assertion failed.  Manger entry type is " + If(_entType Is Nothing, "<None>", _entType.Name) + " and required type is " + If(entType Is Nothing, "<None>", entType.Name) + ".")
     End Sub
@@ -1035,7 +1035,7 @@ Public Class LogEntryPrototype
         ' This is evaluated once, and tmplTxt must not be Nothing, because Regex.Match rejects
         ' a null input. If the template has braces but no valid placeholder, the later
         ' String.Format call throws FormatException.
-        _needFmt = Text.RegularExpressions.Regex.Match(tmplTxt, FMTRX).Success
+        _needFmt = System.Text.RegularExpressions.Regex.Match(tmplTxt, FMTRX).Success
     End Sub
 
 End Class
