@@ -1,6 +1,7 @@
-Friend Class ProgressBarBinder
+Namespace Progress.GUI
+Partial Class ProgressBarBinder
 
-	Inherits System.ComponentModel.Component
+	Inherits ProgressBinder
 
 	#Region " Windows Form Designer generated code "
 
@@ -57,3 +58,4 @@ Friend Class ProgressBarBinder
 	#End Region
 
 End Class
+End Namespace

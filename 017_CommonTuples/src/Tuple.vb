@@ -261,7 +261,7 @@ End Class
      ' HashCombine(h2, h1)), where hN comes from the comparer for item N. Tuples the Equals above
      ' calls equal get the same hash as long as each item comparer keeps its own Equals and
      ' GetHashCode consistent.
-     Return UtilFuncs.HashCombine(_t2Comp.GetHashCode(obj.Second), MyBase.GetHashCode(obj))
+     Return UtilOut.HashCombine(_t2Comp.GetHashCode(obj.Second), MyBase.GetHashCode(obj))
    End Function
 
    Public Sub New(Optional t1Comp As IEqualityComparer(Of T1) = Nothing, Optional t2Comp As IEqualityComparer(Of T2) = Nothing)
@@ -362,7 +362,7 @@ End Class
    End Function
 
    Public Overridable Overloads Function GetHashCode(obj As Tuple(Of T1, T2, T3)) As Integer Implements IEqualityComparer(Of Tuple(Of T1, T2, T3)).GetHashCode
-     Return UtilFuncs.HashCombine(_t3Comp.GetHashCode(obj.Third), MyBase.GetHashCode(obj))
+     Return UtilOut.HashCombine(_t3Comp.GetHashCode(obj.Third), MyBase.GetHashCode(obj))
    End Function
 
    Public Sub New(Optional t1Comp As IEqualityComparer(Of T1) = Nothing, Optional t2Comp As IEqualityComparer(Of T2) = Nothing, Optional t3Comp As IEqualityComparer(Of T3) = Nothing)
@@ -465,7 +465,7 @@ End Class
    End Function
 
    Public Overridable Overloads Function GetHashCode(obj As Tuple(Of T1, T2, T3, T4)) As Integer Implements IEqualityComparer(Of Tuple(Of T1, T2, T3, T4)).GetHashCode
-     Return UtilFuncs.HashCombine(_t4Comp.GetHashCode(obj.Fourth), MyBase.GetHashCode(obj))
+     Return UtilOut.HashCombine(_t4Comp.GetHashCode(obj.Fourth), MyBase.GetHashCode(obj))
    End Function
 
    Public Sub New(Optional t1Comp As IEqualityComparer(Of T1) = Nothing, Optional t2Comp As IEqualityComparer(Of T2) = Nothing, Optional t3Comp As IEqualityComparer(Of T3) = Nothing, Optional t4Comp As IEqualityComparer(Of T4) = Nothing)
@@ -572,7 +572,7 @@ End Class
    End Function
 
    Public Overridable Overloads Function GetHashCode(obj As Tuple(Of T1, T2, T3, T4, T5)) As Integer Implements IEqualityComparer(Of Tuple(Of T1, T2, T3, T4, T5)).GetHashCode
-     Return UtilFuncs.HashCombine(_t5Comp.GetHashCode(obj.Fifth), MyBase.GetHashCode(obj))
+     Return UtilOut.HashCombine(_t5Comp.GetHashCode(obj.Fifth), MyBase.GetHashCode(obj))
    End Function
 
    Public Sub New(Optional t1Comp As IEqualityComparer(Of T1) = Nothing, Optional t2Comp As IEqualityComparer(Of T2) = Nothing, Optional t3Comp As IEqualityComparer(Of T3) = Nothing, Optional t4Comp As IEqualityComparer(Of T4) = Nothing, Optional t5Comp As IEqualityComparer(Of T5) = Nothing)

@@ -52,7 +52,7 @@ Public Class ReasonedCancelEventArgs
   ''' <param name="cat">What is the category of this reason?</param>
   ''' <returns> this type to allow chaining of calls </returns>
   Public Overridable Function CancelWithReason(
-      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.ErrorCatSet
+      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.Error
   ) As ReasonedCancelEventArgs
     ' Wraps the text in a LogEntry and goes through the entry overload, which always sets
     ' Cancel.
@@ -72,7 +72,7 @@ Public Class ReasonedCancelEventArgs
   ''' <param name="cat">What category is this entry?  Defaults to error</param>
   ''' <returns> this type to allow chaining of calls </returns>
   Public Overridable Function CancelIfError(
-      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.ErrorCatSet
+      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.Error
   ) As ReasonedCancelEventArgs
     ' Goes through the entry overload, so whether this cancels is decided by the entry's
     ' IsError, not by the category argument itself.
@@ -155,7 +155,7 @@ Public Class ReasonedCancelEventArgs
   ''' <param name="cat">What is the category of this reason?</param>
   ''' <returns>A LogEntry containing what was added</returns>
   Public Overridable Function AddEntry(
-      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.ErrorCatSet
+      ByVal reason As String, Optional ByVal cat As LogCategories = LogCategories.Error
   ) As LogEntry
     ' Creates the log on first use.
     Return VerifyLog.AddEntry(cat, reason, Nothing)

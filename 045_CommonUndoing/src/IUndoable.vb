@@ -38,6 +38,14 @@ Public Interface IUndoable
     Property IsStacked As Boolean
 #End Region 'IsStacked
 
+#Region "Disabled"
+    ''' <summary>
+    ''' While disabled for an action, running that action changes nothing, yet the step reports
+    ''' success and moves on as if it had run.
+    ''' </summary>
+    Property Disabled(act As Action) As Boolean
+#End Region 'Disabled
+
 #Region "Undo and Redo"
 
     Function Undo() As Boolean

@@ -174,7 +174,11 @@ Public Class UndoOnCancelStack
               """ but expecting to redo """ & stack.NextForRedo.Description & _
               """.")
           End If
+          ' Likewise AfterRedo is unhooked, so this rollback redo is not recorded as a new undo
+          ' entry that the loop would then undo again.
+          RemoveHandler stack.AfterRedo, AddressOf myUndoStack_UndoableAdded
           succ = stack.Redo()
+          AddHandler stack.AfterRedo, AddressOf myUndoStack_UndoableAdded
         End If
       End If
 

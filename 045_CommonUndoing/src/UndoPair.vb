@@ -105,10 +105,10 @@ Public Class UndoPair : Inherits CompoundUndoable
         verifyFunc.Invoke()
 
         Dim first As IUndoable, second As IUndoable
-        ' The order depends only on Behavior, never on action, so Undo and Redo run the pair in
-        ' the same order. Behavior is compared with the BehaviorType that shares Action.Undo's
-        ' underlying value. For that value Older runs first; for any other, Newer runs first.
-        If Behavior = CType(IUndoable.Action.Undo, ICompoundUndoable.BehaviorType) Then
+        ' As in UndoPack: Causal runs the pair in the order it happened (Older, then Newer) both
+        ' ways; Sequential undoes Newer first and redoes Older first, so a redo replays the
+        ' changes in their original order.
+        If Behavior = ICompoundUndoable.BehaviorType.Causal OrElse action = IUndoable.Action.Redo Then
             first = _older : second = _newer
         Else
             first = _newer : second = _older

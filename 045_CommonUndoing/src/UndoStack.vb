@@ -269,7 +269,7 @@ Public Class UndoStack
 
 #Region "Implementation"
     Private Function [Next](inStack As Stack(Of IUndoable)) As IUndoable
-        Return UtilFuncs.First(inStack)
+        Return Collections.UtilFuncs.First(inStack)
     End Function
 
     Private Function Rescind(fromStack As Stack(Of IUndoable), rescindEvt As UndoableEventHandler) As IUndoable

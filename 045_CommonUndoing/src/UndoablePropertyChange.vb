@@ -144,7 +144,7 @@ Public Class UndoablePropertyChange
         )
 
     ElseIf Target IsNot Nothing AndAlso Not [Property].GetSetMethod(True).IsStatic AndAlso _
-      Not UtilFuncs.IsA(Target.GetType(), [Property].DeclaringType, False) Then
+      Not Common.Reflection.UtilFuncs.IsA(Target.GetType(), [Property].DeclaringType, False) Then
 
       Throw New ApplicationError( _
         "An attempt was made to create an UndoablePropertyChange object with " & _

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Threading;
-using Common.Util.UtilFuncs;
+using static Common.Util.UtilFuncs;
 
 namespace Common.MemoryPool;
 

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 
 
 Namespace Progress.GUI
-	Public Class ProgressBarBinder
+	Partial Public Class ProgressBarBinder
 
 		Inherits ProgressBinder
 
