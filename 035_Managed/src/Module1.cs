@@ -5,7 +5,7 @@ internal partial class Module1 {
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
     internal static extern unsafe bool EvaluateWithGeneticEvaluator(SOLLENIX.Algorithms.GeneticAlgorithmEvaluator* p0, SOLLENIX.Utilities.Design* p1);
 
-    [System.Runtime.InteropServices.DllImport("", EntryPoint = "", SetLastError = true, CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl)]
+    [System.Runtime.InteropServices.DllImport("msvcp140.dll", EntryPoint = "?pubsync@?$basic_streambuf@DU?$char_traits@D@std@@@std@@QEAAHXZ", SetLastError = true, CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl)]
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged)]
     internal static extern unsafe int SyncStreamBuffer(std.ey* p0);
 
