@@ -19,7 +19,11 @@ namespace C1.Chart
 		/// <summary>
 		/// Animation direction is vertical and horizontal.
 		/// </summary>
-		XY
+		XY,
+		/// <summary>
+		/// Animation direction follows the chart: points are revealed one after another.
+		/// </summary>
+		Default
 	}
 
 	/// <summary>

@@ -115,7 +115,7 @@ namespace C1.Chart
             // quarter of the smaller side. For example, on a 400x300 area the cap is 75.
             if (hasDataLabel && dataLabel.Position == PieLabelPosition.Auto)
             {
-                offset += _dataLabelsRenderer.GetMaxValuelWidth(engine, chartRect);
+                offset += _dataLabelsRenderer.AutoLabelOffset(engine, chartRect);
                 double maxOffset = 0.25 * Math.Min(chartRect.Width, chartRect.Height);
                 offset = Math.Min(offset, maxOffset);
             }

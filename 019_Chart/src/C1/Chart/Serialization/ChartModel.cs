@@ -98,8 +98,8 @@ namespace C1.Chart.Serialization
         /// <returns>True, if the property is not the default value, otherwise, false.</returns>
         public virtual bool ShouldSerializeChartType()
         {
-            // XYPlot is treated as the default and is left out.
-            return ChartType != ChartType.XYPlot;
+            // Column, the default chart type, is left out.
+            return ChartType != ChartType.Column;
         }
 
         /// <summary>

@@ -106,9 +106,9 @@ namespace C1.Chart.Serialization
             Offset = dataLabel.Offset;
             Position = dataLabel.Position;
             // "_" is the key of the main label style, and "_Border" is the key of its border
-            // style.
+            // style when they are set; the border style is read as "Border".
             Style = dataLabel.GetStyle("_").GetStyle(chart, chart as IFontConverter);
-            BorderStyle = dataLabel.GetStyle("_Border").GetStyle(chart, null);
+            BorderStyle = dataLabel.GetStyle("Border").GetStyle(chart, null);
         }
 
         /// <summary>

@@ -22,11 +22,11 @@ namespace C1.Chart.Serialization
             Offset = dataLabel.Offset;
             Content = dataLabel.Content;
             Position = dataLabel.Position;
-            // The label text style is kept under "_" and the border style under "_Border". Load
-            // writes them back to the same keys. Only the text style uses the chart's font
-            // converter.
-            Style = dataLabel.GetStyle("_").ToChartStyle(pieChart, pieChart as IFontConverter);
-            BorderStyle = dataLabel.GetStyle("_Border").ToChartStyle(pieChart);
+            // The label text style is kept under "_" and the border style under "_Border" (read as
+            // "Border"). Load writes them back to the same keys. Only the text style uses the
+            // chart's font converter.
+            Style = dataLabel.GetStyle("_").GetStyle(pieChart, pieChart as IFontConverter);
+            BorderStyle = dataLabel.GetStyle("Border").GetStyle(pieChart, null);
         }
 
         [DataMember]
@@ -56,8 +56,8 @@ namespace C1.Chart.Serialization
             dataLabel.Content = pieDataLabelModel.Content;
             dataLabel.Offset = pieDataLabelModel.Offset;
             dataLabel.Position = pieDataLabelModel.Position;
-            dataLabel.SetStyle(pieDataLabelModel.Style.ToStyle(chart as IFontConverter), "_");
-            dataLabel.SetStyle(pieDataLabelModel.BorderStyle.ToStyle(), "_Border");
+            dataLabel.SetStyle(pieDataLabelModel.Style.GetStyle(chart as IFontConverter), "_");
+            dataLabel.SetStyle(pieDataLabelModel.BorderStyle.GetStyle(null), "_Border");
         }
     }
 }

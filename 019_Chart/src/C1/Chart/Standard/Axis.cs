@@ -367,20 +367,20 @@ namespace C1.Chart.Standard
                 }
                 if (name == "_MajorGrid")
                 {
-                    MajorGridStyle.Load(style);
+                    MajorGridStyle.ApplyStyle(style);
                 }
                 else if (name == "_MinorGrid")
                 {
-                    MinorGridStyle.Load(style);
+                    MinorGridStyle.ApplyStyle(style);
                 }
                 else if (name == "_Title")
                 {
-                    TitleStyle.Load(style);
+                    TitleStyle.ApplyStyle(style);
                 }
                 else if (name == "_")
                 {
                     // An unrecognised name that starts with "_" is ignored without error.
-                    Style.Load(style);
+                    Style.ApplyStyle(style);
                 }
             }
             else

@@ -172,7 +172,7 @@ namespace C1.Chart.Standard
         protected override ChartType? GetChartType()
         {
             // The series always reports Line, whatever chart type the chart uses.
-            return ChartType.Line;
+            return C1.Chart.ChartType.Line;
         }
 
         /// <inheritdoc/>

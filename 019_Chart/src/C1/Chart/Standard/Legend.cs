@@ -156,11 +156,11 @@ namespace C1.Chart.Standard
                 // names are quietly ignored.
                 if (name == "_Title")
                 {
-                    TitleStyle.Assign(style);
+                    TitleStyle.ApplyStyle(style);
                 }
                 else if (name == "_")
                 {
-                    Style.Assign(style);
+                    Style.ApplyStyle(style);
                 }
                 return;
             }

@@ -447,7 +447,7 @@ namespace C1.Chart.Standard
 			// unless a subclass handles them.
 			if (string.IsNullOrEmpty(name))
 			{
-				Style.Assign(style);
+				Style.ApplyStyle(style);
 			}
 		}
 		#endregion

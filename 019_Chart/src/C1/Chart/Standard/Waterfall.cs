@@ -278,27 +278,27 @@ namespace C1.Chart.Standard
 		{
 			if (name == "Start")
 			{
-				StartStyle.Assign(style);
+				StartStyle.ApplyStyle(style);
 			}
 			else if (name == "Total")
 			{
-				TotalStyle.Assign(style);
+				TotalStyle.ApplyStyle(style);
 			}
 			else if (name == "IntermediateTotal")
 			{
-				IntermediateTotalStyle.Assign(style);
+				IntermediateTotalStyle.ApplyStyle(style);
 			}
 			else if (name == "Rising")
 			{
-				RisingStyle.Assign(style);
+				RisingStyle.ApplyStyle(style);
 			}
 			else if (name == "Falling")
 			{
-				FallingStyle.Assign(style);
+				FallingStyle.ApplyStyle(style);
 			}
 			else if (name == "ConnectorLine")
 			{
-				ConnectorLineStyle.Assign(style);
+				ConnectorLineStyle.ApplyStyle(style);
 			}
 			else
 			{
