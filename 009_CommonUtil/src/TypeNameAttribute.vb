@@ -13,9 +13,9 @@ Public Class TypeNameAttribute : Inherits Attribute
         End Get
     End Property
     ''' <summary>
-    ''' Stores n unchanged. AllowMultiple defaults to False, so a type carries at most one name.
+    ''' Stores typeName unchanged. AllowMultiple defaults to False, so a type carries at most one name.
     ''' </summary>
-    Public Sub New(ByVal n As String)
-        _Name = n
+    Public Sub New(ByVal typeName As String)
+        _Name = typeName
     End Sub
 End Class

@@ -72,15 +72,15 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
     ''' The early-failure intercept coefficient.
     ''' </summary>
     Private _c0 As Double
-    Public ReadOnly Property C0 As Double
+    Public Property C0 As Double
         Get
             Return _c0
         End Get
+        Set(value As Double)
+            Dim undos As New UndoPack("Change of C0 value from """ & _c0 & """ to """ & value & """")
+            C0(undos) = value
+        End Set
     End Property
-    ''' <summary>
-    ''' C0 can only be set through this overload, so every change of C0 needs a caller-supplied undo
-    ''' pack.
-    ''' </summary>
     Public WriteOnly Property C0(undos As IUndoPack) As Double
         Set(value As Double)
             ' The undo entry is built before the field is overwritten so that it captures the old

@@ -58,15 +58,18 @@ Public Class LinearCurve
    ''' <summary>
    ''' Slope of the line
    ''' </summary>
-   Public ReadOnly Property Slope As Double
+   Public Property Slope As Double
       Get
          Return _slope
       End Get
+      Set(value As Double)
+         Dim changePack As New UndoPack(String.Concat("Change of Slope value from """, CStr(_slope), """ to """, CStr(value), """"))
+         Slope(changePack) = value
+      End Set
    End Property
 
    ''' <summary>
-   ''' Slope can only be set through an undo pack; unlike PointX and PointY there is no
-   ''' parameterless setter. A Nothing pack throws at undos.Add before anything changes.
+   ''' A Nothing pack throws at undos.Add before anything changes.
    ''' </summary>
    Public WriteOnly Property Slope(ByVal undos As IUndoPack) As Double
       Set(value As Double)

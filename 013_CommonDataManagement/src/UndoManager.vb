@@ -399,9 +399,9 @@ Public Class UndoManager
         Dim preEvtArgs As New ModifyingValueEventArgs(Of T)(
             oldVal, newVal, leadIn, False)
 
-        ' Through the import alias, UtilFuncs alone means Common.Events.UtilFuncs, so DoneCreator
-        ' and CanceledCreator come from there. The delegate types from Common.Util.UtilFuncs are
-        ' therefore written out in full.
+        ' Inside this namespace UtilFuncs alone means Common.DataManagement.UtilFuncs, ahead of
+        ' the import alias, so DoneCreator and CanceledCreator are named in full, as are the
+        ' delegate types from Common.Util.UtilFuncs.
         Return _
         ExecuteUndoablePropertyChange(entity, issuer, entityName,
                                       propName, oldVal, newVal, applicator,
@@ -416,7 +416,7 @@ Public Class UndoManager
                                           T), _
                                           T, T, _
                                           Common.Undoing.IUndoPack) _
-                                               (AddressOf UtilFuncs.DoneCreator),
+                                               (AddressOf Common.Events.UtilFuncs.DoneCreator),
                                       New _
                                       Common.Util.UtilFuncs.UnaryFunction( _
                                           Of _
@@ -424,7 +424,7 @@ Public Class UndoManager
                                           T), _
                                           Common.Events.ModifyingValueEventArgs(Of
                                           T))(
-                                          AddressOf UtilFuncs.CanceledCreator), propChngRaiser,
+                                          AddressOf Common.Events.UtilFuncs.CanceledCreator), propChngRaiser,
                                       propDesc, leadIn, desc, undos,
                                       equalityTester, addUndoPropChng)
     End Function
