@@ -62,7 +62,20 @@ Public Class HashSet(Of T)
     ' Serialization Stuff
     '
     Public Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+        ' The backing dictionary reads itself back; OnDeserialization completes it.
+        _guts = New SerializedGuts(info, context)
     End Sub
+
+    ''' <summary>
+    ''' Opens the dictionary's serialization constructor to this set.
+    ''' </summary>
+    <Serializable>
+    Private Class SerializedGuts
+        Inherits System.Collections.Generic.Dictionary(Of T, Object)
+        Public Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+            MyBase.New(info, context)
+        End Sub
+    End Class
 
 
     ''' <summary>

@@ -79,7 +79,7 @@ Public Interface IUniquelyIdentified
         ''' <summary>
         ''' An instance of the GUIDOnlyComparer.
         ''' </summary>
-        Public Shared ReadOnly INSTANCE As New NonGUIDComparer(Of T)()
+        Public Shared ReadOnly INSTANCE As New GUIDOnlyComparer(Of T)()
         Public Overloads Function Equals(ByVal x As T, ByVal y As T) As _
      Boolean Implements System.Collections.Generic.IEqualityComparer(Of T).Equals
             ' x must not be Nothing. Handling of a null y is left to GUIDEquals.

@@ -1,0 +1,6 @@
+''' <summary>
+''' An object that has both a (changeable) StringID and a (changeless) GUID.
+''' </summary>
+Public Interface IStringAndUniquelyIdentified
+    Inherits IStringIdentified, IUniquelyIdentified
+End Interface
