@@ -312,7 +312,8 @@ Partial Public Class ArchiveNodeImpl
             Return If(_allChildren Is Nothing, EMPTY_INPUT_NODE_LIST, _allChildren)
         End Get
     End Property
-    Public ReadOnly Property ChildrenOfType(ofType As Type, Optional strict As Boolean = False) As IReadOnlyCollection(Of IInputArchiveNode)
+    Public ReadOnly Property ChildrenOfType(ofType As Type, Optional strict As Boolean = False) As IReadOnlyCollection(Of IInputArchiveNode) _
+    Implements IInputArchiveNode.ChildrenOfType
         Get
             If _typedChildren Is Nothing Then
                 Return EMPTY_INPUT_NODE_LIST

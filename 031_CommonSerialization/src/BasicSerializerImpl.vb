@@ -68,7 +68,7 @@ Public MustInherit Class BasicSerializerImpl
 
         'Verify the native type, if possible
         If native IsNot Nothing AndAlso _nativeType IsNot Nothing AndAlso Not IsA(native, NativeType) Then
-            errLog.AddEntry(LogCategories.Structural,
+            errLog.AddEntry(LogCategories.Warning,
                             "The native representation of serialized data was found to be stored as an object of type " & native.GetType.Name &
                             ".  An object of type " & _nativeType.Name & " or derived was expected.  The deserialization process will continue.")
         End If

@@ -110,15 +110,15 @@ Public Class BinarySerializer
                             ze = zs.GetNextEntry
                         End While
                         If zs.Available < 1 Then
-                            errLog.AddEntry(LogCategories.SerializationError, "The " & readingFrom & " does not contain valid contents.  There are no entries in the compressed stream.")
+                            errLog.AddEntry(LogCategories.Error, "The " & readingFrom & " does not contain valid contents.  There are no entries in the compressed stream.")
                             Exit Try
                         ElseIf ze Is Nothing Then
-                            errLog.AddEntry(LogCategories.SerializationError, "The " & readingFrom & " does not contain valid contents.  There are no file entries in the compressed stream.")
+                            errLog.AddEntry(LogCategories.Error, "The " & readingFrom & " does not contain valid contents.  There are no file entries in the compressed stream.")
                             Exit Try
                         Else
                             If WarnOfDifferentInnerFilename Then
                                 If usingFile AndAlso ze.Name <> innerFileName Then
-                                    errLog.AddEntry(LogCategories.Structural, "The " & readingFrom & " contains an entry named """ & ze.Name & _
+                                    errLog.AddEntry(LogCategories.Warning, "The " & readingFrom & " contains an entry named """ & ze.Name & _
                                                                               """. The expected name is " & innerFileName & _
                                                                               ".  This could indicate that the file has been tampered with or renamed." & _
                                                                               "  An attempt will be made to read the file anyway.")
@@ -148,7 +148,7 @@ Public Class BinarySerializer
             Return New Pair(Of Object, Log)(ar, errLog)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.SerializationError, "The following error was received when trying to read " & readingFrom & " as a binary file: " & """" & _
+            errLog.AddEntry(LogCategories.Error, "The following error was received when trying to read " & readingFrom & " as a binary file: " & """" & _
                             Common.Exceptions.UtilFuncs.ExtractFullMessage(ex) & """.")
             Return New Pair(Of Object, Log)(Nothing, errLog)
         Finally
@@ -217,7 +217,7 @@ Public Class BinarySerializer
             Return errLog
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.SerializationError, "The following error was received when trying to save file """ & Filename & _
+            errLog.AddEntry(LogCategories.Error, "The following error was received when trying to save file """ & Filename & _
                                           """ as a binary file: """ & ex.Message & """.  No file was saved")
             Return errLog
         Finally

@@ -2,45 +2,8 @@ Imports Common.Collections
 Imports Common.Tuples
 
 ''' <summary>Holds a collection of strongly-typed values (without assigned types)</summary>
-<Serializable>
-Public Class DataStore(Of KeyT)
+Partial Public Class DataStore(Of KeyT)
 	Implements IEnumerable(Of DataStoreEntry(Of KeyT))
-
-	''' <summary>
-	''' One dictionary per value type. Any of them may be Nothing, and the enumerator treats
-	''' Nothing the same as an empty dictionary.
-	''' </summary>
-	Private _doubles As Dictionary(Of KeyT, Double)
-	Private _strings As Dictionary(Of KeyT, String)
-	Private _int32s As Dictionary(Of KeyT, Integer)
-	Private _singles As Dictionary(Of KeyT, Single)
-	Private _bools As Dictionary(Of KeyT, Boolean)
-	Private _objs As Dictionary(Of KeyT, Object)
-	Private _int64s As Dictionary(Of KeyT, Long)
-	Private _guids As Dictionary(Of KeyT, Guid)
-	Private _dates As Dictionary(Of KeyT, Date)
-	Private _timeSpans As Dictionary(Of KeyT, TimeSpan)
-	Private _uint32s As Dictionary(Of KeyT, UInt32)
-	Private _decimals As Dictionary(Of KeyT, Decimal)
-	Private _uint64s As Dictionary(Of KeyT, UInt64)
-	Private _int16s As Dictionary(Of KeyT, Int16)
-	Private _uint16s As Dictionary(Of KeyT, UInt16)
-	Private _bytes As Dictionary(Of KeyT, Byte)
-	Private _sbytes As Dictionary(Of KeyT, SByte)
-	Private _chars As Dictionary(Of KeyT, Char)
-	Private _complex As Dictionary(Of KeyT, Numerics.Complex)
-
-	''' <summary>
-	''' Each call returns a new enumerator that reads the live dictionaries, so changing the
-	''' store during a walk makes the dictionary enumerator throw.
-	''' </summary>
-	Public Function GetEnumerator() As IEnumerator(Of DataStoreEntry(Of KeyT)) Implements IEnumerable(Of DataStoreEntry(Of KeyT)).GetEnumerator
-		Return New DataStoreEnumeratorImpl(Me)
-	End Function
-
-	Private Function System_Collections_IEnumerable_GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-		Return GetEnumerator()
-	End Function
 
 	''' <summary>
 	''' Walks the per-type dictionaries one after another, in a fixed index order. Current,
@@ -76,6 +39,9 @@ Public Class DataStore(Of KeyT)
 		''' MoveNext begins at index 0.
 		''' </summary>
 		Private _curr As Integer = -1
+
+		''' <summary>The highest type index (18, the Complex table).</summary>
+		Private Const MAX_IND As Integer = 18
 
 		Public Overrides ReadOnly Property Current As DataStoreEntry(Of KeyT)
 			Get
@@ -134,10 +100,10 @@ Public Class DataStore(Of KeyT)
 			Dim data = from.Current
 			Dim objV As Object = data.Value
 			If Not objV Is Nothing Then
-				Return UtilFuncs.MakeTuple(Of KeyT, Object, Type)(data.Key, objV, objV.GetType())
+				Return Tuples.UtilFuncs.MakeTuple(Of KeyT, Object, Type)(data.Key, objV, objV.GetType())
 			End If
 
-			Return UtilFuncs.MakeTuple(Of KeyT, Object, Type)(data.Key, objV, GetType(T))
+			Return Tuples.UtilFuncs.MakeTuple(Of KeyT, Object, Type)(data.Key, objV, GetType(T))
 		End Function
 
 		Public Sub New(forStore As DataStore(Of KeyT))
@@ -236,6 +202,8 @@ Public Class DataStore(Of KeyT)
 					Return DoMakeCurrent(16, _ds._sbytes, _sbytes)
 				Case 17
 					Return DoMakeCurrent(17, _ds._chars, _chars)
+				Case 18
+					Return DoMakeCurrent(18, _ds._complex, _complex)
 				Case Else
 					Reset()
 			End Select

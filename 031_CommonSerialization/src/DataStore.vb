@@ -424,7 +424,7 @@ Partial Public Class DataStore(Of KeyT) : Implements IEnumerable(Of DataStoreEnt
                 If kvp.Value Is Nothing Then
                     writer.WriteNullValue()
                 Else
-                    JsonSerializer.Serialize(writer, kvp.Value, kvp.Value.GetType(), options)
+                    System.Text.Json.JsonSerializer.Serialize(writer, kvp.Value, kvp.Value.GetType(), options)
                 End If
             Next
 

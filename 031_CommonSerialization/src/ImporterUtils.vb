@@ -40,7 +40,7 @@ Public NotInheritable Class ImporterUtils
     Public Shared Sub RegisterImporter(typeTag As Object, forFormat As FileFormat, type As Type)
         ' The type is validated before any table is created, so a rejected type leaves no empty
         ' entry under the tag.
-        If Not (type.IsA(GetType(IImporter), False)) Then _
+        If Not (IsA(type, GetType(IImporter), False)) Then _
             Throw New ApplicationError($"An attempt was made to register a importer of type ""{type.FullName}"" which does not inherit from {NameOf(IImporter)}.")
 
         Dim formats As Dictionary(Of FileFormat, Type) = Nothing

@@ -148,6 +148,10 @@ Public Interface IInputArchiveNode : Inherits IArchiveNode
     ''' <param name="ofType">The type of node to search for</param>
     ''' <param name="strict">If true it must be exactly of the type passed, otherwise subclasses are acceptable</param>
     ReadOnly Property FirstChildOfType(ByVal ofType As Type, Optional ByVal strict As Boolean = False) As IInputArchiveNode
+    ''' <summary>Gets all the direct children of the given type (if any)</summary>
+    ''' <param name="ofType">The type of node to search for</param>
+    ''' <param name="strict">If true it must be exactly of the type passed, otherwise subclasses are acceptable</param>
+    ReadOnly Property ChildrenOfType(ByVal ofType As Type, Optional ByVal strict As Boolean = False) As Common.Collections.IReadOnlyCollection(Of IInputArchiveNode)
     ''' <summary>Returns the first node which has its ObjKey set to the given value.
     ''' </summary>
     ReadOnly Property Child(ByVal byName As String) As IInputArchiveNode

@@ -84,7 +84,7 @@ Public NotInheritable Class SerializerUtils
     Public Shared Sub RegisterSerializer(typeTag As Object, forFormat As FileFormat, type As Type)
         ' The type is checked before any dictionary is touched, so a rejected type never leaves an
         ' empty entry behind for its tag.
-        If Not (type.IsA(GetType(ISerializer), False)) Then _
+        If Not (IsA(type, GetType(ISerializer), False)) Then _
             Throw New ApplicationError($"An attempt was made to register a serializer of type ""{type.FullName}"" which does not inherit from {NameOf(ISerializer)}.")
 
         ' Tags are dictionary keys, so two tags match only when their Equals and GetHashCode

@@ -323,7 +323,7 @@ Public NotInheritable Class UtilFuncs
             If (String.IsNullOrEmpty(defDesc)) Then defDesc = (If(IsNothing([default]), "Nothing", [default].ToString()))
             ' GetType(T).Name gives the runtime name, not the VB keyword: Short logs as "Int16"
             ' and Date as "DateTime". Through ExtractObject(Of T) it is always "Object".
-            errLog.AddEntry(LogCategories.Data, String.Format("A value of type ""{0}"" with tag ""{1}"" was not found in the input node for ""{2}"".  Used the default value of ""{3}"".", GetType(T).Name, name, nodeName, defDesc), Nothing)
+            errLog.AddEntry(LogCategories.Warning, String.Format("A value of type ""{0}"" with tag ""{1}"" was not found in the input node for ""{2}"".  Used the default value of ""{3}"".", GetType(T).Name, name, nodeName, defDesc), Nothing)
             Return [default]
          End If
       Else
