@@ -106,6 +106,8 @@ Public Class ImageGroupBox
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         If _img Is Nothing Then
             PaintWithoutImage(e)
+        ElseIf _align = ImageAlignment.BoxTopRight OrElse _align = ImageAlignment.BottomCenter Then
+            PaintWithDetachedImage(e)
         Else
             PaintWithImage(e)
         End If
@@ -225,6 +227,27 @@ Public Class ImageGroupBox
         End If
     End Sub
 
+    ''' <summary>
+    ''' Draws the box and caption as without an image, then the image apart from the caption: at
+    ''' the right end of the top border (BoxTopRight) or centred on the bottom edge (BottomCenter).
+    ''' </summary>
+    Private Sub PaintWithDetachedImage(ByVal e As PaintEventArgs)
+        PaintWithoutImage(e)
+        Dim g As Graphics = e.Graphics
+        Dim textSize As Size = System.Windows.Forms.TextRenderer.MeasureText(g, BoxText, Font, New Size(Width - 14, Height))
+        Dim imgRect As Rectangle
+        If _align = ImageAlignment.BoxTopRight Then
+            ' Centred on the top border line (kept inside the box), 7 px in from the right edge.
+            Dim borderY As Integer = CInt(Int(textSize.Height) / 2) + 1
+            imgRect = New Rectangle(ClientRectangle.Right - 7 - _img.Width, System.Math.Max(0, borderY - CInt(_img.Height / 2) - 1), _img.Width, _img.Height)
+        Else
+            imgRect = New Rectangle((ClientRectangle.Width - _img.Width) \ 2, ClientRectangle.Bottom - _img.Height - 1, _img.Width, _img.Height)
+        End If
+        DrawBackgroundSegment(g, New Rectangle(imgRect.X - 2, imgRect.Y, imgRect.Width + 4, imgRect.Height))
+        _imgBox = imgRect
+        PaintImage(g, imgRect)
+    End Sub
+
     Private Sub UpdateImageUsingIndexAndList()
         ' A missing list or a negative index clears the image.
         If _imgList Is Nothing OrElse _imgIndex < 0 Then
@@ -277,6 +300,14 @@ Public Class ImageGroupBox
     Public Enum ImageAlignment
         Right = 0
         Left = 1
+        ''' <summary>Left of the caption, as Left.</summary>
+        TopLeft = Left
+        ''' <summary>Right of the caption, as Right.</summary>
+        TopRight = Right
+        ''' <summary>At the right end of the top border, apart from the caption.</summary>
+        BoxTopRight = 2
+        ''' <summary>Centred on the bottom edge of the box.</summary>
+        BottomCenter = 3
     End Enum
 End Class
 

@@ -391,7 +391,7 @@ Public Class Axis
         _checking = False
     End Sub
     Friend Sub ResumeChecks()
-        _checking = False
+        _checking = True
     End Sub
 
     ''' <summary>

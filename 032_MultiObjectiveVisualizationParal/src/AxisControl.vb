@@ -128,7 +128,7 @@ Friend Class AxisControl
     End Sub
 
     Public Sub OnLineRemoved(ByVal l As Line)
-        myAxis.OnLineAdded(l)
+        myAxis.OnLineRemoved(l)
     End Sub
 
     Public Sub OnVertexChanged(ByVal l As Line)

@@ -83,10 +83,13 @@ Public Class Line : Inherits AxisLine
     ''' When Updating the values filtered out, the <see cref="VisibleLines">VisibleLines</see> are set
     ''' according to the AND of the WantVisible flag with the filters.
     ''' </remarks>
-    Protected Friend ReadOnly Property WantVisible() As Boolean
+    Protected Friend Property WantVisible() As Boolean
         Get
             Return _wantVisible
         End Get
+        Friend Set(ByVal value As Boolean)
+            _wantVisible = value
+        End Set
     End Property
     ''' <summary>
     ''' Stays False until Visible is set with setWant True.

@@ -138,7 +138,7 @@ Partial Public Class ParallelCoordinateControl
             l.WantVisible = wantVisible
 
             ' // Update relevant data if not ignoring changes.
-            If Not Me._bools(PCBools.ignoreChange) Then
+            If Not Me._bools(Bools.LoadingData) Then
 
                 ' // Reset the status label's content.
                 ResetStatusLabelContents()
@@ -184,7 +184,7 @@ Partial Public Class ParallelCoordinateControl
             Me.OnMakeLineInvisible(l)
 
             ' // Update relevant data if not ignoring changes.
-            If Not Me._bools(PCBools.ignoreChange) Then
+            If Not Me._bools(Bools.LoadingData) Then
 
                 ' // Reset the status label's content.
                 ResetStatusLabelContents()
@@ -413,13 +413,13 @@ Partial Public Class ParallelCoordinateControl
             l.Vertices.SimpleSetVertex(vertIndex, value)
 
             ' // Update relevant data if not ignoring changes.
-            If Not Me._bools(PCBools.ignoreChange) Then
+            If Not Me._bools(Bools.LoadingData) Then
 
                 ' // Inform the given axis that its vertex has been changed.
                 Me.Axes(vertIndex).OnVertexChanged(l)
 
                 ' // Adjust the visible line.
-                If l.WantVisible Then
+                If l.Visible Then
                     Me.AmmendCachedPoint(l, vertIndex)
                 End If
 
@@ -486,7 +486,7 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnBeginFilter(Optional ax As Axis = Nothing)
 
         ' // Set the filter flag.
-        Me._bools(PCBools.filter) = True
+        Me._bools(Bools.AxisSliding) = True
 
         ' // Raise the before-filter-event.
         RaiseEvent BeforeFilter(Me, New AxisFilterEventArgs(If(ax Is Nothing, -1, ax.Index), False))
@@ -496,10 +496,10 @@ Partial Public Class ParallelCoordinateControl
     Friend Function OnEndFilter(Optional ax As Axis = Nothing, Optional filterOp As FilterOperation = FilterOperation.Unspecified) As Boolean
 
         ' // Unset the filter flag.
-        Me._bools(PCBools.filter) = False
+        Me._bools(Bools.AxisSliding) = False
 
         ' // Update only if filtering is not unspecified and wants change.
-        If Not Me._bools(PCBools.filterChange) OrElse filterOp = FilterOperation.NoChange Then
+        If Not Me._bools(Bools.Filter) OrElse filterOp = FilterOperation.NoChange Then
             ' Returns without raising AfterFilter when no filter change is pending or the
             ' operation is NoChange. The filter flag is cleared before this check either way.
             Return False
@@ -656,12 +656,12 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnTopChanged(ax As Axis, Optional filterOp As FilterOperation = FilterOperation.Unspecified)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
         ' // End filter and refresh if filtering in real time or not filtering.
-        If Me._bools(PCBools.realTimeFilter) OrElse Not Me._bools(PCBools.filter) Then
+        If Me._bools(Bools.RealTimeFilter) OrElse Not Me._bools(Bools.AxisSliding) Then
             ' While a filter drag is running and real-time filtering is off, re-filtering
             ' waits for the OnEndFilter call that ends the drag.
             Me.OnEndFilter(ax, filterOp)
@@ -681,12 +681,12 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnBottomChanged(ax As Axis, Optional filterOp As FilterOperation = FilterOperation.Unspecified)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
         ' // End filter and refresh if filtering in real time or not filtering.
-        If Me._bools(PCBools.realTimeFilter) OrElse Not Me._bools(PCBools.filter) Then
+        If Me._bools(Bools.RealTimeFilter) OrElse Not Me._bools(Bools.AxisSliding) Then
             Me.OnEndFilter(ax, filterOp)
         End If
 
@@ -701,12 +701,12 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnBottomTopChanged(ax As Axis)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
         ' // End filter and refresh if filtering in real time or not filtering.
-        If Me._bools(PCBools.realTimeFilter) OrElse Not Me._bools(PCBools.filter) Then
+        If Me._bools(Bools.RealTimeFilter) OrElse Not Me._bools(Bools.AxisSliding) Then
             Me.OnEndFilter(ax)
         End If
 
@@ -722,7 +722,7 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnMaxChanged(ax As Axis)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -745,7 +745,7 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnMinChanged(ax As Axis)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -766,12 +766,12 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnMinMaxChanged(ax As Axis, Optional filterOp As FilterOperation = FilterOperation.Unspecified)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
         ' // End filter and refresh if filtering in real time or not filtering.
-        If Me._bools(PCBools.realTimeFilter) OrElse Not Me._bools(PCBools.filter) Then
+        If Me._bools(Bools.RealTimeFilter) OrElse Not Me._bools(Bools.AxisSliding) Then
             Me.OnEndFilter(ax, filterOp)
         End If
 
@@ -806,7 +806,7 @@ Partial Public Class ParallelCoordinateControl
     Friend Sub OnDataMapChanged(ax As Axis)
 
         ' // Ignore until initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -848,7 +848,7 @@ Partial Public Class ParallelCoordinateControl
 
             ' Set before axis graphics are inserted, because the cache methods exit while this
             ' flag is False.
-            Me._bools(PCBools.initialized) = True
+            Me._bools(Bools.Loaded) = True
 
             Me.SuspendLayout()
 
@@ -869,6 +869,9 @@ Partial Public Class ParallelCoordinateControl
 
             ' // Rebuild the caches to contain the correct data.
             Me.RebuildPointCache()
+
+            ' // Draw the lines of the data loaded before the control was shown.
+            Me.RebuildLines()
 
             ' // Make sure grids are updated with the current values.
             Me.ReloadGrids()
@@ -912,7 +915,7 @@ Partial Public Class ParallelCoordinateControl
     Protected ReadOnly Property FiringSelectionEvents As Boolean
         Get
             ' Gates every SelectionChanged raised in this class.
-            Return Me._bools(PCBools.firingSelectEvents)
+            Return Me._bools(Bools.FireSelectionEvents)
         End Get
     End Property
 
@@ -1139,7 +1142,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub RebuildAxisXLocCache()
 
         ' //// Do not re-build if locations cache was not ever initialized.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1155,7 +1158,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub RemoveCachedAxisXLoc(ax As Axis)
 
         ' // Do not calculate if not allowed.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1167,7 +1170,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub InsertCachedAxisXLoc(ax As Axis)
 
         ' // Do not calculate if not allowed.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1180,7 +1183,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub AmmendCachedAxisXLoc(ax As Axis)
 
         ' // Do not calculate if not allowed.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1196,8 +1199,8 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub RebuildPointCache()
 
         ' // Do not build if not wanted to build.
-        If Not Me._bools(PCBools.initialized) OrElse
-            Me._bools(PCBools.ignoreChange) Then
+        If Not Me._bools(Bools.Loaded) OrElse
+            Me._bools(Bools.LoadingData) Then
             Exit Sub
         End If
 
@@ -1215,7 +1218,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub AmmendPointCache()
 
         ' // Do not do stuff if nothing to do.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1246,7 +1249,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub RemoveCachedPoint(forLine As Line)
 
         ' // Do not do stuff if nothing to do.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1257,7 +1260,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub InsertCachedPoint(l As Line)
 
         ' // Do not do stuff if nothing to do.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 
@@ -1278,7 +1281,7 @@ Partial Public Class ParallelCoordinateControl
     Protected Sub AmmendCachedPoint(l As Line, vertInd As Integer)
 
         ' // Do not do stuff if nothing to do.
-        If Not Me._bools(PCBools.initialized) Then
+        If Not Me._bools(Bools.Loaded) Then
             Exit Sub
         End If
 

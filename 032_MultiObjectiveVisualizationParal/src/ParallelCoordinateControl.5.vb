@@ -75,7 +75,7 @@ Partial Public Class ParallelCoordinateControl
         selChanged = False
         ' Without Ctrl the old selection is cleared silently. selChanged records whether anything
         ' was cleared, so only one SelectionChanged event fires at the end.
-        If (Control.ModifierKeys And Keys.Control) = 0 Then
+        If (ModifierKeys And Keys.Control) = 0 Then
             selChanged = SelectedLines.Count > 0
             OnClearSelection(False)
         End If

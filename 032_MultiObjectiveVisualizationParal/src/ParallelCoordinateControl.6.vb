@@ -85,7 +85,7 @@ Partial Public Class ParallelCoordinateControl
   End Function
   Private Sub cmsMain_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsMain.Opening
     ' Control.MousePosition is in screen coordinates, matching what GetAxis expects.
-    Dim ptLoc As Point = Control.MousePosition
+    Dim ptLoc As Point = MousePosition
     Dim ac As AxisControl = GetAxis(ptLoc)
     If Not ac Is Nothing Then
       Dim hti As Common.CustomControls.TwoSidedSlider.HitTestInfo = ac.HitTest(ptLoc)
@@ -549,6 +549,20 @@ Partial Public Class ParallelCoordinateControl
     _bools(Bools.ShowStatusStrip) = True
     _bools(Bools.ShowToolbar) = True
     _bools(Bools.FireSelectionEvents) = True
+    ' The collections, caches and drawing tools exist before InitializeComponent, whose property
+    ' sets (BackColor and the like) already reach code that reads them.
+    _Axes = New AxisCollection(Me)
+    _Lines = New LineCollection(Me)
+    _VisibleLines = New VisibleLineCollection(Me)
+    _SelectedLines = New SelectedLineCollection(Me)
+    _axisConts = New List(Of AxisControl)
+    _axisXLocCache = New Dictionary(Of Axis, Integer)
+    _pointCache = New Dictionary(Of Line, Point())
+    _lPen = New Pen(_constColor, DEFAULT_LINE_WIDTH)
+    _pBrush = New SolidBrush(_constColor)
+    _posDel = New ResetAutoScrollPositionDelegate(AddressOf ResetAutoScrollPosition)
+    _axisBtnForeColor = Color.Black
+    _axisLabForeColor = Color.Black
     InitializeComponent()
   End Sub
 
@@ -650,8 +664,18 @@ Partial Public Class ParallelCoordinateControl
     Rainbow = 1
     Constant = 2
     Gradient = 3
+    ''' <summary>The lines coloured by their value on the colour axis: the Rainbow scheme.</summary>
+    ColorAxis = Rainbow
+    ''' <summary>The colour axis values mapped to discrete colours: the Rainbow scheme.</summary>
+    DiscreteMap = Rainbow
+    ''' <summary>The Constant scheme.</summary>
+    ConstantColor = Constant
   End Enum
 
+  ''' <summary>
+  ''' How a filter moved. The names below the first six tell the same moves by what they do to the
+  ''' visible range: raising the top or lowering the bottom extends it, the other two narrow it.
+  ''' </summary>
   Public Enum FilterOperation As Integer
     Unspecified = 0
     TopButtonUp = 1
@@ -659,6 +683,15 @@ Partial Public Class ParallelCoordinateControl
     BottomButtonUp = 3
     BottomButtonDown = 4
     NoChange = 5
+    None = NoChange
+    TopRaised = TopButtonUp
+    TopLowered = TopButtonDown
+    BottomRaised = BottomButtonUp
+    BottomLowered = BottomButtonDown
+    ExtendsTop = TopButtonUp
+    DisjunctTop = TopButtonDown
+    DisjunctBottom = BottomButtonUp
+    ExtendsBottom = BottomButtonDown
   End Enum
 
 End Class

@@ -20,9 +20,6 @@ Partial Public Class ParallelCoordinateControl
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    Friend WithEvents tsItemBackground As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents tsItemBkgdGradient As System.Windows.Forms.ToolStripMenuItem
-
 #End Region 'Controls
 
 #Region " Events "
@@ -76,7 +73,6 @@ Partial Public Class ParallelCoordinateControl
     Private _SelectedLines As SelectedLineCollection
     Private _selLine As Line
     Private _lastAxPanHeight As Integer
-    Private _currScheme As ParallelCoordinateControl.ColorSchemes
     Private _axisBtnForeColor As Color
     Private _axisLabForeColor As Color
     Private _beginSize As Size

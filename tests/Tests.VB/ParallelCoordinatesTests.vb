@@ -1,0 +1,35 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports MultiObjectiveVisualization.ParallelCoordinates
+
+Public Class ParallelCoordinatesTests
+    <Fact>
+    Public Sub ControlShowsAxesAndLinesAndFilters()
+        Using f As New Form With {.Size = New Size(800, 600)}
+            Dim pcc As New ParallelCoordinateControl With {.Dock = DockStyle.Fill}
+            For Each c As String In {"Cost", "Risk", "Weight"}
+                pcc.Axes.Add().Caption = c
+            Next
+            Dim data As Double()() = {New Double() {1, 20, 300}, New Double() {2, 10, 100},
+                                      New Double() {3, 30, 200}, New Double() {4, 25, 150}}
+            pcc.BeginLoadingData()
+            For Each row As Double() In data
+                Dim l As Line = pcc.Lines.Add()
+                For i As Integer = 0 To row.Length - 1 : l.Vertices(i) = row(i) : Next
+            Next
+            pcc.EndLoadingData()
+            f.Controls.Add(pcc) : f.Show() : Application.DoEvents()
+            Assert.Equal(3, pcc.Axes.Count)
+            Assert.Equal("Risk", pcc.Axes(1).Caption)
+            Assert.Equal(4, pcc.Lines.Count)
+            Assert.Equal(30.0, pcc.Lines(2).Vertices(1))
+            Assert.Equal(1.0, pcc.Axes(0).LowerBound) : Assert.Equal(4.0, pcc.Axes(0).UpperBound)
+            pcc.Axes(1).SetBottomTop(15, 30)
+            Assert.Equal(3, pcc.VisibleLines.Count)
+            Assert.False(pcc.VisibleLines.Contains(pcc.Lines(1)))
+            pcc.MaximizeAxisRanges()
+            Assert.Equal(4, pcc.VisibleLines.Count)
+            f.Close()
+        End Using
+    End Sub
+End Class
