@@ -13,7 +13,7 @@ Imports Common.Util
 ''' <typeparam name="T">The type of elements in the list.</typeparam>
 <Serializable>
 Partial Public Class ObservableBindingList(Of T)
-    Implements IBindingList(Of T), IRaiseItemChangedEvents, ISortable(Of T)
+    Implements IBindingList(Of T), IModifiableList(Of T), IRaiseItemChangedEvents, ISortable(Of T)
 
 #Region "Change Type Member Variables"
 
@@ -43,7 +43,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' non-null comparer.
     ''' </summary>
     Private _itemComparer As IEqualityComparer(Of T) = EqualityComparer(Of T).Default
-    Private _sortType As SortType = SortType.InsertionSort
+    Private _sortType As SortType = SortType.Stable
     ''' <summary>
     ''' Nothing until RegisterComparer is first called; every reader checks for Nothing.
     ''' </summary>
@@ -88,19 +88,19 @@ Partial Public Class ObservableBindingList(Of T)
 
 
     ''' <summary>Fired when an item is about to be added to this list through any means.</summary>
-    Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IList(Of T).AddingItem
+    Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AddingItem
 
     ''' <summary>Fired when an item is about to be added to this list through any means.
     ''' This event will only be raised if <see cref="AddingItem" /> is not canceled.</summary>
-    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IList(Of T).AfterAddingItem
+    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterAddingItem
 
     ''' <summary>Fired when an item is added to this list through any means.
     ''' This event will only be raised if an item is added successfully.</summary>
-    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IList(Of T).AddedItem
+    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).AddedItem
 
     ''' <summary>Fired when an item is to be added to this list but was canceled
     ''' from vetoing either <see cref="AddingItem" /> or <see cref="AfterAddingItem" />.</summary>
-    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IList(Of T).AddItemCanceled
+    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).AddItemCanceled
 
 
     ''' <summary>
@@ -110,7 +110,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IList(Of T).RemovingItem
+    Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).RemovingItem
 
     ''' <summary>
     ''' Fired when an item is about to be removed from this list through
@@ -120,7 +120,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IList(Of T).AfterRemovingItem
+    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterRemovingItem
 
     ''' <summary>
     ''' Fired when an item is removed from this list through
@@ -130,7 +130,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IList(Of T).RemovedItem
+    Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).RemovedItem
 
     ''' <summary>
     ''' Fired when an item is to be removed from this list but was canceled
@@ -140,33 +140,33 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IList(Of T).RemoveItemCanceled
+    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).RemoveItemCanceled
 
 
     ''' <summary>Fired when an item is about to be modified through
     ''' the indexer on this list.
     ''' </summary>
-    Public Event ChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IList(Of T).ChangingItem
+    Public Event ChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangingItem
 
 
     ''' <summary>Fired when an item is about to be modified through
     ''' the indexer on this list. This event will only be raised if
     ''' the update is not canceled.
     ''' </summary>
-    Public Event AfterChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IList(Of T).AfterChangingItem
+    Public Event AfterChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).AfterChangingItem
 
 
     ''' <summary>Fired after an item is successfully modified through
     ''' the indexer on this list.
     ''' </summary>
-    Public Event ChangedItem As EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IList(Of T).ChangedItem
+    Public Event ChangedItem As EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangedItem
 
 
     ''' <summary>Fired when an item is to be changed but was canceled
     ''' from vetoing either <see cref="ChangingItem" />
     ''' or <see cref="AfterChangingItem" />.
     ''' </summary>
-    Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IList(Of T).ChangeItemCanceled
+    Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IModifiableList(Of T).ChangeItemCanceled
 
     ''' <summary>Fired when an item is about to be moved in the list using
     ''' methods of this class. Does not apply to sorting.</summary>
@@ -192,7 +192,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     ' returns the index of the added item, or -1 if
     ' add was canceled by event handler...
-    Public Function Add(item As T) As Integer Implements IList(Of T).Add
+    Public Function Add(item As T) As Integer Implements IMutableList(Of T).Add
         ' When a sort is active, the new item goes at the slot the binary search finds, which
         ' keeps the order; otherwise it goes at Count. verifySort is False because that slot
         ' already comes from the active comparer.
@@ -208,7 +208,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Function
 
-    Public Function Remove(item As T) As Boolean Implements IList(Of T).Remove
+    Public Function Remove(item As T) As Boolean Implements IMutableList(Of T).Remove, IList(Of T).Remove
         ' IndexOf uses the list's item comparer, so only the first match is removed. False
         ' means the item was not found or was vetoed.
         Dim index = IndexOf(item)
@@ -222,7 +222,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Function
 
-    Public Function RemoveAt(index As Integer) As Boolean Implements IList(Of T).RemoveAt
+    Public Function RemoveAt(index As Integer) As Boolean Implements IMutableList(Of T).RemoveAt
         ' Read before removal so that the event args and the PropertyChanged detach refer to
         ' the removed item.
         Dim removed As T = _guts(index)
@@ -353,7 +353,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Sub
 
-    Public Sub Clear() Implements IList(Of T).Clear
+    Public Sub Clear() Implements IList(Of T).Clear, IList.Clear
         ' Walks from the end so each removal never shifts the indexes still to be visited.
         ' Every item goes through RemoveAt, so handlers can veto single items and Clear may
         ' leave those in the list. Bound views get one ItemDeleted per item rather than a
@@ -365,7 +365,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Sub
 
-    Public ReadOnly Property Count() As Integer Implements IList(Of T).Count
+    Public ReadOnly Property Count() As Integer Implements IList(Of T).Count, System.Collections.Generic.ICollection(Of T).Count, System.Collections.Generic.IReadOnlyCollection(Of T).Count, ICollection.Count
         Get
             Return _guts.Count
 
@@ -373,7 +373,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Property
 
-    Public Function Contains(item As T) As Boolean Implements IList(Of T).Contains
+    Public Function Contains(item As T) As Boolean Implements IList(Of T).Contains, System.Collections.Generic.ICollection(Of T).Contains, IReadOnlyCollection(Of T).Contains
         Return _guts.Contains(item,
                               _itemComparer)
 
@@ -397,13 +397,13 @@ Partial Public Class ObservableBindingList(Of T)
     End Function
 
     Public Sub CopyTo(array() As T,
-                      arrayIndex As Integer) Implements IList(Of T).CopyTo
+                      arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of T).CopyTo, IReadOnlyCollection(Of T).CopyTo
         _guts.CopyTo(array,
                      arrayIndex)
 
     End Sub
 
-    Public ReadOnly Property ItemComparer As IEqualityComparer(Of T) Implements IList(Of T).ItemComparer
+    Public ReadOnly Property ItemComparer As IEqualityComparer(Of T) Implements IMutableList(Of T).ItemComparer
         Get
             Return _itemComparer
 
@@ -412,14 +412,14 @@ Partial Public Class ObservableBindingList(Of T)
     End Property
 
     Public Function Insert(index As Integer,
-                           item As T) As Boolean Implements IList(Of T).Insert
+                           item As T) As Boolean Implements IMutableList(Of T).Insert
         Return Insert(index,
                       item,
                       True)
 
     End Function
 
-    Public Property Capacity() As Integer Implements IList(Of T).Capacity
+    Public Property Capacity() As Integer Implements IModifiableList(Of T).Capacity
         Get
             Return _guts.Capacity
 
@@ -433,7 +433,7 @@ Partial Public Class ObservableBindingList(Of T)
 
 #Region "Strongly-Typed IList(Of T) Indexers"
 
-    Default Public Overridable Property Item(index As Integer) As T Implements IList(Of T).Item
+    Default Public Overridable Property Item(index As Integer) As T Implements IList(Of T).Item, System.Collections.Generic.IList(Of T).Item
 
         Get
             Return _guts(index)
@@ -521,7 +521,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Function
 
-    Public Function IndexOf(item As T) As Integer Implements IList(Of T).IndexOf
+    Public Function IndexOf(item As T) As Integer Implements IList(Of T).IndexOf, System.Collections.Generic.IList(Of T).IndexOf, IReadOnlyList(Of T).IndexOf
         Return _guts.IndexOf(item,
                              _itemComparer)
 
@@ -576,7 +576,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Property
 
-    Public ReadOnly Property IsFixedSize() As Boolean Implements IList(Of T).IsFixedSize
+    Public ReadOnly Property IsFixedSize() As Boolean Implements IList.IsFixedSize
         Get
             Return False
 
@@ -648,15 +648,15 @@ Partial Public Class ObservableBindingList(Of T)
             ' _guts.Sort.
             If type = SortType.Default Then
                 type = If(_sortType = SortType.Default,
-                          SortType.InsertionSort,
+                          SortType.Stable,
                           _sortType)
 
             End If
             Select Case type
-                Case SortType.QuickSort
+                Case SortType.Quick
                     _guts.Sort(_currComparer)
 
-                Case SortType.InsertionSort
+                Case SortType.Stable
                     Common.Collections.UtilFuncs.InsertionSort(Of T)(_guts,
                                                                     _currComparer)
 
@@ -1055,18 +1055,18 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Property
 
-    Private Sub NoReturnAdd(item As T)
+    Private Sub NoReturnAdd(item As T) Implements System.Collections.Generic.ICollection(Of T).Add
         Add(item)
 
     End Sub
 
-    Private Sub NoReturnRemoveAt(index As Integer)
+    Private Sub NoReturnRemoveAt(index As Integer) Implements IList.RemoveAt, System.Collections.Generic.IList(Of T).RemoveAt
         RemoveAt(index)
 
     End Sub
 
     Private Sub NoReturnInsert(index As Integer,
-                               item As T)
+                               item As T) Implements System.Collections.Generic.IList(Of T).Insert
         Insert(index,
                item,
                True)
@@ -1249,7 +1249,7 @@ Partial Public Class ObservableBindingList(Of T)
     Private Sub ICollection_CopyTo(array As Array,
                                    index As Integer) Implements ICollection.CopyTo
         'no VerifyType call necessary here...
-        For Each item In _guts
+        For Each item As T In _guts
             ' Array.SetValue checks the element type, so an array of an incompatible type
             ' throws InvalidCastException partway through, after the earlier items were
             ' already written.
@@ -1267,7 +1267,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     End Function
 
-    Private ReadOnly Property IsReadOnly() As Boolean Implements ICollection(Of T).IsReadOnly
+    Private ReadOnly Property IsReadOnly() As Boolean Implements ICollection(Of T).IsReadOnly, IList.IsReadOnly
         Get
             Return DirectCast(_guts, System.Collections.Generic.ICollection(Of T)).IsReadOnly
 
@@ -1312,7 +1312,7 @@ Partial Public Class ObservableBindingList(Of T)
     End Sub
 
     Public Sub New(initCap As Integer,
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         _guts = New Common.Collections.List(Of T)(initCap)
         ' The sortType set here is used whenever Sort gets SortType.Default and by every
@@ -1323,7 +1323,7 @@ Partial Public Class ObservableBindingList(Of T)
 
     Public Sub New(itemCompare As IEqualityComparer(Of T),
                    Optional initCap As Integer = 0,
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         _guts = New Common.Collections.List(Of T)(initCap)
         ' A null comparer keeps EqualityComparer(Of T).Default.
@@ -1337,12 +1337,12 @@ Partial Public Class ObservableBindingList(Of T)
 
     Public Sub New(copy As IEnumerable(Of T),
                    Optional initCap As Integer = 0,
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         ' Items are added straight to storage, so no add events or ListChanged fire during
         ' construction.
         _guts = New Common.Collections.List(Of T)(initCap)
-        For Each item In copy
+        For Each item As T In copy
             _guts.Add(item)
 
         Next
@@ -1352,7 +1352,7 @@ Partial Public Class ObservableBindingList(Of T)
     End Sub
 
     Public Sub New(copy As ObservableBindingList(Of T),
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         ' Only the items are copied. The source's comparer, registered comparers, flags and
         ' item comparer are not carried over, so the new list starts unsorted with the default
@@ -1365,10 +1365,10 @@ Partial Public Class ObservableBindingList(Of T)
     Public Sub New(copy As IEnumerable(Of T),
                    itemCompare As IEqualityComparer(Of T),
                    Optional initCap As Integer = 0,
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         _guts = New Common.Collections.List(Of T)(initCap)
-        For Each item In copy
+        For Each item As T In copy
             _guts.Add(item)
 
         Next
@@ -1383,7 +1383,7 @@ Partial Public Class ObservableBindingList(Of T)
     Public Sub New(copy As ObservableBindingList(Of T),
                    itemCompare As IEqualityComparer(Of T),
                    Optional initCap As Integer = 0,
-                   Optional sortType As SortType = SortType.InsertionSort)
+                   Optional sortType As SortType = SortType.Stable)
 
         _guts = New Common.Collections.List(Of T)(copy._guts)
         If itemCompare IsNot Nothing Then

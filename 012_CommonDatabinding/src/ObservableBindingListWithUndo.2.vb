@@ -11,7 +11,7 @@ Imports Common.Undoing
 <Serializable>
 Public Class ObservableBindingListWithUndo(Of T)
   Inherits ObservableBindingList(Of T)
-  Implements IListWithUndo(Of T)
+  Implements IListWithUndo(Of T), ISortableList(Of T)
 
   ''' <summary>
   ''' This is implemented in ObservableBindingList.
@@ -108,10 +108,10 @@ Public Class ObservableBindingListWithUndo(Of T)
     Dim mixed As Boolean = False
 
     ' Grouping is needed only when two or more items are removed. An empty list adds nothing, and
-    ' if the caller's pack already has mixed children it is used as it stands. When Count is above
+    ' if the caller's pack is already Sequential it is used as it stands. When Count is above
     ' 1, undos must not be Nothing.
-    If Count > 1 AndAlso undos.Behavior <> ICompoundUndoable.BehaviorType.MixedChildren Then
-      Dim cu As New UndoPack("Clear all items from the list.", ICompoundUndoable.BehaviorType.MixedChildren)
+    If Count > 1 AndAlso undos.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
+      Dim cu As New UndoPack("Clear all items from the list.", ICompoundUndoable.BehaviorType.Sequential)
       undos.Add(cu)
       undos.PushLoadPack(cu)
 
@@ -139,7 +139,7 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="prop"></param>
   ''' <param name="direction"></param>
   ''' <param name="undos"></param>
-  Public Overridable Overloads Sub ApplySort(prop As PropertyDescriptor, direction As ListSortDirection, undos As IUndoPack) Implements IListWithUndo(Of T).ApplySort
+  Public Overridable Overloads Sub ApplySort(prop As PropertyDescriptor, direction As ListSortDirection, undos As IUndoPack) Implements ISortableList(Of T).ApplySort
     _lastUndos = undos
     MyBase.ApplySort(prop, direction)
     _lastUndos = Nothing
@@ -152,7 +152,7 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' </summary>
   ''' <param name="comparer"></param>
   ''' <param name="undos"></param>
-  Public Overridable Overloads Sub ApplySort(comparer As IComparer(Of T), undos As IUndoPack) Implements IListWithUndo(Of T).ApplySort
+  Public Overridable Overloads Sub ApplySort(comparer As IComparer(Of T), undos As IUndoPack) Implements ISortableList(Of T).ApplySort
     ' Without a sort type, this overload sorts with SortType.Quick.
     ApplySort(comparer, SortType.Quick, undos)
   End Sub
@@ -165,7 +165,7 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="comparer"></param>
   ''' <param name="type"></param>
   ''' <param name="undos"></param>
-  Public Overridable Overloads Sub ApplySort(comparer As IComparer(Of T), type As SortType, undos As IUndoPack) Implements IListWithUndo(Of T).ApplySort
+  Public Overridable Overloads Sub ApplySort(comparer As IComparer(Of T), type As SortType, undos As IUndoPack) Implements ISortableList(Of T).ApplySort
     _lastUndos = undos
     MyBase.Sort(comparer, type)
     _lastUndos = Nothing
@@ -197,11 +197,11 @@ Public Class ObservableBindingListWithUndo(Of T)
     MyBase.New()
   End Sub
 
-  Public Sub New(initCap As Integer, Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(initCap As Integer, Optional sortType As SortType = SortType.Stable)
     MyBase.New(initCap, sortType)
   End Sub
 
-  Public Sub New(itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Stable)
     MyBase.New(itemCompare, initCap, sortType)
   End Sub
 
@@ -210,21 +210,21 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' with objects in that one.
   ''' </summary>
   ''' <param name="copy">the list to copy from</param>
-  Public Sub New(copy As IEnumerable(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(copy As IEnumerable(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Stable)
     MyBase.New(copy, initCap, sortType)
   End Sub
 
-  Public Sub New(copy As ObservableBindingListWithUndo(Of T), Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(copy As ObservableBindingListWithUndo(Of T), Optional sortType As SortType = SortType.Stable)
     ' The cast selects the base constructor that copies an ObservableBindingList, rather than the
     ' one taking an IEnumerable.
     MyBase.New(CType(copy, ObservableBindingList(Of T)), sortType)
   End Sub
 
-  Public Sub New(copy As IEnumerable(Of T), itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(copy As IEnumerable(Of T), itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Stable)
     MyBase.New(copy, itemCompare, initCap, sortType)
   End Sub
 
-  Public Sub New(copy As ObservableBindingListWithUndo(Of T), itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Insertion)
+  Public Sub New(copy As ObservableBindingListWithUndo(Of T), itemCompare As IEqualityComparer(Of T), Optional initCap As Integer = 0, Optional sortType As SortType = SortType.Stable)
     MyBase.New(CType(copy, ObservableBindingList(Of T)), itemCompare, initCap, sortType)
   End Sub
 

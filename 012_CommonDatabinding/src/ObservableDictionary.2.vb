@@ -13,7 +13,7 @@ Imports System.Runtime.CompilerServices
 ''' <typeparam name="T">The type of items of this dictionary</typeparam>
 <Serializable>
 Public MustInherit Class ObservableDictionary(Of KeyT, T)
-    Implements IDictionary(Of KeyT, T), IRaiseItemChangedEvents
+    Implements IDictionary(Of KeyT, T), IRaiseItemChangedEvents, IEventSuspender
 
     ''' <summary>
     ''' Computed once per closed generic type. It is True only when T itself implements
@@ -134,7 +134,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End If
     End Sub
 
-    Default Public Property Item(ByVal key As KeyT) As T Implements IDictionary(Of KeyT, T).Item
+    Default Public Property Item(ByVal key As KeyT) As T Implements IDictionary(Of KeyT, T).Item, System.Collections.Generic.IDictionary(Of KeyT, T).Item
         Get
             Return _guts(key)
         End Get
@@ -245,7 +245,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End If
     End Function
 
-    Public Function TryGetValue(key As KeyT, ByRef value As T) As Boolean Implements IDictionary(Of KeyT, T).TryGetValue
+    Public Function TryGetValue(key As KeyT, ByRef value As T) As Boolean Implements IDictionary(Of KeyT, T).TryGetValue, System.Collections.Generic.IDictionary(Of KeyT, T).TryGetValue, IReadOnlyDictionary(Of KeyT, T).TryGetValue
         Return _guts.TryGetValue(key, value)
     End Function
 
@@ -253,44 +253,45 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         Return _guts.GetEnumerator()
     End Function
 
-    Public Sub CopyTo(array() As KeyValuePair(Of KeyT, T), arrayIndex As Integer) Implements IDictionary(Of KeyT, T).CopyTo
+    Public Sub CopyTo(array() As KeyValuePair(Of KeyT, T), arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T)).CopyTo, IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).CopyTo
         DirectCast(_guts, System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T))).CopyTo(array, arrayIndex)
     End Sub
 
     Public Sub Clear() Implements IDictionary(Of KeyT, T).Clear
         ' Each key goes through Remove, so per-item events, cancellation and unhooking apply to
-        ' every entry rather than clearing the store in one step.
-        While Count > 0
-            Remove(_guts.Keys.First)
-        End While
+        ' every entry rather than clearing the store in one step. The keys are taken up front, so
+        ' an entry whose removal a listener cancels stays and the rest are still removed.
+        For Each key As KeyT In _guts.Keys.ToList()
+            Remove(key)
+        Next
     End Sub
 
-    Public ReadOnly Property Keys As System.Collections.Generic.ICollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys
+    Public ReadOnly Property Keys As System.Collections.Generic.ICollection(Of KeyT) Implements System.Collections.Generic.IDictionary(Of KeyT, T).Keys
         Get
             Return _guts.Keys
         End Get
     End Property
 
-    Public ReadOnly Property ReadOnlyKeys As IReadOnlyCollection(Of KeyT) Implements IReadOnlyDictionary(Of KeyT, T).ReadOnlyKeys
+    Public ReadOnly Property ReadOnlyKeys As IReadOnlyCollection(Of KeyT) Implements IDictionary(Of KeyT, T).Keys, IReadOnlyDictionary(Of KeyT, T).Keys
         Get
             ' Wraps the live key collection, so later adds and removes show through the wrapper.
             Return New CollectionWrapper(Of KeyT)(_guts.Keys)
         End Get
     End Property
 
-    Public ReadOnly Property Values As System.Collections.Generic.ICollection(Of T) Implements IDictionary(Of KeyT, T).Values
+    Public ReadOnly Property Values As System.Collections.Generic.ICollection(Of T) Implements System.Collections.Generic.IDictionary(Of KeyT, T).Values
         Get
             Return _guts.Values
         End Get
     End Property
 
-    Public ReadOnly Property ReadOnlyValues As IReadOnlyCollection(Of T) Implements IReadOnlyDictionary(Of KeyT, T).ReadOnlyValues
+    Public ReadOnly Property ReadOnlyValues As IReadOnlyCollection(Of T) Implements IDictionary(Of KeyT, T).Values, IReadOnlyDictionary(Of KeyT, T).Values
         Get
             Return New CollectionWrapper(Of T)(_guts.Values)
         End Get
     End Property
 
-    Public ReadOnly Property Count As Integer Implements IDictionary(Of KeyT, T).Count
+    Public ReadOnly Property Count As Integer Implements IDictionary(Of KeyT, T).Count, System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T)).Count, System.Collections.Generic.IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).Count
         Get
             Return _guts.Count
         End Get
@@ -302,7 +303,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End Get
     End Property
 
-    Public Function ContainsKey(key As KeyT) As Boolean Implements IDictionary(Of KeyT, T).ContainsKey
+    Public Function ContainsKey(key As KeyT) As Boolean Implements IDictionary(Of KeyT, T).ContainsKey, System.Collections.Generic.IDictionary(Of KeyT, T).ContainsKey, IReadOnlyDictionary(Of KeyT, T).ContainsKey
         Return _guts.ContainsKey(key)
     End Function
 
@@ -324,7 +325,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
     ''' <summary>
     ''' Unlike ListBase (see _rlc in that class) an ObservableDictionary always supports change notification
     ''' </summary>
-    Public Overridable ReadOnly Property SupportsChangeNotification As Boolean Implements IReadOnlyDictionary(Of KeyT, T).SupportsChangeNotification
+    Public Overridable ReadOnly Property SupportsChangeNotification As Boolean
         Get
             ' Returning False silences only DictionaryChanged. The Adding/Changing/Removing event
             ' families do not check it.
@@ -332,24 +333,23 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End Get
     End Property
 
-    Public Sub SuspendEvents() Implements IReadOnlyDictionary(Of KeyT, T).SuspendEvents
+    Public Sub SuspendEvents() Implements IEventSuspender.SuspendEvents
         ' Suspension stops events only. Item handlers are still hooked and unhooked while
         ' suspended.
         EventsSuspended = True
     End Sub
 
-    Public Sub ResumeEvents() Implements IReadOnlyDictionary(Of KeyT, T).ResumeEvents
+    Public Sub ResumeEvents() Implements IEventSuspender.ResumeEvents
         EventsSuspended = False
     End Sub
 
     ''' <summary>
     ''' Used to effectively suspend and resume the dictionary's events.  Can also be set directly.
     ''' </summary>
-    Public Property EventsSuspended As Boolean Implements IReadOnlyDictionary(Of KeyT, T).EventsSuspended
+    Public Property EventsSuspended As Boolean Implements IEventSuspender.EventsSuspended
         Get
-            ' _bools starts at 7 (binary 111), which includes EVENTS_SUSPENDED = 1. A new instance
-            ' therefore reports EventsSuspended as True until ResumeEvents is called or the
-            ' property is set.
+            ' _bools starts at 6 (binary 110), without EVENTS_SUSPENDED = 1, so a new instance
+            ' reports EventsSuspended as False until SuspendEvents is called or the property is set.
             Return BoolValue(Bools.EVENTS_SUSPENDED)
         End Get
         Set(value As Boolean)
@@ -396,9 +396,10 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
     Private ReadOnly _guts As Common.Collections.Dictionary(Of KeyT, T)
 
     ''' <summary>
-    ''' We keep our dictionary options (and states) in these flags, mainly to conserve space
+    ''' We keep our dictionary options (and states) in these flags, mainly to conserve space. A new
+    ''' dictionary has SUPPORTS_KEY_CHANGES set and EVENTS_SUSPENDED clear, so it raises its events.
     ''' </summary>
-    Private _bools As Byte = 7
+    Private _bools As Byte = 6
 
     ''' <summary>
     ''' These allow us to use _bools to store all the necessary flags
@@ -450,7 +451,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End Get
     End Property
 
-    Private Function Contains(item As KeyValuePair(Of KeyT, T)) As Boolean Implements IDictionary(Of KeyT, T).Contains
+    Private Function Contains(item As KeyValuePair(Of KeyT, T)) As Boolean Implements System.Collections.Generic.ICollection(Of KeyValuePair(Of KeyT, T)).Contains, IReadOnlyCollection(Of KeyValuePair(Of KeyT, T)).Contains
         ' Unlike IDictionaryRemove, this compares the whole pair, key and value.
         Return _guts.Contains(item)
     End Function
@@ -477,7 +478,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
 
     Public Sub New(copy As Collections.Dictionary(Of KeyT, T))
         ' The source's comparer is kept so key equality matches the dictionary being copied.
-        _guts = New Collections.Dictionary(Of KeyT, T)(copy, copy.Comparer)
+        _guts = New Collections.Dictionary(Of KeyT, T)(CType(copy, System.Collections.Generic.IDictionary(Of KeyT, T)), copy.Comparer)
     End Sub
 
     Public Sub New(comparer As IEqualityComparer(Of KeyT))

@@ -43,10 +43,11 @@ Public Class ObservableDictionaryWithUndo(Of KeyT, T)
 
   Public Overloads Sub Clear(ByVal undos As IUndoPack) Implements IDictionaryWithUndo(Of KeyT, T).Clear
     ' Removes one entry at a time through the pack-taking Remove, so each removal runs with the
-    ' pack set. An empty dictionary skips the loop and leaves the pack unused.
-    While (Count > 0)
-      Remove(Keys.First(), undos)
-    End While
+    ' pack set. An empty dictionary skips the loop and leaves the pack unused. The keys are taken
+    ' up front, so a canceled removal leaves its entry and does not stop the loop.
+    For Each key As KeyT In Keys.ToList()
+      Remove(key, undos)
+    Next
   End Sub
 
   Public Overloads WriteOnly Property Item(ByVal key As KeyT, ByVal undos As IUndoPack) As T Implements IDictionaryWithUndo(Of KeyT, T).Item

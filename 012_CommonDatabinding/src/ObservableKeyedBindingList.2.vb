@@ -39,7 +39,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Function
 
         Public Sub New(ByVal list As ObservableKeyedBindingList(Of KeyT, T), Optional ByVal threshold As Integer = 0)
-            MyBase.New(Nothing, threshold)
+            MyBase.New(CType(Nothing, IEqualityComparer(Of KeyT)), threshold)
             _list = list
         End Sub
 
@@ -50,7 +50,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Sub
 
         Public Sub New(ByVal list As ObservableKeyedBindingList(Of KeyT, T), ByVal copy As IEnumerable(Of T), Optional ByVal threshold As Integer = 0)
-            MyBase.New(Nothing, threshold)
+            MyBase.New(CType(Nothing, IEqualityComparer(Of KeyT)), threshold)
             ' _list must be assigned before the loop. Each Add asks the base collection for
             ' the item's key, and that request comes back through _list to the outer list's
             ' GetKeyForItem.
@@ -107,7 +107,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     Private _bools As Byte = (Bools.ALLOW_REMOVE Or Bools.ALLOW_EDIT Or Bools.ALLOW_NEW _
                               Or Bools.ALLOW_SEARCH Or Bools.ALLOW_SORT)
     Private ReadOnly _itemComparer As IEqualityComparer(Of T) = EqualityComparer(Of T).Default
-    Private _sortType As SortType = SortType.Insertion
+    Private _sortType As SortType = SortType.Stable
     ''' <summary>
     ''' Created on the first registration. Nothing means no comparers are registered, and every
     ''' reader checks for that.
@@ -144,18 +144,18 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' Event that is raised after the <see cref="AddingItem"/> event but before the item has been added 
     ''' to the list.  If the event handler cancels the operation then the item will not be added to the list.
     ''' </summary>
-    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T))
+    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterAddingItem
 
     ''' <summary>
     ''' Event that is raised after an item has been added to the binding list by way of the <see cref="Insert(Integer, T)"/> 
     ''' or <see cref="Add">Add</see> methods and after the item has been added.
     ''' </summary>
-    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T))
+    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).AddedItem
 
     ''' <summary>
     ''' Event that is raised when an item was <b>not</b> added due to the event handler(s) canceling the operation.
     ''' </summary>
-    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T))
+    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).AddItemCanceled
 
     ''' <summary>
     ''' Event that is raised before an item is removed from the binding list using <see cref="Remove(T)">Remove</see> or 
@@ -166,7 +166,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <summary>
     ''' Event that is raised after the <see cref="RemovingItem"/> event and before the actual removal of the item.
     ''' </summary>
-    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T))
+    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterRemovingItem
 
     ''' <summary>
     ''' Event that is raised after an item is removed from the binding list using <see cref="Remove(T)">Remove</see> or 
@@ -177,7 +177,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <summary>
     ''' Event that is raised when an item was <b>not</b> removed due to the event handler(s) canceling the operation.
     ''' </summary>
-    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T))
+    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).RemoveItemCanceled
 
     ''' <summary>
     ''' Event that is raised before the item existing at a particular index is moved to a new index within the collection.
@@ -187,7 +187,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <summary>
     ''' Event that is raised after the <see cref="MovingItem"/> event and before the item is moved.
     ''' </summary>
-    Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T))
+    Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).AfterMovingItem
 
     ''' <summary>
     ''' Event that is raised after the item existing at a particular index has been moved to a new index within the collection.
@@ -198,14 +198,14 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' Event that is raised after the item existing at a particular index has <b>not</b> been moved to a new index within 
     ''' the collection due to the cancellation by one or more of the event handlers.
     ''' </summary>
-    Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T))
+    Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IBindingList(Of T).MoveItemCanceled
 
     ''' <summary>
     ''' Returns the key value for a given item in the list.
     ''' </summary>
     ''' <param name="item">The item in the list</param>
     ''' <returns>The key value for the <paramref name="item"/></returns>
-    Protected MustOverride Function GetKeyForItem(ByVal item As T) As KeyT
+    Protected MustOverride Function GetKeyForItem(ByVal item As T) As KeyT Implements IReadOnlyKeyedCollection(Of KeyT, T).GetKeyForItem
 
     ''' <summary>
     ''' Adds a single item to the list and returns the index of the item in the list if the addition was successful.
@@ -213,7 +213,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <param name="item">The new item to add to the list.</param>
     ''' <returns>The index of the new item in the list if it was added successfully, otherwise -1 is returned to indicate that 
     ''' there was an error adding the new item.</returns>
-    Public Function Add(ByVal item As T) As Integer
+    Public Function Add(ByVal item As T) As Integer Implements IMutableList(Of T).Add
         ' When sorted, the index comes from a search over the whole list with the current
         ' comparer; when not sorted, it is Count, so the item is appended.
         Dim index As Integer = FindIndexForNewItem(item)
@@ -233,7 +233,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="key">The key value of the item to be removed.</param>
     ''' <returns><c>True</c> if the item was in the list and was removed and <c>False</c> if the item was not in the list.</returns>
-    Public Function Remove(ByVal key As KeyT) As Boolean
+    Public Function Remove(ByVal key As KeyT) As Boolean Implements IKeyedCollection(Of KeyT, T).Remove
         Dim item As T = Nothing
         If _guts.TryGetItem(key, item) = False Then Return False
         Return Me.Remove(item)
@@ -244,7 +244,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="item">The item to be removed.</param>
     ''' <returns><c>True</c> if the item was in the list and was removed and <c>False</c> if the item was not in the list.</returns>
-    Public Function Remove(ByVal item As T) As Boolean Implements ICollection(Of T).Remove
+    Public Function Remove(ByVal item As T) As Boolean Implements ICollection(Of T).Remove, IMutableList(Of T).Remove
         ' The key lookup runs first, so an item whose key is absent is rejected without a
         ' scan.
         If Me.ContainsKey(GetKeyForItem(item)) = False Then Return False
@@ -262,7 +262,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="index">The index of the item to be removed.</param>
     ''' <returns><c>True</c> if the item was removed and <c>False</c> if the removal was canceled.</returns>
-    Public Function RemoveAt(ByVal index As Integer) As Boolean
+    Public Function RemoveAt(ByVal index As Integer) As Boolean Implements IMutableList(Of T).RemoveAt
         ' Get the item at the index being removed
         Dim item As T = _guts(index)
 
@@ -383,13 +383,13 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' Get the count of the items in the list.
     ''' </summary>
     ''' <value>The number of items in the list.</value>
-    Public ReadOnly Property Count As Integer Implements ICollection(Of T).Count, System.Collections.ICollection.Count
+    Public ReadOnly Property Count As Integer Implements ICollection(Of T).Count, System.Collections.ICollection.Count, System.Collections.Generic.ICollection(Of T).Count, System.Collections.Generic.IReadOnlyCollection(Of T).Count, IKeyedCollection(Of KeyT, T).Count
         Get
             Return _guts.Count
         End Get
     End Property
 
-    Public Function Contains(ByVal item As T) As Boolean Implements ICollection(Of T).Contains
+    Public Function Contains(ByVal item As T) As Boolean Implements ICollection(Of T).Contains, System.Collections.Generic.ICollection(Of T).Contains, IReadOnlyCollection(Of T).Contains, IKeyedCollection(Of KeyT, T).Contains
         ' Matches by the item comparer rather than by key.
         Return _guts.Contains(item, _itemComparer)
     End Function
@@ -400,7 +400,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <param name="item">The item to search for in the list.</param>
     ''' <param name="comparer">An equality comparer for the items in the list.</param>
     ''' <returns><c>True</c> if the item is found in the list or <c>False</c> if it is not found.</returns>
-    Public Function Contains(ByVal item As T, ByVal comparer As IEqualityComparer(Of T)) As Boolean
+    Public Function Contains(ByVal item As T, ByVal comparer As IEqualityComparer(Of T)) As Boolean Implements IReadOnlyCollection(Of T).Contains, IKeyedCollection(Of KeyT, T).Contains
         Return _guts.Contains(item, comparer)
     End Function
 
@@ -411,7 +411,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <param name="comparer">An equality comparer for the items in the list.</param>
     ''' <returns>The index of the <paramref name="item"/> in the list if that item exists in the list.  Otherwise &#45;1 is returned 
     ''' if the <paramref name="item"/> was not in the list.</returns>
-    Public Function IndexOf(ByVal item As T, ByVal comparer As IEqualityComparer(Of T)) As Integer
+    Public Function IndexOf(ByVal item As T, ByVal comparer As IEqualityComparer(Of T)) As Integer Implements IReadOnlyList(Of T).IndexOf, IKeyedCollection(Of KeyT, T).IndexOf
         Return _guts.IndexOf(item, comparer)
     End Function
 
@@ -440,7 +440,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="array">The array to copy this collection's items into.</param>
     ''' <param name="arrayIndex">The starting index in <paramref name="array"/>.</param>
-    Public Sub CopyTo(ByVal array() As T, ByVal arrayIndex As Integer) Implements ICollection(Of T).CopyTo
+    Public Sub CopyTo(ByVal array() As T, ByVal arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of T).CopyTo, IReadOnlyCollection(Of T).CopyTo
         _guts.CopyTo(array, arrayIndex)
     End Sub
 
@@ -458,7 +458,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <summary>
     ''' Get the equality comparer used to compare items in the list without regard to the key.
     ''' </summary>
-    Public ReadOnly Property ItemComparer As IEqualityComparer(Of T)
+    Public ReadOnly Property ItemComparer As IEqualityComparer(Of T) Implements IMutableList(Of T).ItemComparer
         Get
             Return _itemComparer
         End Get
@@ -469,7 +469,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="key">The key to search for in the list.</param>
     ''' <returns><c>True</c> is the key exists in the list or <c>False</c> if it does not.</returns>
-    Public Function ContainsKey(ByVal key As KeyT) As Boolean Implements IKeyedCollection(Of KeyT, T).ContainsKey
+    Public Function ContainsKey(ByVal key As KeyT) As Boolean Implements IKeyedCollection(Of KeyT, T).ContainsKey, IReadOnlyKeyedCollection(Of KeyT, T).ContainsKey
         Return _guts.ContainsKey(key)
     End Function
 
@@ -481,7 +481,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <param name="item">The item to add to the list.</param>
     ''' <returns><c>True</c> if the item was added or <c>False</c> if the addition was canceled.</returns>
     ''' <remarks>The sort of the list is verified around the inserted item after the insertion.</remarks>
-    Public Function Insert(ByVal index As Integer, ByVal item As T) As Boolean
+    Public Function Insert(ByVal index As Integer, ByVal item As T) As Boolean Implements IMutableList(Of T).Insert
         Return Insert(index, item, True)
     End Function
 
@@ -491,7 +491,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <value>The item at the given index.</value>
     ''' <remarks>Setting an item removes the existing item at the index and inserts the new one there; if the 
     ''' removal is canceled, nothing is inserted.</remarks>
-    Default Public Overridable Property Item(ByVal index As Integer) As T Implements IList(Of T).Item
+    Default Public Overridable Property Item(ByVal index As Integer) As T Implements IList(Of T).Item, System.Collections.Generic.IList(Of T).Item, IKeyedCollection(Of KeyT, T).Item
         Get
             Return _guts(index)
         End Get
@@ -500,14 +500,15 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
             ' events and chance to cancel. Bound views get ItemDeleted and then ItemAdded, not
             ' ItemChanged.
             Dim sz As Integer = Me.Count
+            Dim old As T = _guts(index)
             RemoveAt(index)
 
             ' If the item was not removed at the index (either out of range or the remove was canceled), then just return
             If Me.Count = sz Then Return
 
-            ' If this insertion is canceled after the removal succeeded, the list ends up one
-            ' item shorter.
-            Insert(index, value, True)
+            ' If this insertion is canceled after the removal succeeded, the old item is put back
+            ' at its index, so a canceled replacement leaves the list as it was.
+            If Not Insert(index, value, True) Then Insert(index, old, False)
         End Set
     End Property
 
@@ -516,7 +517,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="key">The key to locate the item for.</param>
     ''' <returns>The item for the <paramref name="key"/> in the collection.</returns>
-    Default Public ReadOnly Property Item(ByVal key As KeyT) As T
+    Default Public ReadOnly Property Item(ByVal key As KeyT) As T Implements IKeyedCollection(Of KeyT, T).Item, IReadOnlyKeyedCollection(Of KeyT, T).Item
         Get
             Return _guts(key)
         End Get
@@ -535,7 +536,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="item">The item to find the index of.</param>
     ''' <returns>The index of the item in the list or &#45;1 if the item is not in the list.</returns>
-    Public Function IndexOf(ByVal item As T) As Integer Implements IList(Of T).IndexOf
+    Public Function IndexOf(ByVal item As T) As Integer Implements IList(Of T).IndexOf, System.Collections.Generic.IList(Of T).IndexOf, IReadOnlyList(Of T).IndexOf, IKeyedCollection(Of KeyT, T).IndexOf
         Return _guts.IndexOf(item, _itemComparer)
     End Function
 
@@ -545,7 +546,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <param name="key">The key to locate in the collection.</param>
     ''' <returns>The index of the item in the collection corresponding to the 
     ''' <paramref name="key"/> or &#45;1 if the key was not found.</returns>
-    Public Function IndexOf(ByVal key As KeyT) As Integer
+    Public Function IndexOf(ByVal key As KeyT) As Integer Implements IReadOnlyKeyedCollection(Of KeyT, T).IndexOf
         Dim item As T = Nothing
 
         If TryGetItem(key, item) = True Then
@@ -581,7 +582,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Get
     End Property
 
-    Public Sub SetAllowRemove(ByVal allow As Boolean)
+    Public Sub SetAllowRemove(ByVal allow As Boolean) Implements IBindingList(Of T).SetAllowRemove
         Me.BoolValue(Bools.ALLOW_REMOVE) = allow
     End Sub
 
@@ -596,7 +597,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Get
     End Property
 
-    Public Sub SetAllowEdit(ByVal allow As Boolean)
+    Public Sub SetAllowEdit(ByVal allow As Boolean) Implements IBindingList(Of T).SetAllowEdit
         Me.BoolValue(Bools.ALLOW_EDIT) = allow
     End Sub
 
@@ -612,7 +613,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Get
     End Property
 
-    Public Sub SetAllowNew(ByVal allow As Boolean)
+    Public Sub SetAllowNew(ByVal allow As Boolean) Implements IBindingList(Of T).SetAllowNew
         Me.BoolValue(Bools.ALLOW_NEW) = allow
     End Sub
 
@@ -700,7 +701,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
             If _currComparer Is Nothing Then Return
 
             ' Use any default sort type local or otherwise
-            If type = SortType.Default Then type = If(_sortType = SortType.Default, SortType.Insertion, _sortType)
+            If type = SortType.Default Then type = If(_sortType = SortType.Default, SortType.Stable, _sortType)
 
             ' Get an intermediate list to sort in
             Dim list As New List(Of T)(_guts)
@@ -708,10 +709,10 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
             ' and, if that is also Default, to Insertion; for example SortType = Default with
             ' type = Default gives Insertion. List.Sort is not a stable sort, so with Intro
             ' equal items may change their relative order.
-            If type = SortType.Intro Then
+            If type = SortType.Quick Then
                 list.Sort(_currComparer)
 
-            ElseIf type = SortType.Insertion Then
+            ElseIf type = SortType.Stable Then
                 Common.Collections.UtilFuncs.InsertionSort(list, _currComparer)
             End If
 
@@ -825,7 +826,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Get
     End Property
 
-    Public Sub SetSupportsSearching(ByVal support As Boolean)
+    Public Sub SetSupportsSearching(ByVal support As Boolean) Implements IBindingList(Of T).SetSupportsSearching
         BoolValue(Bools.ALLOW_SEARCH) = support
     End Sub
 
@@ -854,7 +855,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         End Set
     End Property
 
-    Public Sub SetSupportsSorting(ByVal support As Boolean)
+    Public Sub SetSupportsSorting(ByVal support As Boolean) Implements IBindingList(Of T).SetSupportsSorting
         BoolValue(Bools.ALLOW_SORT) = support
     End Sub
 
@@ -939,7 +940,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' <value>The new value for the item at the given index.</value>
     ''' <remarks>Setting the item replaces it directly in the internal keyed collection without raising 
     ''' the list's events.</remarks>
-    Public Property ItemByIndex(ByVal index As Integer) As T
+    Public Property ItemByIndex(ByVal index As Integer) As T Implements IKeyedCollection(Of KeyT, T).ItemByIndex, IReadOnlyKeyedCollection(Of KeyT, T).ItemByIndex
         Get
             Return _guts(index)
         End Get
@@ -955,7 +956,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     ''' <param name="key">The key value of the item to get.</param>
     ''' <returns>The item that has the specified <paramref name="key"/> value.</returns>
-    Public ReadOnly Property ItemByKey(ByVal key As KeyT) As T
+    Public ReadOnly Property ItemByKey(ByVal key As KeyT) As T Implements IReadOnlyKeyedCollection(Of KeyT, T).ItemByKey
         Get
             Return Me.Item(key)
         End Get
@@ -1154,9 +1155,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal keyCompare As IEqualityComparer(Of KeyT), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, keyCompare, threshold)
         _sortType = sortType
     End Sub
@@ -1171,9 +1172,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal itemCompare As IEqualityComparer(Of T), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, threshold)
         ' A Nothing itemCompare keeps EqualityComparer(Of T).Default.
         If itemCompare IsNot Nothing Then _itemComparer = itemCompare
@@ -1191,9 +1192,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal keyCompare As IEqualityComparer(Of KeyT), ByVal itemCompare As IEqualityComparer(Of T), _
-                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, keyCompare, threshold)
         If itemCompare IsNot Nothing Then _itemComparer = itemCompare
         _sortType = sortType
@@ -1209,9 +1210,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As IEnumerable(Of T), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy, threshold)
         _sortType = sortType
     End Sub
@@ -1226,9 +1227,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As ObservableKeyedBindingList(Of KeyT, T), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         ' Only the items are taken, in the source's current order. The source's key comparer,
         ' item comparer, sort state, flags and registered comparers are not carried over.
         Me._guts = New KeyedCollectionImpl(Me, copy._guts, threshold)
@@ -1246,9 +1247,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As IEnumerable(Of T), ByVal keyCompare As IEqualityComparer(Of KeyT), _
-                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy, keyCompare, threshold)
         _sortType = sortType
     End Sub
@@ -1264,9 +1265,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As IEnumerable(Of T), ByVal itemCompare As IEqualityComparer(Of T), _
-                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Stable)
         ' Passing Nothing as the key comparer gives the same base construction as the
         ' constructors that take no key comparer.
         Me._guts = New KeyedCollectionImpl(Me, copy, Nothing, threshold)
@@ -1286,10 +1287,10 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As IEnumerable(Of T), ByVal keyCompare As IEqualityComparer(Of KeyT), _
                    ByVal itemCompare As IEqualityComparer(Of T), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy, keyCompare, threshold)
         If itemCompare IsNot Nothing Then _itemComparer = itemCompare
         _sortType = sortType
@@ -1306,9 +1307,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As ObservableKeyedBindingList(Of KeyT, T), ByVal keyCompare As IEqualityComparer(Of KeyT), _
-                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy._guts, keyCompare, threshold)
         _sortType = sortType
     End Sub
@@ -1324,9 +1325,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As ObservableKeyedBindingList(Of KeyT, T), ByVal itemCompare As IEqualityComparer(Of T), _
-                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal threshold As Integer = 0, Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy._guts, Nothing, threshold)
         If itemCompare IsNot Nothing Then _itemComparer = itemCompare
         _sortType = sortType
@@ -1344,10 +1345,10 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' to never use the map table. Any other value indicates the inclusive length at 
     ''' which to switch from linear to table based searching.</param>
     ''' <param name="sortType">Optional sort type that determines the default sort method to use 
-    ''' when sorting the list. The default value is <see cref="SortType.Insertion"/>.</param>
+    ''' when sorting the list. The default value is <see cref="SortType.Stable"/>.</param>
     Public Sub New(ByVal copy As ObservableKeyedBindingList(Of KeyT, T), ByVal keyCompare As IEqualityComparer(Of KeyT), _
                    ByVal itemCompare As IEqualityComparer(Of T), Optional ByVal threshold As Integer = 0, _
-                   Optional ByVal sortType As SortType = SortType.Insertion)
+                   Optional ByVal sortType As SortType = SortType.Stable)
         Me._guts = New KeyedCollectionImpl(Me, copy._guts, keyCompare, threshold)
         If itemCompare IsNot Nothing Then _itemComparer = itemCompare
         _sortType = sortType
@@ -1504,7 +1505,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' Get the indexed item.
     ''' </summary>
     ''' <value>The item at the given index.</value>
-    Private ReadOnly Property ReadOnlyItem(ByVal index As Integer) As T
+    Private ReadOnly Property ReadOnlyItem(ByVal index As Integer) As T Implements System.Collections.Generic.IReadOnlyList(Of T).Item
         Get
             Return _guts(index)
         End Get

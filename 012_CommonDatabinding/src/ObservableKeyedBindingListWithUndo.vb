@@ -24,14 +24,14 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' Does not touch LastUndoPack; the pack in place when this is called, normally Nothing,
     ''' stays in place.
     ''' </summary>
-    Public Overloads Function Remove(ByVal item As T) As Boolean
+    Public Overloads Function Remove(ByVal item As T) As Boolean Implements IKeyedCollectionWithUndo(Of KeyT, T).Remove
         Return MyBase.Remove(item)
     End Function
     ''' <summary>
     ''' Remove as an Undoable command.
     ''' </summary>
     Public Overloads Function Remove(ByVal key As KeyT,
-                                     ByVal undos As Undoing.IUndoPack) As Boolean
+                                     ByVal undos As Undoing.IUndoPack) As Boolean Implements IKeyedCollectionWithUndo(Of KeyT, T).Remove
         '.Capture the undos.
         _lastUndos = undos
         '.Do the job.
@@ -42,7 +42,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' Removes by key with no pack of its own; LastUndoPack is left as it is.
     ''' </summary>
-    Public Overloads Function Remove(ByVal key As KeyT) As Boolean
+    Public Overloads Function Remove(ByVal key As KeyT) As Boolean Implements IKeyedCollectionWithUndo(Of KeyT, T).Remove
         '.Do the job.
         Return MyBase.Remove(key)
     End Function
@@ -78,7 +78,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' Adds without supplying a pack; LastUndoPack keeps whatever value it already has.
     ''' </summary>
-    Public Overloads Sub Add(ByVal item As T)
+    Public Overloads Sub Add(ByVal item As T) Implements IKeyedCollectionWithUndo(Of KeyT, T).Add
         '.Do the work.
         MyBase.Add(item)
     End Sub
@@ -95,7 +95,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
         '.Uncapture.
         _lastUndos = Nothing
     End Function
-    Public Overloads Function Insert(ByVal index As Integer, ByVal item As T) As Boolean
+    Public Overloads Function Insert(ByVal index As Integer, ByVal item As T) As Boolean Implements IKeyedCollectionWithUndo(Of KeyT, T).Insert
         '.Do the work.
         Return MyBase.Insert(index, item)
     End Function
@@ -105,7 +105,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' The getter ignores undos; only the setter captures the pack around the base assignment.
     ''' </summary>
     Public Default Overridable Overloads Property Item(ByVal index As Integer,
-                                                       ByVal undos As Undoing.IUndoPack) As T
+                                                       ByVal undos As Undoing.IUndoPack) As T Implements IKeyedCollectionWithUndo(Of KeyT, T).Item, IListWithUndo(Of T).Item
         Get
             Return MyBase.Item(index)
         End Get
@@ -123,7 +123,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' Empties the list by calling RemoveAt for each item, so every removal goes into undos.
     ''' With more than one item, undos must be castable to ICompoundUndoable, and the removals
-    ''' are grouped under one pack unless its Behavior is already All. With zero or one item the
+    ''' are grouped under one pack unless its Behavior is already Sequential. With zero or one item the
     ''' cast is skipped by AndAlso, and no extra pack is added.
     ''' </summary>
     Public Overloads Sub Clear(ByVal undos As Undoing.IUndoPack) Implements IKeyedCollectionWithUndo(Of KeyT, T).Clear,
@@ -134,9 +134,9 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
         ' into undos.
         Dim blockUndoPack As Undoing.UndoPack
         'If there is no main body to the undos then add one.
-        If Me.Count > 1 AndAlso CType(undos, Undoing.ICompoundUndoable).Behavior <> Undoing.ICompoundUndoable.BehaviorType.All Then
+        If Me.Count > 1 AndAlso CType(undos, Undoing.ICompoundUndoable).Behavior <> Undoing.ICompoundUndoable.BehaviorType.Sequential Then
             '.#1 Create the new empty body.
-            blockUndoPack = New Undoing.UndoPack("Clear all items from the list.", Undoing.ICompoundUndoable.BehaviorType.All)
+            blockUndoPack = New Undoing.UndoPack("Clear all items from the list.", Undoing.ICompoundUndoable.BehaviorType.Sequential)
             '.#2 Add it to the collection of undos.
             undos.Add(blockUndoPack)
             '.#3 Set the new undo pack as the current body to add sub undos to.
@@ -158,7 +158,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' Clears through the base with no pack and no grouping pack.
     ''' </summary>
-    Public Overloads Sub Clear()
+    Public Overloads Sub Clear() Implements IKeyedCollectionWithUndo(Of KeyT, T).Clear
         MyBase.Clear()
     End Sub
 #End Region
@@ -169,7 +169,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' Shadows the base Count with the same value, so Clear and other members read the base
     ''' count.
     ''' </summary>
-    Public Overloads ReadOnly Property Count() As Integer
+    Public Overloads ReadOnly Property Count() As Integer Implements IKeyedCollectionWithUndo(Of KeyT, T).Count
         Get
             Return MyBase.Count
         End Get
@@ -184,7 +184,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <param name="undos">The list to add the undoable actions to sort.</param>
     Public Overridable Overloads Sub ApplySort(ByVal prop As System.ComponentModel.PropertyDescriptor,
                                                ByVal direction As System.ComponentModel.ListSortDirection,
-                                               ByVal undos As Undoing.IUndoPack)
+                                               ByVal undos As Undoing.IUndoPack) Implements ISortableList(Of T).ApplySort
         '.Capture the undos.
         _lastUndos = undos
         '.Do the job.
@@ -198,9 +198,9 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <param name="comparer">The Comparer used when sorting.</param>
     ''' <param name="undos">The list to add the undoable actions to sort.</param>
     Public Overridable Overloads Sub ApplySort(ByVal comparer As System.Collections.Generic.IComparer(Of T),
-                                               ByVal undos As Undoing.IUndoPack)
-        ' Uses SortType.Auto as the algorithm; the other overload lets the caller choose it.
-        ApplySort(comparer, Collections.SortType.Auto, undos)
+                                               ByVal undos As Undoing.IUndoPack) Implements ISortableList(Of T).ApplySort
+        ' Uses SortType.Default as the algorithm; the other overload lets the caller choose it.
+        ApplySort(comparer, Collections.SortType.Default, undos)
     End Sub
     ''' <summary>
     ''' Used when a Comparer(Of ItemType) is used to sort.
@@ -210,7 +210,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <param name="undos">The list to add the undoable actions to sort.</param>
     Public Overridable Overloads Sub ApplySort(ByVal comparer As System.Collections.Generic.IComparer(Of T),
                                                ByVal type As Collections.SortType,
-                                               ByVal undos As Undoing.IUndoPack)
+                                               ByVal undos As Undoing.IUndoPack) Implements ISortableList(Of T).ApplySort
         '.Capture the undos.
         _lastUndos = undos
         '.Do the sort.
@@ -228,7 +228,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' The LastUndoPack, which can be set by inheriting classes.
     ''' </summary>
-    Public Property LastUndoPack() As Undoing.IUndoPack
+    Public Property LastUndoPack() As Undoing.IUndoPack Implements IListWithUndo(Of T).LastUndoPack
         Get
             ' Outside a capturing call this returns Nothing, unless a subclass has set it
             ' through the protected setter.
@@ -254,23 +254,23 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
         '.Uncapture.
         _lastUndos = Nothing
     End Sub
-    Public Overloads Sub Move(ByVal fromIndex As Integer, ByVal toIndex As Integer)
+    Public Overloads Sub Move(ByVal fromIndex As Integer, ByVal toIndex As Integer) Implements IKeyedCollectionWithUndo(Of KeyT, T).Move
         MyBase.Move(fromIndex, toIndex)
     End Sub
 #End Region
 #End Region
 #Region "IndexOf Item/Key"
-    Public Overloads Function IndexOf(ByVal item As T) As Integer
+    Public Overloads Function IndexOf(ByVal item As T) As Integer Implements IKeyedCollectionWithUndo(Of KeyT, T).IndexOf
         Return MyBase.IndexOf(item)
     End Function
-    Public Overloads Function IndexOf(ByVal key As KeyT) As Integer
+    Public Overloads Function IndexOf(ByVal key As KeyT) As Integer Implements IKeyedCollectionWithUndo(Of KeyT, T).IndexOf
         Return MyBase.IndexOf(key)
     End Function
     ''' <summary>
     ''' Linear scan in enumeration order; the first match wins, so with duplicates the lowest
     ''' index is returned, and -1 means not found.
     ''' </summary>
-    Public Overloads Function IndexOf(ByVal item As T, ByVal comparer As System.Collections.Generic.IEqualityComparer(Of T)) As Integer
+    Public Overloads Function IndexOf(ByVal item As T, ByVal comparer As System.Collections.Generic.IEqualityComparer(Of T)) As Integer Implements IKeyedCollectionWithUndo(Of KeyT, T).IndexOf
         Dim index As Integer
         '.Set a default comparer if none is provided.
         If comparer Is Nothing Then
@@ -376,7 +376,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' Neither accessor captures a pack; use Item(index, undos) to set a value with an undo
     ''' pack.
     ''' </summary>
-    Public Default Overloads Property Item(ByVal index As Integer) As T
+    Public Default Overloads Property Item(ByVal index As Integer) As T Implements IKeyedCollectionWithUndo(Of KeyT, T).Item
         Get
             Return MyBase.Item(index)
         End Get
@@ -387,7 +387,7 @@ Public MustInherit Class ObservableKeyedBindingListWithUndo(Of KeyT, T)
     ''' <summary>
     ''' Read-only by key; to replace a value, use an index.
     ''' </summary>
-    Public Default Overloads ReadOnly Property Item(ByVal key As KeyT) As T
+    Public Default Overloads ReadOnly Property Item(ByVal key As KeyT) As T Implements IKeyedCollectionWithUndo(Of KeyT, T).Item
         Get
             Return MyBase.Item(key)
         End Get

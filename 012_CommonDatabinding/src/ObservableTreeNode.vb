@@ -8,7 +8,7 @@ Imports Common.Util
 Partial Public Class ObservableTreeNode(Of T)
     Implements ITreeNode(Of T)
     Implements IRaiseItemChangedEvents
-    Implements IBindingList(Of ITreeNode(Of T))
+    Implements IBindingList
 #Region "Static"
     ''' <summary>
     ''' Shared by every node that has never had a child, so leaf nodes allocate no list. Any write
@@ -190,7 +190,7 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' <summary>
     ''' Matches by reference identity, like the overload above.
     ''' </summary>
-    Public Function IndexOf(item As ITreeNode(Of T)) As Integer Implements ITreeNode(Of T).IndexOf
+    Public Function IndexOf(item As ITreeNode(Of T)) As Integer Implements ITreeNode(Of T).IndexOf, System.Collections.Generic.IList(Of ITreeNode(Of T)).IndexOf, IReadOnlyList(Of ITreeNode(Of T)).IndexOf
         For i As Integer = 0 To _children.Count - 1
             If item Is _children(i) Then
                 Return i
@@ -204,12 +204,12 @@ Partial Public Class ObservableTreeNode(Of T)
             Return New ListWrapper(Of ITreeNode(Of T))(_children)
         End Get
     End Property
-    Public Overridable ReadOnly Property RaisesItemChangedEvents As Boolean Implements ITreeNode(Of T).RaisesItemChangedEvents
+    Public Overridable ReadOnly Property RaisesItemChangedEvents As Boolean Implements IRaiseItemChangedEvents.RaisesItemChangedEvents
         Get
             Return True
         End Get
     End Property
-    Default Public Property Item(index As Integer) As ITreeNode(Of T) Implements IList(Of ITreeNode(Of T)).Item
+    Default Public Property Item(index As Integer) As ITreeNode(Of T) Implements IList(Of ITreeNode(Of T)).Item, System.Collections.Generic.IList(Of ITreeNode(Of T)).Item
         Get
             Return _children(index)
         End Get
@@ -245,12 +245,12 @@ Partial Public Class ObservableTreeNode(Of T)
             End If
         End Set
     End Property
-    Public ReadOnly Property Count As Integer Implements ITreeNode(Of T).Count
+    Public ReadOnly Property Count As Integer Implements ITreeNode(Of T).Count, System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Count, System.Collections.Generic.IReadOnlyCollection(Of ITreeNode(Of T)).Count, ICollection.Count
         Get
             Return _children.Count
         End Get
     End Property
-    Public Sub AddChild(child As ITreeNode(Of T)) Implements ITreeNode(Of T).AddChild
+    Public Sub AddChild(child As ITreeNode(Of T)) Implements ITreeNode(Of T).AddChild, System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Add
         ' Passing Count as the index appends the child at the end.
         Insert(Count, child)
     End Sub
@@ -279,7 +279,7 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' <summary>
     ''' Each value is added on its own with its own events, so a canceled add skips only that value.
     ''' </summary>
-    Public Sub AddChildren(ParamArray children() As T)
+    Public Sub AddChildren(ParamArray children() As T) Implements ITreeNode(Of T).AddChildren
         For Each c As T In children
             AddChild(c)
         Next
@@ -288,7 +288,7 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' Returns True only if the count dropped. A child that is not found, or whose removal a
     ''' listener canceled, gives False.
     ''' </summary>
-    Public Function RemoveChild(child As ITreeNode(Of T)) As Boolean
+    Public Function RemoveChild(child As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).RemoveChild, System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Remove
         Dim oldCount As Integer = Count
         Dim index As Integer = IndexOf(child)
         If index >= 0 Then RemoveAt(index)
@@ -298,13 +298,13 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' Each removal is tried on its own, so one that is canceled or not found does not stop the
     ''' rest.
     ''' </summary>
-    Public Function RemoveChildren(ParamArray children() As ITreeNode(Of T)) As Boolean
+    Public Function RemoveChildren(ParamArray children() As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).RemoveChildren
         For Each c As ITreeNode(Of T) In children
             RemoveChild(c)
         Next
     End Function
 
-    Public Sub RemoveAt(index As Integer) Implements IList(Of ITreeNode(Of T)).RemoveAt
+    Public Sub RemoveAt(index As Integer) Implements IList(Of ITreeNode(Of T)).RemoveAt, IList.RemoveAt
 
         ' Read before any event, so an index out of range throws before listeners are told.
         Dim child As ITreeNode(Of T) = _children(index)
@@ -335,7 +335,7 @@ Partial Public Class ObservableTreeNode(Of T)
             If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent RemoveChildCanceled(Me, New ModifyTreeNodeCanceledEventArgs(Of T)(modEvArgs))
         End If
     End Sub
-    Public Sub Clear()
+    Public Sub Clear() Implements System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Clear, IList.Clear
         ' Goes backwards so each removal shifts only entries already handled. If a removal is
         ' canceled, that child stays and the loop goes on to lower indices.
         For i As Integer = Count - 1 To 0 Step -1
@@ -348,7 +348,7 @@ Partial Public Class ObservableTreeNode(Of T)
     Public Function RemoveSelf() As Boolean Implements ITreeNode(Of T).RemoveSelf
         Return _parent.RemoveChild(Me)
     End Function
-    Public ReadOnly Property IsReadOnly As Boolean Implements IList(Of ITreeNode(Of T)).IsReadOnly
+    Public ReadOnly Property IsReadOnly As Boolean Implements IList(Of ITreeNode(Of T)).IsReadOnly, IList.IsReadOnly
         Get
             Return False
         End Get
@@ -359,7 +359,7 @@ Partial Public Class ObservableTreeNode(Of T)
     Public Sub CopyTo(array As Array, index As Integer) Implements ICollection.CopyTo
         CType(_children, ICollection).CopyTo(array, index)
     End Sub
-    Sub CopyTo(array() As ITreeNode(Of T), arrayIndex As Integer) Implements ICollection(Of ITreeNode(Of T)).CopyTo
+    Sub CopyTo(array() As ITreeNode(Of T), arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of ITreeNode(Of T)).CopyTo, IReadOnlyCollection(Of ITreeNode(Of T)).CopyTo
         _children.CopyTo(array, arrayIndex)
     End Sub
 
@@ -367,7 +367,7 @@ Partial Public Class ObservableTreeNode(Of T)
         Return _children.GetEnumerator()
     End Function
 
-    Public Function Contains(item As ITreeNode(Of T)) As Boolean Implements ICollection(Of ITreeNode(Of T)).Contains
+    Public Function Contains(item As ITreeNode(Of T)) As Boolean Implements ICollection(Of ITreeNode(Of T)).Contains, System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Contains, IReadOnlyCollection(Of ITreeNode(Of T)).Contains
         Return _children.Contains(item)
     End Function
 
@@ -379,7 +379,7 @@ Partial Public Class ObservableTreeNode(Of T)
         Next
         Return False
     End Function
-    Public Sub Insert(index As Integer, item As ITreeNode(Of T)) Implements IList(Of ITreeNode(Of T)).Insert
+    Public Sub Insert(index As Integer, item As ITreeNode(Of T)) Implements IList(Of ITreeNode(Of T)).Insert, ITreeNode(Of T).Insert
         Dim modEvArgs As ModifyingTreeNodeEventArgs(Of T) = Nothing
         Dim canceled As Boolean = False
         If Not BoolValue(Bools.EVENTS_SUSPENDED) AndAlso AddingChildEvent IsNot Nothing Then
@@ -412,12 +412,12 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' The new node is built with Me as parent, and Insert sets the parent again. It is returned
     ''' even when a listener cancels the add, so it may not be in the list.
     ''' </summary>
-    Public Function Insert(index As Integer, child As T) As ITreeNode(Of T)
+    Public Function Insert(index As Integer, child As T) As ITreeNode(Of T) Implements ITreeNode(Of T).Insert
         Dim ret As TreeNode(Of T) = New TreeNode(Of T)(child, Me)
         Insert(index, ret)
         Return ret
     End Function
-    Public Function IndexOf(item As T) As Integer
+    Public Function IndexOf(item As T) As Integer Implements ITreeNode(Of T).IndexOf
         For i As Integer = 0 To _children.Count - 1
             Dim childItem As ITreeNode(Of T) = _children(i)
             ' Compares each child's Value, not the child node, by reference.
@@ -442,7 +442,7 @@ Partial Public Class ObservableTreeNode(Of T)
     End Function
 #End Region
 #Region "List Movements"
-    Public Sub Move(fromIndex As Integer, toIndex As Integer) Implements ITreeNode(Of T).Move
+    Public Sub Move(fromIndex As Integer, toIndex As Integer)
         Dim modEvArgs As MovingListItemEventArgs(Of ITreeNode(Of T)) = Nothing
         Dim canceled As Boolean = False
         ' Read before the events, so a bad fromIndex throws before listeners are told.

@@ -35,6 +35,9 @@ Public Class ObservableTreeNodeWithUndo(Of T)
         End Set
     End Property
 
+    ''' <summary>The pack of the undo-taking call that is running; Nothing between such calls.</summary>
+    Private _lastUndos As IUndoPack = Nothing
+
     ''' <summary>Gets or sets the <see cref="IUndoPack"/> which the last <see cref="IUndoable"/>s were added to</summary>
     Public Property LastUndoPack As IUndoPack Implements ITreeNodeWithUndo(Of T).LastUndoPack
         Get

@@ -25,15 +25,15 @@ Imports Common.Identified
         ''' threshold defaults to 0 and sortType to Quicksort. Both pass to the base unchanged, as
         ''' in every constructor below.
         ''' </summary>
-        Public Sub New(keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(keyCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(itemCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(keyCompare, itemCompare, threshold, sortType)
         End Sub
 
@@ -41,7 +41,7 @@ Imports Common.Identified
         ''' Items from copy are handed to the base without any comparer. Each one still gets its key
         ''' from StringID.
         ''' </summary>
-        Public Sub New(copy As IEnumerable(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As IEnumerable(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, threshold, sortType)
         End Sub
 
@@ -49,31 +49,31 @@ Imports Common.Identified
         ''' The source only has to be a plain ObservableKeyedBindingList with String keys, so a list
         ''' without undo can seed one with undo.
         ''' </summary>
-        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, keyCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As IEnumerable(Of T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As IEnumerable(Of T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, itemCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As IEnumerable(Of T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, keyCompare, itemCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, keyCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, itemCompare, threshold, sortType)
         End Sub
 
-        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quicksort)
+        Public Sub New(copy As ObservableKeyedBindingList(Of String, T), keyCompare As IEqualityComparer(Of String), itemCompare As IEqualityComparer(Of T), Optional threshold As Integer = 0, Optional sortType As SortType = SortType.Quick)
             MyBase.New(copy, keyCompare, itemCompare, threshold, sortType)
         End Sub
     End Class

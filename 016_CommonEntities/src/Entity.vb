@@ -105,12 +105,12 @@ Public MustInherit Class Entity : Inherits BasicStringAndUniquelyIdentified : Im
   ''' <summary>Handles static initialization of this class.</summary>
   Shared Sub New()
     ' Keyed by ERRS. For this entry {0} is the pluralized type name.
-    LOGENTMGR.Prototype(ERRS.EMPTY_NAME_ERR_ID) = Logging.UtilFuncs.MakePrototype(LogCategories.Usage, "{0} must be given non-empty names.", _
+    LOGENTMGR.Prototype(ERRS.EMPTY_NAME_ERR_ID) = Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} must be given non-empty names.", _
                     "Entities must have non-empty names.  The names must be comprised of at least 1 usable character.", _
                     "The type of the entity.")
     ' For this entry {0} is the type name, {1} the forbidden set and {2} the forbidden
     ' characters found in the name.
-    LOGENTMGR.Prototype(ERRS.INVALID_NAME_CHAR_ERR_ID) = Logging.UtilFuncs.MakePrototype(LogCategories.Usage, "Names for entities of type {0} cannot contain any of the following characters: {1}.  This one contains {2}.", _
+    LOGENTMGR.Prototype(ERRS.INVALID_NAME_CHAR_ERR_ID) = Logging.UtilFuncs.MakePrototype(LogCategories.Error, "Names for entities of type {0} cannot contain any of the following characters: {1}.  This one contains {2}.", _
                     "Entity names must not contain any forbidden characters.  By default, there are no forbidden characters.  However, specific types of entities can impose specific character restrictions.", _
                     "The type of the entity.", "The list of characters that are not allowed.", "The list of characters that are not allowed that appear in the string ID.")
   End Sub
@@ -230,7 +230,7 @@ Public MustInherit Class Entity : Inherits BasicStringAndUniquelyIdentified : Im
         Continue For
       End If
 
-      toDoLog.AddEntry(LogCategories.Normal, toDo, Me)
+      toDoLog.AddEntry(LogCategories.Information, toDo, Me)
     Next i
 
     Return toDoLog

@@ -1661,6 +1661,57 @@ Public Class UtilFuncs
 
 #End Region  'IDList Equality
 
+#Region " ItemList Equality "
+
+   ''' <summary>
+   ''' Test equality between two lists of entities, where pairs are equal if their contents are equal by
+   ''' <see cref="IEntity.Equals(IEntity, GUIDMapManager)"/> under the param GUIDMapManager.
+   ''' </summary>
+   ''' <typeparam name="T1">Type of items in first list.</typeparam>
+   ''' <typeparam name="T2">Type of items in second list.</typeparam>
+   ''' <param name="d1">First list.</param>
+   ''' <param name="d2">Second list.</param>
+   ''' <param name="idMap">GUIDMapManager to check for corresponding GUIDs</param>
+   ''' <param name="inOrder">True if the items must also be in the same relative order; False to pair each item with any
+   ''' equal item of the other list.</param>
+   ''' <returns>True if all and only items from list 1 have an equal partner in list 2.</returns>
+   ''' <remarks>T2 must descend from T1 and the two types may be the same.</remarks>
+   Public Shared Function ItemListEquality(Of T1 As IEntity, T2 As T1)(d1 As IReadOnlyCollection(Of T1), d2 As IReadOnlyCollection(Of T2),
+                                                                   idMap As GUIDMapManager, Optional inOrder As Boolean = False) As Boolean
+      If d1 Is d2 Then Return True  'Same object or both Nothing.
+      If d1 Is Nothing OrElse d2 Is Nothing Then Return False
+      If d1.Count <> d2.Count Then Return False
+      If d1.Count = 0 Then Return True
+      If inOrder Then
+         ' The two lists are walked in step, as in IDListEquality.
+         Dim i2 As IEnumerator(Of T2) = d2.GetEnumerator
+         For Each i1 As T1 In d1
+            i2.MoveNext()
+            If Not EqualsMaybeNull(Of T1, T2)(i1, i2.Current, idMap) Then Return False
+         Next
+         Return True
+      End If
+      ' Each item of d2 may partner only one item of d1.
+      Dim unmatched As New System.Collections.Generic.List(Of T2)(d2)
+      For Each i1 As T1 In d1
+         Dim found As Integer = unmatched.FindIndex(Function(i2 As T2) EqualsMaybeNull(Of T1, T2)(i1, i2, idMap))
+         If found < 0 Then Return False
+         unmatched.RemoveAt(found)
+      Next
+      Return True
+   End Function
+
+   ''' <summary>
+   ''' Test equality between two lists of items, in order, by the given comparer (the default equality comparer if none);
+   ''' see <see cref="Collections.UtilFuncs.ItemListEquality"/>.
+   ''' </summary>
+   Public Shared Function ItemListEquality(Of T1, T2 As T1)(d1 As IReadOnlyCollection(Of T1), d2 As IReadOnlyCollection(Of T2),
+                                                           Optional comparer As IEqualityComparer(Of T1) = Nothing) As Boolean
+      Return Collections.UtilFuncs.ItemListEquality(Of T1, T2)(d1, d2, comparer)
+   End Function
+
+#End Region  'ItemList Equality
+
 #Region " EqualsMaybeNull "
 
    ''' <summary>

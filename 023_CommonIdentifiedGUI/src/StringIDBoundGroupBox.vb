@@ -58,7 +58,7 @@ Public Class StringIDBoundGroupBox
 
   Public Sub New(strIded As IStringIdentified, Optional tmplStr As String = "%s", Optional emptyStr As String = "")
     MyBase.New
-    _binder = New StringIDPropertyBinder(Of GroupBox)(strIded, Me, "Text", tmplStr, emptyStr, Nothing, False)
+    _binder = New StringIDPropertyBinder(Of GroupBox)(strIded, Me, "Text", tmplStr, emptyStr, Nothing, True)
     _binder.DoubleAmpersands = True
   End Sub
 

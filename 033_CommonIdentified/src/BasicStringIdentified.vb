@@ -10,6 +10,7 @@ Imports Common.Undoing
 ''' </summary>
 <Serializable()> _
 Public Class BasicStringIdentified
+    Inherits Common.Util.PropertyChangedBase
     Implements IStringIdentified
 
     ''' <summary>
@@ -36,9 +37,6 @@ Public Class BasicStringIdentified
     <NonSerialized()> _
     Public Event ChangeStringIdCanceled As Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, _
      ModifyValueCanceledEventArgs(Of String)) Implements IStringIdentified.ChangeStringIdCanceled
-
-    <NonSerialized()> _
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 #End Region
 
 #Region " Properties "
@@ -82,10 +80,6 @@ Public Class BasicStringIdentified
         _stringID = toSID
     End Sub
 
-    ''' <summary>Raises <see cref="PropertyChanged"/> for the named property.</summary>
-    Protected Sub RaisePropertyChanged(ByVal propName As String)
-        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
-    End Sub
 
     Public Overrides Function ToString() As String
         Return _stringID

@@ -1,0 +1,42 @@
+Imports Common.Entities
+Imports Common.Serialization
+
+<Serializable()> Public Class TestEntity
+    Inherits Entity
+    Public Sub New()
+        MyBase.New("", True, True)
+    End Sub
+    Public Sub New(name As String)
+        MyBase.New(name, True, True)
+    End Sub
+    Public Sub New(copy As TestEntity, copyUID As Boolean)
+        MyBase.New(copy, copyUID)
+    End Sub
+    Public Overrides ReadOnly Property TypeName As String
+        Get
+            Return "test entity"
+        End Get
+    End Property
+    Public Overrides Function Clone(Optional copyUID As Boolean = False) As IEntity
+        Return New TestEntity(Me, copyUID)
+    End Function
+End Class
+
+Public Class EntityTests
+    <Fact> Public Sub EntitySurvivesABinarySaveAndLoad()
+        Dim orig As New TestEntity("Pump A")
+        orig.Notes = "Check seals. TODO replace gasket"
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".bin")
+        Try
+            Assert.False(New BinarySerializer(file).Save("TEST", orig).HasErrors)
+            Dim back As New TestEntity()
+            Assert.False(New BinarySerializer(file).Load("TEST", back).HasErrors)
+            Assert.Equal(orig.GUID, back.GUID)
+            Assert.Equal("Pump A", back.StringID)
+            Assert.Equal(orig.Notes, back.Notes)
+            Assert.True(orig.Equals(back, New GUIDMapManager()))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+End Class
