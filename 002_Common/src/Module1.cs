@@ -8,35 +8,29 @@ using Common.Random;
 
 internal static partial class Module1
 {
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckLocation(sbyte* function, double location, double* result, boost.math.policies.DefaultPolicy* pol);
+    internal static unsafe partial bool CheckLocation(sbyte* function, double location, double* result, boost.math.policies.DefaultPolicy* pol);
 
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckScale(sbyte* function, double scale, double* result, boost.math.policies.DefaultPolicy* pol);
+    internal static unsafe partial bool CheckScale(sbyte* function, double scale, double* result, boost.math.policies.DefaultPolicy* pol);
 
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckScaleWide(sbyte* function, double scale, double* result, boost.math.policies.PromotePolicy* pol);
+    internal static unsafe partial bool CheckScaleWide(sbyte* function, double scale, double* result, boost.math.policies.PromotePolicy* pol);
 
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckLocationWide(sbyte* function, double location, double* result, boost.math.policies.PromotePolicy* pol);
+    internal static unsafe partial bool CheckLocationWide(sbyte* function, double location, double* result, boost.math.policies.PromotePolicy* pol);
 
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckLambda(sbyte* function, double lambda, double* result, boost.math.policies.DefaultPolicy* pol);
+    internal static unsafe partial bool CheckLambda(sbyte* function, double lambda, double* result, boost.math.policies.DefaultPolicy* pol);
 
-    [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static extern unsafe bool CheckLambdaWide(sbyte* function, double lambda, double* result, boost.math.policies.PromotePolicy* pol);
+    internal static unsafe partial bool CheckLambdaWide(sbyte* function, double lambda, double* result, boost.math.policies.PromotePolicy* pol);
 
     /// <summary>
     /// Reads the managed handle stored in a native slot
@@ -282,7 +276,7 @@ internal static partial class Module1
 
     internal static unsafe double LogDomainError(sbyte* function, sbyte* message, double* val)
     {
-        LogEntry entry = new LogEntry(LogCategories.Distributions, FormatDomainError(function, message, val));
+        LogEntry entry = new LogEntry(LogCategories.Error, FormatDomainError(function, message, val));
         // The last entry is recorded before the log is checked, so it is kept even when no log is
         // attached.
         SetLastEntry(GetErrorManager(), entry);
@@ -420,7 +414,7 @@ internal static partial class Module1
 
     internal static unsafe double LogEvaluationError(sbyte* function, sbyte* message, double* val)
     {
-        LogEntry entry = new LogEntry(LogCategories.Distributions, FormatEvaluationError(function, message, val));
+        LogEntry entry = new LogEntry(LogCategories.Error, FormatEvaluationError(function, message, val));
         SetLastEntry(GetErrorManager(), entry);
         Log log = GetManagerLog(GetErrorManager());
         if (!IsNullReference(log))

@@ -127,7 +127,7 @@ namespace Common
             [global::System.NonSerialized]
             public static global::System.Double DEFAULT_SUCCESS_FRACTION = 0.5;
             [global::System.NonSerialized]
-            private boost.random.bc* _rngDist;
+            private boost.random.RandomEngineImpl* _rngDist;
             public global::System.Double SuccessFraction
             {
                 get
@@ -138,6 +138,10 @@ namespace Common
                     global::System.Double __fyx_call_result0 = global::Module1.GetSuccessFraction(this.BoostImpl());
                     global::System.GC.KeepAlive(this);
                     return __fyx_call_result0;
+                }
+                set
+                {
+                    this[new global::Common.Undoing.UndoPack("")] = value;
                 }
             }
             public global::System.Double this[global::Common.Undoing.IUndoPack undos]
@@ -278,7 +282,7 @@ namespace Common
             /// After the base replaces the native implementation, the cached _rngDist is freed and
             /// set to null. This keeps a pointer tied to the old implementation from surviving.
             /// </summary>
-            protected unsafe override void Reset(boost.math.bb* impl)
+            protected unsafe override void Reset(boost.math.DistributionImpl* impl)
             {
                 base.Reset(impl);
                 global::Module1.delete((void*)_rngDist, 8ul);

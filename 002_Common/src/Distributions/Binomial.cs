@@ -23,7 +23,7 @@ namespace Common.Distributions
 		public static double DEFAULT_TRIALS = 1d;
 
 		[global::System.NonSerialized]
-		private boost.random.binomial_distribution* _rngDist;
+		private boost.random.dn* _rngDist;
 
 		[field: global::System.NonSerialized]
 		public event global::Common.Events.UtilFuncs.EventHandler<Binomial, global::Common.Events.ModifyingValueEventArgs<double>> ChangingSuccessFraction;
@@ -141,6 +141,10 @@ namespace Common.Distributions
 			{
 				return Module1.TrialsOf(BoostImpl());
 			}
+			set
+			{
+				set_Trials(new global::Common.Undoing.UndoPack(""), value);
+			}
 		}
 
 		public void set_Trials(global::Common.Undoing.IUndoPack undos, double val)
@@ -148,8 +152,7 @@ namespace Common.Distributions
 			if (val != Trials)
 			{
 				double oldVal = Trials;
-				// Trials has no property setter, so this method is the only way to change it with
-				// undo and events.
+				// The Trials setter comes here too, so every change has undo and events.
 				UndoManager.ExecuteUndoablePropertyChange<Binomial, double>(
 					this,
 					"Binomial Distribution",
@@ -286,7 +289,7 @@ namespace Common.Distributions
 			ChangeTrialsCanceled += me_ChangeTrialsCanceled;
 		}
 
-		protected override void Reset(boost.math.binomial_distribution* impl)
+		protected override void Reset(boost.math.dm* impl)
 		{
 			base.Reset(impl);
 			// The cached random distribution was built from the old parameters. It is deleted so

@@ -213,12 +213,16 @@ namespace Common.Distributions
 				GC.KeepAlive(this);
 				return result;
 			}
+			set
+			{
+				this[new UndoPack("")] = value;
+			}
 		}
 
 		/// <summary>
-		/// Scale has no plain setter. It can only be changed through this indexer, which takes the
-		/// undo pack to record the change in. The same-value check and undo flow as for Location
-		/// apply.
+		/// Changes Scale, recording the change in the given undo pack; a plain assignment to Scale
+		/// comes here with an undo pack of its own. The same-value check and undo flow as for
+		/// Location apply.
 		/// </summary>
 		public double this[IUndoPack undos]
 		{

@@ -197,11 +197,11 @@ public virtual Log CheckDistribution()
 #region Properties
 
 public virtual string Units
-{ get { return _units; } }
+{ get { return _units; } set { this[new UndoPack("")] = value; } }
 
 /// <summary>
-/// Units are written only through this indexer so every change goes through undo tracking; the
-/// Units property itself is read-only.
+/// Units are written through this indexer so every change goes through undo tracking; a plain
+/// assignment to Units comes here with an undo pack of its own.
 /// </summary>
 public virtual string this[IUndoPack undos]
 {
@@ -291,7 +291,7 @@ protected virtual unsafe void Reset( boost.math.DistributionImpl* impl )
     _boostImpl = impl;
 }
 
-protected abstract bool Equals( IDistribution dist );
+public abstract bool Equals(IDistribution dist);
 
 /// <summary>
 /// The returned generator adds location to every variate drawn from rng.
@@ -321,7 +321,7 @@ protected virtual void Dispose( bool isDisposing )
 /// <summary>
 /// Sealed so derived types extend cleanup through Dispose(bool) only.
 /// </summary>
-public override sealed void Dispose()
+public void Dispose()
 { Dispose(true); GC.SuppressFinalize(this); GC.KeepAlive(this); }
 
 #endregion Finalizer/dispose methods

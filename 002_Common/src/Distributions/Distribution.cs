@@ -14,6 +14,7 @@ using static Common.Util.UtilFuncs;
 using static Common.Events.UtilFuncs;
 using static Common.Logging.UtilFuncs;
 using static Common.Undoing.UtilFuncs;
+using static Module1;
 
 namespace Common.Distributions {
     /// <summary>
@@ -617,13 +618,10 @@ namespace Common.Distributions {
         /// </summary>
         /// <param name="undos">Value to add the undo information for this operation to.</param>
         /// <param name="val">New upper bound to use</param>
-        [IndexerName("UpperBound")]
-        public virtual double this[IUndoPack undos] {
-            set {
-                // This indexer exists only as an undoable upper-bound setter under the name
-                // UpperBound. Like the other bound setters, it always throws.
+        public virtual void set_UpperBound(IUndoPack undos, double val) {
+                // This is the undoable upper-bound setter of ICurve.UpperBound(undos). Like the
+                // other bound setters, it always throws.
                 throw new ApplicationError("Cannot modify the upper bound of a distribution through the curve interface.");
-            }
         }
 
         /// <summary>

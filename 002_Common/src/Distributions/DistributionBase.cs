@@ -52,7 +52,7 @@ namespace Common.Distributions
 		/// <summary>
 		/// This compares two distributions and is used as the equality helper for derived types.
 		/// </summary>
-		protected abstract Boolean Equals( IDistribution dist );
+		public abstract Boolean Equals(IDistribution dist);
 
 
 		// EVENTS /////////////////////////////////////////////
@@ -353,6 +353,7 @@ namespace Common.Distributions
                 String res = _units;
                 return res;
             }
+            set { this[new UndoPack("")] = value; }
         }
 
         /// <summary>
@@ -608,7 +609,7 @@ namespace Common.Distributions
         }
 
         //
-        public sealed override void Dispose()
+        public void Dispose()
         {
             Dispose( true );
             // Native state is already gone after Dispose(true), so finalization is suppressed.

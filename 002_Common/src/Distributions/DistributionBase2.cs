@@ -5,12 +5,12 @@ using Common.Undoing;
 using Common.DataManagement;
 using Common.Logging;
 using Common.Events;
-using Common.Events.UtilFuncs;
+using static Common.Events.UtilFuncs;
 using System.Text.Json.Serialization;
 using System.Collections.Generic;
 using Common.Random;
 using System.Security.Permissions;
-using Common.Util.UtilFuncs;
+using static Common.Util.UtilFuncs;
 
 namespace Common.Distributions
 {
@@ -327,8 +327,8 @@ namespace Common.Distributions
                 string a = _units;
                 return a;
             }
+            set { this[new UndoPack("")] = value; }
         }
-        [System.Runtime.CompilerServices.IndexerName("Units")]
         public virtual string this[IUndoPack undos]
         {
             set
@@ -552,14 +552,14 @@ namespace Common.Distributions
         /// This method is sealed so that disposal always runs through Dispose(bool). Derived
         /// classes extend cleanup by overriding Dispose(bool) rather than this method.
         /// </summary>
-        public sealed override void Dispose()
+        public void Dispose()
         {
             Dispose(true);
             System.GC.SuppressFinalize(this);
             System.GC.KeepAlive(this);
         }
             
-        protected abstract bool Equals(IDistribution dist);
+        public abstract bool Equals(IDistribution dist);
     }
     
 }

@@ -112,7 +112,7 @@ namespace Common.Distributions
 		/// </summary>
 		/// <param name="dist">The (non-null) distribution to compare against this one.</param>
 		/// <returns>True if they are equal, false if not.</returns>
-		protected abstract bool Equals(IDistribution dist);
+		public abstract bool Equals(IDistribution dist);
 
 		/// <summary>
 		/// Event signature for a modifying event on changing a numeric value.  For example, the parameters
@@ -399,7 +399,7 @@ namespace Common.Distributions
 		/// <summary>
 		/// Gets the units in which this distribution's quantity is measured (like "lbs" or "$" or "ozs").
 		/// </summary>
-		public virtual string Units => _units;
+		public virtual string Units { get => _units; set => this[new UndoPack("")] = value; }
 
 		/// <summary>
 		/// Sets the name of the units on this distribution's quantity measured, like "lbs" or "$".
@@ -535,7 +535,7 @@ namespace Common.Distributions
 		/// Public Dispose method that calls the full, protected Dispose and suppresses finalization.
 		/// Serves to clean up this object now instead of when the GC runs.
 		/// </summary>
-		public sealed override void Dispose()
+		public void Dispose()
 		{
 			// The full dispose runs first. Finalization is suppressed only after it returns, so an
 			// exception leaves the object finalizable.

@@ -85,7 +85,7 @@ namespace Common.Distributions
         protected abstract void VerifyUsable();
 
         [return: MarshalAs(UnmanagedType.U1)]
-        protected abstract bool Equals(IDistribution dist);
+        public abstract bool Equals(IDistribution dist);
 
         public virtual event EventHandler<IDistribution, ModifyingValueEventArgs<double>> ChangingParameter
         {
@@ -397,9 +397,9 @@ namespace Common.Distributions
                 string a = _units;
                 return a;
             }
+            set { this[new UndoPack("")] = value; }
         }
 
-        [IndexerName("Units")]
         public virtual string this[IUndoPack undos]
         {
             set
@@ -544,7 +544,7 @@ namespace Common.Distributions
 
         }
 
-        public sealed override void Dispose()
+        public void Dispose()
         {
             Dispose(true);
             // Suppresses finalization once cleanup has run, so that a finalizer in a derived class

@@ -197,7 +197,7 @@ namespace Common.Distributions {
 		/// <returns><c>true</c> if the current instance should be considered an equivalent
 		/// distribution to the provided instance, <c>false</c> otherwise.</returns>
 		[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
-		protected abstract bool Equals(IDistribution dist);
+		public abstract bool Equals(IDistribution dist);
 		#endregion
 		/// <summary>
 		/// Replaces the wrapped native implementation, deleting the previous one.
@@ -385,7 +385,7 @@ namespace Common.Distributions {
 		/// might be used to display the range of values that the distribution supports (for example, 
 		/// "inches" or "days").
 		/// </summary>
-		public virtual string Units { get { string retVal = _units; return retVal; } }
+		public virtual string Units { get { string retVal = _units; return retVal; } set { this[new Undoing.UndoPack("")] = value; } }
 		/// <summary>
 		/// Updates the type's hidden 'units' field -- no events are raised, nor are any changes set on the undo
 		/// manager. The method is used by a setter that implements undo and event raising.
@@ -478,7 +478,7 @@ namespace Common.Distributions {
 		/// <summary>
 		/// Releases the resources held by this distribution (the <see cref="IDisposable"/> pattern).
 		/// </summary>
-		public sealed override void Dispose() { 
+		public void Dispose() { 
 			// Dispose is sealed, so derived types add their own cleanup by overriding
 			// Dispose(bool) and never replace this entry point.
 			Dispose(true); 

@@ -172,13 +172,13 @@ namespace Common.Distributions
 
         protected abstract void VerifyUsable();
 
-        protected abstract bool Equals(IDistribution dist);
+        public abstract bool Equals(IDistribution dist);
 
         #endregion
 
         #region Public Properties
         string _units;
-        public virtual string Units { get { return _units; } }
+        public virtual string Units { get { return _units; } set { this[new UndoPack("")] = value; } }
         /// <summary>
         /// Units can only be set through this indexer so that every change carries an undo pack.
         /// </summary>
@@ -191,7 +191,7 @@ namespace Common.Distributions
                 if (value == Units)
                     return;
                 string units = Units;
-                // Units is read-only, so changes go through the undo manager, which calls
+                // Changes go through the undo manager, which calls
                 // ResetUnits to apply or revert a value and raises the units events around it. The
                 // description is built while Units still holds the old value.
                 UndoManager.ExecuteUndoablePropertyChange<IDistribution, string>(this, "Distribution", nameof(Units),
@@ -332,7 +332,7 @@ namespace Common.Distributions
                 releaseUnmanaged();
         }
 
-        public sealed override void Dispose()
+        public void Dispose()
         {
             Dispose(true);
             // Dispose(true) has already released the unmanaged state, so finalization is

@@ -448,6 +448,7 @@ namespace Common.Distributions
         // Null until units are set, because the field has no initializer.
         string result = _units;  return result;
       }
+      set { this[new UndoPack("")] = value; }
     }
     /// <summary>
     /// Sets the <see cref="IDistribution.Units"/> of this distribution.
@@ -458,7 +459,6 @@ namespace Common.Distributions
     /// if no undo objects are created, no undo actions will occur when this method returns.
     /// </param>
     /// <returns>This distribution</returns>
-    [IndexerName("Units")]
     public virtual string this[IUndoPack undos]
     {
       set
@@ -559,7 +559,7 @@ namespace Common.Distributions
     }
 
     /// <inheritdoc />
-    public sealed override void Dispose()
+    public void Dispose()
     {
       // Releases the resources of derived types before finalization is turned off.
       Dispose(true);
@@ -631,7 +631,7 @@ namespace Common.Distributions
     /// </summary>
     /// <param name="dist">The distribution to compare with.</param>
     /// <returns>True if both distributions are equal; false otherwise.</returns>
-    protected abstract bool Equals(IDistribution dist);
+    public abstract bool Equals(IDistribution dist);
 
     /// <summary>
     /// Not serialized, so a deserialized instance starts with no native core.

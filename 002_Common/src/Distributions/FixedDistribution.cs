@@ -500,7 +500,7 @@ namespace Common.Distributions
     /// <summary>
     /// The fixed distribution's units
     /// </summary>
-    public virtual string Units { get { return _units; } }
+    public virtual string Units { get { return _units; } set { this[new UndoPack("")] = value; } }
 
     /// <summary>
     /// The fixed distribution's units
@@ -922,7 +922,7 @@ namespace Common.Distributions
     /// Gets a list of critical points -- points of high density -- in the domain.
     /// </summary>
     /// <returns></returns>
-    IReadOnlyList<Pair<double, double>> IDistribution.CriticalPoints() { return CriticalPoints(); }
+    IReadOnlyList<Pair<double, double>> IContinuousDistribution.CriticalPoints() { return CriticalPoints(); }
 
     /// <summary>
     /// Resets the units

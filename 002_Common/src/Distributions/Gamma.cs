@@ -123,11 +123,12 @@ namespace Common.Distributions
         }
 
         /// <summary>
-        /// Scale has no setter; changes go through set_Scale with an explicit undo pack.
+        /// A plain assignment goes through set_Scale with an undo pack of its own.
         /// </summary>
         public double Scale
         {
             get { return Module1.ScaleOf(BoostImpl()); }
+            set { set_Scale(new UndoPack(string.Empty), value); }
         }
 
         public void set_Scale(IUndoPack undos, double val)

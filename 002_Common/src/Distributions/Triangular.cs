@@ -196,6 +196,9 @@ namespace Common.Distributions
                 GC.KeepAlive((this));
                 return o;
             }
+            set {
+                set_Upper(new UndoPack(""), value);
+            }
         }
         public void set_Upper(IUndoPack undos, double val) {
             // An unchanged value returns early, so no undo entry is recorded and no events are

@@ -252,13 +252,16 @@ namespace Common.Distributions
       {
       }
    }
-
+   set
+   {
+      this[new UndoPack("")] = value;
+   }
 }
 
 
       /// <summary>
-      /// Upper has no plain setter, so it can only be changed through this indexer, which takes the
-      /// undo pack the change is recorded into.
+      /// Changes Upper, recording the change into the given undo pack; a plain assignment to Upper
+      /// comes here with an undo pack of its own.
       /// </summary>
       public double this[IUndoPack undos] {
          
@@ -628,7 +631,7 @@ namespace Common.Distributions
 
 
       protected unsafe Uniform(SerializationInfo info, ValueType context)
-         : base(info, context) {
+         : base(info, (StreamingContext)context) {
          // The pointer is cleared before anything that can throw, so that Dispose, when the
          // constructor fails, sees no sampler.
          _rngDist = null;
