@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 ''' Shared helpers for grid header tips and for loading one icon per log category; not
 ''' instantiable.
 ''' </summary>
-Public NotInheritable Class UtilFuncs
+Public Module UtilFuncs
 
 #Region "Methods"
 
@@ -27,7 +27,7 @@ Public NotInheritable Class UtilFuncs
     ''' rather than doing nothing</param>
     ''' <returns>True if a tooltip currently should be displayed</returns>
     '''----------------------------------------------------------------------------------
-    Public Shared Function HandleAllToolTip(
+    <Extension()> Public Function HandleAllToolTip(
             grid As C1.Win.C1FlexGrid.C1FlexGrid,
             propDescs As Common.Collections.IReadOnlyDictionary(Of String, String),
             toolTip As ToolTip,
@@ -124,7 +124,7 @@ Public NotInheritable Class UtilFuncs
     ''' rather than doing nothing</param>
     ''' <returns>True if a tooltip currently should be displayed</returns>
     '''----------------------------------------------------------------------------------
-    Public Shared Function HandleAllToolTip(
+    <Extension()> Public Function HandleAllToolTip(
             grid As C1.Win.C1FlexGrid.C1FlexGrid,
             propDescs As Common.Collections.IReadOnlyDictionary(Of String, String),
             toolTip As C1SuperTooltip,
@@ -218,7 +218,7 @@ Public NotInheritable Class UtilFuncs
     ''' The images shall be provided under the names acquired by using the ToString
     ''' method of every enum value
     ''' </summary>
-    Public Shared Sub InstallErrorIcons(ilErrors As ImageList)
+    Public Sub InstallErrorIcons(ilErrors As ImageList)
         Dim cats As Common.Collections.IReadOnlyList(Of LogCategories) = LogEntry.Categories
 
         ' Categories are added last to first; images are meant to be looked up by the category
@@ -234,7 +234,7 @@ Public NotInheritable Class UtilFuncs
     ''' The images shall be provided under the names acquired by using the ToString
     ''' method of every enum value
     ''' </summary>
-    Public Shared Sub InstallErrorIcons(intoTip As C1SuperTooltip)
+    Public Sub InstallErrorIcons(intoTip As C1SuperTooltip)
         Dim cats As Common.Collections.IReadOnlyList(Of LogCategories) = LogEntry.Categories
 
         For idx As Integer = cats.Count - 1 To 0 Step -1
@@ -251,7 +251,7 @@ Public NotInheritable Class UtilFuncs
     ''' </summary>
     ''' <param name="wdth">width of the icon image</param>
     ''' <param name="hght">height of the icon image</param>
-    Public Shared Sub InstallErrorIcons(intoTip As C1SuperTooltip, wdth As Integer, hght As Integer)
+    Public Sub InstallErrorIcons(intoTip As C1SuperTooltip, wdth As Integer, hght As Integer)
         Dim cats As Common.Collections.IReadOnlyList(Of LogCategories) = LogEntry.Categories
 
         For idx As Integer = cats.Count - 1 To 0 Step -1
@@ -266,7 +266,7 @@ Public NotInheritable Class UtilFuncs
     ''' method of every enum value
     ''' </summary>
     ''' <param name="imgSze">size of the icon image</param>
-    Public Shared Sub InstallErrorIcons(intoTip As C1SuperTooltip, imgSze As Size)
+    Public Sub InstallErrorIcons(intoTip As C1SuperTooltip, imgSze As Size)
         ' Size overload; same behaviour as passing width and height separately.
         InstallErrorIcons(intoTip, imgSze.Width, imgSze.Height)
     End Sub
@@ -276,11 +276,11 @@ Public NotInheritable Class UtilFuncs
 #Region "Construction"
 
     ''' <summary>
-    ''' Private constructor so the class is used only through its shared members.
+    ''' A module is never instantiated; this empty Sub New is its shared constructor.
     ''' </summary>
-    Private Sub New() 'this is an utility class
+    Sub New() 'this is an utility class
     End Sub
 
 #End Region
 
-End Class
+End Module

@@ -578,7 +578,7 @@ Namespace Chart
 
     End Sub
 
-    Private Sub PositionLabel(lab As C1.Win.C1Chart.Label)
+    Private Overloads Sub PositionLabel(lab As C1.Win.C1Chart.Label)
 
       ' Hidden or empty labels keep their current position.
       If Not lab.Visible OrElse String.IsNullOrEmpty(lab.Text) Then Return

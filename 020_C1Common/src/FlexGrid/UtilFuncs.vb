@@ -11,7 +11,7 @@ Imports Common.Logging
 Namespace FlexGrid
 ''' <summary>Provides simple utility functions for working with FlexGrid objects</summary>
 ''' <remarks></remarks>
-Partial Public NotInheritable Class UtilFuncs
+Partial Public Module UtilFuncs
 
 #Region "Constants"
   ''' <summary>This value can be passed to methods such as UpdateRowError
@@ -37,7 +37,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks></remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumComboList(enumT As Type, editable As Boolean, propName As String,
+  Public Function GetEnumComboList(enumT As Type, editable As Boolean, propName As String,
                                    exclusionFunc As Func(Of Object, Boolean)) As String
     ' The predicate receives each value boxed as Object. Nothing excludes nothing.
     Return GetEnumComboListImpl(enumT, editable, propName, exclusionFunc)
@@ -51,7 +51,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks></remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumComboList(Of T)(editable As Boolean, propName As String,
+  Public Function GetEnumComboList(Of T)(editable As Boolean, propName As String,
                                                 exclusionFunc As Func(Of T, Boolean)) As String
     ' Nothing for exclusionFunc excludes nothing, because the Impl tests for it explicitly.
     Return GetEnumComboListImpl(GetType(T), editable, propName, exclusionFunc)
@@ -65,7 +65,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks></remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumComboList(enumT As Type, Optional editable As Boolean = False,
+  Public Function GetEnumComboList(enumT As Type, Optional editable As Boolean = False,
                                          Optional propName As String = "Name",
                                          Optional exclusions As IReadOnlyCollection(Of Object) = Nothing) As String
     ' Exclusions must be values of enumT itself. A boxed enum value does not equal a plain Integer
@@ -81,7 +81,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks>The values are sorted by their ordinal value.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumComboList(Of T)(Optional editable As Boolean = False,
+  Public Function GetEnumComboList(Of T)(Optional editable As Boolean = False,
                                            Optional propName As String = "Name",
                                            Optional exclusions As IReadOnlyCollection(Of T) = Nothing) _
                                            As String
@@ -102,7 +102,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks>The values are in the order given by values as given.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Shared Function GetEnumSubsetComboList(Of T)(Optional editable As Boolean = False,
+  Public Function GetEnumSubsetComboList(Of T)(Optional editable As Boolean = False,
                                                       Optional propName As String = "Name",
                                                       Optional values As IEnumerable(Of T) = Nothing) _
                                                                                             As String
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <remarks>The pairs are sorted by their numeric value.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumDataMap(enumT As Type, propName As String, exclusionFunc As Func(Of Object, Boolean)) As Dictionary(Of Object, String)
+  Public Function GetEnumDataMap(enumT As Type, propName As String, exclusionFunc As Func(Of Object, Boolean)) As Dictionary(Of Object, String)
     Return GetEnumDataMapImpl(enumT, propName, exclusionFunc)
   End Function
 
@@ -144,7 +144,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <remarks>The pairs are sorted by their numeric value.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumDataMap(Of T)(propName As String, exclusionFunc As Func(Of T, Boolean)) _
+  Public Function GetEnumDataMap(Of T)(propName As String, exclusionFunc As Func(Of T, Boolean)) _
                                                                                 As Dictionary(Of T, String)
     Return GetEnumDataMapImpl(GetType(T), propName, exclusionFunc)
   End Function
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <remarks>The pairs are sorted by their numeric value.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumDataMap(enumT As Type, Optional propName As String = "Name",
+  Public Function GetEnumDataMap(enumT As Type, Optional propName As String = "Name",
                                     Optional exclusions As IReadOnlyCollection(Of Object) = Nothing) _
                                                             As Dictionary(Of Object, String)
     Return GetEnumDataMapImpl(enumT, propName, MakeExclusionFunc(exclusions))
@@ -169,7 +169,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <remarks>The pairs are sorted by their numeric value.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Overloads Shared Function GetEnumDataMap(Of T)(Optional propName As String = "Name",
+  Public Function GetEnumDataMap(Of T)(Optional propName As String = "Name",
                                       Optional exclusions As IReadOnlyCollection(Of T) = Nothing) _
                                                             As Dictionary(Of T, String)
     Return GetEnumDataMapImpl(GetType(T), propName, MakeExclusionFunc(exclusions))
@@ -182,7 +182,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <remarks>The pairs are added to the map as the items appear in values.  Duplicates are skipped.</remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Public Shared Function GetEnumSubsetDataMap(Of T)(Optional propName As String = "Name",
+  Public Function GetEnumSubsetDataMap(Of T)(Optional propName As String = "Name",
                                Optional values As IEnumerable(Of T) = Nothing) _
                                              As Dictionary(Of T, String)
     Dim eType = GetType(T)
@@ -213,7 +213,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="row">The cell row.</param>
   ''' <returns>True if and only if (col,row) is a column header.</returns>
   ''' <remarks></remarks>
-  Public Shared Function IsColumnHeader(grid As C1FlexGrid, col As Integer, row As Integer) As Boolean
+  <Extension()> Public Function IsColumnHeader(grid As C1FlexGrid, col As Integer, row As Integer) As Boolean
     ' Column headers are the fixed rows across every column, fixed columns included. The top-left
     ' corner cells therefore count as both column and row headers, an overlap that
     ' ManageRightClickSelection tests for.
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="row">The cell row.</param>
   ''' <returns>True if and only if (col,row) is a row header.</returns>
   ''' <remarks></remarks>
-  Public Shared Function IsRowHeader(grid As C1FlexGrid, col As Integer, row As Integer) As Boolean
+  <Extension()> Public Function IsRowHeader(grid As C1FlexGrid, col As Integer, row As Integer) As Boolean
     ' Row headers are the fixed columns across every row, header rows included.
     Return row >= 0 AndAlso col >= 0 AndAlso row < grid.Rows.Count AndAlso col < grid.Cols.Fixed
   End Function
@@ -239,7 +239,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' row is fully and contiguously selected.</param>
   ''' <returns>A collection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedRows(grid As C1FlexGrid, Optional wholeRowsOnly As Boolean = False) As IReadOnlyCollection(Of Row)
+  <Extension()> Public Function SelectedRows(grid As C1FlexGrid, Optional wholeRowsOnly As Boolean = False) As IReadOnlyCollection(Of Row)
     'Ensure that we instantiate a LinkedList ...
     Return SelectedRows(Of LinkedList(Of Row))(grid, New LinkedList(Of Row), wholeRowsOnly)
   End Function
@@ -253,7 +253,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' row is fully and contiguously selected.</param>
   ''' <returns>An ICollection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
+  <Extension()> Public Function SelectedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
                                          grid As C1FlexGrid, into As ColT, _
                                          Optional wholeRowsOnly As Boolean = False) As ColT
     If grid.SelectionMode = SelectionModeEnum.ListBox Then
@@ -283,7 +283,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="wholeRowsOnly">True if only a contiguous range of whole rows is to be considered valid.</param>
   ''' <returns>The number of selected rows.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedRowCount(grid As C1FlexGrid, Optional wholeRowsOnly As Boolean = False) As Integer
+  <Extension()> Public Function SelectedRowCount(grid As C1FlexGrid, Optional wholeRowsOnly As Boolean = False) As Integer
     ' These tests mirror SelectedRows, so the count equals the size of that collection.
     If grid.SelectionMode = SelectionModeEnum.ListBox Then
       Return grid.Rows.Selected.Count
@@ -302,7 +302,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>An IReadOnlyCollection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRows(grid As C1FlexGrid, colName As String,
+  Public Function CheckedRows(grid As C1FlexGrid, colName As String,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As _
                                                                                     IReadOnlyCollection(Of Row)
     'We deliberately pass a concrete type. Otherwise, the JIT may have some
@@ -316,7 +316,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>An IReadOnlyCollection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRows(grid As C1FlexGrid, colIndex As Integer,
+  Public Function CheckedRows(grid As C1FlexGrid, colIndex As Integer,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As _
                                    IReadOnlyCollection(Of Row)
     'We deliberately pass a concrete type. Otherwise, the JIT may have some
@@ -333,7 +333,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>An ICollection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
+  Public Function CheckedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
                                          grid As C1FlexGrid, into As ColT, _
                                          colName As String, _
                                          Optional ckState As CheckEnum = CheckEnum.Checked) As ColT
@@ -349,7 +349,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>An ICollection of Row objects.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
+  Public Function CheckedRows(Of ColT As System.Collections.Generic.ICollection(Of Row))( _
                                          grid As C1FlexGrid, into As ColT, _
                                          colIndex As Integer, _
                                          Optional ckState As CheckEnum = CheckEnum.Checked) As ColT
@@ -369,7 +369,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>The number of check rows.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRowCount(grid As C1FlexGrid, colName As String,
+  Public Function CheckedRowCount(grid As C1FlexGrid, colName As String,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As Integer
     Return CheckedRowCount(grid, grid.Cols(colName).Index, ckState)
   End Function
@@ -380,7 +380,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="ckState">The valid cell to consider to be checked.</param>
   ''' <returns>The number of check rows.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CheckedRowCount(grid As C1FlexGrid, colIndex As Integer,
+  Public Function CheckedRowCount(grid As C1FlexGrid, colIndex As Integer,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As Integer
     Dim result = 0
 
@@ -400,7 +400,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="wholeColsOnly">True if whole columns only must be selected for the results to be considered valid.</param>
   ''' <returns>non-null collection of selected columns or an empty collection.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedColumns(grid As C1FlexGrid, Optional wholeColsOnly As Boolean = False) As IReadOnlyCollection(Of Column)
+  Public Function SelectedColumns(grid As C1FlexGrid, Optional wholeColsOnly As Boolean = False) As IReadOnlyCollection(Of Column)
     'We deliberately pass a concrete type. Otherwise, the JIT may have some
     'difficulty with the generic substitution in the nested call.
     Return SelectedColumns(Of LinkedList(Of Column))(grid, New LinkedList(Of Column), wholeColsOnly)
@@ -413,7 +413,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="wholeColsOnly">True if whole columns only must be selected for the results to be considered valid.</param>
   ''' <returns>The passed value for into.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedColumns(Of ColT As System.Collections.Generic.ICollection(Of Column))( _
+  Public Function SelectedColumns(Of ColT As System.Collections.Generic.ICollection(Of Column))( _
                                          grid As C1FlexGrid, into As ColT,
                                          Optional wholeColsOnly As Boolean = False) As ColT
     'Unlike SelectedRows, the selection of "free-standing" columns is not supported.
@@ -437,7 +437,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="wholeColsOnly">True if the selection results are valid only if they contain whole selected columns.</param>
   ''' <returns>The number of selected columns that satisfy the criteria.</returns>
   ''' <remarks></remarks>
-  Public Shared Function SelectedColumnCount(grid As C1FlexGrid, Optional wholeColsOnly As Boolean = False) As Integer
+  Public Function SelectedColumnCount(grid As C1FlexGrid, Optional wholeColsOnly As Boolean = False) As Integer
     Dim r = grid.Selection
     If r.c1 < 0 OrElse r.c2 < 0 Then Return 0
     If wholeColsOnly AndAlso (r.r1 > grid.Rows.Fixed OrElse r.r2 < grid.Rows.Count - 1) Then Return 0
@@ -453,7 +453,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>True if the row is at least partially selected at the spreadsheet level 
   ''' or if the row itself is selected.</returns>
   ''' <remarks></remarks>
-  Public Shared Function IsWholeRowSelected(grid As C1FlexGrid, row As Integer) As Boolean
+  Public Function IsWholeRowSelected(grid As C1FlexGrid, row As Integer) As Boolean
     Return IsWholeRowSelected(grid, grid.Selection, row)
   End Function
   ''' <summary>Determines if the given row is _In_ a whole-row selection of grid.</summary>
@@ -465,7 +465,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <remarks>This overload may be used to avoid spurts of calls to the selection
   ''' property when this test is being called immediately before or after other 
   ''' functionality that also needs the selection property.</remarks>
-  Public Shared Function IsWholeRowSelected(grid As C1FlexGrid, selection As CellRange, row As Integer) As Boolean
+  Public Function IsWholeRowSelected(grid As C1FlexGrid, selection As CellRange, row As Integer) As Boolean
     ' A row flagged Selected counts without looking at the range. Otherwise the range must cover
     ' the row and span from the first scrollable column or earlier to the last column.
     Return grid.Rows(row).Selected OrElse
@@ -479,7 +479,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>True if the column is at least partially selected at the spreadsheet level
   ''' or if the column itself is selected.</returns>
   ''' <remarks></remarks>
-  Public Shared Function IsWholeColumnSelected(grid As C1FlexGrid, col As Integer) As Boolean
+  Public Function IsWholeColumnSelected(grid As C1FlexGrid, col As Integer) As Boolean
     Return IsWholeColumnSelected(grid, grid.Selection, col)
   End Function
   ''' <summary>Determines if the given column is _In_ a whole-column selection of grid.</summary>
@@ -491,7 +491,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <remarks>This overload may be used to avoid spurts of calls to the selection
   ''' property when this test is being called immediately before or after other 
   ''' functionality that also needs the selection property.</remarks>
-  Public Shared Function IsWholeColumnSelected(grid As C1FlexGrid, selection As CellRange, col As Integer) As Boolean
+  Public Function IsWholeColumnSelected(grid As C1FlexGrid, selection As CellRange, col As Integer) As Boolean
     ' A column flagged Selected counts at once. Otherwise the range must cover it from the first
     ' data row or above to the last row.
     Return grid.Cols(col).Selected OrElse
@@ -506,7 +506,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="mode">The copy mode to set for the duration of the copy.</param>
   ''' <param name="suspendUpdating">True if grid updating should be suspended and restored during the copy.</param>
   ''' <remarks>Copy mode should be a value of the ClipboardCopyMode enum.</remarks>
-  Public Shared Sub CopyAllGridData(grid As C1FlexGrid, mode As ClipboardCopyModeEnum, Optional suspendUpdating As Boolean = True)
+  Public Sub CopyAllGridData(grid As C1FlexGrid, mode As ClipboardCopyModeEnum, Optional suspendUpdating As Boolean = True)
     ' Updating is suspended so the temporary select-all and the restore are not painted.
     If suspendUpdating Then grid.BeginUpdate()
     Try
@@ -531,7 +531,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to copy.</param>
   ''' <param name="mode">The copy mode to set for the duration of the copy.</param>
   ''' <remarks>Copy mode should be a value of the ClipboardCopyMode enum.</remarks>
-  Public Shared Sub CopyGridData(grid As C1FlexGrid, mode As ClipboardCopyModeEnum)
+  Public Sub CopyGridData(grid As C1FlexGrid, mode As ClipboardCopyModeEnum)
     Dim saved = grid.ClipboardCopyMode
     Try
       ' The mode is changed only around reading Clip and is restored in Finally, so the grid keeps
@@ -570,7 +570,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' when rows are blanked/deleted/inserted/reordered.  If such behavior is NOT desired,
   ''' then do NOT use this method.  ApplicationError will be raised if sender is not
   ''' a C1FlexGrid.</remarks>
-  Public Overloads Shared Sub ManageRowIndices(sender As Object, e As RowColEventArgs)
+  Public Sub ManageRowIndices(sender As Object, e As RowColEventArgs)
     ' Renumbers from the edited row to the last row.
     ManageRowIndices(sender, e.Row)
   End Sub
@@ -583,7 +583,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' when rows are blanked/deleted/inserted/reordered.  If such behavior is NOT desired,
   ''' then do NOT use this method.  ApplicationError will be raised if sender is not
   ''' a C1FlexGrid.</remarks>
-  Public Overloads Shared Sub ManageRowIndices(sender As Object, e As GridChangedEventArgs)
+  Public Sub ManageRowIndices(sender As Object, e As GridChangedEventArgs)
     ' The GridChangedTypeEnum codes are compared by number as given. The first pair renumbers from
     ' e.r1 to the last row, and the next code renumbers between e.r1 and e.r2 in whichever order
     ' they arrive. The last pair renumbers every data row; other change types leave the captions
@@ -607,7 +607,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' when rows are blanked/deleted/inserted/reordered.  If such behavior is NOT desired,
   ''' then do NOT use this method.  ApplicationError will be raised if sender is not
   ''' a C1FlexGrid.</remarks>
-  Public Overloads Shared Sub ManageRowIndices(sender As Object, Optional fromRow As Integer = -1,
+  Public Sub ManageRowIndices(sender As Object, Optional fromRow As Integer = -1,
                                                Optional toRow As Integer = -1, Optional firstVal As Integer = Integer.MinValue)
     Dim grid = TryCast(sender, C1FlexGrid)
     ' A sender that is not a C1FlexGrid fails with ApplicationError naming its type. The TryCast
@@ -626,7 +626,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' is used to store an index value which it will maintain and automatically adjust 
   ''' when rows are blanked/deleted/inserted/reordered.  If such behavior is NOT desired,
   ''' then do NOT use this method.</remarks>
-  Public Overloads Shared Sub ManageRowIndices(grid As C1FlexGrid, Optional fromRow As Integer = -1,
+  Public Sub ManageRowIndices(grid As C1FlexGrid, Optional fromRow As Integer = -1,
                                                Optional toRow As Integer = -1, Optional firstVal As Integer = Integer.MinValue)
     'The following routine is simple enough not to use the SuspendUpdating construct.
     If fromRow = -1 Then fromRow = Math.Max(0, grid.Rows.Fixed())
@@ -652,7 +652,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to consider.</param>
   ''' <param name="minWdth">An array of minimum values in pixels for the fixed columns index by column.</param>
   ''' <remarks>If more values are given than there are fixed columns, then the extras are ignored.  If there are fixed columns without corresponding minimum widths, then the last given minimum width (or 40 pixels if none was given) is used.</remarks>
-  Public Overloads Shared Sub AutosizeFixedColumns(grid As C1FlexGrid, ByVal ParamArray minWdth() As Integer)
+  <Extension()> Public Sub AutosizeFixedColumns(grid As C1FlexGrid, ByVal ParamArray minWdth() As Integer)
     ' An empty ParamArray gives every fixed column a 40-pixel minimum.
     AutosizeFixedColumns(grid, minWdth, True)
   End Sub
@@ -662,7 +662,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="minWdth">An array of minimum values in pixels for the fixed columns index by column.</param>
   ''' <param name="suspendUpdating">True for grid updating to be suspended and restored.</param>
   ''' <remarks>If more values are given than there are fixed columns, then the extras are ignored.  If there are fixed columns without corresponding minimum widths, then the last given minimum width (or 40 pixels if none was given) is used.</remarks>
-  Public Overloads Shared Sub AutosizeFixedColumns(grid As C1FlexGrid, minWdth() As Integer,
+  <Extension()> Public Sub AutosizeFixedColumns(grid As C1FlexGrid, minWdth() As Integer,
                                                    suspendUpdating As Boolean)
     ' The minimum defaults to 40 pixels and carries over, so a column without its own entry reuses
     ' the last one given. Example: {30, 60} with four fixed columns gives minimums 30, 60, 60, 60.
@@ -694,7 +694,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="fromGrid">The grid to extract from.</param>
   ''' <param name="fromRow">The row index to extract the value of.</param>
   ''' <returns>The default of type T if the row is not a data row, else the bound object.</returns>
-  Public Shared Function GetBoundRowItem(Of T)(fromGrid As C1FlexGrid, fromRow As Integer) As T
+  <Extension()> Public Function GetBoundRowItem(Of T)(fromGrid As C1FlexGrid, fromRow As Integer) As T
     'Basically, if you've got a grid with a "Total Row", no row is currently selected,
     'or too few rows have caused en EndEdit event to fire, then row will be -1 and 
     'cast to TData won't work ...
@@ -720,7 +720,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <remarks>This method assumes that the item source bound to the grid is a 
   ''' list-like data structure of objects of type T for the bound rows of the 
   ''' grid.</remarks>
-  Public Shared Function GetBoundRowItem(Of T)(fromRow As Row) As T
+  Public Function GetBoundRowItem(Of T)(fromRow As Row) As T
     If fromRow Is Nothing Then
       Return Nothing
     Else
@@ -736,7 +736,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <remarks>This method assumes that the item source bound to the grid is a 
   ''' list-like data structure of objects of type T for the bound rows of the 
   ''' grid.</remarks>
-  Public Overloads Shared Function GetBoundRowItems(Of T)(fromRows As IReadOnlyCollection(Of Row),
+  Public Function GetBoundRowItems(Of T)(fromRows As IReadOnlyCollection(Of Row),
                                                          Optional into As ICollection(Of T) = Nothing) _
                                                           As IReadOnlyCollection(Of T)
     ' A Nothing into gets a List sized for fromRows. A given collection is appended to, not
@@ -751,6 +751,24 @@ Partial Public NotInheritable Class UtilFuncs
     Return into
   End Function
 
+  ''' <summary>Adds the values bound to the specified rows to a collection of type ColT and returns it.</summary>
+  ''' <typeparam name="T">The type of object expected to be bound to the rows of the grid.</typeparam>
+  ''' <typeparam name="ColT">The type of collection to build.  It will be added to 
+  '''    and returned.</typeparam>
+  ''' <param name="fromRows">A collection of Row objects to extract the values of.</param>
+  ''' <param name="into">The collection to place items into, or null ensures a new ColT is created.</param>
+  ''' <returns>The passed (or created) collection.</returns>
+  Public Function GetBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(fromRows As IReadOnlyCollection(Of Row),
+                                                                                 into As ColT) As ColT
+    If into Is Nothing Then into = New ColT()
+    For Each r In fromRows
+      Dim v = GetBoundRowItem(Of T)(r)
+      ' As in the overload above, rows without a bound object are skipped.
+      If v IsNot Nothing Then into.Add(v)
+    Next
+    Return into
+  End Function
+
   ''' <summary>Returns the value bound to the current row or the default value of type T if no binding is available.</summary>
   ''' <typeparam name="T">The type of object expected to be bound to the rows of the grid.</typeparam>
   ''' <param name="fromGrid">The grid to extract from.</param>
@@ -758,7 +776,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <remarks>This method assumes that the item source bound to the grid is a 
   ''' list-like data structure of objects of type T for the bound rows of the 
   ''' grid.</remarks>
-  Public Shared Function GetSelectedBoundRowItem(Of T)(fromGrid As C1FlexGrid) As T
+  <Extension()> Public Function GetSelectedBoundRowItem(Of T)(fromGrid As C1FlexGrid) As T
     With fromGrid
       'Basically, if you've got a grid with a "Total Row", no row is currently selected,
       'or too few rows have caused en EndEdit event to fire, then row will be -1 and 
@@ -782,7 +800,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Overloads Shared Function GetSelectedBoundRowItems(Of T)( _
+  <Extension()> Public Function GetSelectedBoundRowItems(Of T)( _
                                       fromGrid As C1FlexGrid, into As ICollection(Of T),
                                       Optional wholeRowsOnly As Boolean = True) _
                                                      As IReadOnlyCollection(Of T)
@@ -802,7 +820,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Overloads Shared Function GetSelectedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(
+  <Extension()> Public Function GetSelectedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(
                           fromGrid As C1FlexGrid, into As ColT, Optional wholeRowsOnly As Boolean = True) As ColT
     Return GetBoundRowItems(Of T, ColT)(SelectedRows(fromGrid, wholeRowsOnly), into)
   End Function
@@ -815,7 +833,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Overloads Shared Function GetSelectedBoundRowItems(Of T)(
+  <Extension()> Public Function GetSelectedBoundRowItems(Of T)(
                           fromGrid As C1FlexGrid, Optional wholeRowsOnly As Boolean = True) As IReadOnlyCollection(Of T)
     Return GetBoundRowItems(Of T, LinkedList(Of T))(SelectedRows(fromGrid, wholeRowsOnly), Nothing)
   End Function
@@ -831,7 +849,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, into As ICollection(Of T), colName As String,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, into As ICollection(Of T), colName As String,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As IReadOnlyCollection(Of T)
     ' CheckedRows includes fixed rows; they drop out here only when they have no bound object.
     Return GetBoundRowItems(Of T)(CheckedRows(fromGrid, colName, ckState), into)
@@ -848,7 +866,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, into As ICollection(Of T), colIndex As Integer,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, into As ICollection(Of T), colIndex As Integer,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As IReadOnlyCollection(Of T)
     Return GetBoundRowItems(Of T)(CheckedRows(fromGrid, colIndex, ckState), into)
   End Function
@@ -865,7 +883,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(fromGrid As C1FlexGrid, into As ColT, colName As String,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(fromGrid As C1FlexGrid, into As ColT, colName As String,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As ColT
     Return GetBoundRowItems(Of T, ColT)(CheckedRows(fromGrid, colName, ckState), into)
   End Function
@@ -882,7 +900,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(fromGrid As C1FlexGrid, into As ColT, colIndex As Integer,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T, ColT As {Class, ICollection(Of T), New})(fromGrid As C1FlexGrid, into As ColT, colIndex As Integer,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As ColT
     Return GetBoundRowItems(Of T, ColT)(CheckedRows(fromGrid, colIndex, ckState), into)
   End Function
@@ -897,7 +915,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, colName As String,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, colName As String,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As IReadOnlyCollection(Of T)
     Return GetBoundRowItems(Of T, LinkedList(Of T))(CheckedRows(fromGrid, colName, ckState), Nothing)
   End Function
@@ -912,7 +930,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' This method assumes that the item 
   ''' source bound to the grid is a list-like data structure of objects of type T for 
   ''' the bound rows of the grid.</remarks>
-  Public Shared Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, colIndex As Integer,
+  <Extension()> Public Function GetCheckedBoundRowItems(Of T)(fromGrid As C1FlexGrid, colIndex As Integer,
                                    Optional ckState As CheckEnum = CheckEnum.Checked) As IReadOnlyCollection(Of T)
     Return GetBoundRowItems(Of T, LinkedList(Of T))(CheckedRows(fromGrid, colIndex, ckState), Nothing)
   End Function
@@ -927,7 +945,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Instance of GridPastedDataTrimmer that handles future activity for this mixin.</returns>
   ''' <remarks>Calling Detach stops the instance from performing its functions.
   ''' An empty set of columns applies the trimming to all columns.</remarks>
-  Public Shared Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, cols As HashSet(Of String)) As GridPastedDataTrimmer
+  <Extension()> Public Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, cols As HashSet(Of String)) As GridPastedDataTrimmer
     Return New GridPastedDataTrimmer(grid, cols)
   End Function
 
@@ -940,7 +958,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Instance of GridPastedDataTrimmer that handles future activity for this mixin.</returns>
   ''' <remarks>Calling Detach stops the instance from performing its functions.
   ''' An empty set of columns applies the trimming to all columns.</remarks>
-  Public Shared Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, trimWhat As Char(),
+  <Extension()> Public Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, trimWhat As Char(),
                                        cols As HashSet(Of String)) As GridPastedDataTrimmer
     Return New GridPastedDataTrimmer(grid, trimWhat, cols)
   End Function
@@ -952,7 +970,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Instance of GridPastedDataTrimmer that handles future activity for this mixin.</returns>
   ''' <remarks>Calling Detach stops the instance from performing its functions.
   ''' An empty set of columns applies the trimming to all columns.</remarks>
-  Public Shared Function RegisterGridForTrimOnPaste(grid As C1FlexGrid,
+  <Extension()> Public Function RegisterGridForTrimOnPaste(grid As C1FlexGrid,
                                        ParamArray cols As String()) As GridPastedDataTrimmer
     Return New GridPastedDataTrimmer(grid, cols)
   End Function
@@ -965,7 +983,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Instance of GridPastedDataTrimmer that handles future activity for this mixin.</returns>
   ''' <remarks>Calling Detach stops the instance from performing its functions.
   ''' An empty set of columns applies the trimming to all columns.</remarks>
-  Public Shared Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, trimWhat As Char(),
+  <Extension()> Public Function RegisterGridForTrimOnPaste(grid As C1FlexGrid, trimWhat As Char(),
                                        ParamArray cols As String()) As GridPastedDataTrimmer
     Return New GridPastedDataTrimmer(grid, trimWhat, cols)
   End Function
@@ -1139,7 +1157,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="sciNotSpec">The scientific notation separator.  Must be either 'e' or 'E'.</param>
   ''' <returns>An instance of GridSmartNumberFormatter.  Calling Detach stops it from performing its functions.</returns>
   ''' <remarks></remarks>
-  Public Shared Function RegisterGridForSmartFormatting(grid As C1FlexGrid, Optional maxNonZeroDig As Integer = 3,
+  Public Function RegisterGridForSmartFormatting(grid As C1FlexGrid, Optional maxNonZeroDig As Integer = 3,
                                             Optional sciNotSpec As Char = "e"c) As GridSmartNumberFormatter
     Return New GridSmartNumberFormatter(grid, maxNonZeroDig, sciNotSpec)
   End Function
@@ -1155,7 +1173,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>An instance of GridSmartNumberFormatter.
   ''' Calling Detach stops it from performing its functions.</returns>
   ''' <remarks></remarks>
-  Public Shared Function RegisterGridForSmartFormatting(grid As C1FlexGrid, cols As HashSet(Of String),
+  Public Function RegisterGridForSmartFormatting(grid As C1FlexGrid, cols As HashSet(Of String),
                                             Optional maxNonZeroDig As Integer = 3,
                                             Optional sciNotSpec As Char = "e"c) As GridSmartNumberFormatter
     Return New GridSmartNumberFormatter(grid, cols, maxNonZeroDig, sciNotSpec)
@@ -1169,7 +1187,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>An instance of GridSmartNumberFormatter.
   ''' Calling Detach stops it from performing its functions.</returns>
   ''' <remarks>An empty list of columns applies the formatting to all Double columns.</remarks>
-  Public Shared Function RegisterGridForSmartFormatting(grid As C1FlexGrid,
+  Public Function RegisterGridForSmartFormatting(grid As C1FlexGrid,
                                                         ParamArray colsToFormat() As String) _
                                                                    As GridSmartNumberFormatter
     Return New GridSmartNumberFormatter(grid, colsToFormat)
@@ -1185,7 +1203,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>An instance of GridSmartNumberFormatter.
   ''' Calling Detach stops it from performing its functions.</returns>
   ''' <remarks>An empty list of columns applies the formatting to all Double columns.</remarks>
-  Public Shared Function RegisterGridForSmartFormatting(grid As C1FlexGrid,
+  Public Function RegisterGridForSmartFormatting(grid As C1FlexGrid,
                                                         maxNonZeroDig As Integer,
                                                         sciNotSpec As Char,
                                                         ParamArray colsToFormat() As String) _
@@ -1591,29 +1609,29 @@ Partial Public NotInheritable Class UtilFuncs
 
 #Region "Constructor - Deny Call"
   ''' <summary>
-  ''' Every member is Shared; the private constructor stops instances from being created.
+  ''' A module is never instantiated; this empty Sub New is its shared constructor.
   ''' </summary>
-  Private Sub New()
+  Sub New()
   End Sub
 #End Region
 #Region "Collapsible Tree Lib"
   ''' <summary>Expands all nodes in the grid.</summary>
   ''' <param name="inGrid">The grid to operate on.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ExpandAllTreeNodes(inGrid As C1FlexGrid, Optional suspendUpdating As Boolean = True)
+  <Extension()> Public Sub ExpandAllTreeNodes(inGrid As C1FlexGrid, Optional suspendUpdating As Boolean = True)
     SetAllTreeNodesExpanded(inGrid, True, suspendUpdating)
   End Sub
   ''' <summary>Collapses all nodes in the grid.</summary>
   ''' <param name="inGrid">The grid to operate on.</param>
   ''' <remarks></remarks>
-  Public Shared Sub CollapseAllTreeNodes(inGrid As C1FlexGrid, Optional suspendUpdating As Boolean = True)
+  <Extension()> Public Sub CollapseAllTreeNodes(inGrid As C1FlexGrid, Optional suspendUpdating As Boolean = True)
     SetAllTreeNodesExpanded(inGrid, False, suspendUpdating)
   End Sub
   ''' <summary>Expands or collapse all nodes in the grid.</summary>
   ''' <param name="inGrid">The grid to operate on.</param>
   ''' <param name="expanded">True to expand, False to collapse.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, expanded As Boolean, Optional suspendUpdating As Boolean = True)
+  Public Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, expanded As Boolean, Optional suspendUpdating As Boolean = True)
     If suspendUpdating Then inGrid.BeginUpdate()
     Try
       For Each r As Row In inGrid.Rows
@@ -1632,7 +1650,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="expanded">True to expand, False to collapse.</param>
   ''' <param name="under">The parent node.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, expanded As Boolean, under As C1.Win.C1FlexGrid.Node, Optional suspendUpdating As Boolean = True)
+  Public Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, expanded As Boolean, under As C1.Win.C1FlexGrid.Node, Optional suspendUpdating As Boolean = True)
     ' The lambda ignores the row and gives the same answer for every descendant.
     SetAllTreeNodesExpanded(inGrid, Function(r) expanded, under, suspendUpdating)
   End Sub
@@ -1642,7 +1660,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="inGrid">The grid to operate on.</param>
   ''' <param name="pred">True to expand, False to collapse.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, pred As Func(Of Row, Boolean), Optional suspendUpdating As Boolean = True)
+  Public Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, pred As Func(Of Row, Boolean), Optional suspendUpdating As Boolean = True)
     If suspendUpdating Then inGrid.BeginUpdate()
     Try
       For Each r As Row In inGrid.Rows
@@ -1661,7 +1679,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="pred">True to expand, False to collapse.</param>
   ''' <param name="under">The parent node.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, pred As Func(Of Row, Boolean), under As C1.Win.C1FlexGrid.Node, Optional suspendUpdating As Boolean = True)
+  Public Sub SetAllTreeNodesExpanded(inGrid As C1FlexGrid, pred As Func(Of Row, Boolean), under As C1.Win.C1FlexGrid.Node, Optional suspendUpdating As Boolean = True)
     ' The scan starts below the parent and stops at the first node at or above the parent's level,
     ' which is where its subtree ends. Every descendant node is set, not only direct children, and
     ' the parent itself is left as it is.
@@ -1690,7 +1708,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="inGrid">The grid to operate on.</param>
   ''' <param name="toLevel">The level below which all nodes in the hierarchy should be expanded.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ExpandTreeToLevel(inGrid As C1FlexGrid, toLevel As Integer, Optional suspendUpdating As Boolean = True)
+  <Extension()> Public Sub ExpandTreeToLevel(inGrid As C1FlexGrid, toLevel As Integer, Optional suspendUpdating As Boolean = True)
     If suspendUpdating Then inGrid.BeginUpdate()
     Try
       For Each r As Row In inGrid.Rows
@@ -1710,7 +1728,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="under">The parent node.</param>
   ''' <param name="toLevel">The level below which nodes in the hierarchy should be expanded.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ExpandTreeToLevel(inGrid As C1FlexGrid, under As C1.Win.C1FlexGrid.Node, toLevel As Integer, Optional suspendUpdating As Boolean = True)
+  <Extension()> Public Sub ExpandTreeToLevel(inGrid As C1FlexGrid, under As C1.Win.C1FlexGrid.Node, toLevel As Integer, Optional suspendUpdating As Boolean = True)
     Dim ri = under.Row.Index, lvl = under.Level
     If suspendUpdating Then inGrid.BeginUpdate()
     Try
@@ -1746,7 +1764,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="emptySource">An optional collection to bind to grid before binding it to toSource.</param>
   ''' <param name="sortBindListener">An optional handler to bind to support stopping and resuming sort bindings.  If emptySource and toSource are the same object, sort binding is not attempted.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
-  Public Shared Sub RebindGrid(Of T)(grid As C1FlexGrid, toSource As IEnumerable(Of T), Optional emptySource As IEnumerable(Of T) = Nothing, Optional sortBindListener As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) = Nothing)
+  <Extension()> Public Sub RebindGrid(Of T)(grid As C1FlexGrid, toSource As IEnumerable(Of T), Optional emptySource As IEnumerable(Of T) = Nothing, Optional sortBindListener As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) = Nothing)
     RebindGrid(Of T, T)(grid, toSource, emptySource, sortBindListener)
   End Sub
 
@@ -1758,7 +1776,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="emptySource">An optional collection to bind to grid before binding it to toSource.</param>
   ''' <param name="sortBindListener">An optional handler to bind to support stopping and resuming sort bindings.  If emptySource and toSource are the same object, sort binding is not attempted.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
-  Public Shared Sub RebindGrid(Of ListT, SortT)(grid As C1FlexGrid, toSource As IEnumerable(Of ListT), Optional emptySource As IEnumerable(Of ListT) = Nothing, Optional sortBindListener As ISortable(Of SortT).EventHandler(Of ISortable(Of SortT), EventArgs) = Nothing)
+  <Extension()> Public Sub RebindGrid(Of ListT, SortT)(grid As C1FlexGrid, toSource As IEnumerable(Of ListT), Optional emptySource As IEnumerable(Of ListT) = Nothing, Optional sortBindListener As ISortable(Of SortT).EventHandler(Of ISortable(Of SortT), EventArgs) = Nothing)
     RebindGrid(Of ListT, ListT, SortT)(grid, toSource, emptySource, sortBindListener)
   End Sub
 
@@ -1771,7 +1789,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="emptySource">An optional collection to bind to grid before binding it to toSource.</param>
   ''' <param name="sortBindListener">An optional handler to bind to support stopping and resuming sort bindings.  If emptySource and toSource are the same object, sort binding is not attempted.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
-  Public Shared Sub RebindGrid(Of SListT, EListT, SortT)(grid As C1FlexGrid, toSource As IEnumerable(Of SListT), Optional emptySource As IEnumerable(Of EListT) = Nothing, Optional sortBindListener As ISortable(Of SortT).EventHandler(Of ISortable(Of SortT), EventArgs) = Nothing)
+  <Extension()> Public Sub RebindGrid(Of SListT, EListT, SortT)(grid As C1FlexGrid, toSource As IEnumerable(Of SListT), Optional emptySource As IEnumerable(Of EListT) = Nothing, Optional sortBindListener As ISortable(Of SortT).EventHandler(Of ISortable(Of SortT), EventArgs) = Nothing)
     ' The listener is unbound before DataSource changes, because SortUnbindGrid finds the source
     ' through the grid's current DataSource. After rebinding, the old source can no longer be
     ' reached this way.
@@ -1793,7 +1811,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to resume sort binding on.</param>
   ''' <param name="lstner">An ISortable(Of T)'s SortApplied event handler to begin scrutinizing for a sort application event.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
-  Public Shared Sub SortBindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
+  Public Sub SortBindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
     Dim bindToMe = TryCast(DirectCast(grid, C1FlexGrid).DataSource, ISortable(Of T))
     ' A DataSource that is not an ISortable(Of T) is skipped without error. Adding the same
     ' listener twice makes it run twice, so every bind needs a matching unbind.
@@ -1805,7 +1823,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to stop sort binding on.</param>
   ''' <param name="lstner">An ISortable(Of T)'s SortApplied event handler to stop scrutinizing for a sort application event.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
-  Public Shared Sub SortUnbindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
+  Public Sub SortUnbindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
     Dim bindToMe = TryCast(DirectCast(grid, C1FlexGrid).DataSource, ISortable(Of T))
     ' Removing a listener that is not attached has no effect.
     If bindToMe IsNot Nothing Then RemoveHandler bindToMe.SortApplied, lstner
@@ -1819,7 +1837,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="level">The level of the node to add.</param>
   ''' <returns>The new row created and added (already bound to the grid).</returns>
   ''' <remarks></remarks>
-  Public Shared Function AddNodeRow(grid As C1FlexGrid, level As Integer) As Row
+  <Extension()> Public Function AddNodeRow(grid As C1FlexGrid, level As Integer) As Row
     Return InsertNodeRow(grid, grid.Rows.Count, level)
   End Function
 
@@ -1828,7 +1846,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="count">The number of rows to add (should be at least one).</param>
   ''' <param name="level">The level of each node to add.</param>
   ''' <remarks></remarks>
-  Public Shared Sub AddNodeRowRange(grid As C1FlexGrid, count As Integer, level As Integer)
+  Public Sub AddNodeRowRange(grid As C1FlexGrid, count As Integer, level As Integer)
     InsertNodeRowRange(grid, grid.Rows.Count, count, level)
   End Sub
 
@@ -1839,7 +1857,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="suspendUpdating">True to suspend grid updating otherwise False.</param>
   ''' <returns>The new row created and added (already bound to the grid).</returns>
   ''' <remarks></remarks>
-  Public Shared Function InsertNodeRow(grid As C1FlexGrid, index As Integer, level As Integer, Optional suspendUpdating As Boolean = True) As Row
+  Public Function InsertNodeRow(grid As C1FlexGrid, index As Integer, level As Integer, Optional suspendUpdating As Boolean = True) As Row
     If suspendUpdating Then grid.BeginUpdate()
     Try
       ' InsertNode places the new node before index; an index equal to Rows.Count appends it.
@@ -1864,7 +1882,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="level">The level of each node to add.</param>
   ''' <param name="suspendUpdating">True to suspend grid updating otherwise False.</param>
   ''' <remarks></remarks>
-  Public Shared Sub InsertNodeRowRange(grid As C1FlexGrid, index As Integer, count As Integer, level As Integer, Optional suspendUpdating As Boolean = True)
+  Public Sub InsertNodeRowRange(grid As C1FlexGrid, index As Integer, count As Integer, level As Integer, Optional suspendUpdating As Boolean = True)
     If suspendUpdating Then grid.BeginUpdate()
     Try
       Dim parent As Node = Nothing
@@ -1891,7 +1909,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="inGrid">The grid having the rows of interest.</param>
   ''' <returns>A list containing the indices of the rows of the ancestors of node from the top level to the start row.</returns>
   ''' <remarks></remarks>
-  Public Shared Function GetNodeFullPath(ri As Integer, inGrid As C1FlexGrid) As List(Of Integer)
+  Public Function GetNodeFullPath(ri As Integer, inGrid As C1FlexGrid) As List(Of Integer)
     Dim result As New List(Of Integer)(4)
     With inGrid.Rows
       ' An out-of-range index or a row that is not a node gives an empty list.
@@ -1915,7 +1933,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="invalidate">Indicates if the control should redraw after the update.</param>
   ''' <returns>The result log or an empty log.</returns>
   ''' <remarks></remarks>
-  Public Shared Function UpdateRowError(Of T)(r As Row, tester As Func(Of T, Log), Optional invalidate As Boolean = False) As Log
+  Public Function UpdateRowError(Of T)(r As Row, tester As Func(Of T, Log), Optional invalidate As Boolean = False) As Log
     ' BoundDataExtractor casts the row's DataSource, so a row bound to another type throws
     ' InvalidCastException.
     Return UpdateRowError(Of T)(r, tester, Function(rw) BoundDataExtractor(Of T)(rw), invalidate)
@@ -1926,7 +1944,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="extractor">A Function that extracts a "T" from row in any way needed.</param>
   ''' <param name="invalidate">Indicates if the control should redraw after the update.</param>
   ''' <returns>The result log or an empty log.</returns>
-  Public Shared Function UpdateRowError(Of T)(r As Row, tester As Func(Of T, Log), extractor As Func(Of Row, T), Optional invalidate As Boolean = False) As Log
+  Public Function UpdateRowError(Of T)(r As Row, tester As Func(Of T, Log), extractor As Func(Of Row, T), Optional invalidate As Boolean = False) As Log
     Dim result As Log = Nothing
     Dim checkMe = extractor(r)
     ' When nothing can be extracted, UserData keeps what was stored before, so an earlier error
@@ -1946,7 +1964,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="setIcon">True to nullify the image associated with the row.</param>
   ''' <param name="invalidate">Indicates if the control should redraw after the update.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ClearRowError(r As Row, Optional setIcon As Boolean = True, Optional invalidate As Boolean = False)
+  Public Sub ClearRowError(r As Row, Optional setIcon As Boolean = True, Optional invalidate As Boolean = False)
     r.UserData = Nothing
     ' The icon lives in column 0, the same cell UpdateRowError writes to.
     If setIcon Then r.Grid.SetCellImage(r.Index, 0, Nothing)
@@ -1959,7 +1977,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="setIcon">True to clear the icon associated with the cells.</param>
   ''' <param name="invalidate">Indicates if the control should redraw after the update.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ClearRowError(grid As C1FlexGrid, row As Integer,
+  Public Sub ClearRowError(grid As C1FlexGrid, row As Integer,
                                   Optional setIcon As Boolean = True, Optional invalidate As Boolean = False)
     ClearRowError(grid.Rows(row), setIcon, invalidate)
   End Sub
@@ -1974,7 +1992,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Log relating to the test performed.</returns>
   ''' <remarks>If no data can be extracted (the row is has no bound object), then
   ''' the error is not set and an empty log is returned.</remarks>
-  Public Shared Function UpdateRowError(Of T)(grid As C1FlexGrid,
+  <Extension()> Public Function UpdateRowError(Of T)(grid As C1FlexGrid,
       row As Integer, tester As Func(Of T, Log),
       Optional setIcon As Boolean = True, Optional invalidate As Boolean = False) As Log
     Return UpdateRowError(Of T)(grid, row, tester, Function(r) BoundDataExtractor(Of T)(r), setIcon, invalidate, GRID_ERROR_ICON_HEIGHT, GRID_ERROR_ICON_WIDTH)
@@ -1989,7 +2007,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Log relating to the test performed.</returns>
   ''' <remarks>If no data can be extracted (the row is has no bound object), then
   ''' the error is not set for that row.</remarks>
-  Public Shared Function UpdateRowErrors(Of T)(grid As C1FlexGrid, tester As Func(Of T, Log),
+  <Extension()> Public Function UpdateRowErrors(Of T)(grid As C1FlexGrid, tester As Func(Of T, Log),
                                       Optional setIcon As Boolean = True, Optional invalidate As Boolean = False) As Log
     Return UpdateRowErrors(Of T)(grid, tester, Function(r) BoundDataExtractor(Of T)(r), setIcon, invalidate)
   End Function
@@ -2004,7 +2022,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>The Log relating to the test performed.</returns>
   ''' <remarks>If no data can be extracted (the row is has no bound object), then
   ''' the error is not set for that row.</remarks>
-  Public Shared Function UpdateRowErrors(Of T)(grid As C1FlexGrid, tester As Func(Of T, Log), extractor As Func(Of Row, T),
+  <Extension()> Public Function UpdateRowErrors(Of T)(grid As C1FlexGrid, tester As Func(Of T, Log), extractor As Func(Of Row, T),
                                         Optional setIcon As Boolean = True, Optional invalidate As Boolean = False) As Log
     Dim result As New Log()
     With grid.Rows
@@ -2024,7 +2042,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="setIcon">True to clear the icon associated with the cells.</param>
   ''' <param name="invalidate">Indicates if the control should redraw after the update.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ClearRowErrors(grid As C1FlexGrid, Optional setIcon As Boolean = True, Optional invalidate As Boolean = False)
+  <Extension()> Public Sub ClearRowErrors(grid As C1FlexGrid, Optional setIcon As Boolean = True, Optional invalidate As Boolean = False)
     With grid.Rows
       For i = .Fixed To .Count - 1
         ' With invalidate set, each row is redrawn separately.
@@ -2045,7 +2063,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="iconWdth">The width in pixels of the icon in the cell.</param>
   ''' <returns>The Log relating to the test performed.</returns>
   ''' <remarks>The icon is placed in the first column of the row.</remarks>
-  Public Shared Function UpdateRowError(Of T)(grid As C1FlexGrid, row As Integer, tester As Func(Of T, Log), extractor As Func(Of Row, T), Optional setIcon As Boolean = True, Optional invalidate As Boolean = False, Optional iconHght As Integer = GRID_ERROR_ICON_HEIGHT, Optional iconWdth As Integer = GRID_ERROR_ICON_WIDTH) As Log
+  <Extension()> Public Function UpdateRowError(Of T)(grid As C1FlexGrid, row As Integer, tester As Func(Of T, Log), extractor As Func(Of Row, T), Optional setIcon As Boolean = True, Optional invalidate As Boolean = False, Optional iconHght As Integer = GRID_ERROR_ICON_HEIGHT, Optional iconWdth As Integer = GRID_ERROR_ICON_WIDTH) As Log
     'Set the appropriate error report data for the row to be error with type T
     With grid.Rows
       'Only data rows (after the fixed ones) can carry an error
@@ -2073,7 +2091,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="r">The row to examine.</param>
   ''' <returns>An object of type T.</returns>
   ''' <remarks>This function returns nothing/null if the data item is null.</remarks>
-  Public Shared Function BoundDataExtractor(Of T)(r As Row) As T
+  Public Function BoundDataExtractor(Of T)(r As Row) As T
     Return DirectCast(r.DataSource, T)
   End Function
 #End Region
@@ -2083,7 +2101,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to render.</param>
   ''' <returns>An Image object.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CopyGridToImage(grid As C1FlexGrid) As Image
+  Public Function CopyGridToImage(grid As C1FlexGrid) As Image
     Return CopyGridToImage(grid, New Rectangle(0, 0, grid.Width, grid.Height))
   End Function
   ''' <summary>Draws a portion of the grid as an image</summary>
@@ -2091,7 +2109,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="area">The area of the grid, relative to its top-left corner. area cannot extend outside the grid's bounds.</param>
   ''' <returns>An Image object.</returns>
   ''' <remarks></remarks>
-  Public Shared Function CopyGridToImage(grid As C1FlexGrid, area As Rectangle) As Image
+  Public Function CopyGridToImage(grid As C1FlexGrid, area As Rectangle) As Image
     ' The caller owns the returned Bitmap and should dispose it. area needs a positive width and
     ' height for the Bitmap constructor.
     Dim isl As New Bitmap(area.Width, area.Height)
@@ -2102,14 +2120,14 @@ Partial Public NotInheritable Class UtilFuncs
   ''' to the Clipboard as a Bitmap.</summary>
   ''' <param name="grid">The grid to render.</param>
   ''' <remarks></remarks>
-  Public Shared Sub CopyGridToClipboard(grid As C1FlexGrid)
+  Public Sub CopyGridToClipboard(grid As C1FlexGrid)
     Clipboard.SetImage(New Bitmap(grid.CreateImage))
   End Sub
   ''' <summary>Draws and copies a portion of the grid as an image to the clipboard.</summary>
   ''' <param name="grid">The grid to render.</param>
   ''' <param name="area">The area of the grid, relative to its top-left corner. area cannot extend outside the grid's bounds.</param>
   ''' <remarks></remarks>
-  Public Shared Sub CopyGridToClipboard(grid As C1FlexGrid, area As Rectangle)
+  Public Sub CopyGridToClipboard(grid As C1FlexGrid, area As Rectangle)
     Clipboard.SetImage(CopyGridToImage(grid, area))
   End Sub
   ''' <summary>Performs a simple print operation on the given grid.</summary>
@@ -2119,7 +2137,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="header">The header text of the page.</param>
   ''' <param name="footer">The footer text of the page.</param>
   ''' <remarks></remarks>
-  Public Shared Sub PrintGrid(grid As C1FlexGrid, Optional flags As PrintGridFlags = PrintGridFlags.FitToPageWidth Or PrintGridFlags.ShowPreviewDialog,
+  Public Sub PrintGrid(grid As C1FlexGrid, Optional flags As PrintGridFlags = PrintGridFlags.FitToPageWidth Or PrintGridFlags.ShowPreviewDialog,
                               Optional printDocName As String = "Grid", Optional header As String = "", Optional footer As String = "")
     grid.PrintGrid(printDocName, flags, header, footer)
   End Sub
@@ -2133,7 +2151,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="gradMode">The gradient mode (Top-Bottom [Vertical] or Left-Right [Horizontal] etc.).</param>
   ''' <param name="margin">A margin with which to shrink the gradient vertically within the cell.</param>
   ''' <remarks></remarks>
-  Public Shared Sub DrawGradientCell(drawArgs As C1.Win.C1FlexGrid.OwnerDrawCellEventArgs, c1 As Color, c2 As Color, Optional gradMode As LinearGradientMode = LinearGradientMode.Vertical, Optional margin As Integer = 0)
+  Public Sub DrawGradientCell(drawArgs As C1.Win.C1FlexGrid.OwnerDrawCellEventArgs, c1 As Color, c2 As Color, Optional gradMode As LinearGradientMode = LinearGradientMode.Vertical, Optional margin As Integer = 0)
     Dim r As Rectangle = drawArgs.Bounds
     ' A margin that leaves no height skips all drawing, the cell content included, because a
     ' zero-height rectangle cannot back a LinearGradientBrush. Example: height 20 with margin 10
@@ -2156,7 +2174,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to perform the selection against.</param>
   ''' <param name="r">The row index to select.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SelectRow(grid As C1FlexGrid, r As Integer)
+  Public Sub SelectRow(grid As C1FlexGrid, r As Integer)
     If grid.SelectionMode = SelectionModeEnum.ListBox Then
       ' In ListBox mode rows already selected stay selected; this only adds row r.
       grid.Rows(r).Selected = True
@@ -2176,7 +2194,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="r1">The row index of the first selected row.</param>
   ''' <param name="r2">The row index of the last selected row.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SelectRowRange(grid As C1FlexGrid, r1 As Integer, r2 As Integer)
+  Public Sub SelectRowRange(grid As C1FlexGrid, r1 As Integer, r2 As Integer)
     If grid.SelectionMode = SelectionModeEnum.ListBox Then
       For r = r1 To r2
         grid.Rows(r).Selected = True
@@ -2193,7 +2211,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid to perform the selection against.</param>
   ''' <param name="c">The column index of the column to select.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SelectCol(grid As C1FlexGrid, c As Integer)
+  Public Sub SelectCol(grid As C1FlexGrid, c As Integer)
     With grid
       ' Columns are always selected as a cell range, whatever the SelectionMode. The range spans
       ' the first data row to the last, matching IsWholeColumnSelected.
@@ -2207,7 +2225,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="c1">The column index of the first column of the range to select.</param>
   ''' <param name="c2">The column index of the last column of the range to select.</param>
   ''' <remarks></remarks>
-  Public Shared Sub SelectColRange(grid As C1FlexGrid, c1 As Integer, c2 As Integer)
+  Public Sub SelectColRange(grid As C1FlexGrid, c1 As Integer, c2 As Integer)
     With grid
       .Select(.GetCellRange(.Rows.Fixed, c1, .Rows.Count - 1, c2), False)
     End With
@@ -2221,7 +2239,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="exclusionFunc">An optional predicate on objects of enumT which indicates if the value should be excluded from the result.  Values for which this returns true are excluded, and vice-versa.  Null results in no exclusions.</param>
   ''' <returns>Dictionary of key-value pairs.</returns>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Private Shared Function GetEnumDataMapImpl(Of T)(enumT As Type, Optional propName As String = "Name", Optional exclusionFunc As Func(Of T, Boolean) = Nothing) As Dictionary(Of T, String)
+  Private Function GetEnumDataMapImpl(Of T)(enumT As Type, Optional propName As String = "Name", Optional exclusionFunc As Func(Of T, Boolean) = Nothing) As Dictionary(Of T, String)
     ' Checked up front so that a non-enum type fails with ApplicationError rather than with the
     ' ArgumentException from Enum.GetValues.
     If Not enumT.IsEnum Then Throw New ApplicationError("Cannot use GetEnumDataMap on a type that is not an enumeration type.")
@@ -2252,7 +2270,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <returns>String of list values.</returns>
   ''' <remarks></remarks>
   ''' <exception cref="ApplicationError">Given T is not an enumeration type.</exception>
-  Private Shared Function GetEnumComboListImpl(Of T)(enumT As Type,
+  Private Function GetEnumComboListImpl(Of T)(enumT As Type,
                                                 Optional editable As Boolean = False,
                                                 Optional propName As String = "Name",
                                                 Optional exclusionFunc As Func(Of T, Boolean) = Nothing) As String
@@ -2284,7 +2302,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <typeparam name="T">The type to work with.</typeparam>
   ''' <param name="from">The collection of excluded objects or null if there should be no exclusions.</param>
   ''' <returns>A predicate function returning true for elements of in the from collection.</returns>
-  Private Shared Function MakeExclusionFunc(Of T)([from] As IReadOnlyCollection(Of T)) As Func(Of T, Boolean)
+  Private Function MakeExclusionFunc(Of T)([from] As IReadOnlyCollection(Of T)) As Func(Of T, Boolean)
     ' The collection is read on each call, not copied, and a Nothing collection excludes nothing.
     Return Function(it As T) [from] IsNot Nothing AndAlso [from].Contains(it)
   End Function
@@ -2296,7 +2314,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="grid">The grid whose row deletions to interrupt.</param>
   ''' <returns>The instance of GridRowDeleteInterrupter that handles future activity for this mixin.</returns>
   ''' <remarks></remarks>
-  Public Shared Function RegisterGridForRowDeleteInterrupt(Of ItemT)(grid As C1FlexGrid) As GridRowDeleteInterrupter(Of ItemT)
+  Public Function RegisterGridForRowDeleteInterrupt(Of ItemT)(grid As C1FlexGrid) As GridRowDeleteInterrupter(Of ItemT)
     Return New GridRowDeleteInterrupter(Of ItemT)(grid)
   End Function
 
@@ -2343,7 +2361,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="sender">The grid to manipulate.</param>
   ''' <param name="args">The arguments containing the position of the click.</param>
   ''' <remarks></remarks>
-  Public Shared Sub ManageRightClickSelection(sender As Object, args As MouseEventArgs)
+  Public Sub ManageRightClickSelection(sender As Object, args As MouseEventArgs)
     ' Only right clicks change the selection.
     If args.Button = MouseButtons.Right Then ManageRightClickSelection(DirectCast(sender, C1FlexGrid), args.X, args.Y)
   End Sub
@@ -2354,7 +2372,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="yPos">The y coordinate where the menu pops up.</param>
   ''' <param name="wholeRowsOnly">True to select whole rows.</param>
   ''' <remarks>Note that the selection must be contiguous.</remarks>
-  Public Shared Sub ManageRightClickSelection(grid As C1FlexGrid, xPos As Integer, yPos As Integer,
+  Public Sub ManageRightClickSelection(grid As C1FlexGrid, xPos As Integer, yPos As Integer,
                                               Optional wholeRowsOnly As Boolean = False, Optional wholeColsOnly As Boolean = False)
     Dim hti = grid.HitTest(xPos, yPos)
     ' A click outside the rows clears the cursor row and goes no further.
@@ -2379,7 +2397,7 @@ Partial Public NotInheritable Class UtilFuncs
   ''' <param name="wholeRowsOnly">True to select whole rows.</param>
   ''' <param name="wholeColsOnly">True to select whole columns.</param>
   ''' <remarks>Note that the selection must be contiguous.</remarks>
-  Public Shared Sub ManageRightClickSelection(grid As C1FlexGrid, r As Row,
+  Public Sub ManageRightClickSelection(grid As C1FlexGrid, r As Row,
                                                         c As Column, Optional wholeRowsOnly As Boolean = False,
                                                         Optional wholeColsOnly As Boolean = False, Optional suspendUpdating As Boolean = True)
     If suspendUpdating Then grid.BeginUpdate()
@@ -2437,5 +2455,5 @@ Partial Public NotInheritable Class UtilFuncs
     End Try
   End Sub
 #End Region
-End Class
+End Module
 End Namespace
