@@ -35,7 +35,7 @@ Public Class ucUndoRedoList
     ''' Set by the constructor to GetUndos or GetRedos; the owning button also reads it to decide
     ''' whether it is enabled.
     ''' </summary>
-    Friend _stackGet As UtilFuncs.NullaryFunction(Of IReadOnlyCollection(Of IUndoable))
+    Friend _stackGet As Common.Util.UtilFuncs.NullaryFunction(Of IReadOnlyCollection(Of IUndoable))
 
     Private ReadOnly _labelStr As String
 
@@ -286,13 +286,19 @@ Public Class ucUndoRedoList
 
         Using g = Me.CreateGraphics()
             For Each v In lbItems.Items
-                Dim sz = g.MeasureString(v.ToString(), Me.Font)
+                Dim sz = g.MeasureString(lbItems.GetItemText(v), Me.Font)
                 maxWidth = Math.Max(maxWidth, CInt(Math.Ceiling(sz.Width)))
             Next
         End Using
 
         Me.Width = maxWidth
         Me.Height = maxheight
+    End Sub
+
+    Private Sub lbItems_Format(sender As Object, e As ListControlConvertEventArgs) Handles lbItems.Format
+        ' Each operation is listed by its description.
+        Dim u = TryCast(e.ListItem, IUndoable)
+        If u IsNot Nothing Then e.Value = u.Description
     End Sub
 
     Private Sub ClearListSelections()

@@ -45,7 +45,7 @@ Public Class LogEntryGrid
     '--------------------------------------------------------------------------
 
     Public Function GetSelectedEntries() As IReadOnlyCollection(Of LogEntry)
-        Return GetSelectedBoundRowItems(Of LogEntry)(Me, True)
+        Return C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of LogEntry)(Me, True)
     End Function
 
     '--------------------------------------------------------------------------
@@ -165,7 +165,7 @@ Public Class LogEntryGrid
             If r >= Me.Rows.Count OrElse r < 0 Then
                 Return Nothing
             Else
-                Return GetBoundRowItem(Of LogEntry)(Me, r)
+                Return C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of LogEntry)(Me, r)
             End If
         End Get
     End Property

@@ -40,6 +40,23 @@ Public Class ucLogEntryPrototypeViewer
     End Sub
 #End Region
 
+#Region " Public Methods "
+    ''' <summary>
+    ''' Help for a dialog hosting this viewer (F1 or its help button): pops up the prototype's
+    ''' description, or its template text when it has none, where help was asked for.
+    ''' </summary>
+    Public Sub HelpRequestedHandler(ByVal sender As Object, ByVal e As HelpEventArgs)
+        Dim txt As String = String.Empty
+        If _proto IsNot Nothing Then
+            txt = If(String.IsNullOrEmpty(_proto.Description), _proto.TemplateText, _proto.Description)
+        End If
+        If String.IsNullOrEmpty(txt) Then txt = "No description is registered for this log entry."
+
+        Help.ShowPopup(Me, txt, e.MousePos)
+        e.Handled = True
+    End Sub
+#End Region
+
 #Region " Constructors "
     Public Sub New()
         ' This call is required by the Windows Form Designer.

@@ -151,7 +151,12 @@ Public Class ucLogEntryViewer
     Private Function GetLineCount(ofBox As TextBox) As Integer
         ' Reading Handle creates the window if it does not exist yet, so the count is always taken
         ' from a live control.
-        Return SendMessage(ofBox.Handle, EM_GETLINECOUNT, 0, 0)
+        Dim lineCount As Integer = SendMessage(ofBox.Handle, EM_GETLINECOUNT, 0, 0)
+        ' A box always holds at least one line, so 0 means the message went unanswered (as under
+        ' Mono); the count then comes from the box's own mapping of characters to lines, taken
+        ' from the first line's number since Mono numbers lines from 1.
+        If lineCount < 1 Then lineCount = ofBox.GetLineFromCharIndex(ofBox.TextLength) - ofBox.GetLineFromCharIndex(0) + 1
+        Return lineCount
     End Function
 
     Private Function GetPreferredHeight(ofBox As TextBox) As Integer

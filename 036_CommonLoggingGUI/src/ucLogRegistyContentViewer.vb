@@ -351,7 +351,8 @@ Public Class ucLogRegistyContentViewer(Of IIDT, TagT)
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Me.ucTaboo = New ucLogRegistryTabooViewer(Of IIDT, TagT)(False)
+        Me.ucTaboo = New ucLogRegistryTabooViewer(Of IIDT, TagT)(False) With {.Dock = System.Windows.Forms.DockStyle.Fill}
+        tpTaboo.Controls.Add(ucTaboo)
 
     End Sub
 
@@ -365,7 +366,7 @@ Public Class ucLogRegistyContentViewer(Of IIDT, TagT)
         myRegistry = registry
         ' Add any initialization after the InitializeComponent() call.
 
-        Me.ucTaboo = New ucLogRegistryTabooViewer(Of IIDT, TagT)(registry, False) With {.Dock = Windows.Forms.DockStyle.Fill}
+        Me.ucTaboo = New ucLogRegistryTabooViewer(Of IIDT, TagT)(registry, False) With {.Dock = System.Windows.Forms.DockStyle.Fill}
 
         tpTaboo.Controls.Add(ucTaboo)
     End Sub

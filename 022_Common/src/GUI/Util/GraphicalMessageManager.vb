@@ -63,6 +63,12 @@ Partial Public MustInherit Class GraphicalMessageManager
 		YES_NO_CANCEL
 		YES_NO_YESTOALL_NOTOALL
 		YES_NO_YESTOALL_NOTOALL_CANCEL
+		EXIT_NO_CANCEL
+		CANCEL_YES_NO
+		CANCEL_YES
+		ABORT_YES_NO
+		OK_NO
+		RETRY_CANCEL
 	End Enum
 
 	'--Methods--
@@ -460,9 +466,9 @@ Partial Public MustInherit Class GraphicalMessageManager
 		Handles btnOkRetryYes.Click
 			' One physical button serves as OK, Retry or Yes. The reported result depends on the
 			' style, not on the button's current text.
-			If _style = Style.OK OrElse _style = Style.OK_CANCEL Then
+			If _style = Style.OK OrElse _style = Style.OK_CANCEL OrElse _style = Style.OK_NO Then
 				_result = OperationResult.OK
-			ElseIf _style = Style.ABORT_RETRY_IGNORE Then
+			ElseIf _style = Style.ABORT_RETRY_IGNORE OrElse _style = Style.RETRY_CANCEL Then
 				_result = OperationResult.RETRY
 			Else
 				_result = OperationResult.YES
@@ -498,6 +504,8 @@ Partial Public MustInherit Class GraphicalMessageManager
 			' style.
 			If _style = Style.ABORT_RETRY_IGNORE Then
 				_result = OperationResult.IGNORE
+			ElseIf _style = Style.ABORT_YES_NO Then
+				_result = OperationResult.ABORT
 			Else
 				_result = OperationResult.CANCEL
 			End If
@@ -634,6 +642,31 @@ Partial Public MustInherit Class GraphicalMessageManager
 				btnAbortNo.Text = "No"
 				btnCancelIgnore.Text = "Cancel"
 				btnOkRetryYes.Text = "Yes"
+			Else
+				' The styles named by their buttons: the OK/Retry/Yes/Exit button reports OK, RETRY
+				' or YES, the No button NO, and the Cancel/Abort button CANCEL or ABORT.
+				btnYesToAll.Hide()
+				btnNoToAll.Hide()
+				Select Case _style
+					Case Style.EXIT_NO_CANCEL
+						btnOkRetryYes.Text = "Exit" : btnAbortNo.Text = "No" : btnCancelIgnore.Text = "Cancel"
+						CenterButtons(btnOkRetryYes, btnAbortNo, btnCancelIgnore)
+					Case Style.CANCEL_YES_NO
+						btnOkRetryYes.Text = "Yes" : btnAbortNo.Text = "No" : btnCancelIgnore.Text = "Cancel"
+						CenterButtons(btnCancelIgnore, btnOkRetryYes, btnAbortNo)
+					Case Style.CANCEL_YES
+						btnOkRetryYes.Text = "Yes" : btnAbortNo.Hide() : btnCancelIgnore.Text = "Cancel"
+						CenterButtons(btnCancelIgnore, btnOkRetryYes)
+					Case Style.ABORT_YES_NO
+						btnOkRetryYes.Text = "Yes" : btnAbortNo.Text = "No" : btnCancelIgnore.Text = "Abort"
+						CenterButtons(btnCancelIgnore, btnOkRetryYes, btnAbortNo)
+					Case Style.OK_NO
+						btnOkRetryYes.Text = "OK" : btnAbortNo.Text = "No" : btnCancelIgnore.Hide()
+						CenterButtons(btnOkRetryYes, btnAbortNo)
+					Case Style.RETRY_CANCEL
+						btnOkRetryYes.Text = "Retry" : btnAbortNo.Hide() : btnCancelIgnore.Text = "Cancel"
+						CenterButtons(btnOkRetryYes, btnCancelIgnore)
+				End Select
 			End If
 		End Sub
 	End Class
