@@ -418,7 +418,7 @@ Public Class CurveChooserControl
             Dim series As ChartDataSeries = .AddNewSeries
             With series
 
-                Dim critpts As IReadOnlyList(Of Pair(Of Double, Double)) = c.CriticalPoints
+                Dim critpts As System.Collections.Generic.IReadOnlyList(Of Pair(Of Double, Double)) = c.CriticalPoints
                 Dim hasCritpts As Boolean = critpts.Count > 0         ' We want to display the critpts on the graph separately too.
 
                 ' That this is code is a hack suggests a gap in the functionality of the 1D Curve base class.  If the curve 
@@ -543,7 +543,7 @@ Public Class CurveChooserControl
         Me.NeedsChartRebuild = True
 
         ' Only a Text binding present when the control loads gets the parse and format handlers.
-        AddHandler Windows.Forms.Application.Idle, AddressOf Me.application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf Me.application_Idle
 
         Me.ManageCurveControlSelection()
 
@@ -572,7 +572,7 @@ Public Class CurveChooserControl
             Me.myInputCont = Nothing
             ' CurveChanged with Nothing is raised only here. For a non-null proxy, SetProxy raises
             ' it with the curve type.
-            RaiseEvent CurveChanged(Me, New SingleValueEventArgs( Of Type)(Nothing))
+            RaiseEvent CurveChanged(Me, New SingleValueEventArgs( Of Type)(CType(Nothing, Type)))
         Else
             Me.myInputCont = Me._proxy.CreateInputControl(Me, forCurve)
             Me.myInputCont.Dock = DockStyle.Fill
@@ -723,7 +723,7 @@ Public Class CurveChooserControl
         ' Here's the tough one, now:
 
         series.LineStyle.Pattern = LinePatternEnum.None
-        Dim critpts As IReadOnlyList(Of Pair(Of Double, Double)) = myCurve.CriticalPoints
+        Dim critpts As System.Collections.Generic.IReadOnlyList(Of Pair(Of Double, Double)) = myCurve.CriticalPoints
         Dim hasCritpts As Boolean = critpts.Count > 0
         Dim xDat As ChartDataArray = series.X
         Dim yDat As ChartDataArray = series.Y
@@ -761,7 +761,7 @@ Public Class CurveChooserControl
         series.SymbolStyle.Shape = SymbolShapeEnum.None
         series.LineStyle.Pattern = LinePatternEnum.Solid
 
-        Dim critpts As IReadOnlyList(Of Pair(Of Double, Double)) = myCurve.CriticalPoints
+        Dim critpts As System.Collections.Generic.IReadOnlyList(Of Pair(Of Double, Double)) = myCurve.CriticalPoints
 
         series.Label = "Values"
 
@@ -819,7 +819,7 @@ Public Class CurveChooserControl
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         ' Application.Idle is a static event that keeps a reference to this control. It must be
         ' removed on disposal so the control can be collected.
-        RemoveHandler Windows.Forms.Application.Idle, AddressOf Me.application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf Me.application_Idle
     End Sub
 
     ''' <summary>
@@ -839,7 +839,7 @@ Public Class CurveChooserControl
         e.Value = Me.FormatX(CDbl(e.Value))
     End Sub
 
-    Protected Shared ReadOnly MMPropChangeCanceled As LogMessageManager = New LogMessageManager( GraphicalMessageManager.Style.INFO, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
+    Protected Shared ReadOnly MMPropChangeCanceled As LogMessageManager = New LogMessageManager( GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
     Private Sub minBinding_Parse(sender As Object, e As ConvertEventArgs)
         Try
             Me.ParseX(e.Value.ToString)
@@ -867,7 +867,7 @@ Public Class CurveChooserControl
     End Sub
 
     Private Sub chrtVisCurve_MouseClick(sender As Object, e As MouseEventArgs)
-        If e.Button <> Windows.Forms.MouseButtons.Left Then
+        If e.Button <> System.Windows.Forms.MouseButtons.Left Then
             Return
         End If
 

@@ -55,7 +55,7 @@ Public Class CurveInputControl
 #End Region
 
 #Region " Constructors "
-  Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
+  Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
 
   Protected Sub New()
     MyBase.New()

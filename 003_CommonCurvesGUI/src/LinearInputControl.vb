@@ -10,7 +10,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
 #Region "GUI and Designer"
 #Region "Dependencies"
     Protected Shared ReadOnly MMInputCheckFailed As LogMessageManager = New LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Warning, New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, _
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, _
         "Invalid Input")
 
 #End Region
@@ -127,7 +127,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
         Dim dTmp As Double = 0
         If MMPropChangeCanceled.WillShow AndAlso Not Double.TryParse(txt, dTmp) Then
             MMPropChangeCanceled.Show( _
-            New Common.Logging.Log(Common.Logging.LogCategories.Assert, "The supplied input is not in the correct format."))
+            New Common.Logging.Log(Common.Logging.LogCategories.Error, "The supplied input is not in the correct format."))
             ' The current slope is handed back, so the binding writes the unchanged value instead
             ' of the bad text.
             e.Value = myLinearCurve.Slope.ToString()
@@ -138,7 +138,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
         Dim txt As String = e.Value.ToString()
         Dim dTmp As Double = 0
         If MMPropChangeCanceled.WillShow AndAlso Not Double.TryParse(txt, dTmp) Then
-            MMPropChangeCanceled.Show(New Common.Logging.Log(Common.Logging.LogCategories.Assert, "The supplied input is not in the correct format."))
+            MMPropChangeCanceled.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, "The supplied input is not in the correct format."))
             e.Value = myLinearCurve.PointY.ToString()
         End If
     End Sub
@@ -148,7 +148,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
             e.Value = myChooser.ParseX(txt)
         Catch ex As Exception
             If MMInputCheckFailed.WillShow Then
-                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Assert, "The supplied input is not in the correct format."))
+                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, "The supplied input is not in the correct format."))
             End If
             ' On a parse failure the binding receives the current X, so the curve keeps its
             ' anchor.
@@ -221,7 +221,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
         Catch ex As Exception
             e.Cancel = True
             If MMInputCheckFailed.WillShow Then _
-                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Assert, _
+                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, _
                                             "The supplied input is not in the correct format."))
         End Try
     End Sub
@@ -231,7 +231,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
         If Not Double.TryParse(txt.Text, dTmp) Then
             e.Cancel = True
             If MMInputCheckFailed.WillShow Then _
-                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Assert, _
+                MMInputCheckFailed.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, _
                                             "The supplied input is not in the correct format."))
         End If
     End Sub

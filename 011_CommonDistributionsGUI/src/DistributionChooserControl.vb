@@ -295,7 +295,7 @@ Public Partial Class DistributionChooserControl
       Common.GUI.Util.UtilFuncs.DisposeAllChildren( Me.panDistInput )
       If _proxy Is Nothing Then
          _currInputCont = Nothing
-         RaiseEvent DistributionChanged( Me, New SingleValueEventArgs(Of Type)(Nothing) )
+         RaiseEvent DistributionChanged( Me, New SingleValueEventArgs(Of Type)(CType(Nothing, Type)) )
       Else
          _currInputCont = _proxy.CreateInputControl( initDist )
          Me.AddInputListeners(_currInputCont)
@@ -320,7 +320,7 @@ Public Partial Class DistributionChooserControl
       RemoveHandler Me.comboChooseDist.SelectedValueChanged, AddressOf Me.comboChooseDist_SelectedValueChanged
       Try
          Me.comboChooseDist.Items.Clear()
-         For Each d In distNames : Me.comboChooseDist.Items.Add( _
+         For Each d As String In distNames : Me.comboChooseDist.Items.Add( _
                                          DistributionChooserControl.Registry.GetProxyFor( d ) ) : Next
       Finally
          AddHandler Me.comboChooseDist.SelectedValueChanged, AddressOf Me.comboChooseDist_SelectedValueChanged

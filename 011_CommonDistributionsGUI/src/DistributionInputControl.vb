@@ -34,7 +34,7 @@ Public Class DistributionInputControl
   ''' One message manager is shared by every instance of every subclass, so a setting changed on
   ''' it (such as whether it will show) applies to all distribution input controls.
   ''' </summary>
-  Protected Shared ReadOnly MMPropChangeCanceled As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.ToolBox, New Size(500, 125),,,,,,, "Property Change Canceled")
+  Protected Shared ReadOnly MMPropChangeCanceled As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),,,,,,, "Property Change Canceled")
 
   ''' <summary>Constructs a default instance of this control for function selection.  See <see cref="ExponentialInputControl()"/> for more information.</summary>
   Protected Sub New()

@@ -191,7 +191,7 @@ Public Class AndDiagramNode
     ''' user still sees the note.
     ''' </summary>
     Protected Shared Function MakeAndOnAndUnnecessaryWarning() As Pair(Of DragDropEffects, Log)
-        Return UtilFuncs.MakeAllowAllPair(New Log(LogCategories.Usability,
+        Return UtilFuncs.MakeAllowAllPair(New Log(LogCategories.Error,
                                                   "Dropping an ""And"" node onto another ""And"" node is unnecessary.  " &
                                                   "Anything going onto the lower ""And"" node could equally go onto the " &
                                                   "upper one."))

@@ -137,7 +137,7 @@ Public Class OrDiagramNode
     Protected Shared Function MakeOrOnOrUnnecessaryWarning() As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         ' OR-on-OR is still allowed with every drop effect; the log only adds an Unnecessary note,
         ' so the drop goes ahead.
-        Return MakeAllowAllPair(New Common.Logging.Log(Common.Logging.LogCategories.Unnecessary, "Dropping an ""Or"" node onto another ""Or"" node is unnecessary.  Anything going onto the lower ""Or"" node could equally go onto the upper one."))
+        Return MakeAllowAllPair(New Common.Logging.Log(Common.Logging.LogCategories.Information, "Dropping an ""Or"" node onto another ""Or"" node is unnecessary.  Anything going onto the lower ""Or"" node could equally go onto the upper one."))
     End Function
 
 #End Region

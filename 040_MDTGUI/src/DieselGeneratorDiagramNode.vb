@@ -44,7 +44,7 @@ Public Class DieselGeneratorDiagramNode
     ''' <summary>
     ''' Yes/No manager whose LastResponse decides where a dropped thermal load is installed.
     ''' </summary>
-    Protected Shared ReadOnly MMInstallOnCDOOrMG As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Size(450, 100), Nothing, "The following messages were reported while dropping on a diesel generator:", "", -1, True, False, "Diagram Modification")
+    Protected Shared ReadOnly MMInstallOnCDOOrMG As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(450, 100), Nothing, "The following messages were reported while dropping on a diesel generator:", "", -1, True, False, "Diagram Modification")
 
 #End Region
 
@@ -389,7 +389,7 @@ Public Class DieselGeneratorDiagramNode
         If EntityIsInComplexOption Then
             ' A tank dropped here is always added to the microgrid, even when this generator sits
             ' in a complex option. The message only tells the user.
-            MMDroppedOnMG.Show(New Log(LogCategories.RESULTS, "The resulting diesel tank will be installed in the microgrid and not the complex design option."))
+            MMDroppedOnMG.Show(New Log(LogCategories.Information, "The resulting diesel tank will be installed in the microgrid and not the complex design option."))
         End If
         Dim mg As Microgrid = onto.Microgrid
         Dim newDT As DieselTank = droppable.MakeItem(mg)
@@ -416,7 +416,7 @@ Public Class DieselGeneratorDiagramNode
         Dim addToCdo As Boolean = False
         If Not cdo Is Nothing Then
             'prompt user to see which option
-            If MMInstallOnCDOOrMG.WillShow Then MMInstallOnCDOOrMG.Show(New Log(LogCategories.RESULTS, "Would you like the resulting thermal load to be part of the complex option (if no, it will be installed directly onto the microgrid)?"))
+            If MMInstallOnCDOOrMG.WillShow Then MMInstallOnCDOOrMG.Show(New Log(LogCategories.Information, "Would you like the resulting thermal load to be part of the complex option (if no, it will be installed directly onto the microgrid)?"))
             ' When the prompt is not shown, the answer given to the last prompt decides. Without a
             ' complex option, addToCdo stays False and the load goes on the microgrid.
             addToCdo = (MMInstallOnCDOOrMG.LastResponse = GraphicalMessageManager.OperationResult.Yes)

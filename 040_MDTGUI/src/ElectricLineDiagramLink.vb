@@ -640,7 +640,7 @@ Public Class ElectricLineDiagramLink
         ValidateLog(errLog)
         If Not SeparatesInverterFromAsset() Then Return GetAllowedDropLog(allowedEffect, errLog)
         ' The message uses the a/an form of dropType, in upper case when dtIsAcronym is set.
-        errLog.AddEntry(LogCategories.LocationIssue, "Cannot drop " & MakeAorAnPhrase(dropType, dtIsAcronym) & " on a line that connects an inverter to an asset.  Note that inverters between busses and nodes are not currently supported.", Nothing)
+        errLog.AddEntry(LogCategories.Error, "Cannot drop " & MakeAorAnPhrase(dropType, dtIsAcronym) & " on a line that connects an inverter to an asset.  Note that inverters between busses and nodes are not currently supported.", Nothing)
         Return MakeNonePair(errLog)
     End Function
 

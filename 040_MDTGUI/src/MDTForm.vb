@@ -29,7 +29,7 @@ Public Class MDTForm
   ''' Shows the log given in the args when the application needs to show pasting errors.
   ''' </summary>
   Protected Shared ReadOnly MMPasteErrors As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, _
-      Common.GUI.Util.GraphicalMessageManager.Style.Appended, New Size(500, 400), Nothing, _
+      Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
       "The following messages were reported while pasting into the form:", "", -1, False, False, _
       "Paste Messages")
 
@@ -37,7 +37,7 @@ Public Class MDTForm
   ''' Shows the log given in the args when the application fails to undo/redo some operations requested by the user.
   ''' </summary>
   Protected Shared ReadOnly MMFailedUndos As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, _
-      Common.GUI.Util.GraphicalMessageManager.Style.Appended, New Size(500, 400), Nothing, _
+      Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
       "Failed to revert (undo or redo) the following operations when canceling:", _
       "The changes indicated will remain in the modified object.", 250, True, False, _
       "Revert All Changes Failed")

@@ -73,7 +73,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	End Function
 
 	Protected Shared ReadOnly MMEditFailed As LogMessageManager = _
-	  New LogMessageManager(GraphicalMessageManager.Style.FirmMessage, _
+	  New LogMessageManager(GraphicalMessageManager.Style.OK, _
 	   New Size(500, 125), Nothing, , , , True, False, "Cannot Edit Link")
 
 	Public Property IsReadOnly() As Boolean

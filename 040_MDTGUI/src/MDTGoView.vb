@@ -300,9 +300,9 @@ Public Class MDTGoView
     ''' </summary>
     Protected Shared ReadOnly PROTO_PROVIDER As New LogEntryPrototypeProvider()
 
-    Protected Shared ReadOnly MMComplexInComplex As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error_, New Size(450, 100), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
-    Protected Shared ReadOnly MMNullsInComplex As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Optional_, New Size(500, 150), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
-    Protected Shared ReadOnly MMMixedComplexOption As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error_, New Size(450, 100), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
+    Protected Shared ReadOnly MMComplexInComplex As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(450, 100), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
+    Protected Shared ReadOnly MMNullsInComplex As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 150), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
+    Protected Shared ReadOnly MMMixedComplexOption As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(450, 100), Nothing, "The following messages were reported while attempting to create a complex option:", "", -1, True, False, "Complex Options")
     Public Shared DEFAULT_DRAG_HIGHLIGHT_COLOR As Color = Color.LightBlue
 
     Private _dragLit As GoObject

@@ -22,18 +22,18 @@ Partial Public Class MDTUserControl
     ''' Shared managers serve every instance of this control and its subclasses.
     ''' </summary>
     Protected Shared ReadOnly PROTO_PROVIDER As New LogEntryPrototypeProvider
-    Protected Shared ReadOnly MMPasteErrors As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Info,
+    Protected Shared ReadOnly MMPasteErrors As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                                          New Size(500, 400), Nothing, "The following messages were reported while pasting into the form:",
                                                                                          "", -1, showOnce:=False, frozen:=False, summaryTitle:="Paste Messages")
     Protected Shared ReadOnly MMPropChangeCanceled As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Info, New System.Drawing.Size(500, 125), Nothing,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125), Nothing,
         "", "", -1, True, False, "Property Change Canceled")
 
     ''' <summary>
     ''' Question style, used by DisplayChangeVerification to ask before a change proceeds.
     ''' </summary>
     Protected Shared ReadOnly MMPropChangeCheck As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Question, New System.Drawing.Size(500, 125), Nothing,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New System.Drawing.Size(500, 125), Nothing,
         "", "Would you like to continue with the change?", -1, True, False, "Property Change Verification Needed")
 
     ''' <summary>

@@ -175,7 +175,7 @@ Public Class MissionDiagramNode
     End Sub
 
     Protected Shared Function MakeAndOnAndUnnecessaryWarning() As Pair(Of DragDropEffects, Log)
-        Return UtilFuncs.MakeAllowAllPair(New Log(LogCategories.Usability,
+        Return UtilFuncs.MakeAllowAllPair(New Log(LogCategories.Error,
                                                   "Dropping an ""And"" node onto another ""And"" node is unnecessary.  " &
                                                   "Anything going onto the lower ""And"" node could equally go onto the " &
                                                   "upper one."))

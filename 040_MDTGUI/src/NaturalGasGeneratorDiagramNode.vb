@@ -201,7 +201,7 @@ Public Class NaturalGasGeneratorDiagramNode
     ''' generator. DuringOperation style reports messages while dropping.
     ''' </summary>
     Protected Shadows Shared ReadOnly MMDroppedOnMG As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.DuringOperation, New Size(450, 100), Nothing,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(450, 100), Nothing,
                               "The following messages were reported while dropping on a natural gas generator:",
                               "", -1, True, False, "Diagram Modification")
 
@@ -209,7 +209,7 @@ Public Class NaturalGasGeneratorDiagramNode
     ''' Question style asks the user, and its LastResponse is read at the thermal load drop.
     ''' </summary>
     Protected Shadows Shared ReadOnly MMInstallOnCDOOrMG As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Question, New Size(450, 100),
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(450, 100),
                               Nothing, "The following messages were reported while dropping on a natural gas generator:",
                               "", -1, True, False, "Diagram Modification")
 
@@ -582,7 +582,7 @@ Public Class NaturalGasGeneratorDiagramNode
         If cdo IsNot Nothing Then
             If MMInstallOnCDOOrMG.WillShow Then
                 MMInstallOnCDOOrMG.Show(
-                    New Log(LogCategories.Query,
+                    New Log(LogCategories.Information,
                             "Would you like the resulting thermal load " &
                             "to be part of the complex option " &
                             "(if no, it will be installed directly onto the microgrid)?"))

@@ -24,7 +24,7 @@ Public Class PropaneGeneratorDiagramNode
     ''' </summary>
     Protected Shared ReadOnly MMDroppedOnMG As New LogMessageManager(
         PROTO_PROVIDER,
-        GraphicalMessageManager.Style.MODAL,
+        GraphicalMessageManager.Style.OK,
         New Size(450, 100),
         Nothing,
         "The following messages were reported while dropping on a propane generator:",
@@ -40,7 +40,7 @@ Public Class PropaneGeneratorDiagramNode
     ''' </summary>
     Protected Shared ReadOnly MMInstallOnCDOOrMG As New LogMessageManager(
         PROTO_PROVIDER,
-        GraphicalMessageManager.Style.MODELESS_REUSE,
+        GraphicalMessageManager.Style.OK,
         New Size(450, 100),
         Nothing,
         "The following messages were reported while dropping on a propane generator:",
@@ -433,7 +433,7 @@ Public Class PropaneGeneratorDiagramNode
             As (IMicrogridEntity, IUndoPack)
         ' A propane tank is always added to the microgrid, even when the generator sits in a
         ' complex design option. The message only informs the user.
-        If EntityIsInComplexOption Then MMDroppedOnMG.Show(New Log(LogCategories.INFO, "The resulting propane tank will be installed in the microgrid and not the complex design option."))
+        If EntityIsInComplexOption Then MMDroppedOnMG.Show(New Log(LogCategories.Information, "The resulting propane tank will be installed in the microgrid and not the complex design option."))
         Dim mg = onto.Microgrid
         Dim newTank = droppable.MakeItem(mg)
         newTank.Location = UtilFuncs.ComputeDropLocation(newTank, myPGen, onto.gvDiagram)
@@ -460,7 +460,7 @@ Public Class PropaneGeneratorDiagramNode
             ' The reusable modeless manager may not show the question again. In that case
             ' LastResponse still holds the earlier answer and is reused.
             If MMInstallOnCDOOrMG.WillShow Then _
-                MMInstallOnCDOOrMG.Show(New Log(LogCategories.INFO, "Would you like the resulting thermal load to be part of the complex option (if no, it will be installed directly onto the microgrid)?"))
+                MMInstallOnCDOOrMG.Show(New Log(LogCategories.Information, "Would you like the resulting thermal load to be part of the complex option (if no, it will be installed directly onto the microgrid)?"))
             ' Only an explicit YES places the load in the complex option; any other response
             ' installs it on the microgrid.
             newTLInComplex = (MMInstallOnCDOOrMG.LastResponse = GraphicalMessageManager.OperationResult.YES)

@@ -1887,7 +1887,7 @@ Public NotInheritable Class UtilFuncs
             Dim text As Object = clip.GetData(DataFormats.Text)
             ' Neither an archive nor text is on the clipboard, so there is nothing to paste.
             If archiveData Is Nothing AndAlso text Is Nothing Then
-                errLog.AddEntry(LogCategories.Errors, "The clipboard is empty.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "The clipboard is empty.", Nothing)
                 Return MakePair(0, errLog)
             End If
 
@@ -1897,7 +1897,7 @@ Public NotInheritable Class UtilFuncs
                 ' returns 0 and adds no log entry.
                 If intoGrid Is Nothing Then Return MakePair(0, errLog)
 
-                errLog.AddEntry(LogCategories.Results, "The clipboard does not contain an Archive.  Attempting to paste items from text.", Nothing)
+                errLog.AddEntry(LogCategories.Information, "The clipboard does not contain an Archive.  Attempting to paste items from text.", Nothing)
                 Dim strText As String = text.ToString()
                 Dim rows() As String = strText.Split(New String() {Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
 
@@ -1926,7 +1926,7 @@ Public NotInheritable Class UtilFuncs
             If ver Is Nothing Then ver = My.Application.Info.Version
             Dim itms = arc.NodesOfType(GetType(T), strictType)
             If itms.Count = 0 Then
-                errLog.AddEntry(LogCategories.Errors, "The clipboard contains an Archive with no items of the requested type (" & GetType(T).Name & ")", Nothing)
+                errLog.AddEntry(LogCategories.Error, "The clipboard contains an Archive with no items of the requested type (" & GetType(T).Name & ")", Nothing)
                 Return MakePair(0, errLog)
             End If
 
@@ -1942,7 +1942,7 @@ Public NotInheritable Class UtilFuncs
                 ' result, not an error.
                 Dim candID As String = GenerateTempName(Of T)(testID, tryCnt, into, True, False)
                 If candID <> itm.StringID Then
-                    errLog.AddEntry(LogCategories.Results, "Due to a naming conflict, the name of the item being pasted was changed from """ & itm.StringID & """ to """ & candID & """.", Nothing)
+                    errLog.AddEntry(LogCategories.Information, "Due to a naming conflict, the name of the item being pasted was changed from """ & itm.StringID & """ to """ & candID & """.", Nothing)
                 End If
                 itm.StringID = candID
                 itm.ResolveAllReferences()
@@ -1956,7 +1956,7 @@ Public NotInheritable Class UtilFuncs
             Next
         Catch ex As Exception
             ' Errors are logged, not thrown. Items already added stay in the collection.
-            errLog.AddEntry(LogCategories.Errors, "An exception of type " & ex.GetType.Name & " was caught while pasting an item.  It reads: " & ExtractFullMessage(ex, True, False) & ".", Nothing)
+            errLog.AddEntry(LogCategories.Error, "An exception of type " & ex.GetType.Name & " was caught while pasting an item.  It reads: " & ExtractFullMessage(ex, True, False) & ".", Nothing)
         End Try
 
         Return MakePair(into.Count - itToCauseCnt, errLog)
@@ -1992,20 +1992,20 @@ Public NotInheritable Class UtilFuncs
             Dim archiveData As Object = clip.GetData(archiveFormatName)
             Dim text As Object = clip.GetData(DataFormats.Text)
             If archiveData Is Nothing AndAlso text Is Nothing Then
-                errLog.AddEntry(LogCategories.Errors, "The clipboard is empty.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "The clipboard is empty.", Nothing)
                 Return MakePair(0, errLog)
             End If
 
             Dim arc As Archive = TryCast(archiveData, Archive)
             If arc Is Nothing Then
-                errLog.AddEntry(LogCategories.Errors, "The clipboard does not contain an Archive.  No items can be pasted.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "The clipboard does not contain an Archive.  No items can be pasted.", Nothing)
                 Return MakePair(itToCauseCnt, errLog)
             End If
 
             If ver Is Nothing Then ver = My.Application.Info.Version
             Dim itms = arc.AllNodes
             If itms.Count = 0 Then
-                errLog.AddEntry(LogCategories.Errors, "The clipboard contains an Archive with no items in it.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "The clipboard contains an Archive with no items in it.", Nothing)
                 Return MakePair(0, errLog)
             End If
 
@@ -2027,7 +2027,7 @@ Public NotInheritable Class UtilFuncs
             ' between pasted items can find each other.
             into.ResolveAllReferences()
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Errors, "An exception of type " & ex.GetType.Name & " was caught while pasting an item.  It reads: " & ExtractFullMessage(ex, True, False) & ".", Nothing)
+            errLog.AddEntry(LogCategories.Error, "An exception of type " & ex.GetType.Name & " was caught while pasting an item.  It reads: " & ExtractFullMessage(ex, True, False) & ".", Nothing)
         End Try
 
         Return MakePair(0, errLog)
@@ -2064,9 +2064,9 @@ Public NotInheritable Class UtilFuncs
             ' now. Otherwise it came from an earlier response, and the log is kept.
             If willShow Then
                 reason.Log.Clear()
-                reason.CancelWithReason("User canceled.", LogCategories.Errors)
+                reason.CancelWithReason("User canceled.", LogCategories.Error)
             Else
-                reason.CancelWithReason("Canceled based on prior user response.", LogCategories.Errors)
+                reason.CancelWithReason("Canceled based on prior user response.", LogCategories.Error)
             End If
         End If
 
@@ -2096,7 +2096,7 @@ Public NotInheritable Class UtilFuncs
             lbl &= vbCrLf & vbTab & ent.GetTypeAndIDString
         Next
         lbl &= vbCrLf & vbCrLf & "Would you like to remove them from your model as well?"
-        msgMgr.Show(New Log(LogCategories.Results, lbl))
+        msgMgr.Show(New Log(LogCategories.Information, lbl))
         ' Any answer other than Yes keeps the assets.
         If msgMgr.LastResponse <> GraphicalMessageManager.OperationResult.Yes Then Return
 

@@ -145,7 +145,7 @@ Public Class WaterPumpDiagramNode
         ' The editor needs the water network, so a pump not yet built into one gets a validation
         ' message instead of a form.
         If Me.myWP.WaterNetwork Is Nothing Then
-            Dim lg As New Logging.Log(Logging.LogCategories.VALIDATION, "Cannot edit a water pump until it has been built into a water network.")
+            Dim lg As New Logging.Log(Logging.LogCategories.Error, "Cannot edit a water pump until it has been built into a water network.")
             MMEditFailed.Show(lg)
             Return Nothing
         End If
@@ -644,7 +644,7 @@ Public Class WaterPumpDiagramNode
         ' Two neighbours already counted means a new, different one would be a third, so the check
         ' uses >= 2 rather than > 2.
         If counter >= 2 Then
-            Return New Logging.Log(Logging.LogCategories.VALIDATION, "Water pumps can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it.")
+            Return New Logging.Log(Logging.LogCategories.Error, "Water pumps can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it.")
         End If
 
         Return EMPTY_LOG

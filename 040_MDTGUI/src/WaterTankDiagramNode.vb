@@ -98,7 +98,7 @@ Public Class WaterTankDiagramNode
         ' A tank that has no network cannot be edited. The user gets a message and no form is
         ' returned.
         If Me.myWT.WaterNetwork Is Nothing Then
-            Dim msg As New Log(LogCategories.GUI, "Cannot edit a water tank until it has been built into a water network.")
+            Dim msg As New Log(LogCategories.Information, "Cannot edit a water tank until it has been built into a water network.")
             MDTGoNode.MMEditFailed.Show(msg)
             Return Nothing
         Else

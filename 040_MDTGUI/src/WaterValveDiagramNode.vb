@@ -318,7 +318,7 @@ Public Class WaterValveDiagramNode
         Next
         ' Two or more neighbours means the new connection would be a third, so it is rejected.
         ' With zero or one neighbour, the empty log allows it.
-        Return If(numConnNodes >= 2, New Logging.Log(Logging.LogCategories.Rejecting, "Water valves can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it."), MDTGoNode.EMPTY_LOG)
+        Return If(numConnNodes >= 2, New Logging.Log(Logging.LogCategories.Error, "Water valves can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it."), MDTGoNode.EMPTY_LOG)
     End Function
 
 #End Region 'Drop Rule Defs

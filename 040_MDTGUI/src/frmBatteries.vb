@@ -31,9 +31,9 @@ Public Class frmBatteries
 
 #Region "Constants"
 
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.Labeled, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.Labeled, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.Document, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
 
     ''' <summary>
     ''' Placeholder data source shared by every instance of the form, so it must stay empty.

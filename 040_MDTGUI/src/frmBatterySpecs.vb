@@ -20,8 +20,8 @@ Public Class frmBatterySpecs
 
 #Region "Private Variables"
 
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     '''' <summary>
     '''' An empty starting source for the spec grid.

@@ -20,13 +20,13 @@ Partial Public Class frmBusses
     ''' Shown when a bus removal is cancelled, listing the cancellation reasons.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                       GraphicalMessageManager.Style.Error,
+                                                                       GraphicalMessageManager.Style.OK,
                                                                        New Size(500, 125),
                                                                        Nothing, "", "", -1, True, False,
                                                                        "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                 GraphicalMessageManager.Style.Error,
+                                                                 GraphicalMessageManager.Style.OK,
                                                                  New Size(500, 125),
                                                                  Nothing, "", "", -1, True, False,
                                                                  "Addition Failed")
@@ -36,7 +36,7 @@ Partial Public Class frmBusses
     ''' by a bus removal.
     ''' </summary>
     Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER,
-                                                                            GraphicalMessageManager.Style.Warning,
+                                                                            GraphicalMessageManager.Style.OK,
                                                                             New Size(500, 350),
                                                                             Nothing, "", "", -1, True, False,
                                                                             "Dangling Assets")

@@ -30,7 +30,7 @@ Public Class frmChooseUnresolvedSpecs
     ''' <summary>
     ''' message manager for failure to add <see cref="DieselGeneratorSpec"/> to library. 
     ''' </summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Dialog, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 #End Region 'Log_Entry_Prototypes
 

@@ -49,8 +49,8 @@ Public Class frmDERTechnologies
 #Region "Shared Constructor"
 
 	Shared Sub New()
-		MMRemoveFailed = New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-		MMAddFailed = New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+		MMRemoveFailed = New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+		MMAddFailed = New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 		EMPTY_DER_SRC = New UIDObservableKeyedBindingList(Of DER)
 

@@ -49,12 +49,12 @@ Partial Public Class frmDeploymentSettings
 
             ' MTTR is held in hours, so 8760 is 365 days × 24.
             If (dd < 0) Then
-                Dim entr As LogEntry = New LogEntry(LogCategories.Errors, "Deployment duration cannot be less than zero.")
+                Dim entr As LogEntry = New LogEntry(LogCategories.Error, "Deployment duration cannot be less than zero.")
 
                 UpdateUserData(errLog, entr, entry, _
                                (New Pair(Of String, BasicNavigation)("txtDepDur", tnav)))
             ElseIf (dd > 8760) Then 'greater than 1yr
-                Dim entr As LogEntry = New LogEntry(LogCategories.Errors, "Deployment duration cannot be greater than 365 days.")
+                Dim entr As LogEntry = New LogEntry(LogCategories.Error, "Deployment duration cannot be greater than 365 days.")
 
                 UpdateUserData(errLog, entr, entry, _
                                (New Pair(Of String, BasicNavigation)("txtDepDur", tnav)))
@@ -107,11 +107,11 @@ Partial Public Class frmDeploymentSettings
         ' The text must be a whole number of days from 0 to 365. Empty text fails the parse and is
         ' reported as not an integer.
         If (Not Integer.TryParse(txtDepDur.Text, dur)) Then
-            errLog.AddEntry(LogCategories.Errors, "Deployment duration must be an integer.")
+            errLog.AddEntry(LogCategories.Error, "Deployment duration must be an integer.")
         ElseIf (dur < 0) Then
-            errLog.AddEntry(LogCategories.Errors, "Deployment duration cannot be less than zero.")
+            errLog.AddEntry(LogCategories.Error, "Deployment duration cannot be less than zero.")
         ElseIf (dur > 365) Then
-            errLog.AddEntry(LogCategories.Errors, "Deployment duration cannot be greater than 365 days.")
+            errLog.AddEntry(LogCategories.Error, "Deployment duration cannot be greater than 365 days.")
         End If
 
         Return errLog

@@ -5,10 +5,10 @@ Imports Common.Collections
 Public Class frmDieselGenSpecs
     Inherits MDT.GUI.MDTForm
 
-    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YesNo, New Size(500, 125), Nothing, "", "", -1, True, False, "Capacity Changed")
-    Protected Shared ReadOnly MMResetAllPerfProps As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YesNo, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Property Reset")
+    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, "", "", -1, True, False, "Capacity Changed")
+    Protected Shared ReadOnly MMResetAllPerfProps As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Property Reset")
 
     Private Shared ReadOnly EMPTY_DGSPEC_SRC As Databinding.UIDObservableKeyedBindingList(Of DieselGeneratorSpec)
     Private Shared ReadOnly DGSPEC_PROP_DESC As Common.Collections.IDictionary(Of String, String)
@@ -273,7 +273,7 @@ Public Class frmDieselGenSpecs
         If Not myUndoStack.InTransaction Then
             Dim spec = CType(sender, DieselGeneratorSpec)
             If MMChangePerfPropsOnCapChng.WillShow() Then
-                Dim quest As New Logging.Log(Logging.LogCategories.Text,
+                Dim quest As New Logging.Log(Logging.LogCategories.Information,
                                      $"Would you like to update to the default performance values for {sender.GetTypeAndIDString} as part of this capacity change?")
                 MMChangePerfPropsOnCapChng.Show(quest)
             End If

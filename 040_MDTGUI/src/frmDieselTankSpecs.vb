@@ -23,12 +23,12 @@ Public Partial Class frmDieselTankSpecs
 #Region "Protected Shared Fields"
 
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(
-                                                  PROTO_PROVIDER, GraphicalMessageManager.Style.Error,
+                                                  PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                   New Size(500, 125), Nothing, "", "", -1, True, False,
                                                   "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(
-                                                  PROTO_PROVIDER, GraphicalMessageManager.Style.Error,
+                                                  PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                   New Size(500, 125), Nothing, "", "", -1, True, False,
                                                   "Addition Failed")
 

@@ -31,14 +31,14 @@ Partial Public Class frmDieselTanks
     ''' <summary>
     ''' The result marker used when deleting a selected <see cref="DieselTank"/>.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                       New System.Drawing.Size(500, 125), Nothing, "", "", -1,
                                                                       True, False, "Deletion Failed")
 
     ''' <summary>
     ''' The result marker used when adding a selected <see cref="DieselTank"/>.
     ''' </summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                    New System.Drawing.Size(500, 125), Nothing, "", "", -1,
                                                                    True, False, "Addition Failed")
 

@@ -112,7 +112,7 @@ Public Class frmEditLoadSection : Inherits MDTForm
 #Region "Handlers"
 #Region "Added LoadDataSet"
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                          GraphicalMessageManager.Style.Log,
+                                                          GraphicalMessageManager.Style.OK,
                                                           New Size(500, 125),
                                              Nothing, "", "", -1, True, False,
                                              "Addition Failed")
@@ -143,7 +143,7 @@ Public Class frmEditLoadSection : Inherits MDTForm
     End Sub
 
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                          GraphicalMessageManager.Style.Log,
+                                                          GraphicalMessageManager.Style.OK,
                                                           New Size(500, 125),
                                              Nothing, "", "", -1, True, False,
                                              "Deletion Failed")

@@ -24,7 +24,7 @@ Public Class frmEditThermalLoad
     ''' </summary>
     ''' <remarks></remarks>
     Protected Shared ReadOnly MMStoredConfigReadFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.PopUp,
+        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                               New Size(500, 125), Nothing, "", "", -1, True, False,
                               "Stored Configuration Read Failed")
     ''' <summary>

@@ -13,13 +13,13 @@ Public Class frmEditWaterJunction
 
 #Region " Static Declarations "
 
-  Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125),
+  Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                         Nothing, "", "", -1, True, False, "Deletion Failed")
-  Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125),
+  Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                      Nothing, "", "", -1, True, False, "Addition Failed")
-  Protected Shared ReadOnly MMDanglingAssets As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 350),
+  Protected Shared ReadOnly MMDanglingAssets As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 350),
                                                                           Nothing, "", "", -1, True, False, "Dangling Assets")
-  Protected Shared ReadOnly MMStoredConfigReadFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125),
+  Protected Shared ReadOnly MMStoredConfigReadFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                     Nothing, "", "", -1, True, False, "Stored Configuration Read Failed")
 
   ''' <summary>

@@ -25,7 +25,7 @@ Public Class frmEditWaterReservoir
 
   Private Shared ReadOnly WR_PROP_DESC As IDictionary(Of String, String)
 
-  Protected Shared ReadOnly MMStoredConfigReadFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Stored Configuration Read Failed")
+  Protected Shared ReadOnly MMStoredConfigReadFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Stored Configuration Read Failed")
 
   ''' <summary>The single water reservoir edited by this form.</summary>
   Private WithEvents myReservoir As WaterReservoir

@@ -35,10 +35,10 @@ Partial Public Class frmFailureModes
     Return New MyDataTester(unrel)
   End Function
 
-  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Box,
+  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                     New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
-  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Box,
+  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                     New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
   ''' <summary>

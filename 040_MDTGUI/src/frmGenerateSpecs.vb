@@ -16,8 +16,8 @@ Partial Public Class frmGenerateSpecs(Of GenT As {SpecificationGenerator, New}, 
     ''' <summary>
     ''' Shared, so one message manager serves all instances of each closed generic form type.
     ''' </summary>
-    Protected Shared ReadOnly MMValidateFail As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Yes, New System.Drawing.Size(500, 200), Nothing, "", "", 25, False, False, "Invalid Inputs")
-    Protected Shared ReadOnly MMValidateWarnings As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OkNo, New System.Drawing.Size(500, 200), Nothing, "", "", 25, False, False, "Input Warnings")
+    Protected Shared ReadOnly MMValidateFail As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 200), Nothing, "", "", 25, False, False, "Invalid Inputs")
+    Protected Shared ReadOnly MMValidateWarnings As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK_NO, New System.Drawing.Size(500, 200), Nothing, "", "", 25, False, False, "Input Warnings")
 #End Region '/Messages/Alerts
 
 #End Region 'Fields

@@ -48,11 +48,11 @@ Public Class frmHydroGens
 #End Region ' Construction
 
 #Region "Class Fields"
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ErrorMessage, New Size(500, 125), Nothing, _
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
                                                                        "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ErrorMessage, New Size(500, 125), Nothing, _
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
                                                                        "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.DetailedMessage, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
+    Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
     ''' <summary>
     ''' Shared by all instances of the form. Used to detach the grid from a bus's list on bus change
     ''' and on close.

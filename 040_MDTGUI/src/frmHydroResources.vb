@@ -27,8 +27,8 @@ Partial Public Class frmHydroResources
 
 #Region "Constants"
 
-    Protected Shared Shadows ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Normal, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared Shadows ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Normal, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared Shadows ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared Shadows ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary> Empty source used to unbind the hydro resource grid. </summary>
     Private Shared ReadOnly EMPTY_HR_SRC As New UIDObservableKeyedBindingList(Of HydroResource)()

@@ -21,9 +21,9 @@ Public Class frmInverterSpecs
 
 #Region " MESSAGES "
 
-  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, _
+  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                       New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, _
+  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                       New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 #End Region 'MESSAGES

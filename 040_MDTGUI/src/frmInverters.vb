@@ -26,10 +26,10 @@ Public Class frmInverters
     ''' <summary>
     ''' Message manager to be used when a request to remove a special entity fails for <b>any</b> reason.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     '''<summary>Message manager used by this form to display an error that occurs as the result of an add failing.</summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Data source given to the <see cref="gridInverters">flex grid</see> when NO inveteres are being displayed.

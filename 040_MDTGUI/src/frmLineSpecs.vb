@@ -22,11 +22,11 @@ Imports Common.Events
 
 Public Class frmLineSpecs
 
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Style.Error_OK,
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Style.OK,
                                                                       New Size(500, 125), Nothing, "", "",
                                                                       -1, True, False, "Deletion Failed")
 
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Style.Error_OK,
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Style.OK,
                                                                    New Size(500, 125), Nothing, "", "",
                                                                    -1, True, False, "Addition Failed")
 

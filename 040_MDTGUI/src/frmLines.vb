@@ -17,8 +17,8 @@ Public Class frmLines
 
 #Region "Constants/Read-only Values"
 
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Failure_PriStaticAct_SecDyn, New System.Drawing.Size(500, 125), , , , , , , "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Failure_PriStaticAct_SecDyn, New System.Drawing.Size(500, 125), , , , , , , "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125), , , , , , , "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125), , , , , , , "Addition Failed")
 
 #End Region
 

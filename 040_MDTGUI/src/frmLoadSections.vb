@@ -882,13 +882,13 @@ Public Class frmLoadSections
 #Region "Logging Messages"
 
     ''' <summary> Message manager for when we fail to remove something. </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary> Message manager for when we fail to add something. </summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary> Message manager for when there is a dangling asset. </summary>
-    Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, Style.Warning, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
+    Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
 
 #End Region
 

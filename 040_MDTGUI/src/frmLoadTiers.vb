@@ -22,8 +22,8 @@ Public Class frmLoadTiers
 #Region " Message Managers "
 
     'Message managers
-    Protected Shared ReadOnly MMRemoveFailed As New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.IMMEDIATE_POPUP, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.IMMEDIATE_POPUP, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 #End Region ' Message Managers
 

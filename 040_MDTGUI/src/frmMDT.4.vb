@@ -615,7 +615,7 @@ Partial Public Class frmMDT
             If (AnalysisMode = Driver.AnalysisTypeEnum.SizingOnly) AndAlso (Not (res.Site.NonGUIDEquals(myDriver.Site))) Then
                 ' Input mismatches are reported only in sizing-only and microgrid-sizing modes;
                 ' other modes add nothing. Each mismatching run adds its own entry.
-                errLog.AddEntry(LogCategories.Results, "The input associated with the results of """ &
+                errLog.AddEntry(LogCategories.Information, "The input associated with the results of """ &
                                 res.StringID & """ does Not exactly match the current input.  The " &
                                 "results can still be viewed but you should be aware that they may " &
                                 "Or may Not agree with results obtained using the current input " &
@@ -625,7 +625,7 @@ Partial Public Class frmMDT
             ' Check for microgrid sizing mode.
             If (AnalysisMode = Driver.AnalysisTypeEnum.MicrogridSizing) AndAlso
                 (Not (res.MicrogridSizingCapability.NonGUIDEquals(myDriver.MicrogridSizingCapability))) Then
-                errLog.AddEntry(LogCategories.Results, "The input associated with the results of """ &
+                errLog.AddEntry(LogCategories.Information, "The input associated with the results of """ &
                                 res.StringID & """ does Not exactly match the current input.  The " &
                                 "results can still be viewed but you should be aware that they may " &
                                 "Or may Not agree with results obtained using the current input " &

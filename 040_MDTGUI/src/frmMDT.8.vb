@@ -63,7 +63,7 @@ Partial Public Class frmMDT
 
         ' When both kinds were dropped nothing is loaded and the ".mof" queue is left untouched.
         If inputFile IsNot Nothing AndAlso importFile IsNot Nothing Then
-            MMOpenFailed.Show(New Log(LogCategories.Undefined, "Cannot load both an input file and a project archive in the same action.  Input file is """ & inputFile & """.  Import file is """ & importFile & """."))
+            MMOpenFailed.Show(New Log(LogCategories.Information, "Cannot load both an input file and a project archive in the same action.  Input file is """ & inputFile & """.  Import file is """ & importFile & """."))
             Return
         End If
 
@@ -726,7 +726,7 @@ Partial Public Class frmMDT
     Private Shared Sub KillFromStartup(title As String, reasons As Log)
         ' The message is modal, so the user reads the reasons before the application exits.
         Dim mm As New Common.Logging.GUI.LogMessageManager(
-                            Common.GUI.Util.GraphicalMessageManager.Style.Modal,
+                            Common.GUI.Util.GraphicalMessageManager.Style.OK,
                             New Size(500, 250),
                             Nothing,
                             "",

@@ -314,7 +314,7 @@ Partial Public Class frmMGListing
     End Class
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER,
-                                                                            GraphicalMessageManager.Style.Warning,
+                                                                            GraphicalMessageManager.Style.OK,
                                                                             New Drawing.Size(500, 125),
                                                                             Nothing,
                                                                             "",
@@ -324,7 +324,7 @@ Partial Public Class frmMGListing
                                                                             False,
                                                                             "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER,
-                                                                            GraphicalMessageManager.Style.Warning,
+                                                                            GraphicalMessageManager.Style.OK,
                                                                             New Drawing.Size(500, 125),
                                                                             Nothing,
                                                                             "",

@@ -11,11 +11,11 @@ Partial Public Class frmMSCGeneral
 
 #Region "Shared Data"
     Protected Shared Shadows ReadOnly MMRemoveFailed As Logging.GUI.LogMessageManager = _
-        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.Error, New Size(500, 125),
+        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125),
                                           headerText:="Deletion Failed")
 
     Protected Shared Shadows ReadOnly MMAddFailed As Logging.GUI.LogMessageManager = _
-        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.Error, New Size(500, 125),
+        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125),
                                           headerText:="Addition Failed")
 
 

@@ -14,8 +14,8 @@ Public Class frmMSCSolarGenerators
 
 #Region "Fields"
 
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Contains and manages all <see cref="MSCSolarGenerator"/> displayed in this form. 

@@ -24,11 +24,11 @@ Partial Public Class frmMSCWindGenerators
 
   ''' <summary>A <see cref="GUI.LogMessageManager"/> for reporting when a Remove didn't work.</summary>
   Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, _
-                                                                    GraphicalMessageManager.Style.Error, _
+                                                                    GraphicalMessageManager.Style.OK, _
                                                                     New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
   ''' <summary>A <see cref="GUI.LogMessageManager"/> for reporting when an Add didn't work.</summary>
   Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, _
-                                                                 GraphicalMessageManager.Style.Error, _
+                                                                 GraphicalMessageManager.Style.OK, _
                                                                  New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
   ''' <summary>Creates a <see cref="MSCEntryTester"/> specifically for <see cref="frmMSCWindGenerators"/> and <see cref="msc"/></summary>

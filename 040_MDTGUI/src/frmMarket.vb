@@ -27,14 +27,14 @@ Public Class frmMarket
     ''' Shadows hides any base member of the same name. The canceled-removal handlers use this one.
     ''' </summary>
     Protected Shared Shadows ReadOnly MMRemoveFailed As _
-     New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.ErrorStyle, New Size(500, 125),
+     New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
                           Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary>
     ''' Shadows hides any base member of the same name. The canceled-addition handlers use this one.
     ''' </summary>
     Protected Shared Shadows ReadOnly MMAddFailed As _
-     New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.ErrorStyle, New Size(500, 125),
+     New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
                           Nothing, "", "", -1, True, False, "Addition Failed")
 
 #End Region

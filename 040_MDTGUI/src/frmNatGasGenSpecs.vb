@@ -141,7 +141,7 @@ Public Class frmNatGasGenSpecs
 
     Private Sub tsbResetPerf_Click(sender As System.Object, e As System.EventArgs) Handles tsbResetPerf.Click
         If Me.MMResetAllPerfProps.WillShow Then
-            Dim confLog As New Common.Logging.Log(Common.Logging.LogCategories.Confirmation, "This action will change the performance values of " +
+            Dim confLog As New Common.Logging.Log(Common.Logging.LogCategories.Information, "This action will change the performance values of " +
                                                   "all specifications, including any that have been specialized to default values.  " +
                                                   "Are you sure you want to continue?")
             Me.MMResetAllPerfProps.Show(confLog)
@@ -253,7 +253,7 @@ Public Class frmNatGasGenSpecs
             ' for example, if it is on a load flow bus that already exists and someone wants to change a load flow
             ' spec's default capacity.
             If MMChangePerfPropsOnCapChng.WillShow Then
-                Dim confLog As New Common.Logging.Log(Common.Logging.LogCategories.Question, "Would you like to update to the default " +
+                Dim confLog As New Common.Logging.Log(Common.Logging.LogCategories.Information, "Would you like to update to the default " +
                                                "performance values for " + sender.GetTypeAndIDString() + " as part of this capacity change?")
                 MMChangePerfPropsOnCapChng.Show(confLog)
             End If
@@ -601,9 +601,9 @@ Public Class frmNatGasGenSpecs
     ''' Being Shared, this manager's WillShow and LastResponse apply to every capacity change on
     ''' every open instance of this form.
     ''' </summary>
-    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YesNo, New System.Drawing.Size(500, 125),
+    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO, New System.Drawing.Size(500, 125),
                                                                                            Nothing, "", "", -1, True, False, "Capacity Changed")
-    Protected Shared ReadOnly MMResetAllPerfProps As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YesNo, New System.Drawing.Size(500, 125),
+    Protected Shared ReadOnly MMResetAllPerfProps As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO, New System.Drawing.Size(500, 125),
                                                                                            Nothing, "", "", -1, True, False, "Performance Property Reset")
 
     ''' <summary>

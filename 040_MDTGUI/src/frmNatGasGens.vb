@@ -16,11 +16,11 @@ Public Class frmNatGasGens
 #Region " Data Members "
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Red, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Red, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
     Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = _
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Yellow, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
 
     ''' <summary>
     ''' A shared, always-empty list used to unbind the grid without binding it to Nothing. It is

@@ -81,7 +81,7 @@ Public Class frmNavBaseWithTasks
             itemViewTasks.Checked = True
             tsMenuView.DropDownItems.Insert(4, itemViewTasks)
 
-            cdtpTasks.Image = Common.Logging.LogEntry.IconImage(Common.Logging.LogCategories.None, 16, 16)
+            cdtpTasks.Image = Common.Logging.LogEntry.IconImage(Common.Logging.LogCategories.Information, 16, 16)
 
             tsbEditCopy.Visible = False
             tsbEditCut.Visible = False

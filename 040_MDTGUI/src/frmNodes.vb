@@ -28,15 +28,15 @@ Imports C1Common.FlexGrid
 Public Class frmNodes
     Inherits MDTMicrogridForm
 
-    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                           New Size(500, 125),
                                                           Nothing, "", "", -1, True, False,
                                                           "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                      New Size(500, 125),
                                                      Nothing, "", "", -1, True, False,
                                                      "Addition Failed")
-    Protected Shared ReadOnly MMDanglingAssets As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Warning,
+    Protected Shared ReadOnly MMDanglingAssets As New Common.Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                      New Size(500, 350),
                                                                      Nothing, "", "", -1, True, False,
                                                                      "Dangling Assets")

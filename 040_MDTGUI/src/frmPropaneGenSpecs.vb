@@ -47,20 +47,20 @@ Public Class frmPropaneGenSpecs
 
 #Region " Common Logging Messages "
 
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Timed, _
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                                       New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Timed, _
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                                    New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' The message managers are Shared, so WillShow and LastResponse carry across all open
     ''' instances of this form.
     ''' </summary>
-    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OKCancelMessage, _
+    Protected Shared ReadOnly MMChangePerfPropsOnCapChng As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK_CANCEL, _
                                                                                   New Size(500, 125), Nothing, "", "", -1, True, False, "Capacity Changed")
 
-    Protected Shared ReadOnly MMResetAllPerfProps As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OKCancelMessage, _
+    Protected Shared ReadOnly MMResetAllPerfProps As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK_CANCEL, _
                                                                            New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Property Reset")
 
 #End Region
@@ -367,7 +367,7 @@ Public Class frmPropaneGenSpecs
 
             If (MMChangePerfPropsOnCapChng.WillShow) Then
 
-                Dim lLog As New Log(LogCategories.Advisory, "Would you like to update to the default performance values for " & sender.GetTypeAndIDString() & " as part of this capacity change?")
+                Dim lLog As New Log(LogCategories.Warning, "Would you like to update to the default performance values for " & sender.GetTypeAndIDString() & " as part of this capacity change?")
                 MMChangePerfPropsOnCapChng.Show(lLog)
 
             End If

@@ -28,14 +28,14 @@ Public Class frmPropaneGens
 #Region " Constants "
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-                          New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OKOnly, _
+                          New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                 New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-                              New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OKOnly, _
+                              New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, _
                                                     New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
     Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = _
-                              New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OKCancel, _
+                              New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK_CANCEL, _
                                                     New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
 
     ''' <summary>

@@ -17,8 +17,8 @@ Imports Common.GUI.Util
 Public Class frmPropaneTankSpecs
    Inherits MDTForm
 
-   Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-   Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+   Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+   Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
    ''' <summary>
    ''' Empty data source.

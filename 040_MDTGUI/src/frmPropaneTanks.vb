@@ -24,8 +24,8 @@ Public Class frmPropaneTanks
     ''' <summary>
     ''' Shown when the microgrid cancels a tank removal or addition and gives reasons.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Banner, New Size(500, 125),,,,,,, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Banner, New Size(500, 125),,,,,,, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),,,,,,, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),,,,,,, "Addition Failed")
 
 #Region "Static Glue Logic"
 

@@ -671,12 +671,12 @@ Public Class frmSiteSettings
 	Private Shared ReadOnly FM_PROP_DESC As IDictionary(Of String, String)
 
 	Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER,
-																					GraphicalMessageManager.Style.Dialog,
+																					GraphicalMessageManager.Style.OK,
 																					New Size(500, 125),
 																						title:="Deletion Failed")
 
 	Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER,
-		GraphicalMessageManager.Style.Dialog,
+		GraphicalMessageManager.Style.OK,
 		New Size(500, 125),
 			title:="Addition Failed")
 

@@ -78,10 +78,10 @@ Public Class frmSolarGens : Inherits MDTBusForm
 #End Region
 
 #Region "Private Types"
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.FurtherAction, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.FurtherAction, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.TopOnlyScrollFreeClientArea, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMDanglingAssets As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 350), Nothing, "", "", -1, True, False, "Dangling Assets")
 
     ''' <summary>
     ''' This is a shared empty list used to unbind the grid and as the second source in RebindGrid.

@@ -17,9 +17,9 @@ Public Class frmSolarResources
     Inherits MDT.GUI.MDTSiteForm
 
     'Entity Operations
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error_OKOnlyButton,
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                                            New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error_OKOnlyButton,
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(MDTForm.PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                                        New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>

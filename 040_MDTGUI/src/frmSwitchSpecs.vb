@@ -24,13 +24,13 @@ Partial Public Class frmSwitchSpecs
     ''' <summary>
     ''' The manager for showing when switch specification removal is canceled.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Callout, New Size(500, 125),
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                        Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary>
     ''' The manager for showing when switch specification addition is canceled.
     ''' </summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Callout, New Size(500, 125),
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                  Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>

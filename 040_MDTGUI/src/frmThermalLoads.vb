@@ -137,14 +137,14 @@ Public Class frmThermalLoads
     ''' The log message manager which will display thermal load remove failed messages.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, , , ,
+        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , ,
                                True, , "Deletion Failed")
 
     ''' <summary>
     ''' The log message manager which will display thermal load add failed messages.
     ''' </summary>
     Protected Shared ReadOnly MMAddFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, , , ,
+        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , ,
                                True, , "Addition Failed")
 
 #End Region
@@ -169,7 +169,7 @@ Public Class frmThermalLoads
     ''' Message manager for displaying stored configuration load read failures
     ''' </summary>
     Protected Shared ReadOnly MMStoredConfigReadFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, , , ,
+        New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , ,
                                True, , "Stored Configuration Read Failed")
 
     ''' <summary>

@@ -22,12 +22,12 @@ Partial Public Class frmTransformerSpecs
 #Region " CLASS VARIABLES "
 
     '''' <summary>Manages the construction of removal failure messages for the GUI</summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                       New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False,
                                                                       "Deletion Failed")
 
     ''' <summary>Manages the construction of addition failure messages for the GUI</summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error,
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                    New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False,
                                                                    "Addition Failed")
 

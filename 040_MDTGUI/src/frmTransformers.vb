@@ -650,7 +650,7 @@ Public Class frmTransformers
     ''' Manages messages when remove fails.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                      GraphicalMessageManager.Style.Modal,
+                                                                      GraphicalMessageManager.Style.OK,
                                                                       New Size(500, 125), Nothing, "", "", -1, True, False,
                                                                       "Deletion Failed")
 
@@ -659,7 +659,7 @@ Public Class frmTransformers
     ''' Manages messages when add fails.
     ''' </summary>
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                   GraphicalMessageManager.Style.Modal,
+                                                                   GraphicalMessageManager.Style.OK,
                                                                    New Size(500, 125), Nothing, "", "", -1, True, False,
                                                                    "Addition Failed")
 

@@ -20,8 +20,8 @@ Partial Public Class frmUPSSpecs
     Inherits MDTForm
 
 
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, deletionFailedStr, "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, additionFailedStr, "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, deletionFailedStr, "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, additionFailedStr, "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' A shared empty list serves as the placeholder binding source, both for new rows and after

@@ -21,9 +21,9 @@ Public Class frmUPSs
 
 #Region " Error Messages "
 
-    Protected Shared ReadOnly MMRemoveFailed As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, _
+    Protected Shared ReadOnly MMRemoveFailed As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, _
                                                                                   New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Error, _
+    Protected Shared ReadOnly MMAddFailed As New Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, _
                                                                               New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 #End Region '  Error Messages

@@ -719,7 +719,7 @@ Public Class frmWNTRSettings
     ''' <summary>
     ''' Shared by all instances of the form. A Cancelled response aborts the clear.
     ''' </summary>
-    Protected Shared ReadOnly MMVerifyClearRules As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Size(600, 400), Nothing, "Are you certain you would like to delete all rules from the model?", String.Empty, -1, True, False, "Clear All Rules?")
+    Protected Shared ReadOnly MMVerifyClearRules As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(600, 400), Nothing, "Are you certain you would like to delete all rules from the model?", String.Empty, -1, True, False, "Clear All Rules?")
 #End Region ' Message Managers
 
 #Region "Constants"

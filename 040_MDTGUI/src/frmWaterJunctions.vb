@@ -23,25 +23,25 @@ Public Class frmWaterJunctions
 
 #Region "Class Variables"
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, _
-                                                                      GraphicalMessageManager.Style.Error, _
+                                                                      GraphicalMessageManager.Style.OK, _
                                                                       New Size(500, 125), _
                                                                       Nothing, _
                                                                       , , -1, True, False, _
                                                                       "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, _
-                                                                   GraphicalMessageManager.Style.Error, _
+                                                                   GraphicalMessageManager.Style.OK, _
                                                                    New Size(500, 125), _
                                                                    Nothing, _
                                                                    , , -1, True, False, _
                                                                    "Addition Failed")
     Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, _
-                                                                        GraphicalMessageManager.Style.Warning, _
+                                                                        GraphicalMessageManager.Style.OK, _
                                                                         New Size(500, 350), _
                                                                         Nothing, _
                                                                         , , -1, True, False, _
                                                                         "Dangling Assets")
     Protected Shared ReadOnly MMStoredConfigReadFailed As New LogMessageManager(PROTO_PROVIDER, _
-                                                                                GraphicalMessageManager.Style.Error, _
+                                                                                GraphicalMessageManager.Style.OK, _
                                                                                 New Size(500, 125), _
                                                                                 Nothing, _
                                                                                 , , -1, True, False, _

@@ -27,7 +27,7 @@ Partial Public Class frmWaterPipeSpecs
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMConvertValues As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Size(450, 100), Nothing, "The following messages were reported while changing the unit system:", "", -1, True, False, "Unit System Change")
+    Protected Shared ReadOnly MMConvertValues As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(450, 100), Nothing, "The following messages were reported while changing the unit system:", "", -1, True, False, "Unit System Change")
 
     ''' <summary>
     ''' This list is shared by every instance as the binding source when there is no data, so
@@ -248,7 +248,7 @@ Partial Public Class frmWaterPipeSpecs
     Private Sub spec_ChangedUnitSystem(sender As Specification, args As ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
         If _doPromptConvert Then
             If MMConvertValues.WillShow Then
-                MMConvertValues.Show(New Log(LogCategories.Query, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
+                MMConvertValues.Show(New Log(LogCategories.Information, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
             End If
             ' When the message is suppressed and not shown, the previous answer in LastResponse
             ' still decides whether values are converted.

@@ -24,11 +24,11 @@ Partial Public Class frmWaterPipes
     Inherits MDTWaterNetForm
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Dialog,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Dialog,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>

@@ -293,7 +293,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
         If Me._doPromptConvert Then
 
             'Show unit conversion prompt
-            If MMConvertValues.WillShow Then MMConvertValues.Show(New Log(Logging.LogCategories.VALUE_WARNING, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
+            If MMConvertValues.WillShow Then MMConvertValues.Show(New Log(Logging.LogCategories.Warning, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
 
             ' The last stored response is read even when the prompt was not shown this time. If
             ' showing is turned off, the earlier YES or NO keeps deciding whether values are
@@ -683,7 +683,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
             If MMCantEditPowSet.IsVisible = False AndAlso MMCantEditPowSet.WillShow Then
 
                 'Create the log for the message manager to display
-                MMCantEditPowSet.Log = New Log(LogCategories.NOTIFICATION, "To change the power setting of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.Power, "Name"))
+                MMCantEditPowSet.Log = New Log(LogCategories.Information, "To change the power setting of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.Power, "Name"))
 
                 'Do not show if caller refuse to show the message
                 MMCantEditPowSet.Show()
@@ -703,7 +703,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
             If MMCantEditHeadFlowVals.IsVisible = False AndAlso MMCantEditHeadFlowVals.WillShow Then
 
                 'Create and display the message manager
-                MMCantEditHeadFlowVals.Log = New Log(LogCategories.NOTIFICATION, "To change the head vs. flow rate values of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.HeadVsFlowrate, "Name"))
+                MMCantEditHeadFlowVals.Log = New Log(LogCategories.Information, "To change the head vs. flow rate values of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.HeadVsFlowrate, "Name"))
 
                 'Do not show if caller refuse to show the message
                 MMCantEditHeadFlowVals.Show()

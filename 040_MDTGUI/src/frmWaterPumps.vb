@@ -27,19 +27,19 @@ Public Class frmWaterPumps
 #Region "Static fields"
 #Region "Grid messages"
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ERROR,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New Size(500, 125), Nothing, deletion_failed_msg, "", -1, True, False,
             "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ERROR,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New Size(500, 125), Nothing, addition_failed_msg, "", -1, True, False,
             "Addition Failed")
     Protected Shared ReadOnly MMDanglingAssets As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.WARNING,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New Size(500, 350), Nothing, dangling_assets_msg, "", -1, True, False,
             "Dangling Assets")
     Protected Shared ReadOnly MMCopyDownVoltage As LogMessageManager =
-        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ERROR,
+        New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
             New Size(500, 350), Nothing, def_copy_down_log_msg, "", -1, True, False,
             "Voltage Modification")
 #End Region

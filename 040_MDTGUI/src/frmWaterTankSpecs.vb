@@ -14,26 +14,26 @@ Partial Public Class frmWaterTankSpecs
 #Region " Class Fields "
 
   '''<summary>Shows a remove failed message when necessary.</summary>
-  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125),
+  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                     Nothing, "", "", -1, True, False, "Deletion Failed")
 
   '''<summary>Shows an add failed message when necessary.</summary>
-  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125),
+  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125),
                                                                     Nothing, "", "", -1, True, False, "Addition Failed")
 
   '''<summary>Shows a message when trying to edit the diameter of a non-cyl tank.</summary>
-  Protected Shared ReadOnly MMCantEditDiam As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 100),
+  Protected Shared ReadOnly MMCantEditDiam As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 100),
                                                                     Nothing, "Cannot edit the diameter of non-cylindrical tank",
                                                                     "", -1, True, False, "Edit Messages")
 
   '''<summary>Shows a message when trying to edit the volume vs level values of a cylindrical tank spec.</summary>
-  Protected Shared ReadOnly MMCantEditVolLevVals As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 100),
+  Protected Shared ReadOnly MMCantEditVolLevVals As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 100),
                                                                     Nothing, "Cannot edit volume vs. level values of cylindrical tank",
                                                                     "", -1, True, False, "Edit Messages")
 
   '''<summary>Shows a message when changing the unit system of all related specs, recipes and/or data to
   ''' reflect the new units system.</summary>
-  Protected Shared ReadOnly MMConvertValues As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Standard, New Size(450, 100),
+  Protected Shared ReadOnly MMConvertValues As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(450, 100),
                                                                      Nothing, "The following messages were reported while changing the unit system:",
                                                                      "", -1, True, False, "Unit System Change")
 
@@ -291,7 +291,7 @@ Partial Public Class frmWaterTankSpecs
   Private Sub spec_ChangedUnitSystem(sender As Specification, args As Events.ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
     If _doPromptConvert Then
       If MMConvertValues.WillShow Then
-        MMConvertValues.Show(New Log(LogCategories.Query, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
+        MMConvertValues.Show(New Log(LogCategories.Information, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
       End If
       If MMConvertValues.LastResponse = GraphicalMessageManager.OperationResult.Yes Then
         ' LastResponse is checked even when the popup is not shown, so a remembered answer still
@@ -574,7 +574,7 @@ Partial Public Class frmWaterTankSpecs
       ' The IsVisible check keeps repeated blocked edits from stacking popups.
       If Not MMCantEditDiam.IsVisible Then
         If MMCantEditDiam.WillShow Then
-          MMCantEditDiam.Log = New Log(LogCategories.Status,
+          MMCantEditDiam.Log = New Log(LogCategories.Information,
                                   $"To change the diameter of a tank specification, you must first change its type to {GetEnumDisplayValue(WaterStorageTankSpec.Shapes.Cylindrical, "Name")}")
           MMCantEditDiam.Show()
         End If
@@ -585,7 +585,7 @@ Partial Public Class frmWaterTankSpecs
     ElseIf spec.Shape = WaterStorageTankSpec.Shapes.Cylindrical AndAlso e.Col = VolVsLevColIndex Then
       If Not MMCantEditVolLevVals.IsVisible Then
         If MMCantEditVolLevVals.WillShow Then
-          MMCantEditVolLevVals.Log = New Log(LogCategories.Status,
+          MMCantEditVolLevVals.Log = New Log(LogCategories.Information,
                                   "To change the volume vs. level values of a tank specification, you must first change its shape setting to Non-Cylindrical.")
           MMCantEditVolLevVals.Show()
         End If

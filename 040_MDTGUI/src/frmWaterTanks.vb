@@ -84,16 +84,16 @@ Public Class frmWaterTanks
     End Class
 
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                      Common.GUI.Util.GraphicalMessageManager.Style.Error,
+                                                                      Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                       New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False,
                                                                       "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                   Common.GUI.Util.GraphicalMessageManager.Style.Error,
+                                                                   Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                    New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False,
                                                                    "Addition Failed")
 
     Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER,
-                                                                        Common.GUI.Util.GraphicalMessageManager.Style.Warning,
+                                                                        Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                                         New System.Drawing.Size(500, 350), Nothing, "", "", -1, True, False,
                                                                         "Dangling Assets")
 

@@ -76,16 +76,16 @@ Partial Public Class frmWaterValveSpecs
     End Class
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-            New LogMessageManager(PROTO_PROVIDER, Style.Technical, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+            New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-           New LogMessageManager(PROTO_PROVIDER, Style.Technical, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+           New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
     Protected Shared ReadOnly MMCantEditCell As LogMessageManager = _
-        New LogMessageManager(PROTO_PROVIDER, Style.Technical, New Size(500, 100), Nothing, "Cannot edit disabled cell", "", -1, True, False, "Edit Messages")
+        New LogMessageManager(PROTO_PROVIDER, Style.OK, New Size(500, 100), Nothing, "Cannot edit disabled cell", "", -1, True, False, "Edit Messages")
     ''' <summary>
     ''' Yes/No dialog asking whether values should be converted when the unit system changes.
     ''' </summary>
     Protected Shared ReadOnly MMConvertValues As LogMessageManager = _
-       New LogMessageManager(PROTO_PROVIDER, Style.DialogYesNo, New Size(450, 100), Nothing, _
+       New LogMessageManager(PROTO_PROVIDER, Style.YES_NO, New Size(450, 100), Nothing, _
                              "The following messages were reported while changing the unit system:", "", -1, True, False, "Unit System Change")
 
     ''' <summary>
@@ -257,7 +257,7 @@ Partial Public Class frmWaterValveSpecs
 
     Private Sub spec_ChangedUnitSystem(ByVal sender As Specification, ByVal args As ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
         If _doPromptConvert Then
-            If MMConvertValues.WillShow Then MMConvertValues.Show(New Log(LogCategories.Technical, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
+            If MMConvertValues.WillShow Then MMConvertValues.Show(New Log(LogCategories.Error, "You can convert all values to the new units system or you can keep the existing values and just assign new units.  Would you like to convert all values to the new units system?"))
             ' LastResponse is read even when the message was not shown. If the user has switched
             ' the message off, the earlier answer still decides whether to convert.
             If MMConvertValues.LastResponse = OperationResult.Yes Then
@@ -654,7 +654,7 @@ Partial Public Class frmWaterValveSpecs
             ' IsVisible stops a second message from stacking on an open one. WillShow respects a
             ' user who has switched the message off.
             If Not MMCantEditCell.IsVisible AndAlso MMCantEditCell.WillShow Then
-                MMCantEditCell.Log = New Log(LogCategories.UserError, "To change the pressure setting of a valve specification, you must first change its type to one of the pressure valve types (PRV, PSV, or PBV).")
+                MMCantEditCell.Log = New Log(LogCategories.Error, "To change the pressure setting of a valve specification, you must first change its type to one of the pressure valve types (PRV, PSV, or PBV).")
                 MMCantEditCell.Show()
             End If
             ' The edit is cancelled and the selection moves to the type column, because these
@@ -664,7 +664,7 @@ Partial Public Class frmWaterValveSpecs
             Return False
         ElseIf e.Col = flowCol AndAlso Not spec.IsFlowValve Then
             If Not MMCantEditCell.IsVisible AndAlso MMCantEditCell.WillShow Then
-                MMCantEditCell.Log = New Log(LogCategories.UserError, "To change the flow setting of a valve specification, you must first change its type to the flow valve type (FCV).")
+                MMCantEditCell.Log = New Log(LogCategories.Error, "To change the flow setting of a valve specification, you must first change its type to the flow valve type (FCV).")
                 MMCantEditCell.Show()
             End If
             e.Cancel = True
@@ -672,7 +672,7 @@ Partial Public Class frmWaterValveSpecs
             Return False
         ElseIf e.Col = lossLoffCol AndAlso Not spec.IsTCV Then
             If Not MMCantEditCell.IsVisible AndAlso MMCantEditCell.WillShow Then
-                MMCantEditCell.Log = New Log(LogCategories.UserError, "To change the TCV setting of a valve specification, you must first change its type to the throttle control valve type (TCV).")
+                MMCantEditCell.Log = New Log(LogCategories.Error, "To change the TCV setting of a valve specification, you must first change its type to the throttle control valve type (TCV).")
                 MMCantEditCell.Show()
             End If
             e.Cancel = True
@@ -680,7 +680,7 @@ Partial Public Class frmWaterValveSpecs
             Return False
         ElseIf e.Col = headLossCol AndAlso Not spec.IsGPV Then
             If Not MMCantEditCell.IsVisible AndAlso MMCantEditCell.WillShow Then
-                MMCantEditCell.Log = New Log(LogCategories.UserError, "To change the head loss curve values of a valve specification, you must first change its type to the general purpose valve type (GPV).")
+                MMCantEditCell.Log = New Log(LogCategories.Error, "To change the head loss curve values of a valve specification, you must first change its type to the general purpose valve type (GPV).")
                 MMCantEditCell.Show()
             End If
             e.Cancel = True

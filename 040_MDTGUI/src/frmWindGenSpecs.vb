@@ -20,10 +20,10 @@ Public Class frmWindGenSpecs
     Inherits MDTForm
 
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager =
-                         New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Modal,
+                         New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager =
-                         New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Modal,
+                         New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK,
                                                New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     Private Shared ReadOnly EMPTY_SPEC_SRC As UIDObservableKeyedBindingList(Of WindGeneratorSpec)

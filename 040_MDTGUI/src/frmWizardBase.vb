@@ -15,7 +15,7 @@ Partial Public Class frmWizardBase
 
     Protected Shared ReadOnly PROTO_PROVIDER As LogEntryPrototypeProvider = New LogEntryPrototypeProvider
     Protected Shared ReadOnly MMFailedUndos As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, _
-                                                                                         Common.GUI.Util.GraphicalMessageManager.Style.ModalDialog, _
+                                                                                         Common.GUI.Util.GraphicalMessageManager.Style.OK, _
                                                                                          New Size(500, 400), _
                                                                                          Nothing, _
                                                                                          "Failed to revert (undo or redo) the following operations when canceling:", _

@@ -312,7 +312,7 @@ Partial Public Class ucDiagram
             ' If this message is suppressed, no question is shown and the user's last response
             ' decides whether the option is deleted.
             If MMDeleteComplex.WillShow Then
-                MMDeleteComplex.Show(New Log(LogCategories.Question,
+                MMDeleteComplex.Show(New Log(LogCategories.Information,
                                              $"This action will delete the entire complex option ""{comp.StringID}"". Do you wish to continue?"))
             End If
             If MMDeleteComplex.LastResponse = GraphicalMessageManager.OperationResult.OK Then

@@ -13,7 +13,7 @@ Public Class ucEditBatEffVals
     ''' <summary>
     ''' Shared, so all instances report cancelled changes through the same manager.
     ''' </summary>
-    Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Danger _
+    Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK _
                                                         , size:=New Size(500, 125), _
                                                         numRows:=-1, showDetail:=False, showDetailButton:=True, _
                                                          msg:="Property Change Canceled")
@@ -21,7 +21,7 @@ Public Class ucEditBatEffVals
     ''' <summary>
     ''' Shared by all instances and used for both efficiency lists.
     ''' </summary>
-    Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.Question _
+    Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO _
                                                         , size:=New Size(500, 125), showDetail:=False, showDetailButton:=True, _
                                                          msg:="Property Change Verification Needed", _
                                                          longmsg:="Would you like to continue with the change?")

@@ -32,32 +32,32 @@ Partial Public Class ucEditFailureModes
   Protected Shared ReadOnly PROTO_PROVIDER As New LogEntryPrototypeProvider
 
   Protected Shared ReadOnly MMPasteErrors As New LogMessageManager(PROTO_PROVIDER,
-                                                                  GraphicalMessageManager.Style.Information,
+                                                                  GraphicalMessageManager.Style.OK,
                                                                   New Size(500, 400), Nothing,
                                                                   "The following messages were reported while pasting into the form:", "",
                                                                   -1, False, False,
                                                                   "Paste Messages")
 
   Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(PROTO_PROVIDER,
-                                                                          GraphicalMessageManager.Style.Information,
+                                                                          GraphicalMessageManager.Style.OK,
                                                                           New Size(500, 125), Nothing, "", "",
                                                                           -1, True, False,
                                                                           "Property Change Canceled")
 
   Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager(PROTO_PROVIDER,
-                                                                          GraphicalMessageManager.Style.Question,
+                                                                          GraphicalMessageManager.Style.YES_NO,
                                                                           New Size(500, 125), Nothing, "", "Would you like to continue with the change?",
                                                                           -1, True, False,
                                                                           "Property Change Verification Needed")
   
   Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                    GraphicalMessageManager.Style.Information,
+                                                                    GraphicalMessageManager.Style.OK,
                                                                     New Size(500, 125), Nothing, "", "",
                                                                     -1, True, False,
                                                                     "Deletion Failed")
 
   Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER,
-                                                                 GraphicalMessageManager.Style.Information,
+                                                                 GraphicalMessageManager.Style.OK,
                                                                  New Size(500, 125), Nothing, "", "",
                                                                  -1, True, False,
                                                                  "Addition Failed")
@@ -357,9 +357,9 @@ Partial Public Class ucEditFailureModes
           ' The log is cleared first so that the user's cancellation is the only reason left on
           ' the event.
           reason.Log.Clear()
-          reason.CancelWithReason("User canceled.", LogCategories.UserResponse)
+          reason.CancelWithReason("User canceled.", LogCategories.Error)
         Else
-          reason.CancelWithReason("Canceled based on prior user response.", LogCategories.UserResponse)
+          reason.CancelWithReason("Canceled based on prior user response.", LogCategories.Error)
         End If
       End If
       ' The outer test needs Cancel to be False on entry, so this is True only when this call

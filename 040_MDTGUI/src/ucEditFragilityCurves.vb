@@ -83,7 +83,7 @@ Partial Public Class ucEditFragilityCurves
     Protected Shared ReadOnly MMPropChangeCanceled As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
     Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMPropChangeCheck As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OKCancel, New Size(500, 125), Nothing, "", "Would you like to continue with the change?", -1, True, False, "Property Change Verification Needed")
+    Protected Shared ReadOnly MMPropChangeCheck As New Common.Logging.GUI.LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK_CANCEL, New Size(500, 125), Nothing, "", "Would you like to continue with the change?", -1, True, False, "Property Change Verification Needed")
 
     ' Empty list used to detach the grid from its data
     Private Shared ReadOnly EMPTY_FM_SRC As New UIDObservableKeyedBindingList(Of FragilityCurve)
@@ -585,9 +585,9 @@ Partial Public Class ucEditFragilityCurves
             If willShow Then
                 ' The verification messages are cleared so only the user's cancel reason is left.
                 reason.Log.Clear()
-                reason.CancelWithReason("User canceled.", LogCategories.UserResponse)
+                reason.CancelWithReason("User canceled.", LogCategories.Error)
             Else
-                reason.CancelWithReason("Canceled based on prior user response.", LogCategories.UserResponse)
+                reason.CancelWithReason("Canceled based on prior user response.", LogCategories.Error)
             End If
         End If
         Return reason.Cancel AndAlso Not (reason.Cancel = wasCanceled)

@@ -14,11 +14,11 @@ Public Class ucEditGenPerfVals
   Protected Shared ReadOnly PROTO_PROVIDER As New LogEntryPrototypeProvider()
 
   Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager( _
-      PROTO_PROVIDER, Style.Error, New Drawing.Size(500, 125), Nothing, "", "", -1, True, False, _
+      PROTO_PROVIDER, Style.OK, New Drawing.Size(500, 125), Nothing, "", "", -1, True, False, _
       "Property Change Canceled")
 
   Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager( _
-      PROTO_PROVIDER, Style.Question, New Drawing.Size(500, 125), Nothing, _
+      PROTO_PROVIDER, Style.YES_NO, New Drawing.Size(500, 125), Nothing, _
       "", "Would you like to continue with the change?", -1, True, _
       False, _
       "Property Change Verification Needed")

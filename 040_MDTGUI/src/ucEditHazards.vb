@@ -521,7 +521,7 @@ Public Class ucEditHazards
                                                                                       "", "", -1, True, False, _
                                                                                       "Property Change Canceled")
   Protected Shared ReadOnly MMPropChangeCheck As _
-    New Logging.GUI.LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Drawing.Size(500, 125), Nothing, _
+    New Logging.GUI.LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Drawing.Size(500, 125), Nothing, _
                                       "", _
                                       "Would you like to continue with the change?", _
                                       -1, True, False, _

@@ -361,9 +361,9 @@ Partial Public Class ucEditMGDesignOptions
             ' The shared constructor runs once for the type, before any instance exists. These
             ' message managers and the lists and dictionaries below are shared by every instance
             ' of the control.
-            MMRemoveFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-            MMAddFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-            MMMoveFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Move Failed")
+            MMRemoveFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+            MMAddFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+            MMMoveFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Move Failed")
 
             ' One empty list per item type, created once and shared by all instances.
             EMPTY_OPT_SRC = New UIDObservableKeyedBindingList(Of MicrogridDesignOption)()
@@ -387,7 +387,7 @@ Partial Public Class ucEditMGDesignOptions
             EMPTY_LOAD_SRC = New UIDObservableKeyedBindingList(Of ILoadSection)()
             EMPTY_SWITCH_SRC = New UIDObservableKeyedBindingList(Of Switch)()
 
-            MMStoredThermalConfigReadFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, "", "", -1, True, False, "Stored Configuration Read Failed")
+            MMStoredThermalConfigReadFailed = New LogMessageManager(MDTUserControl.PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Stored Configuration Read Failed")
 
             ' Keys must match grid column names. For example, "FirstNodeCol", "SecondNodeCol" and
             ' "Length" in LINE_PROP_DESC are the same names cmsItemCopyDownLines_Click resolves

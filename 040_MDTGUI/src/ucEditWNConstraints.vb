@@ -313,7 +313,7 @@ Partial Public Class ucEditWNConstraints
     Private Sub OnRemovingConstraint(con As WaterNetworkConstraint, args As ReasonedCancelEventArgs)
         With myWaterNet.Constraints
             If .ContainsKey(con.GUID) Then
-                args.CancelWithReason("Removal handled by the microgrid.", LogCategories.UserAction)
+                args.CancelWithReason("Removal handled by the microgrid.", LogCategories.Information)
                 .Remove(con)
             End If
         End With

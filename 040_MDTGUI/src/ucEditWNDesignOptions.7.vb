@@ -22,9 +22,9 @@ Partial Public Class ucEditWNDesignOptions
     ''' Shared by every instance of this control. All three use the same style and 500 x 125
     ''' size and differ only in their title.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMMoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Move Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMMoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Move Failed")
     ''' <summary>
     ''' One shared empty source per entity type. Being Shared ReadOnly, each list is created
     ''' once and the same instance is handed out by every instance of this control.

@@ -70,7 +70,7 @@ Public Class ucHydroResource
     End Property
     Private Shared ReadOnly NULL_SECTION As New HydroResource(Nothing)
 
-    Protected Shared ReadOnly MMImportFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.ModalOk, New Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
+    Protected Shared ReadOnly MMImportFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
 
 #End Region
 

@@ -74,8 +74,8 @@ Public Class ucMarket
     ''' A placeholder bound to MarketBindingSource whenever Market is Nothing.
     ''' </summary>
     Private Shared ReadOnly NULL_MARKET As New MDT.Market(Nothing)
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.MessageBox, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.MessageBox, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 
     ''' <summary>

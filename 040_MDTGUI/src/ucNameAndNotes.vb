@@ -15,10 +15,10 @@ Public Class ucNameAndNotes
     ''' LastResponse is read straight after Show to get the user's answer.
     ''' </summary>
     Protected Shared ReadOnly MMStripToTable As New LogMessageManager( _
-        PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Size(500, 125), Nothing, _
+        PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, _
         String.Empty, String.Empty, -1, True, False, "Strip Drop to Table Only?")
     Protected Shared ReadOnly MMCombineTables As New LogMessageManager( _
-        PROTO_PROVIDER, GraphicalMessageManager.Style.YesNo, New Size(500, 125), Nothing, _
+        PROTO_PROVIDER, GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, _
         String.Empty, String.Empty, -1, True, False, "Merge All Tables?")
 
 #Region "Inputs"

@@ -20,7 +20,7 @@ Partial Public Class ucSingleLoadContainer
     Public Delegate Sub SavedProfileEventHandler(ByVal sender As ucSingleLoadContainer, ByVal args As SingleValueEventArgs(Of String))
     Public Event SavedProfile As SavedProfileEventHandler
 
-    Protected Shared ReadOnly MMImportFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
+    Protected Shared ReadOnly MMImportFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
 
     ''' <summary>
     ''' Shared placeholder bound to the grid while _dataSrc is reshaped. It is never filled.

@@ -26,11 +26,11 @@ Public Class ucSolarDataContainer
   'g   Call .Show with an empty argument rather than a Log instance in order for the base
   'g  class-provided instance to be used.
   'g    Does not need any value substitutions.
-  Protected Shared ReadOnly MMPVLIBLoadContChanged As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing,
+  Protected Shared ReadOnly MMPVLIBLoadContChanged As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing,
                                                                            "", "", -1, True, False, "PVLIB Generation Failed")
 
   'g    Does not need any value substitutions.
-  Protected Shared ReadOnly MMPVLIBCanceledWrongDatasetSize As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing,
+  Protected Shared ReadOnly MMPVLIBCanceledWrongDatasetSize As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing,
                                                                                     "", "", -1, True, False, "PVLIB Generation Canceled")
 
 #End Region
@@ -195,7 +195,7 @@ Public Class ucSolarDataContainer
     ' The values belong to the captured container. If the user switched containers, they are
     ' dropped rather than written into the wrong one.
     If Not LoadContainer Is _pvLibLoadCont Then
-      MMPVLIBLoadContChanged.Log = New Common.Logging.Log(Common.Logging.LogCategories.Attention, "The solar data container that was active when pvlib was invoked is no longer the current container.  The pvlib data will be discarded.")
+      MMPVLIBLoadContChanged.Log = New Common.Logging.Log(Common.Logging.LogCategories.Warning, "The solar data container that was active when pvlib was invoked is no longer the current container.  The pvlib data will be discarded.")
       MMPVLIBLoadContChanged.Show()
       _pvLibUndos = Nothing
       _pvLibValues.Clear()

@@ -43,7 +43,7 @@ Partial Public Class ucSolarResource
     ''' <summary>
     ''' Shared across instances; shows the CSV reader's log as a warning.
     ''' </summary>
-    Protected Shared ReadOnly MMImportFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
+    Protected Shared ReadOnly MMImportFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
 
 #End Region 'Constants
 

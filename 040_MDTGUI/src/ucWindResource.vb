@@ -20,7 +20,7 @@ Imports Common.Logging.GUI
 ''' </summary>
 Public Class ucWindResource
     'Import basic import failure error message
-    Protected Shared ReadOnly MMImportFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
+    Protected Shared ReadOnly MMImportFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
 
     ''' <summary>
     ''' It is required to use a BindingList or IBindingList as the data source for a DataGridView, in order to maintain a

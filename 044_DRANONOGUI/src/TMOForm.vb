@@ -53,7 +53,7 @@ Public Class TMOForm
     '''  The <see cref="LogMessageManager">log message manager</see> that displays the input check failed message.
     ''' </summary>
     Protected Shared ReadOnly MMInputCheckFailed As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.Confirm, _
+        New LogMessageManager(GraphicalMessageManager.Style.YES_NO, _
                               New Size(500, 400), _
                               Nothing, _
                               "The following issues were reported when testing the " & _
@@ -64,7 +64,7 @@ Public Class TMOForm
     ''' <summary>
     '''  The <see cref="LogMessageManager">log message manager</see> that displays undo and redo failure messages.
     ''' </summary>
-    Protected Shared ReadOnly MMUndoRedoFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Confirm, _
+    Protected Shared ReadOnly MMUndoRedoFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.YES_NO, _
                                                                                            New Size(500, 125), Nothing, _
                                                                                            String.Empty, _
                                                                                            "Would you like to remove this operation from the stack?", _
@@ -73,17 +73,17 @@ Public Class TMOForm
     '''  The <see cref="LogMessageManager">log message manager</see> that displays messages reporting failures to undo
     '''  changes when the form is canceled.
     ''' </summary>
-    Protected Shared ReadOnly MMFailedUndos As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Warning, _
+    Protected Shared ReadOnly MMFailedUndos As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                                          New Size(500, 400), Nothing, _
                                                                                          "Failed to revert (undo or redo) the following operations when canceling:", _
                                                                                          "The changes indicated will remain in the modified object.", _
                                                                                          250, True, False, "Revert All Changes Failed")
     Protected Shared ReadOnly MMShowAllMessages As _
-        New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 400), Nothing, _
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
                               "The following are all reported messages", _
                               "", -1, False, False, "All Messages")
     Protected Shared ReadOnly MMPasteErrors As _
-        New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 400), Nothing, _
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
                               "The following messages were reported while " & _
                               "pasting into the form:", "", -1, False, False, _
                               "Paste Messages")
@@ -631,7 +631,7 @@ Public Class NullChangeDetector
                 Dim lg As New Log
                 'Display a message about any changes that could not be undone
                 For Each failedUndo As IUndoable In failedUndos
-                    Call lg.AddEntry(LogCategories.Consequence, failedUndo.Description, Nothing)
+                    Call lg.AddEntry(LogCategories.Information, failedUndo.Description, Nothing)
                 Next
                 Call MMFailedUndos.Show(lg)
             End If
@@ -803,7 +803,7 @@ Public Class NullChangeDetector
         If manager.WillShow Then
             ' One exception is reported, so the header uses a reason count of 1.
             manager.HeaderText = CreateCancelationLeadIn(grid, e, 1)
-            Call manager.Show(New Log(LogCategories.Reason, e.Exception.GetType.FullName & _
+            Call manager.Show(New Log(LogCategories.Information, e.Exception.GetType.FullName & _
                                       ": " & Common.Exceptions.UtilFuncs.ExtractFullMessage(e.Exception, True, False)))
         End If
     End Sub
@@ -814,13 +814,13 @@ Public Class NullChangeDetector
             ' Checks run in this order because value means nothing when parsing failed. The
             ' accepted range is 1 to max.
             If Not parsed Then
-                manager.Log = New Log(LogCategories.Reason, "The input to the add count field " & _
+                manager.Log = New Log(LogCategories.Information, "The input to the add count field " & _
                                                             "must be integral.")
             ElseIf value < 1 Then
-                manager.Log = New Log(LogCategories.Reason, "The input to the add count field " & _
+                manager.Log = New Log(LogCategories.Information, "The input to the add count field " & _
                                                             "must be greater than 0.")
             ElseIf value > max Then
-                manager.Log = New Log(LogCategories.Reason, "The input to the add count field " & _
+                manager.Log = New Log(LogCategories.Information, "The input to the add count field " & _
                                                             "must be less than or equal to " & _
                                                             max & ".")
             End If

@@ -42,7 +42,7 @@ Public Class UndoableBulkEdit
   ''' undoable performs an <see cref="Undo" /> operation.
   ''' </summary>
   ''' <remarks></remarks>
-  Protected Shared ReadOnly MMUndoesAllChanges As New LogMessageManager(GraphicalMessageManager.Style.Operation, New System.Drawing.Size(500, 125),
+  Protected Shared ReadOnly MMUndoesAllChanges As New LogMessageManager(GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125),
                                                                         Nothing, "Bulk undo operation", "Are you sure you wish to continue?", 250, True, False, "Undo Operation Warning")
 
 #End Region
@@ -93,7 +93,7 @@ Public Class UndoableBulkEdit
       ' The message manager is Shared, so its suppression state and last response are common to
       ' every bulk edit. For item "A" undone, the text reads: This operation will undo all changes
       ' made to item "A".
-      MMUndoesAllChanges.Show(New Log(LogCategories.Querying, _warning.Replace("%op%", desc)))
+      MMUndoesAllChanges.Show(New Log(LogCategories.Information, _warning.Replace("%op%", desc)))
     End If
 
     ' If the message was not shown this time, the previous LastResponse decides. AndAlso means

@@ -236,7 +236,7 @@ Public NotInheritable Class UtilFuncs
         Dim newName = GenerateTempName(oldName, suffix, into, True, False)
         ' The log records a rename only when the name actually changed.
         If newName <> toPaste.StringID Then _
-          errLog.AddEntry(LogCategories.Informational, "Due to a naming conflict, the name of the item being pasted was changed from """ & toPaste.StringID &
+          errLog.AddEntry(LogCategories.Information, "Due to a naming conflict, the name of the item being pasted was changed from """ & toPaste.StringID &
                                           """ to """ & newName & """.", Nothing)
         toPaste.StringID = newName
         ' Each item is added as soon as it is ready. A later failure leaves earlier pasted items

@@ -134,7 +134,7 @@ Partial Public Class frmBridgeBuyWizard
 			' Only entries that have a tag and whose category lies from 0 through
 			' BadImplementation can become taboo. Other selected entries are skipped silently,
 			' even though the menu item was enabled.
-			If logEntry.Tag IsNot Nothing AndAlso logEntry.Category >= 0 AndAlso logEntry.Category <= LogCategories.BadImplementation Then
+			If logEntry.Tag IsNot Nothing AndAlso logEntry.Category >= 0 AndAlso logEntry.Category <= LogCategories.Error Then
 				TMODriver.LogEntryRegistry.AddTabooTag(logEntry.Tag.ToString())
 			End If
 		Next
@@ -192,7 +192,7 @@ Partial Public Class frmBridgeBuyWizard
 		cmsItemShowTags.Text = If(legMain.ShowTagColumn, "Hide Tags", "Show Tags")
 
 		Dim selEntries As Common.Collections.IReadOnlyCollection(Of LogEntry) = legMain.GetSelectedEntries()
-		Dim ignorableEntries As Common.Collections.IReadOnlyList(Of LogEntry) = TMODriver.LogEntryRegistry.GetIgnorableEntries(selEntries, LogCategories.BadImplementation)
+		Dim ignorableEntries As Common.Collections.IReadOnlyList(Of LogEntry) = TMODriver.LogEntryRegistry.GetIgnorableEntries(selEntries, LogCategories.Error)
 		' The pluralization follows every selected entry, not just the ignorable ones.
 		Dim hideMsg As String = Common.Util.UtilFuncs.PluralizeIf("Hide Message", selEntries.Count)
 
@@ -265,7 +265,7 @@ Partial Public Class frmBridgeBuyWizard
 	End Sub
 
 	Private Function GetIgnorableEntries() As Common.Collections.IReadOnlyList(Of LogEntry)
-		Return TMODriver.LogEntryRegistry.GetIgnorableEntries(Me.legMain.GetSelectedEntries(), LogCategories.BadImplementation)
+		Return TMODriver.LogEntryRegistry.GetIgnorableEntries(Me.legMain.GetSelectedEntries(), LogCategories.Error)
 	End Function
 
 

@@ -18,8 +18,8 @@ Public Class frmChooseSuboptions : Inherits TMOForm
   Protected Shared ReadOnly MMSelChangeCanceled As LogMessageManager
 
   Shared Sub New()
-    MMSelChangeCanceled = New LogMessageManager(GraphicalMessageManager.Style.Dialog, New Size(500, 125), Nothing, "", "", -1, True, False, "Selection Canceled")
-    MMSelChangeCanceled.Log = New Common.Logging.Log(Common.Logging.LogCategories.ApplicationUserError, "Options with multiple suboptions cannot be checked when the selection type is single.")
+    MMSelChangeCanceled = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Selection Canceled")
+    MMSelChangeCanceled.Log = New Common.Logging.Log(Common.Logging.LogCategories.Error, "Options with multiple suboptions cannot be checked when the selection type is single.")
   End Sub
 
   Private ReadOnly _sos As SystemOfSystems

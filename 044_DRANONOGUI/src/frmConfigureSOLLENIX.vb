@@ -879,7 +879,7 @@ Public Class frmConfigureSOLLENIX
         If Not Double.TryParse(input, min) Then
             MMPropChangeCanceled.Show( _
                 New Log( _
-                    LogCategories.FormatError, _
+                    LogCategories.Error, _
                     String.Concat( _
                         "The input """, input, _
                         """ cannot be interpreted as a number of minutes for the timeout.")))

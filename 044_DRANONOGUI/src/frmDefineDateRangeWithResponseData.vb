@@ -9,7 +9,7 @@ Public Class frmDefineDateRangeWithResponseData
     ''' <summary>
     ''' One shared instance serves every open copy of this dialog.
     ''' </summary>
-    Protected Shared ReadOnly MMInvalidInput As New Common.Logging.GUI.LogMessageManager(GraphicalMessageManager.Style.MessageBox, New Size(500, 125), Nothing, , , , True,, "Invalid Input")
+    Protected Shared ReadOnly MMInvalidInput As New Common.Logging.GUI.LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , , True,, "Invalid Input")
 
     Public Property StartDate As Date
         Get
@@ -177,7 +177,7 @@ Public Class frmDefineDateRangeWithResponseData
         ' handlers below only see numeric text.
         If Double.TryParse(selTxt.Text, val) = False Then
             e.Cancel = True
-            If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Log(LogCategories.ErrInput, "Cannot assign value of """ & selTxt.Text & """ to the field because it is not numeric."))
+            If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Log(LogCategories.Error, "Cannot assign value of """ & selTxt.Text & """ to the field because it is not numeric."))
         End If
     End Sub
     Private Sub txtLimit_Validated(sender As Object, e As EventArgs) Handles txtLimit.Validated

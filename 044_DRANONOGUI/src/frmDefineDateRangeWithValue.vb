@@ -22,7 +22,7 @@ Public Class frmDefineDateRangeWithValue
     ''' <summary>
     ''' This is shared, so every instance of this form uses one manager.
     ''' </summary>
-    Protected Shared ReadOnly MMInvalidInput As LogMessageManager = New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.None, _
+    Protected Shared ReadOnly MMInvalidInput As LogMessageManager = New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, _
                                                                                           New Size(500, 125), _
                                                                                           Nothing, _
                                                                                           "", "", -1, True, False, _
@@ -165,7 +165,7 @@ Public Class frmDefineDateRangeWithValue
         If Double.TryParse(txtValue.Text, result) = False Then
             e.Cancel = True
             If MMInvalidInput.WillShow Then
-                MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.ApplicationStatus, _
+                MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.Information, _
                                                            "Cannot assign value of """ & txtValue.Text & _
                                                            """ to the value field because it is not numeric."))
             End If

@@ -273,7 +273,7 @@ Public Class frmEchelonWizardMain
         For Each item As LogEntry In legMain.GetSelectedEntries()
             ' Only entries with a Tag and a category below Info are hidden. The Tag's string form
             ' is the key that becomes taboo.
-            If item.Tag IsNot Nothing AndAlso item.Category < LogCategories.Info Then
+            If item.Tag IsNot Nothing AndAlso item.Category < LogCategories.Information Then
                 'hide for all
                 TMODriver.LogEntryRegistry.AddTabooTag(item.Tag.ToString)
             End If

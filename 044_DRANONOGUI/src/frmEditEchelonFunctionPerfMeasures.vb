@@ -85,9 +85,9 @@ Public Class frmEditEchelonFunctionPerfMeasures
 
 #Region "Fields"
     Private Shared EVAL_MODE_COMBO_STR As String
-    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMPerfMeasDropFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Measure Drop Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMPerfMeasDropFailed As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Measure Drop Failed")
     ''' <summary>
     ''' Shared placeholder lists are bound while a grid has no real data to show.
     ''' </summary>

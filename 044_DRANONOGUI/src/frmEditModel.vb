@@ -248,7 +248,7 @@ Partial Public Class frmEditModel
         ' "0.50", and 0.123456789 appears as "0.12345679".
         If (frmBase.MMPropChangeCanceled.WillShow AndAlso Not Double.TryParse(newVal, utilVal)) Then
             frmBase.MMPropChangeCanceled.HeaderText = "Utilization change canceled for the following reason:"
-            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.InputError, "Cannot assign """ & newVal & """ to the utilization field.  The utilization value must be numeric."))
+            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.Error, "Cannot assign """ & newVal & """ to the utilization field.  The utilization value must be numeric."))
             e.Value = myModel.Utilization
         End If
     End Sub
@@ -260,7 +260,7 @@ Partial Public Class frmEditModel
         ' current NumTimeIntervals.
         If (frmBase.MMPropChangeCanceled.WillShow AndAlso Not Integer.TryParse(newVal, incsVal)) Then
             frmBase.MMPropChangeCanceled.HeaderText = "Duration change canceled for the following reason:"
-            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.InputError, "Cannot assign """ & newVal & """ to the duration field.  The duration value must be integral."))
+            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.Error, "Cannot assign """ & newVal & """ to the duration field.  The duration value must be integral."))
             e.Value = myModel.NumTimeIntervals
         End If
 

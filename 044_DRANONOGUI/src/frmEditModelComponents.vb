@@ -129,13 +129,13 @@ Partial Public Class frmEditModelComponents
     ''' The message manager we use to display that a removal of a component from the model's
     ''' list of components failed.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary>
     ''' The message manager we use to display that an addition of a component to the model's
     ''' list of components failed.
     ''' </summary>
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 #End Region
 
 #Region "Private Sub-Classes"

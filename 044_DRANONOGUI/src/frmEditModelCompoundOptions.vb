@@ -28,17 +28,17 @@ Partial Public Class frmEditModelCompoundOptions
     ''' Creates a failure log when removing an element from an option.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.OKOnly, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     ''' <summary>
     ''' Creates a failure log when adding an element to an option.
     ''' </summary>
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.OKOnly, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
     ''' <summary>
     ''' Creates a failure log when adding a term to an option.
     ''' </summary>
     Protected Shared ReadOnly MMCantAddTerm As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.OKOnly, New Size(500, 125), Nothing, "", "", -1, True, False, "Term Addition Failed")
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Term Addition Failed")
 
     ''' <summary>
     ''' Used to indicate when the compound option grid is rebound to and empty data source.

@@ -23,16 +23,16 @@ Partial Public Class frmEditModelConstraints
 
     'Used to display errors resulting from removing an object from a model
   Protected Shared ReadOnly MMRemoveFailed As LogMessageManager =
-    New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125),
+    New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125),
         Nothing, "", "", 250, True, False, "Deletion Failed")
 
     'Used to display errors resulting from adding an object to a model
   Protected Shared ReadOnly MMAddFailed As LogMessageManager =
-    New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125),
+    New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125),
         Nothing, "", "", 250, True, False, "Addition Failed")
 
   Protected Shared ReadOnly MMRemoveBadIdea As LogMessageManager =
-     New LogMessageManager(GraphicalMessageManager.Style.WarningYesNo, New Size(500, 125),
+     New LogMessageManager(GraphicalMessageManager.Style.YES_NO, New Size(500, 125),
         Nothing, "Confirm pre-defined constraint removal",
         "Are you sure you want to do this?", 250, True, False, "Confirm Removal")
 
@@ -952,7 +952,7 @@ Partial Public Class frmEditModelConstraints
       If MMRemoveBadIdea.LastResponse = GraphicalMessageManager.OperationResult.No Then
         ' This reason text must stay identical to the text tested in
         ' myModel_RemoveConstraintCanceled, or the user's own "No" is reported as a failure.
-        args.CancelWithReason("User canceled", LogCategories.Undefined)
+        args.CancelWithReason("User canceled", LogCategories.Information)
         ' This flag is cleared in myModel_RemoveConstraintCanceled.
         _iUserCanceled = True
       End If

@@ -18,11 +18,11 @@ Partial Public Class frmEditModelFunctionEquations
     ''' Shared by every instance of the form, so one configuration serves all of them. It shows
     ''' as a modal dialog at a fixed 500 by 125 size, with the last argument as its title.
     ''' </summary>
-    Private Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.MODAL_DIALOG, New Size(500, 125), Nothing, , , , True, , "Deletion Failed")
+    Private Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , , True, , "Deletion Failed")
     ''' <summary>
     ''' Configured the same way as MMRemoveFailed and differs only in its title.
     ''' </summary>
-    Private Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.MODAL_DIALOG, New Size(500, 125), Nothing, , , , True, , "Addition Failed")
+    Private Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, , , , True, , "Addition Failed")
 #End Region '/Message definitions.
 
 #Region "Constants"

@@ -23,9 +23,9 @@ Public Class frmEditModelFunctionPerfMeasures
 	Inherits TMOModelForm
 
 	Private Shared EVAL_MODE_COMBO_STR As String
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-	Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-	Protected Shared ReadOnly MMPerfMeasDropFailed As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Measure Drop Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+	Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+	Protected Shared ReadOnly MMPerfMeasDropFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Performance Measure Drop Failed")
     ''' <summary>
     ''' Shared placeholder sources that grids are pointed at while the model changes or the form
     ''' closes.

@@ -11,11 +11,11 @@ Public Class frmEditModelFunctionRelMeasures
 #Region " Class Declarations and Members "
 
     Private Shared EVAL_MODE_COMBO_STR As String
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.General, _
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                       New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.General, _
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                    New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMRelMeasDropFailed As New LogMessageManager(GraphicalMessageManager.Style.General, _
+    Protected Shared ReadOnly MMRelMeasDropFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                            New Size(500, 125), Nothing, "", "", -1, True, False, "Reliability Measure Drop Failed")
     ''' <summary>
     ''' These shared empty lists are bound to detach a grid from real data. They are shared by all

@@ -18,8 +18,8 @@ Imports Common.GUI.Util.GraphicalMessageManager
 Partial Public Class frmEditModelResources
     Inherits TMOModelForm
 
-    Protected ReadOnly Shared MMRemoveFailed As New LogMessageManager(Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected ReadOnly Shared MMAddFailed As New LogMessageManager(Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected ReadOnly Shared MMRemoveFailed As New LogMessageManager(Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected ReadOnly Shared MMAddFailed As New LogMessageManager(Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     Private Shared ReadOnly PROP_DESCS As IReadOnlyDictionary(Of String, String)
 

@@ -255,7 +255,7 @@ Partial Public Class frmEditModelSuboptionDependencies
         ' A target is required because the disabled list below is built from
         ' TargetSuboption.Option.
         If (selObvDep.TargetSuboption Is Nothing) Then
-            MMCantAddTerm.Show(New Log(LogCategories.Invalid, "Terms cannot be added to " & selObvDep.GetTypeAndIDString & " until a target suboption has been assigned."))
+            MMCantAddTerm.Show(New Log(LogCategories.Error, "Terms cannot be added to " & selObvDep.GetTypeAndIDString & " until a target suboption has been assigned."))
             Return
         End If
 
@@ -344,7 +344,7 @@ Partial Public Class frmEditModelSuboptionDependencies
         Dim selNecDep As NecessitationModelSuboptionDependency = GetSelectedNecDep()
         If (selNecDep Is Nothing) Then Return
         If (selNecDep.TargetSuboption Is Nothing) Then
-            MMCantAddTerm.Show(New Log(LogCategories.Invalid, "Terms cannot be added to " & selNecDep.GetTypeAndIDString & " until a target suboption has been assigned."))
+            MMCantAddTerm.Show(New Log(LogCategories.Error, "Terms cannot be added to " & selNecDep.GetTypeAndIDString & " until a target suboption has been assigned."))
             Return
         End If
 

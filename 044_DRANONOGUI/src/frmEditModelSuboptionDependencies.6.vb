@@ -10,13 +10,13 @@ Imports TMO.Common.Budgeting
 Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
 
     Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, _
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, _
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Addition Failed")
     Protected Shared ReadOnly MMCantAddTerm As New Common.Logging.GUI.LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Popup, New Size(500, 125), Nothing, _
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Term Addition Failed")
 
     Private Shared ReadOnly EMPTY_NEC_SUBOPT_SRC As New Common.Databinding.UIDObservableKeyedBindingList(Of NecessitationModelSuboptionDependency)

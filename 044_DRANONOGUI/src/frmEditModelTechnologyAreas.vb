@@ -10,9 +10,9 @@ Public Class frmEditModelTechnologyAreas
 
 #Region "Fields/Constants"
     Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Dialog, New Size(500, 125), , , , 250, True, False, "Deletion Failed")
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), , , , 250, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.Dialog, New Size(500, 125), , , , 250, True, False, "Addition Failed")
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), , , , 250, True, False, "Addition Failed")
 
     ''' <summary>
     ''' These shared empty lists are placeholders bound to grids that have no real data. They are

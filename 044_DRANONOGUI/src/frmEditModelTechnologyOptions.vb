@@ -29,10 +29,10 @@ Public Class frmEditModelTechnologyOptions
 
 #Region " Model Interaction "
 
-    Protected Shared ReadOnly MMRemoveFailed As New Com.Logging.GUI.LogMessageManager(Com.GUI.Util.GraphicalMessageManager.Style.Modal,
+    Protected Shared ReadOnly MMRemoveFailed As New Com.Logging.GUI.LogMessageManager(Com.GUI.Util.GraphicalMessageManager.Style.OK,
                                                         New Size(500, 125), Nothing, "", "", 250, True, False,
                                                         "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New Com.Logging.GUI.LogMessageManager(Com.GUI.Util.GraphicalMessageManager.Style.Modal, New Size(500, 125), Nothing, "", "", 250, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As New Com.Logging.GUI.LogMessageManager(Com.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", 250, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Shared empty lists, bound whenever a grid must show nothing or let go of the model's lists.

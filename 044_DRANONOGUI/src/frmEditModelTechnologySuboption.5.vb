@@ -39,7 +39,7 @@ Partial Public Class frmEditModelTechnologySuboption
     ' regional settings.
     If Not Double.TryParse(e.Value.ToString, dVal) Then
       MMPropChangeCanceled.HeaderText = "Constraint sustainment effect change was canceled for the following reason:"
-      MMPropChangeCanceled.Show(New Log(LogCategories.Validity, """" & e.Value.ToString & """ is not a numeric value."))
+      MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" & e.Value.ToString & """ is not a numeric value."))
       Return
     End If
     Dim dateOfCol As DateTime = GetConSustEffectColDate(e.Col)
@@ -77,7 +77,7 @@ Partial Public Class frmEditModelTechnologySuboption
     End If
     If Not Double.TryParse(e.Value.ToString, dVal) Then
       MMPropChangeCanceled.HeaderText = "Constraint implementation effect change was canceled for the following reason:"
-      MMPropChangeCanceled.Show(New Log(LogCategories.Validity, """" & e.Value.ToString & """ is not a numeric value."))
+      MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" & e.Value.ToString & """ is not a numeric value."))
       Return
     End If
     Dim dateOfCol As DateTime = GetConImplEffectColDate(e.Col)
@@ -105,7 +105,7 @@ Partial Public Class frmEditModelTechnologySuboption
     If e.Value Is Nothing Then e.Value = mySuboption.ConstraintEffects(con).DefaultSalvageEffect
     If Not Double.TryParse(e.Value.ToString, dVal) Then
       MMPropChangeCanceled.HeaderText = "Cost effect change was canceled for the following reason:"
-      MMPropChangeCanceled.Show(New Log(LogCategories.Validity, """" & e.Value.ToString & """ is not a numeric value."))
+      MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" & e.Value.ToString & """ is not a numeric value."))
       Return
     End If
     Dim dateOfCol As DateTime = GetConSalvEffectColDate(e.Col)

@@ -28,15 +28,15 @@ Partial Public Class frmEditModelTechnologySuboption
   ''' The message managers are shared, so all instances of this form report through the same
   ''' managers.
   ''' </summary>
-  Private Shared MMInvertedRange As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Inverted Range Input")
-  Private Shared MMRangeOutOfBounds As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "Range Out Of Bounds")
+  Private Shared MMInvertedRange As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Inverted Range Input")
+  Private Shared MMRangeOutOfBounds As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Range Out Of Bounds")
   ''' <summary>
   ''' A single shared empty list of equation modifications.
   ''' </summary>
   Public Shared EMPTY_EQMOD_SRC As New UIDObservableKeyedBindingList(Of EquationModification)
-  Private Shared MMGanttError As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 200), Nothing, "", "", -1, True, False, "Gantt Error")
-  Private Shared MMNoCutsets As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "", "", -1, True, False, "No Cutsets Available")
-  Private Shared MMCantEditAbsParam As New LogMessageManager(GraphicalMessageManager.Style.Warning, New Size(500, 125), Nothing, "Cannot edit absolute value", "", -1, True, False, "Property Change Canceled")
+  Private Shared MMGanttError As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 200), Nothing, "", "", -1, True, False, "Gantt Error")
+  Private Shared MMNoCutsets As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "No Cutsets Available")
+  Private Shared MMCantEditAbsParam As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "Cannot edit absolute value", "", -1, True, False, "Property Change Canceled")
 
 #Region " Set-Only Fields "
 

@@ -643,11 +643,11 @@ Public Class frmEditModelTechnologyVariables
 #Region "Variable Data Properties"
     Private Shared VAL_TYPE_COMBO_STR As String
     Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager(
-        Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125),
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
         Nothing, "", "", 250, True, False, "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As New Common.Logging.GUI.LogMessageManager(
-        Common.GUI.Util.GraphicalMessageManager.Style.Error, New Size(500, 125),
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
         Nothing, "", "", 250, True, False, "Addition Failed")
 
     Private Shared ReadOnly EMPTY_TECH_VAR_SRC As New UIDObservableKeyedBindingList(Of ModelTechnologyVariable)
@@ -657,7 +657,7 @@ Public Class frmEditModelTechnologyVariables
     Private Shared ReadOnly RANGE_PROP_DESCS As Common.Collections.IReadOnlyDictionary(Of String, String)
 
     Protected Shared ReadOnly MMRemoveBadIdea As New Common.Logging.GUI.LogMessageManager(
-        Common.GUI.Util.GraphicalMessageManager.Style.BadIdea, New Size(500, 125),
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125),
         Nothing, "Confirm variable removal", "Are you sure you want to do this?",
         250, True, False, "Confirm Removal")
 

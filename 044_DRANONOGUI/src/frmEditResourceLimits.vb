@@ -15,11 +15,11 @@ Imports Common.Logging.GUI
 Public Class frmEditResourceLimits
     Inherits TMOForm
 
-    Protected Shared ReadOnly MMInvalidInput As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Compact, New Size(500, 125), Nothing, _
+    Protected Shared ReadOnly MMInvalidInput As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Invalid Input")
-    Protected Shared ReadOnly MMInvertedRange As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Compact, New Size(500, 125), Nothing, _
+    Protected Shared ReadOnly MMInvertedRange As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Inverted Range Input")
-    Protected Shared ReadOnly MMRangeOutOfBounds As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.Compact, New Size(500, 125), Nothing, _
+    Protected Shared ReadOnly MMRangeOutOfBounds As LogMessageManager = New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
         "", "", -1, True, False, "Range Out Of Bounds")
 
     ''' <summary>
@@ -337,7 +337,7 @@ Public Class frmEditResourceLimits
             ' The message is shown only while its manager allows it; the input is rejected either
             ' way.
             If MMInvertedRange.WillShow Then
-                MMInvertedRange.Show(New Log(LogCategories.InputError, "Attempt to set an inverted range with start date of " & Me.dtpCurrRngBegin.Value.ToShortDateString _
+                MMInvertedRange.Show(New Log(LogCategories.Error, "Attempt to set an inverted range with start date of " & Me.dtpCurrRngBegin.Value.ToShortDateString _
                     & " which is after the end date of " & CStr(_currBar.Data.EndDate)))
             End If
             e.Cancel = True
@@ -378,7 +378,7 @@ Public Class frmEditResourceLimits
         ' End must be strictly after the current start.
         If Me.dtpCurrRngEnd.Value <= _currBar.Data.StartDate Then
             If MMInvertedRange.WillShow Then
-                MMInvertedRange.Show(New Log(LogCategories.InputError, "Attempt to set an inverted range with end date of " & Me.dtpCurrRngEnd.Value.ToShortDateString _
+                MMInvertedRange.Show(New Log(LogCategories.Error, "Attempt to set an inverted range with end date of " & Me.dtpCurrRngEnd.Value.ToShortDateString _
                     & " which is before the start date of " & CStr(_currBar.Data.StartDate)))
             End If
             e.Cancel = True

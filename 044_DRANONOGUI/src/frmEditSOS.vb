@@ -241,7 +241,7 @@ Public Class frmEditSOS
             Not Integer.TryParse(newDurIncsStr, newDurInc)) Then
 
             frmBase.MMPropChangeCanceled.HeaderText = "Duration change canceled for the following reason:"
-            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.USERERROR,
+            frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.Error,
                                                       "Cannot assign """ & newDurIncsStr & """ to the duration field.  The duration value must be integral."))
             ' Puts the current duration back as the parsed value, so the binding writes back what
             ' mySOS already holds. For example, "2.5" shows the message and leaves

@@ -117,13 +117,13 @@ Public Class frmEditSOSConstraints
     ''' Error message manager for removing a constraint.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.Failed, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary>
     ''' Error message manager for adding a constraint.
     ''' </summary>
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.Failed, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+        New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Holds the string for combo items for EvalMode.
@@ -134,7 +134,7 @@ Public Class frmEditSOSConstraints
     ''' Confirmation message when a constraint is removed.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveBadIdea As LogMessageManager = _
-        New LogMessageManager(GraphicalMessageManager.Style.Confirmation, New Size(500, 125), Nothing, _
+        New LogMessageManager(GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, _
         "Confirm pre-defined constraint removal", "Are you sure you want to do this?", 250, True, False, "Confirm Removal")
 
     ''' <summary>
@@ -894,7 +894,7 @@ Public Class frmEditSOSConstraints
             MMRemoveBadIdea.Show()
 
             If MMRemoveBadIdea.LastResponse = GraphicalMessageManager.OperationResult.No Then
-                args.CancelWithReason("User canceled", LogCategories.Cancellation)
+                args.CancelWithReason("User canceled", LogCategories.Information)
                 ' Tells mySOS_RemoveConstraintCanceled that this cancel came from the user's own
                 ' answer.
                 _iUserCanceled = True

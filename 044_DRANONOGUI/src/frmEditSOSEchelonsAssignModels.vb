@@ -754,7 +754,7 @@ Public Class frmEditSOSEchelonsAssignModels
         If Not frmBase.MMPropChangeCanceled.WillShow Then Return
 
         frmBase.MMPropChangeCanceled.HeaderText = CreateCancelationLeadIn(m.StringID + " Quantity", stNode.StringID, 1)
-        frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.DataEntry, message))
+        frmBase.MMPropChangeCanceled.Show(New Log(LogCategories.Error, message))
     End Sub
 
     Private Sub DisplayDataEntryError(ByVal ex As Exception, ByVal m As Model, ByVal stNode As StructureNode)

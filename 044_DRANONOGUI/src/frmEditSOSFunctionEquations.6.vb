@@ -18,14 +18,14 @@ Partial Public Class frmEditSOSFunctionEquations
     ''' item from the system of systems.
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.YesNoQuestion,
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.YES_NO,
                                                                       New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     ''' <summary>
     ''' The message manager that manages the messages produced when a user tries to add an 
     ''' item to the system of systems.
     ''' </summary>
     ''' <remarks></remarks>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.YesNoQuestion,
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.YES_NO,
                                                                    New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>

@@ -20,11 +20,11 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
     ''' </summary>
     Private Shared EVAL_MODE_COMBO_STR As String
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = _
-        New LogMessageManager(Style.Graphical, New Size(500, 125), Nothing, , , , True, False, "Deletion Failed")
+        New LogMessageManager(Style.OK, New Size(500, 125), Nothing, , , , True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager = _
-        New LogMessageManager(Style.Graphical, New Size(500, 125), Nothing, , , , True, False, "Addition Failed")
+        New LogMessageManager(Style.OK, New Size(500, 125), Nothing, , , , True, False, "Addition Failed")
     Protected Shared ReadOnly MMPerfMeasDropFailed As LogMessageManager = _
-        New LogMessageManager(Style.Graphical, New Size(500, 125), Nothing, , , , True, False, "Performance Measure Drop Failed")
+        New LogMessageManager(Style.OK, New Size(500, 125), Nothing, , , , True, False, "Performance Measure Drop Failed")
 
     ''' <summary>
     ''' These are shared by all instances of the form and serve as the binding target whenever a

@@ -90,13 +90,13 @@ Public Class frmEditSOSModels
     ''' The <see cref="GraphicalMessageManager"/> to use when denying model
     ''' removal.
     ''' </summary>
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     ''' <summary>
     ''' The <see cref="GraphicalMessageManager"/> to use when denying model
     ''' addition.
     ''' </summary>
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.Error, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Column header descriptions used for the model grid tooltips.

@@ -30,8 +30,8 @@ Public Class frmEditSOSResources
 
 #Region "Fields"
 
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.INFO, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.INFO, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' Keys must match grid column names for the hover descriptions to appear.

@@ -31,7 +31,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         If sd.TargetSuboption Is Nothing Then
             ' Without a target there is no option to build the exclusion list from, so
             ' TargetSuboption.Option below would fail. The user is told why and nothing is added.
-            MMCantAddTerm.Show(New Log(LogCategories.UserInputChange, _
+            MMCantAddTerm.Show(New Log(LogCategories.Information, _
                 "Terms cannot be added to " + sd.GetTypeAndIDString() + _
                 " until a target suboption has been assigned."))
             'this message box needs to stay!
@@ -149,7 +149,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         If sd Is Nothing Then Return
 
         If sd.TargetSuboption Is Nothing Then
-            MMCantAddTerm.Show(New Log(LogCategories.UserInputChange, _
+            MMCantAddTerm.Show(New Log(LogCategories.Information, _
                 "Terms cannot be added to " + sd.GetTypeAndIDString() + _
                 " until a target suboption has been assigned."))
             'this message box needs to stay!

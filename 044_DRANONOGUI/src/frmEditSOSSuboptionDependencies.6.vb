@@ -24,19 +24,19 @@ Partial Public Class frmEditSOSSuboptionDependencies
   ''' <see cref="LogMessageManager">Manager</see> for messages when deleting
   ''' a dependency fails.
   ''' </summary>
-  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.GETTING_STARTED_ERROR, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+  Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
   ''' <summary>
   ''' <see cref="LogMessageManager">Manager</see> for messages when adding
   ''' a dependency fails.
   ''' </summary>
-  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.GETTING_STARTED_ERROR, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+  Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
   ''' <summary>
   ''' <see cref="LogMessageManager">Manager</see> for messages when adding
   ''' a dependency term fails.
   ''' </summary>
-  Protected Shared ReadOnly MMCantAddTerm As New LogMessageManager(GraphicalMessageManager.Style.GETTING_STARTED_ERROR, New Size(500, 125), Nothing, "", "", -1, True, False, "Term Addition Failed")
+  Protected Shared ReadOnly MMCantAddTerm As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Term Addition Failed")
 
 #End Region
 

@@ -97,10 +97,10 @@ Partial Public Class frmEditSOSTechnologyAreas
         Return CreateSOSDataTester(sos)
     End Function
 
-    Protected Shared ReadOnly MMRemoveFailed As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Warning, _
+    Protected Shared ReadOnly MMRemoveFailed As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, _
       New System.Drawing.Size(500, 125), Nothing, "", "", _
       250, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Warning, _
+    Protected Shared ReadOnly MMAddFailed As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, _
       New System.Drawing.Size(500, 125), Nothing, "", "", _
       250, True, False, "Addition Failed")
 #End Region

@@ -33,15 +33,15 @@ Public Class frmEditSOSTechnologyOptions
     ''' refuses a removal.
     ''' </summary>
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(
-         Common.GUI.Util.GraphicalMessageManager.Style.OKOnlyErrorMessageBox,
+         Common.GUI.Util.GraphicalMessageManager.Style.OK,
          New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(
-         Common.GUI.Util.GraphicalMessageManager.Style.OKOnlyErrorMessageBox,
+         Common.GUI.Util.GraphicalMessageManager.Style.OK,
          New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     Protected Shared ReadOnly MMUndoesAllSuboptChanges As New LogMessageManager(
-         Common.GUI.Util.GraphicalMessageManager.Style.YesNoWarningMessageBox,
+         Common.GUI.Util.GraphicalMessageManager.Style.YES_NO,
          New System.Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "Undo Operation Warning")
 
     ''' <summary>

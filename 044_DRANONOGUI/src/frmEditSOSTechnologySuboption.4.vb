@@ -565,7 +565,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 		' stored value is left unchanged.
 		If Not Double.TryParse(e.Value.ToString, val) Then
 			MMPropChangeCanceled.HeaderText = "Constraint sustainment effect change was canceled for the following reason:"
-			MMPropChangeCanceled.Show(New Log(LogCategories.ParsingError, """" + e.Value.ToString + """ is not a numeric value."))
+			MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" + e.Value.ToString + """ is not a numeric value."))
 			Return
 		End If
 		Dim uDate As Date = GetConSustEffectColDate(e.Col)
@@ -604,7 +604,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 		End If
 		If Not Double.TryParse(e.Value.ToString, val) Then
 			MMPropChangeCanceled.HeaderText = "Constraint implementation effect change was canceled for the following reason:"
-			MMPropChangeCanceled.Show(New Log(LogCategories.ParsingError, """" + e.Value.ToString + """ is not a numeric value."))
+			MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" + e.Value.ToString + """ is not a numeric value."))
 			Return
 		End If
 		Dim uDate As Date = GetConImplEffectColDate(e.Col)
@@ -642,7 +642,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 		End If
 		If Not Double.TryParse(e.Value.ToString, val) Then
 			MMPropChangeCanceled.HeaderText = "Cost effect change was canceled for the following reason:"
-			MMPropChangeCanceled.Show(New Log(LogCategories.ParsingError, """" + e.Value.ToString + """ is not a numeric value."))
+			MMPropChangeCanceled.Show(New Log(LogCategories.Error, """" + e.Value.ToString + """ is not a numeric value."))
 			Return
 		End If
 		Dim uDate As Date = GetConSalvEffectColDate(e.Col)

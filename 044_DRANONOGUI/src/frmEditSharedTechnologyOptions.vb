@@ -17,13 +17,13 @@ Imports Common.GUI
 
 Public Class frmEditSharedTechnologyOptions
 #Region "Message Managers"
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.Modeless, _
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, _
             New Size(500, 125), Nothing, _
                 "", "", 250, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.Modeless, _
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, _
         New Size(500, 125), Nothing, _
             "", "", 250, True, False, "Addition Failed")
-    Protected Shared ReadOnly MMUndoesAllSuboptChanges As New LogMessageManager(GraphicalMessageManager.Style.YesNo, _
+    Protected Shared ReadOnly MMUndoesAllSuboptChanges As New LogMessageManager(GraphicalMessageManager.Style.YES_NO, _
           New Size(500, 125), Nothing, _
               "", "", 250, True, False, "Undo Operation Warning")
 #End Region 'Message Managers

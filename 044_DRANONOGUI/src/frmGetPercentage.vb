@@ -5,7 +5,7 @@
 Public Class frmGetPercentage
     Inherits DRANONOForm
 #Region "Shared Members"
-    Protected Shared ReadOnly MMInvalidInput As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Message, New System.Drawing.Size(500, 100), Nothing, String.Empty, String.Empty, 250, True, False, "Input Check Failed")
+    Protected Shared ReadOnly MMInvalidInput As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 100), Nothing, String.Empty, String.Empty, 250, True, False, "Input Check Failed")
 #End Region
 #Region "Private Members"
     ''' <summary>
@@ -76,7 +76,7 @@ Public Class frmGetPercentage
         ' Parsing uses the current culture, and empty text also fails, so the box cannot be left
         ' blank.
         If Not Double.TryParse(txtPct.Text, x) Then
-            If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.Input, txtPct.Text & " cannot be interpreted as a number."))
+            If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, txtPct.Text & " cannot be interpreted as a number."))
             e.Cancel = True
         End If
     End Sub

@@ -356,7 +356,7 @@ Partial Public Class frmModelWizardMain
         cmsLogGrid.Items.Clear()
         cmsItemShowTags.Text = If(legMain.ShowTagColumn, "Hide Tags", "Show Tags")
         Dim selectedEntries = legMain.GetSelectedEntries
-        Dim ignorables = TMODriver.LogEntryRegistry.GetIgnorableEntries(selectedEntries, LogCategories.Note)
+        Dim ignorables = TMODriver.LogEntryRegistry.GetIgnorableEntries(selectedEntries, LogCategories.Information)
         ' The wording follows the number of selected entries, not the number that can be hidden.
         Dim hideMessage = Common.Util.UtilFuncs.PluralizeIf("Hide Message", selectedEntries.Count, False, True)
         cmsItemHideMsg.Text = hideMessage & " For All"
@@ -418,7 +418,7 @@ Partial Public Class frmModelWizardMain
     End Sub
 
     Private Function GetIgnorableEntries() As IReadOnlyList(Of LogEntry)
-        Return TMODriver.LogEntryRegistry.GetIgnorableEntries(legMain.GetSelectedEntries, LogCategories.Note)
+        Return TMODriver.LogEntryRegistry.GetIgnorableEntries(legMain.GetSelectedEntries, LogCategories.Information)
     End Function
 
 #End Region

@@ -675,7 +675,7 @@ Partial Public Class frmTMOBase
             If MMSaveFailed.WillShow Then
                 MMSaveFailed.HeaderText = "Saving to file """ + fileName + _
                                           """ resulted in the following messages:"
-                MMSaveFailed.Show(New Log(LogCategories.FatalError, _
+                MMSaveFailed.Show(New Log(LogCategories.Critical, _
                                           "An exception of type " + _
                                           ex.GetType().FullName + _
                                           " occurred when attempting to save file """ + _

@@ -387,7 +387,7 @@ Partial Public Class frmTMOBase
                 ' Display the list of exception messages as errors if necessary.
                 If MMOpenFailed.WillShow Then
                     MMOpenFailed.HeaderText = "Opening file """ & fileName & """ resulted in the following messages:"
-                    MMOpenFailed.Show(New Log(LogCategories.ProgramError, _
+                    MMOpenFailed.Show(New Log(LogCategories.Error, _
                                               "An exception of type " & ex.GetType.FullName() & _
                                               " occurred when attempting to read file """ & fileName & _
                                               """ reading """ & ExtractFullMessage(ex, True, False) & _
@@ -452,7 +452,7 @@ Partial Public Class frmTMOBase
                     ' Display the list of exception messages as errors if necessary.
                     If MMOpenFailed.WillShow Then
                         MMOpenFailed.HeaderText = "Importing file """ & ofd.FileName & """ resulted in the following messages:"
-                        MMOpenFailed.Show(New Log(LogCategories.ProgramError, _
+                        MMOpenFailed.Show(New Log(LogCategories.Error, _
                                                   "An exception of type " & ex.GetType.FullName() & _
                                                   " occurred when attempting to read file """ & ofd.FileName & _
                                                   """ reading """ & ExtractFullMessage(ex, True, False) & _
@@ -515,7 +515,7 @@ Partial Public Class frmTMOBase
                     ' Display the list of exception messages as errors if necessary.
                     If MMSaveFailed.WillShow Then
                         MMSaveFailed.HeaderText = "Exporting to file """ & fileName & """ resulted in the following messages:"
-                        MMSaveFailed.Show(New Log(LogCategories.ProgramError, _
+                        MMSaveFailed.Show(New Log(LogCategories.Error, _
                                                   "An exception of type " & ex.GetType.FullName() & _
                                                   " occurred when attempting to export to file """ & fileName & _
                                                   """ reading """ & ExtractFullMessage(ex, True, False) & _
@@ -788,15 +788,15 @@ Partial Public Class frmTMOBase
         If mustReportError Then
             ' Errors get Proceed/Cancel. Warnings and plain messages get Yes/No to ignore
             ' them.
-            lmm.DialogStyle = GraphicalMessageManager.Style.ProceedCancel
+            lmm.DialogStyle = GraphicalMessageManager.Style.OK
             If errTxt.Length <> 0 Then
                 lmm.FooterText = errTxt
             End If
         ElseIf errs.HasWarnings Then
-            lmm.DialogStyle = GraphicalMessageManager.Style.YesNo
+            lmm.DialogStyle = GraphicalMessageManager.Style.YES_NO
             lmm.FooterText = "Do you wish to ignore these messages?" & vbCrLf & warnTxt
         Else
-            lmm.DialogStyle = GraphicalMessageManager.Style.YesNo
+            lmm.DialogStyle = GraphicalMessageManager.Style.YES_NO
             lmm.FooterText = "Do you wish to ignore these messages?" & vbCrLf & msgTxt
         End If
 

@@ -49,9 +49,9 @@ Partial Public Class frmTMOBase
             ' Export may have already stored a result before failing. In that case the error
             ' is appended to that log, so earlier messages are kept rather than replaced.
             If e.Result Is Nothing Then
-                e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.ExportError, msg))
+                e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
             Else
-                DirectCast(e.Result, Pair(Of FileOperationData, Log)).Second.AddEntry(LogCategories.ExportError, msg, Nothing)
+                DirectCast(e.Result, Pair(Of FileOperationData, Log)).Second.AddEntry(LogCategories.Error, msg, Nothing)
             End If
         End Try
     End Sub
@@ -471,7 +471,7 @@ Partial Public Class frmTMOBase
     Private Function GetIgnorableEntries() As IReadOnlyList(Of LogEntry)
         ' Selected entries are filtered by the registry at Info level. Both the per-entity and
         ' per-type hide actions use this same set.
-        Return TMODriver.LogEntryRegistry.GetIgnorableEntries(Me.legMain.GetSelectedEntries(), LogCategories.Info)
+        Return TMODriver.LogEntryRegistry.GetIgnorableEntries(Me.legMain.GetSelectedEntries(), LogCategories.Information)
     End Function
 
 #Region " Visibility of Types of Tags "
@@ -490,7 +490,7 @@ Partial Public Class frmTMOBase
         For Each le As LogEntry In log
             ' Only tagged entries whose category is below Debug are made taboo. Entries
             ' without a tag are skipped.
-            If le.Tag IsNot Nothing AndAlso le.Category < LogCategories.Debug Then
+            If le.Tag IsNot Nothing AndAlso le.Category < LogCategories.Verbose Then
                 TMODriver.LogEntryRegistry.AddTabooTag(le.Tag.ToString())
             End If
         Next
@@ -566,7 +566,7 @@ Partial Public Class frmTMOBase
 
         Dim log As IReadOnlyCollection(Of LogEntry) = Me.legMain.GetSelectedEntries()
 
-        Dim ignorable As IReadOnlyList(Of LogEntry) = TMODriver.LogEntryRegistry.GetIgnorableEntries(log, LogCategories.Info)
+        Dim ignorable As IReadOnlyList(Of LogEntry) = TMODriver.LogEntryRegistry.GetIgnorableEntries(log, LogCategories.Information)
 
         Dim hide As String = Common.Util.UtilFuncs.PluralizeIf("Hide Message", log.Count, False, True)
         cmsItemHideMsg.Text = hide & " For All"

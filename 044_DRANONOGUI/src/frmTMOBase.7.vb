@@ -22,66 +22,66 @@ Partial Public Class frmTMOBase
     ''' <summary>
     ''' The message manager for dealing with file saving errors.
     ''' </summary>
-    Protected Shared ReadOnly MMSaveFailed As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(500, 500), Nothing, "", "", 250, True, False, "File Save Messages")
+    Protected Shared ReadOnly MMSaveFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 500), Nothing, "", "", 250, True, False, "File Save Messages")
 
     ''' <summary>
     ''' The message manager for dealing with file opening errors.
     ''' </summary>
-    Protected Shared ReadOnly MMOpenFailed As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(500, 500), Nothing, "", "", 250, True, False, "File Open Messages")
+    Protected Shared ReadOnly MMOpenFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 500), Nothing, "", "", 250, True, False, "File Open Messages")
 
     ''' <summary>
     ''' The message manager for displaying the warnings encountered when trying to run the solvers.
     ''' </summary>
-    Protected Shared ReadOnly MMRunMessages As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(500, 125), Nothing, "", "", 250, True, False, "Solver Run Messages")
+    Protected Shared ReadOnly MMRunMessages As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", 250, True, False, "Solver Run Messages")
 
     ''' <summary>
     ''' The message manager for displaying something wrong with the SOS.
     ''' </summary>
-    Protected Shared ReadOnly MMInputCheckFailed As New LogMessageManager(GraphicalMessageManager.Style.WARNING, New Size(500, 500), Nothing,
+    Protected Shared ReadOnly MMInputCheckFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 500), Nothing,
                                                                    "The following information was reported when validating the System of Systems and Solver:", String.Empty, 250, True, False, "System of Systems Validation Failed")
 
     ''' <summary>
     ''' Manager the informing the user about how changes are not propagated from the results to the project input.
     ''' </summary>
-    Protected Shared ReadOnly MMChangesIgnored As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(500, 100), New Log(LogCategories.NOTES, "This capability is strictly for viewing the input of the chosen results.  Any changes made will not be stored/propagated back to the results."),
+    Protected Shared ReadOnly MMChangesIgnored As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 100), New Log(LogCategories.Information, "This capability is strictly for viewing the input of the chosen results.  Any changes made will not be stored/propagated back to the results."),
                                                                         "", "", 250, True, False, "Changes Do Not Propagate")
 
     ''' <summary>
     ''' The message manager for informing the user that an undo/redo operation failed.
     ''' </summary>
-    Protected Shared ReadOnly MMUndoRedoFailed As New LogMessageManager(GraphicalMessageManager.Style.WARNING, New Size(500, 125), Nothing,
+    Protected Shared ReadOnly MMUndoRedoFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing,
                                                                         String.Empty, "Would you like to remove this operation from the stack?", 250, True, False, "Undo/Redo Failed")
 
     ''' <summary>
     ''' The message manager for informing the user that doing a requested operation will cause an error and thus is canceled.
     ''' </summary>
     ''' <remarks>Currently the only usage of this message manager is to inform the user about attempting to update the weights with SSM models.</remarks>
-    Protected Shared ReadOnly MMSolverErrors As New LogMessageManager(GraphicalMessageManager.Style.ERROR, New Size(500, 500), Nothing, "", "", 250, True, False, "Solver Errors Encountered")
+    Protected Shared ReadOnly MMSolverErrors As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 500), Nothing, "", "", 250, True, False, "Solver Errors Encountered")
 
     ''' <summary>
     ''' The message manager when the user tries to run with unsaved changes.
     ''' </summary>
-    Protected Shared ReadOnly MMSaveBeforeRun As New GraphicalTextMessageManager(GraphicalMessageManager.Style.WARNING, "There are unsaved changes. Would you like to save them before running?", New Size(400, 50), True, "Unsaved Changes")
+    Protected Shared ReadOnly MMSaveBeforeRun As New GraphicalTextMessageManager(GraphicalMessageManager.Style.OK, "There are unsaved changes. Would you like to save them before running?", New Size(400, 50), True, "Unsaved Changes")
 
     ''' <summary>
     ''' The message manager for providing detailed information for the three summary sections of a space.
     ''' </summary>
-    Protected Shared ReadOnly MMSpaceDetails As New GraphicalTextMessageManager(GraphicalMessageManager.Style.DEFAULT, String.Empty, New Size(600, 800), False, "Design Space Details")
+    Protected Shared ReadOnly MMSpaceDetails As New GraphicalTextMessageManager(GraphicalMessageManager.Style.OK, String.Empty, New Size(600, 800), False, "Design Space Details")
 
     ''' <summary>
     ''' The message manager for when the user tries to run with an SSM solver thready busy.
     ''' </summary>
-    Protected Shared ReadOnly MMSolverBusy As New GraphicalTextMessageManager(GraphicalMessageManager.Style.DEFAULT, "The solver thread is busy. Please wait for the currently running solver to complete before starting another.", New Size(400, 50), True, "Solver is Busy")
+    Protected Shared ReadOnly MMSolverBusy As New GraphicalTextMessageManager(GraphicalMessageManager.Style.OK, "The solver thread is busy. Please wait for the currently running solver to complete before starting another.", New Size(400, 50), True, "Solver is Busy")
 
     ''' <summary>
     ''' The message manager for when trying to add to results fails.
     ''' </summary>
-    Protected Shared ReadOnly MMAddSRIFailed As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(400, 100), Nothing, "", "", -1, True, False, "Add Results Failed")
+    Protected Shared ReadOnly MMAddSRIFailed As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(400, 100), Nothing, "", "", -1, True, False, "Add Results Failed")
 
     ''' <summary>
     ''' The message manger with all of the logs reported in the system.
     ''' </summary>
-    Protected Shared ReadOnly MMShowAllMessages As New LogMessageManager(GraphicalMessageManager.Style.DEFAULT, New Size(500, 400), Nothing, "The following are all reported messages", "", -1, False, False, "All Messages")
+    Protected Shared ReadOnly MMShowAllMessages As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, "The following are all reported messages", "", -1, False, False, "All Messages")
 
 #End Region
 
@@ -445,7 +445,7 @@ Partial Public Class frmTMOBase
                 End If
 
             Else
-                subLog.AddEntry(LogCategories.NOTES, "Did not add result set """ & item.Second.StringID & """ to """ & destMgr.StringID & """ because it is already present.", Nothing)
+                subLog.AddEntry(LogCategories.Information, "Did not add result set """ & item.Second.StringID & """ to """ & destMgr.StringID & """ because it is already present.", Nothing)
             End If
 
         Next

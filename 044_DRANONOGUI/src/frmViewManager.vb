@@ -27,12 +27,12 @@ Public Class frmViewManager
     ''' <summary>
     ''' These message managers are shared by all instances of the form.
     ''' </summary>
-    Protected Shared ReadOnly MMInvalidWeight As New LogMessageManager(GraphicalMessageManager.Style.OKCancel, _
+    Protected Shared ReadOnly MMInvalidWeight As New LogMessageManager(GraphicalMessageManager.Style.OK_CANCEL, _
                                                                        New Size(500, 125), _
-                                                                       New Common.Logging.Log(Common.Logging.LogCategories.CopyPasteOp, _
+                                                                       New Common.Logging.Log(Common.Logging.LogCategories.Information, _
                                                          "The Weight input must be a real number greater than 0"), _
                                                                        "", "", -1, True, False, "Weight Change Canceled")
-    Protected Shared ReadOnly MMNoCurrSol As New LogMessageManager(GraphicalMessageManager.Style.OKCancel, New Size(500, 125), New Common.Logging.Log(Common.Logging.LogCategories.CopyPasteOp, "You must choose a current solution in order to perform manual editing."), "", "", -1, True, False, "Please Choose a Solution to Edit")
+    Protected Shared ReadOnly MMNoCurrSol As New LogMessageManager(GraphicalMessageManager.Style.OK_CANCEL, New Size(500, 125), New Common.Logging.Log(Common.Logging.LogCategories.Information, "You must choose a current solution in order to perform manual editing."), "", "", -1, True, False, "Please Choose a Solution to Edit")
 
     'Must use InitializeComponent here
     Public Sub New()

@@ -65,7 +65,7 @@ Public Class frmVisModelFunctionContribs
     ''' </summary>
     Shared Sub New()
         MMInvalidTermCountInput = New Common.Logging.GUI.LogMessageManager _
-           (Common.GUI.Util.GraphicalMessageManager.Style.Icon _
+           (Common.GUI.Util.GraphicalMessageManager.Style.OK _
             , New Size(400, 100) _
             , Nothing _
             , "" _
@@ -75,7 +75,7 @@ Public Class frmVisModelFunctionContribs
             , False _
             , "Invalid Term Count" _
             )
-        MMInvalidTermCountInput.Log = New Common.Logging.Log(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.UserInput _
+        MMInvalidTermCountInput.Log = New Common.Logging.Log(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.Error _
             , "The input to the max shown terms text field must be a non-negative number or the value -1 to show all terms.")
     End Sub
 

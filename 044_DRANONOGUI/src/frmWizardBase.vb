@@ -28,7 +28,7 @@ Public Class frmWizardBase
     Protected Property Utilities As DRANONOForm.Utilities
 
     Protected Shared ReadOnly MMFailedUndos As New LogMessageManager( _
-        Common.GUI.Util.GraphicalMessageManager.Style.ErrorMessage, New Size(500, 400), Nothing, _
+        Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
         "Failed to revert (undo or redo) the following operations when canceling:", _
         "The changes indicated will remain in the modified object.", 250, True, False, "Revert All Changes Failed")
 

@@ -16,7 +16,7 @@ Public Class ucQuadQuadQuadNormInput
     ''' This message manager is shared by every instance of the control and shows the log of any
     ''' add, change or remove the normalizer cancels.
     ''' </summary>
-    Protected Shared ReadOnly MMPropChangeCanceled As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.WARNING, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
+    Protected Shared ReadOnly MMPropChangeCanceled As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
 #End Region
 
 #Region "Properties"

@@ -37,7 +37,7 @@ namespace Common.Distributions
             get { return !CheckDistribution(new Log()).HasErrors; }
         }
 
-        public Log CheckLower() { return CheckLower(new Log()); }
+        public LogEntry CheckLower() { return System.Linq.Enumerable.FirstOrDefault(CheckLower(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckLower(Log errLog)
         {
@@ -46,7 +46,7 @@ namespace Common.Distributions
                                           (fn, r) => Module1.CheckLower(fn, x, r));
         }
 
-        public Log CheckMode() { return CheckMode(new Log()); }
+        public LogEntry CheckMode() { return System.Linq.Enumerable.FirstOrDefault(CheckMode(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckMode(Log errLog)
         {
@@ -55,7 +55,7 @@ namespace Common.Distributions
                                           (fn, r) => Module1.CheckMode(fn, x, r));
         }
 
-        public Log CheckUpper() { return CheckUpper(new Log()); }
+        public LogEntry CheckUpper() { return System.Linq.Enumerable.FirstOrDefault(CheckUpper(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckUpper(Log errLog)
         {
@@ -64,7 +64,7 @@ namespace Common.Distributions
                                           (fn, r) => Module1.CheckUpper(fn, x, r));
         }
 
-        public Log CheckLowerModeRelationship() { return CheckLowerModeRelationship(new Log()); }
+        public LogEntry CheckLowerModeRelationship() { return System.Linq.Enumerable.FirstOrDefault(CheckLowerModeRelationship(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckLowerModeRelationship(Log errLog)
         {
@@ -73,7 +73,7 @@ namespace Common.Distributions
                 (fn, r) => Module1.CheckModeAboveLower(fn, lower, mode, r));
         }
 
-        public Log CheckModeUpperRelationship() { return CheckModeUpperRelationship(new Log()); }
+        public LogEntry CheckModeUpperRelationship() { return System.Linq.Enumerable.FirstOrDefault(CheckModeUpperRelationship(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckModeUpperRelationship(Log errLog)
         {
@@ -82,7 +82,7 @@ namespace Common.Distributions
                 (fn, r) => Module1.CheckModeBelowUpper(fn, mode, upper, r));
         }
 
-        public Log CheckLowerUpperRelationship() { return CheckLowerUpperRelationship(new Log()); }
+        public LogEntry CheckLowerUpperRelationship() { return System.Linq.Enumerable.FirstOrDefault(CheckLowerUpperRelationship(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckLowerUpperRelationship(Log errLog)
         {

@@ -38,7 +38,7 @@ namespace Common.Distributions
             get { return !CheckDistribution(new Log()).HasErrors; }
         }
 
-        public Log CheckLower() { return CheckLower(new Log()); }
+        public LogEntry CheckLower() { return System.Linq.Enumerable.FirstOrDefault(CheckLower(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckLower(Log errLog)
         {
@@ -46,7 +46,7 @@ namespace Common.Distributions
             return DistributionChecks.Run(errLog, "Common::Distributions::Uniform::Lower", (fn, r) => Module1.CheckLower(fn, x, r));
         }
 
-        public Log CheckUpper() { return CheckUpper(new Log()); }
+        public LogEntry CheckUpper() { return System.Linq.Enumerable.FirstOrDefault(CheckUpper(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckUpper(Log errLog)
         {
@@ -54,7 +54,7 @@ namespace Common.Distributions
             return DistributionChecks.Run(errLog, "Common::Distributions::Uniform::Upper", (fn, r) => Module1.CheckUpper(fn, x, r));
         }
 
-        public Log CheckLowerUpperRelationship() { return CheckLowerUpperRelationship(new Log()); }
+        public LogEntry CheckLowerUpperRelationship() { return System.Linq.Enumerable.FirstOrDefault(CheckLowerUpperRelationship(new Log())) ?? LogEntry.NULL_ENTRY; }
 
         public unsafe Log CheckLowerUpperRelationship(Log errLog)
         {

@@ -433,7 +433,7 @@ Namespace Global.DRANONO
       ' The entry is added to the given log and that same log is returned, so checks can be
       ' chained into one log, as VerifyUsability does.
       If Not HasUsableBuyOptions() Then
-        errLog.AddEntry(LogCategories.RangeViolation,
+        errLog.AddEntry(LogCategories.Error,
                         "There are no usable buy options to use in the generation of suboption variants.", Nothing)
       End If
       Return errLog
@@ -448,7 +448,7 @@ Namespace Global.DRANONO
     Public Overridable Function CheckHasUsableUnsupportabilityDate(Optional ByVal errLog As Log = Nothing) As Log
       ValidateLog(errLog)
       If Not HasUsableUnsupportabilityDate() Then
-        errLog.AddEntry(LogCategories.RangeViolation, "The current unsupportability date of " _
+        errLog.AddEntry(LogCategories.Error, "The current unsupportability date of " _
                         & UnsupportabilityDate.ToShortDateString & " is not usable.", Nothing)
       End If
       Return errLog

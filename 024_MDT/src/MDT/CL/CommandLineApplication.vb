@@ -393,7 +393,7 @@ Public Class CommandLineApplication
 
     'Give some performance info
     execLog.AddEntry( _
-        LogCategories.Results, _
+        LogCategories.Information, _
         "Execution took " & clock.Elapsed.TotalSeconds.ToString("0.000") & " seconds.", _
         Nothing)
 
@@ -456,7 +456,7 @@ Public Class CommandLineApplication
 
       'Note success
       If Not errLog.HasErrors Then
-        errLog.AddEntry(LogCategories.Results, "Output written to " & Me.ApplicationData.ofile, Nothing)
+        errLog.AddEntry(LogCategories.Information, "Output written to " & Me.ApplicationData.ofile, Nothing)
       End If
 
       Return errLog
