@@ -1570,12 +1570,12 @@ Public Class frmBase
   ''' HeaderText, carries across forms. HeaderText is reset before every show for that reason.
   ''' </summary>
   Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager( _
-                                         GraphicalMessageManager.Style.MessageBox,
+                                         GraphicalMessageManager.Style.OK,
                                          New Size(500, 125), Nothing, "", "",
                                         -1, True, False, "Property Change Canceled")
 
   Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager( _
-                                         GraphicalMessageManager.Style.VerificationCheckBox,
+                                         GraphicalMessageManager.Style.OK_CANCEL,
                                          New Size(500, 125), Nothing, "",
                                         "Would you like to continue with the change?",
                                         -1, True, False, "Property Change Verification Needed")

@@ -24,7 +24,7 @@ Public Class frmMainNav
     ''' <summary>
     ''' One instance shared by every form of this class.
     ''' </summary>
-    Protected Shared ReadOnly MMWizLogMsg As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.ModalDialog, New System.Drawing.Size(600, 400), _
+    Protected Shared ReadOnly MMWizLogMsg As New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New System.Drawing.Size(600, 400), _
                                                 Nothing, "", "", -1, True, False, "Errors, Warnings, and Messages")
 
 #End Region
@@ -381,10 +381,10 @@ Public Class frmMainNav
 
         ' Create the message.
         Me.legMain.Log = errLog
-        ' Major and minor errors count together, and "Other" is everything that is neither.
-        ' Example: 2 major, 1 minor, 3 warnings out of 10 gives "3 Errors, 3 Warnings, 4 Others".
+        ' Critical and Error entries count together as errors, and "Other" is everything that is neither.
+        ' Example: 2 critical, 1 error, 3 warnings out of 10 gives "3 Errors, 3 Warnings, 4 Others".
         ' Only a count of exactly 1 drops the "s", so 0 is plural.
-        Dim errCount As Integer = errLog.Count(LogCategories.ErrorMajor) + errLog.Count(LogCategories.ErrorMinor)
+        Dim errCount As Integer = errLog.Count(LogCategories.Critical) + errLog.Count(LogCategories.Error)
         Dim warnCount As Integer = errLog.Count(LogCategories.Warning)
         Dim totCount As Integer = errLog.Count
         Dim othCount As Integer = totCount - errCount - warnCount
@@ -419,7 +419,7 @@ Public Class frmMainNav
 
         ' Set the error image.
         ' Note: This adjustment is needed to properly and consistently center the icon on the tabs in the View Bar on MDI forms.
-        Dim img As Bitmap = If(errLog.IsEmpty, Nothing, errLog.IconImage(Me.nbMain.ImageScalingSize))
+        Dim img As Bitmap = If(errLog.IsEmpty, Nothing, errLog.IconImage(Me.nbMain.ImageScalingSize.Width, Me.nbMain.ImageScalingSize.Height))
         ' Nothing removes the tab icon when the log is empty; the image is only reassigned when
         ' the reference differs.
         If img IsNot Me.cdtpErrors.Image Then Me.cdtpErrors.Image = img

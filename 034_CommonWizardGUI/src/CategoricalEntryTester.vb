@@ -48,13 +48,13 @@ Public Class CategoricalEntryTester : Implements IWizardGridEntryTester
         Return result
     End Function
     Protected Overridable Function ExecuteIndicateTest(entry As WizardTreeEntry, mgr As WizardTreeManager, subEntRng As Range(Of Integer)) As Log
-        Dim catg As LogCategories = LogCategories.None
+        Dim catg As LogCategories = LogCategories.Task
         Dim count As Integer = 0
 
         With mgr.Entries()
             For i As Integer = subEntRng.Lower To subEntRng.Upper
                 Dim test = mgr.TestEntry(.Item(i))
-                ' Keeps the largest category value seen, starting from None, so the summary
+                ' Keeps the largest category value seen, starting from the lowest (Task), so the summary
                 ' carries the most serious level found.
                 catg = System.Math.Max(test.MostSeriousEntryCategory, catg)
                 ' Counts entries with at least one finding, not findings: logs holding 2, 0

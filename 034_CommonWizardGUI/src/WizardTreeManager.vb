@@ -77,7 +77,7 @@ Public Class WizardTreeManager
   End Function
 
   Public Function RemoveEntry(ByVal entry As WizardTreeEntry) As Boolean
-    Dim index As Integer = _entries.IndexOf(entry)
+    Dim index As Integer = _entries.IndexOf(entry, Nothing)
     If (index >= 0) Then
       Return RemoveEntry(index)
     End If
@@ -113,7 +113,7 @@ Public Class WizardTreeManager
   End Property
 
 
-  Protected Shared ReadOnly MMEmptyCaption As New LogMessageManager(GraphicalMessageManager.Style.WARNING, New Size(500, 125), Nothing, _
+  Protected Shared ReadOnly MMEmptyCaption As New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, _
                                                             "Empty caption detected:", String.Empty, 250, True, False, "Empty Caption")
   Protected Function ParseEntry(ByVal from As String, Optional ByVal delim As Char = ","c) As WizardTreeEntry
     ' A '#' starts a comment anywhere on the line, so captions and content cannot contain '#'.
@@ -134,7 +134,7 @@ Public Class WizardTreeManager
 
     ' An empty caption only warns. The entry is still created.
     If String.IsNullOrEmpty(parts(0)) AndAlso MMEmptyCaption.WillShow Then
-      MMEmptyCaption.Show(New Log(LogCategories.BAD_ARGUMENT_VALUE, "An empty caption was received for the wizard entry for content """ & parts(1) & """.  The associated entry in the wizard tree will be blank."))
+      MMEmptyCaption.Show(New Log(LogCategories.Warning, "An empty caption was received for the wizard entry for content """ & parts(1) & """.  The associated entry in the wizard tree will be blank."))
     End If
     Return New WizardTreeEntry(parts(0), parts(1), depth, Nothing)
   End Function
@@ -169,6 +169,8 @@ Public Class WizardTreeManager
   Public Enum MoveDirection As Byte
     [Next] = 0
     Previous = 1
+    Forward = [Next]
+    Backwards = Previous
   End Enum
 
   Public Function GetFirstAvailable(ByVal atOrAfter As WizardTreeEntry, ByVal moveDir As MoveDirection) As WizardTreeEntry
@@ -196,13 +198,13 @@ Public Class WizardTreeManager
   End Function
 
   Public Function GetFirstEntryIndex() As Integer
-    Return _entries.IndexOf(GetFirstEntry())
+    Return _entries.IndexOf(GetFirstEntry(), Nothing)
   End Function
 
   Public Function GetNextEntry(ByVal after As WizardTreeEntry) As WizardTreeEntry
     ' An entry not in the list gives IndexOf -1, plus 1 is 0, so the search starts at the first
     ' entry.
-    Dim index As Integer = If(after Is Nothing, 0, _entries.IndexOf(after) + 1)
+    Dim index As Integer = If(after Is Nothing, 0, _entries.IndexOf(after, Nothing) + 1)
     If index = -1 OrElse index >= _entries.Count Then Return Nothing
     For i As Integer = index To _entries.Count - 1
       If _entries(i).Content.Length > 0 Then Return _entries(i)
@@ -213,7 +215,7 @@ Public Class WizardTreeManager
   Public Function GetNextEntryIndex(ByVal after As WizardTreeEntry) As Integer
     Dim toReturn As WizardTreeEntry = GetNextEntry(after)
     If toReturn Is Nothing Then Return -1
-    Return _entries.IndexOf(toReturn)
+    Return _entries.IndexOf(toReturn, Nothing)
   End Function
   Public Function GetNextEntryIndex(ByVal after As Integer) As Integer
     Return GetNextEntryIndex(GetEntryAt(after))
@@ -228,12 +230,12 @@ Public Class WizardTreeManager
   Public Function GetLastEntryIndex() As Integer
     Dim toReturn As WizardTreeEntry = GetLastEntry()
     If toReturn Is Nothing Then Return -1
-    Return _entries.IndexOf(toReturn)
+    Return _entries.IndexOf(toReturn, Nothing)
   End Function
 
   Public Function GetPreviousEntry(ByVal before As WizardTreeEntry) As WizardTreeEntry
     ' An entry not in the list gives -2 here, so the result is Nothing.
-    Dim index As Integer = If(before Is Nothing, _entries.Count - 1, _entries.IndexOf(before) - 1)
+    Dim index As Integer = If(before Is Nothing, _entries.Count - 1, _entries.IndexOf(before, Nothing) - 1)
     If index < 0 Then Return Nothing
     For i = index To 0 Step -1
       If _entries(i).Content.Length > 0 Then Return _entries(i)
@@ -244,7 +246,7 @@ Public Class WizardTreeManager
   Public Function GetPreviousEntryIndex(ByVal before As WizardTreeEntry) As Integer
     Dim toReturn As WizardTreeEntry = GetPreviousEntry(before)
     If toReturn Is Nothing Then Return -1
-    Return _entries.IndexOf(toReturn)
+    Return _entries.IndexOf(toReturn, Nothing)
   End Function
   Public Function GetPreviousEntryIndex(ByVal before As Integer) As Integer
     Return GetPreviousEntryIndex(GetEntryAt(before))
@@ -257,7 +259,7 @@ Public Class WizardTreeManager
 
   Public Function GetIndexOf(ByVal entry As WizardTreeEntry) As Integer
     If entry Is Nothing Then Return -1
-    Return _entries.IndexOf(entry)
+    Return _entries.IndexOf(entry, Nothing)
   End Function
 
 

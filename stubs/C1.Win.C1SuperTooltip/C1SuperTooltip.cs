@@ -148,6 +148,7 @@ namespace C1.Win.C1SuperTooltip
     public class C1SuperTooltip : Component
     {
         private readonly Dictionary<Control, string> _tips = new Dictionary<Control, string>();
+        private readonly Dictionary<ToolStripItem, string> _itemTips = new Dictionary<ToolStripItem, string>();
         private readonly ToolTip _tip;
 
         public C1SuperTooltip()
@@ -183,6 +184,21 @@ namespace C1.Win.C1SuperTooltip
         }
 
         public string GetToolTip(Control control) => control != null && _tips.TryGetValue(control, out var t) ? t : "";
+
+        /// <summary>A tool strip item shows its tip through its strip's own tool tip, as plain text.</summary>
+        public void SetToolTip(ToolStripItem item, string text)
+        {
+            if (item == null) return;
+            if (string.IsNullOrEmpty(text)) { _itemTips.Remove(item); item.ToolTipText = null; }
+            else
+            {
+                _itemTips[item] = text;
+                string plain = Regex.Replace(text, @"<br\s*/?>|</p>|</tr>|</li>", "\n", RegexOptions.IgnoreCase);
+                item.ToolTipText = WebUtility.HtmlDecode(Regex.Replace(plain, "<[^>]*>", "")).Trim();
+            }
+        }
+
+        public string GetToolTip(ToolStripItem item) => item != null && _itemTips.TryGetValue(item, out var t) ? t : "";
 
         public void Show(string text, Control control) => Show(text, control, control.PointToClient(Cursor.Position + new Size(0, 20)));
         public void Show(string text, Control control, Point location) { if (!string.IsNullOrEmpty(text)) _tip.Show(text, control, location, AutoPopDelay); }
