@@ -5,7 +5,9 @@ Public Class UtilFuncs
   Public Const DBFNAME As String = "SpecificationDB.mdf"
   Public Const DBLOGFNAME As String = "SpecificationDB_log.ldf"
 
-  Public Shared ReadOnly COM_DOC_PTH As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDocuments)
+  ' Mono on Linux has no common documents folder and gives "" for it: the current directory stands in
+  ' (a rooted folder, as Windows gives, is kept as it is).
+  Public Shared ReadOnly COM_DOC_PTH As String = Path.Combine(System.Environment.CurrentDirectory, System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonDocuments))
   Public Shared ReadOnly OLD_PTH_PRE As String = Path.Combine(COM_DOC_PTH, "Microgrid Design Tool v")
   Public Shared ReadOnly NEW_PTH_PRE As String = Path.Combine(COM_DOC_PTH, "Microgrid Design Toolkit v")
   Public Shared ReadOnly VER_PAT As String = "(\d+\.\d+\.\d+\.\d+)"

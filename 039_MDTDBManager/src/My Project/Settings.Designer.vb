@@ -1,0 +1,41 @@
+Option Strict On
+Option Explicit On
+
+' The project's settings: the connection string of the specification database that
+' frmChoosePrevDB updates; its {0} takes the path of the copied SpecificationDB.mdf. The server
+' at 127.0.0.1,14330 is the SQL Server stand-in (stubs/SqlServerStandIn). An application's config
+' file may override it (connectionStrings entry "MDT_DB_Manager.My.MySettings.SpecificationDBConnectionString").
+Namespace My
+
+    Partial Friend NotInheritable Class MySettings
+        Inherits Global.System.Configuration.ApplicationSettingsBase
+
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
+
+        Public Shared ReadOnly Property [Default]() As MySettings
+            Get
+                Return defaultInstance
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString),
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=127.0.0.1,14330;AttachDbFilename={0};Integrated Security=False;User ID=sa;Password=x")>
+        Public ReadOnly Property SpecificationDBConnectionString() As String
+            Get
+                Return CType(Me("SpecificationDBConnectionString"), String)
+            End Get
+        End Property
+    End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>
+        Friend ReadOnly Property Settings() As Global.MDT_DB_Manager.My.MySettings
+            Get
+                Return Global.MDT_DB_Manager.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports MDT_DB_Manager
+
+Public Class DBManagerTests
+    ' My.Settings' connection string of 039: the SQL Server stand-in on 127.0.0.1,14330.
+    Private Const ConnStr As String = "Data Source=127.0.0.1,14330;AttachDbFilename={0};Integrated Security=False;User ID=sa;Password=x"
+
+    Private Shared Function PortOpen() As Boolean
+        Try
+            Using c As New Net.Sockets.TcpClient("127.0.0.1", 14330) : Return True : End Using
+        Catch ex As Net.Sockets.SocketException
+            Return False
+        End Try
+    End Function
+
+    ' frmChoosePrevDB lists an earlier version's folder (under UtilFuncs.COM_DOC_PTH: the current directory
+    ' under Mono), copies it into this version's folder and updates it; the stand-in is started here unless one runs.
+    <Fact>
+    Public Sub ChoosePrevDBCopiesAndUpdatesAnEarlierDatabase()
+        Dim root = AppDomain.CurrentDomain.BaseDirectory
+        While Not IO.File.Exists(IO.Path.Combine(root, "MDT.sln")) : root = IO.Path.GetDirectoryName(root) : End While
+        Dim server As Process = Nothing
+        If Not PortOpen() Then
+            server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --port 14330 --init ""{1}""",
+                IO.Path.Combine(root, "stubs/SqlServerStandIn/bin/Debug/SqlServerStandIn.exe"),
+                IO.Path.Combine(root, "038_MDT/src/Database/SpecificationDB.sql"))) With {.UseShellExecute = False})
+            For i = 1 To 100 : If PortOpen() Then Exit For Else Threading.Thread.Sleep(100)
+            Next
+        End If
+        Dim oldPth = IO.Path.Combine(UtilFuncs.COM_DOC_PTH, "Microgrid Design Tool v1.0.740.0")
+        Dim newPth = UtilFuncs.NEW_PTH_PRE & "1.4.2799.0"
+        Dim t = GetType(frmChoosePrevDB)
+        Dim priv = BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static
+        Try
+            ' The earlier database: the current schema (made by the stand-in) taken back to 1.0.740.0.
+            IO.Directory.CreateDirectory(oldPth)
+            Using conn As New SqlClient.SqlConnection(String.Format(ConnStr, IO.Path.Combine(oldPth, UtilFuncs.DBFNAME)))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand(IO.File.ReadAllText(IO.Path.Combine(root, "039_MDTDBManager/try/prev-1.0.740.sql")), conn)
+                    cmd.ExecuteNonQuery()
+                End Using
+            End Using
+            SqlClient.SqlConnection.ClearAllPools()
+            Using frm As New frmChoosePrevDB()
+                frm.Show() : Application.DoEvents()
+                Dim grid = CType(t.GetProperty("gridPrevDBs", priv).GetValue(frm), C1.Win.C1FlexGrid.C1FlexGrid)
+                grid.Row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(r) CType(grid.Rows(r).DataSource, PreviousDBEntry).Path = oldPth)
+                Assert.Equal(New Version(1, 0, 740, 0), frm.SelectedEntry.Version)
+                ' The update's notice on idle values (a message box) is answered as it comes.
+                Dim msgs As New List(Of String)
+                Dim tmr As New Timer With {.Interval = 200}
+                AddHandler tmr.Tick, Sub()
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x IsNot frm).ToArray()
+                                             msgs.Add(f.Text) : f.Close()
+                                         Next
+                                     End Sub
+                tmr.Start()
+                Assert.True(CBool(t.GetMethod("OnAcceptSelection", priv).Invoke(frm, Nothing)))
+                tmr.Stop()
+                Assert.Single(msgs)
+            End Using
+            ' This version's copy reads back the new version, columns, tables and values.
+            Using conn As New SqlClient.SqlConnection(String.Format(ConnStr, IO.Path.Combine(newPth, UtilFuncs.DBFNAME)))
+                Assert.Equal(New Version(1, 4, 2799, 0), CType(t.GetMethod("ReadVersion", priv).Invoke(Nothing, {conn}), Version))
+                Assert.True(CBool(t.GetMethod("ContainsColumn", priv).Invoke(Nothing, {conn, "LineSpecs", "Resistance"})))
+                Assert.False(CBool(t.GetMethod("ContainsColumn", priv).Invoke(Nothing, {conn, "BatterySpecs", "ChargingEfficiency"})))
+                Assert.True(CBool(t.GetMethod("ContainsTable", priv).Invoke(Nothing, {conn, "PropaneGeneratorSpecs"})))
+                conn.Open()
+                Using cmd As New SqlClient.SqlCommand("SELECT b.ChargeEff50, b.ChargeEff0, d.FUse0 FROM BatterySpecs b, DieselGeneratorSpecs d WHERE b.Id = @id AND d.Id = @id", conn)
+                    cmd.Parameters.AddWithValue("@id", 1)
+                    Using rd = cmd.ExecuteReader()
+                        Assert.True(rd.Read())
+                        ' old efficiency copied and extrapolated; idle fuel use set to 22.5% of FUse100 0.3 x Capacity 100
+                        Assert.Equal(0.85, CDbl(rd(0)), 5) : Assert.Equal(0.85, CDbl(rd(1)), 5) : Assert.Equal(6.75, CDbl(rd(2)), 5)
+                    End Using
+                End Using
+            End Using
+        Finally
+            SqlClient.SqlConnection.ClearAllPools()
+            For Each d In {oldPth, newPth}
+                If IO.Directory.Exists(d) Then IO.Directory.Delete(d, True)
+            Next
+            If server IsNot Nothing Then server.Kill() : server.WaitForExit()
+        End Try
+    End Sub
+End Class
