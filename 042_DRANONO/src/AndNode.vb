@@ -13,7 +13,7 @@ Public Class AndNode
 
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return UtilFuncs.GetTypeName(Of AndNode)(Me, "Name")
+            Return GetTypeName(Of AndNode)(Me, "Name")
         End Get
     End Property
 

@@ -78,7 +78,7 @@ Public MustInherit Class ModelReliabilityMeasure
     ''' <param name="forFunc">The function to which the clone will belong</param>
     ''' <returns>The copy</returns>
     ''' <remarks></remarks>
-    Public MustOverride Function Clone(ByVal forFunc As ModelFunction, Optional ByVal copyUID As Boolean = False) As ModelReliabilityMeasure
+    Public Overloads MustOverride Function Clone(ByVal forFunc As ModelFunction, Optional ByVal copyUID As Boolean = False) As ModelReliabilityMeasure
 
     ''' <summary>
     ''' Creates a clone of this entity.  Note that this entity should belong to a model function, as this ModelReliabilityMeasure
@@ -89,7 +89,7 @@ Public MustInherit Class ModelReliabilityMeasure
     ''' <param name="copyUID">Flag to indicate if the original UID should be copied ( =True - yes, =False do not)</param>
     ''' <returns>The copy</returns>
     ''' <remarks></remarks>
-    Public Overridable Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
+    Public Overloads Overridable Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
         ' Always throws. Generic model cloning cannot produce one of these; the owner must
         ' call Clone(ModelFunction).
         Throw New NotSupportedException("Model reliability measures cannot be cloned using the Clone(Model) method because they require knowledge of their owning ModelFunction.  Please use the overload Clone(ModelFunction)")
@@ -574,7 +574,7 @@ Public Class MTBFModelReliabilityMeasure
     Private Sub me_ChangingStringID(ByVal who As Common.Identified.IStringIdentified, ByVal args As Events.ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' The cancel is unconditional, so even re-setting the current name is refused. Only
         ' ResetStringID, as used in Deserialize, can change it.
-        args.CancelWithReason("The " & TypeName & " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Logic)
+        args.CancelWithReason("The " & TypeName & " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
     'ensures units stay same
@@ -582,7 +582,7 @@ Public Class MTBFModelReliabilityMeasure
         ' Setting the units to their current value is allowed. Any other value is cancelled,
         ' so Units stays UNITS_FIXED after construction and load.
         If (args.NewValue <> Units) Then _
-            args.CancelWithReason("The units of the " & GetTypeAndIDString() & " cannot be changed.", LogCategories.Logic)
+            args.CancelWithReason("The units of the " & GetTypeAndIDString() & " cannot be changed.", LogCategories.Error)
     End Sub
 
     'ensures the limit and objective values are within [0,Inf)
@@ -597,7 +597,7 @@ Public Class MTBFModelReliabilityMeasure
             ' case.
             If (Me.EvaluationMode = EvaluationModeEnum.Internal AndAlso _
                 (args.NewValue.Limit < 0 OrElse args.NewValue.Objective < 0)) Then _
-                args.CancelWithReason("Mean Time Between Failures (MTBF) limit and objective values must be greater than or equal to 0.", LogCategories.Logic)
+                args.CancelWithReason("Mean Time Between Failures (MTBF) limit and objective values must be greater than or equal to 0.", LogCategories.Error)
         End If
     End Sub
 
@@ -924,7 +924,7 @@ Public Class AvailabilityModelReliabilityMeasure
         Get
             '(The parameter list here is:
             'Objective, Limit, Threshold, Stiffness, VBO)
-            Return New ResponseDataImpl(1, 1, 0.9, StiffnessLevel.High, ValueBeyondObjective.Medium)
+            Return New ResponseDataImpl(1, 1, 0.9, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
         End Get
     End Property
 
@@ -942,7 +942,7 @@ Public Class AvailabilityModelReliabilityMeasure
             ' One cumulative entry is written for each timeframe range, in the order the time
             ' provider enumerates them. yrNum is 1 for the first range.
             For Each y As DateRange In myTimeProvider.EnumerateTimeframeRanges()
-                CumulativeResponseData(y, undos) = New ResponseDataImpl(1, threshold, yrNum, StiffnessLevel.High, ValueBeyondObjective.Medium)
+                CumulativeResponseData(y, undos) = New ResponseDataImpl(1, threshold, yrNum, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
                 threshold += 0.95
                 yrNum += 1
             Next y
@@ -980,7 +980,7 @@ Public Class AvailabilityModelReliabilityMeasure
     Private Sub me_ChangingStringID(ByVal who As Common.Identified.IStringIdentified, ByVal args As Events.ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' The cancel is unconditional, so even re-setting the current name is refused. Only
         ' ResetStringID, as used in Deserialize, can change it.
-        args.CancelWithReason("The " & TypeName & " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Logic)
+        args.CancelWithReason("The " & TypeName & " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
     'ensures units stay same
@@ -988,7 +988,7 @@ Public Class AvailabilityModelReliabilityMeasure
         ' Setting the units to their current value is allowed. Any other value is cancelled,
         ' so Units stays UNITS_FIXED after construction and load.
         If (args.NewValue <> Units) Then _
-            args.CancelWithReason("The units of the " & GetTypeAndIDString() & " cannot be changed.", LogCategories.Logic)
+            args.CancelWithReason("The units of the " & GetTypeAndIDString() & " cannot be changed.", LogCategories.Error)
     End Sub
 
     'ensures the limit and objective values are in [0, 1]
@@ -1003,7 +1003,7 @@ Public Class AvailabilityModelReliabilityMeasure
             ' format, while 95 is rejected. Both ends are inclusive, so 0 and 1 pass.
             If ((args.NewValue.Limit > 1 OrElse args.NewValue.Limit < 0 OrElse _
                 args.NewValue.Objective > 1) OrElse args.NewValue.Objective < 0) Then _
-                args.CancelWithReason("Availability limit and objective values must be in the range [0, 1].", LogCategories.Logic)
+                args.CancelWithReason("Availability limit and objective values must be in the range [0, 1].", LogCategories.Error)
         End If
     End Sub
 

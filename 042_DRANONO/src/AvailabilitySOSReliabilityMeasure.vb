@@ -56,7 +56,7 @@ Public Class AvailabilitySOSReliabilityMeasure
         ' i.e. improved availability means higher cost to customers
         If potential = ImprovementType.Minimize Then
             ' Only a warning; acceptance of the improvement type is left to the base call.
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"An improvement type of Minimize for {GetTypeAndIDString()} is generally not desirable.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"An improvement type of Minimize for {GetTypeAndIDString()} is generally not desirable.", Nothing)
         End If
 
         ' return whatever the parent function returns
@@ -138,13 +138,13 @@ Public Class AvailabilitySOSReliabilityMeasure
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
         If Units <> UNITS_FIXED Then
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"The loaded units for the {TypeName} was ""{Units}"".  The units are now required to be ""{UNITS_FIXED}"" and so have been reset.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"The loaded units for the {TypeName} was ""{Units}"".  The units are now required to be ""{UNITS_FIXED}"" and so have been reset.", Nothing)
             ResetUnits(UNITS_FIXED)
         End If
 
         ' enforce my name always being Availability
         If StringID <> NAME Then
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"The loaded name for the {TypeName} was ""{StringID}"".  The name is now required to be ""{NAME}"" and so has been reset.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"The loaded name for the {TypeName} was ""{StringID}"".  The name is now required to be ""{NAME}"" and so has been reset.", Nothing)
             ResetStringID(NAME)
         End If
 
@@ -157,7 +157,7 @@ Public Class AvailabilitySOSReliabilityMeasure
         Get
             ' Same argument order as the cumulative defaults below, where the second and third
             ' values are passed as the limit and objective.
-            Return New ResponseFunction.ResponseDataImpl(1.0, 1.0, 0.9, StiffnessLevel.Fixed, ValueBeyondObjective.Medium)
+            Return New ResponseFunction.ResponseDataImpl(1.0, 1.0, 0.9, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
         End Get
     End Property
 
@@ -172,7 +172,7 @@ Public Class AvailabilitySOSReliabilityMeasure
             Dim currLim As Double = 0.95
             Dim currObj As Double = 1.0
             For Each it As DateRange In myTimeProvider.EnumerateTimeframeRanges()
-                CumulativeResponseData(it, undos) = New ResponseFunction.ResponseDataImpl(1.0, currLim, currObj, StiffnessLevel.Fixed, ValueBeyondObjective.Medium)
+                CumulativeResponseData(it, undos) = New ResponseFunction.ResponseDataImpl(1.0, currLim, currObj, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
                 currLim += 0.95
                 currObj += 1.0
             Next
@@ -191,7 +191,7 @@ Public Class AvailabilitySOSReliabilityMeasure
         ' Another exception is that the component is using internal evaluation method, in that case user should have the ability to use single value as the overall value, otherwise pure availability 
         If args.NewValue = EvaluationModeEnum.Internal AndAlso (UseCumulativeResponses OrElse UseSingleValueResponse) Then
             ' In this case it is ok, as we will get rid of the cumulative data
-            args.Log.AddEntry(LogCategories.GENERAL_WARNING, $"Use of cumulative and single value responses is not supported for an internally evaluated Availability reliability measure.  " &
+            args.Log.AddEntry(LogCategories.Warning, $"Use of cumulative and single value responses is not supported for an internally evaluated Availability reliability measure.  " &
                               $"If you accept this change, cumulative and single value response data will be removed.", Nothing)
         End If
     End Sub
@@ -210,13 +210,13 @@ Public Class AvailabilitySOSReliabilityMeasure
     Private Sub me_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' Every name change is cancelled, even one to the same text. The fixed name is
         ' restored only through ResetStringID, as in Deserialize.
-        args.CancelWithReason($"The {TypeName} name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.RESTRICTED_PROP_MODIFY)
+        args.CancelWithReason($"The {TypeName} name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
     Private Sub me_ChangingUnits(who As ResponseFunction, args As ModifyingValueEventArgs(Of String)) Handles Me.ChangingUnits
         ' Setting the current units again passes; only a different value is cancelled.
         If args.NewValue <> Units Then
-            args.CancelWithReason($"The units of the {GetTypeAndIDString()} cannot be changed.", LogCategories.RESTRICTED_PROP_MODIFY)
+            args.CancelWithReason($"The units of the {GetTypeAndIDString()} cannot be changed.", LogCategories.Error)
         End If
     End Sub
 

@@ -246,7 +246,7 @@ Public Class BaselineWCData
    Default Public WriteOnly Property Projection2DValue(v As Venue, undos As IUndoPack) As Double
       Set(value As Double)
          ' This overload records the change into the caller's undo pack.
-         my2DProjVals(v, undos) = value
+         my2DProjVals.Item(v, undos) = value
       End Set
    End Property
    ''' <summary>
@@ -272,7 +272,7 @@ Public Class BaselineWCData
    Public WriteOnly Property RFG0Value(v As Venue, undos As IUndoPack) As Double
       Set(value As Double)
          ' This overload records the change into the caller's undo pack.
-         myRFG000Vals(v, undos) = value
+         myRFG000Vals.Item(v, undos) = value
       End Set
    End Property
    ''' <summary>
@@ -305,7 +305,7 @@ Public Class BaselineWCData
    ''' </summary>
    Public WriteOnly Property RFG025Value(v As Venue, undos As IUndoPack) As Double
       Set(value As Double)
-         myRFG025Vals(v, undos) = value
+         myRFG025Vals.Item(v, undos) = value
       End Set
    End Property
 
@@ -337,7 +337,7 @@ Public Class BaselineWCData
    ''' </summary>
    Public WriteOnly Property RFG045Value(v As Venue, undos As IUndoPack) As Double
       Set(value As Double)
-         myRFG045Vals(v, undos) = value
+         myRFG045Vals.Item(v, undos) = value
       End Set
    End Property
 
@@ -370,7 +370,7 @@ Public Class BaselineWCData
    ''' </summary>
    Public WriteOnly Property RFG075Value(v As Venue, undos As IUndoPack) As Double
       Set(value As Double)
-         myRFG075Vals(v, undos) = value
+         myRFG075Vals.Item(v, undos) = value
       End Set
    End Property
 

@@ -1,8 +1,8 @@
 Imports System.Threading
 Imports Common.Identified
 Imports Common.Logging
-Imports TMO.Common
-Imports TMO.Common.Responses
+Imports Common
+Imports Common.Responses
 Imports TMO.UIDManagement
 Imports Oxy.PhysicalQuantities
 
@@ -131,7 +131,7 @@ Public Class BasicModelEvaluator
             ' A missing configuration is logged, not thrown. The Finally still counts it as a
             ' completed evaluation.
             If upgradeConfig Is Nothing Then
-                errLog.AddEntry(LogCategories.Errors, $"An upgrade configuration could not be found for {myModel.GetTypeAndIDString} in the supplied upgrade configuration for {mySOS.GetTypeAndIDString}.")
+                errLog.AddEntry(LogCategories.Error, $"An upgrade configuration could not be found for {myModel.GetTypeAndIDString} in the supplied upgrade configuration for {mySOS.GetTypeAndIDString}.")
                 Return Common.Util.UtilFuncs.MakePair(errLog, injection)
             End If
 
@@ -148,7 +148,7 @@ Public Class BasicModelEvaluator
                     LoadCaches()
                 End If
             Catch ex As Exception
-                errLog.AddEntry(LogCategories.Errors, "Unable to load the caches when doing evaluation. Cannot continue.")
+                errLog.AddEntry(LogCategories.Error, "Unable to load the caches when doing evaluation. Cannot continue.")
                 Return Common.Util.UtilFuncs.MakePair(errLog, injection)
             Finally
                 If cachesGotten Then _cacheSpinLock.Exit()

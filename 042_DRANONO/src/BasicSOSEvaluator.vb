@@ -263,7 +263,7 @@ Public Class BasicSOSEvaluator
       End If
     Catch ex As Exception
       'ain't nothing we can do here
-      errLog.AddEntry(LogCategories.ComputationalWarning, ExtractFullMessage(ex, True, False), Nothing)
+      errLog.AddEntry(LogCategories.Warning, ExtractFullMessage(ex, True, False), Nothing)
     Finally
       ' Visitation stats and the end notification run even after a failure, pairing with
       ' OnBeginEvaluation.

@@ -20,6 +20,10 @@ Partial Public Class BinExpressionTreeHealer
     Private ReadOnly _randomSeed As UInt32
     Private ReadOnly _sos As SystemOfSystems
     Private ReadOnly _dSpace As DesignSpace
+    ''' <summary>The dependency tree of each period (built by BuildInitialDependencyTrees).</summary>
+    Private _exprTrees As DateRangeMap(Of ExpressionTree)
+    ''' <summary>For each period, the branches of its tree that each option takes part in.</summary>
+    Private _optionBranchMap As DateRangeMap(Of Dictionary(Of TechnologyOption, List(Of Integer)))
 
 
     ''' <summary>

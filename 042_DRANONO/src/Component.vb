@@ -126,7 +126,7 @@ Public MustInherit Class Component
 		MyBase.New(name, True, True)
 		Me.myOwner = owner
 		Me._downtime = New TimeAccumulation(0, TimeAccumulation.Units.HOURS)
-		Me._failRate = New FailureRate(0, FailureRate.UnitsEnum.Annual)
+		Me._failRate = New FailureRate(0, FailureRate.UnitsEnum.FailuresPerYear)
 	End Sub
 
 	''' <summary>Protected constructor for a new <see cref="Component"/>.</summary>
@@ -736,7 +736,7 @@ Public MustInherit Class Component
 		' text calls GetDowntimeUnitList, which reads this list.
 		ALLOWED_DOWNTIME_UNITS = allowedTimes
 
-		LOGENTMGR.Prototype(ERRS.FR_LT_0) = MakePrototype(LogCategories.ERR,
+		LOGENTMGR.Prototype(ERRS.FR_LT_0) = MakePrototype(LogCategories.Error,
 			"The failure rate of {0} must be greater than or equal to 0.",
 			"A failure rate less than 0 does not make sense for any component.  If the item never fails, then a " &
 				"value of 0 is allowed.  However, even that is an unlikely scenario and a warning or other errors " &
@@ -746,7 +746,7 @@ Public MustInherit Class Component
 			})
 		' This is a WRN, not an ERR, because a zero rate is allowed but cannot be scaled by
 		' multipliers.
-		LOGENTMGR.Prototype(ERRS.FR_EQ_0) = MakePrototype(LogCategories.WRN,
+		LOGENTMGR.Prototype(ERRS.FR_EQ_0) = MakePrototype(LogCategories.Warning,
 			"{0} should not have a baseline failure rate value of 0.  This will result in an inability to affect " &
 				"the rate via multipliers.",
 			"The way that technology upgrades may effect the failure rate of components is by multipliers.  So for " &
@@ -757,7 +757,7 @@ Public MustInherit Class Component
 			New String() {
 				"The type and name of the component."
 			})
-		LOGENTMGR.Prototype(ERRS.DT_LT_0) = MakePrototype(LogCategories.ERR,
+		LOGENTMGR.Prototype(ERRS.DT_LT_0) = MakePrototype(LogCategories.Error,
 			"The downtime of {0} must be greater than or equal to 0 time units.",
 			"A downtime less than 0 does not make sense for any component.  If the item can be instantly fixed whenever it fails, then a " &
 				"value of 0 is allowed.  However, even that is an unlikely scenario and a warning or other errors " &
@@ -766,7 +766,7 @@ Public MustInherit Class Component
 				"The type and name of the component."
 			})
 		' The unit list is written into the text once, when the type is initialized.
-		LOGENTMGR.Prototype(ERRS.BAD_DT_UNITS) = MakePrototype(LogCategories.ERR,
+		LOGENTMGR.Prototype(ERRS.BAD_DT_UNITS) = MakePrototype(LogCategories.Error,
 			"{0} are not acceptable units for the downtime of {1}.",
 			"The units that can be used for the downtime of any component are restricted to be one of " & GetDowntimeUnitList() & ".",
 			New String() {
@@ -775,7 +775,7 @@ Public MustInherit Class Component
 			})
 		' This is a WRN, not an ERR, because a zero downtime is allowed but cannot be scaled by
 		' multipliers.
-		LOGENTMGR.Prototype(ERRS.DT_EQ_0) = MakePrototype(LogCategories.WRN,
+		LOGENTMGR.Prototype(ERRS.DT_EQ_0) = MakePrototype(LogCategories.Warning,
 			"{0} should not have a baseline downtime value of 0.  This will result in an inability to affect " &
 				"the downtime via multipliers.",
 			"The way that technology upgrades may effect the downtime of components is by multipliers.  So " &

@@ -51,7 +51,7 @@ Public Class MofNCutset
     Set(potential As Integer)
       ' Builds a Normal undo pack and routes through the indexed setter, so both setters raise the
       ' same events and record undo the same way.
-      Me.M(Entities.UtilFuncs.BuildChangeUndoPack("M", Me, _m, potential, ICompoundUndoable.BehaviorType.Normal)) = potential
+      Me.M(Entities.UtilFuncs.BuildChangeUndoPack("M", Me, _m, potential, ICompoundUndoable.BehaviorType.Sequential)) = potential
     End Set
   End Property
   Private _m As Integer

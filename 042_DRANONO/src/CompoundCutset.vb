@@ -1,14 +1,14 @@
-Imports DRANONO.Common
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Serialization
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Util
+Imports Common
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Exceptions
+Imports Common.Identified
+Imports Common.Logging
+Imports Common.Serialization
+Imports Common.Undoing
+Imports Common.Util
 
 ''' <summary>
 ''' Defines a cutset that has functional significance based on multiple already defined 
@@ -74,7 +74,7 @@ Public MustInherit Class CompoundCutset
     End Sub
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.LT_2_TERMS) = Logging.MakePrototype(
+        LOGENTMGR.Prototype(ERRS.LT_2_TERMS) = Logging.UtilFuncs.MakePrototype(
                LogCategories.Warning,
                "There should be at least 2 terms in {0}.",
                "Every compound cutset should have at least 2 terms. One with only 1 term is at best a simple term " +
@@ -82,7 +82,7 @@ Public MustInherit Class CompoundCutset
                New String() {"The type and name of the compound cutset."}
           )
 
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = Logging.MakePrototype(
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = Logging.UtilFuncs.MakePrototype(
                LogCategories.Error,
                "{0} was unable to resolve terms with the following UIDs:{1}",
                "Compound cutsets should reference multiple terms.  If any ID is stored but no such term can be " +
@@ -143,7 +143,7 @@ Public MustInherit Class CompoundCutset
 
     Public Overridable Function CheckHasTerms(Optional errLog As Log = Nothing) As Log
 
-        Logging.ValidateLog(errLog)
+        Logging.UtilFuncs.ValidateLog(errLog)
 
         ' One term with a stored count of 2 passes, since the total is 2. The explicit zero
         ' check still flags an empty cutset when leftover _qtys entries would push the total
@@ -194,7 +194,7 @@ Public MustInherit Class CompoundCutset
     ''' <returns></returns>
     Public Overrides Function VerifyAllTermsResolved(Optional errLog As Log = Nothing) As Log
 
-        Logging.ValidateLog(errLog)
+        Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Nothing pending means there is nothing to report, and the log is returned unchanged.
         If _toResolve Is Nothing OrElse _toResolve.Count = 0 Then Return errLog
@@ -385,6 +385,34 @@ Public MustInherit Class CompoundCutset
 
     End Function
 
+    ''' <summary>
+    ''' Resolves the terms still held only as GUIDs (after loading, or after a copy into another
+    ''' function) against <paramref name="terms"/>. GUIDs that find no term stay pending, so
+    ''' <see cref="CreateUnresolvedTermIDList"/> still reports them.
+    ''' </summary>
+    Public Overrides Sub ResolveTermReferences(Of TermT As IEquationTerm)(terms As IReadOnlyKeyedCollection(Of Guid, TermT),
+                                                                          Optional resolveFunc As Converter(Of Guid, Guid) = Nothing)
+        If _toResolve Is Nothing OrElse _toResolve.Count = 0 Then Return
+        If resolveFunc Is Nothing Then resolveFunc = AddressOf Util.UtilFuncs.NullConverter(Of Guid, Guid)
+
+        Dim unresolved As New System.Collections.Generic.List(Of Guid)
+        For Each uid As Guid In _toResolve
+            Dim trm As TermT = Nothing
+            If terms.TryGetItem(resolveFunc(uid), trm) Then
+                ' A count stored under the old GUID follows the term to its resolved GUID.
+                Dim qty As Integer
+                If trm.GUID <> uid AndAlso _qtys.TryGetValue(uid, qty) Then
+                    _qtys.Remove(uid)
+                    _qtys(trm.GUID) = qty
+                End If
+                If Not myTerms.ContainsKey(trm.GUID) Then myTerms.Add(trm)
+            Else
+                unresolved.Add(uid)
+            End If
+        Next
+        _toResolve = unresolved
+    End Sub
+
 #Region "Private & Protected"
 
     Protected Overrides Property SimpleTermCount(ofTerm As IEquationTerm) As Integer
@@ -537,7 +565,7 @@ Public MustInherit Class CompoundCutset
 
         ' GetMethod by name alone throws an AmbiguousMatchException if the list type has more
         ' than one public method named Move.
-        Dim moveItemMethod As Reflection.MethodInfo = myTerms.GetType().GetMethod("Move")
+        Dim moveItemMethod As System.Reflection.MethodInfo = myTerms.GetType().GetMethod("Move")
 
         ' The two argument arrays are mirror images. One call moves the item from its new
         ' index back to the old one, and the other repeats the move.
@@ -610,7 +638,7 @@ Public MustInherit Class CompoundCutset
 
     Protected Sub New(forFunc As [Function], name As String)
         MyBase.New(forFunc, name)
-        myTerms = New UIDObservableKeyedBindingListWithUndo(Of IEquationTerm)(8, SortType.Ascending)
+        myTerms = New UIDObservableKeyedBindingListWithUndo(Of IEquationTerm)(8, SortType.Default)
         _qtys = New Dictionary(Of Guid, Integer)()
     End Sub
 
@@ -635,7 +663,7 @@ Public MustInherit Class CompoundCutset
         MyBase.New(copy, copyUID)
 
         ' The copy gets its own list, and only the loop or _toResolve below fills it.
-        myTerms = New UIDObservableKeyedBindingListWithUndo(Of IEquationTerm)(8, SortType.Ascending)
+        myTerms = New UIDObservableKeyedBindingListWithUndo(Of IEquationTerm)(8, SortType.Default)
 
         ' Within the same function, the copy shares the very same term objects.
         If forFunc Is copy.Function Then
@@ -650,7 +678,7 @@ Public MustInherit Class CompoundCutset
 
         ' The counts are copied into a new dictionary, so editing the copy's counts leaves the
         ' source untouched. The keys are still the source terms' GUIDs.
-        _qtys = New Dictionary(Of Guid, Integer)(copy._qtys)
+        _qtys = New Dictionary(Of Guid, Integer)(copy._qtys.AsReadOnlyDictionary())
     End Sub
 #End Region 'Constructors
 #End Region 'Protected

@@ -75,8 +75,8 @@ Public MustInherit Class CompoundOption
     Private Shared ReadOnly LOGENTMGR As LogEntryManager(Of Integer) = New LogEntryManager(Of Integer)(GetType(CompoundOption), False)
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_TERMS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA_ERROR, "There must be at least 1 term in {0}.", "Every compound option must have at least 1 term.", "The type and name of the compound option.")
-        LOGENTMGR.Prototype(ERRS.DUPLICATE_TERM) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA_ERROR, "{0} of {1} duplicates {2}.", "Two terms within the compound option are the same and thus redundant.  This is explicitly forbidden because having such terms can effect the calculations done to decide how badly violated a compound option is.", "The type and name of one of the offending terms.", "The type and name of the compound option.", "The type and name of the other of the offending terms.")
+        LOGENTMGR.Prototype(ERRS.NO_TERMS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "There must be at least 1 term in {0}.", "Every compound option must have at least 1 term.", "The type and name of the compound option.")
+        LOGENTMGR.Prototype(ERRS.DUPLICATE_TERM) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.", "Two terms within the compound option are the same and thus redundant.  This is explicitly forbidden because having such terms can effect the calculations done to decide how badly violated a compound option is.", "The type and name of one of the offending terms.", "The type and name of the compound option.", "The type and name of the other of the offending terms.")
         LOGENTMGR.Prototype(ERRS.NO_APPLICABLE_TIMES) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING, "{0} has no times at which it is applicable.", "This warning indicates that all modeling time periods have been removed from the list of times of applicability of this compound option.  This effectively renders this dependency moot.  If that is the intent, then this warning can be safely ignored. ", "The type and name of the compound option.")
 
         ' Runs only after all prototypes are assigned.
@@ -177,7 +177,7 @@ Public MustInherit Class CompoundOption
             Return myTerms
         End Get
     End Property
-    Private WithEvents myTerms As New UIDObservableKeyedBindingListWithUndo(Of CompoundOptionTerm)(8, SortType.Ascending)
+    Private WithEvents myTerms As New UIDObservableKeyedBindingListWithUndo(Of CompoundOptionTerm)(8, SortType.Default)
 
 #End Region
 
@@ -204,7 +204,7 @@ Public MustInherit Class CompoundOption
         ' The context is set before the check so that a cancellation carries this label.
         args.Context = "Compound option term name change"
         If Not CheckIDUniqueness(args.NewValue, who, myTerms) Then
-            args.CancelWithReason("Compound option term names must be unique and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.DATA_ERROR)
+            args.CancelWithReason("Compound option term names must be unique and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.Error)
         End If
     End Sub
 

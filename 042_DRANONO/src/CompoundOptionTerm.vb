@@ -92,7 +92,7 @@ Public Class CompoundOptionTerm
 
 #Region "Dependents Handling"
 
-  Private WithEvents myDeps As New UIDObservableKeyedBindingListWithUndo(Of IIsPresentInSolution)(8, SortType.Unsorted)
+  Private WithEvents myDeps As New UIDObservableKeyedBindingListWithUndo(Of IIsPresentInSolution)(8, SortType.Default)
 
   Public ReadOnly Property Dependents As IKeyedCollectionWithUndo(Of UID, IIsPresentInSolution)
     Get
@@ -291,7 +291,7 @@ Public Class CompoundOptionTerm
     Return New CompoundOptionTerm(Me, copyUID)
   End Function
 
-  Public Overridable Function Clone(forCompOpt As CompoundOption, Optional copyUID As Boolean = False) As IEntity
+  Public Overloads Overridable Function Clone(forCompOpt As CompoundOption, Optional copyUID As Boolean = False) As IEntity
     Return New CompoundOptionTerm(Me, forCompOpt, copyUID)
   End Function
 
@@ -491,7 +491,7 @@ Public Class CompoundOptionTerm
   Shared Sub New()
     ' The placeholders are {0} for this term's type and ID, {1} for the owning CompoundOption,
     ' and {2} for the tab-indented ID list.
-    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = MakePrototype(LogCategories.ResolutionError,
+    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = MakePrototype(LogCategories.Error,
       "{0} of {1} was unable to resolve suboptions with the following UIDs:" & Environment.NewLine & "{2}",
       "When storing a suboption dependency term, identifiers for the suboptions referenced are stored so that they can be located when loading.  " &
       "This typically occurs during serialization and deserialization but can occur at other times in the program as well.  " &

@@ -18,7 +18,7 @@ Public Class Configuration
   ' Override TypeName
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return UtilFuncs.GetTypeName(Of Configuration)(Me, "Name")
+      Return GetTypeName(Of Configuration)(Me, "Name")
     End Get
   End Property
 

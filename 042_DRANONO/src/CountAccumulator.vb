@@ -1,4 +1,4 @@
-Imports TMO.Common.Identified
+Imports Common.Identified
 
 ''' <summary>
 '''   Used by extractors that compute values based on sets of same objects in different <see cref="SystemOfSystems" /> in

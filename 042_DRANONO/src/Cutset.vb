@@ -180,7 +180,7 @@ Public MustInherit Class Cutset
       Me.myFunc = forFunc
    End Sub
 
-   Public MustOverride Function Clone(ByVal forFunc As [Function], Optional ByVal copyUID As Boolean = False) As Cutset
+   Public Overloads MustOverride Function Clone(ByVal forFunc As [Function], Optional ByVal copyUID As Boolean = False) As Cutset
 #End Region
 
 #Region "Constructor"

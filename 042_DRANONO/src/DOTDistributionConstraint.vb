@@ -176,7 +176,7 @@ Public Class DOTDistributionConstraint
    Private Sub me_ChangingStringID(ByVal sender As IStringIdentified, ByVal args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
      ' Renames are always cancelled and logged under the validation category. A subclass
      ' therefore keeps the name it passes to the base constructor.
-     args.CancelWithReason("Dot Metric names cannot be changed.", LogCategories.VALIDATION)
+     args.CancelWithReason("Dot Metric names cannot be changed.", LogCategories.Error)
    End Sub
 
    ''' <summary>

@@ -155,25 +155,70 @@ Public Class DateRange
 
   ''' <summary>Overridden to fix collisions.</summary>
   Public Overloads Function SplitCreate(r As DateRange) As DateRange()
-    Return FixSplit(MyBase.SplitCreate(Of Date)(r))
+    Return SplitCreate(CType(r, Range(Of Date)))
   End Function
 
 
-  ''' <summary>Overridden to fix collisions.</summary>
+  ''' <summary>
+  ''' Splits the span from the least to the greatest of this range's and <paramref name="r"/>'s
+  ''' bounds at each of those bounds (fixed so that the pieces do not collide).
+  ''' </summary>
   Public Overloads Function SplitCreate(r As Range(Of Date)) As DateRange()
-    Return FixSplit(MyBase.SplitCreate(Of Date)(r))
+    Return FixSplit(SplitAtAll(New Date() {Lower, Upper, r.Lower, r.Upper}))
   End Function
 
 
   ''' <summary>Overridden to fix collisions.</summary>
   Public Overloads Function Split(r As DateRange) As DateRange()
-    Return FixSplit(MyBase.Split(Of Date)(r))
+    Return Split(CType(r, Range(Of Date)))
   End Function
 
 
-  ''' <summary>Overridden to fix collisions.</summary>
+  ''' <summary>
+  ''' Splits this range at those bounds of <paramref name="r"/> that lie inside it (fixed so that
+  ''' the pieces do not collide).
+  ''' </summary>
   Public Overloads Function Split(r As Range(Of Date)) As DateRange()
-    Return FixSplit(MyBase.Split(Of Date)(r))
+    Dim pts As New List(Of Date) From {Lower, Upper}
+    If Contains(r.Lower) Then pts.Add(r.Lower)
+    If Contains(r.Upper) Then pts.Add(r.Upper)
+    Return FixSplit(SplitAtAll(pts))
+  End Function
+
+
+  ''' <summary>The ranges between consecutive distinct points of <paramref name="pts"/>, in order (this range when there is only one point).</summary>
+  Private Function SplitAtAll(pts As IEnumerable(Of Date)) As Range(Of Date)()
+    Dim sorted As List(Of Date) = pts.Distinct().OrderBy(Function(d) d).ToList()
+    If sorted.Count < 2 Then Return New Range(Of Date)() {Me}
+    Dim res(sorted.Count - 2) As Range(Of Date)
+    For i As Integer = 0 To sorted.Count - 2
+      res(i) = New Range(Of Date)(sorted(i), sorted(i + 1))
+    Next
+    Return res
+  End Function
+
+
+  ''' <summary>True if <paramref name="r"/> lies wholly within this range.</summary>
+  Public Overloads Function Contains(r As Range(Of Date)) As Boolean
+    Return Lower <= r.Lower AndAlso r.Upper <= Upper
+  End Function
+
+
+  ''' <summary>True if the lower bound of <paramref name="r"/> lies in this range.</summary>
+  Public Function OverlapsLow(r As Range(Of Date)) As Boolean
+    Return Contains(r.Lower)
+  End Function
+
+
+  ''' <summary>True if the lower bound of this range lies in <paramref name="r"/>.</summary>
+  Public Function OverlapsHigh(r As Range(Of Date)) As Boolean
+    Return r.Contains(Lower)
+  End Function
+
+
+  ''' <summary>True if this range and <paramref name="r"/> share any point.</summary>
+  Public Function Intersects(r As Range(Of Date)) As Boolean
+    Return OverlapsLow(r) OrElse OverlapsHigh(r)
   End Function
 
 

@@ -1,8 +1,8 @@
 Imports System.Runtime.Serialization
 Imports System.Runtime.CompilerServices
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Numeric
+Imports Common.Exceptions
+Imports Common.Util
+Imports Common.Numeric
 
 ''' <summary>
 ''' Entries are kept sorted by range with no two ranges overlapping. Ranges include both ends, and
@@ -74,7 +74,7 @@ Public Class DateRangeMap(Of T)
 
     ' The Count property is a member of the ICollection interface, so all 
     ' classes that implement ICollection must implement this property.
-    Public ReadOnly Property Count As Integer Implements ICollection(Of KeyValuePair(Of DateRange, T)).Count, IReadOnlyCollection(Of KeyValuePair(Of DateRange, T)).Count
+    Public ReadOnly Property Count As Integer Implements ICollection(Of KeyValuePair(Of DateRange, T)).Count, Common.Collections.ICollection(Of KeyValuePair(Of DateRange, T)).Count, Common.Collections.IDictionary(Of DateRange, T).Count, IReadOnlyCollection(Of KeyValuePair(Of DateRange, T)).Count
         Get
             Return _guts.Count
         End Get
@@ -115,7 +115,7 @@ Public Class DateRangeMap(Of T)
         DirectCast(_guts, Common.Collections.IReadOnlyCollection(Of KeyValuePair(Of DateRange, T))).CopyTo(array, arrayIndex)
     End Sub
 
-    Private Function Contains(item As KeyValuePair(Of DateRange, T)) As Boolean Implements ICollection(Of KeyValuePair(Of DateRange, T)).Contains, Common.Collections.IReadOnlyCollection(Of KeyValuePair(Of DateRange, T)).Contains
+    Private Function Contains(item As KeyValuePair(Of DateRange, T)) As Boolean Implements ICollection(Of KeyValuePair(Of DateRange, T)).Contains, Common.Collections.ICollection(Of KeyValuePair(Of DateRange, T)).Contains, Common.Collections.IReadOnlyCollection(Of KeyValuePair(Of DateRange, T)).Contains
         Return DirectCast(_guts, Common.Collections.IReadOnlyCollection(Of KeyValuePair(Of DateRange, T))).Contains(item)
     End Function
 
@@ -474,7 +474,7 @@ Public Class DateRangeMap(Of T)
             ' DateRangeKVPComparer orders by key only, so a placeholder value of Nothing is enough
             ' to find the slot. forRange overlaps nothing left in workingList, so inserting there
             ' keeps the list sorted.
-            Dim addToPos As Integer = Common.Collections.UtilFuncs.BinarySearch(workingList, New KeyValuePair(Of DateRange, T)(forRange, Nothing), DateRangeKVPComparer.INSTANCE, 0, Integer.MaxValue).first
+            Dim addToPos As Integer = Common.Collections.UtilFuncs.BinarySearch(CType(workingList, Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, T))), New KeyValuePair(Of DateRange, T)(forRange, Nothing), DateRangeKVPComparer.INSTANCE, 0, Integer.MaxValue).first
             ' With remove set this insert is skipped, which leaves a gap where forRange was.
             ' Removal is the same erosion as an overwrite, just without the new entry.
             workingList.Insert(addToPos, New KeyValuePair(Of DateRange, T)(forRange, newData))
@@ -592,7 +592,7 @@ Public Class DateRangeMap(Of T)
     ''' This is True when key lies wholly inside one entry, not only on an exact match. Any
     ''' exception, including key being Nothing, yields False.
     ''' </summary>
-    Public Function ContainsKey(ByVal key As DateRange) As Boolean Implements IDictionary(Of DateRange, T).ContainsKey, Common.Collections.IReadOnlyDictionary(Of DateRange, T).ContainsKey
+    Public Function ContainsKey(ByVal key As DateRange) As Boolean Implements IDictionary(Of DateRange, T).ContainsKey, Common.Collections.IDictionary(Of DateRange, T).ContainsKey, Common.Collections.IReadOnlyDictionary(Of DateRange, T).ContainsKey
         Try
             Dim found As DateRange = FindMapEntry(key.Lower).Key
             If found Is Nothing Then Return False
@@ -606,7 +606,7 @@ Public Class DateRangeMap(Of T)
     End Function
 
 
-    Default Public Property Item(ByVal key As DateRange) As T Implements IDictionary(Of DateRange, T).Item
+    Default Public Property Item(ByVal key As DateRange) As T Implements IDictionary(Of DateRange, T).Item, Common.Collections.IDictionary(Of DateRange, T).Item
         Get
             ' The value comes from the one entry holding the whole key, so a key spanning two
             ' entries throws even though both exist.
@@ -623,7 +623,7 @@ Public Class DateRangeMap(Of T)
         End Set
     End Property
 
-    Default Public Property Item(index As Integer) As KeyValuePair(Of DateRange, T) Implements IList(Of KeyValuePair(Of DateRange, T)).Item
+    Default Public Property Item(index As Integer) As KeyValuePair(Of DateRange, T) Implements IList(Of KeyValuePair(Of DateRange, T)).Item, Common.Collections.IList(Of KeyValuePair(Of DateRange, T)).Item
         Get
             Return _guts.Item(index)
         End Get
@@ -632,13 +632,13 @@ Public Class DateRangeMap(Of T)
         End Set
     End Property
 
-    Public ReadOnly Property ReadOnlyItem(ByVal key As DateRange) As T Implements IReadOnlyDateRangeMap(Of T).Item
+    Public ReadOnly Property ReadOnlyItem(ByVal key As DateRange) As T Implements IReadOnlyDateRangeMap(Of T).Item, Common.Collections.IReadOnlyDictionary(Of DateRange, T).Item
         Get
             Return Me.Item(key)
         End Get
     End Property
 
-    Private ReadOnly Property ReadOnlyItem(index As Integer) As KeyValuePair(Of DateRange, T) Implements IReadOnlyDateRangeMap(Of T).Item
+    Private ReadOnly Property ReadOnlyItem(index As Integer) As KeyValuePair(Of DateRange, T) Implements IReadOnlyDateRangeMap(Of T).Item, Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, T)).Item
         Get
             Return _guts.Item(index)
         End Get
@@ -728,7 +728,7 @@ Public Class DateRangeMap(Of T)
     ''' The wrapper holds the list object that is current at this call. AlterDateRangeMap and Reduce
     ''' replace that list, so a wrapper taken before them keeps showing the old entries.
     ''' </summary>
-    ReadOnly Property ReadOnlyKeys() As Common.Collections.IReadOnlyCollection(Of DateRange) Implements Common.Collections.IReadOnlyDictionary(Of DateRange, T).Keys
+    ReadOnly Property ReadOnlyKeys() As Common.Collections.IReadOnlyCollection(Of DateRange) Implements Common.Collections.IReadOnlyDictionary(Of DateRange, T).Keys, Common.Collections.IDictionary(Of DateRange, T).Keys
         Get
             Return New KeyCollectionWrap(Of DateRange, T)(_guts)
         End Get
@@ -752,7 +752,7 @@ Public Class DateRangeMap(Of T)
     ''' This follows the same rule as the DateRange indexer, but any exception, including a Nothing
     ''' key, yields False.
     ''' </summary>
-    Public Function TryGetValue(ByVal key As DateRange, ByRef value As T) As Boolean Implements IDictionary(Of DateRange, T).TryGetValue, Common.Collections.IReadOnlyDictionary(Of DateRange, T).TryGetValue
+    Public Function TryGetValue(ByVal key As DateRange, ByRef value As T) As Boolean Implements IDictionary(Of DateRange, T).TryGetValue, Common.Collections.IDictionary(Of DateRange, T).TryGetValue, Common.Collections.IReadOnlyDictionary(Of DateRange, T).TryGetValue
         Try
             Dim found As KeyValuePair(Of DateRange, T) = FindItem(key)
             If found.Key Is Nothing Then
@@ -897,7 +897,7 @@ Public Class DateRangeMap(Of T)
 #End Region 'Manual Addition and Removal
 
 #Region "Values collection"
-    ReadOnly Property ReadOnlyValues() As Common.Collections.IReadOnlyCollection(Of T) Implements Common.Collections.IReadOnlyDictionary(Of DateRange, T).Values
+    ReadOnly Property ReadOnlyValues() As Common.Collections.IReadOnlyCollection(Of T) Implements Common.Collections.IReadOnlyDictionary(Of DateRange, T).Values, Common.Collections.IDictionary(Of DateRange, T).Values
         Get
             Return New ValueCollectionWrap(Of DateRange, T)(Me._guts)
         End Get
@@ -909,6 +909,21 @@ Public Class DateRangeMap(Of T)
     Public ReadOnly Property Values() As ICollection(Of T) Implements IDictionary(Of DateRange, T).Values
         Get
             Return New ValueCollectionWrap(Of DateRange, T)(Me._guts)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The sorted views are snapshots in range order, taken from the list current at this call.
+    ''' </summary>
+    Private ReadOnly Property SortedKeys() As Common.Collections.IReadOnlyList(Of DateRange) Implements Common.Collections.IReadOnlySortedDictionary(Of DateRange, T).Keys
+        Get
+            Return New Common.Collections.List(Of DateRange)(_guts.Select(Function(kvp) kvp.Key))
+        End Get
+    End Property
+
+    Private ReadOnly Property SortedValues() As Common.Collections.IReadOnlyList(Of T) Implements Common.Collections.IReadOnlySortedDictionary(Of DateRange, T).Values
+        Get
+            Return New Common.Collections.List(Of T)(_guts.Select(Function(kvp) kvp.Value))
         End Get
     End Property
 
@@ -924,7 +939,7 @@ Public Class DateRangeMap(Of T)
     ''' result is -1.
     ''' </summary>
     Public Function IndexOf(item As KeyValuePair(Of DateRange, T)) As Integer _
-      Implements IList(Of KeyValuePair(Of DateRange, T)).IndexOf, Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, T)).IndexOf
+      Implements IList(Of KeyValuePair(Of DateRange, T)).IndexOf, Common.Collections.IList(Of KeyValuePair(Of DateRange, T)).IndexOf, Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, T)).IndexOf
 
         Dim findAt = Search(item.Key)
         If Not findAt.Second Then Return -1
@@ -1123,7 +1138,7 @@ Public Class DateRangeMap(Of T)
 
         ' Need to go through and compare possible doubles.
 
-        Return Common.Collections.UtilFuncs.BinarySearch(_guts, toFind, DateRangeKVPComparer.INSTANCE, 0, Integer.MaxValue)
+        Return Common.Collections.UtilFuncs.BinarySearch(CType(_guts, Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, T))), toFind, DateRangeKVPComparer.INSTANCE, 0, Integer.MaxValue)
 
     End Function
 
@@ -1133,13 +1148,13 @@ Public Class DateRangeMap(Of T)
     ''' at high starts after it.
     ''' </summary>
     Private Function BinarySearch(ByVal toFind As DateTime) As Pair(Of Integer, Boolean)
-        If _guts.Count = 0 Then Return UtilFuncs.MakePair(0, False)
+        If _guts.Count = 0 Then Return MakePair(0, False)
 
         Dim low As Integer = 0
         Dim lowRes As Integer = _guts.Item(low).Key.Lower.CompareTo(toFind)
         ' If the first entry starts at or after toFind, nothing precedes toFind. found is True
         ' only on an exact hit on that entry's Lower.
-        If lowRes >= 0 Then Return UtilFuncs.MakePair(low, lowRes = 0)
+        If lowRes >= 0 Then Return MakePair(low, lowRes = 0)
         Dim high As Integer = _guts.Count - 1
 
         Dim highDr As DateRange = _guts.Item(high).Key
@@ -1147,10 +1162,10 @@ Public Class DateRangeMap(Of T)
 
 
         ' toFind lies past the last entry, so the slot is Count.
-        If highRes < 0 Then Return UtilFuncs.MakePair(high + 1, False)
+        If highRes < 0 Then Return MakePair(high + 1, False)
         ' this could be equals, in which case we don't care... we need the 
         ' earliest one that we can find.
-        If highRes = 0 OrElse highDr.Lower.CompareTo(toFind) <= 0 Then Return UtilFuncs.MakePair(high, True)
+        If highRes = 0 OrElse highDr.Lower.CompareTo(toFind) <= 0 Then Return MakePair(high, True)
         highDr = Nothing
 
         While (low < high)
@@ -1162,7 +1177,7 @@ Public Class DateRangeMap(Of T)
 
             ' this could be equals, in which case we don't care... we need the 
             ' earliest one that we can find.
-            If midRes = 0 Then Return UtilFuncs.MakePair(mid, True)
+            If midRes = 0 Then Return MakePair(mid, True)
 
 
             If midRes = 1 Then
@@ -1174,13 +1189,13 @@ Public Class DateRangeMap(Of T)
                 ' this could be equals, in which case we don't care... we need the 
                 ' earliest one that we can find.
                 midDr = Nothing
-                Return UtilFuncs.MakePair(mid, True)
+                Return MakePair(mid, True)
             End If
         End While
 
         ' When low meets high, no entry holds toFind, and low is the first entry that starts after
         ' it.
-        Return UtilFuncs.MakePair(low, False)
+        Return MakePair(low, False)
     End Function 'BinarySearch(toFind As DateTime)
 
 #End Region 'Binary Search
@@ -1354,7 +1369,7 @@ Public Class DateRangeMap(Of T)
         ''' This is a read-only view over the list passed in, and Contains scans every entry.
         ''' </summary>
         Private ReadOnly _guts As Common.Collections.ICollection(Of KeyValuePair(Of KeyT, ValT))
-        Public Function Contains(item As KeyT) As Boolean Implements ICollection(Of KeyT).Contains, Common.Collections.IReadOnlyCollection(Of KeyT).Contains
+        Public Function Contains(item As KeyT) As Boolean Implements ICollection(Of KeyT).Contains, Common.Collections.ICollection(Of KeyT).Contains, Common.Collections.IReadOnlyCollection(Of KeyT).Contains
             Return Contains(item, EqualityComparer(Of KeyT).Default)
         End Function
         Public Function Contains(item As KeyT, comparer As IEqualityComparer(Of KeyT)) As Boolean Implements Common.Collections.IReadOnlyCollection(Of KeyT).Contains
@@ -1366,7 +1381,7 @@ Public Class DateRangeMap(Of T)
             Return False
         End Function
 
-        Public ReadOnly Property Count As Integer Implements ICollection(Of KeyT).Count, IReadOnlyCollection(Of KeyT).Count
+        Public ReadOnly Property Count As Integer Implements ICollection(Of KeyT).Count, Common.Collections.ICollection(Of KeyT).Count, IReadOnlyCollection(Of KeyT).Count
             Get
                 Return Me._guts.Count
             End Get
@@ -1467,7 +1482,7 @@ Public Class DateRangeMap(Of T)
 
         Private ReadOnly _guts As Common.Collections.ICollection(Of KeyValuePair(Of KeyT, ValT))
 
-        Public Function Contains(item As ValT) As Boolean Implements ICollection(Of ValT).Contains, Common.Collections.IReadOnlyCollection(Of ValT).Contains
+        Public Function Contains(item As ValT) As Boolean Implements ICollection(Of ValT).Contains, Common.Collections.ICollection(Of ValT).Contains, Common.Collections.IReadOnlyCollection(Of ValT).Contains
             Return Contains(item, EqualityComparer(Of ValT).Default)
         End Function
         Public Function Contains(item As ValT, comparer As IEqualityComparer(Of ValT)) As Boolean Implements Common.Collections.IReadOnlyCollection(Of ValT).Contains
@@ -1479,7 +1494,7 @@ Public Class DateRangeMap(Of T)
             Return False
         End Function
 
-        Public ReadOnly Property Count As Integer Implements ICollection(Of ValT).Count, IReadOnlyCollection(Of ValT).Count
+        Public ReadOnly Property Count As Integer Implements ICollection(Of ValT).Count, Common.Collections.ICollection(Of ValT).Count, IReadOnlyCollection(Of ValT).Count
             Get
                 Return Me._guts.Count
             End Get

@@ -91,9 +91,10 @@ Public Class DateRangeMapBaseView(Of TrueT As {Class, BaseT}, BaseT As Class)
     ''' This is a linear scan through this view's own indexer, so the comparer works on
     ''' base-type pairs. The comparer must not be Nothing.
     ''' </summary>
-    Public Overloads Function IndexOf(item As KeyValuePair(Of DateRange, BaseT), comparer As IEqualityComparer(Of KeyValuePair(Of DateRange, BaseT))) As Integer
+    Public Overloads Function IndexOf(item As KeyValuePair(Of DateRange, BaseT), comparer As IEqualityComparer(Of KeyValuePair(Of DateRange, BaseT))) As Integer _
+        Implements Common.Collections.IReadOnlyList(Of KeyValuePair(Of DateRange, BaseT)).IndexOf
         For i = 0 To (Me.Count - 1)
-            If comparer.Equals(Me(i), item) Then
+            If comparer.Equals(Me.Item(i), item) Then
                 Return i
             End If
         Next
@@ -107,7 +108,7 @@ Public Class DateRangeMapBaseView(Of TrueT As {Class, BaseT}, BaseT As Class)
         End Get
     End Property
     Public Shadows ReadOnly Property Item(index As Integer) As KeyValuePair(Of DateRange, BaseT) _
-        Implements IReadOnlyDateRangeMap(Of BaseT).Item
+        Implements IReadOnlyDateRangeMap(Of BaseT).Item, IReadOnlyList(Of KeyValuePair(Of DateRange, BaseT)).Item
         Get
             Dim val = TrueMap(index)
             Return New KeyValuePair(Of DateRange, BaseT)(val.Key, val.Value)
@@ -125,6 +126,23 @@ Public Class DateRangeMapBaseView(Of TrueT As {Class, BaseT}, BaseT As Class)
             ' Throws on every access, so callers reaching this through the interface must not
             ' depend on it.
             Throw New NotSupportedException("The ItemEqualityComparer method is not supported because no conversion exists between an equality comparer for derived type objects and one of base type objects.")
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The sorted keys of the inner map, and its values widened to the base type in key order.
+    ''' </summary>
+    Private ReadOnly Property SortedKeys As Common.Collections.IReadOnlyList(Of DateRange) _
+        Implements Common.Collections.IReadOnlySortedDictionary(Of DateRange, BaseT).Keys
+        Get
+            Return DirectCast(TrueMap, Common.Collections.IReadOnlySortedDictionary(Of DateRange, TrueT)).Keys
+        End Get
+    End Property
+
+    Private ReadOnly Property SortedValues As Common.Collections.IReadOnlyList(Of BaseT) _
+        Implements Common.Collections.IReadOnlySortedDictionary(Of DateRange, BaseT).Values
+        Get
+            Return New Common.Collections.List(Of BaseT)(TrueMap.Select(Function(kvp) DirectCast(kvp.Value, BaseT)))
         End Get
     End Property
 

@@ -24,7 +24,7 @@ Public MustInherit Class Dependency
   ''' <remarks>For this class, to uniquely identify this function as dependency</remarks>
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return UtilFuncs.GetTypeName(Of Dependency)(Me, "Name")
+      Return GetTypeName(Of Dependency)(Me, "Name")
     End Get
   End Property
 

@@ -125,7 +125,7 @@ Public Class DesignSpace
         _loadOrder.Add(forSOS)
 
         ' Example: a system with 3 variables gets (0,2).
-        _bounds(forSOS) = If(sosMap.NumVariables > 0, UtilFuncs.MakePair(Of Integer, Integer)(0, sosMap.NumVariables - 1), UtilFuncs.MakePair(Of Integer, Integer)(-1, -1))
+        _bounds(forSOS) = If(sosMap.NumVariables > 0, MakePair(Of Integer, Integer)(0, sosMap.NumVariables - 1), MakePair(Of Integer, Integer)(-1, -1))
         ' With no system variables this is -1, so the first model block starts at index 0.
         Dim curVarIndex As Integer = Math.Max(sosMap.NumVariables - 1, -1)
         TotalVariables += sosMap.NumVariables

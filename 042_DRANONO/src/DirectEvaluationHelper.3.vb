@@ -38,7 +38,7 @@ Partial Public Class DirectEvaluationHelper
 	''' <remarks></remarks>
 	Public Event ChangeEvaluationClassMappingCanceled As Common.Events.UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyDependentValueCanceledEventArgs(Of ResponseFunction, Type))
 
-	Private WithEvents myAssemblies As ObservableBindingListWithUndo(Of String)
+	Private WithEvents myAssemblies As New ObservableBindingListWithUndo(Of String)(0, SortType.Default)
 	Public ReadOnly Property Assemblies() As IListWithUndo(Of String)
 		Get
 			Return Me.myAssemblies
@@ -50,7 +50,7 @@ Partial Public Class DirectEvaluationHelper
 	''' </summary>
 	''' <param name="into"></param>
 	''' <remarks></remarks>
-	Public Sub GetEntryPrototypes(ByVal into As Common.Collections.List(Of LogEntryPrototype)) Implements ISerializable.GetEntryPrototypes
+	Public Sub GetEntryPrototypes(ByVal into As Common.Collections.List(Of LogEntryPrototype))
 		into.AddRange(LOGENTMGR.AllPrototypes)
 	End Sub
 	''' <summary>
@@ -217,7 +217,7 @@ Partial Public Class DirectEvaluationHelper
 		Catch ex As Exception
 			If Me.AddEvaluatorParameterCanceledEvent IsNot Nothing Then
 				Dim cancelArgs As New ParameterChangeCanceledEventArgs(assm, forEvalType, key, value)
-				cancelArgs.CancelWithReason(ex.ExtractFullMessage, LogCategories.Programming_ERROR)
+				cancelArgs.CancelWithReason(ex.ExtractFullMessage, LogCategories.Error)
 				RaiseEvent AddEvaluatorParameterCanceled(Me, cancelArgs)
 			End If
 			Return

@@ -60,7 +60,7 @@ Partial Public Class DirectEvaluationHelper
 			If RemoveEvaluatorParameterCanceledEvent IsNot Nothing Then
 				Dim paramChangingArgs As New ParameterChangeCanceledEventArgs( _
 				  assm, forEvalType, key, paramVal, Nothing, "", False)
-				paramChangingArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.Errors)
+				paramChangingArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.Error)
 				RaiseEvent RemoveEvaluatorParameterCanceled(Me, paramChangingArgs)
 			End If
 			Return False
@@ -179,7 +179,7 @@ Partial Public Class DirectEvaluationHelper
 	''' the assembly mappings were added (<paramref name="errLog" /> or a newly 
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestAllAssemblyMappings(Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		For Each kvp As KeyValuePair(Of ResponseFunction, String) In _resAssemblyMap
 			TestAssemblyMapping(kvp.Key, kvp.Value, errLog)
 		Next
@@ -196,7 +196,7 @@ Partial Public Class DirectEvaluationHelper
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestAssemblyMapping(ByVal respFunc As ResponseFunction, ByVal assm As String, _
 	 Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		If Not myAssemblies.Contains(assm) Then
 			LOGENTMGR.AddEntryIf(Of String)(TMODriver.LogEntryKeys.AssemblyNotFound, _
 			 errLog, TMODriver.LogEntryRegistry, _
@@ -218,7 +218,7 @@ Partial Public Class DirectEvaluationHelper
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestResponseFunctionInput(ByVal respFunc As ResponseFunction, _
 	   Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		Dim assm As String = Nothing
 		' Checks stop at the first missing mapping, and the assembly mapping is required
 		' before the evaluator class is looked at.
@@ -248,7 +248,7 @@ Partial Public Class DirectEvaluationHelper
 	''' were added (<paramref name="errLog" /> or a newly 
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestAllEvaluatorClassTypes(Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		' Many functions may share one evaluator class, so each distinct type is tested once;
 		' Nothing entries are skipped.
 		Dim testedET As New HashSet(Of System.Type)(_resEvalTypeMap.Count)
@@ -262,7 +262,7 @@ Partial Public Class DirectEvaluationHelper
 	End Function
 
 	Public Overridable Function TestEvaluatorClassType(ByVal t As System.Type, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		If t Is Nothing Then Return errLog
 
 		If Not IsA(t, GetType(ITMODirectEvaluator), False) Then
@@ -387,7 +387,7 @@ Partial Public Class DirectEvaluationHelper
 	''' were added (<paramref name="errLog" /> or a newly 
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestAllEvaluatorMappings(Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		For Each kvp As KeyValuePair(Of ResponseFunction, String) In _resAssemblyMap
 			TestAssemblyMapping(kvp.Key, kvp.Value, errLog)
 		Next
@@ -410,7 +410,7 @@ Partial Public Class DirectEvaluationHelper
 	''' created <see cref="Log" /> if <paramref name="errLog" /> was Nothing).</returns>
 	Public Overridable Function TestEvaluatorMapping(ByVal respFunc As ResponseFunction, ByVal et As System.Type, _
 	  Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 		If et Is Nothing Then Return errLog
 
 		Dim assm As String = Nothing
@@ -575,7 +575,7 @@ Partial Public Class DirectEvaluationHelper
 				Dim evaler As System.Type = Nothing
 				If evalerSet.TryGetItem(t.Second, evaler) Then
 					_evalParams(evaler) = New  _
-					   Common.Collections.Dictionary(Of String, String)(t.Third)
+					   Common.Collections.Dictionary(Of String, String)(t.Third.AsReadOnlyDictionary())
 					added.Add(t)
 				End If
 			Next
@@ -595,7 +595,7 @@ Partial Public Class DirectEvaluationHelper
 		Return Not other Is Nothing AndAlso Me = other
 	End Function
 	'ISerializable overload
-	Public Overridable Overloads Function Equals(ByVal other As Object, ByVal idMap As GUIDMapManager) As Boolean Implements ISerializable.Equals
+	Public Overridable Overloads Function Equals(ByVal other As Object, ByVal idMap As GUIDMapManager) As Boolean
 		' idMap is not used. The cast to Object selects the single-argument overload, so this
 		' does not call itself.
 		Return Equals(CType(other, Object))

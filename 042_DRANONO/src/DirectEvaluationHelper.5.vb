@@ -94,7 +94,6 @@ Partial Public Class DirectEvaluationHelper
 
 
 #Region "Resource Data"
-    Private Property myAssemblies As ObservableBindingListWithUndo(Of String) 'Holds  Full Path of Assembly
 
 #Region "Serialization"
 

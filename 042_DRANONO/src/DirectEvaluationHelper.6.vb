@@ -32,7 +32,7 @@ Partial Public Class DirectEvaluationHelper
         ' to whoever may cancel the addition.
         If AddingAssemblyEvent Is Nothing Then Return
         args.Context = "Addition of evaluation assembly """ & args.Item & """ to Direct Evaluator"
-        RaiseEvent AddingAssemblyEvent(Me, args)
+        RaiseEvent AddingAssembly(Me, args)
 
     End Sub 'OnAddingAssemblies
 
@@ -44,7 +44,7 @@ Partial Public Class DirectEvaluationHelper
     ''' <param name="args">Data for the event.</param>
     Private Sub myAssemblies_AfterAddingItem(ByVal sender As Object, ByVal args As ModifyingListEventArgs(Of String)) Handles myAssemblies.AfterAddingItem
 
-        RaiseEvent AfterAddingAssemblyEvent(Me, args)
+        RaiseEvent AfterAddingAssembly(Me, args)
 
     End Sub
 
@@ -68,7 +68,7 @@ Partial Public Class DirectEvaluationHelper
         If pack Is Nothing Then Return
         pack.Add(New UndoableListInsert(Of String)(myAssemblies, args.Item, args.Index, "Add evaluation assembly to Direct Evaluator."))
 
-        RaiseEvent AddedAssemblyEvent(Me, New ModifiedListWithUndoEventArgs(Of String)(args, pack))
+        RaiseEvent AddedAssembly(Me, New ModifiedListWithUndoEventArgs(Of String)(args, pack))
 
     End Sub 'OnAddedAssemblies
 
@@ -80,7 +80,7 @@ Partial Public Class DirectEvaluationHelper
     ''' <param name="args">Data for the event.</param>
     Private Sub myAssemblies_AddItemCanceled(ByVal sender As Object, ByVal args As ModifyListCanceledEventArgs(Of String)) Handles myAssemblies.AddItemCanceled
 
-        RaiseEvent AddAssemblyCanceledEvent(Me, args)
+        RaiseEvent AddAssemblyCanceled(Me, args)
 
     End Sub 'OnAddAssemblyCanceled
 
@@ -95,7 +95,7 @@ Partial Public Class DirectEvaluationHelper
         ' to whoever may cancel the removal.
         If RemovingAssemblyEvent Is Nothing Then Return
         args.Context = "Removal of evaluation assembly """ & args.Item & """ from Direct Evaluator."
-        RaiseEvent RemovingAssemblyEvent(Me, args)
+        RaiseEvent RemovingAssembly(Me, args)
 
     End Sub 'OnRemovingAssemblies
 
@@ -107,7 +107,7 @@ Partial Public Class DirectEvaluationHelper
     ''' <param name="args">Data for the event.</param>
     Private Sub myAssemblies_AfterRemovingItem(ByVal sender As Object, ByVal args As ModifyingListEventArgs(Of String)) Handles myAssemblies.AfterRemovingItem
 
-        RaiseEvent AfterRemovingAssemblyEvent(Me, args)
+        RaiseEvent AfterRemovingAssembly(Me, args)
 
     End Sub
 
@@ -126,15 +126,15 @@ Partial Public Class DirectEvaluationHelper
         ' the removal is recorded without changing a pack that is already closed. With no
         ' usable pack and no RemovedAssemblyEvent listeners, nothing is recorded and nothing
         ' is raised.
-        If pack Is Nothing OrElse pack.Behavior <> ICompoundUndoable.BehaviorType.Unlocked Then
+        If pack Is Nothing OrElse pack.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
             If RemovedAssemblyEvent Is Nothing Then Return
-            Dim newPack As New UndoPack(ICompoundUndoable.BehaviorType.Unlocked)
+            Dim newPack As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
             If pack IsNot Nothing Then pack.Add(newPack)
             pack = newPack
         End If
         pack.Add(New CheckedUndoableListRemove(Of String)(myAssemblies, args.Item, args.Index, "Remove assembly " & args.Item & " from direct evaluator."))
 
-        RaiseEvent RemovedAssemblyEvent(Me, New ModifiedListWithUndoEventArgs(Of String)(args, pack))
+        RaiseEvent RemovedAssembly(Me, New ModifiedListWithUndoEventArgs(Of String)(args, pack))
 
     End Sub 'OnRemovedAssemblies
 
@@ -146,7 +146,7 @@ Partial Public Class DirectEvaluationHelper
     ''' <param name="args">Data for the event.</param>
     Private Sub myAssemblies_RemoveItemCanceled(ByVal sender As Object, ByVal args As ModifyListCanceledEventArgs(Of String)) Handles myAssemblies.RemoveItemCanceled
 
-        RaiseEvent RemoveAssemblyCanceledEvent(Me, args)
+        RaiseEvent RemoveAssemblyCanceled(Me, args)
 
     End Sub 'OnRemoveAssemblyCanceled
 
@@ -241,7 +241,7 @@ Partial Public Class DirectEvaluationHelper
     ''' contains the function name of forResp. If several items define that name, the earliest
     ''' one wins. Returns Nothing when none does.
     ''' </summary>
-    Protected Shared Function FindResponseEntry(ByVal forResp As Response, inResps As IReadOnlyDictionary(Of IUniquelyIdentified, IReadOnlyDictionary(Of String, ResponseFunction))) As Tuple(Of IUniquelyIdentified, String, ResponseFunction)
+    Protected Shared Function FindResponseEntry(ByVal forResp As RENDAVAN.Response, inResps As IReadOnlyDictionary(Of IUniquelyIdentified, IReadOnlyDictionary(Of String, ResponseFunction))) As Tuple(Of IUniquelyIdentified, String, ResponseFunction)
         Dim respFunc As String = forResp.ResponseFunction
         For Each kvp As KeyValuePair(Of IUniquelyIdentified, IReadOnlyDictionary(Of String, ResponseFunction)) In inResps
             Dim resp As ResponseFunction = Nothing
@@ -329,9 +329,9 @@ Partial Public Class DirectEvaluationHelper
             End If
 
             If pdbBytes IsNot Nothing Then
-                retVal = Assembly.Load(bytes, pdbBytes)
+                retVal = System.Reflection.Assembly.Load(bytes, pdbBytes)
             Else
-                retVal = Assembly.Load(bytes)
+                retVal = System.Reflection.Assembly.Load(bytes)
             End If
         Catch
             retVal = Nothing
@@ -339,7 +339,7 @@ Partial Public Class DirectEvaluationHelper
 
         ' Also reached when loading from bytes returned Nothing without throwing. A missing or
         ' invalid file throws from here to the caller.
-        If retVal Is Nothing Then retVal = Assembly.LoadFrom(assmName)
+        If retVal Is Nothing Then retVal = System.Reflection.Assembly.LoadFrom(assmName)
         Return retVal
     End Function
 

@@ -27,19 +27,13 @@ Partial Public Class DirectEvaluationHelper
 	Implements System.ComponentModel.INotifyPropertyChanged
 
 	''' <summary>
-	''' Created with SortType.Ascending. The resolver probes these paths in this list's
-	''' enumeration order.
-	''' </summary>
-	Private Property myAssemblies As New ObservableBindingListWithUndo(Of String)(0, SortType.Ascending)
-
-	''' <summary>
 	''' Copies the assembly list, evaluator instances and type collections. The
 	''' response-function maps are not copied: they become pending GUID/name pairs in _resDat,
 	''' so this object's _resAssemblyMap and _resEvalTypeMap start empty. The other caches also
 	''' start empty.
 	''' </summary>
 	Public Sub New(ByVal copy As DirectEvaluationHelper)
-		myAssemblies = New ObservableBindingListWithUndo(Of String)(copy.myAssemblies, SortType.Ascending)
+		myAssemblies = New ObservableBindingListWithUndo(Of String)(copy.myAssemblies, SortType.Default)
 		' The dictionary is new, but the evaluator instances in it are shared with the source.
 		_evalInstances = New Dictionary(Of Type, RENDAVAN.ITMODirectEvaluator)(copy._evalInstances)
 
@@ -242,7 +236,7 @@ Partial Public Class DirectEvaluationHelper
 			End If
 		End Function
 
-		Private Function appDomain_AssemblyResolve(sender As Object, e As ResolveEventArgs) As Reflection.Assembly
+		Private Function appDomain_AssemblyResolve(sender As Object, e As ResolveEventArgs) As System.Reflection.Assembly
 			'''' Try the hint first, in case it's available
 			Dim commaIdx = e.Name.IndexOf(","c)
 			Dim assmName = If(commaIdx < 0, e.Name, e.Name.Substring(0, commaIdx))
@@ -679,29 +673,5 @@ Partial Public Class DirectEvaluationHelper
 		End Sub
 	End Class
 
-	''' <summary>
-	''' One evaluator instance per evaluator type.
-	''' </summary>
-	Private ReadOnly _evalInstances As New Dictionary(Of Type, RENDAVAN.ITMODirectEvaluator)
-
-	Private ReadOnly _evalerCache As New Dictionary(Of RENDAVAN.ITMODirectEvaluator, List(Of String))(10)
-
-	Private ReadOnly _tiCache As New UIDDictionary(Of IUniquelyIdentified, RENDAVAN.TimeframeInformation)(20)
-
-	Private ReadOnly _desRespCache As New UIDDictionary(Of IUniquelyIdentified, RENDAVAN.KeyedCollection(Of String, RENDAVAN.RequestedResponse))(5)
-
-	Private ReadOnly _assmResolver As New AssemblyResolver(Me)
-
-	''' <summary>
-	''' The lookups of each upgrade configuration use its unique identifier.
-	''' </summary>
-	Private ReadOnly _injectionMap As New UIDDictionary(Of SOSUpgradeConfiguration, RENDAVAN.SOSUpgradeMap)(100)
-
-	''' <summary>
-	''' SpinLock is a structure, so this field must stay non-ReadOnly and must never be passed
-	''' or assigned by value. Enter on a ReadOnly field or on a copy would lock a temporary
-	''' copy, and nothing would be excluded.
-	''' </summary>
-	Private _imLock As New System.Threading.SpinLock()
 
 End Class

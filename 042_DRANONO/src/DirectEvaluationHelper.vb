@@ -31,14 +31,14 @@ Partial Public Class DirectEvaluationHelper
 
 #End Region
 
-    Public Event AddingAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
-    Public Event AfterAddingAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
-    Public Event AddedAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifiedListWithUndoEventArgs(Of String))
-    Public Event AddAssemblyCanceled As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyListCanceledEventArgs(Of String))
+    Public Event AddingAssembly As EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
+    Public Event AfterAddingAssembly As EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
+    Public Event AddedAssembly As EventHandler(Of DirectEvaluationHelper, ModifiedListWithUndoEventArgs(Of String))
+    Public Event AddAssemblyCanceled As EventHandler(Of DirectEvaluationHelper, ModifyListCanceledEventArgs(Of String))
 
-    Public Event RemovingAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
-    Public Event AfterRemovingAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
-    Public Event RemovedAssembly As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifiedListWithUndoEventArgs(Of String))
-    Public Event RemoveAssemblyCanceled As UtilFuncs.EventHandler(Of DirectEvaluationHelper, ModifyListCanceledEventArgs(Of String))
+    Public Event RemovingAssembly As EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
+    Public Event AfterRemovingAssembly As EventHandler(Of DirectEvaluationHelper, ModifyingListEventArgs(Of String))
+    Public Event RemovedAssembly As EventHandler(Of DirectEvaluationHelper, ModifiedListWithUndoEventArgs(Of String))
+    Public Event RemoveAssemblyCanceled As EventHandler(Of DirectEvaluationHelper, ModifyListCanceledEventArgs(Of String))
 
 End Class

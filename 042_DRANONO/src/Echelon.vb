@@ -90,7 +90,7 @@ Public Class Echelon
         New StringIDObservableKeyedBindingList(Of ConstraintPrototype)(
             StringIdentifiedComparer(Of ConstraintPrototype).INSTANCE,
             0,
-            Common.Collections.SortType.OnDemand)
+            Common.Collections.SortType.Default)
 
     ''' <summary>
     ''' Returns the directory of log entry prototype identified by the specific
@@ -118,7 +118,7 @@ Public Class Echelon
         ' The prototype takes one format argument, the type and name of the echelon, as listed in
         ' the last parameter.
         LOGENTMGR.Prototype(ERRS.NO_COST_CONSTRAINT) =
-            Common.Logging.UtilFuncs.MakePrototype(LogCategories.ESSENTIAL_WARNING,
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} does not have a cost constraint or it is not selected.  This will result in a total disregard for echelon level cost in an optimization.",
                 "The echelon is not using the pre-defined cost constraint.  This is not required but is recommended since cost is so ubiquitous as an objective in the optimization problems solved by TMO.",
                 New String() {"The type and name of the echelon."})
@@ -611,11 +611,11 @@ Public Class Echelon
 
         'Constraints
         myCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         myUserDefCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         myPreDefCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         ' The collections must be tied before the two pre-defined constraints are added below.
         ' Otherwise the adds would not raise AddedConstraint and the sub-lists would stay empty.
         TieAllCollections()
@@ -639,11 +639,11 @@ Public Class Echelon
 
         'createy empty, yet fully-hooked-up collections
         myCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         myUserDefCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         myPreDefCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint) _
-                       (8, Common.Collections.SortType.OnDemand)
+                       (8, Common.Collections.SortType.Default)
         TieAllCollections()
 
         'echelon list needs its own method to duplicate all  
@@ -985,7 +985,7 @@ Public Class Echelon
                                         ByVal args As ModifyingValueEventArgs(Of String))
         ' Cancelling with a reason raises the rejection as an essential error rather than ignoring
         ' it.
-        args.CancelWithReason("Echelon prototypes cannot be renamed.", LogCategories.ESSENTIAL_ERROR)
+        args.CancelWithReason("Echelon prototypes cannot be renamed.", LogCategories.Error)
     End Sub
 
 

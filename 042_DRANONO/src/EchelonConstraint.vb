@@ -147,7 +147,7 @@ Public Class EchelonConstraint
   Shared Sub New()
     ' The prototype text has two placeholders, and the argument descriptions list them in the
     ' same order.
-    LOGENTMGR.Prototype(ERRS.NO_CONTRIBUTORS) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.USABILITY, _
+    LOGENTMGR.Prototype(ERRS.NO_CONTRIBUTORS) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
       "{0} of {1} is marked for internal evaluation and is not contributed to by " & _
       "any model or sub-echelon constraints.  Therefore its value cannot be affected by any optimization.", _
       "The indicated constraint is internally evaluated and is not contributed to by any subordinate " & _
@@ -213,11 +213,11 @@ Public Class EchelonConstraint
   ''' <summary>
   ''' The observable keyed collection of model constraints that contribute to this echelon constraint
   ''' </summary>
-  Private WithEvents myContribModCons As New Common.Databinding.UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, Common.Collections.SortType.Unsorted)
+  Private WithEvents myContribModCons As New Common.Databinding.UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, Common.Collections.SortType.Default)
   ''' <summary>
   ''' The observable keyed collection of echelon constraints that contribute to this echelon constraint
   ''' </summary>
-  Private WithEvents myContribEchCons As New Common.Databinding.UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, Common.Collections.SortType.Unsorted)
+  Private WithEvents myContribEchCons As New Common.Databinding.UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, Common.Collections.SortType.Default)
   Public ReadOnly Property ContributingModelConstraints As Common.Databinding.IKeyedCollectionWithUndo(Of Guid, ModelConstraint)
     Get
       Return myContribModCons
@@ -369,7 +369,7 @@ Public Class EchelonConstraint
                pair.First.ToString() & """." & System.Environment.NewLine
       Next
 
-      errLog.AddEntry(Common.Logging.LogCategories.RESOLUTION, msg, Nothing)
+      errLog.AddEntry(Common.Logging.LogCategories.Information, msg, Nothing)
     End If
     If (Not _resDat.EchConToResolve Is Nothing) Then
       Dim msg As String = "The following contributing echelon constraint entries could not be resolved for " & _
@@ -380,7 +380,7 @@ Public Class EchelonConstraint
                pair.First.ToString() & """." & System.Environment.NewLine
       Next
 
-      errLog.AddEntry(Common.Logging.LogCategories.RESOLUTION, msg, Nothing)
+      errLog.AddEntry(Common.Logging.LogCategories.Information, msg, Nothing)
     End If
 
     Return errLog

@@ -65,7 +65,7 @@ Public Class EchelonFunction
         'verifies errLog is not nothing
         ValidateLog(errLog)
 
-        errLog.AddEntry(LogCategories.Definition, FirstCharUpper(GetTypeAndIDString()) & " of " & myEchelon.GetTypeAndIDString() & " must have at least 1 performance or reliability measure defined and selected.")
+        errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString()) & " of " & myEchelon.GetTypeAndIDString() & " must have at least 1 performance or reliability measure defined and selected.")
 
         Return errLog
     End Function

@@ -236,7 +236,7 @@ Public Class EquationModification : Inherits Common.Entities.Entity
 
         ' A missing function is an error; no other condition is checked here.
         If (Me.Function Is Nothing) Then
-            errLog.AddEntry(LogCategories.UsabilityError, "An equation modification must modify a specific function.")
+            errLog.AddEntry(LogCategories.Error, "An equation modification must modify a specific function.")
         End If
 
         Return errLog
@@ -263,7 +263,7 @@ Public Class EquationModification : Inherits Common.Entities.Entity
 
         If (Me.EquationTerm IsNot Nothing) Then
             If (potential <= 0) Then
-                errLog.AddEntry(LogCategories.UsabilityError, "An equation modification that alters a cutset must do so by adding or removing a positive number of terms.")
+                errLog.AddEntry(LogCategories.Error, "An equation modification that alters a cutset must do so by adding or removing a positive number of terms.")
             End If
         End If
 
@@ -275,7 +275,7 @@ Public Class EquationModification : Inherits Common.Entities.Entity
 
         ' A missing cutset is an error regardless of the function or term.
         If (Me.Cutset Is Nothing) Then
-            errLog.AddEntry(LogCategories.UsabilityError, "An equation modification must modify a specific cutset of a specific function.")
+            errLog.AddEntry(LogCategories.Error, "An equation modification must modify a specific cutset of a specific function.")
         End If
 
         Return errLog
@@ -368,15 +368,15 @@ Public Class EquationModification : Inherits Common.Entities.Entity
         If _resDat Is Nothing Then Return errLog
 
         If (_resDat.CutsetID <> Guid.Empty) Then
-            errLog.AddEntry(LogCategories.UsabilityError, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a cutset with id """ & _
+            errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a cutset with id """ & _
                 _resDat.CutsetID.ToString & """.")
         End If
         If (_resDat.FuncID <> Guid.Empty) Then
-            errLog.AddEntry(LogCategories.UsabilityError, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a function with id """ & _
+            errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a function with id """ & _
                 _resDat.FuncID.ToString & """.")
         End If
         If (_resDat.TermID <> Guid.Empty) Then
-            errLog.AddEntry(LogCategories.UsabilityError, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a cutset term with id """ & _
+            errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString) & " was unable to  resolve a reference to a cutset term with id """ & _
                 _resDat.TermID.ToString & """.")
         End If
 
@@ -395,7 +395,7 @@ Public Class EquationModification : Inherits Common.Entities.Entity
 
         If ((Me.EquationTerm Is Nothing) AndAlso (withOther.EquationTerm Is Nothing)) Then
             ' Neither names a term, so both act on the whole cutset.
-            errLog.AddEntry(LogCategories.UsabilityError, FirstCharUpper(GetTypeAndIDString) & " and " & withOther.GetTypeAndIDString & " are adding/removing the same cutset.  This is a conflict.")
+            errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString) & " and " & withOther.GetTypeAndIDString & " are adding/removing the same cutset.  This is a conflict.")
         End If
 
         ' This branch also runs when both terms are Nothing, so the error above can be
@@ -407,13 +407,13 @@ Public Class EquationModification : Inherits Common.Entities.Entity
             ' complexMod acts on the whole cutset and is the one checked for removal.
             Dim complexMod As EquationModification = If(simpleMod Is Me, withOther, Me)
             If (complexMod.Operation = OperationType.[Remove]) Then
-                errLog.AddEntry(LogCategories.UsabilityWarning, FirstCharUpper(simpleMod.GetTypeAndIDString) & " is altering " & simpleMod.Cutset.GetTypeAndIDString & " which is being removed by " _
+                errLog.AddEntry(LogCategories.Warning, FirstCharUpper(simpleMod.GetTypeAndIDString) & " is altering " & simpleMod.Cutset.GetTypeAndIDString & " which is being removed by " _
                                 & complexMod.GetTypeAndIDString & ".  This generally does not make sense.")
             End If
         Else
             ' Terms are compared by instance, not by GUID.
             If (Me.EquationTerm Is withOther.EquationTerm) Then
-                errLog.AddEntry(LogCategories.UsabilityError, FirstCharUpper(GetTypeAndIDString) & " is altering " & Me.Cutset.GetTypeAndIDString &
+                errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString) & " is altering " & Me.Cutset.GetTypeAndIDString &
                                 " via equation term """ & Me.EquationTerm.StringID & """ as is " &
                                 withOther.GetTypeAndIDString & ". Please combine these into a single modification.")
             End If

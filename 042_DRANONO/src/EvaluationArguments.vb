@@ -1,4 +1,4 @@
-Imports TMO.Common
+Imports Common
 Imports Oxy.PhysicalQuantities
 
 #Region "Weakest condition modification event args"

@@ -65,7 +65,8 @@ Partial Public MustInherit Class Evaluator
     ''' being used, but they should store the given value internally and call CheckIndirectFilePath
     ''' whenever preparing to save a file using this pattern.
     ''' </summary>
-    Public Sub set_IndirectResultFilePattern(ByVal undos As IUndoPack, ByVal fPat As String)
+    Public WriteOnly Property IndirectResultFilePattern(ByVal undos As IUndoPack) As String
+    Set(ByVal fPat As String)
         ' The helper's current value is captured as the undo target, and
         ' ResetIndirectResultFilePattern writes it back on rollback. A canceled change leaves
         ' the helper untouched.
@@ -80,7 +81,8 @@ Partial Public MustInherit Class Evaluator
                                                   AddressOf RaisePropertyChanged,
                                                   RESULT_PAT_PROP, "Indirect Result File Pattern change",
                                                   String.Empty, undos)
-    End Sub
+    End Set
+    End Property
     ''' <summary>
     ''' Performs path checks on the existing value of the indirect result file name pattern property.  It is the responsibility of implementing classes to call this method
     ''' whenever that may change.  Implementing classes may set the IndirectResultFilePattern after checking

@@ -7,21 +7,21 @@ Imports DRANONO.FcnUtility
 Imports System.Threading
 Imports DRANONO.QueryUtil
 Imports DRANONO.EnumUtil
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Reflection
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
+Imports Common.Databinding
+Imports Common.Collections
+Imports Common.Undoing
+Imports Common.Reflection
+Imports Common.Entities
+Imports Common.Events
 Imports DRANONO.PerObjectiveOptimization
-Imports DRANONO.Common.Progress
-Imports DRANONO.Common.Time
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Line
-Imports DRANONO.Common.Line.LinqUtility
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Identified
+Imports Common.Progress
+Imports Common.Time
+Imports Common.Util
+Imports Common.Exceptions
+Imports Common.Line
+Imports Common.Line.LinqUtility
+Imports Common.Logging
+Imports Common.Identified
 
 Partial Public MustInherit Class Evaluator
 
@@ -119,7 +119,7 @@ Partial Public MustInherit Class Evaluator
     Private Sub me_ChangingIsBatchEvaluator(ByVal who As Evaluator, ByVal args As Common.Events.ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingIsBatchEvaluator
 
         ' Cancels the change when the test of the new value reports any errors.
-        If args.CancelIfErrors(TestIsBatchEvaluator(args.NewValue, Nothing)) Then Return
+        If args.CancelIfErrors(TestIsBatchEvaluator(args.NewValue, Nothing)).Cancel Then Return
 
     End Sub
 
@@ -128,7 +128,7 @@ Partial Public MustInherit Class Evaluator
     ''' </summary>
     Private Sub me_ChangingTrackVisitationStatistics(ByVal who As Evaluator, ByVal args As Common.Events.ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingTrackVisitationStatistics
 
-        If args.CancelIfErrors(TestTrackVisitationStatistics(args.NewValue, Nothing)) Then Return
+        If args.CancelIfErrors(TestTrackVisitationStatistics(args.NewValue, Nothing)).Cancel Then Return
 
     End Sub
 

@@ -1,6 +1,6 @@
 Imports System.Numerics
-Imports DRANONO.Common
-Imports DRANONO.Common.UI
+Imports Common
+Imports Common.UI
 Imports DRANONO.Excel
 Imports DRANONO.UI.Controls.Evaluation
 Imports DRANONO.UI.Forms

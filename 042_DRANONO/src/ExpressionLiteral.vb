@@ -11,7 +11,7 @@ Public Class ExpressionLiteral : Inherits ExpressionNode
 #Region " Properties "
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return UtilFuncs.GetTypeName(Of ExpressionLiteral)(Me, NameOf(Name))
+            Return GetTypeName(Of ExpressionLiteral)(Me, "Name")
         End Get
     End Property
 
@@ -27,7 +27,7 @@ Public Class ExpressionLiteral : Inherits ExpressionNode
     End Property
 #End Region 'Properties
 
-    Public Overrides Function ComputeProbabilityOfTrue(dr As Common.DateRange) As Double
+    Public Overrides Function ComputeProbabilityOfTrue(dr As DateRange) As Double
         Return If(Me.Value, 1.0, 0.0)
     End Function
 

@@ -367,10 +367,10 @@ Public Class MofNNode
     LOGENTMGR.Prototype(ERRS.M_LT_EQ_0) = MakePrototype(LogCategories.Warning, "{0} has an M value of 0. Consider changing M or removing.",
                                                        "An M of N node with an M value of 0 is satisfied under all conditions and is therefore effectively useless.  Consider removing.",
                                                        New String() {"The type of operator node."})
-    LOGENTMGR.Prototype(ERRS.M_EQ_1) = MakePrototype(LogCategories.Suggestion, "{0} has an M value of 1.  Consider a simple ""Or"" node instead.",
+    LOGENTMGR.Prototype(ERRS.M_EQ_1) = MakePrototype(LogCategories.Recommendation, "{0} has an M value of 1.  Consider a simple ""Or"" node instead.",
                                                     "An M of N node with an M value of 1 is a simple ""Or"" node.  Consider actually using an ""Or"" node for clarity, simplicity, and to potentially reduce computational burden of the node.",
                                                     New String() {"The type of operator node."})
-    LOGENTMGR.Prototype(ERRS.M_EQ_N) = MakePrototype(LogCategories.Suggestion, "{0} has an M value equal to its N value.  Consider a simple ""And"" node instead.",
+    LOGENTMGR.Prototype(ERRS.M_EQ_N) = MakePrototype(LogCategories.Recommendation, "{0} has an M value equal to its N value.  Consider a simple ""And"" node instead.",
                                                     "An M of N node with an M value equal to its N value is a simple ""And"" node.  Consider actually using an ""And"" node for clarity, simplicity, and to potentially reduce computational burden of the node.",
                                                     New String() {"The type of operator node."})
     LOGENTMGR.Prototype(ERRS.M_GT_N) = MakePrototype(LogCategories.Warning, "{0} has an M value greater than its N value.",

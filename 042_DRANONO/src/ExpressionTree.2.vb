@@ -683,7 +683,7 @@ Public Class OperandNode : Inherits ExpressionNode
          ' The operand swaps itself out of its parent for a literal, so it must have a parent.
          ' The literal is True only when the configuration picks this same suboption instance
          ' over inDR.
-         ParentNode(inx) = New ExpressionLiteral(mdOption Is mdSubopt, Nothing)
+         ParentNode.Item(inx) = New ExpressionLiteral(mdOption Is mdSubopt, Nothing)
       End If
    End Sub
 
@@ -708,7 +708,7 @@ Public Class OperandNode : Inherits ExpressionNode
          Dim inx As Int32 = ParentNode.IndexOf(Me)
          ' The literal is True for the chosen suboption and False for its siblings under the
          ' same option.
-         ParentNode(inx) = New ExpressionLiteral(chosen Is mdSubopt, Nothing)
+         ParentNode.Item(inx) = New ExpressionLiteral(chosen Is mdSubopt, Nothing)
       End If
    End Sub
 
@@ -783,12 +783,12 @@ Public MustInherit Class OperatorNode : Inherits ExpressionNode
       LOGENTMGR = New LogEntryManager(Of Int32)(GetType(OperatorNode), False)
       ' Prototypes are keyed by ERRS. {0} receives the capitalized TypeName, and {1} receives
       ' the owner text, or an empty string when no owner is given.
-      LOGENTMGR.Prototype(ERRS.NO_CHILDREN) = MakePrototype(LogCategories.Validation,
+      LOGENTMGR.Prototype(ERRS.NO_CHILDREN) = MakePrototype(LogCategories.Error,
                       "{0} {1} has no child nodes.  Consider adding child nodes or removing.",
                       "Operator nodes must have child nodes.  Otherwise, there is nothing to operate on.  Consider adding child nodes or removing.",
                       "The type of operator node.",
                       "The type and name of the owner of this node if available.")
-      LOGENTMGR.Prototype(ERRS.SINGLE_CHILD) = MakePrototype(LogCategories.Looks,
+      LOGENTMGR.Prototype(ERRS.SINGLE_CHILD) = MakePrototype(LogCategories.Information,
                       "{0} {1} has a single child node.  Operator nodes typically have more than 1.",
                       "An operator node with a single child has no effect beyond the effect of the parent node.  Consider adding more children or removing.  If this is intended, you can safely ignore this warning.",
                       "The type of operator node.",

@@ -19,7 +19,7 @@ Public Class ExpressionTree : Inherits ExpressionNode
 #Region " Properties "
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return UtilFuncs.GetTypeName(Of ExpressionTree)(Me, NameOf(Name))
+            Return GetTypeName(Of ExpressionTree)(Me, "Name")
         End Get
     End Property
 
@@ -49,7 +49,7 @@ Public Class ExpressionTree : Inherits ExpressionNode
         End Get
     End Property
 
-    Public Overrides Function ComputeProbabilityOfTrue(dr As Common.DateRange) As Double
+    Public Overrides Function ComputeProbabilityOfTrue(dr As DateRange) As Double
         Me.VerifySingleChild()
         Return DirectCast(Me.ChildNodes(0), ExpressionNode).ComputeProbabilityOfTrue(dr)
     End Function

@@ -49,7 +49,7 @@ Shared Sub New()
 
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(FitnessAssessor), False)
 
-    LOGENTMGR.Prototype(ERRS.NULL_NORMALIZER) = MakePrototype(LogCategories.DATA_STATE,
+    LOGENTMGR.Prototype(ERRS.NULL_NORMALIZER) = MakePrototype(LogCategories.Error,
                  "{0} has not been assigned a normalizer.  One must be supplied in order " & _
                  "for this assessor to function.",
                  "The fitness assessor has no normalizer to use in scaling raw values.  " & _

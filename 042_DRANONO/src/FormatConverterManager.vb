@@ -62,7 +62,7 @@ Public Class FormatConverterManager(Of NativeInputT, NativeOutputT)
                " of type """ & _managedType.FullName & """.  There is no record of" &
                " a suitable converter for that version.")
 
-    Return UtilFuncs.CreateObjectInstance(Of IFormatConverter(Of NativeInputT, NativeOutputT))(retConvType, args)
+    Return CreateObjectInstance(Of IFormatConverter(Of NativeInputT, NativeOutputT))(retConvType, args)
 
   End Function
 

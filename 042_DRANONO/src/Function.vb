@@ -1,3 +1,6 @@
+Imports Common
+Imports Common.Collections
+
 ''' <summary>
 ''' A function within the MOC.
 ''' </summary>
@@ -39,7 +42,7 @@ Public MustInherit Class [Function]
     ''' </summary>
     Shared Sub New()
         ' [0] EMPTY_MOP_UNITS
-        LOGENTMGR.Prototype(ERRS.EMPTY_MOP_UNITS) = MakePrototype(Logging.LogCategories.TYPE_CHECK, _
+        LOGENTMGR.Prototype(ERRS.EMPTY_MOP_UNITS) = MakePrototype(Logging.LogCategories.Error, _
                                                     "The measure of performance (MOP) units for {0} of {1} should not be an empty string.", _
                                         "Providing units for MOP values can help prevent errors in data entry.  Other than that, there is no algorithmic reason that units " & _
                                         "have to be provided.", _
@@ -337,7 +340,7 @@ Public MustInherit Class [Function]
                                                                                     ByVal args As ModifyingValueEventArgs(Of String))
         ' The context is set before the check so a cancellation reason is reported with it.
         args.Context = tag & " name change"
-        If Not Identified.CheckIDUniqueness(args.NewValue, who, inCol) Then _
+        If Not Identified.UtilFuncs.CheckIDUniqueness(args.NewValue, who, inCol) Then _
             args.CancelWithReason(tag & " names must be unique and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", Logging.LogCategories.ERROR)
     End Sub
 
@@ -414,7 +417,7 @@ Public MustInherit Class [Function]
                 ' argument marks sc2 as a current cutset rather than a potential one.
                 LOGENTMGR.AddEntryIf(ERRS.DUPLICATE_CUTSETS, errLog, Me, _
                                         TMODriver.LogEntryRegistry, _
-                                        UtilFuncs.FirstCharUpper(sc.GetTypeAndIDString), _
+                                        FirstCharUpper(sc.GetTypeAndIDString), _
                                         String.Empty, sc2.GetTypeAndIDString)
             End If
         Next

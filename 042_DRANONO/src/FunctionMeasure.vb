@@ -12,7 +12,7 @@ Imports Common.JSONSerialization
 ''' A FunctionMeasure is a special TMO.ResponseFunction for evaluating a TMO.Function.
 ''' Each TMO.Function holds a list of these that are used to score the TMO.Function.
 ''' </summary>
-<TypeNameAttribute(typeName:="function measure")>
+<TypeNameAttribute("function measure")>
 Public MustInherit Class FunctionMeasure : Inherits ResponseFunction
 
     ''' <summary>
@@ -25,7 +25,7 @@ Public MustInherit Class FunctionMeasure : Inherits ResponseFunction
     ''' </summary>
     Public Overrides ReadOnly Property TypeName() As String
         Get
-            Return UtilFuncs.GetTypeName(Of FunctionMeasure)(Me, "Name")
+            Return GetTypeName(Of FunctionMeasure)(Me, "Name")
         End Get
     End Property
 
@@ -261,7 +261,7 @@ End Class
 ''' <summary>
 ''' An asset belonging to a system of systems.
 ''' </summary>
-<TypeNameAttribute(typeName:="asset")>
+<TypeNameAttribute("asset")>
 Public Class Asset : Inherits SOSEntity
 
     ''' <summary>
@@ -269,7 +269,7 @@ Public Class Asset : Inherits SOSEntity
     ''' </summary>
     Public Overrides ReadOnly Property TypeName() As String
         Get
-            Return UtilFuncs.GetTypeName(Of Asset)(Me, "Name")
+            Return GetTypeName(Of Asset)(Me, "Name")
         End Get
     End Property
 

@@ -43,7 +43,7 @@ Public Interface IReadOnlyDateRangeMap(Of T)
     ''' <summary>
     ''' Selects by sorted position, since the map is also exposed as a read-only list of entries.
     ''' </summary>
-    Shadows ReadOnly Property Item(index As Integer) As KeyValuePair(Of DateRange, T)
+    Default Shadows ReadOnly Property Item(index As Integer) As KeyValuePair(Of DateRange, T)
 
     ''' <summary>
     ''' Default indexer by range; the overload below takes a single date instead.

@@ -1,3 +1,4 @@
+Imports Common.Collections
 Imports Common.Events
 Imports Common.Identified
 Imports Common.Time

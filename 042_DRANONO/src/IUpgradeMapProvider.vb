@@ -13,4 +13,10 @@ Public Interface IUpgradeMapProvider(Of OptionT As TechnologyOption, SuboptT As 
     Function GetAllOptions() As IReadOnlyList(Of OptionT)
     Function GetAllAreas() As IReadOnlyList(Of AreaT)
 
+    ''' <summary>The upgrades as a dictionary from each upgraded option to its roadmap.</summary>
+    ReadOnly Property Upgrades As IReadOnlyDictionary(Of OptionT, IReadOnlyDateRangeMap(Of SuboptT))
+
+    ''' <summary>The roadmap of the given option, or Nothing where it has none.</summary>
+    ReadOnly Property Roadmap(ofOpt As OptionT) As IReadOnlyDateRangeMap(Of SuboptT)
+
 End Interface

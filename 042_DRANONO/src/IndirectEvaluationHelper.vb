@@ -57,7 +57,7 @@ Public Class IndirectEvaluationHelper
     Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(New LogEntry(LogCategories.Inputs, "The evaluation file directory must be a non-empty string."))
+      errLog.AddEntry(New LogEntry(LogCategories.Error, "The evaluation file directory must be a non-empty string."))
       Return errLog
     Else
       Dim resolvedDir As String = Common.Util.UtilFuncs.ResolveEnvironmentVariables(potential)
@@ -66,16 +66,16 @@ Public Class IndirectEvaluationHelper
       Dim postfix As String = If(resolvedDir = potential, String.Empty, $" ({resolvedDir})")
 
       ' Check that path name is valid.
-      If resolvedDir.Contains(New String(Path.GetInvalidPathChars())) Then errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"The path ""{Path.GetDirectoryName(resolvedDir)}"" contains one or more of the invalid characters ""{ New String(Path.GetInvalidPathChars())}""."))
+      If resolvedDir.Contains(New String(Path.GetInvalidPathChars())) Then errLog.AddEntry(New LogEntry(LogCategories.Error, $"The path ""{Path.GetDirectoryName(resolvedDir)}"" contains one or more of the invalid characters ""{ New String(Path.GetInvalidPathChars())}""."))
 
       ' check if exists
       Try
         ' GetFullPath is called only for the exceptions it raises on a malformed path; its
         ' result is not used.
         Path.GetFullPath(resolvedDir)
-        If Not Directory.Exists(resolvedDir) Then errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"Directory ""{potential}{postfix}"" cannot be found.  Indirect evaluations require the existence of a file directory."))
+        If Not Directory.Exists(resolvedDir) Then errLog.AddEntry(New LogEntry(LogCategories.Error, $"Directory ""{potential}{postfix}"" cannot be found.  Indirect evaluations require the existence of a file directory."))
       Catch ex As Exception
-        errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"Directory ""{potential}{postfix}"" is not usable.  Exception is: {ex.GetType().FullName}: ""{Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".  Indirect evaluation requires a usable path."))
+        errLog.AddEntry(New LogEntry(LogCategories.Error, $"Directory ""{potential}{postfix}"" is not usable.  Exception is: {ex.GetType().FullName}: ""{Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".  Indirect evaluation requires a usable path."))
       End Try
 
       Return errLog
@@ -120,9 +120,9 @@ Public Class IndirectEvaluationHelper
     Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     ' A missing "#" or ".xml" is only a warning, so such patterns are still accepted.
-    If Not potential.Contains("#") Then errLog.AddEntry(LogCategories.Warnings, "The parameters file pattern for external evaluation should have at least one wild-card (#) in it.  This will be required if the evaluation concurrency is greater than 1 or if you want old evaluation files to remain.", Nothing)
+    If Not potential.Contains("#") Then errLog.AddEntry(LogCategories.Warning, "The parameters file pattern for external evaluation should have at least one wild-card (#) in it.  This will be required if the evaluation concurrency is greater than 1 or if you want old evaluation files to remain.", Nothing)
     ' EndsWith is case-sensitive here, so a ".XML" ending also produces the warning.
-    If Not potential.EndsWith(".xml") Then errLog.AddEntry(LogCategories.Warnings, "The parameters file pattern for external evaluation should have a "".xml"" extension since it is written in xml format.", Nothing)
+    If Not potential.EndsWith(".xml") Then errLog.AddEntry(LogCategories.Warning, "The parameters file pattern for external evaluation should have a "".xml"" extension since it is written in xml format.", Nothing)
 
     Return errLog
   End Function
@@ -144,8 +144,8 @@ Public Class IndirectEvaluationHelper
   Public Overridable Function TestResultFilePattern(potential As String, Optional errLog As Log = Nothing) As Log
     Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-    If Not potential.Contains("#") Then errLog.AddEntry(LogCategories.Warnings, "The results file pattern for external evaluation should have at least one wild-card (#) in it.  This will be required if the evaluation concurrency is greater than 1 or if you want old evaluation files to remain.", Nothing)
-    If Not potential.EndsWith(".xml") Then errLog.AddEntry(LogCategories.Warnings, "The results file pattern for external evaluation should have a "".xml"" extension since it is expected to be written in xml format.", Nothing)
+    If Not potential.Contains("#") Then errLog.AddEntry(LogCategories.Warning, "The results file pattern for external evaluation should have at least one wild-card (#) in it.  This will be required if the evaluation concurrency is greater than 1 or if you want old evaluation files to remain.", Nothing)
+    If Not potential.EndsWith(".xml") Then errLog.AddEntry(LogCategories.Warning, "The results file pattern for external evaluation should have a "".xml"" extension since it is expected to be written in xml format.", Nothing)
 
     Return errLog
   End Function
@@ -169,7 +169,7 @@ Public Class IndirectEvaluationHelper
     Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(New LogEntry(LogCategories.Inputs, "The evaluation driver name must be a non-empty string."))
+      errLog.AddEntry(New LogEntry(LogCategories.Error, "The evaluation driver name must be a non-empty string."))
       Return errLog
     Else
       Dim resolvedName As String = Common.Util.UtilFuncs.ResolveEnvironmentVariables(potential)
@@ -179,16 +179,16 @@ Public Class IndirectEvaluationHelper
         ' The file name is checked before the directory part. Only a name that passes both
         ' checks is tested for existence.
         If Path.GetFileName(resolvedName).IndexOfAny(Path.GetInvalidFileNameChars()) <> -1 Then
-          errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"The file name ""{Path.GetFileName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidFileNameChars())}""."))
+          errLog.AddEntry(New LogEntry(LogCategories.Error, $"The file name ""{Path.GetFileName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidFileNameChars())}""."))
         ElseIf Path.GetDirectoryName(resolvedName).Contains(New String(Path.GetInvalidPathChars())) Then
-          errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"The path ""{Path.GetDirectoryName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidPathChars())}""."))
+          errLog.AddEntry(New LogEntry(LogCategories.Error, $"The path ""{Path.GetDirectoryName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidPathChars())}""."))
         ElseIf Not File.Exists(resolvedName) Then
           Dim postfix As String = If(resolvedName = potential, String.Empty, $" ({resolvedName})")
-          errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"File ""{potential}{postfix}"" cannot be found.  Indirect evaluations require the existence of an external analysis file."))
+          errLog.AddEntry(New LogEntry(LogCategories.Error, $"File ""{potential}{postfix}"" cannot be found.  Indirect evaluations require the existence of an external analysis file."))
         End If
       Catch ex As Exception
         Dim postfix As String = If(resolvedName = potential, String.Empty, $" ({resolvedName})")
-        errLog.AddEntry(New LogEntry(LogCategories.Inputs, $"Directory ""{potential}{postfix}"" is not usable.  Exception is: {ex.GetType().FullName}: "".  Indirect evaluation requires a usable path."))
+        errLog.AddEntry(New LogEntry(LogCategories.Error, $"Directory ""{potential}{postfix}"" is not usable.  Exception is: {ex.GetType().FullName}: "".  Indirect evaluation requires a usable path."))
       End Try
 
       Return errLog

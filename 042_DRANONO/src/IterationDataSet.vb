@@ -358,7 +358,7 @@ Public Class IterationDataSet : Inherits BasicStringAndUniquelyIdentified : Impl
 #Region "Private Data Members"
 
     Private m_data As Deque(Of List(Of IterationData))
-    Private m_dataLock As New Threading.ReaderWriterLockSlim(Threading.LockRecursionPolicy.SupportsRecursion)
+    Private m_dataLock As New System.Threading.ReaderWriterLockSlim(System.Threading.LockRecursionPolicy.SupportsRecursion)
     Private m_iterations As Deque(Of Integer)
     Private m_sos As SystemOfSystems
     Private m_histLen As Integer = -1
@@ -393,8 +393,8 @@ Public Class IterationDataSet : Inherits BasicStringAndUniquelyIdentified : Impl
 
         copy.m_dataLock.EnterReadLock()
         Try
-            m_data = New Deque(Of List(Of IterationData))(copy.m_data)
-            m_iterations = New Deque(Of Integer)(copy.m_iterations)
+            m_data = New Deque(Of List(Of IterationData))(copy.m_data.AsReadOnlyCollection())
+            m_iterations = New Deque(Of Integer)(copy.m_iterations.AsReadOnlyCollection())
         Finally
             ' Applies the copied history length to the new deques.
             TrimTheDeque()

@@ -150,7 +150,7 @@ Public Class JEGAMOModelOnlyOptimizer
                Me.PerformLocalSearch(isoscfg, des, GetDesignSpaceMap(), injections, _hardConCt)
                Return True
            Catch ex As Exception
-               Dim entry As LogEntry = RunLog.AddEntry(LogCategories.ErrorExtra, "Exception of type " & ex.GetType().FullName & " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """" & Environment.NewLine & "The associated design will be considered ill-conditioned by SOLLENIX and discarded.", Nothing)
+               Dim entry As LogEntry = RunLog.AddEntry(LogCategories.Error, "Exception of type " & ex.GetType().FullName & " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """" & Environment.NewLine & "The associated design will be considered ill-conditioned by SOLLENIX and discarded.", Nothing)
                ' isoscfg is Nothing here if the tag was missing and building the configuration
                ' failed. The index list still identifies the design.
                entry.UserData = MakePair(SOLLENIXInterface.BuildIndexList(des), isoscfg)
@@ -248,7 +248,7 @@ Public Class JEGAMOModelOnlyOptimizer
                Next
                Return ok
            Catch ex As Exception
-               Dim entry As LogEntry = RunLog.AddEntry(LogCategories.ErrorExtra, "Exception of type " & ex.GetType().FullName & " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """" & Environment.NewLine & "The associated design will be considered ill-conditioned by SOLLENIX and discarded.", Nothing)
+               Dim entry As LogEntry = RunLog.AddEntry(LogCategories.Error, "Exception of type " & ex.GetType().FullName & " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """" & Environment.NewLine & "The associated design will be considered ill-conditioned by SOLLENIX and discarded.", Nothing)
                Return False
            End Try
        End Function
@@ -275,7 +275,7 @@ Public Class JEGAMOModelOnlyOptimizer
 		errLog = MyBase.VerifyUsability(errLog)
 
 		Dim sloppy As Boolean = False
-		If Me.myModel.SelectedLocalTechnologyOptions.Count = 0 AndAlso Not sloppy Then errLog.AddEntry(LogCategories.Problem, Common.Util.UtilFuncs.FirstCharUpper(Me.myModel.GetTypeAndIDString()) & " has no selected technology upgrade options or variables.  Therefore it cannot be optimized.  Please add technology options and try again.", Nothing)
+		If Me.myModel.SelectedLocalTechnologyOptions.Count = 0 AndAlso Not sloppy Then errLog.AddEntry(LogCategories.Error, Common.Util.UtilFuncs.FirstCharUpper(Me.myModel.GetTypeAndIDString()) & " has no selected technology upgrade options or variables.  Therefore it cannot be optimized.  Please add technology options and try again.", Nothing)
 
 		Return errLog
 	End Function
@@ -482,7 +482,7 @@ Public Class JEGAMOModelOnlyOptimizer
        Inherits JEGAMOOptimizer
        Implements IModelSolver
 
-       Public MustOverride Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity
+       Public MustOverride Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
 
 #Region "Member Fields and Properties"
        Protected WithEvents myModel As Model = Nothing
@@ -501,7 +501,7 @@ Public Class JEGAMOModelOnlyOptimizer
        End Property
 
 	Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap
-		Return Me.GetDesignSpace().Item(myModel)
+		Return Me.GetDesignSpace()(myModel)
 	End Function
 
 #Region "IOptimizer Interface Implementation"

@@ -353,7 +353,7 @@ Public MustInherit Class JEGAMOOptimizer
 		End Get
 		Set(ByVal value As String)
 			' The description is built before the change, so it records the old value.
-			' Me(uPack) reaches the Default indexed NicherName overload. There is no
+			' NicherName(uPack) reaches the undoable NicherName overload. There is no
 			' equal-value guard here, unlike MaxNicheDesigns, DominationCutoff and
 			' ShrinkagePercentage. Setting the current name therefore still goes through the
 			' undoable change.
@@ -363,7 +363,7 @@ Public MustInherit Class JEGAMOOptimizer
 			)
 
 			' Now create and execute the op and return the undo pack
-			Me(uPack) = value
+			NicherName(uPack) = value
 		End Set
 	End Property
 
@@ -380,7 +380,7 @@ Public MustInherit Class JEGAMOOptimizer
 	''' <see cref="JEGAMOOptimizer.AllowedNichingTypes"/>.
 	''' <para/>The backing value for this property is "Orthogonal Distance".
 	''' </param>
-	Default Public WriteOnly Property NicherName(ByVal undos As IUndoPack) As String
+	Public WriteOnly Property NicherName(ByVal undos As IUndoPack) As String
 		Set(ByVal value As String)
 			' Perform the undoable update to the property.
 			UndoManager.ExecuteUndoablePropertyChange(Of JEGAMOOptimizer, String)(
@@ -1244,7 +1244,7 @@ Public MustInherit Class JEGAMOOptimizer
 		' distance" and the SOLLENIX identifier "distance" are logged as unrecognized. A Nothing
 		' name makes ContainsKey throw ArgumentNullException instead of logging an entry.
 		If (Not NICHE_METH_MAPPINGS.ContainsKey(potential)) Then
-			errLog.AddEntry(LogCategories.ValueError, """" & potential &
+			errLog.AddEntry(LogCategories.Error, """" & potential &
 			 """ is an unrecognized nicher name for the chosen SOLLENIX optimizer.")
 		End If
 
@@ -1297,10 +1297,10 @@ Public MustInherit Class JEGAMOOptimizer
 		' Both ends of the range are allowed, so 0 and 1 pass. Because of the ElseIf, at most
 		' one entry is logged per call.
 		If (potential < 0) Then
-			errLog.AddEntry(LogCategories.ValueError,
+			errLog.AddEntry(LogCategories.Error,
 			 "The SOLLENIX niching percentage must be greater than or equal to 0.")
 		ElseIf (potential > 1) Then
-			errLog.AddEntry(LogCategories.ValueError,
+			errLog.AddEntry(LogCategories.Error,
 			 "The SOLLENIX niching percentage must be less than or equal to 1.")
 		End If
 
@@ -1490,7 +1490,7 @@ Public MustInherit Class JEGAMOOptimizer
 
 		' check for bad value and log an error if found.
 		If potential < 0 OrElse potential > 1 Then _
-			errLog.AddEntry(LogCategories.ValueError, "The shrinkage percentage for a " &
+			errLog.AddEntry(LogCategories.Error, "The shrinkage percentage for a " &
 			   "multi-objective solver must be greater than or equal to 0 and " &
 			   "less than or equal to 1")
 
@@ -1545,7 +1545,7 @@ Public MustInherit Class JEGAMOOptimizer
 		' Ensure that the niche size is at least larger than the order of MOO.
 		If (potential < 2) Then
 			' A UInt32 cannot be negative, so only 0 and 1 fail this check and 2 passes.
-			errLog.AddEntry(LogCategories.ValueError,
+			errLog.AddEntry(LogCategories.Error,
 				"The SOLLENIX maximum niche designs size must be at least 2 and " &
 				"should be considerably larger.")
 		End If
@@ -1566,13 +1566,13 @@ Public MustInherit Class JEGAMOOptimizer
 		' "no more than 10" error. Counts from 2 through 10 add nothing. The limits come from
 		' MinRespFuncGroups and MaxRespFuncGroups, which derived classes can change.
 		If (ResponseFunctionGroups.Count < MinRespFuncGroups) Then _
-			errLog.AddEntry(LogCategories.ValueError,
+			errLog.AddEntry(LogCategories.Error,
 				"Multi-objective solvers must have at least " & MinRespFuncGroups &
 				" response function groups defined.  " &
 				Me.GetTypeAndIDString() & " has " & ResponseFunctionGroups.Count & ".")
 
 		If (ResponseFunctionGroups.Count > MaxRespFuncGroups) Then _
-			errLog.AddEntry(LogCategories.ValueError,
+			errLog.AddEntry(LogCategories.Error,
 				Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString()) &
 				" requires that there be no more than " & MaxRespFuncGroups &
 				" response function groups.  There are " &
@@ -1701,7 +1701,7 @@ Public MustInherit Class JEGAMOOptimizer
 	''' The <see cref="Log"/> to which to log errors.  If this is
 	''' <c>Nothing</c>, then a new <see cref="Log"/> is
 	''' created and returned to the caller.  The errors will be categorized as
-	''' <see cref="Common.Logging.LogCategories.SerializationError"/>.
+	''' <see cref="Common.Logging.LogCategories.Error"/>.
 	''' </param>
 	''' <returns>
 	''' The <paramref name="errLog"/> to which any errors were reported or a new
@@ -1774,7 +1774,7 @@ Public MustInherit Class JEGAMOOptimizer
 	''' The <see cref="Log"/> to which to log errors.  If this is
 	''' <c>Nothing</c>, then a new <see cref="Log"/> is
 	''' created and returned to the caller.  The errors will be categorized as
-	''' <see cref="Common.Logging.LogCategories.SerializationError"/>.
+	''' <see cref="Common.Logging.LogCategories.Error"/>.
 	''' </param>
 	''' <returns>
 	''' The <paramref name="errLog">Log of errors</paramref> which will record any and
@@ -1924,7 +1924,7 @@ Public MustInherit Class JEGAMOOptimizer
 	 fromSol As SOSUpgradeConfiguration,
 	 seedDes As Managed.MDesign,
 	 spaceMap As DesignSpaceMap,
-	 injections As List(Of Managed.MDesign),
+	 injections As System.Collections.Generic.List(Of Managed.MDesign),
 	 hardConCt As Int32)
 		' Test whether to do a local search.
 		Dim locSrchProb As Double = LocalSearchProbability

@@ -29,7 +29,7 @@ Public MustInherit Class JEGAMOSOSOptimizer
     Private Property SOSEvaluator As SOSEvaluator Implements ISOSSolver.Evaluator
 
     Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap
-        Return Me.GetDesignSpace().Item(Me.mySOS)
+        Return Me.GetDesignSpace()(Me.mySOS)
     End Function
 
     Public Overloads Overrides Property FitnessAssessor() As FitnessAssessor
@@ -69,7 +69,7 @@ Public MustInherit Class JEGAMOSOSOptimizer
 
     Public Overrides Property Evaluator() As Evaluator
         Get
-            Return MyBase.Evaluator
+            Return SOSEvaluator
         End Get
         Set(ByVal value As Evaluator)
             Dim oldValue As SOSEvaluator = TryCast(value, SOSEvaluator)
@@ -81,8 +81,8 @@ Public MustInherit Class JEGAMOSOSOptimizer
             End If
             ' The setter only ever stores an SOSEvaluator or Nothing, which is what makes this
             ' cast hold.
-            Dim ov As SOSEvaluator = DirectCast(MyBase.Evaluator, SOSEvaluator)
-            MyBase.Evaluator = oldValue
+            Dim ov As SOSEvaluator = SOSEvaluator
+            SOSEvaluator = oldValue
             Me.OnChangedEvaluator(ov)
         End Set
     End Property
@@ -191,7 +191,7 @@ Public MustInherit Class JEGAMOSOSOptimizer
         ' instance keeps what the base constructor left.
         If copy.Evaluator IsNot Nothing Then
             Me.Evaluator = _
-                DirectCast(copy.Evaluator.Clone(forSOS, copyUID), SOSEvaluator)
+                DirectCast(copy.SOSEvaluator.Clone(forSOS, copyUID), SOSEvaluator)
         End If
 
         If copy._ftnsAssessor IsNot Nothing Then
@@ -247,7 +247,7 @@ Public Class JEGASOModelOnlyOptimizer
 
     Public Overrides ReadOnly Property TypeName() As String
         Get
-            Return UtilFuncs.GetTypeName(Of JEGASOModelOnlyOptimizer)(Me, NameOf(Name))
+            Return GetTypeName(Of JEGASOModelOnlyOptimizer)(Me, "Name")
         End Get
     End Property
 
@@ -285,7 +285,7 @@ Public Class JEGASOModelOnlyOptimizer
         ret.Item(MyBase.myModel) = ModelConfigurationFormulator.GetUpgradeConfiguration( _
             extractor, desMap.TotalVariables, _
             MyBase.myModel, ret.SharedUpgrades, _
-            desMap.Item(MyBase.myModel))
+            desMap(MyBase.myModel))
 
         Return ret
     End Function
@@ -354,12 +354,12 @@ Public Class JEGASOModelOnlyOptimizer
             Return True
 
         Catch e As Exception
-            Dim l As LogEntry = MyBase.RunLog.AddEntry(LogCategories.SolverInternal, _
+            Dim l As LogEntry = MyBase.RunLog.AddEntry(LogCategories.Error, _
                 "Exception of type " & e.GetType.FullName & _
                 " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(e, True, True) & _
                 """" & Environment.NewLine & "The associated design will be " & _
                 "considered ill-conditioned by SOLLENIX and discarded.", Nothing)
-            l.UserData = UtilFuncs.MakePair( _
+            l.UserData = MakePair( _
                 SOLLENIXInterface.BuildIndexList(des), retConf)
             Return False
         End Try
@@ -409,7 +409,7 @@ Public Class JEGASOModelOnlyOptimizer
             Return retVal
 
         Catch e As Exception
-            Dim l As LogEntry = MyBase.RunLog.AddEntry(LogCategories.SolverInternal, _
+            Dim l As LogEntry = MyBase.RunLog.AddEntry(LogCategories.Error, _
                 "Exception of type " & e.GetType.FullName & _
                 " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(e, True, True) & _
                 """" & Environment.NewLine & "The associated design will be " & _
@@ -425,8 +425,8 @@ Public Class JEGASOModelOnlyOptimizer
         errLog = MyBase.VerifyUsability(errLog)
         Dim alreadyHaveUpgradesComp As Boolean = False
         If MyBase.myModel.SelectedLocalTechnologyOptions.Count = 0 AndAlso Not alreadyHaveUpgradesComp Then
-            errLog.AddEntry(LogCategories.UsabilityFailure, _
-                UtilFuncs.FirstCharUpper(MyBase.myModel.GetTypeAndIDString) & " has no selected local " & _
+            errLog.AddEntry(LogCategories.Error, _
+                FirstCharUpper(MyBase.myModel.GetTypeAndIDString) & " has no selected local " & _
                 "technology upgrade options or variables.  Therefore it cannot be optimized.  Please add " & _
                 "technology options and/or variables and try again.", Nothing)
         End If

@@ -159,10 +159,9 @@ Public MustInherit Class JEGASOModelOptimizer
     End Get
   End Property
 
-  Public Overloads MustOverride Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity
+  Public Overloads MustOverride Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
 
-  Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap _
-      Implements IModelSolver.GetDesignSpaceMap
+  Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap
 
     Return GetDesignSpace()(myModel)
 

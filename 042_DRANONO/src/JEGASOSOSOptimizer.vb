@@ -25,8 +25,7 @@ Public MustInherit Class JEGASOSOSOptimizer
 
   End Function
 
-  Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap _
-      Implements ISOSSolver.GetDesignSpaceMap
+  Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap
 
     Return GetDesignSpace()(mySOS)
 

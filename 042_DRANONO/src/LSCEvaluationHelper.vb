@@ -19,7 +19,7 @@ Public Class LSCEvaluationHelper
     Public Event Deserializing As ISerializable.DeserializingEventHandler Implements ISerializable.Deserializing
     Public Event Serializing As ISerializable.SerializingEventHandler Implements ISerializable.Serializing
     Public Overridable Function Serialize(ByVal typeTag As Object, into As IOutputArchiveNode, forAppVersion As Version, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log Implements ISerializable.Serialize
-        UtilFuncs.ValidateLog(errLog)
+        ValidateLog(errLog)
 
         ' The base class writes nothing itself; all output comes from Serializing handlers or
         ' overrides. With no handler attached, RaiseEvent does nothing and the archive node is
@@ -32,7 +32,7 @@ Public Class LSCEvaluationHelper
     End Function
 
     Public Overridable Function Deserialize(ByVal typeTag As Object, from As IInputArchiveNode, forAppVersion As Version, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log Implements ISerializable.Deserialize
-        UtilFuncs.ValidateLog(errLog)
+        ValidateLog(errLog)
 
         RaiseEvent Deserializing(Me, New DeserializeEventArgs(from, typeTag, forAppVersion, errLog))
 

@@ -43,9 +43,9 @@ Partial Public Class LSCModelEvaluator
       ' The pack is built before the write so it captures the current folder as the value to
       ' restore on undo.
       Dim undoPack = Common.Entities.UtilFuncs.BuildChangeUndoPack("job folder", Me, _jobFolder, value)
-      ' The value is handed to the default indexer with the undo pack rather than written to
+      ' The value is handed to the undoable JobFolder overload with the undo pack rather than written to
       ' _jobFolder; a direct assignment would skip the pack.
-      Me(undoPack) = value
+      JobFolder(undoPack) = value
     End Set
   End Property
 

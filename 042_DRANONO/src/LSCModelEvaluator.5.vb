@@ -51,14 +51,14 @@ Partial Public Class LSCModelEvaluator
     ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The job folder for {GetTypeAndIDString()} can not be an empty string.")
+      errLog.AddEntry(LogCategories.Error, $"The job folder for {GetTypeAndIDString()} can not be an empty string.")
       Return errLog
     End If
 
     ' GetPathRoot returns an empty string only for relative paths. Values like "C:\x" or "\x" have
     ' a root and are rejected; they must be given relative to the user space.
     If Not String.IsNullOrEmpty(Path.GetPathRoot(potential)) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The LSC job folder (""{potential}"") must be rooted in your user space (""{JobFolderPath}"").  The supplied path is not.")
+      errLog.AddEntry(LogCategories.Error, $"The LSC job folder (""{potential}"") must be rooted in your user space (""{JobFolderPath}"").  The supplied path is not.")
       Return errLog
     End If
 
@@ -67,7 +67,7 @@ Partial Public Class LSCModelEvaluator
     Dim jobPath As String = FullJobPath
     If Not String.IsNullOrEmpty(jobPath) AndAlso
        Not Directory.Exists(jobPath) Then
-      errLog.AddEntry(LogCategories.Details, $"The location of the job folder (""{jobPath}"") does not exist.  The entire path will be created if possible when the job runs.")
+      errLog.AddEntry(LogCategories.Information, $"The location of the job folder (""{jobPath}"") does not exist.  The entire path will be created if possible when the job runs.")
       Return errLog
     End If
 
@@ -115,12 +115,12 @@ Partial Public Class LSCModelEvaluator
     End If
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The copy back folder for {GetTypeAndIDString()} can not be an empty string.")
+      errLog.AddEntry(LogCategories.Error, $"The copy back folder for {GetTypeAndIDString()} can not be an empty string.")
       Return errLog
     End If
 
     If Not Directory.Exists(potential) Then
-      errLog.AddEntry(LogCategories.Details, $"The copy back folder (""{potential}"") does not exist.  The entire path will be created if possible when the time comes.")
+      errLog.AddEntry(LogCategories.Information, $"The copy back folder (""{potential}"") does not exist.  The entire path will be created if possible when the time comes.")
       Return errLog
     End If
 
@@ -179,7 +179,7 @@ Partial Public Class LSCModelEvaluator
     ValidateLog(errLog)
 
     If Not IsConnectedToServer Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The LSC Evaluator is in use but there is no connection to the server.")
+      errLog.AddEntry(LogCategories.Error, $"The LSC Evaluator is in use but there is no connection to the server.")
     End If
 
     Return errLog
@@ -222,7 +222,7 @@ Partial Public Class LSCModelEvaluator
     ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The design file name for {GetTypeAndIDString()} can not be an empty string.")
+      errLog.AddEntry(LogCategories.Error, $"The design file name for {GetTypeAndIDString()} can not be an empty string.")
       Return errLog
     End If
 
@@ -230,7 +230,7 @@ Partial Public Class LSCModelEvaluator
     ' "dir\file.dat" gives a directory part and is logged. No early return, so the other checks
     ' still run.
     If Not String.IsNullOrEmpty(dirName) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The design file input is to be only a file name.  The path to it will be defined by the Job Folder input.")
+      errLog.AddEntry(LogCategories.Error, $"The design file input is to be only a file name.  The path to it will be defined by the Job Folder input.")
     End If
 
     Return errLog
@@ -272,7 +272,7 @@ Partial Public Class LSCModelEvaluator
     ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The LSC connection string for {GetTypeAndIDString()} can not be an empty string.")
+      errLog.AddEntry(LogCategories.Error, $"The LSC connection string for {GetTypeAndIDString()} can not be an empty string.")
     End If
 
     Return errLog
@@ -312,19 +312,19 @@ Partial Public Class LSCModelEvaluator
     ValidateLog(errLog)
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The alternate file name for {GetTypeAndIDString()} can not be an empty string.")
+      errLog.AddEntry(LogCategories.Error, $"The alternate file name for {GetTypeAndIDString()} can not be an empty string.")
       Return errLog
     End If
 
     Dim dirName As String = Path.GetDirectoryName(potential)
     If Not String.IsNullOrEmpty(dirName) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The alternative file input is to be only a file name.  The path to it will be defined by the Job Folder input.")
+      errLog.AddEntry(LogCategories.Error, $"The alternative file input is to be only a file name.  The path to it will be defined by the Job Folder input.")
     End If
 
     Dim ext As String = Path.GetExtension(potential)
     ' The extension includes the dot, so ".xml" is the only accepted value.
     If String.IsNullOrEmpty(ext) OrElse ext <> ".xml" Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"Alternative filenames must have an xml extension. The supplied extension ""{ext}"" is not usable. This is required because certain text manipulations must take place on worker nodes of the LSC and xml is the only text format supported by TMO.")
+      errLog.AddEntry(LogCategories.Error, $"Alternative filenames must have an xml extension. The supplied extension ""{ext}"" is not usable. This is required because certain text manipulations must take place on worker nodes of the LSC and xml is the only text format supported by TMO.")
     End If
 
     Return errLog
@@ -364,16 +364,16 @@ Partial Public Class LSCModelEvaluator
       ' Full-path matches and bare file-name matches both collide. Every file is sent into the job
       ' folder under its file name only, so the job directory is flat.
       If resFAName = resCopyFileName Then
-        errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" is the same as one of the direct evaluation assemblies.  This will result in a problem with name collision when copying files into the LSC job directory.")
+        errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" is the same as one of the direct evaluation assemblies.  This will result in a problem with name collision when copying files into the LSC job directory.")
       ElseIf IO.Path.GetFileName(resFAName) = IO.Path.GetFileName(resCopyFileName) Then
-        errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" has the same file name as the direct evaluation assembly ""{resFAName}"".  This will result in a problem with name collision when copying files into the LSC job directory.")
+        errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" has the same file name as the direct evaluation assembly ""{resFAName}"".  This will result in a problem with name collision when copying files into the LSC job directory.")
       End If
     Next
     Dim resEDriverName As String = ResolveEnvironmentVariables(IndirectEvaluationDriver)
     If resEDriverName = resCopyFileName Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" is the same as the external evaluation driver file.  This will result in a problem with name collision when copying files into the LSC job directory.")
+      errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" is the same as the external evaluation driver file.  This will result in a problem with name collision when copying files into the LSC job directory.")
     ElseIf IO.Path.GetFileName(resEDriverName) = IO.Path.GetFileName(resCopyFileName) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" has the same file name as the external evaluation driver file ""{resEDriverName}"".  This will result in a problem with name collision when copying files into the LSC job directory.")
+      errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" has the same file name as the external evaluation driver file ""{resEDriverName}"".  This will result in a problem with name collision when copying files into the LSC job directory.")
     End If
 
     'Check for collision with other files to copy.
@@ -382,16 +382,16 @@ Partial Public Class LSCModelEvaluator
       ' Skips only when both resolved names are the same string instance.
       If resOtherName Is resCopyFileName Then Continue For
       If resOtherName = resCopyFileName Then
-        errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" is the same as the one at index {in1}.  Duplicates are not allowed.")
+        errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" is the same as the one at index {in1}.  Duplicates are not allowed.")
       ElseIf IO.Path.GetFileName(resOtherName) = IO.Path.GetFileName(resCopyFileName) Then
-        errLog.AddEntry(LogCategories.BasicProblem, $"The file to copy named ""{resCopyFileName}"" has the same file name as ""{resOtherName}"" at index {in1}.  This will result in a problem with name collision when copying files into the LSC job directory.")
+        errLog.AddEntry(LogCategories.Error, $"The file to copy named ""{resCopyFileName}"" has the same file name as ""{resOtherName}"" at index {in1}.  This will result in a problem with name collision when copying files into the LSC job directory.")
       End If
     Next
 
     ' Existence is tested on the resolved name, so environment variables must be defined at check
     ' time.
     If Not System.IO.File.Exists(resCopyFileName) Then
-      errLog.AddEntry(LogCategories.BasicProblem, $"The file ""{resCopyFileName}"" does not exist.")
+      errLog.AddEntry(LogCategories.Error, $"The file ""{resCopyFileName}"" does not exist.")
     End If
 
 
@@ -554,7 +554,7 @@ Partial Public Class LSCModelEvaluator
       'Submit the job for processing
       Dim submitOK As Boolean = _lscConn.SubmitJob(jobReq)
       If Not submitOK Then
-        errLog.AddEntry(LogCategories.BasicProblem, "Failed to submit job to the LSC.")
+        errLog.AddEntry(LogCategories.Error, "Failed to submit job to the LSC.")
         Return MakePair(errLog, eUpgs)
       End If
 
@@ -573,14 +573,14 @@ Partial Public Class LSCModelEvaluator
       ' still gathered below. Other statuses log nothing.
       Select Case jStatus
         Case EPCRemoteDLL.eJobStatus.Canceled
-          errLog.AddEntry(LogCategories.Details, $"The LSC job was canceled during execution.  Some or all of the results may be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job header indicates:{jHead.Message}")
+          errLog.AddEntry(LogCategories.Information, $"The LSC job was canceled during execution.  Some or all of the results may be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job header indicates:{jHead.Message}")
         Case EPCRemoteDLL.eJobStatus.Failed
-          errLog.AddEntry(LogCategories.Details, $"The LSC job did not complete successfully.  Some or all of the results may be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job report indicates:{Environment.NewLine}{GetJobDetails(lscJob)}")
+          errLog.AddEntry(LogCategories.Information, $"The LSC job did not complete successfully.  Some or all of the results may be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job report indicates:{Environment.NewLine}{GetJobDetails(lscJob)}")
         Case EPCRemoteDLL.eJobStatus.Complete
           ' A job can be Complete while individual trials failed. Only then are the failed trials
           ' listed.
           If jHead.TrialFailed > 0 Then
-            errLog.AddEntry(LogCategories.Details, $"{jHead.TrialFailed} evaluations failed.  The results of those trials will likely be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job report indicates:{Environment.NewLine}{GetJobDetails(lscJob)}")
+            errLog.AddEntry(LogCategories.Information, $"{jHead.TrialFailed} evaluations failed.  The results of those trials will likely be missing.  TMO will attempt to gather what results it can.  Missing results will be reported.  The job report indicates:{Environment.NewLine}{GetJobDetails(lscJob)}")
           End If
       End Select
 
@@ -590,7 +590,7 @@ Partial Public Class LSCModelEvaluator
         ' reads "eval_007_out.tbf", and trial 1000 would read "eval_1000_out.tbf".
         Dim filePath As String = IO.Path.Combine(fullPath, $"eval_{i.ToString("000")}_out.tbf")
         If Not IO.File.Exists(filePath) Then
-          errLog.AddEntry(LogCategories.Details, $"No results could be found for evaluation #{i}.  {filePath} not found.")
+          errLog.AddEntry(LogCategories.Information, $"No results could be found for evaluation #{i}.  {filePath} not found.")
         Else
           Try
             Dim eVals As IterationData = ReadResultsFile(filePath, errLog, callNum - 1)
@@ -599,7 +599,7 @@ Partial Public Class LSCModelEvaluator
                 ' Only the first configuration in the file is used; any extras are reported and
                 ' dropped.
                 If eVals.Configurations.Count > 1 Then
-                  errLog.AddEntry(LogCategories.Details, $"Unexpectedly encountered more than 1 solution ({eVals.Configurations.Count}) in the solution set for evaluation #{i}.  The first will be used and the remaining will be ignored.")
+                  errLog.AddEntry(LogCategories.Information, $"Unexpectedly encountered more than 1 solution ({eVals.Configurations.Count}) in the solution set for evaluation #{i}.  The first will be used and the remaining will be ignored.")
                 End If
                 ' Copies the data into the caller's config rather than replacing it, so the
                 ' caller's references stay valid.
@@ -608,7 +608,7 @@ Partial Public Class LSCModelEvaluator
               End If
             End If
           Catch ex As Exception
-            errLog.AddEntry(LogCategories.Details, $"The following exception of type {ex.GetType.FullName} was encountered while reading {filePath} for evaluation of trial #{i}:""{ExtractFullMessage(ex)}"". The results were not successfully obtained.")
+            errLog.AddEntry(LogCategories.Information, $"The following exception of type {ex.GetType.FullName} was encountered while reading {filePath} for evaluation of trial #{i}:""{ExtractFullMessage(ex)}"". The results were not successfully obtained.")
           End Try
         End If
       Next

@@ -193,7 +193,7 @@ Partial Public Class LSCModelEvaluator
     ' LSC evaluators are kept batch-only, so a stored False is logged as routine status and
     ' overwritten instead of failing the load.
     If Not IsBatchEvaluator Then
-      errLog.AddEntry(LogCategories.RoutineStatus,
+      errLog.AddEntry(LogCategories.Information,
                 "The loaded batch status for the " & TypeName &
                 " was False.  The LSC evaluators must be batch evaluators. The value is being reset to True.", Nothing)
       ResetIsBatchEvaluator(True)
@@ -306,7 +306,7 @@ Partial Public Class LSCModelEvaluator
     Catch ex As Exception
       ' Errors leave this method only through the log, so callers must check errLog after the
       ' call.
-      errLog.AddEntry(LogCategories.SoftwareFault,
+      errLog.AddEntry(LogCategories.Error,
                 "Exception of type " & ex.GetType().FullName & " caught while creating the design file """ & dPath &
                 """ reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex) & """.")
     End Try
@@ -347,7 +347,7 @@ Partial Public Class LSCModelEvaluator
     designSpaceFile = ResolveEnvironmentVariables(IndirectEvaluationDriver)
 
     If Not String.IsNullOrEmpty(designSpaceFile) Then
-      DoFileCopy(designSpaceFile, Path.Combine(FullJobPath, Path.GetFileName(designSpaceFile)), Nothing)
+      DoFileCopy(designSpaceFile, Path.Combine(FullJobPath, Path.GetFileName(designSpaceFile)))
     End If
 
     Return errLog
@@ -435,7 +435,7 @@ Partial Public Class LSCModelEvaluator
         ' that write into the folder fail on their own.
         Directory.CreateDirectory(jobPath)
       Catch ex As Exception
-        errLog.AddEntry(LogCategories.SoftwareFault,
+        errLog.AddEntry(LogCategories.Error,
                   "Unable to create some part of job folder """ & jobPath & """.")
       End Try
     End If
@@ -577,6 +577,9 @@ Partial Public Class LSCModelEvaluator
 #End Region
 
 #Region " RETURN VALUE INTERPRETATION PROPERTY "
+
+  ''' <summary>The messages of the known return codes of the evaluation run (0 alone is known here).</summary>
+  Private Shared ReadOnly TMO_RET_CODES As New Dictionary(Of Integer, String) From {{0, "The evaluation completed successfully."}}
 
   ''' <summary>
   ''' Define a Dictionary that is able to interpret a return value as a useful string
@@ -766,9 +769,9 @@ Partial Public Class LSCModelEvaluator
     ' Removals reuse a last undo pack that collects siblings, so several removals undo together.
     ' Otherwise a new collecting pack is made and nested in the existing pack if there is one.
     ' With no such pack and no RemovedCopyFile subscribers, the removal is not recorded.
-    If uPack Is Nothing OrElse uPack.Behavior <> ICompoundUndoable.BehaviorType.CollectSiblings Then
+    If uPack Is Nothing OrElse uPack.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
       If RemovedCopyFileEvent Is Nothing Then Return
-      Dim newPack As New UndoPack(ICompoundUndoable.BehaviorType.CollectSiblings)
+      Dim newPack As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
       If uPack IsNot Nothing Then uPack.Add(newPack)
       uPack = newPack
     End If

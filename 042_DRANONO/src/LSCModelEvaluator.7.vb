@@ -14,7 +14,7 @@ Imports System.Numerics
 Imports Common.Reflection
 Imports System.Reflection
 Imports Common.Time
-Imports EPCRemoteDLL
+Imports DRANONO.EPCRemoteDLL
 Imports System.Xml
 
 Partial Public Class LSCModelEvaluator
@@ -103,12 +103,12 @@ Partial Public Class LSCModelEvaluator
    ''' The <see cref="ObservableBindingListWithUndo(Of T)"/> of files that this <see cref="LSCModelEvaluator"/>
    ''' will copy to the <c>Job</c> folder.
    ''' </summary>
-   Private WithEvents myCopyFiles As New ObservableBindingListWithUndo(Of String)(0, SortType.Unsorted)
+   Private WithEvents myCopyFiles As New ObservableBindingListWithUndo(Of String)(0, SortType.Default)
    ''' <summary>
    ''' The <see cref="ObservableBindingListWithUndo(Of T)"/> of files that this <see cref="LSCModelEvaluator"/>
    ''' will direct the <see cref="CopyBackFolder"/>.
    ''' </summary>
-   Private WithEvents myCopyBackFiles As New ObservableBindingListWithUndo(Of String)(0, SortType.Unsorted)
+   Private WithEvents myCopyBackFiles As New ObservableBindingListWithUndo(Of String)(0, SortType.Default)
 #End Region
 
 #Region "Constructors"
@@ -170,8 +170,8 @@ Partial Public Class LSCModelEvaluator
       _copyBackFolder = copy._copyBackFolder
       _lscConnStr = copy._lscConnStr
       _autoDetDeps = copy._autoDetDeps
-      myCopyFiles = New ObservableBindingListWithUndo(Of String)(copy.myCopyFiles, SortType.Unsorted)
-      myCopyBackFiles = New ObservableBindingListWithUndo(Of String)(copy.myCopyBackFiles, SortType.Unsorted)
+      myCopyFiles = New ObservableBindingListWithUndo(Of String)(copy.myCopyFiles, SortType.Default)
+      myCopyBackFiles = New ObservableBindingListWithUndo(Of String)(copy.myCopyBackFiles, SortType.Default)
       _loadedAssms = New Dictionary(Of String, String)(copy._loadedAssms)
       If copy.IsConnectedToServer Then ConnectToServer()
    End Sub
@@ -222,9 +222,9 @@ Partial Public Class LSCModelEvaluator
          Handles myCopyBackFiles.RemovedItem
       RaisePropertyChanged(NameOf(FilesToCopyBack))
       Dim removed As IUndoPack = myCopyBackFiles.LastUndoPack
-      If removed Is Nothing OrElse Not removed.Behavior = ICompoundUndoable.BehaviorType.AllOrNothing Then
+      If removed Is Nothing OrElse Not removed.Behavior = ICompoundUndoable.BehaviorType.Sequential Then
          If RemovedCopyBackFileEvent Is Nothing Then Exit Sub
-         Dim tmp As New UndoPack(ICompoundUndoable.BehaviorType.AllOrNothing)
+         Dim tmp As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
          If removed IsNot Nothing Then removed.Add(tmp)
          removed = tmp
       End If
@@ -310,7 +310,7 @@ Partial Public Class LSCModelEvaluator
       Try
          File.Copy(src, dest, True)
       Catch ex As Exception
-         errLog.AddEntry(LogCategories.FileIO, "Unable to copy file """ + src +
+         errLog.AddEntry(LogCategories.Error, "Unable to copy file """ + src +
                          """ to destination """ + dest + """.  Exception is: " +
                          ex.GetType.FullName() + ": " + """" + ex.ExtractFullMessage(True) +
                          """.", Nothing)
@@ -337,7 +337,7 @@ Partial Public Class LSCModelEvaluator
             DoFileCopy(ffStr, newLoc, errLog)
          Next
       Catch ex As Exception
-         errLog.AddEntry(LogCategories.FileIO, "Unable to copy all files with pattern """ +
+         errLog.AddEntry(LogCategories.Error, "Unable to copy all files with pattern """ +
                          pattern + """ in folder """ + pth + """ to destination """ +
                          dest + """.  Exception is: " + ex.GetType.FullName() +
                          ": " + """" + ex.ExtractFullMessage(True) + """.", Nothing)
@@ -397,7 +397,7 @@ Partial Public Class LSCModelEvaluator
                End If
 
                If String.IsNullOrEmpty(codeBase) Then
-                  errLog.AddEntry(LogCategories.Initialization, "Unable to resolve location of assembly """ + assmName.FullName +
+                  errLog.AddEntry(LogCategories.Information, "Unable to resolve location of assembly """ + assmName.FullName +
                                   """ referenced by """ + fName + """. Make sure to have this assembly in place before " +
                                   "evaluations begin.", Nothing)
                Else
@@ -407,7 +407,7 @@ Partial Public Class LSCModelEvaluator
                   If _loadedAssms.TryGetValue(fName2, other) Then
                      ' Ignore this one, since it should already be there.
                      If Not other = codeBase Then
-                        errLog.AddEntry(LogCategories.Initialization, "Found ""same-named"" assemblies at locations """ +
+                        errLog.AddEntry(LogCategories.Information, "Found ""same-named"" assemblies at locations """ +
                                         other + """ and """ + codeBase + """.  Both cannot be copied to the working " +
                                         "directories so the latter will be ignored.", Nothing)
                      End If
@@ -421,7 +421,7 @@ Partial Public Class LSCModelEvaluator
             End If
          Next
       Catch ex As Exception
-         errLog.AddEntry(LogCategories.Initialization, "The LSC evaluator was unable to completely load dependencies of """ +
+         errLog.AddEntry(LogCategories.Information, "The LSC evaluator was unable to completely load dependencies of """ +
                          fName + """ due to the following Exception: " + ex.GetType.FullName() + ": """ +
                          ex.ExtractFullMessage(True) + """.", Nothing)
       End Try
@@ -510,7 +510,7 @@ Partial Public Class LSCModelEvaluator
          Handles Me.AddingCopyFile
       If myCopyFiles.Contains(args.Item) Then
          args.CancelWithReason("Cannot have duplicate files to copy to the Job folder.  The file " +
-                               "named """ + args.Item + """ is already on record.", LogCategories.FileIO)
+                               "named """ + args.Item + """ is already on record.", LogCategories.Error)
       End If
    End Sub
    ''' <summary>

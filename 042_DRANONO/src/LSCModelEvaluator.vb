@@ -7,13 +7,13 @@ Imports System.Runtime.CompilerServices
 Imports Microsoft.Win32
 
 Imports DRANONO.EPCRemoteDLL
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Numerics
+Imports Common.Logging
+Imports Common.Events
+Imports Common.Collections
+Imports Common.Undoing
+Imports Common.Numerics
 Imports DRANONO.ProOpta.Interfacing
-Imports DRANONO.Common.DataManagement
+Imports Common.DataManagement
 
 <Common.Util.TypeName("LSC model evaluator")>
 Partial Public Class LSCModelEvaluator
@@ -29,23 +29,23 @@ Partial Public Class LSCModelEvaluator
   ''' <summary>
   ''' Raised when adding a copy file before the action is committed.
   ''' </summary>
-  Public Event AddingCopyFile As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
+  Public Event AddingCopyFile As EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
 
   ''' <summary>
   ''' Raised when adding a copy file after the action is committed and before any
   ''' handlers of the <see cref="AddedCopyFile" /> event are called.
   ''' </summary>
-  Public Event AfterAddingCopyFile As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
+  Public Event AfterAddingCopyFile As EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
 
   ''' <summary>
   ''' Raised after adding a copy file.
   ''' </summary>
-  Public Event AddedCopyFile As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifiedListWithUndoEventArgs(Of String))
+  Public Event AddedCopyFile As EventHandler(Of LSCModelEvaluator, ModifiedListWithUndoEventArgs(Of String))
 
   ''' <summary>
   ''' Raised when adding a copy file is canceled.
   ''' </summary>
-  Public Event AddCopyFileCanceled As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifyListCanceledEventArgs(Of String))
+  Public Event AddCopyFileCanceled As EventHandler(Of LSCModelEvaluator, ModifyListCanceledEventArgs(Of String))
 #End Region 'Add Copy File Event
 
 #Region "Remove Copy File Event"
@@ -54,13 +54,13 @@ Partial Public Class LSCModelEvaluator
   ''' <summary>
   ''' Raised when removing a copy file before the action is committed.
   ''' </summary>
-  Public Event RemovingCopyFile As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
+  Public Event RemovingCopyFile As EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
 
   ''' <summary>
   ''' Raised when removing a copy file after the action is committed and before any
   ''' handlers of the <see cref="RemovedCopyFile" /> event are called.
   ''' </summary>
-  Public Event AfterRemovingCopyFile As UtilFuncs.EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
+  Public Event AfterRemovingCopyFile As EventHandler(Of LSCModelEvaluator, ModifyingListEventArgs(Of String))
 #End Region 'Remove Copy File Event
 
 #End Region 'Copy Files

@@ -1,8 +1,8 @@
-Imports TMO.Common.Collections
-Imports TMO.Common.Logging
-Imports TMO.Common.Util
-Imports TMO.Common.Exceptions
-Imports TMO.Common.Serialization
+Imports Common.Collections
+Imports Common.Logging
+Imports Common.Util
+Imports Common.Exceptions
+Imports Common.Serialization
 
 ''' <summary>
 '''   Concrete version of a <see cref="BasicSOSEvaluator">BasicSOSEvaluator</see> that uses a 
@@ -94,7 +94,7 @@ Public Class LSCSOSEvaluator : Inherits BasicSOSEvaluator
       ' The loaded file is corrected rather than rejected. The log records the change under
       ' Compatibility.
       If Not IsBatchEvaluator Then
-         errLog.AddEntry(LogCategories.Compatibility,
+         errLog.AddEntry(LogCategories.Error,
                          "The loaded batch status for the " & TypeName & " was False.  " &
                          "The LSC evaluators must be batch evaluators. The value is being reset to True.", Nothing)
          ' if subclasses each go through this, it will only record the message once but will ensure it is true. 

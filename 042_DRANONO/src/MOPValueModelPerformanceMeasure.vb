@@ -26,7 +26,7 @@ Public Class MOPValueModelPerformanceMeasure
   ''' <remarks></remarks>
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return Util.GetTypeName(Of MOPValueModelPerformanceMeasure)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of MOPValueModelPerformanceMeasure)(Me, "Name")
     End Get
   End Property
 
@@ -52,7 +52,7 @@ Public Class MOPValueModelPerformanceMeasure
     ValidateLog(errLog)
     '' Cumulative and single value responses cannot be used together on an INTERNALLY evaluated response at the same time.
     If (Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal AndAlso Me.UseCumulativeResponses AndAlso Me.UseSingleValueResponse) Then
-      errLog.AddEntry(LogCategories.Warnings, Util.FirstCharUpper(GetTypeAndIDString()) + " is set to use both single value and cumulative limits.  Since the single " + _
+      errLog.AddEntry(LogCategories.Warning, Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) + " is set to use both single value and cumulative limits.  Since the single " + _
                       "value of this performance measure type is the final accumulated value, the result will be ""double counting"" that final value and is generally a bad " + _
                       "idea.", Nothing)
     End If
@@ -122,7 +122,7 @@ Public Class MOPValueModelPerformanceMeasure
     ' A loaded name other than NAME is logged as a warning and replaced. A normal rename would be
     ' cancelled by me_ChangingStringID.
     If Me.StringID <> NAME Then
-      errLog.AddEntry(LogCategories.Warnings, "The loaded name for the " + Me.TypeName + " was """ + Me.StringID + """.  The name is now required to be """ + NAME +
+      errLog.AddEntry(LogCategories.Warning, "The loaded name for the " + Me.TypeName + " was """ + Me.StringID + """.  The name is now required to be """ + NAME +
                       """ and so has been reset.", Nothing)
       Me.ResetStringID(NAME)
     End If
@@ -175,7 +175,7 @@ Public Class MOPValueModelPerformanceMeasure
 #Region "Handlers"
   Private Sub me_ChangingStringID(ByVal who As Identified.IStringIdentified, ByVal args As Events.ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
     ' Every rename is cancelled and logged as INCONSISTENT_STATE.
-    args.CancelWithReason("The " + Me.TypeName + " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.INCONSISTENT_STATE)
+    args.CancelWithReason("The " + Me.TypeName + " name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Error)
   End Sub
 
   ''' <summary>
@@ -189,7 +189,7 @@ Public Class MOPValueModelPerformanceMeasure
     ' This only warns. The single value response is actually removed in me_ChangedEvaluationMode
     ' once the change goes through.
     If (args.NewValue = ResponseFunction.EvaluationModeEnum.Internal AndAlso Me.UseSingleValueResponse AndAlso Me.UseCumulativeResponses) Then
-      args.Log.AddEntry(LogCategories.Warnings, "Since single value and cumulative responses cannot be used at the same time on an internally evaluated MOP performance measure, " +
+      args.Log.AddEntry(LogCategories.Warning, "Since single value and cumulative responses cannot be used at the same time on an internally evaluated MOP performance measure, " +
                         "making this change will result in removal of the single value response information.", Nothing)
     End If
   End Sub
@@ -208,10 +208,10 @@ Public Class MOPValueModelPerformanceMeasure
     ' internal evaluation. Turning one on while the other is on is cancelled. Other evaluation
     ' modes are not restricted.
     If (args.NewValue AndAlso Me.UseSingleValueResponse AndAlso Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal) Then
-      args.CancelWithReason(Util.FirstCharUpper(GetTypeAndIDString()) + " is set to use single value limits and therefore cannot be set to use cumulative also since the " _
+      args.CancelWithReason(Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) + " is set to use single value limits and therefore cannot be set to use cumulative also since the " _
                           + "single value of a constraint is the final accumulated value when evaluated internally.  The result would be ""double counting"" that final value thus " _
                           + "placing an undo emphasis on it in any optimization.  If you want to use cumulative responses, first disable the single value response.  Note that " _
-                          + "this restriction does not hold for non-internally evaluated responses.", LogCategories.INCONSISTENT_STATE)
+                          + "this restriction does not hold for non-internally evaluated responses.", LogCategories.Error)
     End If
   End Sub
 
@@ -219,20 +219,20 @@ Public Class MOPValueModelPerformanceMeasure
     ' This mirrors the cumulative check above. Disable cumulative responses first, then turn on
     ' the single value response.
     If (args.NewValue AndAlso Me.UseCumulativeResponses AndAlso Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal) Then
-      args.CancelWithReason(Util.FirstCharUpper(GetTypeAndIDString()) + " is set to use cumulative value limits and therefore cannot be set to use single value also since " _
+      args.CancelWithReason(Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) + " is set to use cumulative value limits and therefore cannot be set to use single value also since " _
                           + "the single value of a constraint is the final accumulated value when evaluated internally.  The result would be ""double counting"" that final value " _
                           + "thus placing an undo emphasis on it in any optimization.  If you want to use the single value response, first disable the cumulative value responses." _
-                          + "  Note that this restriction does not hold for non-internally evaluated responses.", LogCategories.INCONSISTENT_STATE)
+                          + "  Note that this restriction does not hold for non-internally evaluated responses.", LogCategories.Error)
     End If
   End Sub
 #End Region 'Handlers
 
 #Region "Construction"
   Public Sub New(ByVal forFunc As ModelFunction)
-    ' Starts with ImprovementType.NONE, period on, cumulative off, single value on, and internal
+    ' Starts with ImprovementType.MAXIMIZE, period on, cumulative off, single value on, and internal
     ' evaluation. This is an allowed combination for internal mode, since cumulative and single
     ' value are not both on.
-    MyBase.New(forFunc, NAME, "", ImprovementType.NONE, True, False, True, ResponseFunction.EvaluationModeEnum.Internal)
+    MyBase.New(forFunc, NAME, "", ImprovementType.MAXIMIZE, True, False, True, ResponseFunction.EvaluationModeEnum.Internal)
 
   End Sub
 

@@ -52,7 +52,7 @@ Public Class MeanAnnualDowntimeSOSReliabilityMeasure
 
         If potential = ImprovementType.Maximize Then
             ' Only a warning; the base call decides the returned result.
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"An improvement type of Maximize for {GetTypeAndIDString()} is generally not desirable.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"An improvement type of Maximize for {GetTypeAndIDString()} is generally not desirable.", Nothing)
         End If
 
         ' return whatever the parent function returns
@@ -130,13 +130,13 @@ Public Class MeanAnnualDowntimeSOSReliabilityMeasure
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
         If Units <> UNITS_FIXED Then
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"The loaded units for the {TypeName} was ""{Units}"".  The units are now required to be ""{UNITS_FIXED}"" and so have been reset.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"The loaded units for the {TypeName} was ""{Units}"".  The units are now required to be ""{UNITS_FIXED}"" and so have been reset.", Nothing)
             ResetUnits(UNITS_FIXED)
         End If
 
         ' enforce my name always being Annual Downtime
         If StringID <> NAME Then
-            errLog.AddEntry(LogCategories.GENERAL_WARNING, $"The loaded name for the {TypeName} was ""{StringID}"".  The name is now required to be ""{NAME}"" and so has been reset.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, $"The loaded name for the {TypeName} was ""{StringID}"".  The name is now required to be ""{NAME}"" and so has been reset.", Nothing)
             ResetStringID(NAME)
         End If
 
@@ -155,7 +155,7 @@ Public Class MeanAnnualDowntimeSOSReliabilityMeasure
         ' Another exception is that the component is using internal evaluation method, in that case user should have the ability to use single value as the overall value, otherwise pure availability 
         If args.NewValue = EvaluationModeEnum.Internal AndAlso (UseCumulativeResponses OrElse UseSingleValueResponse) Then
             ' In this case it is ok, as we will get rid of the cumulative data
-            args.Log.AddEntry(LogCategories.GENERAL_WARNING, $"Use of cumulative and single value responses is not supported for an internally evaluated Mean Annual Downtime reliability measure.  " &
+            args.Log.AddEntry(LogCategories.Warning, $"Use of cumulative and single value responses is not supported for an internally evaluated Mean Annual Downtime reliability measure.  " &
                               $"If you accept this change, cumulative and single value response data will be removed.", Nothing)
         End If
     End Sub
@@ -174,13 +174,13 @@ Public Class MeanAnnualDowntimeSOSReliabilityMeasure
     Private Sub me_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' Every rename is cancelled, even to the same text; only ResetStringID in Deserialize
         ' sets the name.
-        args.CancelWithReason($"The {TypeName} name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.RESTRICTED_PROP_MODIFY)
+        args.CancelWithReason($"The {TypeName} name is fixed.  While some of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
     Private Sub me_ChangingUnits(who As ResponseFunction, args As ModifyingValueEventArgs(Of String)) Handles Me.ChangingUnits
         ' Re-setting the same units passes; only a change is cancelled.
         If args.NewValue <> Units Then
-            args.CancelWithReason($"The units of the {GetTypeAndIDString()} cannot be changed.", LogCategories.RESTRICTED_PROP_MODIFY)
+            args.CancelWithReason($"The units of the {GetTypeAndIDString()} cannot be changed.", LogCategories.Error)
         End If
     End Sub
 
@@ -192,7 +192,7 @@ Public Class MeanAnnualDowntimeSOSReliabilityMeasure
     Private Sub me_ChangingLimObj(who As ResponseFunction, args As ModifyingDependentValueEventArgs(Of DateRange, ResponseData)) Handles Me.ChangingPeriodResponseData, Me.ChangingCumulativeResponseData
         If args.NewValue Is Nothing Then Exit Sub
         If args.NewValue.Limit < 0.0 OrElse args.NewValue.Objective < 0.0 Then
-            args.CancelWithReason($"{NAME} limit and objective values must be greater than or equal to 0.", LogCategories.RESTRICTED_PROP_MODIFY)
+            args.CancelWithReason($"{NAME} limit and objective values must be greater than or equal to 0.", LogCategories.Error)
         End If
     End Sub
 

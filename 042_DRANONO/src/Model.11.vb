@@ -22,14 +22,14 @@ Partial Public Class Model
     ''' match the interface exactly. The sender is typed as ITimeframeProvider, not Model, so
     ''' handlers that need Model members must cast.
     ''' </summary>
-    Public Event ChangingNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.ChangingNumTimeIntervals
-    Public Event AfterChangingNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.AfterChangingNumTimeIntervals
+    Public Event ChangingNumTimeIntervals As EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.ChangingNumTimeIntervals
+    Public Event AfterChangingNumTimeIntervals As EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.AfterChangingNumTimeIntervals
     ''' <summary>
     ''' Only the completed-change notice carries undo data. The Changing and AfterChanging notices
     ''' share ModifyingValueEventArgs.
     ''' </summary>
-    Public Event ChangedNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ITimeframeProvider.ChangedNumTimeIntervals
-    Public Event ChangeNumTimeIntervalsCanceled As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of Integer)) Implements ITimeframeProvider.ChangeNumTimeIntervalsCanceled
+    Public Event ChangedNumTimeIntervals As EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ITimeframeProvider.ChangedNumTimeIntervals
+    Public Event ChangeNumTimeIntervalsCanceled As EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of Integer)) Implements ITimeframeProvider.ChangeNumTimeIntervalsCanceled
 #End Region
 
 #Region " Time Units "
@@ -37,14 +37,14 @@ Partial Public Class Model
     ''' This follows the same four-stage pattern as the interval events. Unlike the utilization
     ''' events, the sender here is the interface and not Model.
     ''' </summary>
-    Public Event ChangingTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangingTimeUnits
-    Public Event AfterChangingTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.AfterChangingTimeUnits
-    Public Event ChangedTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangedTimeUnits
+    Public Event ChangingTimeUnits As EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangingTimeUnits
+    Public Event AfterChangingTimeUnits As EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.AfterChangingTimeUnits
+    Public Event ChangedTimeUnits As EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangedTimeUnits
     ''' <summary>
     ''' Cancellation uses its own args type, ModifyValueCanceledEventArgs, rather than the modifying
     ''' or undo args.
     ''' </summary>
-    Public Event ChangeTimeUnitsCanceled As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangeTimeUnitsCanceled
+    Public Event ChangeTimeUnitsCanceled As EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangeTimeUnitsCanceled
 
 #End Region
 

@@ -130,7 +130,7 @@ Partial Public Class Model
                 "time units",
                 Me,
                 TimeUnits, newUnits,
-                ICompoundUndoable.BehaviorType.CollectByEntity
+                ICompoundUndoable.BehaviorType.Sequential
                 )) = newUnits
         End Set
     End Property
@@ -167,7 +167,7 @@ Partial Public Class Model
         ' system-of-systems also uses Year. A Year model passes under a Year
         ' system-of-systems, but under a system whose units come later in the enum it fails
         ' and logs entry 3.
-        Dim tSysPrec As Boolean = potential <= mySOS.TimeUnits AndAlso (potential = mySOS.TimeUnits OrElse potential <> TimeAccumulation.Units.Year)
+        Dim tSysPrec As Boolean = potential <= mySOS.TimeUnits AndAlso (potential = mySOS.TimeUnits OrElse potential <> TimeAccumulation.Units.Years)
         If Not tSysPrec Then
             LOGENTMGR.AddEntryIf(3,
                                  errLog, Me, TMODriver.LogEntryRegistry,
@@ -217,7 +217,7 @@ Partial Public Class Model
 
     Public ReadOnly Property NumTimeIntervals(ByVal from As Date, toDate As Date, Optional strict As Boolean = True) As Integer Implements ITimeframeProvider.NumTimeIntervals
         Get
-            Return _timeframeHelper(from, toDate, strict)
+            Return _timeframeHelper.NumTimeIntervals(from, toDate, strict)
         End Get
     End Property
 
@@ -235,7 +235,7 @@ Partial Public Class Model
             NumTimeIntervals(Entities.UtilFuncs.BuildChangeUndoPack("duration",
                                                                      Me,
                                                                      Duration.ToPrimaryUnitsString("0"), value & " " & TimeUnits.ToString,
-                                                                     ICompoundUndoable.BehaviorType.CollectByEntity
+                                                                     ICompoundUndoable.BehaviorType.Sequential
                                                                      )) = value
         End Set
     End Property
@@ -297,7 +297,7 @@ Partial Public Class Model
             Utilization(Entities.UtilFuncs.BuildChangeUndoPack("utilization",
                                                                Me,
                                                                _utilization, value,
-                                                               ICompoundUndoable.BehaviorType.CollectByEntity
+                                                               ICompoundUndoable.BehaviorType.Sequential
                                                                )) = value
         End Set
     End Property
@@ -642,8 +642,8 @@ Partial Public Class Model
         Logging.UtilFuncs.ValidateLog(errLog)
 
         Dim tSevereOnly As LogCategories = If(mySOS.Models.Count = 1,
-                                              LogCategories.GeneralError Or LogCategories.Severe,
-                                              LogCategories.GeneralError)
+                                              LogCategories.Error Or LogCategories.Critical,
+                                              LogCategories.Error)
         Dim tReportNoOpts As Boolean = False
         Dim tReportNoSelOpts As Boolean = False
 

@@ -1,6 +1,6 @@
-Imports DRANONO.Common.Identified, DRANONO.Common.Serialization, DRANONO.Common.Collections.UtilFuncs, DRANONO.Common.Databinding, DRANONO.Common.Entities, DRANONO.Common.Util, DRANONO.Common.Collections.Vector, DRANONO.Common.Logging
+Imports Common.Identified, Common.Serialization, Common.Collections.UtilFuncs, Common.Databinding, Common.Entities, Common.Util, Common.Collections.Vector, Common.Logging
 
-Partial Public Class Model : Inherits DRANONO.Common.Entities.Entity
+Partial Public Class Model : Inherits Common.Entities.Entity
 
     '================================================================================
     ' Methods
@@ -12,7 +12,7 @@ Partial Public Class Model : Inherits DRANONO.Common.Entities.Entity
     ''' Compares two models by content rather than identity: member lists use NonGUID comparers,
     ''' so two models whose entities differ only in GUIDs can still count as equal.
     ''' </summary>
-    Public Overrides Function NonGUIDEquals(other As DRANONO.Common.Identified.IUniquelyIdentified) As Boolean
+    Public Overrides Function NonGUIDEquals(other As Common.Identified.IUniquelyIdentified) As Boolean
         ' Same reference (including both Nothing) is equal without walking any lists.
         If other Is Me Then Return True
         ' Base fields must match first. If other is not a Model, obj below is Nothing and the
@@ -82,23 +82,23 @@ Partial Public Class Model : Inherits DRANONO.Common.Entities.Entity
                      o1.myCompOpts.Count <> o2.myCompOpts.Count OrElse
                      o1.UseTechnologyOptions <> o2.UseTechnologyOptions OrElse o1.UseTechnologyAreas <> o2.UseTechnologyAreas, False,
                      If(o1.IsSelected <> o2.IsSelected, False,
-                        If(Not ItemListEquality(o1.myLocalTecOpts, o2.myLocalTecOpts, Nothing), False,
-                           If(Not ItemListEquality(o1.myNecSuboptDeps, o2.myNecSuboptDeps, Nothing), False,
-                              If(Not ItemListEquality(o1.myObvSuboptDeps, o2.myObvSuboptDeps, Nothing), False,
+                        If(Not ItemListEquality(o1.myLocalTecOpts, o2.myLocalTecOpts), False,
+                           If(Not ItemListEquality(o1.myNecSuboptDeps, o2.myNecSuboptDeps), False,
+                              If(Not ItemListEquality(o1.myObvSuboptDeps, o2.myObvSuboptDeps), False,
                                  True)))))))
         If Not sameBasics Then Return False
         ' The four constraint lists are compared with UniquelyIdentifiedComparer. The
-        ' remaining lists pass Nothing to ItemListEquality.
+        ' remaining lists use ItemListEquality with no comparer.
         Dim comparer = UniquelyIdentifiedComparer(Of ModelConstraint).INSTANCE
         Return _
             If(Not ItemListEquality(o1.myEffCons, o2.myEffCons, comparer), False,
                If(Not ItemListEquality(o1.myNonEffCons, o2.myNonEffCons, comparer), False,
                   If(Not ItemListEquality(o1.myPreDefCons, o2.myPreDefCons, comparer), False,
                      If(Not ItemListEquality(o1.myUserDefCons, o2.myUserDefCons, comparer), False,
-                        If(Not ItemListEquality(o1.myCons, o2.myCons, Nothing), False,
-                           If(Not ItemListEquality(o1.mySharedTecOpts, o2.mySharedTecOpts, Nothing), False,
-                              If(Not ItemListEquality(o1.myTecAreas, o2.myTecAreas, Nothing), False,
-                                 If(Not ItemListEquality(o1.myCompOpts, o2.myCompOpts, Nothing), False,
+                        If(Not ItemListEquality(o1.myCons, o2.myCons), False,
+                           If(Not ItemListEquality(o1.mySharedTecOpts, o2.mySharedTecOpts), False,
+                              If(Not ItemListEquality(o1.myTecAreas, o2.myTecAreas), False,
+                                 If(Not ItemListEquality(o1.myCompOpts, o2.myCompOpts), False,
                                     True))))))))
     End Operator
 

@@ -242,7 +242,7 @@ Partial Public Class Model
     ''' base "Constraint", generated against myCons.
     ''' </summary>
     Private Sub myCons_CreateNewItem(forList As Object, ByRef item As ModelConstraint) Handles myCons.CreateNewItem
-        item = New ModelConstraint(Me, Common.Identified.UtilFuncs.GenerateTempName(Of ModelConstraint)("Constraint", 1, myCons), "", ImprovementType.Objective, True, True, False, ResponseFunction.EvaluationModeEnum.Continuous)
+        item = New ModelConstraint(Me, Common.Identified.UtilFuncs.GenerateTempName(Of ModelConstraint)("Constraint", 1, myCons), "", ImprovementType.MAXIMIZE, True, True, False, ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
 #End Region ' My Code Listening to myCons

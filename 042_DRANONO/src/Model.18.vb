@@ -135,16 +135,17 @@ Partial Public Class Model
     Private Sub TieAllCollections()
         ' Each factory builds its temporary name against its own collection, so a newly created
         ' item does not collide with an existing name there.
-        Call TieObservableCollectionOfEntityWithUndo(Me, myLocalTecOpts, NameOf(TechnologyOptions), NameOf(TechnologyOption),
+        Call TieObservableCollectionOfEntityWithUndo(Me, myLocalTecOpts, NameOf(LocalTechnologyOptions), NameOf(TechnologyOption),
                                                      Function() New ModelTechnologyOption(Me, GenerateTempName(Of ModelTechnologyOption)("Technology Option", 1, myLocalTecOpts)))
         Call TieObservableCollectionOfEntityWithUndo(Me, myTecAreas, NameOf(TechnologyAreas), NameOf(TechnologyArea),
                                                      Function() New ModelTechnologyArea(Me, GenerateTempName(Of ModelTechnologyArea)("Area", 1, myTecAreas)))
         Call TieObservableCollectionOfEntityWithUndo(Me, myCompOpts, NameOf(CompoundOptions), NameOf(CompoundOption),
                                                      Function() New ModelCompoundOption(Me, GenerateTempName(Of ModelCompoundOption)("Compound Option", 1, myCompOpts)))
-        Call TieObservableCollectionOfEntityWithUndo(Me, mySharedTecOpts, NameOf(SharedTechnologyOptions), NameOf(SharedTechnologyOption))
-        Call TieObservableCollectionOfEntityWithUndo(Me, myNecSuboptDeps, NameOf(NecessitationSuboptionDependency), NameOf(NecessitationSuboptionDependency),
+        ' Shared options come from the system of systems, so this list makes none of its own.
+        Call TieObservableCollectionOfEntityWithUndo(Me, mySharedTecOpts, NameOf(SharedTechnologyOptions), "SharedTechnologyOption", Nothing)
+        Call TieObservableCollectionOfEntityWithUndo(Me, myNecSuboptDeps, NameOf(NecessitationSuboptionDependencies), "NecessitationSuboptionDependency",
                                                      Function() New NecessitationModelSuboptionDependency(Me, GenerateTempName(Of NecessitationModelSuboptionDependency)("Necessitation Dependency", 1, myNecSuboptDeps)))
-        Call TieObservableCollectionOfEntityWithUndo(Me, myObvSuboptDeps, NameOf(ObviationSuboptionDependency), NameOf(ObviationSuboptionDependency),
+        Call TieObservableCollectionOfEntityWithUndo(Me, myObvSuboptDeps, NameOf(ObviationSuboptionDependencies), "ObviationSuboptionDependency",
                                                      Function() New ObviationModelSuboptionDependency(Me, GenerateTempName(Of ObviationModelSuboptionDependency)("Obviation Dependency", 1, myObvSuboptDeps)))
     End Sub
 
@@ -401,7 +402,7 @@ Partial Public Class Model
                                                               into As IKeyedCollection(Of Guid, ET),
                                                               copyUID As Boolean)
         For Each keyVal In from
-            Dim cc = CType(keyVal.Clone(Me, copyUID), ET)
+            Dim cc = CType(DirectCast(keyVal, IModelEntity).Clone(Me, copyUID), ET)
             into.Add(cc)
             IDMapManager.AbsorbFrom(CType(cc, IEntity))
             If Not copyUID Then
@@ -418,7 +419,7 @@ Partial Public Class Model
                                                               copyUID As Boolean,
                                                               uid2Match As Guid, ByRef uid2Assign As Guid)
         For Each keyVal In from
-            Dim cc = CType(keyVal.Clone(Me, copyUID), ET)
+            Dim cc = CType(DirectCast(keyVal, IModelEntity).Clone(Me, copyUID), ET)
             into.Add(cc)
             If keyVal.GUID = uid2Match Then
                 uid2Assign = cc.GUID

@@ -50,7 +50,7 @@ Partial Public Class Model
 	''' Registry of constraint templates, kept in ascending order by string ID. Each template's
 	''' string ID is the key used for comparison.
 	''' </summary>
-	Private Shared ReadOnly CON_PROTOS As New StringIDObservableKeyedBindingList(Of ConstraintPrototype)(StringIdentifiedComparer(Of ConstraintPrototype).INSTANCE, 0, SortType.Ascending)
+	Private Shared ReadOnly CON_PROTOS As New StringIDObservableKeyedBindingList(Of ConstraintPrototype)(StringIdentifiedComparer(Of ConstraintPrototype).INSTANCE, 0, SortType.Default)
 
 	''' <summary>
 	''' The log entry manager holds message templates keyed by integer. The False argument is

@@ -196,8 +196,6 @@ Partial Public Class Model
 
 #Region " PROPERTIES - PROTECTED "
 
-    Protected Overridable Property mySOS As SystemOfSystems
-
 #End Region 'PROPERTIES - PROTECTED
 
 #Region " FIELDS "

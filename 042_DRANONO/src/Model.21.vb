@@ -272,7 +272,7 @@ Public Class ModelComponent
     ''' <remarks>This exposes functionality of the Component base class so that it can be properly 
     ''' logged by SOSComponent.
     ''' </remarks>
-    Public Overrides ReadOnly Property TypeName As String Implements IModelEntity.TypeName
+    Public Overrides ReadOnly Property TypeName As String
         Get
             Return GetTypeName(Me, "Name")
         End Get
@@ -307,7 +307,7 @@ Public Class ModelComponent
     ''' current instance with a new owner, and return it as a ModelComponent.
     ''' </summary>
     ''' <returns>A new instance of this Component which is a Deep Copy of this.</returns>
-    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity
+    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
         Return New ModelComponent(Me, forModel, copyUID)
     End Function
 
@@ -538,7 +538,7 @@ End Class
     ''' current instance with a new owner, and return it as a ModelCompoundOption.  
     ''' </summary>
     ''' <returns>A new instance of this ModelCompoundOption which is a Deep Copy of this.</returns>
-    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity
+    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
       Return New ModelCompoundOption(Me, forModel, copyUID)
     End Function
 
@@ -741,7 +741,7 @@ End Class
       ' Integer.MinValue is the not-found result of IndexOfDate, and any other index counts as
       ' compatible. Only units and start date are tested here; interval counts are not compared.
       Dim subTestStart As Integer
-      subTestStart = baseline.IndexOfDate(baseline.StartDate, toTestStart)
+      subTestStart = baseline.NumTimeIntervals(baseline.StartDate, toTestStart, True)
 
       Return subTestStart <> Integer.MinValue
 
@@ -888,7 +888,7 @@ End Class
     ''' current instance with a new owner, and return it as a ModelConstraint.  
     ''' </summary>
     ''' <returns>A new instance of this ModelConstraint which is a Deep Copy of this.</returns>
-    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity
+    Public Overridable Overloads Function Clone(forModel As Model, Optional copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
       Return New ModelConstraint(Me, forModel, copyUID)
     End Function
 

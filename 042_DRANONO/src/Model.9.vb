@@ -1,5 +1,5 @@
-Imports DRANONO.Common
-Imports DRANONO.Common.TimeFuncs
+Imports Common
+Imports Common.TimeFuncs
 Imports DRANONO.Diagrams
 Imports DRANONO.OptPro
 

@@ -29,7 +29,7 @@ Public Class ModelAnalyzer
    Private Function CheckComponentEffectsMatter(comp As Component, subOpt As TechnologySuboption,
                                                 tf As IReadOnlySortedIndexSet(Of Date), errLog As Log) _
          As Log
-      If Not errLog.WillLog(LogCategories.Solution) Then Return errLog
+      If Not errLog.WillLog(LogCategories.Information) Then Return errLog
 
       Return errLog
    End Function

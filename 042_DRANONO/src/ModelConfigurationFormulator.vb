@@ -173,7 +173,7 @@ Public Class ModelConfigurationFormulator
             ' Only single-update shared options are loaded here; the multi-update ones follow
             ' after the local multi-update roadmaps.
             If Not shOpt.IsSingleUpdate Then Continue For
-            Dim sopt As SharedTechnologyOption = shOpt.Parent
+            Dim sopt As SOSTechnologyOption = shOpt.Parent
             Dim upgMap As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = shConfig.GetUpgradeMap(sopt)
             ' Each system-of-systems suboption is converted to this model's own suboption;
             ' entries are appended in the order the upgrade map enumerates them.
@@ -190,7 +190,7 @@ Public Class ModelConfigurationFormulator
             ' Same conversion as the single-update case, restricted to multi-update shared
             ' options.
             If shOpt.IsSingleUpdate Then Continue For
-            Dim sopt As SharedTechnologyOption = shOpt.Parent
+            Dim sopt As SOSTechnologyOption = shOpt.Parent
             Dim upgMap As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = shConfig.GetUpgradeMap(sopt)
             Dim optMap As New DateRangeMap(Of ModelTechnologySuboption)(upgMap.Count, True)
             For Each upg As KeyValuePair(Of DateRange, SOSTechnologySuboption) In upgMap

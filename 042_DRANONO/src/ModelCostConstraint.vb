@@ -255,7 +255,7 @@ Partial Public NotInheritable Class ModelCostConstraint
     Private Sub me_ChangingStringID(ByVal who As IStringIdentified, ByVal args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' May throw if args is nothing, but is never supposed to be that way.
         args.CancelWithReason("The " + Me.TypeName + " name is fixed.  While some " + _
-                              "of its properties can be changed, its name cannot.", Log.STD_CHG_DENIAL_CATEGORY)
+                              "of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
 #End Region  ' Event Handlers
@@ -275,7 +275,7 @@ Partial Public NotInheritable Class ModelCostConstraint
         MyBase.New(model, ModelCostConstraint.NAME, _
                    "Dollars", _
                    ImprovementType.Minimize, True, True, False, _
-                   ResponseFunction.EvaluationModeEnum.[Default])
+                   ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
     ''' <summary>
@@ -294,7 +294,7 @@ Partial Public NotInheritable Class ModelCostConstraint
         MyBase.New(forModel, proto.StringID, proto.Units, _
                    proto.ImprovementType, proto.UsePeriodResponses, _
                    proto.UseCumulativeResponses, proto.UseSingleValueResponse, _
-                   ResponseFunction.EvaluationModeEnum.[Default])
+                   ResponseFunction.EvaluationModeEnum.Internal)
 
     End Sub
 

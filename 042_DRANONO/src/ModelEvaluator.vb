@@ -482,7 +482,7 @@ Public MustInherit Class ModelEvaluator
     ''' they are initialized as newly instantiated.</param>
     ''' <returns>An independent <c>ModelEvaluator</c>.</returns>
     ''' <remarks>Paired with the Constructor to implement cloneability.</remarks>
-    Public MustOverride Overloads Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity
+    Public MustOverride Overloads Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
 
 #End Region  ' Clone methods
 

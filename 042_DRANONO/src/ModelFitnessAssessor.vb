@@ -30,7 +30,7 @@ Public MustInherit Class ModelFitnessAssessor
 #End Region 'Data properties
 #End Region 'Properties
 
-  Public MustOverride Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity
+  Public Overloads MustOverride Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
 
   Public Overrides Sub Detach()
     '' Call general detach

@@ -39,7 +39,7 @@ Public Class ModelFunction
   Public Overrides ReadOnly Property TypeName As String
     Get
       ' The type name comes from the class's TypeName attribute, "model function".
-      Return Util.GetTypeName(Of ModelFunction)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of ModelFunction)(Me, "Name")
     End Get
   End Property
 
@@ -61,7 +61,7 @@ Public Class ModelFunction
   ''' </summary>
   Public Overridable Function CheckHasFunctionMeasures(Optional ByVal errLog As Log = Nothing) As Log
     ValidateLog(errLog)
-    errLog.AddEntry(LogCategories.INCONSISTENT_STATE, Util.FirstCharUpper(GetTypeAndIDString()) + " of " + myModel.GetTypeAndIDString() + " must have at least 1 performance " + _
+    errLog.AddEntry(LogCategories.Error, Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) + " of " + myModel.GetTypeAndIDString() + " must have at least 1 performance " + _
                       "or reliability measure defined and selected.", Nothing)
     Return errLog
 
@@ -87,7 +87,7 @@ Public Class ModelFunction
   End Function
 
 
-  Public Overridable Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity
+  Public Overloads Overridable Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
     ' The copy belongs to forModel, and its system of systems is taken from that model.
     Return New ModelFunction(Me, forModel, copyUID)
   End Function
@@ -185,8 +185,8 @@ Public Class ModelFunction
     ' terms gives several warnings.
     For Each term In inTerms
       Dim foundInTerm = term.ContainsTerm(toComp)
-      If (foundInTerm) Then errLog.AddEntry(LogCategories.Warnings, _
-                            Util.FirstCharUpper(GetTypeAndIDString()) + " references " + toComp.GetTypeAndIDString() + " in " + term.GetTypeAndIDString() + _
+      If (foundInTerm) Then errLog.AddEntry(LogCategories.Warning, _
+                            Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) + " references " + toComp.GetTypeAndIDString() + " in " + term.GetTypeAndIDString() + _
                             ".  Removing the component will result in its removal from the function.", Nothing)
     Next
   End Sub

@@ -23,7 +23,7 @@ Public MustInherit Class ModelPerformanceMeasure
   Public Overrides ReadOnly Property TypeName As String
     Get
       ' The type name comes from the concrete class's TypeName attribute.
-      Return Util.GetTypeName(Of ModelPerformanceMeasure)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of ModelPerformanceMeasure)(Me, "Name")
     End Get
   End Property
 #Region "Data Properties"
@@ -71,7 +71,7 @@ Public MustInherit Class ModelPerformanceMeasure
 
 
 #Region "Cloning"
-  Public Overridable Overloads Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity
+  Public Overridable Overloads Function Clone(ByVal forModel As Model, Optional ByVal copyUID As Boolean = False) As IModelEntity Implements IModelEntity.Clone
     ' This always throws. A measure has to know its owning ModelFunction, so use
     ' Clone(ModelFunction).
     Throw New ApplicationError("Model reliability measures cannot be cloned using the Clone(Model) method because they require knowledge of their owning " +

@@ -56,7 +56,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
     ''' RegisterAllLogEntries or GetEntryPrototypes reads the manager.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.UNEFFECTED) = logUtil.MakePrototype(LogCategories.Relevancy, _
+        LOGENTMGR.Prototype(ERRS.UNEFFECTED) = logUtil.MakePrototype(LogCategories.Information, _
           "{0} is marked for internal evaluation and is not affected by any " & _
           "suboptions or variables (none have imperfect probabilities at any times when they can be used).  " & _
           "Therefore its value cannot be altered during optimization and no improvement is possible.", _
@@ -298,7 +298,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
     ''' <returns>The value of this constraint.  If the constraint is internally evaluated, 
     ''' it is evaluated using the model data.  The value will be 1.0.</returns>
     ''' <remarks>Relies on the suboption PROBABILITY vectors.</remarks>
-    Public Function Evaluate(ByVal config As ModelUpgradeConfiguration, ByVal atDate As Date) As sValue
+    Public Overloads Function Evaluate(ByVal config As ModelUpgradeConfiguration, ByVal atDate As Date) As sValue
 
         ' The first timeframe date has no previous period. Its suboption is compared against the
         ' option's baseline suboption instead.
@@ -466,7 +466,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
     Private Sub me_ChangingStringID(ByVal who As IStringIdentified, ByVal args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' May throw if args is nothing, but is never supposed to be that way.
         args.CancelWithReason("The " + Me.TypeName + " name is fixed.  While some " + _
-                              "of its properties can be changed, its name cannot.", Log.STD_CHG_DENIAL_CATEGORY)
+                              "of its properties can be changed, its name cannot.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -483,7 +483,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
     Private Sub me_ChangingUnits(ByVal who As ResponseFunction, ByVal args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingUnits
         ' May throw if args is nothing, but is never supposed to be that way.
         args.CancelWithReason("The " + Me.TypeName + " units are fixed.  While " + _
-                              "some of its properties can be changed, its units cannot.", Log.STD_CHG_DENIAL_CATEGORY)
+                              "some of its properties can be changed, its units cannot.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -506,24 +506,24 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
         ' validate the limit
         If args.NewValue.Limit < 0 Then
             args.CancelWithReason("The limit value of the total probability constraint cannot be " + _
-                                  "less than 0.0 (0%).", LogCategories.ModelLogic)
+                                  "less than 0.0 (0%).", LogCategories.Error)
         End If
 
         If args.NewValue.Limit > 1 Then
             args.CancelWithReason("The limit value of the total probability constraint cannot be " + _
-                                  "greater than 1.0 (100%).", LogCategories.ModelLogic)
+                                  "greater than 1.0 (100%).", LogCategories.Error)
         End If
 
 
         ' validate the objective
         If args.NewValue.Objective < 0 Then
             args.CancelWithReason("The objective value of the total probability constraint cannot be " + _
-                                  "less than 0.0 (0%).", LogCategories.ModelLogic)
+                                  "less than 0.0 (0%).", LogCategories.Error)
         End If
 
         If args.NewValue.Objective > 1 Then
             args.CancelWithReason("The objective value of the total probability constraint cannot be " + _
-                                  "greater than 1.0 (100%).", LogCategories.ModelLogic)
+                                  "greater than 1.0 (100%).", LogCategories.Error)
         End If
 
     End Sub
@@ -548,24 +548,24 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
         ' validate the limit
         If args.NewValue.Limit < 0 Then
             args.CancelWithReason("The limit values of the total probability constraint cannot be " + _
-                                  "less than 0.0 (0%).", LogCategories.ModelLogic)
+                                  "less than 0.0 (0%).", LogCategories.Error)
         End If
 
         If args.NewValue.Limit > 1 Then
             args.CancelWithReason("The limit values of the total probability constraint cannot be " + _
-                                  "greater than 1.0 (100%).", LogCategories.ModelLogic)
+                                  "greater than 1.0 (100%).", LogCategories.Error)
         End If
 
 
         ' validate the objective
         If args.NewValue.Objective < 0 Then
             args.CancelWithReason("The objective values of the total probability constraint cannot be " + _
-                                  "less than 0.0 (0%).", LogCategories.ModelLogic)
+                                  "less than 0.0 (0%).", LogCategories.Error)
         End If
 
         If args.NewValue.Objective > 1 Then
             args.CancelWithReason("The objective values of the total probability constraint cannot be " + _
-                                  "greater than 1.0 (100%).", LogCategories.ModelLogic)
+                                  "greater than 1.0 (100%).", LogCategories.Error)
         End If
 
     End Sub
@@ -588,7 +588,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
                    ImprovementType.Maximize, _
                    False, _
                    False, _
-                   True, ResponseFunction.EvaluationModeEnum.[Default])
+                   True, ResponseFunction.EvaluationModeEnum.Internal)
 
         ' Set defaults, ALLOW change of them.
         InstallAllDefaultResponseData()
@@ -610,7 +610,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
         ' All settings, the StringID and units included, are taken from the prototype as given.
         MyBase.New(forModel, proto.StringID, proto.Units, _
                    proto.ImprovementType, proto.UsePeriodResponses, _
-                   proto.UseCumulativeResponses, proto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.[Default])
+                   proto.UseCumulativeResponses, proto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.Internal)
 
     End Sub
 

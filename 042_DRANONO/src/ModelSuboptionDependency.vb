@@ -1,12 +1,12 @@
 Imports System.Text
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Time
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Identified
+Imports Common.Util
+Imports Common.Logging
+Imports Common.Time
 
 ''' <summary>
 ''' An abstraction of suboption dependencies for Models that implements the <see cref="IModelEntity"></see> interface.
@@ -288,10 +288,10 @@ Public MustInherit Class ModelSuboptionDependency : Inherits SuboptionDependency
 
 #Region "Analyze"
   ''' <summary>
-  ''' Shadows hides the base Analyze. A call through a SuboptionDependency reference reaches the
-  ''' base member, not this one.
+  ''' Overloads adds this two-argument form beside the base Analyze. A call through a SuboptionDependency
+  ''' reference with one argument reaches the base member, not this one.
   ''' </summary>
-  Public Shadows Function Analyze(sosConfig As SOSUpgradeConfiguration, violType As SuboptionDependency.ViolationType) As SuboptionDependency.ViolationAnalysis
+  Public Overloads Function Analyze(sosConfig As SOSUpgradeConfiguration, violType As SuboptionDependency.ViolationType) As SuboptionDependency.ViolationAnalysis
     Return MyBase.AnalyzeOnly(sosConfig, violType)
   End Function
 #End Region
@@ -310,12 +310,12 @@ Public MustInherit Class ModelSuboptionDependency : Inherits SuboptionDependency
     ' Providers whose date ranges do not overlap are always compatible.
     If Not baseline.DateRange.Overlaps(toTest.DateRange) Then Return True
     ' A toTest with a smaller TimeUnits value than the baseline is rejected, and so is a
-    ' baseline using NumUnits.
+    ' baseline using Undefined units.
     If toTest.TimeUnits < baseline.TimeUnits Then Return False
-    If baseline.TimeUnits = TimeAccumulation.Units.NumUnits Then Return False
+    If baseline.TimeUnits = TimeAccumulation.Units.Undefined Then Return False
     ' Compatible only when the baseline maps toTest's start date to a period number, which means
     ' a result other than Integer.MinValue.
-    Dim basePeriodNum As Integer = baseline(baseline.StartDate, toTest.StartDate, True)
+    Dim basePeriodNum As Integer = baseline.NumTimeIntervals(baseline.StartDate, toTest.StartDate, True)
     Return (basePeriodNum <> Integer.MinValue)
   End Function
 #End Region
@@ -401,7 +401,7 @@ Public MustInherit Class ModelSuboptionDependency : Inherits SuboptionDependency
   Protected Overrides ReadOnly Property DefaultPeriodResponseData As ResponseData
     Get
       ' A new instance is built on every read, so callers never share one ResponseData.
-      Return New ResponseFunction.ResponseDataImpl(1, 0, -1, ResponseFunction.StiffnessLevel.High, ResponseFunction.ValueBeyondObjective.Medium)
+      Return New ResponseFunction.ResponseDataImpl(1, 0, -1, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium)
     End Get
   End Property
 

@@ -37,7 +37,7 @@ Public Class ModelTechnologyArea
     Public Sub New(ByVal model As Model, ByVal name As String)
         MyBase.New(model, name, False)
         ' The option list is kept sorted and starts with room for eight entries.
-        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Sorted)
+        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Default)
         ' The view wraps myTecOpts itself, so Options always shows the current entries typed as
         ' TechnologyOption.
         _baseOptView = New KeyedCollectionBaseView(Of System.Guid, ModelTechnologyOption, TechnologyOption)(myTecOpts)
@@ -58,7 +58,7 @@ Public Class ModelTechnologyArea
     ''' <remarks></remarks>
     Protected Sub New(ByVal model As Model, ByVal name As String, ByVal noBaselineOpt As Boolean)
         MyBase.New(model, name, False)
-        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Sorted)
+        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Default)
         _baseOptView = New KeyedCollectionBaseView(Of System.Guid, ModelTechnologyOption, TechnologyOption)(myTecOpts)
         _opts2Resolve = Nothing
         myModel = model
@@ -76,7 +76,7 @@ Public Class ModelTechnologyArea
         ' Option ids from the copy are stored, not the options, and they become entries only when
         ' ResolveAllReferences runs, so until then ModelOptions stays empty.
         MyBase.New(copy, forModel, copyUID)
-        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Sorted)
+        myTecOpts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologyOption)(8, SortType.Default)
         _baseOptView = New KeyedCollectionBaseView(Of System.Guid, ModelTechnologyOption, TechnologyOption)(myTecOpts)
         _opts2Resolve = Nothing
         myModel = forModel
@@ -103,7 +103,7 @@ Public Class ModelTechnologyArea
     ''' <remarks></remarks>
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return Common.Util.UtilFuncs.GetTypeName(Of ModelTechnologyArea)(Me, NameOf([Name]))
+            Return Common.Util.UtilFuncs.GetTypeName(Of ModelTechnologyArea)(Me, "Name")
         End Get
     End Property
 

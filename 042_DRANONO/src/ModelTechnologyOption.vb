@@ -1,13 +1,13 @@
-Imports TMO.Common.Collections
-Imports TMO.Common.Databinding
-Imports TMO.Common.Logging
-Imports TMO.Common.Serialization
-Imports TMO.Common.Util
-Imports TMO.Common.Entities
-Imports TMO.Common.Events
-Imports TMO.Common.Identified
-Imports TMO.Common.Undoing
-Imports TMO.Common.Exceptions
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Logging
+Imports Common.Serialization
+Imports Common.Util
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Identified
+Imports Common.Undoing
+Imports Common.Exceptions
 
 ''' <summary>
 ''' Represents a programmatic option to achieve a technological system penetration with 
@@ -558,7 +558,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     ' The option is left with no baseline suboption, and the selection check below is skipped. A
     ' missing ID field ends up here as well.
     If (Me.MaintainBaselineSuboption Is Nothing) Then
-      errLog.AddEntry(LogCategories.ApplicationError, _
+      errLog.AddEntry(LogCategories.Error, _
           "The deserialized input for " & GetTypeAndIDString() & _
           " has an invalid reference to the baseline suboption.  A suboption with " & _
           "GUID " & _mbtSuboptID.ToString() & " does not exist.")
@@ -570,7 +570,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     ' archive was corrected.
     If Not Me.MaintainBaselineSuboption.IsSelected Then
       Me.MaintainBaselineSuboption.IsSelected = True
-      errLog.AddEntry(LogCategories.InputError, "The baseline suboption for " & _
+      errLog.AddEntry(LogCategories.Error, "The baseline suboption for " & _
           GetTypeAndIDString() & " was marked as not selected.  This is not allowed " & _
           "and so the flag has been changed to selected.")
     End If
@@ -811,7 +811,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     ' ResetBaselineSuboption(Nothing), _mbtSuboptID no longer names any loaded suboption, and no
     ' item is protected.
     If args.Item.GUID = _mbtSuboptID Then
-      args.CancelWithReason("The baseline technology must be represented as a suboption even if it is nothing and can never be reapplied.", LogCategories.ApplicationError)
+      args.CancelWithReason("The baseline technology must be represented as a suboption even if it is nothing and can never be reapplied.", LogCategories.Error)
     End If
   End Sub
 
@@ -826,7 +826,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     Dim isUnique As Boolean = Common.Identified.UtilFuncs.CheckIDUniqueness(Of ModelTechnologySuboption)(args.Item, mySubopts)
     If Not isUnique Then
       args.CancelWithReason("Cannot add " & args.Item.GetTypeAndIDString() & " to " & Me.GetTypeAndIDString() & _
-          ".  A suboption by that name already exists in the option.", LogCategories.ApplicationError)
+          ".  A suboption by that name already exists in the option.", LogCategories.Error)
     End If
   End Sub
 
@@ -843,7 +843,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
             " was received by the method for processing those of type ModelTechnologySuboption.")
     ' The suboption being renamed is passed in so it does not clash with its own current name.
     ' Any other suboption in this option with the new name cancels the rename.
-    If Not Common.Identified.UtilFuncs.CheckIDUniqueness(Of ModelTechnologySuboption)(args.NewValue, who, mySubopts) Then args.CancelWithReason("Technology suboption names must be unique within the scope of a technology option and one with the name """ & args.NewValue & """ already exists in " & Me.GetTypeAndIDString() & ".", LogCategories.ApplicationError)
+    If Not Common.Identified.UtilFuncs.CheckIDUniqueness(Of ModelTechnologySuboption)(args.NewValue, who, mySubopts) Then args.CancelWithReason("Technology suboption names must be unique within the scope of a technology option and one with the name """ & args.NewValue & """ already exists in " & Me.GetTypeAndIDString() & ".", LogCategories.Error)
   End Sub
 
   ''' <summary>
@@ -894,7 +894,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     MyBase.New(model, name, False)
     ' An unsorted list keeps suboptions in insertion and move order. That order is what
     ' Serialize writes and what the move events report.
-    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Unsorted)
+    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Default)
     Me._selSubopts = New UIDKeyedCollection(Of ModelTechnologySuboption)()
     _baseSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(mySubopts)
     _baseSelSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(_selSubopts)
@@ -916,7 +916,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
   ''' </summary>
   Protected Sub New(ByVal model As Model, ByVal name As String, ByVal noBaselineSubopt As Boolean)
     MyBase.New(model, name, False)
-    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Unsorted)
+    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Default)
     Me._selSubopts = New UIDKeyedCollection(Of ModelTechnologySuboption)()
     _baseSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(mySubopts)
     _baseSelSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(_selSubopts)
@@ -932,7 +932,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
   ''' instance.</param>
   Public Sub New(ByVal copy As ModelTechnologyOption, ByVal forModel As Model, Optional ByVal copyUID As Boolean = True)
     MyBase.New(copy, forModel, copyUID)
-    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Unsorted)
+    Me.mySubopts = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Default)
     Me._selSubopts = New UIDKeyedCollection(Of ModelTechnologySuboption)()
     _baseSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(mySubopts)
     _baseSelSuboptView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboption, TechnologySuboption)(_selSubopts)

@@ -40,7 +40,7 @@ Public Class ModelTechnologySuboption
   ''' <summary>
   ''' An empty list of model technology suboptions
   ''' </summary>
-  Protected Shared ReadOnly EMPTY_MODEL_SUBOPT_LIST As New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Ascending)
+  Protected Shared ReadOnly EMPTY_MODEL_SUBOPT_LIST As New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboption)(8, SortType.Default)
 
   ''' <summary>
   ''' The IDs of the variants that remain to be resolved
@@ -700,8 +700,8 @@ Public Class ModelTechnologySuboption
       Dim loadCompound As Boolean = False
 
       'When our options have multiple suboptions, it is possible that we will have contributions from multiple suboptions.  We therefore need a load pack into which we can load the unresolve event for each such suboption
-      If myVariants.Count > 1 AndAlso udp.Behavior <> ICompoundUndoable.BehaviorType.ExecuteLoadAllECPUndos Then
-        Dim lp As New UndoPack(ICompoundUndoable.BehaviorType.ExecuteLoadAllECPUndos)
+      If myVariants.Count > 1 AndAlso udp.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
+        Dim lp As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         udp.PushLoadPack(lp)
         loadCompound = True
       End If
@@ -755,7 +755,7 @@ Public Class ModelTechnologySuboption
     MyBase.New(tecOpt, tecOpt.Model, outerTimeProvider, name)
 
     'Initialize empty variants
-    myVariants = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboptionVariant)(8, SortType.Ascending)
+    myVariants = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboptionVariant)(8, SortType.Default)
     ' The view wraps the same list and therefore always reflects current variants, exposed as
     ' the base type.
     _baseVariantView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboptionVariant, TechnologySuboption)(myVariants)
@@ -775,7 +775,7 @@ Public Class ModelTechnologySuboption
     MyBase.New(copy, forTecOpt, forTecOpt.Model, outerTimeProvider, copyUID)
 
     'Initialize empty variants
-    myVariants = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboptionVariant)(8, SortType.Ascending)
+    myVariants = New UIDObservableKeyedBindingListWithUndo(Of ModelTechnologySuboptionVariant)(8, SortType.Default)
     ' Same as the other constructor. The view must wrap the new list.
     _baseVariantView = New KeyedCollectionBaseView(Of Guid, ModelTechnologySuboptionVariant, TechnologySuboption)(myVariants)
 

@@ -211,22 +211,22 @@ Imports Common.Util
     End Sub
 
     Private Sub me_AddingConstraintEffects(sender As TechnologySuboption, args As SingleValueCancelEventArgs(Of Constraint)) Handles Me.AddingConstraintEffects
-        If _locked Then args.CancelWithReason($"Constraint effects cannot be added independently for {GetTypeAndIDString()}.  They are tied to the values of the owning suboption.", LogCategories.Modeling)
+        If _locked Then args.CancelWithReason($"Constraint effects cannot be added independently for {GetTypeAndIDString()}.  They are tied to the values of the owning suboption.", LogCategories.Error)
     End Sub
 
     Private Sub me_RemovingConstraintEffects(sender As TechnologySuboption, args As SingleValueCancelEventArgs(Of Constraint)) Handles Me.RemovingConstraintEffects
-        If _locked Then args.CancelWithReason($"Constraint effects cannot be removed independently for {GetTypeAndIDString()}.  They are tied to the values of the owning suboption.", LogCategories.Modeling)
+        If _locked Then args.CancelWithReason($"Constraint effects cannot be removed independently for {GetTypeAndIDString()}.  They are tied to the values of the owning suboption.", LogCategories.Error)
     End Sub
 
     Private Sub me_AddingSuboptionVariant(sender As ModelTechnologySuboption, args As ModifyingListEventArgs(Of ModelTechnologySuboptionVariant)) Handles Me.AddingVariant
         ' Always cancelled, locked or not. Variants cannot be nested.
-        args.CancelWithReason($"{Common.Util.UtilFuncs.FirstCharUpper(TypeName)}s cannot have variants.", LogCategories.Modeling)
+        args.CancelWithReason($"{Common.Util.UtilFuncs.FirstCharUpper(TypeName)}s cannot have variants.", LogCategories.Error)
     End Sub
 
     Private Sub me_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
         ' Cancelled whether or not the variant is locked. The name follows the parent through the
         ' handler below.
-        args.CancelWithReason("The name of a suboption variant is tied to the owning suboption and cannot be changed independently.", LogCategories.Modeling)
+        args.CancelWithReason("The name of a suboption variant is tied to the owning suboption and cannot be changed independently.", LogCategories.Error)
     End Sub
 
     Private Sub myParent_ChangedStringID(sender As IStringIdentified, args As ModifiedValueWithUndoEventArgs(Of String)) Handles myParent.ChangedStringID
@@ -236,11 +236,11 @@ Imports Common.Util
     End Sub
 
     Private Sub me_ChangingImplementabilityProbability(sender As TechnologySuboption, args As ModifyingDependentValueEventArgs(Of Date, Double)) Handles Me.ChangingImplementabilityProbability
-        If _locked Then args.CancelWithReason($"Probabilities cannot be changed for {GetTypeAndIDString()}.  It is a variant for which the probabilities have been set automatically.  Changing them will result in incorrect behavior of the variant.", LogCategories.Modeling)
+        If _locked Then args.CancelWithReason($"Probabilities cannot be changed for {GetTypeAndIDString()}.  It is a variant for which the probabilities have been set automatically.  Changing them will result in incorrect behavior of the variant.", LogCategories.Error)
     End Sub
 
     Private Sub me_ChangingUsabilityProbability(sender As TechnologySuboption, args As ModifyingDependentValueEventArgs(Of Date, Double)) Handles Me.ChangingUsabilityProbability
-        If _locked Then args.CancelWithReason($"Probabilities cannot be changed for {GetTypeAndIDString()}.  It is a variant for which the probabilities have been set automatically.  Changing them will result in incorrect behavior of the variant.", LogCategories.Modeling)
+        If _locked Then args.CancelWithReason($"Probabilities cannot be changed for {GetTypeAndIDString()}.  It is a variant for which the probabilities have been set automatically.  Changing them will result in incorrect behavior of the variant.", LogCategories.Error)
     End Sub
 
     Public Sub New(parent As ModelTechnologySuboption)

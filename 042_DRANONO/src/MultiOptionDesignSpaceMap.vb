@@ -316,7 +316,7 @@ Public Class MultiOptionDesignSpaceMap
     End Function
 
     Public Function GetOptionChoiceIndex(ByVal tecOpt As TechnologyOption, ByVal ofSubopt As TechnologySuboption, ByVal d As Date) As Integer
-        Return GetOptionChoiceIndex(Me._revOptions(tecOpt), tecOpt.SelectedSuboptions.IndexOf(ofSubopt), d)
+        Return GetOptionChoiceIndex(Me._revOptions(tecOpt), tecOpt.SelectedSuboptions.IndexOf(ofSubopt.GUID), d)
     End Function
 
     ' Get the primary option choice index corresponding to a given, suboption index

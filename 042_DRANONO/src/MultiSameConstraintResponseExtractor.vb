@@ -1,5 +1,5 @@
-Imports TMO.Common.Databinding
-Imports TMO.Common.Entities
+Imports Common.Databinding
+Imports Common.Entities
 
 ''' <summary>
 '''   Represents a <see cref="IResponseExtractor">IResponseExtractor</see> which simply returns the 

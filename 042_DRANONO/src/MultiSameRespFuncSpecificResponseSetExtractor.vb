@@ -18,7 +18,7 @@ Public Class MultiSameRespFuncSpecificResponseSetExtractor
 	''' Null throws at once. A response function that is none of ISOSEntity, IModelEntity or
 	''' IEchelonEntity also throws, below.
 	''' </summary>
-	Public ReadOnly Property ResponseSet(ByVal fromConfig As SOSUpgradeConfiguration, Optional ByVal forRespFunc As ResponseFunction = Nothing) As ResponseSet Implements IResponseSetExtractor.ResponseSet
+	Default Public ReadOnly Property ResponseSet(ByVal fromConfig As SOSUpgradeConfiguration, Optional ByVal forRespFunc As ResponseFunction = Nothing) As ResponseSet Implements IResponseSetExtractor.ResponseSet
 		Get
 			If forRespFunc Is Nothing Then Throw New ApplicationError("Cannot extract a response set from the MultiSameRespFuncSpecificResponseSetExtractor using a null response function.")
 			Dim isSE As ISOSEntity = TryCast(forRespFunc, ISOSEntity)

@@ -1,4 +1,4 @@
-Imports TMO.Common.Collections
+Imports Common.Collections
 
 ''' <summary>
 '''   Provides a <see cref="SystemOfSystems">specific SOS</see> and then extracts something within it.

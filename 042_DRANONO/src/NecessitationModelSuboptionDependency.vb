@@ -29,7 +29,7 @@ Public Class NecessitationModelSuboptionDependency
     Shared Sub New()
         ' The placeholders {0}..{4} match, in order, the descriptions in the array below.
         ' Callers must pass arguments in that order.
-        LOGENTMGR.Prototype(ERRS.SAME_OPT_REQUIRES) = MakePrototype(LogCategories.INPUT_ERROR,
+        LOGENTMGR.Prototype(ERRS.SAME_OPT_REQUIRES) = MakePrototype(LogCategories.Error,
             "{0} and {1} of {2} of {3} both require suboptions of {4}.  Since the suboptions of an option are mutually exclusive, this is an impossible requirement.",
             "The input indicates that 2 suboptions from the same option must be on the roadmap at the same time.  That cannot happen because the formulation of the problem is to enforce mutual exclusivity between suboptions of an option.  Therefore this requirement could never be satisfied.  To fix it, either remove one of the offending terms or move one of the suboptions into a different option and rebuild this dependency.",
             New String() {"The type and name of the first offending term.",
@@ -39,7 +39,7 @@ Public Class NecessitationModelSuboptionDependency
                           "The type and name of the option owning the suboptions of the offending terms."})
         ' The five descriptions match placeholders {0}..{4}. {4} is the extra note about hard
         ' stiffness.
-        LOGENTMGR.Prototype(ERRS.UNSATISFIABLE_PERIODS) = MakePrototype(LogCategories.INPUT_WARNING,
+        LOGENTMGR.Prototype(ERRS.UNSATISFIABLE_PERIODS) = MakePrototype(LogCategories.Warning,
             "{0} of {1} of {2} cannot be satisfied at time {3} because all referenced suboptions have 0% use probability or are deselected at that time.  The target suboption should therefore also have 0% use probability or be deselected in that period.{4}",
             "This warning is telling of an input situation that will lead to less efficient solution times.  This dependency is requiring the presence of suboptions that cannot be present either because they have 0 use probability or because they have been deselected.  If the relationship indicated is indeed desired, then the target suboption should be given a 0% use probability in the offending periods as well.  That way, TMO will not have to ""learn"" not to try putting it on the map only to find that doing so leads to application of an impossible to satisfy requirement.",
             New String() {"The type and name of the offending term.",
@@ -153,7 +153,7 @@ return rfVal
         For Each around As DateRange In badRanges.Keys
             ' One warning per key of badRanges. A hard stiffness adds a sentence saying the
             ' impossible term is worse for a strict dependency.
-            errLog.AddEntry(LogCategories.INPUT_WARNING, $"{ FirstCharUpper(term.GetTypeAndIDString()) } of {FirstCharUpper(GetTypeAndIDString())} cannot be satisfied in the period { around.ToString() } because all referenced suboptions have 0% use probability or are deselected.  The target suboption should therefore also have 0% use probability or be deselected in that period.{If(Stiffness = ResponseFunction.StiffnessLevel.Hard, "  This is especially true since this dependency is a strict one (Stiffness = Hard)", String.Empty)}")
+            errLog.AddEntry(LogCategories.Warning, $"{ FirstCharUpper(term.GetTypeAndIDString()) } of {FirstCharUpper(GetTypeAndIDString())} cannot be satisfied in the period { around.ToString() } because all referenced suboptions have 0% use probability or are deselected.  The target suboption should therefore also have 0% use probability or be deselected in that period.{If(Stiffness = ResponseFunction.StiffnessLevel.Hard, "  This is especially true since this dependency is a strict one (Stiffness = Hard)", String.Empty)}")
         Next
         Return errLog
     End Function
@@ -309,7 +309,7 @@ return rfVal
     ''' creates a new suboption dependency with an empty dependency function and no terms
     ''' </summary>
     Public Sub New(ByVal forModel As Model, ByVal name As String)
-        MyBase.New(forModel, name, ImprovementType.APPLY_SPECIFIC_SUBOPTION_SELECTED, True, False, False, ResponseFunction.EvaluationModeEnum.Standard)
+        MyBase.New(forModel, name, ImprovementType.MINIMIZE, True, False, False, ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
     ''' <summary>
@@ -360,7 +360,7 @@ Public Class ObviationModelSuboptionDependency
 
     Shared Sub New()
         ' The placeholders {0}..{5} match the six descriptions in order.
-        LOGENTMGR.Prototype(ERRS.USELESS_TERM) = MakePrototype(LogCategories.INPUT_WARNING,
+        LOGENTMGR.Prototype(ERRS.USELESS_TERM) = MakePrototype(LogCategories.Warning,
             "{0} of {1} of {2} contains {3} and {4} which are both from {5}.  Because the suboptions of an option are mutually exclusive, this term will always be satisfied because one or the other will always be absent.",
             "The input indicates that at least 1 of two suboptions in the same option must be absent from any given roadmap.  Because the suboptions within an option are mutually exclusive by design, this is always the case.  There will never be a time when both are on a roadmap and so there will never be a case where this term will be unsatisfied.  Thus it will never have any affect.",
             New String() {"The type and name of the offending term.",
@@ -369,7 +369,7 @@ Public Class ObviationModelSuboptionDependency
                           "The type and name of the first offending suboption.",
                           "The type and name of the second offending suboption.",
                           "The type and name of the option owning the suboptions of the offending terms."})
-        LOGENTMGR.Prototype(ERRS.ALL_SUBOPTS_OBVIATED) = MakePrototype(LogCategories.INPUT_ERROR,
+        LOGENTMGR.Prototype(ERRS.ALL_SUBOPTS_OBVIATED) = MakePrototype(LogCategories.Error,
             "{0} of {1} of {2} obviates all suboptions of {3} and so is an impossible requirement.",
             "The input indicates that every suboption of an option must be absent from the map at the same time.  TMO must put 1 and only 1 suboption on the map for every option at all times.  Therefore, it is impossible to satisfy the requirement that they all be absent.",
             New String() {"The type and name of the offending term.",
@@ -574,7 +574,7 @@ Public Class ObviationModelSuboptionDependency
     ''' creates a new suboption dependency with an empty dependency function and no terms
     ''' </summary>
     Public Sub New(ByVal forModel As Model, ByVal name As String)
-        MyBase.New(forModel, name, ImprovementType.APPLY_SPECIFIC_SUBOPTION_SELECTED, True, False, False, ResponseFunction.EvaluationModeEnum.Standard)
+        MyBase.New(forModel, name, ImprovementType.MINIMIZE, True, False, False, ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
     ''' <summary>

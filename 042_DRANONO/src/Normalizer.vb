@@ -1,12 +1,12 @@
-Imports C = DRANONO.Common
+Imports C = Common
 Imports DA = System.ComponentModel.DataAnnotations
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Curves
-Imports DRANONO.Common.Reflection
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Databinding
+Imports Common.Entities
+Imports Common.Curves
+Imports Common.Reflection
+Imports Common.Identified
+Imports Common.Collections
+Imports Common.Util
+Imports Common.Databinding
 Imports DRANONO.ResponseFunction
 
 ''' <summary>
@@ -20,7 +20,7 @@ Public MustInherit Class Normalizer
 
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return DRANONO.Common.Util.UtilFuncs.GetTypeName(Of Normalizer)(Me, "Name")
+      Return Common.Util.UtilFuncs.GetTypeName(Of Normalizer)(Me, "Name")
     End Get
   End Property
 

@@ -14,7 +14,7 @@ Public Class NormalizerCurve
 
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return UtilFuncs.GetTypeName(Of NormalizerCurve)(Me, "Name")
+      Return GetTypeName(Of NormalizerCurve)(Me, "Name")
     End Get
   End Property
 

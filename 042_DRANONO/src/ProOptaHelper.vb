@@ -1,5 +1,5 @@
-Imports TMO.Common
-Imports TMO.Common.Logging
+Imports Common
+Imports Common.Logging
 
 ' ***********************************************************************************************
 ''' <summary>
@@ -866,7 +866,7 @@ Public Class ProOptaHelper
     ' dictionary.
     If errNo <> 0 Then
       If errLog IsNot Nothing _
-      Then errLog.AddEntry(LogCategories.FaultTreeSolver, errMsg, Nothing)
+      Then errLog.AddEntry(LogCategories.Error, errMsg, Nothing)
       Return Nothing
     End If
 
@@ -896,7 +896,7 @@ Public Class ProOptaHelper
         ' Nothing is returned.
         If errNo <> 0 Then
           If errLog IsNot Nothing _
-          Then errLog.AddEntry(LogCategories.FaultTreeSolver, errMsg, Nothing)
+          Then errLog.AddEntry(LogCategories.Error, errMsg, Nothing)
           Return Nothing
         End If
 
@@ -973,7 +973,7 @@ Public Class ProOptaHelper
     ' A compile failure returns 0.0, the same value as a real zero contribution.
     If errNo <> 0 Then
       If errLog IsNot Nothing _
-      Then errLog.AddEntry(LogCategories.FaultTreeSolver, errMsg, Nothing)
+      Then errLog.AddEntry(LogCategories.Error, errMsg, Nothing)
       Return 0.0
     End If
 
@@ -999,7 +999,7 @@ Public Class ProOptaHelper
       ' added.
       If errNo <> 0 Then
         If errLog IsNot Nothing _
-        Then errLog.AddEntry(LogCategories.FaultTreeSolver, errMsg, Nothing)
+        Then errLog.AddEntry(LogCategories.Error, errMsg, Nothing)
         Return 0.0
       End If
 

@@ -804,10 +804,10 @@ Public Class QuadQuadQuadNormalizer
         ' since Serialize skips empty ones.
         _paramMgr.TypePacks = from.ExtractObject(Of Dictionary(Of Type, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack))))("TypePacks",
             New Dictionary(Of Type, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack)))(),
-            typeName:=typeName)
+            errLog:=errLog, nodeName:=typeName)
         _paramMgr.RespFuncPacks = from.ExtractObject(Of Dictionary(Of Guid, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack))))("RespFuncPacks",
             New Dictionary(Of Guid, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack)))(),
-            typeName:=typeName)
+            errLog:=errLog, nodeName:=typeName)
 
         Return MyBase.Deserialize(typeTag, from, forVersion, errLog)
     End Function
@@ -1011,13 +1011,13 @@ Public Class QuadQuadQuadNormalizer
 
     ''' <summary>
     ''' Constraints get curves one stiffness level stiffer than the defaults, for Medium only.
-    ''' BEND takes LINE's default, LINE takes STONE's, and STONE gets its own steeper pack. The
+    ''' Soft takes Medium's default, Medium takes Hard's, and Hard gets its own steeper pack. The
     ''' assignments go through the indexer setter, so the add events and validation apply.
     ''' </summary>
     Private Sub LoadPresets()
-        Me(GetType(Constraint), StiffnessLevel.BEND, ValueBeyondObjective.Medium) = DEFAULT_PARAMS(StiffnessLevel.LINE)(ValueBeyondObjective.Medium)
-        Me(GetType(Constraint), StiffnessLevel.LINE, ValueBeyondObjective.Medium) = DEFAULT_PARAMS(StiffnessLevel.STONE)(ValueBeyondObjective.Medium)
-        Me(GetType(Constraint), StiffnessLevel.STONE, ValueBeyondObjective.Medium) = New ParameterPack(15, 10, 0, 5)
+        Me(GetType(Constraint), StiffnessLevel.Soft, ValueBeyondObjective.Medium) = DEFAULT_PARAMS(StiffnessLevel.Medium)(ValueBeyondObjective.Medium)
+        Me(GetType(Constraint), StiffnessLevel.Medium, ValueBeyondObjective.Medium) = DEFAULT_PARAMS(StiffnessLevel.Hard)(ValueBeyondObjective.Medium)
+        Me(GetType(Constraint), StiffnessLevel.Hard, ValueBeyondObjective.Medium) = New ParameterPack(15, 10, 0, 5)
     End Sub
 
     Private Function CreateChangingEvt(ByVal tpe As Type, ByVal stiff As StiffnessLevel, ByVal valBeyObj As ValueBeyondObjective,
@@ -1063,7 +1063,7 @@ Public Class QuadQuadQuadNormalizer
     ''' <summary>
     ''' Within a stiffness level only G differs (0.1, 0.2 and 0.4 for Low, Medium and High),
     ''' giving more credit past the objective. A and B rise with stiffness, so violations cost
-    ''' more: at x = -1 the packs give -2.5, -7.5 and -13 for BEND, LINE and STONE. C is 0
+    ''' more: at x = -1 the packs give -2.5, -7.5 and -13 for Soft, Medium and Hard. C is 0
     ''' throughout, so a response at its limit scores 0.
     ''' </summary>
     Shared Sub New()
@@ -1072,17 +1072,17 @@ Public Class QuadQuadQuadNormalizer
         stiffText.Add(ResponseFunction.ValueBeyondObjective.Low, New ParameterPack(1, 2, 0, 0.1))
         stiffText.Add(ResponseFunction.ValueBeyondObjective.Medium, New ParameterPack(1, 2, 0, 0.2))
         stiffText.Add(ResponseFunction.ValueBeyondObjective.High, New ParameterPack(1, 2, 0, 0.4))
-        defaultParams.Add(ResponseFunction.StiffnessLevel.BEND, stiffText)
+        defaultParams.Add(ResponseFunction.StiffnessLevel.Soft, stiffText)
         Dim stiffLine As New Dictionary(Of ValueBeyondObjective, ParameterPack)(3)
         stiffLine.Add(ResponseFunction.ValueBeyondObjective.Low, New ParameterPack(5, 5, 0, 0.1))
         stiffLine.Add(ResponseFunction.ValueBeyondObjective.Medium, New ParameterPack(5, 5, 0, 0.2))
         stiffLine.Add(ResponseFunction.ValueBeyondObjective.High, New ParameterPack(5, 5, 0, 0.4))
-        defaultParams.Add(ResponseFunction.StiffnessLevel.LINE, stiffLine)
+        defaultParams.Add(ResponseFunction.StiffnessLevel.Medium, stiffLine)
         Dim stiffStone As New Dictionary(Of ValueBeyondObjective, ParameterPack)(3)
         stiffStone.Add(ResponseFunction.ValueBeyondObjective.Low, New ParameterPack(10, 8, 0, 0.1))
         stiffStone.Add(ResponseFunction.ValueBeyondObjective.Medium, New ParameterPack(10, 8, 0, 0.2))
         stiffStone.Add(ResponseFunction.ValueBeyondObjective.High, New ParameterPack(10, 8, 0, 0.4))
-        defaultParams.Add(ResponseFunction.StiffnessLevel.STONE, stiffStone)
+        defaultParams.Add(ResponseFunction.StiffnessLevel.Hard, stiffStone)
         DEFAULT_PARAMS = defaultParams
     End Sub
 

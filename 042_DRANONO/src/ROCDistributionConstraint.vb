@@ -105,7 +105,7 @@ Public MustInherit Class ROCDistributionConstraint
   Private Sub me_ChangingStringID(ByVal sender As IStringIdentified, ByVal args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
     ' Renames are always cancelled, so a subclass keeps the name it passes to the base
     ' constructor.
-    args.CancelWithReason("ROC Metric names cannot be changed.", Common.Logging.LogCategories.VALIDATION)
+    args.CancelWithReason("ROC Metric names cannot be changed.", Common.Logging.LogCategories.Error)
   End Sub
 
   ''' <summary>

@@ -357,11 +357,11 @@ Public Class ROCMetricData
     Dim byRocValues As New Dictionary(Of Guid, System.Collections.Generic.Dictionary(Of Guid, Double))(_byROC.Count)
 
     For Each entry As KeyValuePair(Of RegionOfConcern, UIDDictionary(Of IIsPresentInSolution, Double)) In _byROC
-      byRocValues.Add(entry.Key.GUID, entry.Value.ExtractUIDs(Of Double))
+      byRocValues.Add(entry.Key.GUID, entry.Value.ExtractUIDs())
     Next
 
     into.AddObject("ROCValues", byRocValues)
-    into.AddObject("ROCWeights", _weights.ExtractUIDs(Of Double))
+    into.AddObject("ROCWeights", _weights.ExtractUIDs())
     Return errLog
   End Function
 
@@ -494,10 +494,10 @@ Public Class ROCMetricData
     ' dictionaries start empty.
     Dim byID As New Dictionary(Of Guid, IDictionary(Of Guid, Double))(copy._byROC.Count)
     For Each kvp As KeyValuePair(Of RegionOfConcern, UIDDictionary(Of IIsPresentInSolution, Double)) In copy._byROC
-      byID.Add(kvp.Key.GUID, kvp.Value.ExtractUIDs(Of Double))
+      byID.Add(kvp.Key.GUID, kvp.Value.ExtractUIDs())
     Next
     _resDat = New ResolveData() With {.ROCValues = byID,
-                                      .ROCWeights = copy._weights.ExtractUIDs(Of Double)}
+                                      .ROCWeights = copy._weights.ExtractUIDs()}
   End Sub
 
 #End Region

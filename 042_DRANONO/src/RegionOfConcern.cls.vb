@@ -44,7 +44,7 @@ Public Class Venue
 
     Public Overrides ReadOnly Property TypeName() As String
         Get
-            Return UtilFuncs.GetTypeName(Of Venue)(Me, "Name")
+            Return GetTypeName(Of Venue)(Me, "Name")
         End Get
     End Property
 

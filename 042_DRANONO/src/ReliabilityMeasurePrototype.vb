@@ -1,7 +1,7 @@
-Imports TMO.Common
-Imports TMO.Common.Exceptions
-Imports TMO.Common.Reflection
-Imports TMO.Common.Undoing
+Imports Common
+Imports Common.Exceptions
+Imports Common.Reflection
+Imports Common.Undoing
 
 ' ***********************************************************************************************
 ''' <summary>

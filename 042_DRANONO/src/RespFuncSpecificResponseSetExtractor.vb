@@ -1,4 +1,4 @@
-Imports DRANONO.Common.Exceptions
+Imports Common.Exceptions
 
 ''' <summary>
 ''' ResponseSet extractor (<see cref="IResponseSetExtractor"/>) that extracts the <see cref="ResponseSet"/> of the provided
@@ -20,7 +20,7 @@ Public Class RespFuncSpecificResponseSetExtractor
     Public Sub New()
     End Sub
 
-    Public ReadOnly Property ResponseSet(ByVal fromConfig As SOSUpgradeConfiguration,
+    Default Public ReadOnly Property ResponseSet(ByVal fromConfig As SOSUpgradeConfiguration,
                                          Optional ByVal forRespFunc As ResponseFunction = Nothing) As ResponseSet Implements IResponseSetExtractor.ResponseSet
         Get
             ' A null response function throws instead of falling back to the configuration itself.

@@ -1,10 +1,10 @@
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Numeric
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Serialization
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Exceptions
+Imports Common.Util
+Imports Common.Numeric
+Imports Common.Collections
+Imports Common.Serialization
+Imports Common.Entities
+Imports Common.Logging
+Imports Common.Exceptions
 
 ''' <summary>
 ''' Represents defining Responses by a singular value, a per-period mapping of year to value, AND/OR a cumulative mapping of year to value.

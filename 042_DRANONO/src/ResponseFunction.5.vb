@@ -495,7 +495,7 @@ Partial Public MustInherit Class ResponseFunction
         Set(ByVal value As Double)
             If value = CumulativeLimit(atDate) Then Exit Property ' Nothing to change.
 
-            Dim dr As Common.Time.DateRange = _cumRespData.FindMapEntry(atDate).Key
+            Dim dr As DateRange = _cumRespData.FindMapEntry(atDate).Key
             CumulativeLimit(dr, undos) = value
         End Set
     End Property
@@ -582,7 +582,7 @@ Partial Public MustInherit Class ResponseFunction
         Set(ByVal value As Double)
             If value = PeriodLimit(atDate) Then Exit Property ' Nothing to change.
 
-            Dim dr As Common.Time.DateRange = _periodRespData.FindMapEntry(atDate).Key
+            Dim dr As DateRange = _periodRespData.FindMapEntry(atDate).Key
             PeriodLimit(dr, undos) = value
         End Set
     End Property
@@ -709,7 +709,7 @@ Partial Public MustInherit Class ResponseFunction
         Set(ByVal value As Double)
             If value = CumulativeObjective(atDate) Then Exit Property ' Nothing to change.
 
-            Dim dr As Common.Time.DateRange = _cumRespData.FindMapEntry(atDate).Key
+            Dim dr As DateRange = _cumRespData.FindMapEntry(atDate).Key
             CumulativeObjective(dr, undos) = value
         End Set
     End Property
@@ -791,7 +791,7 @@ Partial Public MustInherit Class ResponseFunction
         Set(ByVal value As Double)
             If value = PeriodObjective(atDate) Then Exit Property ' Nothing to change.
 
-            Dim dr As Common.Time.DateRange = _periodRespData.FindMapEntry(atDate).Key
+            Dim dr As DateRange = _periodRespData.FindMapEntry(atDate).Key
             PeriodObjective(dr, undos) = value
         End Set
     End Property
@@ -918,7 +918,7 @@ Partial Public MustInherit Class ResponseFunction
         Set(ByVal value As Double)
             If value = CumulativeRelativeImportance(atDate) Then Exit Property ' Nothing to change.
 
-            Dim dr As Common.Time.DateRange = _cumRespData.FindMapEntry(atDate).Key
+            Dim dr As DateRange = _cumRespData.FindMapEntry(atDate).Key
             CumulativeRelativeImportance(dr, undos) = value
         End Set
     End Property

@@ -719,7 +719,7 @@ Partial Public MustInherit Class ResponseFunction
     Public Sub ClearCumulativeResponseData()
         ' IgnoreIfEmpty is requested because the pack stays empty when there is no cumulative
         ' range to clear.
-        Me.ClearCumulativeResponseData(New C.Undoing.UndoPack("Clear all cumulative response data for " & Me.GetTypeAndIDString, C.Undoing.ICompoundUndoable.BehaviorType.IgnoreIfEmpty))
+        Me.ClearCumulativeResponseData(New C.Undoing.UndoPack("Clear all cumulative response data for " & Me.GetTypeAndIDString, C.Undoing.ICompoundUndoable.BehaviorType.Sequential))
     End Sub
     Public Sub ClearCumulativeResponseData(ByVal undos As C.Undoing.IUndoPack)
         ' The keys are copied into a separate list first because every assignment below
@@ -737,7 +737,7 @@ Partial Public MustInherit Class ResponseFunction
     Public Sub ClearPeriodResponseData()
         ' IgnoreIfEmpty is requested because the pack stays empty when there is no period
         ' range to clear.
-        Me.ClearPeriodResponseData(New C.Undoing.UndoPack("Clear all period response data for " & Me.GetTypeAndIDString, C.Undoing.ICompoundUndoable.BehaviorType.IgnoreIfEmpty))
+        Me.ClearPeriodResponseData(New C.Undoing.UndoPack("Clear all period response data for " & Me.GetTypeAndIDString, C.Undoing.ICompoundUndoable.BehaviorType.Sequential))
     End Sub
     Public Sub ClearPeriodResponseData(ByVal undos As C.Undoing.IUndoPack)
         ' The keys are copied first for the same reason as in ClearCumulativeResponseData.

@@ -1,12 +1,12 @@
 Imports DateRangeEntry = System.Collections.Generic.KeyValuePair(Of DRANONO.DateRange, DRANONO.ResponseData)
 Imports DoubleDateRangeEntry = System.Collections.Generic.KeyValuePair(Of DRANONO.DateRange, Double)
-Imports TMO.Common.Logging
-Imports TMO.Common.Entities
-Imports TMO.Common.Undoing
-Imports TMO.Common.Util
-Imports TMO.Common.Events
-Imports TMO.Common.Serialization
-Imports TMO.Common.Exceptions
+Imports Common.Logging
+Imports Common.Entities
+Imports Common.Undoing
+Imports Common.Util
+Imports Common.Events
+Imports Common.Serialization
+Imports Common.Exceptions
 Imports System.Reflection
 
 ''' <summary>

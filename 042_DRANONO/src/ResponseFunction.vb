@@ -22,103 +22,103 @@ Partial Public MustInherit Class ResponseFunction
 #Region " Events "
 
    ' unit events
-   Public Event ChangingUnits As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of String))
-   Public Event AfterChangingUnits As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of String))
+   Public Event ChangingUnits As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of String))
+   Public Event AfterChangingUnits As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of String))
    ''' <summary>
    ''' Only the Changed event carries undo-capable args. The Changing, AfterChanging and Canceled
    ''' events use their own argument types.
    ''' </summary>
-   Public Event ChangedUnits As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of String))
+   Public Event ChangedUnits As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of String))
    ''' <summary>
    ''' Separate args type for a canceled units change.
    ''' </summary>
-   Public Event ChangeUnitsCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of String))
+   Public Event ChangeUnitsCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of String))
 
    ' evaluation mode events
-   Public Event ChangingEvaluationMode As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of EvaluationModeEnum))
-   Public Event AfterChangingEvaluationMode As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of EvaluationModeEnum))
+   Public Event ChangingEvaluationMode As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of EvaluationModeEnum))
+   Public Event AfterChangingEvaluationMode As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of EvaluationModeEnum))
    ''' <summary>
    ''' Changed args carry undo data for the mode switch.
    ''' </summary>
-   Public Event ChangedEvaluationMode As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of EvaluationModeEnum))
-   Public Event ChangeEvaluationModeCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of EvaluationModeEnum))
+   Public Event ChangedEvaluationMode As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of EvaluationModeEnum))
+   Public Event ChangeEvaluationModeCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of EvaluationModeEnum))
 
    ' improvement type events
-   Public Event ChangingImprovementType As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ImprovementType))
-   Public Event AfterChangingImprovementType As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ImprovementType))
+   Public Event ChangingImprovementType As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ImprovementType))
+   Public Event AfterChangingImprovementType As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ImprovementType))
    ''' <summary>
    ''' Undo data for the improvement type travels with this event.
    ''' </summary>
-   Public Event ChangedImprovementType As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of ImprovementType))
-   Public Event ChangeImprovementTypeCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of ImprovementType))
+   Public Event ChangedImprovementType As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of ImprovementType))
+   Public Event ChangeImprovementTypeCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of ImprovementType))
 
    ' cumulative response data events
-   Public Event ChangingCumulativeResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
+   Public Event ChangingCumulativeResponseData As EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
    ''' <summary>
    ''' Dependent-value args carry the DateRange key with the ResponseData, so a handler knows which
    ''' range entry is changing.
    ''' </summary>
-   Public Event AfterChangingCumulativeResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
-   Public Event ChangedCumulativeResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData))
-   Public Event ChangeCumulativeResponseDataCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyDependentValueCanceledEventArgs(Of DateRange, ResponseData))
+   Public Event AfterChangingCumulativeResponseData As EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
+   Public Event ChangedCumulativeResponseData As EventHandler(Of ResponseFunction, ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData))
+   Public Event ChangeCumulativeResponseDataCanceled As EventHandler(Of ResponseFunction, ModifyDependentValueCanceledEventArgs(Of DateRange, ResponseData))
    ''' <summary>
    ''' A single notification covering the whole date-range map, rather than one ModifiedDependent
    ''' event per range. Its undo data holds the map.
    ''' </summary>
-   Public Event BulkCumulativeResponseDataChange As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of IReadOnlyDateRangeMap(Of ResponseData)))
+   Public Event BulkCumulativeResponseDataChange As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of IReadOnlyDateRangeMap(Of ResponseData)))
 
    ' period response data events
-   Public Event ChangingPeriodResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
+   Public Event ChangingPeriodResponseData As EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
    ''' <summary>
    ''' Keyed by DateRange, so each event concerns one period entry only.
    ''' </summary>
-   Public Event AfterChangingPeriodResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
-   Public Event ChangedPeriodResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData))
-   Public Event ChangePeriodResponseDataCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyDependentValueCanceledEventArgs(Of DateRange, ResponseData))
+   Public Event AfterChangingPeriodResponseData As EventHandler(Of ResponseFunction, ModifyingDependentValueEventArgs(Of DateRange, ResponseData))
+   Public Event ChangedPeriodResponseData As EventHandler(Of ResponseFunction, ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData))
+   Public Event ChangePeriodResponseDataCanceled As EventHandler(Of ResponseFunction, ModifyDependentValueCanceledEventArgs(Of DateRange, ResponseData))
    ''' <summary>
    ''' Bulk counterpart for period data. The map is read-only to handlers.
    ''' </summary>
-   Public Event BulkPeriodResponseDataChange As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of IReadOnlyDateRangeMap(Of ResponseData)))
+   Public Event BulkPeriodResponseDataChange As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of IReadOnlyDateRangeMap(Of ResponseData)))
 
    ' single value response data events
-   Public Event ChangingSingleValueResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ResponseData))
-   Public Event AfterChangingSingleValueResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ResponseData))
+   Public Event ChangingSingleValueResponseData As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ResponseData))
+   Public Event AfterChangingSingleValueResponseData As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of ResponseData))
    ''' <summary>
    ''' Single-value data has no date key, unlike the cumulative and period events.
    ''' </summary>
-   Public Event ChangedSingleValueResponseData As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of ResponseData))
-   Public Event ChangeSingleValueResponseDataCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of ResponseData))
+   Public Event ChangedSingleValueResponseData As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of ResponseData))
+   Public Event ChangeSingleValueResponseDataCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of ResponseData))
 
    ' use period responses events
-   Public Event ChangingUsePeriodResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event AfterChangingUsePeriodResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event ChangingUsePeriodResponses As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event AfterChangingUsePeriodResponses As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
    ''' <summary>
    ''' The flag events use Boolean args, so old and new values are true or false.
    ''' </summary>
-   Public Event ChangedUsePeriodResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
-   Public Event ChangeUsePeriodResponsesCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
+   Public Event ChangedUsePeriodResponses As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
+   Public Event ChangeUsePeriodResponsesCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
 
    ' use cumulative responses events
-   Public Event ChangingUseCumulativeResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event AfterChangingUseCumulativeResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event ChangedUseCumulativeResponses As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
-   Public Event ChangeUseCumulativeResponsesCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
+   Public Event ChangingUseCumulativeResponses As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event AfterChangingUseCumulativeResponses As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event ChangedUseCumulativeResponses As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
+   Public Event ChangeUseCumulativeResponsesCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
 
    ' use single value response events
-   Public Event ChangingUseSingleValueResponse As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event AfterChangingUseSingleValueResponse As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event ChangedUseSingleValueResponse As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
-   Public Event ChangeUseSingleValueResponseCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
+   Public Event ChangingUseSingleValueResponse As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event AfterChangingUseSingleValueResponse As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event ChangedUseSingleValueResponse As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
+   Public Event ChangeUseSingleValueResponseCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
 
    ' IsSelected events
-   Public Event ChangingIsSelected As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
-   Public Event AfterChangingIsSelected As UtilFuncs.EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event ChangingIsSelected As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
+   Public Event AfterChangingIsSelected As EventHandler(Of ResponseFunction, ModifyingValueEventArgs(Of Boolean))
    ''' <summary>
    ''' Selection changes carry undo data like any other value, so selecting a function can be
    ''' undone.
    ''' </summary>
-   Public Event ChangedIsSelected As UtilFuncs.EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
-   Public Event ChangeIsSelectedCanceled As UtilFuncs.EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
+   Public Event ChangedIsSelected As EventHandler(Of ResponseFunction, ModifiedValueWithUndoEventArgs(Of Boolean))
+   Public Event ChangeIsSelectedCanceled As EventHandler(Of ResponseFunction, ModifyValueCanceledEventArgs(Of Boolean))
 
 #End Region ' Events
 

@@ -54,7 +54,7 @@ Public Class ResponseFunctionGroup : Inherits Entity
    ''' <summary>
    ''' Holds the list of response functions checked as a whole
    ''' </summary>
-   Private WithEvents myRespFuncs As UIDObservableKeyedBindingListWithUndo(Of ResponseFunction) = New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(8, SortType.Manual)
+   Private WithEvents myRespFuncs As UIDObservableKeyedBindingListWithUndo(Of ResponseFunction) = New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(8, SortType.Default)
 
    ''' <inheritDoc />
    Public Overrides ReadOnly Property TypeName As String
@@ -439,7 +439,7 @@ Public Class ResponseFunctionGroup : Inherits Entity
       If MovingResponseFunctionEvent Is Nothing Then Exit Sub
 
       'Change event args context
-      args.Context = MakeMovingItemContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Me, args)
 
       'Fire event to outside
       RaiseEvent MovingResponseFunction(Me, args)
@@ -491,9 +491,9 @@ Public Class ResponseFunctionGroup : Inherits Entity
       ' Nothing is sorted when no order was saved or the saved order is empty.
       If Not (_resData IsNot Nothing AndAlso _resData._origOrder IsNot Nothing) OrElse
          _resData._origOrder.Count = 0 Then Exit Sub
-      ' The sort is applied once with SortType.OneTime. The list itself was created with
-      ' SortType.Manual.
-      myRespFuncs.ApplySort(New IDComparer(_resData._origOrder), SortType.OneTime)
+      ' The sort is applied once, as a stable sort. The list itself was created with
+      ' the default sort type.
+      myRespFuncs.ApplySort(New IDComparer(_resData._origOrder), SortType.Stable, Nothing)
    End Sub
 
 #End Region

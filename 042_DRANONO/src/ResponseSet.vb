@@ -1,13 +1,13 @@
 Imports System.Text
 
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Serialization
-Imports DRANONO.Common.Util
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Entities
+Imports Common.Exceptions
+Imports Common.Identified
+Imports Common.Logging
+Imports Common.Serialization
+Imports Common.Util
 
 ''' <summary>
 ''' Holds one candidate's responses: constraint and Suboption Dependency responses keyed by
@@ -903,7 +903,7 @@ Public MustInherit Class ResponseSet
         If toDict Is Nothing Then
             toDict = New Dictionary(Of KeyT, T)(fromDict)
         Else
-            fromDict.CopyTo(toDict)
+            Common.Collections.UtilFuncs.CopyTo(fromDict, toDict)
         End If
     End Sub
 
@@ -929,9 +929,9 @@ Public MustInherit Class ResponseSet
         End If
 
         If _transResps Is Nothing Then
-            _transResps = New Dictionary(Of String, Double)(fromDict)
+            _transResps = New Dictionary(Of String, Double)(fromDict.AsReadOnlyDictionary())
         Else
-            fromDict.CopyTo(_transResps)
+            Common.Collections.UtilFuncs.CopyTo(fromDict, _transResps)
         End If
 
     End Sub
@@ -1061,7 +1061,7 @@ Public MustInherit Class ResponseSet
 
         ' The dictionaries are copied into new instances, so later adds or removes on either
         ' set do not affect the other.
-        If copy._transResps IsNot Nothing Then _transResps = New Dictionary(Of String, Double)(copy._transResps)
+        If copy._transResps IsNot Nothing Then _transResps = New Dictionary(Of String, Double)(copy._transResps.AsReadOnlyDictionary())
         If copy._conResps IsNot Nothing Then _conResps = New UIDDictionary(Of Constraint, Response)(copy._conResps)
         If copy._sodResps IsNot Nothing Then _sodResps = New UIDDictionary(Of SuboptionDependency, Response)(copy._sodResps)
 

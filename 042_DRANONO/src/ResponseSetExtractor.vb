@@ -9,7 +9,7 @@ Public Interface IResponseSetExtractor
    ''' </summary>
    ''' <param name="sosConfig">The SOSUpgradeConfiguration in which to seek the corresponding ResponseSet.</param>
    ''' <param name="forRespFunc">The corresponding ResponseFunction (optional).</param>
-   ReadOnly Property ResponseSet(sosConfig As SOSUpgradeConfiguration,
+   Default ReadOnly Property ResponseSet(sosConfig As SOSUpgradeConfiguration,
                                  Optional forRespFunc As ResponseFunction = Nothing) As ResponseSet
 
 End Interface

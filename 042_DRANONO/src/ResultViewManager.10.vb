@@ -9,7 +9,7 @@ Imports Common.Identifier
 Imports Common.Progress
 Imports Common.Undoing
 Imports Common.Util
-Imports DRANONO.Common.Numeric
+Imports Common.Numeric
 
 Partial Public Class ResultViewManager
   Inherits Entity

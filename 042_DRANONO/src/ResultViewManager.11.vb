@@ -1,13 +1,13 @@
 Imports System.Collections.Concurrent
 Imports System.ComponentModel
 Imports System.ComponentModel.DataAnnotations
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Math.Optimization
-Imports DRANONO.Common.UI
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Events
+Imports Common.Math.Optimization
+Imports Common.UI
 
-Partial Public Class ResultViewManager : Inherits DRANONO.Common.Entities.Entity
+Partial Public Class ResultViewManager : Inherits Common.Entities.Entity
 
 #Region " Events "
 
@@ -52,6 +52,13 @@ Partial Public Class ResultViewManager : Inherits DRANONO.Common.Entities.Entity
     Public ReadOnly Property SelectedRunInfos As IKeyedCollectionWithUndo(Of Guid, SolverRunInfo)
         Get
             Return mySelSRIs
+        End Get
+    End Property
+
+    ''' <summary>The structures (systems of systems, echelons, models) whose solutions are shown.</summary>
+    Public ReadOnly Property SelectedStructures As IKeyedCollectionWithUndo(Of Guid, IEntity)
+        Get
+            Return mySelStructures
         End Get
     End Property
 

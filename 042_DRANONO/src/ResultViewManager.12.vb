@@ -495,7 +495,7 @@ Partial Public Class ResultViewManager
                         "Add of solution with ID " & sol.ID & " to list of comparison solutions.", False)
                 args.CancelWithReason(
                     "A solution with id " & sol.ID & " is already selected for comparisons.",
-                    Common.Logging.LogCategories.Cancel)
+                    Common.Logging.LogCategories.Information)
                 RaiseEvent AddComparisonSolutionCanceled(Me, args)
             End If
             Return

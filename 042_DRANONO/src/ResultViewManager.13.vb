@@ -2,14 +2,14 @@ Option Strict On
 Option Explicit On
 Imports System.ComponentModel
 Imports System.Drawing
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Entities
+Imports Common.Undoing
+Imports Common.Util
+Imports Common.Databinding
+Imports Common.Events
+Imports Common.Identified
+Imports Common.Collections
+Imports Common.Exceptions
+Imports Common.Entities
 Imports System.Runtime.CompilerServices
 
 Partial Public Class ResultViewManager
@@ -147,20 +147,20 @@ Partial Public Class ResultViewManager
     Protected Function ApplyColorFilters(toSolution As SolutionInfo) As Color
         Dim cf As Color
         cf = _hilColorFilter(toSolution)
-        If cf <> Color.Empty Then Return cf
+        If cf <> Drawing.Color.Empty Then Return cf
         cf = _selColorFilter(toSolution)
-        If cf <> Color.Empty Then Return cf
+        If cf <> Drawing.Color.Empty Then Return cf
         ' The last filter in the list is asked first, so a later filter overrides an earlier one;
         ' with 3 filters, index 2 is checked before 1 and 0.
         Dim ix As Integer = myColorFilters.Count - 1 'iterate over user filters in reverse order
         Do While ix >= 0
             cf = myColorFilters(ix)(toSolution)
-            If cf <> Color.Empty Then Return cf
+            If cf <> Drawing.Color.Empty Then Return cf
             ix -= 1
         Loop
         cf = _metaColorFilter(toSolution)
-        If cf <> Color.Empty Then Return cf
-        Return Color.Black
+        If cf <> Drawing.Color.Empty Then Return cf
+        Return Drawing.Color.Black
     End Function
     ''' <summary>
     ''' Uses highlight and selected flags the caller already has, returning the recommended display
@@ -173,11 +173,11 @@ Partial Public Class ResultViewManager
         Dim ix As Integer = myColorFilters.Count - 1 'iterate over user filters in reverse order
         Do While ix >= 0
             c = myColorFilters(ix)(toSolution)
-            If c <> Color.Empty Then Return c
+            If c <> Drawing.Color.Empty Then Return c
             ix -= 1
         Loop
         c = _metaColorFilter(toSolution)
-        If c = Nothing OrElse c = Color.Empty Then Return Color.Black
+        If c = Nothing OrElse c = Drawing.Color.Empty Then Return Drawing.Color.Black
         Return c
     End Function
 

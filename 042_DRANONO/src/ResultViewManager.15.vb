@@ -1,11 +1,11 @@
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Util
+Imports Common.Undoing
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Identified
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Exceptions
+Imports Common.Util
 
 Partial Public Class ResultViewManager
     Inherits Common.Entities.Entity

@@ -107,7 +107,7 @@ Partial Public Class ResultViewManager
 		ManageStructureSelection(args.Item, Nothing)
 
 		'Pick the first series color that no other run info is using yet
-		Dim newColor As Color = Color.Empty
+		Dim newColor As Color = Drawing.Color.Empty
 		For Each candidate As Color In SERIES_COLORS
 			Dim unused As Boolean = True
 			For Each otherSRI As SolverRunInfo In mySRIs
@@ -132,7 +132,7 @@ Partial Public Class ResultViewManager
 		Next
 		' Reached only when every series colour is taken; colours are then reused by run count,
 		' e.g. with 8 colours and 10 runs the new run gets index 10 Mod 8 = 2.
-		If newColor = Color.Empty Then newColor = SERIES_COLORS(mySRIs.Count Mod SERIES_COLORS.Count())
+		If newColor = Drawing.Color.Empty Then newColor = SERIES_COLORS(mySRIs.Count Mod SERIES_COLORS.Count())
 		RunInfoMeta(args.Item) = GetRunInfoMeta("Display", SolutionDisplayProperties.GetProps(newColor, 1.0F))
 	End Sub
 	Private Sub me_RemovedSolverRunInfo(ByVal sender As ResultViewManager, ByVal args As ModifiedListWithUndoEventArgs(Of SolverRunInfo)) _
@@ -277,7 +277,7 @@ Partial Public Class ResultViewManager
 			Handles Me.RemovingSelectionFilter
 		' This refusal keeps the visible-only selection filter in place while visibility filters
 		' are active.
-		If args.Item Is _autoVisSelFilter AndAlso myVisFilters.Count > 0 Then args.CancelWithReason("Cannot remove the visible solution only selection filter if there are visibility filters in effect.", LogCategories.Results)
+		If args.Item Is _autoVisSelFilter AndAlso myVisFilters.Count > 0 Then args.CancelWithReason("Cannot remove the visible solution only selection filter if there are visibility filters in effect.", LogCategories.Information)
 	End Sub
 #End Region
 
@@ -286,7 +286,7 @@ Partial Public Class ResultViewManager
 												   As ModifyingListEventArgs(Of DateRange)) _
 		Handles Me.AddingSelectedTimePeriod
 		If mySelTimePers.Contains(args.Item) Then
-			args.CancelWithReason("Time period " & args.Item.ToString & " is already selected.", LogCategories.Results)
+			args.CancelWithReason("Time period " & args.Item.ToString & " is already selected.", LogCategories.Information)
 		End If
 	End Sub
 
@@ -311,7 +311,7 @@ Partial Public Class ResultViewManager
 			If otherSRI Is runInfo Then
 				Continue For
 			ElseIf Not comSOS.NonGUIDEquals(otherSRI.SystemOfSystems) Then
-				errLog.AddEntry(LogCategories.Results, "Multiple result set viewing is only allowed for result sets constructed for the same or equivalent Systems of Systems.  SOS """ & runInfo.SystemOfSystems.StringID & """ and """ & otherSRI.SystemOfSystems.StringID & """ are too dissimilar to view their results together.", Nothing)
+				errLog.AddEntry(LogCategories.Information, "Multiple result set viewing is only allowed for result sets constructed for the same or equivalent Systems of Systems.  SOS """ & runInfo.SystemOfSystems.StringID & """ and """ & otherSRI.SystemOfSystems.StringID & """ are too dissimilar to view their results together.", Nothing)
 				Return errLog
 			Else
 				Exit For
@@ -320,14 +320,14 @@ Partial Public Class ResultViewManager
 
 		'Solver still running
 		If Not runInfo.Solver.IsFinished Then
-			errLog.AddEntry(LogCategories.Results, "A running solver record cannot be added to a view manager that already has a solver record.  Running solver records cannot be mixed with any other solver records.", Nothing)
+			errLog.AddEntry(LogCategories.Information, "A running solver record cannot be added to a view manager that already has a solver record.  Running solver records cannot be mixed with any other solver records.", Nothing)
 			Return errLog
 		Else
 			For Each otherSRI In mySRIs
 				If otherSRI Is runInfo Then
 					Continue For
 				ElseIf Not otherSRI.Solver.IsFinished Then
-					errLog.AddEntry(LogCategories.Results, "A solver record cannot be added to a view manager that already currently holds a running solver record. Running solver records cannot be mixed with any other solver records.", Nothing)
+					errLog.AddEntry(LogCategories.Information, "A solver record cannot be added to a view manager that already currently holds a running solver record. Running solver records cannot be mixed with any other solver records.", Nothing)
 					Return errLog
 				Else
 					Exit For

@@ -89,13 +89,13 @@ Partial Public Class ResultViewManager
 
         ' The copied time periods are kept in ascending order, whatever order the source list held
         ' them in.
-        mySelTimePers = New ObservableBindingListWithUndo(Of DateRange)(copy.mySelTimePers, SortType.Ascending)
+        mySelTimePers = New ObservableBindingListWithUndo(Of DateRange)(copy.mySelTimePers, SortType.Default)
 
 #End Region
 
 #Region "Structures"
 
-        mySelStructures = New UIDObservableKeyedBindingListWithUndo(Of IEntity)(copy.mySelStructures, 0, SortType.Ascending)
+        mySelStructures = New UIDObservableKeyedBindingListWithUndo(Of IEntity)(copy.mySelStructures, 0, SortType.Default)
         ' Each set is copied into a new HashSet, so later edits to one manager's structure groups
         ' do not show up in the other.
         _structureMap = New UIDDictionary(Of IEntity, HashSet(Of IEntity))(copy._structureMap.Count)
@@ -164,7 +164,7 @@ Partial Public Class ResultViewManager
 
 #End Region
 
-        Public MustOverride ReadOnly Property Color(ByVal solution As SolutionInfo) As Color Implements IColorFilter.Item
+        Public MustOverride ReadOnly Property Color(ByVal solution As SolutionInfo) As Color Implements IColorFilter.Color
 
 #End Region
 
@@ -349,7 +349,7 @@ Partial Public Class ResultViewManager
 
         Default Public Overrides ReadOnly Property Color(ByVal solution As SolutionInfo) As Color
             Get
-                Dim meta = myViewMgr.Metadata(solution)
+                Dim meta = myViewMgr.PointMeta(solution)
                 ' A missing entry, or one that is not SolutionDisplayProperties, gives Color.Empty
                 ' rather than an error.
                 Dim disp = TryCast(meta("Display"), SolutionDisplayProperties)
@@ -515,9 +515,8 @@ Partial Public Class ResultViewManager
 
 #Region "ISolutionFilter Implementation"
 
-        Public Event Updated As EventHandler(Of ISolutionFilter, EventArgs) Implements ISolutionFilter.Updated
 
-        Public MustOverride ReadOnly Property Filter(ByVal config As SOSUpgradeConfiguration) As Boolean Implements ISolutionFilter.Item
+        Public MustOverride ReadOnly Property Filter(ByVal config As SOSUpgradeConfiguration) As Boolean Implements ISolutionFilter.Filter
 
 
 #End Region

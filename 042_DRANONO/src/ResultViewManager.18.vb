@@ -444,7 +444,7 @@ Partial Public Class ResultViewManager
 
         Public Sub AddDateRanges(ByVal rngs As IEnumerable(Of DateRange))
             ' Raises one Updated after the copy, even if the input was empty.
-            rngs.CopyTo(Me._ranges)
+            Common.Collections.UtilFuncs.CopyTo(rngs, Me._ranges)
             Me.RaiseUpdatedEvent()
         End Sub
 
@@ -572,7 +572,7 @@ Partial Public Class ResultViewManager
         ''' </summary>
         Private Shared ReadOnly KNOWN_META As New Dictionary(Of Integer, Metadata)(1000)
 
-        Default Public ReadOnly Property Contains(ByVal propKey As String) As Boolean
+        Public ReadOnly Property Contains(ByVal propKey As String) As Boolean
             Get
                 Return Me._metaData.ContainsKey(propKey)
             End Get
@@ -630,7 +630,7 @@ Partial Public Class ResultViewManager
         ''' A missing key and a stored Nothing both return Nothing; use the default Contains
         ''' property to tell them apart.
         ''' </summary>
-        Public ReadOnly Property Item(ByVal propKey As String) As Object
+        Default Public ReadOnly Property Item(ByVal propKey As String) As Object
             Get
                 Dim val As Object = Nothing
                 If (Me._metaData.TryGetValue(propKey, val)) Then Return val

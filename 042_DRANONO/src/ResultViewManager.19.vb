@@ -115,7 +115,7 @@ Public Interface ISolutionFilter
 		''' Raised when the filter changes; results from earlier calls to Filter may then no longer
 		''' hold.
 		''' </summary>
-		Event Updated As UtilFuncs.EventHandler(Of ISolutionFilter, EventArgs)
+		Event Updated As EventHandler(Of ISolutionFilter, EventArgs)
 
 	End Interface 'ISolutionFilter
 
@@ -129,7 +129,7 @@ Public Interface ISolutionFilter
 		''' </summary>
 		Default ReadOnly Property Color(solution As SolutionInfo) As System.Drawing.Color
 
-		Event Updated As UtilFuncs.EventHandler(Of IColorFilter, EventArgs)
+		Event Updated As EventHandler(Of IColorFilter, EventArgs)
 	End Interface
 
 End Class

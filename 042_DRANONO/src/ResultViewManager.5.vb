@@ -1,6 +1,6 @@
-Imports DRANONO.Common
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
+Imports Common
+Imports Common.Entities
+Imports Common.Events
 
 Partial Public Class ResultViewManager
 	Inherits Entity

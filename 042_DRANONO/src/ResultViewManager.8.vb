@@ -2,7 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports Common.Entities
 Imports Common.Serialization
 Imports Common.Util
-Imports TMO.Common.Undoing
+Imports Common.Undoing
 Imports Common.Events
 Imports System.Numerics
 Imports TMO.Curves

@@ -32,7 +32,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Negative times are violations. Because zero is handled separately below, a value gets at
     ' most one of the two entries.
     If (potential < 0.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, "The maximum time in " & _
+      errLog.AddEntry(LogCategories.Error, "The maximum time in " & _
                       "seconds to run the solver must be greater than or equal to " & _
                       "0 and should be greater.", Nothing)
     End If
@@ -40,7 +40,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Zero is legal but draws a suggestion, because the logged text says it restricts the run to a
     ' single iteration. A NaN time matches neither test and adds no entry.
     If (potential = 0.0) Then
-      errLog.AddEntry(LogCategories.SuggestedChange, "The maximum time in " & _
+      errLog.AddEntry(LogCategories.Recommendation, "The maximum time in " & _
                       "seconds to run the solver must be greater than or equal to " & _
                       "0 and should be greater.  The specified value of 0 will " & _
                       "restrict the solution process to a single iteration.", Nothing)
@@ -157,7 +157,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     ' Only 0 fails, because an unsigned count cannot be negative.
     If (potential = 0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX number of tracked generations must be greater " & _
                       "than 0.", Nothing)
     End If
@@ -259,7 +259,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Only the lower bound is tested. Zero is accepted, and any positive value passes, even one
     ' above 1.
     If (potential < 0.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX % change over the tracked generations must be " & _
                       "greater than or equal to 0.", Nothing)
     End If
@@ -364,7 +364,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' The name must match a key of CROSS_METH_MAPPINGS exactly as that map compares keys. The
     ' candidate is quoted verbatim in the message, so an empty name shows as "".
     If (Not CROSS_METH_MAPPINGS.ContainsKey(potential)) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized crosser for " & _
                       "the chosen SOLLENIX optimizer.", Nothing)
     End If
@@ -465,11 +465,11 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' the ElseIf, a value gets at most one entry. A NaN rate fails both comparisons and adds no
     ' entry.
     If (potential < 0.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX crossover rate must be greater than or equal " & _
                       "to 0.", Nothing)
     ElseIf (potential > 1.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX crossover rate must be less than or equal " & _
                       "to 1.", Nothing)
     End If
@@ -570,7 +570,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' On a UInteger, less than 1 is the same as equal to 0. Any positive count passes, whatever
     ' the crosser.
     If (potential < 1) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX number of crossover points must be at least 1.", _
                       Nothing)
     End If
@@ -669,7 +669,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     ' The name must be a key of MUT_METH_MAPPINGS, matched as that map compares keys.
     If (Not MUT_METH_MAPPINGS.ContainsKey(potential)) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized mutator for " & _
                       "the chosen SOLLENIX optimizer.", Nothing)
     End If
@@ -768,11 +768,11 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' The same inclusive range of 0 through 1 applies as for the crossover rate. The ElseIf limits
     ' this to one entry per value.
     If (potential < 0.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX mutation rate must be greater than or equal " & _
                       "to 0.", Nothing)
     ElseIf (potential > 1.0) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX mutation rate must be less than or equal " & _
                       "to 1.", Nothing)
     End If
@@ -930,7 +930,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     ' On a UInteger, less than 1 can only mean 0.
     If (potential < 1) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX evaluation concurrency must be at least 1", Nothing)
       ' Returning here keeps a zero concurrency from also being compared with the processor count.
       ' A zero gets exactly one entry, the violation.
@@ -941,7 +941,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' a value of 16 still passes, with one suggestion logged. The processor count is read again on
     ' every check.
     If (potential > Common.Util.UtilFuncs.GetNumberOfProcessors()) Then
-      errLog.AddEntry(LogCategories.SuggestedChange, "The evaluation concurrency " & _
+      errLog.AddEntry(LogCategories.Recommendation, "The evaluation concurrency " & _
                       "is set to a value that is greater than the number of " & _
                       "processors and/or cores available.  This is generally a " & _
                       "suboptimal way to distribute TMO work.", Nothing)
@@ -1052,7 +1052,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Only 0 and 1 are rejected. The message says larger values are advisable, but no suggestion
     ' entry is logged for small sizes such as 2 or 3.
     If (potential < 2) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, "The SOLLENIX initial " & _
+      errLog.AddEntry(LogCategories.Error, "The SOLLENIX initial " & _
                       "population size must be at least 2 and should be considerably larger.", Nothing)
     End If
 
@@ -1151,7 +1151,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Logging levels are looked up as keys of a map, while behaviors below are looked up in a
     ' plain collection.
     If (Not LOG_LEVEL_MAPPINGS.ContainsKey(potential)) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized logging level " & _
                       "for the chosen SOLLENIX optimizer.", Nothing)
     End If
@@ -1248,7 +1248,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     ' Both Nothing and "" are rejected here. A name made only of spaces passes this test.
     If (String.IsNullOrEmpty(potential)) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation,
+      errLog.AddEntry(LogCategories.Error,
                       "The SOLLENIX log filename cannot be an empty string", Nothing)
     End If
 
@@ -1346,7 +1346,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' The behavior must be an element of LOG_BEHAVIORS, matched as that collection compares its
     ' items.
     If (Not LOG_BEHAVIORS.Contains(potential)) Then
-      errLog.AddEntry(LogCategories.ConstraintViolation, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized log behavior " & _
                       "type for the chosen SOLLENIX optimizer.", Nothing)
     End If

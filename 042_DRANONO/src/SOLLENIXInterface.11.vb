@@ -57,7 +57,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Any other value of 0 or less is a problem. For example, 0 and -2 are both logged, while 1
     ' and -1 pass.
     If (potential < 1) Then
-      Call errLog.AddEntry(LogCategories.Problem,
+      Call errLog.AddEntry(LogCategories.Error,
                            "The history length value must be greater than 0 " _
                            & "or equal to -1 to indicate storing of all data.",
                            Nothing)
@@ -257,7 +257,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' the message it still allows a single enumerative iteration.
     If (potential.TotalMilliseconds < 0) Then
 
-      Call errLog.AddEntry(LogCategories.Problem,
+      Call errLog.AddEntry(LogCategories.Error,
                            "The timeout value for enumerative initialization " _
                            & "of a SOLLENIX solver must be greater than or equal " _
                            & "to 0 and should be strictly greater than.",
@@ -367,12 +367,12 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' The valid range is 0 to 1 inclusive. Both ends are allowed, for example 0 never searches
     ' and 1 always searches.
     If (potential < 0) Then
-      Call errLog.AddEntry(LogCategories.Problem,
+      Call errLog.AddEntry(LogCategories.Error,
                            "The probability of performing local search of " _
                            & "a SOLLENIX solver must be greater than or equal to 0.",
                            Nothing)
     ElseIf (potential > 1) Then
-      Call errLog.AddEntry(LogCategories.Problem,
+      Call errLog.AddEntry(LogCategories.Error,
                            "The probability of performing local search of " _
                            & "a SOLLENIX solver must be less than or equal to 1.",
                            Nothing)
@@ -465,7 +465,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Zero is accepted, meaning local search may start from the first iteration. Only negative
     ' values are flagged.
     If (potential < 0) Then
-      Call errLog.AddEntry(LogCategories.Problem,
+      Call errLog.AddEntry(LogCategories.Error,
                            "The starting iteration for performing local " _
                            & "search of a SOLLENIX solver must be greater than " _
                            & "or equal to 0.",
@@ -494,7 +494,7 @@ Partial Public MustInherit Class SOLLENIXInterface
   ''' <returns>
   ''' True.
   ''' </returns>
-  Public Overridable Function MayInjectDesigns() As Boolean
+  Public Overridable Function MayInjectDesigns() As Boolean Implements SOLLENIX.FrontEnd.Managed.MEvaluationFunctor.MayInjectDesigns
     ' This always returns True in this class. Subclasses override it to refuse injection.
     Return True
   End Function
@@ -507,7 +507,7 @@ Partial Public MustInherit Class SOLLENIXInterface
   ''' True if the evaluator used by this wrapper can do batch evaluations,
   ''' False otherwise.
   ''' </returns>
-  Public Overridable Function IsBatchEvaluator() As Boolean
+  Public Overridable Function IsBatchEvaluator() As Boolean Implements SOLLENIX.FrontEnd.Managed.MEvaluationFunctor.IsBatchEvaluator
     ' With no evaluator there is nothing that could batch, so solving is treated as sequential.
     If (Me.Evaluator Is Nothing) Then Return False
     Return Me.Evaluator.IsBatchEvaluator

@@ -998,7 +998,7 @@ Partial Public MustInherit Class SOLLENIXInterface
                         ' Weight the cumulative value by the number of days
                         '   it violates in this range.
                         '
-                        resp += violation * (Min(rd.Key.Upper, r.Key.Upper) - Max(rd.Key.Lower, r.Key.Lower)).TotalDays
+                        resp += violation * (MathExt.Min(rd.Key.Upper, r.Key.Upper) - MathExt.Max(rd.Key.Lower, r.Key.Lower)).TotalDays
                     End If
                 End If
 
@@ -1270,10 +1270,10 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Responsible for clean-up actions at shutdown.
     '
     Private Shared Sub application_Exit(ByVal sender As Object, ByVal e As EventArgs)
-        ' The hijackers are detached first, so cerr and cout are no longer redirected while
+        ' The hijackers are detached (disposed) first, so cerr and cout are no longer redirected while
         ' the writers below are flushed and closed.
-        CERRHIJ.detach()
-        COUTHIJ.detach()
+        CERRHIJ.Dispose()
+        COUTHIJ.Dispose()
 
         ' Close the file output stuff.
         '

@@ -20,13 +20,13 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' Raised when the value of the <see cref="ConvergerName"/> property
     ''' changes.
     ''' </summary>
-    Public Event ChangedConvergerName As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
+    Public Event ChangedConvergerName As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
 
     ''' <summary>
     ''' Raised when an attempt to change the value of the
     ''' <see cref="ConvergerName"/> property fails.
     ''' </summary>
-    Public Event ChangeConvergerNameCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
+    Public Event ChangeConvergerNameCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
 
 #End Region ' ConvergerName
 
@@ -37,7 +37,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' and before the instance changes a value.  This allows canceling of
     ''' the value change.
     ''' </summary>
-    Public Event ChangingMaxEvaluations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
+    Public Event ChangingMaxEvaluations As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised immediately (or as soon as is reasonably possible) after a
@@ -52,19 +52,19 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' changed regardless of validity.
     ''' </para>
     ''' </remarks>
-    Public Event AfterChangingMaxEvaluations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
+    Public Event AfterChangingMaxEvaluations As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised after a <see cref="MaxEvaluations"/> value has changed and
     ''' the new value passed validation.
     ''' </summary>
-    Public Event ChangedMaxEvaluations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of UInteger))
+    Public Event ChangedMaxEvaluations As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised after an attempt to change the value of the
     ''' <see cref="MaxEvaluations"/> property fails.
     ''' </summary>
-    Public Event ChangeMaxEvaluationsCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of UInteger))
+    Public Event ChangeMaxEvaluationsCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of UInteger))
 
 #End Region ' MaxEvaluations
 
@@ -75,7 +75,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' and before the instance changes a value.  This allows canceling of
     ''' the value change.
     ''' </summary>
-    Public Event ChangingMaxGenerations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
+    Public Event ChangingMaxGenerations As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised immediately (or as soon as is reasonably possible) after a
@@ -90,19 +90,19 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' changed regardless of validity.
     ''' </para>
     ''' </remarks>
-    Public Event AfterChangingMaxGenerations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
+    Public Event AfterChangingMaxGenerations As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised after a <see cref="MaxGenerations"/> value has changed and
     ''' the new value passed validation.
     ''' </summary>
-    Public Event ChangedMaxGenerations As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of UInteger))
+    Public Event ChangedMaxGenerations As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of UInteger))
 
     ''' <summary>
     ''' Raised after an attempt to change the value of the
     ''' <see cref="MaxGenerations"/> property fails.
     ''' </summary>
-    Public Event ChangeMaxGenerationsCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of UInteger))
+    Public Event ChangeMaxGenerationsCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of UInteger))
 
 #End Region ' MaxGenerations
 
@@ -113,7 +113,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' and before the instance changes a value.  This allows canceling of
     ''' the value change.
     ''' </summary>
-    Public Event ChangingMaxTime As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Double))
+    Public Event ChangingMaxTime As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Double))
 
     ''' <summary>
     ''' Raised immediately (or as soon as is reasonably possible) after a
@@ -128,13 +128,13 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' changed regardless of validity.
     ''' </para>
     ''' </remarks>
-    Public Event AfterChangingMaxTime As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Double))
+    Public Event AfterChangingMaxTime As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Double))
 
     ''' <summary>
     ''' Raised after a <see cref="MaxTime"/> value has changed and
     ''' the new value passed validation.
     ''' </summary>
-    Public Event ChangedMaxTime As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of Double))
+    Public Event ChangedMaxTime As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of Double))
 
 #End Region ' MaxTime
 

@@ -32,82 +32,82 @@ Partial Public MustInherit Class SOLLENIXInterface
 	''' Occurs when a change of the <see cref="CurrentLoggingLevel"/> is cancelled
 	''' due to some problem, error, or user decision.
 	''' </summary>
-	Public Event ChangeLoggingLevelCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
+	Public Event ChangeLoggingLevelCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs before the <see cref="LogFilename"/> is changed if it isn't cancelled.
 	''' </summary>
-	Public Event ChangingLogFilename As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
+	Public Event ChangingLogFilename As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs after the <see cref="LogFilename"/> is changed before any
 	''' undo action is taken.
 	''' </summary>
-	Public Event AfterChangingLogFilename As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
+	Public Event AfterChangingLogFilename As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs when the property was successfully changed and any
 	''' undo action has taken place.
 	''' </summary>
-	Public Event ChangedLogFilename As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
+	Public Event ChangedLogFilename As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs before the <see cref="LogFilename"/> is change if it is cancelled
 	''' due to some problem, error, or user decision.
 	''' </summary>
-	Public Event ChangeLogFilenameCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
+	Public Event ChangeLogFilenameCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs before the <see cref="LogBehavior"/> is changed if it isn't cancelled.
 	''' </summary>
-	Public Event ChangingLogBehavior As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
+	Public Event ChangingLogBehavior As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs after the <see cref="LogBehavior"/> is changed before any
 	''' undo action is taken.
 	''' </summary>
-	Public Event AfterChangingLogBehavior As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
+	Public Event AfterChangingLogBehavior As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs when the <see cref="LogBehavior"/> was successfully changed
 	''' and any undo action has taken place.
 	''' </summary>
-	Public Event ChangedLogBehavior As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
+	Public Event ChangedLogBehavior As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs before the <see cref="LogBehavior"/> is change if it is cancelled
 	''' due to some problem, error, or user decision.
 	''' </summary>
-	Public Event ChangeLogBehaviorCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
+	Public Event ChangeLogBehaviorCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of String))
 
 	''' <summary>
 	''' Occurs before the <see cref="PrintEachPop"/> is changed if it isn't cancelled.
 	''' </summary>
-	Public Event ChangingPrintEachPop As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
+	Public Event ChangingPrintEachPop As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
 
 	''' <summary>
 	''' Occurs after the <see cref="PrintEachPop"/> is changed before any
 	''' undo action is taken.
 	''' </summary>
-	Public Event AfterChangingPrintEachPop As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
+	Public Event AfterChangingPrintEachPop As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
 
 	''' <summary>
 	''' Occurs when the <see cref="PrintEachPop"/> was successfully changed
 	''' and any undo action has taken place.
 	''' </summary>
-	Public Event ChangedPrintEachPop As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of Boolean))
+	Public Event ChangedPrintEachPop As EventHandler(Of SOLLENIXInterface, ModifiedValueWithUndoEventArgs(Of Boolean))
 
 	''' <summary>
 	''' Occurs before the <see cref="PrintEachPop"/> is change if it is cancelled
 	''' due to some problem, error, or user decision.
 	''' </summary>
-	Public Event ChangePrintEachPopCanceled As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of Boolean))
+	Public Event ChangePrintEachPopCanceled As EventHandler(Of SOLLENIXInterface, ModifyValueCanceledEventArgs(Of Boolean))
 
 
 	''' <summary>
 	''' Occurs before <see cref="StoreDiscards"/> is changed if it isn't cancelled.
 	''' </summary>
-	Public Event ChangingStoreDiscards As UtilFuncs.EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
+	Public Event ChangingStoreDiscards As EventHandler(Of SOLLENIXInterface, ModifyingValueEventArgs(Of Boolean))
 
 #End Region
 

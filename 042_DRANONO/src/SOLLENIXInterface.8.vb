@@ -1,10 +1,10 @@
 Imports System.Xml.Serialization
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Utilities
+Imports Common.Events
+Imports Common.Utilities
 Imports DRANONO.Serialization
 
-Imports DRANONO.Common.Textualization
-Imports DRANONO.Common.ComponentModel
+Imports Common.Textualization
+Imports Common.ComponentModel
 
 Partial Public MustInherit Class SOLLENIXInterface
     Inherits SolverInterface

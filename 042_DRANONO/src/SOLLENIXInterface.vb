@@ -74,11 +74,6 @@ Partial Public MustInherit Class SOLLENIXInterface
 
 #Region " Driver Hijacking State "
 
-    ''' <summary>
-    ''' An auto-property that starts False until something sets it.
-    ''' </summary>
-    Private Property DoReSeed As Boolean
-
 #End Region ' Driver Hijacking State
 
 #Region " ParetoFrontTransforms... "
@@ -94,8 +89,6 @@ Partial Public MustInherit Class SOLLENIXInterface
     Protected MustOverride ReadOnly Property ResponseSetExtractor As IResponseSetExtractor
 
     Protected MustOverride Sub RecordBests()
-
-    Protected MustOverride Function BuildUpgradeConfiguration(ByVal indices As IVariableExtractor) As SOSUpgradeConfiguration
 
 #End Region ' ParetoFrontTransforms...
 

@@ -207,7 +207,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     Catch e As Exception
 
-      errLog.AddEntry(LogCategories.Errors, "An exception of type " & _
+      errLog.AddEntry(LogCategories.Error, "An exception of type " & _
                       e.GetType.FullName & " was caught while setting up " & _
                       "the SOLLENIX optimization problem.  The exception reads: " & _
                       Common.Exceptions.UtilFuncs.ExtractFullMessage(e, True, False), Nothing)
@@ -334,14 +334,14 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Both 0 and 1 are errors. Only a space of more than one solution passes, and larger sizes
     ' are not checked further.
     If spaceSize = 0L Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The current solution space size is 0.  Therefore " & _
                       "there are no possible solutions and no " & _
                       "optimization can be run.  In order to change " & _
                       "this, you must edit the system, not the solver.", Nothing)
     End If
     If spaceSize = 1L Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The current solution space size is 1.  This " & _
                       "indicates that all options and variables in the " & _
                       "space are constants and there is therefore only 1 " & _
@@ -748,7 +748,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' The algorithm name is only required to be non-empty. It is not matched against any list
     ' here.
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX algorithm name cannot be an empty string", Nothing)
     End If
 
@@ -770,7 +770,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Valid initializer names are exactly the keys of INIT_METH_MAPPINGS, the same list
     ' AllowedInitializerTypes exposes.
     If Not SOLLENIXInterface.INIT_METH_MAPPINGS.ContainsKey(potential) Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized " & _
                       "initializer for the chosen SOLLENIX optimizer.", Nothing)
     End If
@@ -797,7 +797,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     End If
 
     If String.IsNullOrEmpty(potential) Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX initialization file name cannot be an " & _
                       "empty string when using the warm starting " & _
                       "initializer.", Nothing)
@@ -811,7 +811,7 @@ Partial Public MustInherit Class SOLLENIXInterface
                              If(resolved <> potential, _
                                 " (" & resolved & ")", _
                                 String.Empty)
-        errLog.AddEntry(LogCategories.Errors, _
+        errLog.AddEntry(LogCategories.Error, _
                         "The specified SOLLENIX initialization file """ & _
                         disp & """ does not exist.", Nothing)
       End If
@@ -835,7 +835,7 @@ Partial Public MustInherit Class SOLLENIXInterface
     ' Valid converger names are exactly the keys of CONV_METH_MAPPINGS, the same list
     ' AllowedConvergenceTypes exposes.
     If Not SOLLENIXInterface.CONV_METH_MAPPINGS.ContainsKey(potential) Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       """" & potential & """ is an unrecognized " & _
                       "converger for the chosen SOLLENIX optimizer.", Nothing)
     End If
@@ -860,7 +860,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
     ' Zero is the only rejected value, since an unsigned type cannot be negative.
     If (potential = 0) Then
-      errLog.AddEntry(LogCategories.Errors, _
+      errLog.AddEntry(LogCategories.Error, _
                       "The SOLLENIX maximum number of evaluations must be " & _
                       "greater than 0.", Nothing)
     End If

@@ -443,7 +443,7 @@ Public Class SOLLENIXFlatMOSOSOptimizer
             ' The entry's UserData pairs the design's index list with its configuration. If the
             ' failure came from BuildUpgradeConfiguration, config is still Nothing in that pair.
             RunLog.AddEntry( _
-              LogCategories.PrimaryError, _
+              LogCategories.Error, _
               "Exception of type " & ex.GetType().FullName & _
               " was caught while evaluating design reading: """ & _
               ExtractFullMessage(ex, True, True) & """" & _
@@ -558,7 +558,7 @@ Public Class SOLLENIXFlatMOSOSOptimizer
         Catch ex As Exception
 
             RunLog.AddEntry( _
-              LogCategories.PrimaryError, _
+              LogCategories.Error, _
               "Exception of type " & ex.GetType().FullName & _
               " was caught while evaluating design reading: """ & _
               ExtractFullMessage(ex, True, True) & """" & _
@@ -1287,7 +1287,7 @@ Public Class SOLLENIXFlatSOSOSOptimizer
             ' UserData pairs the design's index list with its configuration, which is still
             ' Nothing if building it failed.
             RunLog.AddEntry( _
-              LogCategories.PrimaryError, _
+              LogCategories.Error, _
               "Exception of type " & ex.GetType().FullName & _
               " was caught while evaluating design reading: """ & _
               ExtractFullMessage(ex, True, True) & """" & _
@@ -1385,7 +1385,7 @@ Public Class SOLLENIXFlatSOSOSOptimizer
         Catch ex As Exception
 
             RunLog.AddEntry( _
-              LogCategories.PrimaryError, _
+              LogCategories.Error, _
               "Exception of type " & ex.GetType().FullName & _
               " was caught while evaluating design reading: """ & _
               ExtractFullMessage(ex, True, True) & """" & _

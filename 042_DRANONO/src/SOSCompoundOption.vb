@@ -1,11 +1,11 @@
 Imports System.Text
-Imports TMO.Common.Collections
-Imports TMO.Common.Databinding
-Imports TMO.Common.Entities
-Imports TMO.Common.Events
-Imports TMO.Common.Identified
-Imports TMO.Common.Time
-Imports TMO.Common.Util
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Identified
+Imports Common.Time
+Imports Common.Util
 Imports TMO.TechnologySuboption
 
 ''' <summary>
@@ -250,11 +250,11 @@ Public Class SOSCompoundOption : Inherits CompoundOption : Implements ISOSEntity
       If toTest.TimeUnits < baseline.TimeUnits Then Return False
       ' if the time unit of toTest is larger than that of baseline, check interval alignment
 
-      If baseline.TimeUnits = TimeAccumulation.Units.NTimes Then Return False
+      If baseline.TimeUnits = TimeAccumulation.Units.Undefined Then Return False
       ' we cant fit toTest into baseline which has units NTimes --- NTimes can never 
       ' align properly with any other base period 
 
-      Dim offset As Integer = baseline.IOffset(baseline.StartDate, toTest.StartDate, True)
+      Dim offset As Integer = baseline.NumTimeIntervals(baseline.StartDate, toTest.StartDate, True)
 
       ' Integer.MinValue is the value this code treats as "does not align". Any other offset,
       ' including 0 or a negative one, counts as compatible.

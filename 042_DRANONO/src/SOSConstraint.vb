@@ -736,8 +736,8 @@ Public Class SOSConstraint
     MyBase.New(sos, sos, name, units, improvementType, usePeriodResps, useCumulativeResps, useSingleValResps, evalMode)
 
     ' Both lists start with capacity 8 and are kept in ascending order.
-    Me.myContribModCons = New UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, SortType.Ascending)
-    Me.myContribEchCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, SortType.Ascending)
+    Me.myContribModCons = New UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, SortType.Default)
+    Me.myContribEchCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, SortType.Default)
 
     Me._listenedToModels = New UIDDictionary(Of Model, Integer)
     Me._listenedToEchelons = New UIDDictionary(Of Echelon, Integer)
@@ -764,8 +764,8 @@ Public Class SOSConstraint
     ' ResolveAllReferences runs, the copy's contributing lists are empty.
     MyBase.New(copy, forSOS, forSOS, copyUID)
 
-    Me.myContribModCons = New UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, SortType.Ascending)
-    Me.myContribEchCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, SortType.Ascending)
+    Me.myContribModCons = New UIDObservableKeyedBindingListWithUndo(Of ModelConstraint)(8, SortType.Default)
+    Me.myContribEchCons = New UIDObservableKeyedBindingListWithUndo(Of EchelonConstraint)(8, SortType.Default)
 
     Me._listenedToModels = New UIDDictionary(Of Model, Integer)
     Me._listenedToEchelons = New UIDDictionary(Of Echelon, Integer)

@@ -1,6 +1,6 @@
-Imports TMO.Common.Entities
-Imports TMO.Common.Identified
-Imports TMO.Common.Logging
+Imports Common.Entities
+Imports Common.Identified
+Imports Common.Logging
 
 ''' <summary>
 '''   Marks a class as an entity that belongs to a solution in the application (members of solutions opened in the

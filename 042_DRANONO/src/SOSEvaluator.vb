@@ -34,7 +34,7 @@ Imports Common.Databinding
         End Get
     End Property
 
-    Public MustOverride Function Clone(forSOS As SystemOfSystems, Optional copyUID As Boolean = False) As ISOSEntity Implements ISOSEntity.Clone
+    Public Overloads MustOverride Function Clone(forSOS As SystemOfSystems, Optional copyUID As Boolean = False) As ISOSEntity Implements ISOSEntity.Clone
 #End Region
 
     Public Overrides ReadOnly Property TypeName As String

@@ -25,7 +25,7 @@ Public MustInherit Class SOSFitnessAssessor
         End Get
     End Property
 
-    Public MustOverride Function Clone(forSOS As SystemOfSystems,
+    Public Overloads MustOverride Function Clone(forSOS As SystemOfSystems,
                                        Optional copyUID As Boolean = False) As ISOSEntity Implements ISOSEntity.Clone
 
 #End Region

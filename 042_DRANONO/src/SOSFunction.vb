@@ -53,7 +53,7 @@ Public Class SOSFunction
 #Region "Methods"
 
     ''' <summary>
-    ''' Adds an error of category <c>LogCategories.usability</c> to the <paramref name="errLog"/>
+    ''' Adds an error of category <c>LogCategories.Error</c> to the <paramref name="errLog"/>
     ''' stating that <c>Me</c> must have at least one defined and selected <see cref="FunctionMeasure">FunctionMeasure</see>.
     ''' Returns the <paramref name="errLog"/>.  If no <paramref name="errLog"/> is given (or it is <c>Nothing</c>),
     ''' creates a default one (as if <c>Log.CreateDefaultLog</c> were called with no parameters).
@@ -62,7 +62,7 @@ Public Class SOSFunction
         ValidateLog(errLog)
         ' The message includes the SOS's type and ID, so mySOS must be set; after Detach this
         ' call throws a NullReferenceException.
-        errLog.AddEntry(LogCategories.usability,
+        errLog.AddEntry(LogCategories.Error,
                         FirstCharUpper(GetTypeAndIDString()) & " of " & mySOS.GetTypeAndIDString() &
                         " must have at least 1 performance or reliability measure defined and selected.", Nothing)
         Return errLog

@@ -30,7 +30,7 @@ Public MustInherit Class SOSReliabilityMeasure
 			Return mySOS
 		End Get
 	End Property
-	Public ReadOnly Property SOSFunction As SOSFunction Implements ISOSEntity.SOSFunction
+	Public ReadOnly Property SOSFunction As SOSFunction
 		Get
 			Return mySOSFunc
 		End Get

@@ -19,7 +19,7 @@ Public Class NecessitationSOSSuboptionDependency
 
   Public Overrides ReadOnly Property TypeName As System.String
     Get
-      Return Util.GetTypeName(Of NecessitationSOSSuboptionDependency)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of NecessitationSOSSuboptionDependency)(Me, "Name")
     End Get
   End Property
 
@@ -43,7 +43,7 @@ Public Class NecessitationSOSSuboptionDependency
         ' Pairs whose suboption sets hold the same GUIDs are skipped. Any other pair of terms
         ' that are each confined to the same single option is logged.
         If Not requiredOpt Is Nothing AndAlso Not KeyOnlyEquality(terms(k).Suboptions, terms(j).Suboptions, AddressOf UtilFuncs.GuidExtractor(Of TechnologySuboption)) Then _
-          errLog.AddEntry(LogCategories.Logic, FirstCharUpper(terms(k).GetTypeAndIDString()) & " and " & terms(j).GetTypeAndIDString() & " of " & GetTypeAndIDString() & " both require suboptions of " _
+          errLog.AddEntry(LogCategories.Error, FirstCharUpper(terms(k).GetTypeAndIDString()) & " and " & terms(j).GetTypeAndIDString() & " of " & GetTypeAndIDString() & " both require suboptions of " _
                           & requiredOpt.GetTypeAndIDString() & ".  Since the suboptions of an option are mutually exclusive, this is an impossible requirement.")
       Next j
     Next k
@@ -101,7 +101,7 @@ Public Class NecessitationSOSSuboptionDependency
     For Each impossiblePeriod As DateRange In impossiblePeriods.Keys
       ' Logged as a warning rather than a logic error, with one entry per impossible range. Hard
       ' stiffness only adds a sentence to the message.
-      errLog.AddEntry(LogCategories.LogicWarning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & FirstCharUpper(GetTypeAndIDString) & " cannot be satisfied in the period " _
+      errLog.AddEntry(LogCategories.Warning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & FirstCharUpper(GetTypeAndIDString) & " cannot be satisfied in the period " _
                       & impossiblePeriod.ToString() & " because all referenced suboptions have 0% use probability or are deselected.  The target suboption should therefore also " _
                       & "have 0% use probability or be deselected in that period." & If(Stiffness = ResponseFunction.StiffnessLevel.Hard, "  This is especially true since this dependency is a strict one (Stiffness = Hard)", String.Empty))
     Next impossiblePeriod
@@ -139,7 +139,7 @@ Public Class NecessitationSOSSuboptionDependency
     Next suboption
 
     ' If we make it here then we did not find any selected terms, so this is a logical error if and only if myself and my target are selected.
-    errLog.AddEntry(LogCategories.Logic, FirstCharUpper(forTerm.GetTypeAndIDString()) & " of " & GetTypeAndIDString() _
+    errLog.AddEntry(LogCategories.Error, FirstCharUpper(forTerm.GetTypeAndIDString()) & " of " & GetTypeAndIDString() _
                                       & " contains only unselected elements. Because it is a necessitation dependency, it is thus unsatisfiable.")
     Return errLog
   End Function
@@ -404,7 +404,7 @@ Public Class ObviationSOSSuboptionDependency
 #Region "System Properties"
   Public Overrides ReadOnly Property TypeName As System.String
     Get
-      Return Util.GetTypeName(Of ObviationSOSSuboptionDependency)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of ObviationSOSSuboptionDependency)(Me, "Name")
     End Get
   End Property
 #End Region
@@ -448,7 +448,7 @@ Public Class ObviationSOSSuboptionDependency
       ' Options are compared by reference here, and each later suboption only against item 0. A
       ' term {x, y, z} whose y and z both share x's option logs two warnings.
       If firstOpt Is nxtOpt Then
-        errLog.AddEntry(LogCategories.LogicWarning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & GetTypeAndIDString() & " contains " _
+        errLog.AddEntry(LogCategories.Warning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & GetTypeAndIDString() & " contains " _
                         & term.Suboptions.Item(0).GetTypeAndIDString() & " and " _
                         & term.Suboptions.Item(j).GetTypeAndIDString() & " which are both from " _
                         & firstOpt.GetTypeAndIDString() & ".  Because the suboptions of a technology option are mutually exclusive, this term will always be satisfied because one or the other will always be absent.")
@@ -516,7 +516,7 @@ Public Class ObviationSOSSuboptionDependency
       ' an option with 3 suboptions and terms {a}, {b}, {a}, {c} gives 3 distinct suboptions,
       ' equal to 3, and is logged. With {a}, {b}, {a} the count is 2 and nothing is logged.
       If usedSuboptions.Count = baseOpt.Suboptions.Count Then
-        errLog.AddEntry(LogCategories.Logic, FirstCharUpper(GetTypeAndIDString()) & " obviates all suboptions of " & baseOpt.GetTypeAndIDString() & " and so is an impossible requirement.")
+        errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString()) & " obviates all suboptions of " & baseOpt.GetTypeAndIDString() & " and so is an impossible requirement.")
       End If
 
       ' Log the option as used to no re-check it.

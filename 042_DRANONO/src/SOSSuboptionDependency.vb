@@ -42,10 +42,10 @@ Public MustInherit Class SOSSuboptionDependency
 #Region "Functions"
 
   ''' <summary>
-  ''' Shadows the base Analyze so that only an SOSUpgradeConfiguration is accepted. The work is done
+  ''' Overloads the base Analyze with a form that also takes the violation type. The work is done
   ''' by AnalyzeOnly.
   ''' </summary>
-  Public Shadows Function Analyze(
+  Public Overloads Function Analyze(
     sosConfig As SOSUpgradeConfiguration,
     violType As ViolationType) As ViolationAnalysis
 

@@ -46,7 +46,7 @@ Protected WithEvents mySOS As SystemOfSystems
 ''' </summary>
 Private WithEvents myTecOpts As New _
   UIDObservableKeyedBindingListWithUndo(Of _
-                                  SOSTechnologyOption)(8, SortType.Unsorted)
+                                  SOSTechnologyOption)(8, SortType.Default)
 
 ''' <summary>
 ''' Read-only view over myTecOpts that exposes the same options typed as TechnologyOption

@@ -334,7 +334,7 @@ Public Class SOSTechnologyOption
         ' If the stored ID names no loaded suboption, the error is logged and the option is left
         ' without a baseline. The selection check below is skipped.
         If MaintainBaselineSuboption Is Nothing Then
-            errLog.AddEntry(LogCategories.Errors, "The deserialized input for " & GetTypeAndIDString() & " has an invalid reference to the baseline suboption." & _
+            errLog.AddEntry(LogCategories.Error, "The deserialized input for " & GetTypeAndIDString() & " has an invalid reference to the baseline suboption." & _
                             "  A suboption with GUID " & _mbtSuboptID.ToString() & " does not exist.", Nothing)
             Return errLog
         End If
@@ -342,7 +342,7 @@ Public Class SOSTechnologyOption
         ' subOpt_IsSelectedChanged uses to add it to _selSubopts.
         If Not MaintainBaselineSuboption.IsSelected Then
             MaintainBaselineSuboption.IsSelected = True
-            errLog.AddEntry(LogCategories.Warnings, "The baseline suboption for " & GetTypeAndIDString() & " was marked as not selected." & _
+            errLog.AddEntry(LogCategories.Warning, "The baseline suboption for " & GetTypeAndIDString() & " was marked as not selected." & _
                             "  This is not allowed and so the flag has been changed to selected.", Nothing)
         End If
         Return errLog
@@ -474,7 +474,7 @@ Public Class SOSTechnologyOption
         ' The baseline suboption can never be removed through the list. Only ClearAllData takes it
         ' out.
         If args.Item.GUID = _mbtSuboptID Then
-            args.CancelWithReason("The baseline technology must be represented as a suboption even if it is nothing and can never be reapplied.", LogCategories.Errors)
+            args.CancelWithReason("The baseline technology must be represented as a suboption even if it is nothing and can never be reapplied.", LogCategories.Error)
         End If
     End Sub
 
@@ -484,7 +484,7 @@ Public Class SOSTechnologyOption
         Dim isUnique As Boolean = Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item, mySubopts)
         If Not isUnique Then
             args.CancelWithReason("Cannot add " & args.Item.GetTypeAndIDString() & " to " & Me.GetTypeAndIDString() & ".  A suboption by that name" & _
-                       " already exists in the option.", LogCategories.Errors)
+                       " already exists in the option.", LogCategories.Error)
         End If
     End Sub
 
@@ -501,7 +501,7 @@ Public Class SOSTechnologyOption
         ' A clashing rename is canceled, so the suboption keeps its old name and names stay unique
         ' within this option.
         If Not Common.Identified.UtilFuncs.CheckIDUniqueness(args.NewValue, who, mySubopts) Then
-            args.CancelWithReason("Technology suboption names must be unique within the scope of a technology option and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.Errors)
+            args.CancelWithReason("Technology suboption names must be unique within the scope of a technology option and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.Error)
         End If
     End Sub
 
@@ -533,7 +533,7 @@ Public Class SOSTechnologyOption
 
         ' Created before the views below, which wrap this list. The list is unsorted, so suboption
         ' order is whatever adds and moves leave.
-        mySubopts = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboption)(8, SortType.Unsorted)
+        mySubopts = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboption)(8, SortType.Default)
 
 
         ' _selSubopts must exist before the baseline is added, because the add handlers may write
@@ -560,7 +560,7 @@ Public Class SOSTechnologyOption
     Public Sub New(ByVal copy As SOSTechnologyOption, ByVal forSOS As SystemOfSystems, Optional ByVal copyUID As Boolean = True)
         MyBase.New(copy, forSOS, copyUID)
 
-        mySubopts = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboption)(8, SortType.Unsorted)
+        mySubopts = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboption)(8, SortType.Default)
 
         _selSubopts = New UIDKeyedCollection(Of SOSTechnologySuboption)()
 

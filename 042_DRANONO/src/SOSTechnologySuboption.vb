@@ -1,14 +1,14 @@
-Imports DRANONO.Common
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Serialization
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Identified
-Imports DRANONO.Common.Undoing
+Imports Common
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Exceptions
+Imports Common.Logging
+Imports Common.Serialization
+Imports Common.Util
+Imports Common.Identified
+Imports Common.Undoing
 
 ''' <summary>
 ''' Describes a technology function that can effect one or more responses
@@ -184,7 +184,7 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
     ' An entry is made only when both the direct and the indirect response queries, each called
     ' with False, report none.
     If (Not hasDirRes AndAlso Not hasIndirRes) Then _
-      errLog.AddEntry(LogCategories.ModelingError,
+      errLog.AddEntry(LogCategories.Error,
                       Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString(True)) & " is not slated to affect any responses.",
                       Nothing)
 
@@ -222,7 +222,7 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
 
     ' Constraint effects refer to SOS constraints, so their IDs are resolved through the SOS's
     ' ID map rather than the option's.
-    Dim resolveSOSID As Func(Of Guid, Guid) = Function(id As Guid) mySOS.ResolveID(id)
+    Dim resolveSOSID As Converter(Of Guid, Guid) = Function(id As Guid) mySOS.ResolveID(id)
     Me.ResolveConEffectEntities(mySOS.EffectedConstraints, resolveSOSID)
 
     'Now resolve the bridge buy variants
@@ -471,7 +471,7 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
     'Is this the cost constraint?
     If args.Value.GUIDEquals(costCon) AndAlso myVariants.Count > 0 Then _
       args.CancelWithReason("Cost constraint effects cannot be removed for " & GetTypeAndIDString() & " because it has " &
-      "bridge buy variants.  A suboption with bridge buy variants must effect the cost constraint.", LogCategories.ValidationError)
+      "bridge buy variants.  A suboption with bridge buy variants must effect the cost constraint.", LogCategories.Error)
   End Sub
 
   ''' <summary>
@@ -495,8 +495,8 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
       ' When several variants go at once, their removals are grouped in one pack with ALL
       ' behaviour and nested in the constraint's pack, so a single undo restores every variant
       ' together with the cost constraint.
-      If myVariants.Count > 1 AndAlso up.Behavior <> ICompoundUndoable.BehaviorType.ALL Then
-        up = New UndoPack(ICompoundUndoable.BehaviorType.ALL)
+      If myVariants.Count > 1 AndAlso up.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
+        up = New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         args.UndoPack.Add(up)
       End If
       ' The loop ends only because removing a variant from the option raises RemovedSuboption,
@@ -567,7 +567,7 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
   Public Sub New(tecOpt As SOSTechnologyOption, name As String)
     MyBase.New(tecOpt, tecOpt.SystemOfSystems, tecOpt.SystemOfSystems, name)
     ' The list starts with capacity 8 and keeps its items sorted in ascending order.
-    myVariants = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboptionVariant)(8, SortType.Ascending)
+    myVariants = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboptionVariant)(8, SortType.Default)
     _baseVariantView = New KeyedCollectionBaseView(Of Guid, SOSTechnologySuboptionVariant, TechnologySuboption)(myVariants)
 
     'Store a reference to the parent option.
@@ -589,7 +589,7 @@ Public Class SOSTechnologySuboption : Inherits TechnologySuboption : Implements 
   ''' </remarks>
   Public Sub New(copy As SOSTechnologySuboption, forTecOpt As SOSTechnologyOption, Optional copyUID As Boolean = True)
     MyBase.New(copy, forTecOpt, forTecOpt.SystemOfSystems, forTecOpt.SystemOfSystems, copyUID)
-    myVariants = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboptionVariant)(8, SortType.Ascending)
+    myVariants = New UIDObservableKeyedBindingListWithUndo(Of SOSTechnologySuboptionVariant)(8, SortType.Default)
     _baseVariantView = New KeyedCollectionBaseView(Of Guid, SOSTechnologySuboptionVariant, TechnologySuboption)(myVariants)
 
     'Store a reference to the SOS + SOS Option

@@ -44,7 +44,7 @@ Partial Public Class SOSUpgradeConfiguration
         End Get
     End Property
 
-    Public Overrides ReadOnly Property TimeframeProvider As ITimeframeProvider
+    Public Overrides ReadOnly Property TimeframeProvider As ITimeframeProvider Implements IUpgradeMapProvider.TimeframeProvider
         Get
             ' The system of systems supplies the timeframe for this solution.
             Return Me.SystemOfSystems
@@ -297,7 +297,7 @@ Partial Public Class SOSUpgradeConfiguration
         Return New ListBaseView(Of SOSTechnologyArea, TechnologyArea)(SystemOfSystems.TechnologyAreas)
     End Function
 
-    Default Public Property ModelUpgradeConfig(ofModel As Model) As ModelUpgradeConfiguration
+    Public Property ModelUpgradeConfig(ofModel As Model) As ModelUpgradeConfiguration
         Get
             ' The getter returns Nothing when no configs exist yet or the model has none.
             If _modelSols Is Nothing Then Return Nothing
@@ -310,6 +310,26 @@ Partial Public Class SOSUpgradeConfiguration
             ' selected models. Setting an existing key replaces its config.
             If _modelSols Is Nothing Then _modelSols = New Common.Databinding.UIDDictionary(Of Model, ModelUpgradeConfiguration)(Me.SystemOfSystems.SelectedModels.Count)
             _modelSols(ofModel) = value
+        End Set
+    End Property
+
+    ''' <summary>Same as <see cref="ModelUpgradeConfig"/>; the name its callers in this assembly use.</summary>
+    Default Public Overloads Property Item(ofModel As Model) As ModelUpgradeConfiguration
+        Get
+            Return ModelUpgradeConfig(ofModel)
+        End Get
+        Set(value As ModelUpgradeConfiguration)
+            ModelUpgradeConfig(ofModel) = value
+        End Set
+    End Property
+
+    ''' <summary>The transformed response of <see cref="ResponseSet.TransformedResponse"/>, which stays default here.</summary>
+    Default Public Overloads Property Item(key As String) As Double
+        Get
+            Return TransformedResponse(key)
+        End Get
+        Set(value As Double)
+            TransformedResponse(key) = value
         End Set
     End Property
 
@@ -644,7 +664,7 @@ Partial Public Class SOSUpgradeConfiguration
             ' A model GUID that does not resolve to a model of this system of systems is logged,
             ' and that node is skipped. Loading carries on.
             If Not Me.SystemOfSystems.Models.TryGetItem(idRes(modID), toMod) Then
-                errLog.AddEntry(LogCategories.SolutionLoading, "A model upgrade configuration node makes reference to a model with GUID = " & idRes(modID).ToString() & " for which there is no record in the input.  This solution will be skipped.", Nothing)
+                errLog.AddEntry(LogCategories.Information, "A model upgrade configuration node makes reference to a model with GUID = " & idRes(modID).ToString() & " for which there is no record in the input.  This solution will be skipped.", Nothing)
             Else
                 Dim newRes = modRS.Deserialize(Of ModelUpgradeConfiguration)(typeTag, errLog, toMod, _sharedUpgs)
                 ' The dictionary is created only on the first valid node. Its capacity is the node

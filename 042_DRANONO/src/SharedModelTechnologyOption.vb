@@ -215,31 +215,31 @@ Public Class SharedModelTechnologyOption
   End Sub
 
   Private Sub me_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String)) Handles MyBase.ChangingStringID
-    args.CancelWithReason("The name of a shared model technology option cannot be changed directly because it is kept the same as the systems of systems technology option that it represents.  To effect it you must therefore change the name of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+    args.CancelWithReason("The name of a shared model technology option cannot be changed directly because it is kept the same as the systems of systems technology option that it represents.  To effect it you must therefore change the name of the parent option at the system of systems.", LogCategories.Error)
   End Sub
   Private Sub me_AfterChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String)) Handles MyBase.AfterChangingStringID
     If args.Cancel Then Exit Sub
-    args.CancelWithReason("The name of a shared model technology option cannot be changed directly because it is kept the same as the systems of systems technology option that it represents.  To effect it you must therefore change the name of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+    args.CancelWithReason("The name of a shared model technology option cannot be changed directly because it is kept the same as the systems of systems technology option that it represents.  To effect it you must therefore change the name of the parent option at the system of systems.", LogCategories.Error)
   End Sub
 
   Private Sub me_ChangingIsSelected(who As TechnologyOption, args As ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingIsSelected
     ' Only switching on while the parent is off is refused. For example, parent off and NewValue
     ' True is cancelled, while NewValue False is allowed.
-    If Not Parent.IsSelected AndAlso args.NewValue Then args.CancelWithReason("The selection state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+    If Not Parent.IsSelected AndAlso args.NewValue Then args.CancelWithReason("The selection state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.Error)
   End Sub
   Private Sub me_AfterChangingIsSelected(who As TechnologyOption, args As ModifyingValueEventArgs(Of Boolean)) Handles Me.AfterChangingIsSelected
     If args.Cancel OrElse Parent.IsSelected OrElse Not args.NewValue Then Exit Sub
-    args.CancelWithReason("The selection state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+    args.CancelWithReason("The selection state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.Error)
   End Sub
 
   Private Sub me_ChangingIsSingleUpdate(who As TechnologyOption, args As ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingIsSingleUpdate
       ' Every direct change of the update mode is cancelled; only the parent handler may set it,
       ' with checks suspended.
-      args.CancelWithReason("The single update state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+      args.CancelWithReason("The single update state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.Error)
   End Sub
   Private Sub me_AfterChangingIsSingleUpdate(who As TechnologyOption, args As ModifyingValueEventArgs(Of Boolean)) Handles Me.AfterChangingIsSingleUpdate
       If args.Cancel Then Exit Sub
-      args.CancelWithReason("The single update state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.logCatRunFailure)
+      args.CancelWithReason("The single update state of a shared model technology option cannot be changed directly because it is kept the same as the system of systems technology option that it represents.  To effect them you must therefore change the values of the parent option at the system of systems.", LogCategories.Error)
   End Sub
 
 

@@ -1,6 +1,6 @@
 Imports System.Text
-Imports DRANONO.Common
-Imports DRANONO.Common.Util
+Imports Common
+Imports Common.Util
 
 '''<summary>Base class for components that describe the set of upgrades available to a unit/SOS/organization.</summary>
 Public Class SharedUpgradeConfiguration
@@ -26,7 +26,7 @@ Public Class SharedUpgradeConfiguration
         Else : Dim copyUpg As IReadOnlyDictionary(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption)) = copy._upgrades
             ' The copy gets its own list, ordered like AddUpgrade orders it, so later adds to
             ' either configuration do not show up in the other.
-            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(copyUpg, New SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(copyUpg, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
         End If
     End Sub
 
@@ -90,21 +90,21 @@ Public Class SharedUpgradeConfiguration
         If _upgrades Is EMPTY_UPGS Then
             ' Capacity is the count of selected options, and keys are ordered by their
             ' position in SelectedTechnologyOptions.
-            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
         End If
         _upgrades.Add(tecOpt, improv)
     End Sub
     Private _upgrades As Common.Collections.SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))
 
     '''<summary>Listing of all upgrades provided by a particular technology option.</summary>
-    Public ReadOnly Property Upgrades As Collections.IReadOnlyDictionary(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))
+    Public ReadOnly Property Upgrades As Collections.IReadOnlyDictionary(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption)) Implements IUpgradeMapProvider(Of SOSTechnologyOption, SOSTechnologySuboption, SOSTechnologyArea, SOSTechnologyVariable).Upgrades
         Get
             Return _upgrades
         End Get
     End Property
 
     '''<summary>Tries to get the upgrade map for the given technology option - will return null if no map present.</summary>
-    Public Function GetUpgradeMap(forTecOpt As SOSTechnologyOption) As IReadOnlyDateRangeMap(Of SOSTechnologySuboption)
+    Public Function GetUpgradeMap(forTecOpt As SOSTechnologyOption) As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) Implements IUpgradeMapProvider(Of SOSTechnologyOption, SOSTechnologySuboption, SOSTechnologyArea, SOSTechnologyVariable).GetUpgradeMap
         Dim thisMap As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = Nothing
         ' TryGetValue leaves thisMap as Nothing when the option has no map.
         _upgrades.TryGetValue(forTecOpt, thisMap)
@@ -161,7 +161,7 @@ Public Class SharedUpgradeConfiguration
     ''' <summary>
     ''' The suboption roadmap for the given option, if it exists.
     ''' </summary>
-    Default Public ReadOnly Property SuboptionRoadmap(ofOpt As SOSTechnologyOption) As IReadOnlyDateRangeMap(Of SOSTechnologySuboption)
+    Default Public ReadOnly Property SuboptionRoadmap(ofOpt As SOSTechnologyOption) As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) Implements IUpgradeMapProvider(Of SOSTechnologyOption, SOSTechnologySuboption, SOSTechnologyArea, SOSTechnologyVariable).Roadmap
         Get
             Dim map As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = Nothing
             Me._upgrades.TryGetValue(ofOpt, map)
@@ -250,7 +250,7 @@ Public Class SharedUpgradeConfiguration
             ' another list can still resolve it.
             If Not optList.TryGetItem(realOptID, realOpt) Then Continue For
             '...then, resolve and set each of the suboptions
-            If (_upgrades Is EMPTY_UPGS) Then _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New SpecificOrderComparer(Of SOSTechnologyOption)(optList, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            If (_upgrades Is EMPTY_UPGS) Then _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(optList, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
             ' Suboption IDs are mapped through the option's own ResolveID, so they are looked
             ' up among that option's suboptions.
             _upgrades.Add(realOpt, ResolveSuboptionReferences(realOpt.SOSSuboptions, it.Second, AddressOf realOpt.ResolveID))

@@ -59,14 +59,14 @@ Public Class SimpleCutset
   ''' This fills one prototype per ERRS value before the class is first used.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.NULL_EQUATION_TERM) = Logging.MakePrototype(LogCategories.MODELING,
+    LOGENTMGR.Prototype(ERRS.NULL_EQUATION_TERM) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                          "A simple cutset term must be a valid equation term.",
                                                                          "A simple cutset references an equation term which may be a component, another function, etc. depending" +
                                                                          " on the function in which the term is being used.  This error occurs when a simple cutset is referencing a " +
                                                                          "null equation term or if an attempt to assign a null equation term occurs.")
 
 
-    LOGENTMGR.Prototype(ERRS.TERM_CT_LT_1) = Logging.MakePrototype(LogCategories.DATA,
+    LOGENTMGR.Prototype(ERRS.TERM_CT_LT_1) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                    "The term count of a simple term should be greater than or equal to 1.  Otherwise the term must be ignored in all calculations.",
                                                                    "Though a simple cutset references a single equation term type , it may reference multiple of that type.  The number " +
                                                                    " referenced should be at least 1.  It can be 0 if desired but that means effectively that the term will have no effect on " +
@@ -74,7 +74,7 @@ Public Class SimpleCutset
 
     ' VerifyAllTermsResolved fills {0} with the type and ID string and {1} with the unresolved
     ' GUID, in that order.
-    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = Logging.MakePrototype(LogCategories.MODELING,
+    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TERMS) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                        "{0} was unable to resolve its term with UID = {1}.",
                                                                        "Every simple cutset should reference a term.  If a term ID is stored but no such term can be found, this error occurs." +
                                                                        Environment.NewLine + Environment.NewLine +
@@ -201,13 +201,13 @@ Public Class SimpleCutset
 
       Dim newVal As String = "<None>"
       If value IsNot Nothing Then newVal = value.StringID
-      Me(BuildChangeUndoPack("term", Me, oldVal, newVal)) = value
+      Term(BuildChangeUndoPack("term", Me, oldVal, newVal)) = value
     End Set
   End Property
 
   ''' <summary>Gets/sets the [component specified] <see cref="Term"/>.
   ''' </summary>
-  Default Public WriteOnly Property Term(undos As IUndoPack) As IEquationTerm
+  Public WriteOnly Property Term(undos As IUndoPack) As IEquationTerm
     Set
       ' This check is repeated because the indexed setter can be called directly with a caller's
       ' undo pack.

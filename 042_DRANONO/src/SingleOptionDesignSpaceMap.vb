@@ -291,8 +291,8 @@ Public Class SingleOptionDesignSpaceMap
 		Dim baseline As TechnologySuboption = tecOpt.BaselineSuboption
 		' A selected baseline is required because it supplies the "keep current" choice and
 		' bounds when changes can happen.
-		If baseline Is Nothing Then Throw New ApplicationError($"{UtilFuncs.FirstCharUpper(tecOpt.GetTypeAndIDString())} does not have a baseline suboption when mapping single change option in single option design space map.")
-		If Not baseline.IsSelected Then Throw New ApplicationError($"{UtilFuncs.FirstCharUpper(tecOpt.GetTypeAndIDString())} has a non-selected baseline suboption when mapping single change option in single option design space map.")
+		If baseline Is Nothing Then Throw New ApplicationError($"{FirstCharUpper(tecOpt.GetTypeAndIDString())} does not have a baseline suboption when mapping single change option in single option design space map.")
+		If Not baseline.IsSelected Then Throw New ApplicationError($"{FirstCharUpper(tecOpt.GetTypeAndIDString())} has a non-selected baseline suboption when mapping single change option in single option design space map.")
 
 		' By default the baseline lasts to one increment before EndDate. Otherwise its last
 		' date is one increment before the first date where its usability is exactly 0.

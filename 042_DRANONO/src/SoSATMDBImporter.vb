@@ -94,7 +94,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          ' own constraints are added later, in ReadAllModelData.
          AddSuggestedSOSCostConstraint(writer, errLog)
          AddSuggestedSOSProbConstraint(writer, errLog)
-         errLog.AddEntry(LogCategories.Results, "The recommended predefined cost " + _
+         errLog.AddEntry(LogCategories.Information, "The recommended predefined cost " + _
                                                 "and total probability constraints have been added to the system of systems.", Nothing)
 
          '  begin populating the stNode map
@@ -231,17 +231,17 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
             Return errLog
          End If
 
-         errLog.AddEntry(LogCategories.Results, "The default start date of " & startDate.ToShortDateString() & _
+         errLog.AddEntry(LogCategories.Information, "The default start date of " & startDate.ToShortDateString() & _
                          " has been assigned to the system of systems as well as all imported SoSAT systems.", Nothing)
-         errLog.AddEntry(LogCategories.Results, "The default duration of " & duration.ToPrimaryUnitsString("#0") & _
+         errLog.AddEntry(LogCategories.Information, "The default duration of " & duration.ToPrimaryUnitsString("#0") & _
                          " has been assigned to the system of systems as well as all imported SoSAT systems.", Nothing)
-         errLog.AddEntry(LogCategories.Results, "The default utilization of 100% has been assigned to all imported " & _
+         errLog.AddEntry(LogCategories.Information, "The default utilization of 100% has been assigned to all imported " & _
                          "SoSAT systems.", Nothing)
-         errLog.AddEntry(LogCategories.Results, "The MOP Name ""Undefined"" has been used for all " & _
+         errLog.AddEntry(LogCategories.Information, "The MOP Name ""Undefined"" has been used for all " & _
                          "imported model functions.", Nothing)
-         errLog.AddEntry(LogCategories.Results, "The MOP units ""N/A"" have been used for all " & _
+         errLog.AddEntry(LogCategories.Information, "The MOP units ""N/A"" have been used for all " & _
                          "imported model functions.", Nothing)
-         errLog.AddEntry(LogCategories.Results, "The recommended predefined cost and total probability " & _
+         errLog.AddEntry(LogCategories.Information, "The recommended predefined cost and total probability " & _
                          "constraints have been added to each model.", Nothing)
 
          '  create map for the MDB ID of every system type

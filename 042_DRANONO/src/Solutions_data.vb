@@ -29,14 +29,14 @@ Public Class SolutionDisplayProperties : Implements IEquatable(Of SolutionDispla
   Public Shared Property RecommendedHighlightedSolProps As New SolutionDisplayProperties(Drawing.Color.DarkOrange, 2)
   Public Shared Property RecommendedCurrentSolProps As New SolutionDisplayProperties(Drawing.Color.Empty, 3)
 
-  Public Shared Function ExtractDisplayProperties(ByVal fromMgr As ResultViewManager, ByVal forSol As SystemOfSystems.SOSUpgradeConfiguration, ByVal forSRI As SolverRunInfo) As SolutionDisplayProperties
+  Public Shared Function ExtractDisplayProperties(ByVal fromMgr As ResultViewManager, ByVal forSol As SOSUpgradeConfiguration, ByVal forSRI As SolverRunInfo) As SolutionDisplayProperties
     ' TryCast gives Nothing when the "Display" entry is not a SolutionDisplayProperties.
-    Dim theMD = fromMgr.GetMetadata(forSol, forSRI)
+    Dim theMD = fromMgr.PointMeta(forSol, forSRI)
     Return TryCast(theMD("Display"), SolutionDisplayProperties)
   End Function
 
   Public Shared Function ExtractDisplayProperties(ByVal fromMgr As ResultViewManager, ByVal forSRI As SolverRunInfo) As SolutionDisplayProperties
-    Dim theMD = fromMgr.GetMetadata(forSRI)
+    Dim theMD = fromMgr.RunInfoMeta(forSRI)
     Return TryCast(theMD("Display"), SolutionDisplayProperties)
   End Function
 
@@ -130,10 +130,10 @@ Public Class SolverRunInfo : Inherits Entity
   ''' Returns False while the solver has no iteration data yet. Otherwise the answer comes from
   ''' the data set's indexer.
   ''' </summary>
-  Default Public ReadOnly Property Contains(ByVal upgConfig As SystemOfSystems.SOSUpgradeConfiguration) As Boolean
+  Default Public ReadOnly Property Contains(ByVal upgConfig As SOSUpgradeConfiguration) As Boolean
     Get
       If AllData Is Nothing Then Return False
-      Return AllData(upgConfig)
+      Return AllData.Contains(upgConfig)
     End Get
   End Property
 
@@ -175,7 +175,7 @@ Public Class SolverRunInfo : Inherits Entity
     Return mySOS.VerifyUsability(errLog)
   End Function
 
-  Public Overridable Function Clone(ByVal forSolver As SolverInterface, Optional ByVal copyUID As Boolean = False) As SolverRunInfo
+  Public Overloads Overridable Function Clone(ByVal forSolver As SolverInterface, Optional ByVal copyUID As Boolean = False) As SolverRunInfo
     Return New SolverRunInfo(Me, forSolver, copyUID)
   End Function
 
@@ -207,7 +207,7 @@ Public Class SolverRunInfo : Inherits Entity
     Dim solverNode = from.FirstChildOfType(GetType(SolverInterface))
     mySolver = solverNode.Deserialize(Of SolverInterface)(typeTag, errLog, mySOS).First
     mySolver.ResolveAllReferences()
-    _errLog = ExtractObject(Of Log)(from, "ErrorLog", _errLog)
+    _errLog = ExtractObject(Of Log)(from, "ErrorLog", _errLog, errLog)
     Return errLog
   End Function
 

@@ -860,14 +860,14 @@ Public MustInherit Class SolverInterface
         ' Baseline of ERR plus FATAL entries already in the log. For example, 2 errors and 1
         ' fatal give 3; the first step that raises the count to 4 ends the loop. Warnings
         ' never count.
-        Dim totalErrs As Integer = errLog.Entries(LogCategories.ERR).Count + errLog.Entries(LogCategories.FATAL).Count
+        Dim totalErrs As Integer = errLog.Entries(LogCategories.Error).Count + errLog.Entries(LogCategories.Critical).Count
         Try
             ' Pause and cancel are checked before each Step, so setting IsPaused or calling
             ' SetCanceled from another thread takes effect only between steps, never inside
             ' StepOne. After unpausing, calling Run again continues from the current step.
             While Not Me.IsPaused AndAlso Not Me.IsCanceled AndAlso [Step](errLog)
-                Dim newErrs As Integer = errLog.Entries(LogCategories.ERR).Count +
-                                         errLog.Entries(LogCategories.FATAL).Count
+                Dim newErrs As Integer = errLog.Entries(LogCategories.Error).Count +
+                                         errLog.Entries(LogCategories.Critical).Count
                 ' Returns without calling Finish, so STARTED stays set and the solver can be
                 ' run again once the errors are dealt with.
                 If newErrs > totalErrs Then Return errLog
@@ -875,7 +875,7 @@ Public MustInherit Class SolverInterface
         Catch ex As Exception
             ' The exception is recorded as an ERR entry instead of being rethrown. Finish is
             ' then called, which clears STARTED and PAUSED and raises Finished.
-            errLog.AddEntry(LogCategories.ERR,
+            errLog.AddEntry(LogCategories.Error,
                              "The following exception of type " & ex.GetType().FullName &
                              " was thrown while running " & GetTypeAndIDString() &
                              ": " & ExtractFullMessage(ex), Nothing)
@@ -898,7 +898,7 @@ Public MustInherit Class SolverInterface
     ''' <remarks></remarks>
     Public Overridable Function CheckHasResponseFunctionGroups(Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If Me.myRespFuncGps.Count = 0 Then errLog.AddEntry(LogCategories.ERR, FirstCharUpper(GetTypeAndIDString()) & " does not have any response function groups.  " &
+        If Me.myRespFuncGps.Count = 0 Then errLog.AddEntry(LogCategories.Error, FirstCharUpper(GetTypeAndIDString()) & " does not have any response function groups.  " &
                                                            "Please add at least 1 group to the solver and assign some response functions to it.", Nothing)
         Return errLog
     End Function
@@ -926,7 +926,7 @@ Public MustInherit Class SolverInterface
                 For Each respFunc As ResponseFunction In gp1.ResponseFunctions
                     ' Membership is matched by GUID, not by reference.
                     If gp2Respfuncs.ContainsKey(respFunc.GUID) Then _
-                        errLog.AddEntry(LogCategories.ERR, FirstCharUpper(gp1.GetTypeAndIDString()) & " and " &
+                        errLog.AddEntry(LogCategories.Error, FirstCharUpper(gp1.GetTypeAndIDString()) & " and " &
                                         gp2.GetTypeAndIDString() & " both contain a reference to " &
                                         respFunc.GetTypeAndIDString() & ".  Response function references " &
                                         "must be exclusive within the group of a solver.", Nothing)
@@ -944,13 +944,13 @@ Public MustInherit Class SolverInterface
 
         'Confirms that all response functions selected for fitness evaluation also are (or are assumed to be) installed on the system (or that their moot)
         If Me.FitnessAssessor Is Nothing Then
-            errLog.AddEntry(LogCategories.ERR, GetTypeAndIDString() & " has not yet been supplied a valid fitness assessor.", Nothing)
+            errLog.AddEntry(LogCategories.Error, GetTypeAndIDString() & " has not yet been supplied a valid fitness assessor.", Nothing)
         Else
             Me.FitnessAssessor.VerifyUsability(errLog)
         End If
 
         If Me.Evaluator Is Nothing Then
-            errLog.AddEntry(LogCategories.ERR, GetTypeAndIDString() & " has not yet been supplied a valid evaluator.", Nothing)
+            errLog.AddEntry(LogCategories.Error, GetTypeAndIDString() & " has not yet been supplied a valid evaluator.", Nothing)
         Else
             Me.Evaluator.VerifyUsability(errLog)
         End If
@@ -1283,7 +1283,7 @@ Public MustInherit Class SolverInterface
         Dim cnt As Integer = unused.Count
         If cnt = 0 Then Return String.Empty
 
-        Dim msg As String = Util.MakePluralPhrase("response function", cnt, False, True) &
+        Dim msg As String = Util.UtilFuncs.MakePluralPhrase("response function", cnt, False, True) &
             (If(cnt = 1, " is", " are")) & " not assigned to a response function group.  " &
             (If(cnt = 1, "It is:", "They are:")) & Environment.NewLine
         ' For three unused functions the header is followed by three tab-indented lines. Each
@@ -1309,7 +1309,7 @@ Public MustInherit Class SolverInterface
         Dim message As String = GenerateUnusedResponseFunctionMessage(unused)
 
         If Not String.IsNullOrEmpty(message) Then
-            errLog.AddEntry(LogCategories.WARN, message, Nothing)
+            errLog.AddEntry(LogCategories.Warning, message, Nothing)
         End If
 
         Return errLog
@@ -1324,7 +1324,7 @@ Public MustInherit Class SolverInterface
 
         Dim message As String = GenerateUnusedResponseFunctionMessage(unused)
 
-        If Not String.IsNullOrEmpty(message) Then errLog.AddEntry(LogCategories.WARN, message, Nothing)
+        If Not String.IsNullOrEmpty(message) Then errLog.AddEntry(LogCategories.Warning, message, Nothing)
 
         Return errLog
     End Function
@@ -1391,7 +1391,7 @@ Public MustInherit Class SolverInterface
         ' assigning the new assessor. A Nothing value on either side is shown as "None".
         Dim undo As New UndoPack(New UndoablePropertyChange(Me, FIT_ASSESS_PROP, oldAssessor, Me.FitnessAssessor, "Change of fitness assessor from " & oldAssessHelp &
                                                             " to " & newAssessHelp & "."),
-                                 String.Empty, ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+                                 String.Empty, ICompoundUndoable.BehaviorType.Sequential)
         RaiseEvent ChangedFitnessAssessor(Me, New ModifiedValueWithUndoEventArgs(Of FitnessAssessor)(oldAssessor, Me.FitnessAssessor, undo))
     End Sub
 
@@ -1404,7 +1404,7 @@ Public MustInherit Class SolverInterface
         ' assigning the new evaluator. A Nothing value on either side is shown as "None".
         Dim undo As New UndoPack(New UndoablePropertyChange(Me, EVALER_PROP, oldEvaler, Me.Evaluator, "Change of evaluator from " & oldEvalerHelp &
                                                             " to " & newEvalerHelp & "."),
-                                 String.Empty, ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+                                 String.Empty, ICompoundUndoable.BehaviorType.Sequential)
         RaiseEvent ChangedEvaluator(Me, New ModifiedValueWithUndoEventArgs(Of Evaluator)(oldEvaler, Me.Evaluator, undo))
     End Sub
 
@@ -1675,7 +1675,7 @@ Public MustInherit Class SolverInterface
     Private Sub rfGroup_ChangingStringID(ByVal who As IStringIdentified, ByVal args As ModifyingValueEventArgs(Of String))
         args.Context = "Response function group name change"
         ' A name clash cancels the rename with an ERR category, leaving the old name in place.
-        If Not CheckIDUniqueness(args.NewValue, who, myRespFuncGps) Then args.CancelWithReason("Response function group names must be unique and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.ERR)
+        If Not CheckIDUniqueness(args.NewValue, who, myRespFuncGps) Then args.CancelWithReason("Response function group names must be unique and one with the name """ & args.NewValue & """ already exists in " & GetTypeAndIDString() & ".", LogCategories.Error)
     End Sub
 
 #End Region
@@ -1730,7 +1730,7 @@ Public MustInherit Class SolverInterface
         ' The incoming group is compared against the groups already in the list; a clash
         ' cancels the addition with an ERR category.
         Dim goodName As Boolean = CheckIDUniqueness(args.Item, myRespFuncGps)
-        If Not goodName Then args.CancelWithReason("Cannot add " & args.Item.GetTypeAndIDString() & " to " & GetTypeAndIDString() & ".  A group by that name already exists in the solver.", LogCategories.ERR)
+        If Not goodName Then args.CancelWithReason("Cannot add " & args.Item.GetTypeAndIDString() & " to " & GetTypeAndIDString() & ".  A group by that name already exists in the solver.", LogCategories.Error)
     End Sub
 
 #End Region
@@ -1802,7 +1802,7 @@ Public MustInherit Class SolverInterface
     End Sub
 
     Private Sub echelon_RemovedFunction(ByVal sender As Echelon, ByVal args As ModifiedListWithUndoEventArgs(Of EchelonFunction))
-        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.IgnoreMembers Or ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         args.UndoPack.Add(undo)
     End Sub
 
@@ -1921,7 +1921,7 @@ Public MustInherit Class SolverInterface
     End Sub
 
     Private Sub model_RemovedFunction(ByVal sender As Model, ByVal args As ModifiedListWithUndoEventArgs(Of ModelFunction))
-        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.IgnoreMembers Or ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         RemoveModelFunctionHandlers(args.Item)
         args.UndoPack.Add(undo)
     End Sub
@@ -1970,7 +1970,7 @@ Public MustInherit Class SolverInterface
     End Sub
 
     Private Sub echelon_RemovedSubechelon(ByVal sender As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Echelon))
-        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.IgnoreMembers Or ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
         'See if any of the constraints in the echlon being deleted could be uses as group constraint.
         For Each c As EchelonConstraint In args.Item.Constraints
@@ -1995,7 +1995,7 @@ Public MustInherit Class SolverInterface
         ' Membership removals for the echelon's constraints are gathered into one pack and
         ' added to the removal's own undo pack, so undoing the echelon removal also restores
         ' those memberships.
-        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.IgnoreMembers Or ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
         'See if any of the constraints in the echlon being deleted could be uses as group constraint.
         For Each c As EchelonConstraint In args.Item.Constraints
@@ -2011,7 +2011,7 @@ Public MustInherit Class SolverInterface
     Private Sub mySOS_RemovedModel(ByVal sender As SystemOfSystems, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedModel
         ' Same pattern as echelon removal: all three kinds of model response functions are
         ' pulled from groups into one pack that joins the model removal's undo.
-        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.IgnoreMembers Or ICompoundUndoable.BehaviorType.ErrorCatchingCompleteUndo)
+        Dim undo As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
         'Remove functions and constraints
         For Each c As ModelConstraint In args.Item.Constraints

@@ -537,8 +537,8 @@ Public Class StackelbergEnumerativeModelSolver
     Public Sub New(copy As StackelbergEnumerativeModelSolver, forModel As Model, Optional copyUID As Boolean = True)
         MyBase.New(copy, forModel.SystemOfSystems, copyUID)
         myModel = forModel
-        If Not copy.Evaluator Is Nothing Then Evaluator = CType(copy.Evaluator.Clone(forModel, copyUID), ModelEvaluator)
-        If Not copy.FitnessAssessor Is Nothing Then _ftnsAssessor = CType(copy.FitnessAssessor.Clone(myModel, copyUID), ModelFitnessAssessor)
+        If Not copy.Evaluator Is Nothing Then Evaluator = CType(copy.ModelEvaluator.Clone(forModel, copyUID), ModelEvaluator)
+        If Not copy.FitnessAssessor Is Nothing Then _ftnsAssessor = CType(copy._ftnsAssessor.Clone(myModel, copyUID), ModelFitnessAssessor)
         ' Recorded iteration data is cloned into the new system instead of shared with the
         ' copy.
         _solutions = CType(copy._solutions.Clone(mySOS, copyUID), NewIterationDataSet)

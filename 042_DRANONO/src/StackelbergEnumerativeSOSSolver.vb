@@ -223,7 +223,7 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
         Catch ex As Exception
 
             ' Any failure during setup cancels the run instead of propagating.
-            errLog.AddEntry(Common.Logging.LogCategories.Program, "An exception of type """ &
+            errLog.AddEntry(Common.Logging.LogCategories.Error, "An exception of type """ &
                             ex.GetType.FullName & """ was caught while setting up the enumerative solver problem.  The exception reads: " &
                             ExtractFullMessage(ex, True, False), Nothing)
             SetCanceled()
@@ -390,7 +390,7 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 
         Next
 
-        errLog.AddEntry(Common.Logging.LogCategories.Program,
+        errLog.AddEntry(Common.Logging.LogCategories.Error,
                         FirstCharUpper(Me.GetTypeAndIDString()) & " cannot be used on a problem with no technology options.", Nothing)
 
         Return errLog
@@ -580,8 +580,8 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
         MyBase.New(copy, forSOS, copyUID)
         ' The evaluator and assessor are cloned for the target system rather than shared with
         ' the source.
-        If copy.Evaluator IsNot Nothing Then Me.Evaluator = DirectCast(copy.Evaluator.Clone(mySOS, copyUID), SOSEvaluator)
-        If copy.FitnessAssessor IsNot Nothing Then _ftnsAssessor = DirectCast(copy.FitnessAssessor.Clone(mySOS, copyUID), SOSFitnessAssessor)
+        If copy.Evaluator IsNot Nothing Then Me.Evaluator = DirectCast(copy.SOSEvaluator.Clone(mySOS, copyUID), SOSEvaluator)
+        If copy.FitnessAssessor IsNot Nothing Then _ftnsAssessor = DirectCast(copy._ftnsAssessor.Clone(mySOS, copyUID), SOSFitnessAssessor)
         _solutions = DirectCast(copy._solutions.Clone(mySOS, copyUID), NewIterationDataSet)
 
     End Sub

@@ -118,7 +118,7 @@ Public Class SteepestDescentModelOptimizer
 		_solutions = New NewIterationDataSet(mySOS, $"Results of {StringID} @ {Date.Now}")
 		Try
 		Catch ex As Exception
-			errLog.AddEntry(LogCategories.Errors, $"An exception of type ""{ex.GetType.FullName}"" was caught while setting up the " &
+			errLog.AddEntry(LogCategories.Error, $"An exception of type ""{ex.GetType.FullName}"" was caught while setting up the " &
 									   $"Steepest descent optimization problem.  The exception reads: " &
 									   Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False), Nothing)
 			SetCanceled()

@@ -110,9 +110,9 @@ Public MustInherit Class StructureNode
 
     ' Assigning a WithEvents field hooks up this class's Handles methods. Replacing these lists
     ' later would move the handlers to the new instances.
-    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Manual)
+    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Default)
     _modelQtys = New Common.Collections.Dictionary(Of Guid, Integer)
-    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Manual)
+    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Default)
 
     _parentID = Guid.Empty
     myParentNode = Nothing
@@ -130,9 +130,9 @@ Public MustInherit Class StructureNode
   Protected Sub New(forParent As StructureNode, name As String)
     MyBase.New(name, True, True)
 
-    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Manual)
+    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Default)
     _modelQtys = New Common.Collections.Dictionary(Of Guid, Integer)
-    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Manual)
+    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Default)
 
     _parentID = Guid.Empty
     ' The parent's GUID is kept in _parentID so Serialize can write it.
@@ -165,9 +165,9 @@ Public MustInherit Class StructureNode
   Protected Sub New(copy As StructureNode, forParent As StructureNode, Optional copyUID As Boolean = True)
     MyBase.New(copy, copyUID)
 
-    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Manual)
+    myModels = New UIDObservableKeyedBindingListWithUndo(Of Model)(8, SortType.Default)
     _modelQtys = New Common.Collections.Dictionary(Of Guid, Integer)
-    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Manual)
+    mySubechelons = New UIDObservableKeyedBindingListWithUndo(Of Echelon)(8, SortType.Default)
 
     _parentID = Guid.Empty
     myParentNode = forParent
@@ -193,12 +193,12 @@ Public MustInherit Class StructureNode
 
     ' The keys are still the source node's model GUIDs. ResolveAllReferences remaps them through
     ' mySOS.ResolveID and drops any key that is not an owned model.
-    _modelQtys = New Common.Collections.Dictionary(Of Guid, Integer)(copy._modelQtys)
+    _modelQtys = New Common.Collections.Dictionary(Of Guid, Integer)(copy._modelQtys.AsReadOnlyDictionary())
 
     InitializeAllBools()
   End Sub
 
-  Public MustOverride Function Clone(forSOS As SystemOfSystems, Optional copyUID As Boolean = False) As ISOSEntity Implements ISOSEntity.Clone
+  Public Overloads MustOverride Function Clone(forSOS As SystemOfSystems, Optional copyUID As Boolean = False) As ISOSEntity Implements ISOSEntity.Clone
 
   Private Sub InitializeAllBools()
   End Sub
@@ -853,7 +853,7 @@ Public MustInherit Class StructureNode
     ' One cannot be inherited from the other in that the parent is a derived class and the child is the base class.
     ' However, children of the same parent must fall into the same type in the class heirarchy.
     If ((o1.myParentNode Is Nothing) <> (o2.myParentNode Is Nothing)) Then Return False
-    If ((o1.myParentNode IsNot Nothing) AndAlso (Not o1.myParentNode.IsDuplicateOf(o2.myParentNode))) Then Return False
+    If ((o1.myParentNode IsNot Nothing) AndAlso (Not (CType(o1.myParentNode, Entity) = CType(o2.myParentNode, Entity)))) Then Return False
 
     ' Structure Nodes hold much of the overhead for the system so they are often the easiest places to establish
     '  that two objects are not duplicates of one another, and they don't include anything that is pointed to by

@@ -108,12 +108,12 @@ Public MustInherit Class SuboptionDependency
     Shared Sub New()
         ' The number of placeholders in each message must match the number of arguments passed
         ' to AddEntryIf for that entry.
-        LOGENTMGR.Prototype(ERRS.MISSING_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.MISSING_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                "{0} of {1} has no target suboption.",
                                                                                "Every suboption dependency must have a target suboption.  It is the suboption for which allowed use depends on satisfaction of the terms.",
                                                                                "The type and name of the suboption dependency.",
                                                                                "The type and name of the owner of the suboption dependency.")
-        LOGENTMGR.Prototype(ERRS.UNSELECTED_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VERIFICATION,
+        LOGENTMGR.Prototype(ERRS.UNSELECTED_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                   "{0} has target {1} that is unselected either directly or because the option is unselected.",
                                                                                   "The target suboption of a suboption dependency must be selected and belong to a currently selected option.  To fix this error, either delete the entire suboption dependency or change the selection status of the suboption or option to selected.",
                                                                                   "The type and name of the suboption dependency.",
@@ -123,35 +123,35 @@ Public MustInherit Class SuboptionDependency
                                                                                   "Typically, when a selected suboption dependency has an unselected target suboption, a warning is generated.  However, in this case, even though the dependency is selected and the target suboption is not, no warning is presented because there are other selected suboptions that represent the same technology as the target.  This can only happen if the target suboption is one of a set of suboption variants or is the source of a set of suboption variants (the parent of the variants).",
                                                                                   "The type and name of the suboption dependency.",
                                                                                   "The type, name, and option of the unselected target suboption.")
-        LOGENTMGR.Prototype(ERRS.NO_TERMS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.NO_TERMS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                          "There must be at least 1 term in {0}.",
                                                                          "Every suboption dependency must have at least 1 term specifying the requirements of use of the target suboption.",
                                                                          "The type and name of the suboption dependency.")
-        LOGENTMGR.Prototype(ERRS.SELF_DEP) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.SELF_DEP) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                          "{0} in {1} references the target suboption ""{2}"".  It is not possible for a suboption to have a dependency relationship with itself.",
                                                                          "A suboption cannot require the use of itself nor can it require the absence of itself.",
                                                                          "The type and name of the offending term.",
                                                                          "The type and name of the suboption dependency.",
                                                                          "The name of the target suboption.")
-        LOGENTMGR.Prototype(ERRS.SAME_OPTION_DEP) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.SAME_OPTION_DEP) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                          "{0} in {1} references a suboption of the same option (""{2}"") as the target suboption ""{3}"".  It is not possible for a suboption to have a dependency relationship with another suboption of the same option.",
                                                                          "A suboption cannot require the use of another suboption of the same option nor can it explicitly require the absence of such a suboption.  By virtue of being in the same option, suboptions are mutually exclusive and thus automatically obviate each other.",
                                                                          "The type and name of the offending term.",
                                                                          "The type and name of the suboption dependency.",
                                                                          "The name of the option common to the suboptions in question.",
                                                                          "The name of the target suboption.")
-        LOGENTMGR.Prototype(ERRS.DUPLICATE_TERM) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.DUPLICATE_TERM) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                "{0} of {1} duplicates {2}.",
                                                                                "Two terms within the suboption dependency are the same and thus redundant.  This is explicitly forbidden because having such terms can effect the calculations done to decide how badly violated a suboption dependency is.",
                                                                                "The type and name of one of the offending terms.",
                                                                                "The type and name of the suboption dependency.",
                                                                                "The type and name of the other of the offending terms.")
-        LOGENTMGR.Prototype(ERRS.CANT_RESOLVE_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATAERROR,
+        LOGENTMGR.Prototype(ERRS.CANT_RESOLVE_TARGET) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                     "{0} failed to resolve its target suboption with id {1}.",
                                                                                     "When storing a suboption dependency, the target identifier is stored so that the target can be located when loading.  This typically occurs during serialization and deserialization but can occur at other times in the program as well.  When the stored identifier cannot be resolved to an actual suboption this error occurs.",
                                                                                     "The type and name of the suboption dependency.",
                                                                                     "The identifier stored to locate the correct target suboption.")
-        LOGENTMGR.Prototype(ERRS.UNSATISFIABLE_PERIODS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VERIFICATION,
+        LOGENTMGR.Prototype(ERRS.UNSATISFIABLE_PERIODS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                       "{0} of {1} of {2} cannot be satisfied at time {3} because all referenced suboptions have 0% use probability or are deselected at that time.  The target suboption should therefore also have 0% use probability or be deselected in that period.{4}",
                                                                                       "This warning is telling of an input situation that will lead to less efficient solution times.  " +
                                                                                       "This dependency is requiring the presence of suboptions that cannot be present either because they have 0 use probability or because they have been deselected.  " +
@@ -161,7 +161,7 @@ Public MustInherit Class SuboptionDependency
                                                                                       "The type and name of the owner of the suboption dependency.",
                                                                                       "The period in which it cannot be satisfied.",
                                                                                       "A note about the fact that this being a hard requirement makes matters that much worse.  This note only appears if the stiffness of this dependency is hard.")
-        LOGENTMGR.Prototype(ERRS.NO_APPLICABLE_TIMES) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VERIFICATION,
+        LOGENTMGR.Prototype(ERRS.NO_APPLICABLE_TIMES) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                                                    "{0} has no times at which it is applicable.",
                                                                                    "This warning indicates that all modeling time periods have been removed from the list of times of applicability of this suboption dependency.  " +
                                                                                    "This effectively renders this dependency moot.  If that is the intent, then this warning can be safely ignored. ",
@@ -217,13 +217,13 @@ Public MustInherit Class SuboptionDependency
         Set(value As TechnologySuboption)
             Dim old As String = If(Me._target Is Nothing, "Nothing", Me._target.GetTypeAndIDString(True))
             Dim [new] As String = If(value Is Nothing, "Nothing", value.GetTypeAndIDString(True))
-            ' This goes through the default indexed property so that the change is undoable.
+            ' This goes through the undoable TargetSuboption overload so that the change is undoable.
             ' The old and new values are described by type and ID, or as "Nothing".
-            Me(BuildChangeUndoPack("target suboption", Me, old, [new])) = value
+            TargetSuboption(BuildChangeUndoPack("target suboption", Me, old, [new])) = value
         End Set
     End Property
     ''' <summary>Undoable set of suboption</summary>
-    Default Public WriteOnly Property TargetSuboption(ByVal undos As IUndoPack) As TechnologySuboption
+    Public WriteOnly Property TargetSuboption(ByVal undos As IUndoPack) As TechnologySuboption
         Set(value As TechnologySuboption)
             MyBase.UndoManager.ExecuteUndoablePropertyChange(
                 Me,
@@ -810,7 +810,7 @@ Public MustInherit Class SuboptionDependency
     Public Class ViolationAnalysis
         Public Shared ReadOnly EMPTY_VIOLATIONS As IReadOnlyDateRangeMap(Of IReadOnlyCollection(Of Violation)) = New DateRangeMap(Of IReadOnlyCollection(Of Violation))(True)
         Public ReadOnly Property Violations As IReadOnlyDateRangeMap(Of IReadOnlyCollection(Of Violation))
-        Default Public ReadOnly Property Violations(inDr As DateRange) As IReadOnlyCollection(Of Violation)
+        Public ReadOnly Property Violations(inDr As DateRange) As IReadOnlyCollection(Of Violation)
             Get
                 ' The period indexer reads straight from the stored map.
                 Return Me.Violations()(inDr)
@@ -1268,7 +1268,7 @@ Public MustInherit Class SuboptionDependency
         If Me._target Is Nothing Then Exit Sub
         ' When the removed suboption is the target, the target is cleared through the undoable
         ' indexer so the change can be undone.
-        If subOpt.GUIDEquals(Me._target) Then Me(undos) = Nothing : Exit Sub
+        If subOpt.GUIDEquals(Me._target) Then TargetSuboption(undos) = Nothing : Exit Sub
     End Sub
 #End Region 'Technology Option Removed
 #End Region 'Change Termination
@@ -1303,7 +1303,7 @@ Public MustInherit Class SuboptionDependency
         args.Context = "Dependency term name change"
         ' A duplicate name cancels the rename with a data-error reason.
         If Not Common.Identified.UtilFuncs.CheckIDUniqueness(args.NewValue, who, Me.myTerms) Then
-            args.CancelWithReason("Dependency term names must be unique and one with the name """ & args.NewValue & """ already exists in " & Me.GetTypeAndIDString() & ".", LogCategories.DATAERROR)
+            args.CancelWithReason("Dependency term names must be unique and one with the name """ & args.NewValue & """ already exists in " & Me.GetTypeAndIDString() & ".", LogCategories.Error)
         End If
     End Sub
 

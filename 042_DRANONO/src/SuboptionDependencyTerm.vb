@@ -168,7 +168,7 @@ Public Class SuboptionDependencyTerm
     ''' The clone belongs to forSuboptDep, and its references are pending UIDs copied from this
     ''' term.
     ''' </summary>
-    Public Overridable Function Clone(forSuboptDep As SuboptionDependency, Optional copyUID As Boolean = False) As IEntity
+    Public Overloads Overridable Function Clone(forSuboptDep As SuboptionDependency, Optional copyUID As Boolean = False) As IEntity
 
         Dim cln As New SuboptionDependencyTerm(Me, forSuboptDep, copyUID)
 
@@ -379,7 +379,7 @@ Public Class SuboptionDependencyTerm
         MyBase.New(name, True, True)
 
         ' Initial capacity is 8, and items are kept sorted in ascending order.
-        mySuboptions = New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Ascending)
+        mySuboptions = New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Default)
         TieAllCollections()
 
         mySuboptDep = subOpt
@@ -388,7 +388,7 @@ Public Class SuboptionDependencyTerm
     Public Sub New(copy As SuboptionDependencyTerm, forSubopt As SuboptionDependency, Optional copyUID As Boolean = False)
         MyBase.New(copy, copyUID)
 
-        mySuboptions = New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Ascending)
+        mySuboptions = New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Default)
         TieAllCollections()
 
         mySuboptDep = forSubopt

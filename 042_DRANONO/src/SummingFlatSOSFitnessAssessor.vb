@@ -1,3 +1,6 @@
+Imports Common
+Imports Common.Collections
+
 ''' <summary>
 ''' Implements the idea of a simple flat sum of fitness values.  Uses only the lowest level fitness for 
 ''' each response function (as opposed to the fitness of groups).

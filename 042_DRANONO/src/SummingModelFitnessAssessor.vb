@@ -1,3 +1,5 @@
+Imports Common.Collections
+
 ''' <summary>
 ''' Summing syngeristic fitness assessment algorithm to handle non-SOS algorithms.
 ''' </summary>
@@ -21,13 +23,13 @@ Public Class SummingModelFitnessAssessor
     End Sub
 
     Public Sub New(ByVal forModel As Model)
-        MyClass.New(forModel, Nothing)
+        MyClass.New(forModel, CType(Nothing, Normalizer))
     End Sub
 
     Public Sub New(ByVal forModel As Model, ByVal norm As Normalizer)
         ' Unlike the SOS assessor, the type name is passed through EachWordUpper before being used
         ' as the entity name.
-        MyBase.New(forModel, UtilFuncs.EachWordUpper(GetTypeName(Of SummingModelFitnessAssessor)("Name")), norm)
+        MyBase.New(forModel, EachWordUpper(GetTypeName(Of SummingModelFitnessAssessor)("Name")), norm)
     End Sub
 
     ''' <summary>

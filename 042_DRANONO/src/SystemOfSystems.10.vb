@@ -3,7 +3,7 @@ Imports Microsoft.VisualBasic.FileIO
 Imports TMO.DBManagers
 
 Imports Common
-Imports Common.Collections.LinkedList
+Imports Common.Collections
 Imports Common.Data
 Imports Common.Debug
 Imports Common.UtilFuncs

@@ -78,9 +78,9 @@ Partial Public Class SystemOfSystems
         ' A negative value is logged as a system error. Zero is logged only as a validation error,
         ' and positive values add no entry.
         If mult < 0 Then
-            errLog.AddEntry(Common.Logging.LogCategories.SystemError, "Multiplicity values must be greater than or equal to 0", Nothing)
+            errLog.AddEntry(Common.Logging.LogCategories.Error, "Multiplicity values must be greater than or equal to 0", Nothing)
         ElseIf mult = 0 Then
-            errLog.AddEntry(Common.Logging.LogCategories.ValidationError, "Multiplicity values should be greater than 0", Nothing)
+            errLog.AddEntry(Common.Logging.LogCategories.Error, "Multiplicity values should be greater than 0", Nothing)
         End If
 
         Return errLog

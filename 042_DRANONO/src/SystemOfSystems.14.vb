@@ -43,7 +43,7 @@ Partial Public Class SystemOfSystems
                            "The total number of location assignments for " & ofModel.GetTypeAndIDString() & " (" & CStr(totComm) & ") is less than the total number in existence (" & CStr(totPresent) & ").")
         ElseIf totComm > totPresent Then
             ' This means there are not enough locations present to fill all assigned commitments
-            errLog.AddEntry(LogCategories.ErrorCondition,
+            errLog.AddEntry(LogCategories.Error,
                            "The total number of location assignments for " & ofModel.GetTypeAndIDString() & " (" & CStr(totComm) & ") is greater than the total number in existence (" & CStr(totPresent) & ").")
         End If
 
@@ -132,7 +132,7 @@ Partial Public Class SystemOfSystems
         ' This counts all models, including unselected ones. An SOS whose models are all
         ' unselected still passes here, although the per-model checks cover only
         ' SelectedModels.
-        If (Models.Count = 0) Then errLog.AddEntry(LogCategories.ErrorCondition, "There must be at least 1 model defined in the system of systems.")
+        If (Models.Count = 0) Then errLog.AddEntry(LogCategories.Error, "There must be at least 1 model defined in the system of systems.")
         Return errLog
     End Function
 
@@ -438,7 +438,7 @@ Partial Public Class SystemOfSystems
         ' Only units listed in ALLOWED_DURATION_UNITS pass. Any other enum value is logged as
         ' an error rather than rejected by the setter.
         If (Not ALLOWED_DURATION_UNITS.Contains(potential)) Then _
-            errLog.AddEntry(LogCategories.ErrorCondition,
+            errLog.AddEntry(LogCategories.Error,
                             potential.ToString() & " are not acceptable units for modeling durations.")
         Return errLog
     End Function
@@ -491,7 +491,7 @@ Partial Public Class SystemOfSystems
         Get
             ' This defers to the helper's default indexed property with the same arguments,
             ' including the strict flag.
-            Return _timeframeHelper(fromDate, toDate, strict)
+            Return _timeframeHelper.NumTimeIntervals(fromDate, toDate, strict)
         End Get
     End Property
 
@@ -536,10 +536,10 @@ Partial Public Class SystemOfSystems
         ' Valid counts run from 1 to MaxNumTimeIncrements inclusive. Zero and negative values
         ' share the first message, and values above the maximum get the second.
         If (potential <= 0) Then
-            errLog.AddEntry(LogCategories.ErrorCondition,
+            errLog.AddEntry(LogCategories.Error,
                             "System of system durations must be positive whole numbers of time units greater than 0.")
         ElseIf (potential > MaxNumTimeIncrements) Then
-            errLog.AddEntry(LogCategories.ErrorCondition,
+            errLog.AddEntry(LogCategories.Error,
                             "System of system durations cannot be greater than " & CStr(MaxNumTimeIncrements) & " increments.")
         End If
         Return errLog

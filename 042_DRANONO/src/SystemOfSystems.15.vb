@@ -241,7 +241,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
         ' A cost constraint that is missing and one that is present but unselected both count as
         ' absent. This is logged as a warning, not an error.
         If CostConstraint Is Nothing OrElse Not CostConstraint.IsSelected Then
-            errLog.AddEntry(WARNING_CATEGORY, FirstCharUpper(GetTypeAndIDString()) & " does not have a cost constraint.  This will result in a total disregard for cost in an optimization.", Nothing)
+            errLog.AddEntry(LogCategories.Warning, FirstCharUpper(GetTypeAndIDString()) & " does not have a cost constraint.  This will result in a total disregard for cost in an optimization.", Nothing)
         End If
         Return errLog
     End Function
@@ -256,7 +256,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
             ' The warning is raised only when some suboption probability is imperfect. With all
             ' probabilities perfect, a missing probability constraint is not reported.
             If HasImperfectSuboptionProbabilities(True) OrElse probConNotRequiredButHasDeps Then _
-                  errLog.AddEntry(WARNING_CATEGORY, FirstCharUpper(GetTypeAndIDString()) & " does not have a total " & _
+                  errLog.AddEntry(LogCategories.Warning, FirstCharUpper(GetTypeAndIDString()) & " does not have a total " & _
                                         "probability constraint.  This will result in a total disregard for suboption probability in an optimization.", Nothing)
         End If
         Return errLog
@@ -414,7 +414,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
             ' selected models, every option gets the warning.
             If Not (mdl.GetSharedTechnologyOption(tecOpt) Is Nothing) Then Return errLog
         Next
-        errLog.AddEntry(WARNING_CATEGORY, FirstCharUpper(tecOpt.GetTypeAndIDString()) + " is not being used by any selected models.", Nothing)
+        errLog.AddEntry(LogCategories.Warning, FirstCharUpper(tecOpt.GetTypeAndIDString()) + " is not being used by any selected models.", Nothing)
         Return errLog
     End Function
 
@@ -497,7 +497,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
             For Each opt As SOSTechnologyOption In tecArea.SOSOptions
                 ' Logged as an error, one entry per shared option per other area.
                 If otherArea.SOSOptions.Contains(opt) Then
-                    errLog.AddEntry(ERROR_CATEGORY, "Exclusive " & tecArea.GetTypeAndIDString() & " contains a reference to " & _
+                    errLog.AddEntry(LogCategories.Error, "Exclusive " & tecArea.GetTypeAndIDString() & " contains a reference to " & _
                                     opt.GetTypeAndIDString() & " which is also referenced by " & otherArea.GetTypeAndIDString() & _
                                     ".  This is a violation of the exclusivity requirement.", Nothing)
                 End If

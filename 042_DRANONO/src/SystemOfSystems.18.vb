@@ -236,7 +236,7 @@ Partial Public Class SystemOfSystems
         ' A new constraint gets a temporary name based on "Constraint" within myCons, an empty
         ' second text value, MAXIMIZE and BEST evaluation. The three flags are fixed at True,
         ' True, False.
-        item = New SOSConstraint(Me, Common.Identified.UtilFuncs.GenerateTempName(Of SOSConstraint)("Constraint", 1, myCons, False, False), "", ImprovementType.MAXIMIZE, True, True, False, ResponseFunction.EvaluationModeEnum.BEST)
+        item = New SOSConstraint(Me, Common.Identified.UtilFuncs.GenerateTempName(Of SOSConstraint)("Constraint", 1, myCons, False, False), "", ImprovementType.MAXIMIZE, True, True, False, ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
 

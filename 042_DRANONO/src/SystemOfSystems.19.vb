@@ -35,7 +35,7 @@ Partial Public Class SystemOfSystems
    Private Shared ReadOnly CON_PROTOS As _
       New Common.Databinding.StringIDObservableKeyedBindingList(Of ConstraintPrototype)(StringIdentifiedComparer(Of ConstraintPrototype).INSTANCE, _
                                                                                          0, _
-                                                                                         Common.Collections.SortType.Ascending)
+                                                                                         Common.Collections.SortType.Default)
 
    ''' <summary>
    ''' These properties are looked up by name. Renaming one of the properties leaves its field
@@ -87,10 +87,10 @@ Partial Public Class SystemOfSystems
       units.Add(TimeAccumulation.Units.Days)
       units.Add(TimeAccumulation.Units.Weeks)
       units.Add(TimeAccumulation.Units.Months)
-      units.Add(TimeAccumulation.Units.Quarters)
+      units.Add(TimeAccumulation.Units.QuarterYears)
       units.Add(TimeAccumulation.Units.Years)
-      units.Add(TimeAccumulation.Units.Decades)
-      ' The list is ordered from shortest to longest unit, Days through Decades. It is assigned
+      units.Add(TimeAccumulation.Units.FiveYears)
+      ' The list is ordered from shortest to longest unit, Days through FiveYears. It is assigned
       ' once here, because the field is ReadOnly.
       ALLOWED_DURATION_UNITS = units
 
@@ -285,7 +285,7 @@ Partial Public Class SystemOfSystems
    End Sub
 
    Private Function Duplicate(Of ET As {Entity, ISOSEntity})(copyUID As Boolean, ByVal ent As ET) As ET
-      Dim ent2 As ET = ent.Clone(Me, copyUID)
+      Dim ent2 As ET = CType(DirectCast(ent, ISOSEntity).Clone(Me, copyUID), ET)
 
       ' With copyUID set, the clone keeps the original identifiers, so no mapping is recorded.
       If Not (copyUID) Then
@@ -301,7 +301,7 @@ Partial Public Class SystemOfSystems
                                                            uid2Match As Guid, _
                                                            ByRef uid2Assign As Guid)
       For Each ent1 As ET In from
-         Dim ent2 As ET = ent1.Clone(Me, copyUID)
+         Dim ent2 As ET = CType(DirectCast(ent1, ISOSEntity).Clone(Me, copyUID), ET)
          into.Add(ent2)
          ' uid2Assign is ByRef. It receives the clone's GUID only when an original matches
          ' uid2Match. If nothing matches, it keeps whatever value the caller passed in.

@@ -189,7 +189,7 @@ Partial Public Class SystemOfSystems
         ' intervals, that is ten years from that start.
         _timeframeHelper.StartDate = New Date(Date.Now.Year, 1, 1)
         _timeframeHelper.NumTimeIntervals = 10
-        _timeframeHelper.TimeUnits = TimeAccumulation.Units.Year
+        _timeframeHelper.TimeUnits = TimeAccumulation.Units.Years
 
         ' Every new system starts with a cost constraint and a probability constraint. Their
         ' GUIDs are kept so those two can be found again.
@@ -227,7 +227,7 @@ Partial Public Class SystemOfSystems
         _bools = CType(copy._bools.Clone, BitArray)
 
         ' ReSharper disable once PossibleNullReferenceException
-        _modelMults = New Dictionary(Of Guid, Integer)(copy._modelMults)
+        _modelMults = New Dictionary(Of Guid, Integer)(copy._modelMults.AsReadOnlyDictionary())
 
         DuplicateAll(copy.myModels, myModels, copyUID)
 
@@ -261,7 +261,7 @@ Partial Public Class SystemOfSystems
 
         ' Kept identifiers let constraints be matched by UID. Without them the copies have
         ' fresh UIDs, so matching falls back to the string identifier.
-        Dim e = UtilFuncs.IIf(Of IEqualityComparer(Of SOSConstraint))(copyUID, UniquelyIdentifiedComparer(Of SOSConstraint).INSTANCE, StringIdentifiedComparer(Of SOSConstraint).INSTANCE)
+        Dim e = IIf(Of IEqualityComparer(Of SOSConstraint))(copyUID, UniquelyIdentifiedComparer(Of SOSConstraint).INSTANCE, StringIdentifiedComparer(Of SOSConstraint).INSTANCE)
         ' The categorized constraint lists are reordered to follow the source's order, pairing
         ' items through the comparer chosen above.
         MatchOrder(copy.myUserDefCons, myUserDefCons, AddressOf myUserDefCons_RemovingItem, e)

@@ -7,7 +7,6 @@ Imports DRANONO.RegionsAndLocalization
 Imports Ganss.Excel
 Imports System.Text.Json
 Imports DRANONO.OptionParams
-Imports Common = Common
 Imports Common.DataPerYearManagement
 Imports Constants = DRANONO.LookupConstants
 Imports Common.Reflection

@@ -2,6 +2,7 @@ Option Strict On
 Option Explicit On
 Option Infer Off
 
+<Serializable()>
 Partial Public Class SystemOfSystems
 	Inherits StructureNode
 	Implements ITimeframeProvider

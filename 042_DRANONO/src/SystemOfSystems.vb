@@ -23,237 +23,212 @@ Partial Public Class SystemOfSystems
     ''' ModifiedListWithUndoEventArgs and the Canceled event takes ModifyListCanceledEventArgs,
     ''' so each of those needs its own handler signature.
     ''' </summary>
-    Public Event AddingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event AfterAddingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event AddedNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event AddNecessitationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AddingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AfterAddingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AddedNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AddNecessitationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
     ''' <summary>
     ''' Removal mirrors addition: the same args types in the same four roles. One handler per
     ''' role can therefore be written generically over the element type.
     ''' </summary>
-    Public Event RemovingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event AfterRemovingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event RemovedNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event RemoveNecessitationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event RemovingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AfterRemovingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event RemovedNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event RemoveNecessitationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
     ''' <summary>
     ''' Moves use their own args family: MovingListItemEventArgs for the "-ing" pair,
     ''' MovedListItemWithUndoEventArgs when done and MoveListItemCanceledEventArgs on cancel.
     ''' List add and remove handlers cannot be attached here.
     ''' </summary>
-    Public Event MovingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event AfterMovingNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event MovedNecessitationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
-    Public Event MoveNecessitationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event MovingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event AfterMovingNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event MovedNecessitationSuboptionDependency As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of NecessitationSOSSuboptionDependency))
+    Public Event MoveNecessitationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of NecessitationSOSSuboptionDependency))
 
     ''' <summary>
     ''' Obviation dependencies repeat the necessitation set with ObviationSOSSuboptionDependency
     ''' as the element type. Handlers typed for the necessitation type will not bind to these
     ''' events.
     ''' </summary>
-    Public Event AddingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event AfterAddingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event AddedObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event AddObviationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event RemovingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event AfterRemovingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event RemovedObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event RemoveObviationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event MovingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event AfterMovingObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event MovedObviationSuboptionDependency As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
-    Public Event MoveObviationSuboptionDependencyCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AddingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AfterAddingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AddedObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AddObviationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event RemovingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AfterRemovingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event RemovedObviationSuboptionDependency As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event RemoveObviationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event MovingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event AfterMovingObviationSuboptionDependency As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event MovedObviationSuboptionDependency As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of ObviationSOSSuboptionDependency))
+    Public Event MoveObviationSuboptionDependencyCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of ObviationSOSSuboptionDependency))
 
     ''' <summary>
     ''' The general constraint list has the full add, remove and move set. The effected,
     ''' non-effected, pre-defined and user-defined lists below declare fewer events.
     ''' </summary>
-    Public Event AddingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
-    Public Event AfterAddingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
-    Public Event AddedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSConstraint))
-    Public Event AddConstraintCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSConstraint))
-    Public Event RemovingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
-    Public Event AfterRemovingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
-    Public Event RemovedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSConstraint))
-    Public Event RemoveConstraintCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSConstraint))
+    Public Event AddingConstraint As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
+    Public Event AfterAddingConstraint As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
+    Public Event AddedConstraint As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSConstraint))
+    Public Event AddConstraintCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSConstraint))
+    Public Event RemovingConstraint As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
+    Public Event AfterRemovingConstraint As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSConstraint))
+    Public Event RemovedConstraint As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSConstraint))
+    Public Event RemoveConstraintCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSConstraint))
     ''' <summary>
     ''' Moves on the general constraint list are declared separately from moves on the
     ''' pre-defined and user-defined lists. A subscriber to one set hears nothing from the
     ''' other.
     ''' </summary>
-    Public Event MovingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event AfterMovingConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event MovedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
-    Public Event MoveConstraintCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
+    Public Event MovingConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event AfterMovingConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event MovedConstraint As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
+    Public Event MoveConstraintCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
     ''' <summary>
     ''' The effected and non-effected constraint notices carry ModifiedListEventArgs rather than
     ''' the WithUndo type. No Adding, AfterAdding or Canceled event is declared for either list,
     ''' so a subscriber can only hear about these changes once they have happened.
     ''' </summary>
-    Public Event AddedEffectedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event RemovedEffectedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event AddedNonEffectedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event RemovedNonEffectedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event AddedEffectedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event RemovedEffectedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event AddedNonEffectedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event RemovedNonEffectedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
     ''' <summary>
     ''' Adds and removes on the pre-defined and user-defined constraint lists get only a plain
     ''' Added and Removed notice. Moves on those same lists get the full Moving, AfterMoving,
     ''' Moved and Canceled set, with the WithUndo args type on Moved.
     ''' </summary>
-    Public Event AddedPreDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event RemovedPreDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event MovingPreDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event AfterMovingPreDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event MovedPreDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
-    Public Event MovePreDefinedConstraintCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
-    Public Event AddedUserDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event RemovedUserDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
-    Public Event MovingUserDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event AfterMovingUserDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
-    Public Event MovedUserDefinedConstraint As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
-    Public Event MoveUserDefinedConstraintCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
+    Public Event AddedPreDefinedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event RemovedPreDefinedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event MovingPreDefinedConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event AfterMovingPreDefinedConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event MovedPreDefinedConstraint As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
+    Public Event MovePreDefinedConstraintCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
+    Public Event AddedUserDefinedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event RemovedUserDefinedConstraint As EventHandler(Of SystemOfSystems, ModifiedListEventArgs(Of SOSConstraint))
+    Public Event MovingUserDefinedConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event AfterMovingUserDefinedConstraint As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSConstraint))
+    Public Event MovedUserDefinedConstraint As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSConstraint))
+    Public Event MoveUserDefinedConstraintCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSConstraint))
 
     ''' <summary>
     ''' Technology areas have the full twelve-event add, remove and move set. The
     ''' UseTechnologyAreas switch is notified through the separate Boolean events further down.
     ''' </summary>
-    Public Event AddingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
-    Public Event AfterAddingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
-    Public Event AddedTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyArea))
-    Public Event AddTechnologyAreaCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyArea))
-    Public Event RemovingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
-    Public Event AfterRemovingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
-    Public Event RemovedTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyArea))
-    Public Event RemoveTechnologyAreaCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyArea))
-    Public Event MovingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyArea))
-    Public Event AfterMovingTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyArea))
-    Public Event MovedTechnologyArea As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSTechnologyArea))
-    Public Event MoveTechnologyAreaCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSTechnologyArea))
+    Public Event AddingTechnologyArea As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
+    Public Event AfterAddingTechnologyArea As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
+    Public Event AddedTechnologyArea As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyArea))
+    Public Event AddTechnologyAreaCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyArea))
+    Public Event RemovingTechnologyArea As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
+    Public Event AfterRemovingTechnologyArea As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyArea))
+    Public Event RemovedTechnologyArea As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyArea))
+    Public Event RemoveTechnologyAreaCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyArea))
+    Public Event MovingTechnologyArea As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyArea))
+    Public Event AfterMovingTechnologyArea As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyArea))
+    Public Event MovedTechnologyArea As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSTechnologyArea))
+    Public Event MoveTechnologyAreaCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSTechnologyArea))
 
     ''' <summary>
     ''' Technology options have the same twelve-event set, typed on SOSTechnologyOption.
     ''' </summary>
-    Public Event AddingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
-    Public Event AfterAddingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
-    Public Event AddedTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyOption))
-    Public Event AddTechnologyOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyOption))
-    Public Event RemovingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
-    Public Event AfterRemovingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
-    Public Event RemovedTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyOption))
-    Public Event RemoveTechnologyOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyOption))
-    Public Event MovingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyOption))
-    Public Event AfterMovingTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyOption))
-    Public Event MovedTechnologyOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSTechnologyOption))
-    Public Event MoveTechnologyOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSTechnologyOption))
+    Public Event AddingTechnologyOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
+    Public Event AfterAddingTechnologyOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
+    Public Event AddedTechnologyOption As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyOption))
+    Public Event AddTechnologyOptionCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyOption))
+    Public Event RemovingTechnologyOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
+    Public Event AfterRemovingTechnologyOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSTechnologyOption))
+    Public Event RemovedTechnologyOption As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSTechnologyOption))
+    Public Event RemoveTechnologyOptionCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSTechnologyOption))
+    Public Event MovingTechnologyOption As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyOption))
+    Public Event AfterMovingTechnologyOption As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSTechnologyOption))
+    Public Event MovedTechnologyOption As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSTechnologyOption))
+    Public Event MoveTechnologyOptionCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSTechnologyOption))
 
     ''' <summary>
     ''' Models carry add and remove events like the other lists. Between them and the move
     ''' events sit the multiplicity events, which are typed on a Model and an Integer rather
     ''' than a list element.
     ''' </summary>
-    Public Event AddingModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
-    Public Event AfterAddingModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
-    Public Event AddedModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Model))
-    Public Event AddModelCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Model))
-    Public Event RemovingModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
-    Public Event AfterRemovingModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
-    Public Event RemovedModel As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Model))
-    Public Event RemoveModelCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Model))
+    Public Event AddingModel As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
+    Public Event AfterAddingModel As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
+    Public Event AddedModel As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Model))
+    Public Event AddModelCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Model))
+    Public Event RemovingModel As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
+    Public Event AfterRemovingModel As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Model))
+    Public Event RemovedModel As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Model))
+    Public Event RemoveModelCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Model))
     ''' <summary>
     ''' Multiplicity events carry ModifyingDependentValueEventArgs(Of Model, Integer), so each
     ''' change names one Model together with an Integer value, rather than a single value for
     ''' the whole object.
     ''' </summary>
-    Public Event ChangingModelMultiplicty As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingDependentValueEventArgs(Of Model, Integer))
-    Public Event AfterChangingModelMultiplicty As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingDependentValueEventArgs(Of Model, Integer))
-    Public Event ChangedModelMultiplicty As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedDependentValueWithUndoEventArgs(Of Model, Integer))
-    Public Event ChangeModelMultiplicityCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyDependentValueCanceledEventArgs(Of Model, Integer))
+    Public Event ChangingModelMultiplicty As EventHandler(Of SystemOfSystems, ModifyingDependentValueEventArgs(Of Model, Integer))
+    Public Event AfterChangingModelMultiplicty As EventHandler(Of SystemOfSystems, ModifyingDependentValueEventArgs(Of Model, Integer))
+    Public Event ChangedModelMultiplicty As EventHandler(Of SystemOfSystems, ModifiedDependentValueWithUndoEventArgs(Of Model, Integer))
+    Public Event ChangeModelMultiplicityCanceled As EventHandler(Of SystemOfSystems, ModifyDependentValueCanceledEventArgs(Of Model, Integer))
     ''' <summary>
     ''' Model moves follow the shared move pattern. Changing a model's position and changing its
     ''' multiplicity are separate notifications.
     ''' </summary>
-    Public Event MovingModel As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of Model))
-    Public Event AfterMovingModel As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of Model))
-    Public Event MovedModel As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of Model))
-    Public Event MoveModelCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of Model))
+    Public Event MovingModel As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of Model))
+    Public Event AfterMovingModel As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of Model))
+    Public Event MovedModel As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of Model))
+    Public Event MoveModelCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of Model))
 
     ''' <summary>
     ''' Echelons have the full twelve-event set.
     ''' </summary>
-    Public Event AddingEchelon As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
-    Public Event AfterAddingEchelon As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
-    Public Event AddedEchelon As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Echelon))
-    Public Event AddEchelonCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Echelon))
-    Public Event RemovingEchelon As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
-    Public Event AfterRemovingEchelon As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
+    Public Event AddingEchelon As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
+    Public Event AfterAddingEchelon As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
+    Public Event AddedEchelon As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of Echelon))
+    Public Event AddEchelonCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of Echelon))
+    Public Event RemovingEchelon As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
+    Public Event AfterRemovingEchelon As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of Echelon))
 
-    ''' <summary>
-    ''' These time events take ITimeframeProvider as sender rather than SystemOfSystems because
-    ''' each one implements an ITimeframeProvider event, and an implementing event must use the
-    ''' same delegate type as the interface member. A handler that needs members of
-    ''' SystemOfSystems has to cast the sender.
-    ''' </summary>
-    Public Event ChangingStartDate As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Date)) Implements ITimeframeProvider.ChangingStartDate
-    Public Event AfterChangingStartDate As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Date)) Implements ITimeframeProvider.AfterChangingStartDate
-    Public Event ChangedStartDate As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of Date)) Implements ITimeframeProvider.ChangedStartDate
-    Public Event ChangeStartDateCanceled As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of Date)) Implements ITimeframeProvider.ChangeStartDateCanceled
-    ''' <summary>
-    ''' The interval count travels as an Integer in the same four roles as the start date.
-    ''' </summary>
-    Public Event ChangingNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.ChangingNumTimeIntervals
-    Public Event AfterChangingNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of Integer)) Implements ITimeframeProvider.AfterChangingNumTimeIntervals
-    Public Event ChangedNumTimeIntervals As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ITimeframeProvider.ChangedNumTimeIntervals
-    Public Event ChangeNumTimeIntervalsCanceled As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of Integer)) Implements ITimeframeProvider.ChangeNumTimeIntervalsCanceled
-    ''' <summary>
-    ''' Units travel as TimeAccumulation.Units values. A handler written for the Integer or Date
-    ''' time events cannot be reused here, even though the four-event pattern is the same.
-    ''' </summary>
-    Public Event ChangingTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangingTimeUnits
-    Public Event AfterChangingTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.AfterChangingTimeUnits
-    Public Event ChangedTimeUnits As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangedTimeUnits
-    Public Event ChangeTimeUnitsCanceled As UtilFuncs.EventHandler(Of ITimeframeProvider, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units)) Implements ITimeframeProvider.ChangeTimeUnitsCanceled
 
     ''' <summary>
     ''' These Boolean switches follow the same four-event value pattern as the time settings.
     ''' Their sender is SystemOfSystems because they are not part of ITimeframeProvider.
     ''' </summary>
-    Public Event ChangingUseTechnologyOptions As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event AfterChangingUseTechnologyOptions As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event ChangedUseTechnologyOptions As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
-    Public Event ChangeUseTechnologyOptionsCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
+    Public Event ChangingUseTechnologyOptions As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event AfterChangingUseTechnologyOptions As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event ChangedUseTechnologyOptions As EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
+    Public Event ChangeUseTechnologyOptionsCanceled As EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
 
     ''' <summary>
     ''' Compound options have the full twelve-event set, typed on SOSCompoundOption.
     ''' </summary>
-    Public Event AddingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
-    Public Event AfterAddingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
-    Public Event AddedCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSCompoundOption))
-    Public Event AddCompoundOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSCompoundOption))
-    Public Event RemovingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
-    Public Event AfterRemovingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
-    Public Event RemovedCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSCompoundOption))
-    Public Event RemoveCompoundOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSCompoundOption))
-    Public Event MovingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSCompoundOption))
-    Public Event AfterMovingCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSCompoundOption))
-    Public Event MovedCompoundOption As UtilFuncs.EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSCompoundOption))
-    Public Event MoveCompoundOptionCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSCompoundOption))
+    Public Event AddingCompoundOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
+    Public Event AfterAddingCompoundOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
+    Public Event AddedCompoundOption As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSCompoundOption))
+    Public Event AddCompoundOptionCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSCompoundOption))
+    Public Event RemovingCompoundOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
+    Public Event AfterRemovingCompoundOption As EventHandler(Of SystemOfSystems, ModifyingListEventArgs(Of SOSCompoundOption))
+    Public Event RemovedCompoundOption As EventHandler(Of SystemOfSystems, ModifiedListWithUndoEventArgs(Of SOSCompoundOption))
+    Public Event RemoveCompoundOptionCanceled As EventHandler(Of SystemOfSystems, ModifyListCanceledEventArgs(Of SOSCompoundOption))
+    Public Event MovingCompoundOption As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSCompoundOption))
+    Public Event AfterMovingCompoundOption As EventHandler(Of SystemOfSystems, MovingListItemEventArgs(Of SOSCompoundOption))
+    Public Event MovedCompoundOption As EventHandler(Of SystemOfSystems, MovedListItemWithUndoEventArgs(Of SOSCompoundOption))
+    Public Event MoveCompoundOptionCanceled As EventHandler(Of SystemOfSystems, MoveListItemCanceledEventArgs(Of SOSCompoundOption))
 
     ''' <summary>
     ''' Same shape as the technology-option switch. The Changed event carries
     ''' ModifiedValueWithUndoEventArgs(Of Boolean), while the "-ing" pair carry
     ''' ModifyingValueEventArgs(Of Boolean).
     ''' </summary>
-    Public Event ChangingUseTechnologyAreas As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event AfterChangingUseTechnologyAreas As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event ChangedUseTechnologyAreas As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
-    Public Event ChangeUseTechnologyAreasCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
+    Public Event ChangingUseTechnologyAreas As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event AfterChangingUseTechnologyAreas As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event ChangedUseTechnologyAreas As EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
+    Public Event ChangeUseTechnologyAreasCanceled As EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
 
     ''' <summary>
     ''' Same four-event shape for the suboption-dependency switch. Subscribers to the suboption
     ''' dependency lists get their own events, declared above.
     ''' </summary>
-    Public Event ChangingUseSuboptionDependencies As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event AfterChangingUseSuboptionDependencies As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
-    Public Event ChangedUseSuboptionDependencies As UtilFuncs.EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
-    Public Event ChangeUseSuboptionDependenciesCanceled As UtilFuncs.EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
+    Public Event ChangingUseSuboptionDependencies As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event AfterChangingUseSuboptionDependencies As EventHandler(Of SystemOfSystems, ModifyingValueEventArgs(Of Boolean))
+    Public Event ChangedUseSuboptionDependencies As EventHandler(Of SystemOfSystems, ModifiedValueWithUndoEventArgs(Of Boolean))
+    Public Event ChangeUseSuboptionDependenciesCanceled As EventHandler(Of SystemOfSystems, ModifyValueCanceledEventArgs(Of Boolean))
 
 #Region "Costs"
 

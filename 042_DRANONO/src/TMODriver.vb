@@ -120,11 +120,8 @@ Partial Public Class TMODriver
     FILE_FMT_MGR.AddGroup("OPEN OUTPUT", binFormatGroup)
     FILE_FMT_MGR.AddGroup("OPEN OUTPUT", xmlFormatGroup)
 
-    ' For now, we haven't determined if other file format representations are going to be needed (except for
-    ' a VBA front end) so for now we will just incorporate those for importing legacy data.
-    FILE_FMT_MGR.AddGroup("INPUT", MSTMDBImporter.MDB_FORMAT)
-    FILE_FMT_MGR.AddGroup("INPUT", MSTMDBImporter.ACCDB_FORMAT)
-    FILE_FMT_MGR.AddGroup(CObj("INPUT"), MSTMDBImporter.FILE_FORMAT_GROUP)
+    ' The legacy Access (.mdb/.accdb) importer (MSTMDBImporter) is not part of this code, so no
+    ' "INPUT" group is registered for it.
 
     ' Every format registered under a save or open key needs a serializer registered under the
     ' same key. Both binary and XML are registered for all four keys.
@@ -140,10 +137,6 @@ Partial Public Class TMODriver
     RegisterSerializer("SAVE INPUT", xmlFileFmt, GetType(XMLDispatcher))
     RegisterSerializer("SAVE OUTPUT", xmlFileFmt, GetType(XMLDispatcher))
 
-    ' Register the .mdb importer
-    ImporterUtils.RegisterImporter("INPUT", MSTMDBImporter.MDB_FORMAT, GetType(MSTMDBImporter))
-    ImporterUtils.RegisterImporter("INPUT", MSTMDBImporter.ACCDB_FORMAT, GetType(MSTMDBImporter))
-
     RegisterAllLogEntries(LOGENTREG)
 
     ' INSTANCE is created last, after the formats, serializers, importers and log entries above
@@ -158,8 +151,8 @@ Partial Public Class TMODriver
   Private Sub New()
     MyBase.New("Driver", True, True)
 
-    myRunInfos = New UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)(8, SortType.Sorted)
-    myViewManagers = New UIDObservableKeyedBindingListWithUndo(Of ResultViewManager)(8, SortType.Sorted)
+    myRunInfos = New UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)(8, SortType.Default)
+    myViewManagers = New UIDObservableKeyedBindingListWithUndo(Of ResultViewManager)(8, SortType.Default)
     _output2Save = New UIDHashSet(Of ResultViewManager)()
     _currEvals = New EvalKeyedCollection()
 
@@ -370,7 +363,7 @@ Partial Public Class TMODriver
       Return _primarySolver.VerifyUsability(errLog)
     Else
       ' A missing solver is reported as a rudimentary error rather than raising an exception.
-      ValidateLog(errLog).AddEntry(LogCategories.RudimentaryError, "A solver has not yet been assigned " & _
+      ValidateLog(errLog).AddEntry(LogCategories.Error, "A solver has not yet been assigned " & _
                                    "and configured for the problem.  No analysis can be run until a " & _
                                    "solver is assigned.", Nothing)
       Return errLog
@@ -457,7 +450,7 @@ Partial Public Class TMODriver
       Dim newSolName As String = If(value Is Nothing, "No Solver", value.StringID)
       ' "No Solver" stands in for Nothing on either side of the change, so the undo description
       ' always has both names.
-      Solver(BuildChangeUndoPack(Of String)("primary solver", Me, oldSolName, newSolName, ICompoundUndoable.BehaviorType.Normal)) = value
+      Solver(BuildChangeUndoPack(Of String)("primary solver", Me, oldSolName, newSolName, ICompoundUndoable.BehaviorType.Sequential)) = value
     End Set
   End Property
 
@@ -526,7 +519,7 @@ Partial Public Class TMODriver
     ' An empty selection is logged as an error, but the base data is still written and the
     ' method still returns normally.
     If _output2Save.Count = 0 Then
-      errLog.AddEntry(LogCategories.RudimentaryError, "A request was received to save output data but none has been specified for saving.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "A request was received to save output data but none has been specified for saving.", Nothing)
     End If
 
     ' Assume it is proper to save these values
@@ -670,7 +663,7 @@ Partial Public Class TMODriver
         Dim newView As ResultViewManager = New ResultViewManager()
         newView.SolverRunInfos.Add(info)
         myViewManagers.Add(newView)
-        errLog.AddEntry(LogCategories.Info, System.String.Concat("The solver run information object """, info.StringID, """ was not assigned to a result view manager.  Therefore, one has been created for it."), Nothing)
+        errLog.AddEntry(LogCategories.Information, System.String.Concat("The solver run information object """, info.StringID, """ was not assigned to a result view manager.  Therefore, one has been created for it."), Nothing)
       End If
     Next
 
@@ -812,7 +805,7 @@ Partial Public Class TMODriver
     Dim sosNode As IInputArchiveNode = from.FirstChildOfType(GetType(SystemOfSystems), True)
     ' Without an SOS node, the load stops here. The current SOS and solver are left untouched.
     If sosNode Is Nothing Then
-      errLog.AddEntry(LogCategories.RudimentaryError, "Unable to find primary system of systems " & _
+      errLog.AddEntry(LogCategories.Error, "Unable to find primary system of systems " & _
                                                       "node in the supplied application archive " & _
                                                       "node. Cannot load data.", Nothing)
       Return errLog
@@ -1196,14 +1189,14 @@ Partial Public Class TMODriver
       Dim root As System.Xml.XmlElement = doc("TMOFile")
 
       If root Is Nothing Then
-        errLog.AddEntry(LogCategories.RudimentaryError, "Unable to find a node named ""TMOFile"" in " & _
+        errLog.AddEntry(LogCategories.Error, "Unable to find a node named ""TMOFile"" in " & _
                         "the file " & Filename & ".", Nothing)
         Return Nothing
       End If
 
       Dim attr As System.Xml.XmlAttribute = root.Attributes("ApplicationVersion")
       If attr Is Nothing Then
-        errLog.AddEntry(LogCategories.RudimentaryError, "Unable to find an attribute named " & _
+        errLog.AddEntry(LogCategories.Error, "Unable to find an attribute named " & _
                         """ApplicationVersion"" in the ""TMOFile"" node of file " & _
                         Filename & ".", Nothing)
         Return Nothing
@@ -1214,7 +1207,7 @@ Partial Public Class TMODriver
       Try
         Return New System.Version(attr.Value)
       Catch excp As Exception
-        errLog.AddEntry(LogCategories.RudimentaryError, "An exception was caught while parsing the " & _
+        errLog.AddEntry(LogCategories.Error, "An exception was caught while parsing the " & _
                         "string """ & attr.Value & " to a Version class object.  The exception type" & _
                         " is " & excp.GetType().Name & " and reads """ & _
                         ExtractFullMessage(excp, True, False) & """.", Nothing)

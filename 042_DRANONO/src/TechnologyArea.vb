@@ -37,7 +37,7 @@ Public MustInherit Class TechnologyArea
     End Enum
     Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(TechnologyArea), False)
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_OPTS_OR_VARS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ALERT,
+        LOGENTMGR.Prototype(ERRS.NO_OPTS_OR_VARS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
             "{0} of {1} should have at least 1 option or variable assigned to it.",
             "A technology area should have at least 1 technology option or variable in it " &
             "as that is the purpose of a technology area. Not having any will not result in any problems " &

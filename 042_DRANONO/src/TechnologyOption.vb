@@ -68,7 +68,7 @@ Public MustInherit Class TechnologyOption
 		' instance.
 		FORBIDDEND_SID_CHARS = tmpAry.ToArray()
 
-		LOGENTMGR.Prototype(ERRS.NO_BASELINE) = Logging.UtilFuncs.MakePrototype(LogCategories.INTERNAL,
+		LOGENTMGR.Prototype(ERRS.NO_BASELINE) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		   "{0} of {1} must have a baseline suboption.",
 		   "A technology option must have a suboption that is identified as " &
 		   "the baseline suboption.  It should not have been possible to " &
@@ -78,20 +78,20 @@ Public MustInherit Class TechnologyOption
 		   "The type and name of the technology option.",
 		   "The type and name of the owner of the technology option.")
 
-		LOGENTMGR.Prototype(ERRS.NO_SUBOPTIONS) = Logging.UtilFuncs.MakePrototype(LogCategories.DES,
+		LOGENTMGR.Prototype(ERRS.NO_SUBOPTIONS) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 			 "{0} of {1} must have at least 1 suboption.",
 			   "A technology option must have at least 1 suboption.",
 			   "The type and name of the technology option.",
 			   "The type and name of the owner of the technology option.")
 
-		LOGENTMGR.Prototype(ERRS.NO_SELSUBOPTIONS) = Logging.UtilFuncs.MakePrototype(LogCategories.DES,
+		LOGENTMGR.Prototype(ERRS.NO_SELSUBOPTIONS) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 			 "{0} of {1} must have at least 1 selected suboption.",
 			   "A technology option must have at least 1 selected " &
 			   "suboption.",
 			   "The type and name of the technology option.",
 			   "The type and name of the owner of the technology option.")
 
-		LOGENTMGR.Prototype(ERRS.CONST_PERIOD) = Logging.UtilFuncs.MakePrototype(LogCategories.GENERAL,
+		LOGENTMGR.Prototype(ERRS.CONST_PERIOD) = Logging.UtilFuncs.MakePrototype(LogCategories.Information,
 		   "There is only 1 usable suboption for {0} of {1} in range {2} . " &
 		   "The option is thus a constant in that period ({3}).",
 		   "There is only one suboption that can be used in the indicated " &
@@ -109,7 +109,7 @@ Public MustInherit Class TechnologyOption
 		   "range for this option.")
 
 		LOGENTMGR.Prototype(ERRS.UNUSABLE_PERIOD) =
-			Logging.UtilFuncs.MakePrototype(LogCategories.DES,
+			Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		   "There are no selected suboptions for {0} of {1} that can be in " &
 		   "use in range {2}.  The result is an ill-conditioned " &
 		   "problem for which there can be no solution.",
@@ -125,7 +125,7 @@ Public MustInherit Class TechnologyOption
 		   "The date range in which there are no possible choices.")
 
 		LOGENTMGR.Prototype(ERRS.SC_NO_CHOICE_NK) =
-			Logging.UtilFuncs.MakePrototype(LogCategories.DES,
+			Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		   "There are no selected suboptions that can be implemented prior to, " &
 		   "at, or immediately following the last allowable date for the " &
 		   "baseline suboption ({0}) and kept for the duration of the " &
@@ -140,7 +140,7 @@ Public MustInherit Class TechnologyOption
 		   "The type and name of the technology option.")
 
 		LOGENTMGR.Prototype(ERRS.SC_CONSTANT_BASELINE) =
-			Logging.UtilFuncs.MakePrototype(LogCategories.GENERAL,
+			Logging.UtilFuncs.MakePrototype(LogCategories.Information,
 		   "Only the baseline suboption can be used for {0}.  The upgrade map " &
 		   "for the option is thus a constant.",
 		   "This message is informing that the only viable way to manage this " &
@@ -151,7 +151,7 @@ Public MustInherit Class TechnologyOption
 		   "The type and name of the technology option.")
 
 		LOGENTMGR.Prototype(ERRS.SC_CONSTANT_CHANGE) =
-		Logging.UtilFuncs.MakePrototype(LogCategories.GENERAL,
+		Logging.UtilFuncs.MakePrototype(LogCategories.Information,
 		   "There is only 1 selected suboption that can be implemented prior to, " &
 		   "at, or immediately following the last allowable date for the " &
 		   "baseline suboption ({0}) and kept for the duration of the " &

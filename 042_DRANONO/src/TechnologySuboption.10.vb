@@ -101,7 +101,7 @@ Partial Public MustInherit Class TechnologySuboption
                 ' A new inner list is built from each source list, so the copy never shares an
                 ' outer or inner list object with the source. EffectT values are assigned, so
                 ' reference-type effects stay shared.
-                _susEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value))
+                _susEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value.AsReadOnlyDictionary()))
             Next keyValPair
             'copy the salvages
             If copy._salEffs Is Nothing Then
@@ -112,12 +112,12 @@ Partial Public MustInherit Class TechnologySuboption
             End If
             _salEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(copy._salEffs.Count)
             For Each keyValPair In copy._salEffs
-                _salEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value))
+                _salEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value.AsReadOnlyDictionary()))
             Next keyValPair
             'copy the implementations
             _implEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(copy._implEffs.Count)
             For Each keyValPair In copy._implEffs
-                _implEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value))
+                _implEffs.Add(keyValPair.Key, New SortedList(Of Date, EffectT)(keyValPair.Value.AsReadOnlyDictionary()))
             Next keyValPair
         End Sub
 
@@ -473,7 +473,7 @@ Partial Public MustInherit Class TechnologySuboption
                 If (dateModPair.Value.Equals(_defEff)) Then
                     Continue For
                 End If
-                Effect(implDate, dateModPair.Key) = dateModPair.Value
+                _mods(implDate)(dateModPair.Key) = dateModPair.Value
             Next dateModPair
         End Sub
 
@@ -677,7 +677,7 @@ Partial Public MustInherit Class TechnologySuboption
         Protected _date As Date
 
 
-        Protected _removeFunc As UtilFuncs.BinaryFunction(Of Boolean, EntityT, Date)
+        Protected _removeFunc As BinaryFunction(Of Boolean, EntityT, Date)
 
 
         Protected _dynSetter As System.Reflection.PropertyInfo
@@ -720,7 +720,7 @@ Partial Public MustInherit Class TechnologySuboption
                        ByVal entity As EntityT, _
                        ByVal dynSetter As System.Reflection.PropertyInfo, _
                        ByVal effect As EffectT, _
-                       ByVal d As Date, ByVal removeFunc As UtilFuncs.BinaryFunction(Of Boolean, EntityT, Date), _
+                       ByVal d As Date, ByVal removeFunc As BinaryFunction(Of Boolean, EntityT, Date), _
                        Optional ByVal name As String = "")
             ' The optional name becomes the undo description.
             MyBase.New(subOpt, entity, name)
@@ -772,7 +772,7 @@ Partial Public MustInherit Class TechnologySuboption
                        ByVal entity As EntityT, _
                        ByVal dynSetter As System.Reflection.PropertyInfo, _
                        ByVal effect As EffectT, _
-                       ByVal d As Date, ByVal removeFunc As UtilFuncs.BinaryFunction(Of Boolean, EntityT, Date), _
+                       ByVal d As Date, ByVal removeFunc As BinaryFunction(Of Boolean, EntityT, Date), _
                        Optional ByVal name As String = "")
             MyBase.New(subOpt, entity, dynSetter, effect, d, removeFunc, name)
         End Sub
@@ -797,7 +797,7 @@ Partial Public MustInherit Class TechnologySuboption
         Private ReadOnly _defDynSetter As System.Reflection.PropertyInfo
 
 
-        Private ReadOnly _removeFunc As UtilFuncs.UnaryFunction(Of Boolean, EntityT)
+        Private ReadOnly _removeFunc As UnaryFunction(Of Boolean, EntityT)
 
 
         Private ReadOnly _effTestProp As System.Reflection.PropertyInfo
@@ -858,7 +858,7 @@ Partial Public MustInherit Class TechnologySuboption
                        ByVal statSetter As System.Reflection.PropertyInfo, _
                        ByVal defDynSetter As System.Reflection.PropertyInfo, _
                        ByVal dynSetter As System.Reflection.PropertyInfo, _
-                       ByVal removeFunc As UtilFuncs.UnaryFunction(Of Boolean, EntityT), _
+                       ByVal removeFunc As UnaryFunction(Of Boolean, EntityT), _
                        ByVal effTestProp As System.Reflection.PropertyInfo, _
                        Optional ByVal desc As String = "")
             MyBase.New(who, ent, desc)

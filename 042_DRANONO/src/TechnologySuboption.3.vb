@@ -155,7 +155,7 @@ Partial Public MustInherit Class TechnologySuboption
 			'      we have one "backend" method called by many methods which in turn are called from other
 			'      places, and which all provides the required functionalities
 			Me.IsSelected(Common.Entities.UtilFuncs.BuildChangeUndoPack(Of Boolean)("selected status", Me, IsSelected, value, _
-				ICompoundUndoable.BehaviorType.Normal)) = value
+				ICompoundUndoable.BehaviorType.Sequential)) = value
 		End Set
 	End Property
 	Public Overloads WriteOnly Property IsSelected(ByVal undos As IUndoPack) As Boolean
@@ -285,7 +285,7 @@ Partial Public MustInherit Class TechnologySuboption
 													oldProb, newProb, atDate, _
 													"Changing of the probability of usability of " & Me.GetTypeAndIDString(True) & _
 													" at date " & atDate.ToShortDateString(), False)
-					cancArgs.CancelWithReason(Common.Exceptions.UtilFuncs.ExtractFullMessage(z, True, False), LogCategories.InternalError)
+					cancArgs.CancelWithReason(Common.Exceptions.UtilFuncs.ExtractFullMessage(z, True, False), LogCategories.Error)
 					RaiseEvent ChangeUsabilityProbabilityCanceled(Me, _
 							New ModifyDependentValueCanceledEventArgs(Of DateTime, Double)(cancArgs))
 				End If
@@ -308,7 +308,7 @@ Partial Public MustInherit Class TechnologySuboption
 
 			' Out-of-range values are logged per date but still count toward the positive
 			' check below.
-			If prob < 0 OrElse prob > 1 Then LOGENTMGR.AddEntryIf(LogCategories.ConsistencyError, errLog, _
+			If prob < 0 OrElse prob > 1 Then LOGENTMGR.AddEntryIf(LogCategories.Error, errLog, _
 				  TMODriver.LogEntryRegistry, _
 				  "usability", Me.GetTypeAndIDString(True), probPair.Key.ToShortDateString())
 
@@ -337,7 +337,7 @@ Partial Public MustInherit Class TechnologySuboption
 			End If
 			' For a baseline suboption, having no usable date is an integrity error. For any
 			' other suboption it is only a consistency warning.
-			LOGENTMGR.AddEntryIf(If(Me.IsBaselineSuboption, LogCategories.IntegrityError, LogCategories.ConsistencyWarning), _
+			LOGENTMGR.AddEntryIf(If(Me.IsBaselineSuboption, LogCategories.Error, LogCategories.Warning), _
 			  errLog, TMODriver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString(True)), mess)
 		End If
 
@@ -353,7 +353,7 @@ Partial Public MustInherit Class TechnologySuboption
 		Common.Logging.UtilFuncs.ValidateLog(errLog)
 
 		'Check that the usability value is good
-		If prob < 0 OrElse prob > 1 Then LOGENTMGR.AddEntryIf(LogCategories.ConsistencyError, errLog, _
+		If prob < 0 OrElse prob > 1 Then LOGENTMGR.AddEntryIf(LogCategories.Error, errLog, _
 			  TMODriver.LogEntryRegistry, _
 				 "usability", Me.GetTypeAndIDString(), d.ToShortDateString())
 

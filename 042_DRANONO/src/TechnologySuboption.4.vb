@@ -69,7 +69,7 @@ Partial Public MustInherit Class TechnologySuboption
                 If ChangeImplementabilityProbabilityCanceledEvent IsNot Nothing Then
                     Dim Args As New ModifyingDependentValueEventArgs(Of Date, Double)(OldProb, newProb, atDate, _
                         String.Concat("Changing of the probability of implementability of ", GetTypeAndIDString(True), " at date ", atDate.ToShortDateString()), False)
-                    Args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.RESTRICTION)
+                    Args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.Error)
                     RaiseEvent ChangeImplementabilityProbabilityCanceled(Me, New ModifyDependentValueCanceledEventArgs(Of Date, Double)(Args))
                 End If
                 ' Returning here skips RaisePropertyChanged, so it only fires after a completed
@@ -113,7 +113,7 @@ Partial Public MustInherit Class TechnologySuboption
         If Not NonZeroProbAtAnyDate Then
             ' Only non-baseline suboptions are reported here.
             If Not IsBaselineSuboption Then
-                Dim Severity As LogCategories = If(IsBaselineSuboption, LogCategories.RELATIONSHIPS_REQUIRED, LogCategories.RELATIONSHIPS_SANITY)
+                Dim Severity As LogCategories = If(IsBaselineSuboption, LogCategories.Error, LogCategories.Error)
                 Dim Detail As String
                 ' A zero-length modeling duration is named as the cause instead of the
                 ' probabilities.
@@ -250,7 +250,7 @@ Partial Public MustInherit Class TechnologySuboption
             ' frame of 10 intervals and an inner frame ending after 6, the count covers 6.
             Dim T2 As Date = myInnerTimeProvider.EndDate
             Dim T3 As Date = myOuterTimeProvider.EndDate
-            Return myOuterTimeProvider(T1, If(T3 < T2, T3, T2), False)
+            Return myOuterTimeProvider.NumTimeIntervals(T1, If(T3 < T2, T3, T2), False)
         End Get
     End Property
 
@@ -275,7 +275,7 @@ Partial Public MustInherit Class TechnologySuboption
         Dim D3 As Date = p.EndDate
         Dim EndD As Date = If(D3 < D2, D3, D2)
         ' Built from the same clipped range that NumTimeIntervals counts.
-        Dim S As New SortedIndexSet(Of Date)(p(D1, EndD, False))
+        Dim S As New SortedIndexSet(Of Date)(p.NumTimeIntervals(D1, EndD, False))
         ' Adds interval start dates only. EndD itself is excluded, and the set is empty when EndD
         ' is not after the start.
         While D1 < EndD
@@ -297,7 +297,7 @@ Partial Public MustInherit Class TechnologySuboption
         Dim D2 As Date = myInnerTimeProvider.EndDate
         Dim D3 As Date = p.EndDate
         Dim EndD As Date = If(D3 < D2, D3, D2)
-        Dim S As New SortedIndexSet(Of DateRange)(p(D1, EndD, False), RangeComparer(Of Date, DateRange).INSTANCE)
+        Dim S As New SortedIndexSet(Of DateRange)(p.NumTimeIntervals(D1, EndD, False), RangeComparer(Of Date, DateRange).INSTANCE)
         Do While D1 < EndD
             Dim D4 As Date = p.IncrementDate(D1, 1)
             ' Each range ends MARGIN before the next start, so neighbouring ranges do not overlap.

@@ -228,6 +228,65 @@ Partial Public MustInherit Class TechnologySuboption
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the effect matrices of <paramref name="mods"/> under <paramref name="entryName"/> in the
+    ''' form <see cref="ReadDblMatrix"/> reads: per entity, its GUID, the three defaults and the
+    ''' implementation, sustainment and salvage tables.
+    ''' </summary>
+    Protected Sub WriteDblMatrix(Of EntityT As {Identified.IStringAndUniquelyIdentified})(
+                            ByVal into As Serialization.IOutputArchiveNode,
+                            ByVal mods As Collections.Dictionary(Of Guid, EffectMatrix(Of EntityT, Double)),
+                            ByVal entryName As String,
+                            ByVal errLog As Logging.Log)
+        Dim mtxData As New LinkedList(Of Tuple(Of Guid, Double, Double, Double,
+                                                  IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)),
+                                                  IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)),
+                                                  IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double))))()
+        If mods IsNot Nothing Then
+            For Each kvp In mods
+                Dim m As EffectMatrixImpl(Of EntityT, Double) = DirectCast(kvp.Value, EffectMatrixImpl(Of EntityT, Double))
+                mtxData.AddLast(New Tuple(Of Guid, Double, Double, Double,
+                                             IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)),
+                                             IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)),
+                                             IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)))(
+                                kvp.Key, m.DefaultImplementationEffect, m.DefaultSustainmentEffect, m.DefaultSalvageEffect,
+                                CopyDblTable(m.ImplementationEffects), CopyDblTable(m.SustainmentEffects), CopyDblTable(m.SalvageEffects)))
+            Next
+        End If
+        into.AddObject(entryName, mtxData)
+    End Sub
+
+    Private Shared Function CopyDblTable(table As IReadOnlyDictionary(Of Date, SortedList(Of Date, Double))) As IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double))
+        Dim res As New Collections.Dictionary(Of Date, IReadOnlyDictionary(Of Date, Double))(table.Count)
+        For Each row In table
+            res.Add(row.Key, New SortedList(Of Date, Double)(row.Value.AsReadOnlyDictionary()))
+        Next
+        Return res
+    End Function
+
+    ''' <summary>
+    ''' Points each effect structure of <paramref name="mods"/> at its entity in <paramref name="master"/>,
+    ''' found by its key mapped through <paramref name="guidTransform"/> (when given); an entry whose
+    ''' key maps to another GUID is filed under that GUID.
+    ''' </summary>
+    Protected Sub ResolveEntities(Of EntityT As {Identified.IStringAndUniquelyIdentified}, MasterT As EntityT)(
+                            ByVal master As IReadOnlyKeyedCollection(Of Guid, MasterT),
+                            ByVal mods As Collections.Dictionary(Of Guid, EffectMatrix(Of EntityT, Double)),
+                            Optional ByVal guidTransform As Converter(Of Guid, Guid) = Nothing)
+        If mods Is Nothing OrElse master Is Nothing Then Exit Sub
+        For Each key As Guid In mods.Keys.ToList()
+            Dim id As Guid = If(guidTransform Is Nothing, key, guidTransform(key))
+            Dim ent As MasterT = Nothing
+            If Not master.TryGetItem(id, ent) Then Continue For
+            Dim m As EffectMatrix(Of EntityT, Double) = mods(key)
+            m.Entity = ent
+            If id <> key Then
+                mods.Remove(key)
+                mods(id) = m
+            End If
+        Next
+    End Sub
+
 #End Region 'DBIO
 
     ''' <summary>
@@ -250,7 +309,7 @@ Partial Public MustInherit Class TechnologySuboption
 
         ' The entry is logged only when the response function actually evaluates and there are
         ' effects for it to act on.
-        If respFunc.EvaluationMode = ResponseFunction.EvalMode.NoResponse OrElse
+        If respFunc.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal OrElse
             Not hasEffects Then Return errLog
 
         LOGENTMGR.AddEntryIf(5, errLog, TMODriver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), respFunc.GetTypeAndIDString)

@@ -106,7 +106,7 @@ Partial Public MustInherit Class TechnologySuboption
          If addDynModCancelEvt IsNot Nothing Then
             ' With no cancel listener, a failure shows only as the False return, and the exception
             ' text is lost.
-            evtArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.ERROR_CAT)
+            evtArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.Error)
             addDynModCancelEvt(who, New ChangeDatedEffectCanceledEventArgs(Of EntityT, EffectT)(evtArgs))
          End If
          Return False
@@ -255,7 +255,7 @@ Partial Public MustInherit Class TechnologySuboption
          ' Don't have to rollback anything since the effect change occurs last.
 
          If removeEffCancelEvt IsNot Nothing Then
-            evtArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.ERROR_CAT)
+            evtArgs.CancelWithReason(ExtractFullMessage(ex, True, False), LogCategories.Error)
             removeEffCancelEvt(who, New ChangeDatedEffectCanceledEventArgs(Of EntityT, EffectT)(evtArgs))
          End If
          Return False
@@ -380,12 +380,12 @@ Partial Public MustInherit Class TechnologySuboption
       ' Without a caller pack, a local IgnoreFurtherAdds pack is used, so the per-effect updates
       ' still have somewhere to record their undos.
       If undos Is Nothing Then
-         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in time units.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
-      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.IgnoreFurtherAdds Then
+         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in time units.", ICompoundUndoable.BehaviorType.Sequential)
+      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
          ' A caller pack that still accepts adds gets a nested IgnoreFurtherAdds pack, pushed as
          ' the load pack so the per-effect undos land inside it. It is popped at the end of this
          ' method.
-         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in time units.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
+         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in time units.", ICompoundUndoable.BehaviorType.Sequential)
          undos.Add(under)
          undos.PushLoadPack(under)
          addPackAfter = True
@@ -455,9 +455,9 @@ Partial Public MustInherit Class TechnologySuboption
       If undos Is Nothing Then
          ' The pack handling follows UpdateMatrixForUnitChange: a local pack when none is given,
          ' and a nested pushed pack when the caller's pack still accepts adds.
-         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in the number of intervals.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
-      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.IgnoreFurtherAdds Then
-         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in the number of intervals.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
+         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in the number of intervals.", ICompoundUndoable.BehaviorType.Sequential)
+      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
+         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in the number of intervals.", ICompoundUndoable.BehaviorType.Sequential)
          undos.Add(under)
          undos.PushLoadPack(under)
          addPackAfter = True
@@ -520,9 +520,9 @@ Partial Public MustInherit Class TechnologySuboption
       ' Ensure that there is an undo pack available for setting and storing undo objects.
       Dim addPackAfter As Boolean = False
       If undos Is Nothing Then
-         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in start date.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
-      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.IgnoreFurtherAdds Then
-         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in start date.", ICompoundUndoable.BehaviorType.IgnoreFurtherAdds)
+         undos = New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in start date.", ICompoundUndoable.BehaviorType.Sequential)
+      ElseIf undos.Behavior <> ICompoundUndoable.BehaviorType.Sequential Then
+         Dim under As New UndoPack("Update of matrix effects for " & who.GetTypeAndIDString(True) & " for change in start date.", ICompoundUndoable.BehaviorType.Sequential)
          undos.Add(under)
          undos.PushLoadPack(under)
          addPackAfter = True

@@ -254,7 +254,7 @@ Partial Public MustInherit Class TechnologySuboption
         Dim rtn As New SortedList(Of DateTime, SortedList(Of DateTime, EffectT))(toCopy.Count)
         For Each kvp As KeyValuePair(Of DateTime, SortedList(Of DateTime, EffectT)) In toCopy
             Dim innerVal As IDictionary(Of DateTime, EffectT) = kvp.Value
-            rtn.Add(kvp.Key, New SortedList(Of DateTime, EffectT)(innerVal))
+            rtn.Add(kvp.Key, New SortedList(Of DateTime, EffectT)(innerVal.AsReadOnlyDictionary()))
         Next kvp
         Return rtn
     End Function
@@ -616,7 +616,7 @@ Partial Public MustInherit Class TechnologySuboption
                               ByVal args As ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingIsSelected
         ' Cancels every IsSelected change on the baseline suboption, whatever the new value
         ' is.
-        If Me.IsBaselineSuboption Then args.CancelWithReason("The baseline suboption cannot be deselected.", LogCategories.INFO)
+        If Me.IsBaselineSuboption Then args.CancelWithReason("The baseline suboption cannot be deselected.", LogCategories.Information)
     End Sub
 
 #Region " Probability Testing "

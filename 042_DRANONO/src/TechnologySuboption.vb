@@ -15,37 +15,37 @@ Partial Public MustInherit Class TechnologySuboption
     ''' <summary>
     ''' Event raised when the usage probability is about to be changed.
     ''' </summary>
-    Public Event ChangingUsabilityProbability As UtilFuncs.EventHandler(Of TechnologySuboption, ModifyingDependentValueEventArgs(Of Date, Double))
+    Public Event ChangingUsabilityProbability As EventHandler(Of TechnologySuboption, ModifyingDependentValueEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised after the usage probability has been changed.
     ''' </summary>
-    Public Event ChangedUsabilityProbability As UtilFuncs.EventHandler(Of TechnologySuboption, ModifiedDependentValueWithUndoEventArgs(Of Date, Double))
+    Public Event ChangedUsabilityProbability As EventHandler(Of TechnologySuboption, ModifiedDependentValueWithUndoEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised when a change to the usage probability has been canceled.
     ''' </summary>
-    Public Event ChangeUsabilityProbabilityCanceled As UtilFuncs.EventHandler(Of TechnologySuboption, ModifyDependentValueCanceledEventArgs(Of Date, Double))
+    Public Event ChangeUsabilityProbabilityCanceled As EventHandler(Of TechnologySuboption, ModifyDependentValueCanceledEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised when the implementation probability is about to be changed.
     ''' </summary>
-    Public Event ChangingImplementabilityProbability As UtilFuncs.EventHandler(Of TechnologySuboption, ModifyingDependentValueEventArgs(Of Date, Double))
+    Public Event ChangingImplementabilityProbability As EventHandler(Of TechnologySuboption, ModifyingDependentValueEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised after the implementation probability has been changed.
     ''' </summary>
-    Public Event ChangedImplementabilityProbability As UtilFuncs.EventHandler(Of TechnologySuboption, ModifiedDependentValueWithUndoEventArgs(Of Date, Double))
+    Public Event ChangedImplementabilityProbability As EventHandler(Of TechnologySuboption, ModifiedDependentValueWithUndoEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised when a change to the implementation probability has been canceled.
     ''' </summary>
-    Public Event ChangeImplementabilityProbabilityCanceled As UtilFuncs.EventHandler(Of TechnologySuboption, ModifyDependentValueCanceledEventArgs(Of Date, Double))
+    Public Event ChangeImplementabilityProbabilityCanceled As EventHandler(Of TechnologySuboption, ModifyDependentValueCanceledEventArgs(Of Date, Double))
 
     ''' <summary>
     ''' Event raised when a constraint is going to be added to the suboption.
     ''' </summary>
-    Public Event AddingConstraintEffects As UtilFuncs.EventHandler(Of TechnologySuboption, SingleValueCancelEventArgs(Of Constraint))
+    Public Event AddingConstraintEffects As EventHandler(Of TechnologySuboption, SingleValueCancelEventArgs(Of Constraint))
 
 #End Region
 
@@ -136,7 +136,7 @@ Partial Public MustInherit Class TechnologySuboption
     ''' <param name="forOpt">The parent option</param>
     ''' <param name="copyUID">False indicates that a new UID should be generated, true indicates that the existing UID should be used.</param>
     ''' <returns>A deep copy of this suboption with new UIDs.</returns>
-    Public MustOverride Function Clone(ByVal forOpt As TechnologyOption, Optional ByVal copyUID As Boolean = False) As TechnologySuboption
+    Public Overloads MustOverride Function Clone(ByVal forOpt As TechnologyOption, Optional ByVal copyUID As Boolean = False) As TechnologySuboption
 
 #End Region
 

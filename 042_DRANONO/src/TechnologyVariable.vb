@@ -216,6 +216,8 @@ Partial Public MustInherit Class TechnologyVariable
   '^ usability probability curve
   Private _implProbs As SortedList(Of DateTime, Double)
   '^ implementability probability curve
+  Private _ranges As DateRangeMap(Of Tuple(Of Double, Double))
+  '^ the range (low, high) of the variable value over each part of the modeling timeframe
 
 #End Region ' Fields
 
@@ -234,7 +236,7 @@ Partial Public MustInherit Class TechnologyVariable
     tmpL.Add(ControlChars.FormFeed)
     FORBIDDEND_SID_CHARS = tmpL.ToArray()
 
-    LOGENTMGR.Prototype(ERRS.NO_USABLE_TIMES) = MakePrototype(LogCategories.SoftwareUsage,
+    LOGENTMGR.Prototype(ERRS.NO_USABLE_TIMES) = MakePrototype(LogCategories.Error,
       "{0} has no times at which it is considered a usable value.  {1}.",
       "There are no times during the modeling duration at which this value can be non-zero.  That means that it has been defined but can never be other than 0.  This is unlikely to be the intent but on occasion, a what-if analysis may include input of this nature.  Therefore, it is allowed.  This message is only a warning.",
       {"The type and name of the technology variable.",
@@ -289,8 +291,8 @@ Partial Public MustInherit Class TechnologyVariable
 
     ' The probability maps are copied into new SortedLists, so later edits to either variable do
     ' not affect the other.
-    _useProbs = New SortedList(Of DateTime, Double)(useProbs)
-    _implProbs = New SortedList(Of DateTime, Double)(implProbs)
+    _useProbs = New SortedList(Of DateTime, Double)(useProbs.AsReadOnlyDictionary())
+    _implProbs = New SortedList(Of DateTime, Double)(implProbs.AsReadOnlyDictionary())
     _baseline = copy._baseline
     _valueType = copy._valueType
     _precision = copy._precision
@@ -370,7 +372,7 @@ Partial Public MustInherit Class TechnologyVariable
 
       Dim t2 As DateTime = If(outerEnd < innerEnd, outerEnd, innerEnd)
 
-      Return myOuterTimeProvider(t1, t2, False)
+      Return myOuterTimeProvider.NumTimeIntervals(t1, t2, False)
     End Get
   End Property
 
@@ -395,7 +397,7 @@ Partial Public MustInherit Class TechnologyVariable
     Dim t2 As DateTime = If(outerEnd < innerEnd, outerEnd, innerEnd)
 
     ' then set the initial set of times
-    Dim res As SortedIndexSet(Of DateTime) = New SortedIndexSet(Of DateTime)(outer(t1, t2, False))
+    Dim res As SortedIndexSet(Of DateTime) = New SortedIndexSet(Of DateTime)(outer.NumTimeIntervals(t1, t2, False))
 
     ' then add any remaining times incrementally
     While t1 < t2
@@ -428,7 +430,7 @@ Partial Public MustInherit Class TechnologyVariable
     Dim t2 As DateTime = If(outerEnd < innerEnd, outerEnd, innerEnd)
 
     ' then set the initial set of times
-    Dim res As SortedIndexSet(Of DateRange) = New SortedIndexSet(Of DateRange)(outer(t1, t2, False), RangeComparer(Of DateTime, DateRange).INSTANCE)
+    Dim res As SortedIndexSet(Of DateRange) = New SortedIndexSet(Of DateRange)(outer.NumTimeIntervals(t1, t2, False), RangeComparer(Of DateTime, DateRange).INSTANCE)
 
     ' then add any remaining times incrementally
     While t1 < t2
@@ -475,7 +477,7 @@ Partial Public MustInherit Class TechnologyVariable
     Set(value As ValueTypeEnum)
       ' The public setter builds its own undo pack. The overload that takes an undo pack lets a
       ' caller group several changes under one undo, as the event handlers below do.
-      Me.ValueType(Common.Entities.UtilFuncs.BuildChangeUndoPack("value type", Me, _valueType, value, ICompoundUndoable.BehaviorType.Default)) = value
+      Me.ValueType(Common.Entities.UtilFuncs.BuildChangeUndoPack("value type", Me, _valueType, value, ICompoundUndoable.BehaviorType.Sequential)) = value
     End Set
   End Property
   Public WriteOnly Property ValueType(undos As IUndoPack) As ValueTypeEnum
@@ -498,7 +500,7 @@ Partial Public MustInherit Class TechnologyVariable
       Return _precision
     End Get
     Set(value As Integer)
-      Me.Precision(Common.Entities.UtilFuncs.BuildChangeUndoPack("precision", Me, _precision, value, ICompoundUndoable.BehaviorType.Default)) = value
+      Me.Precision(Common.Entities.UtilFuncs.BuildChangeUndoPack("precision", Me, _precision, value, ICompoundUndoable.BehaviorType.Sequential)) = value
     End Set
   End Property
   Public WriteOnly Property Precision(undos As IUndoPack) As Integer
@@ -523,7 +525,7 @@ Partial Public MustInherit Class TechnologyVariable
       Return _baseline
     End Get
     Set(value As Double)
-      Me.Baseline(Common.Entities.UtilFuncs.BuildChangeUndoPack("baseline", Me, _baseline, value, ICompoundUndoable.BehaviorType.Default)) = value
+      Me.Baseline(Common.Entities.UtilFuncs.BuildChangeUndoPack("baseline", Me, _baseline, value, ICompoundUndoable.BehaviorType.Sequential)) = value
     End Set
   End Property
   Public WriteOnly Property Baseline(undos As IUndoPack) As Double
@@ -615,7 +617,7 @@ Partial Public MustInherit Class TechnologyVariable
           Dim args As ModifyingDependentValueEventArgs(Of DateTime, Double) = New ModifyingDependentValueEventArgs(Of DateTime, Double)(
             oldVal, newProb, atDate, "Changing of the probability of usability of " & GetTypeAndIDString() & " at date " & atDate.ToShortDateString(), False)
 
-          args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.ProgrammerError)
+          args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.Error)
 
           RaiseEvent ChangeUsabilityProbabilityCanceled(Me, New ModifyDependentValueCanceledEventArgs(Of DateTime, Double)(args))
         End If
@@ -763,7 +765,7 @@ Partial Public MustInherit Class TechnologyVariable
           Dim args As ModifyingDependentValueEventArgs(Of DateTime, Double) = New ModifyingDependentValueEventArgs(Of DateTime, Double)(
             oldVal, newProb, atDate, "Changing of the probability of implementability of " & GetTypeAndIDString() & " at date " & atDate.ToShortDateString(), False)
 
-          args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.ProgrammerError)
+          args.CancelWithReason(ExtractFullMessage(e, True, False), LogCategories.Error)
 
           RaiseEvent ChangeImplementabilityProbabilityCanceled(Me, New ModifyDependentValueCanceledEventArgs(Of DateTime, Double)(args))
         End If
@@ -790,7 +792,7 @@ Partial Public MustInherit Class TechnologyVariable
       Dim val As Double = kvp.Value
 
       If val < 0.0 OrElse val > 1.0 Then
-        errLog.AddEntry(LogCategories.ProgrammerError,
+        errLog.AddEntry(LogCategories.Error,
                         "The implementability probability of " & GetTypeAndIDString() & " at date " &
                         kvp.Key.ToShortDateString() & " is not in the range 0 to 1.", Nothing)
       End If
@@ -812,7 +814,7 @@ Partial Public MustInherit Class TechnologyVariable
       ' if still all zero at this point, we should flag this bubba as unsolvable because it has no implementable times.
       Dim problem As String = If(myInnerTimeProvider.Duration.InPrimaryUnits() = 0, "The modeling duration is 0.", "All implementability probabilities are 0.")
 
-      errLog.AddEntry(LogCategories.SoftwareUsage,
+      errLog.AddEntry(LogCategories.Error,
                       Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & " has no times at which it is considered an implementable value.  " &
                       problem, Nothing)
     End If
@@ -876,7 +878,7 @@ Partial Public MustInherit Class TechnologyVariable
         ' for this error to trigger, it must be that implP = 0 and useP > 0 at this point.
 
         If useP > 0 Then
-          errLog.AddEntry(LogCategories.ModelTranslationError,
+          errLog.AddEntry(LogCategories.Error,
                           "All implementability probabilities leading up to " & atTime.ToShortDateString() & " for non-baseline " &
                           GetTypeAndIDString() &
                           " are 0 and the usability probability at " & atTime.ToShortDateString() & " is not.  Because it is not " &
@@ -899,7 +901,7 @@ Partial Public MustInherit Class TechnologyVariable
     If Me.ImplementabilityProbability(atDate) > Me.UsabilityProbability(atDate) Then
       ' all string identifications for a usability probability set to 0 with a respective non-zero implementability probability
       ' were corrected when reading in from the file
-      errLog.AddEntry(LogCategories.ProgrammerError, "The implementability probability of " & GetTypeAndIDString() &
+      errLog.AddEntry(LogCategories.Error, "The implementability probability of " & GetTypeAndIDString() &
                       " is greater than the usability probability at " & atDate.ToShortDateString() &
                       ".  This is not allowed as it is required that if a value can be implemented (installed) in a " &
                       "given time period, that it can therefore also be in use in that period.", Nothing)
@@ -930,7 +932,7 @@ Partial Public MustInherit Class TechnologyVariable
     Dim vr As Tuple(Of Double, Double) = Me.Range(dr)
 
     If vr Is Nothing Then
-      errLog.AddEntry(LogCategories.ProgrammerError, "No range is defined for " & GetTypeAndIDString() &
+      errLog.AddEntry(LogCategories.Error, "No range is defined for " & GetTypeAndIDString() &
                       " in the period " & dr.ToString & ".", Nothing)
     End If
 
@@ -967,7 +969,7 @@ Partial Public MustInherit Class TechnologyVariable
     ' warning only when the period is usable. When usability is 0, any nonzero bound is an
     ' error. Usability is read at dr.Lower and stands for the whole range.
     If vr.First > vr.Second Then
-      errLog.AddEntry(LogCategories.ProgrammerError, "The lower limit (" & CStr(vr.First) & ") for " & GetTypeAndIDString() &
+      errLog.AddEntry(LogCategories.Error, "The lower limit (" & CStr(vr.First) & ") for " & GetTypeAndIDString() &
                       " in date range " & dr.ToString() & " is greater than the  upper limit (" & CStr(vr.Second) & ").", Nothing)
     ElseIf vr.First = vr.Second AndAlso Me.UsabilityProbability(dr.Lower) > 0 Then
       errLog.AddEntry(LogCategories.Warning, "The lower and upper limits for " & GetTypeAndIDString() &
@@ -975,7 +977,7 @@ Partial Public MustInherit Class TechnologyVariable
                       CStr(vr.Second) & ").", Nothing)
     ElseIf Me.UsabilityProbability(dr.Lower) = 0 Then
       If vr.First <> 0 OrElse vr.Second <> 0 Then
-        errLog.AddEntry(LogCategories.ProgrammerError, "The lower and upper limits for " & GetTypeAndIDString() &
+        errLog.AddEntry(LogCategories.Error, "The lower and upper limits for " & GetTypeAndIDString() &
                         " in date range " & dr.ToString() & " must be 0 because the usability probability in that period is 0.", Nothing)
       End If
     End If
@@ -1030,7 +1032,7 @@ Partial Public MustInherit Class TechnologyVariable
       ' The lookup is by the inner provider's interval ranges. Any entry counts as present,
       ' including one whose bounds are Nothing.
       If Not _ranges.TryGetValue(atTime, vr) Then
-        errLog.AddEntry(LogCategories.ProgrammerError, "There is no range of possible values for " &
+        errLog.AddEntry(LogCategories.Error, "There is no range of possible values for " &
                         GetTypeAndIDString() & " in date range " & atTime.ToString() &
                         ".  The result is an ill-conditioned problem for which there can be no solution.", Nothing)
       End If
@@ -1055,7 +1057,7 @@ Partial Public MustInherit Class TechnologyVariable
       If value = Me.IsSelected Then
         Return
       End If
-      Me.IsSelected(Common.Entities.UtilFuncs.BuildChangeUndoPack("selected status", Me, Me.IsSelected, value, ICompoundUndoable.BehaviorType.Default)) = value
+      Me.IsSelected(Common.Entities.UtilFuncs.BuildChangeUndoPack("selected status", Me, Me.IsSelected, value, ICompoundUndoable.BehaviorType.Sequential)) = value
     End Set
   End Property
   Public WriteOnly Property IsSelected(undos As IUndoPack) As Boolean
@@ -1558,7 +1560,7 @@ Partial Public MustInherit Class TechnologyVariable
           boundsText = " with bounds " & vr.ToString()
         End If
 
-        errLog.AddEntry(LogCategories.SoftwareUsage, "Removed variable value range at " & dr.ToString() & boundsText &
+        errLog.AddEntry(LogCategories.Error, "Removed variable value range at " & dr.ToString() & boundsText &
                         " from " & GetTypeAndIDString() & " because it is outside the modeling time frame " & tfString & ".", Nothing)
       End If
 
@@ -1596,7 +1598,7 @@ Partial Public MustInherit Class TechnologyVariable
 
   Private Sub me_ChangingPrecision(sender As TechnologyVariable, args As ModifyingValueEventArgs(Of Integer)) Handles Me.ChangingPrecision
     If ValueType = ValueTypeEnum.Integral AndAlso args.NewValue <> 0 Then
-      args.CancelWithReason("The precision of an integral type technology variable can only be 0.", LogCategories.ProgrammerError)
+      args.CancelWithReason("The precision of an integral type technology variable can only be 0.", LogCategories.Error)
     End If
   End Sub
 

@@ -4,7 +4,7 @@ Option Infer Off
 
 Imports System.Diagnostics.Contracts
 
-Imports DRANONO.Common.Time
+Imports Common.Time
 Imports System.Threading
 
 ''' <summary>
@@ -281,13 +281,13 @@ Public Class TimeframeProviderHelper
           Return toInc.AddMonths(numIncs)
         Case Common.Time.TimeAccumulation.Units.Years
           Return toInc.AddYears(numIncs)
-        Case Common.Time.TimeAccumulation.Units.Quarters
+        Case Common.Time.TimeAccumulation.Units.QuarterYears
           ' 3 * numIncs is overflow-checked, and an OverflowException is not caught by the clamp
           ' below.
           Return toInc.AddMonths(3 * numIncs)
         Case Common.Time.TimeAccumulation.Units.HalfYears
           Return toInc.AddMonths(6 * numIncs)
-        Case Common.Time.TimeAccumulation.Units.Quinquennials
+        Case Common.Time.TimeAccumulation.Units.FiveYears
           Return toInc.AddYears(5 * numIncs)
         Case Common.Time.TimeAccumulation.Units.Weeks
           Return toInc.AddDays(7 * numIncs)
@@ -349,7 +349,7 @@ Public Class TimeframeProviderHelper
             ' A fractional year becomes months. For example, 2.25 years is 2 years plus 12 *
             ' 0.25 = 3 months, which takes the whole-month path.
             Return IncrementDate(temp, Common.Time.TimeAccumulation.Units.Months, 12 * fractionLeft, throwOnError)
-          Case Common.Time.TimeAccumulation.Units.Quarters
+          Case Common.Time.TimeAccumulation.Units.QuarterYears
             Dim temp As Date = toInc.AddMonths(3 * intIncs)
             Dim fractionLeft As Double = numIncs - intIncs
             Return IncrementDate(temp, Common.Time.TimeAccumulation.Units.Months, 3 * fractionLeft, throwOnError)
@@ -357,7 +357,7 @@ Public Class TimeframeProviderHelper
             Dim temp As Date = toInc.AddMonths(6 * intIncs)
             Dim fractionLeft As Double = numIncs - intIncs
             Return IncrementDate(temp, Common.Time.TimeAccumulation.Units.Months, 6 * fractionLeft, throwOnError)
-          Case Common.Time.TimeAccumulation.Units.Quinquennials
+          Case Common.Time.TimeAccumulation.Units.FiveYears
             Dim temp As Date = toInc.AddYears(5 * intIncs)
             Dim fractionLeft As Double = numIncs - intIncs
             ' For example, 1.5 quinquennials is 5 years plus 2.5 years, which in turn becomes 2

@@ -15,7 +15,7 @@ Public Interface IUpgradeMapProviderExtractor
    '''   <see cref="SOSUpgradeConfiguration">SOS upgrade configuration</see>.
    ''' </summary>
    ''' <param name="sosConfig">The SOS <see cref="IUpgradeMapProvider">IUpgradeMapProvider</see>.</param>
-   ReadOnly Property UpgradeMapProvider(sosConfig As SOSUpgradeConfiguration) As IUpgradeMapProvider
+   Default ReadOnly Property UpgradeMapProvider(sosConfig As SOSUpgradeConfiguration) As IUpgradeMapProvider
 
 End Interface 'IUpgradeMapProviderExtractor
 

@@ -44,7 +44,7 @@ Public NotInheritable Class UtilFuncs
     End If
     ' The type-and-ID strings are built once, before the loop, and every solution is compared
     ' against the same key list. rfgps must not be Nothing because its Count is read.
-    Dim rfgpTypeIDs As Common.Collections.List(Of String) = Common.Collections.UtilFuncs.Transform(rfgps, New Common.Collections.List(Of String)(rfgps.Count), Function(ByVal rfGp As ResponseFunctionGroup) rfGp.GetTypeAndIDString)
+    Dim rfgpTypeIDs As Common.Collections.List(Of String) = Common.Collections.UtilFuncs.Transform(rfgps, New Common.Collections.List(Of String)(rfgps.Count), New Func(Of ResponseFunctionGroup, String)(Function(ByVal rfGp As ResponseFunctionGroup) rfGp.GetTypeAndIDString))
     Dim retVal As Integer = 0
     For Each inSol As SOSUpgradeConfiguration In inSols
       Dim currRS As ResponseSet = rsExtractor(inSol, Nothing)
@@ -68,7 +68,7 @@ Public NotInheritable Class UtilFuncs
   Public Shared Function GetRFGroupTypeIDs(ByVal rfGps As IEnumerable(Of ResponseFunctionGroup)) As Common.Collections.IList(Of String)
     ' The list is pre-sized from rfGps.Count. That enumerates rfGps once for the count and again
     ' for the transform, so a lazily computed sequence runs twice.
-    Return Common.Collections.UtilFuncs.Transform(rfGps, New Common.Collections.List(Of String)(rfGps.Count), Function(ByVal rfGp As ResponseFunctionGroup) rfGp.GetTypeAndIDString)
+    Return Common.Collections.UtilFuncs.Transform(rfGps, New Common.Collections.List(Of String)(rfGps.Count), New Func(Of ResponseFunctionGroup, String)(Function(ByVal rfGp As ResponseFunctionGroup) rfGp.GetTypeAndIDString))
   End Function
 
   ''' <summary>

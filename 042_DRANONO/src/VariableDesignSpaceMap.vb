@@ -104,7 +104,7 @@ Public Class VariableDesignSpaceMap
         Dim tecIndexMap As SortedList(Of Pair(Of Integer, Integer), Integer) = Nothing
         If Not _tecVarDateMap.TryGetValue(tecVar, tecIndexMap) Then Return -1
 
-        Dim startNet = TimeframeProvider(TimeframeProvider.StartDate, d, True)
+        Dim startNet = TimeframeProvider.NumTimeIntervals(TimeframeProvider.StartDate, d, True)
         For Each kvp In tecIndexMap
             Dim yearRange As Integer = kvp.Key.Second - kvp.Key.First
             ' Runs are visited in ascending index order. A run whose last date lies before d
@@ -273,14 +273,14 @@ Public Class VariableDesignSpaceMap
                 into.WriteLine(d.ToShortDateString())
             Next
 
-            For Each val In AllTechVariableConstants(varTec)
+            For Each cv In AllTechVariableConstants(varTec)
                 into.Write(vbTab)
                 into.Write("c"c)
                 into.Write(constIndex)
                 into.Write(" - ")
-                into.Write(val.Value.ToString(prec))
+                into.Write(cv.Value.ToString(prec))
                 into.Write(" @ ")
-                into.WriteLine(val.Key.ToShortDateString())
+                into.WriteLine(cv.Key.ToShortDateString())
                 constIndex += 1
             Next
         Next
@@ -356,7 +356,7 @@ Public Class VariableDesignSpaceMap
                 If actualVarIndexStart > -1 Then _
                     tecIndexMap.Add(New Pair(Of Integer, Integer)(actualVarIndexStart,
                                                                   actualVarIndexEndExcl),
-                                    TimeframeProvider(dates(0), actualDateStart, True))
+                                    TimeframeProvider.NumTimeIntervals(dates(0), actualDateStart, True))
                 actualVarIndexStart = -1
             End If
         Next
@@ -364,7 +364,7 @@ Public Class VariableDesignSpaceMap
         If actualVarIndexStart > -1 Then
             tecIndexMap.Add(New Pair(Of Integer, Integer)(actualVarIndexStart,
                                                           actualVarIndexEndExcl),
-                                TimeframeProvider(dates(0), actualDateStart, True))
+                                TimeframeProvider.NumTimeIntervals(dates(0), actualDateStart, True))
         End If
 
         ' A variable is registered only when at least one flat index was allocated. Its block

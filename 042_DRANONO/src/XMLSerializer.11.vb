@@ -39,7 +39,7 @@ Partial Public Class XMLSerializer
     ' More than one assessor is logged as an error but does not stop the save. Only the first
     ' listed node is written.
     If Not reqEvaluatorNodes.Count <= 1 Then
-      errLog.AddEntry(LogCategories.Errors, "There must be at most one fitness assessor in a solver node.  Saving only the first listed fitness assessor.")
+      errLog.AddEntry(LogCategories.Error, "There must be at most one fitness assessor in a solver node.  Saving only the first listed fitness assessor.")
     End If
 
     reqEvaluator = Common.Collections.UtilFuncs.First(reqEvaluatorNodes)
@@ -154,7 +154,7 @@ Partial Public Class XMLSerializer
 
     Dim reqEvaluatorNodes As IReadOnlyCollection(Of IInputArchiveNode) = reader.ChildrenOfType(GetType(Normalizer))
     If Not reqEvaluatorNodes.Count <= 1 Then
-      errLog.AddEntry(LogCategories.Errors, "There must be at most one normalizer in a fitness assessor node. Saving only the first listed normalizer.")
+      errLog.AddEntry(LogCategories.Error, "There must be at most one normalizer in a fitness assessor node. Saving only the first listed normalizer.")
     End If
 
     reqNormalizer = Common.Collections.UtilFuncs.First(reqEvaluatorNodes)
@@ -272,7 +272,7 @@ Partial Public Class XMLSerializer
     ''## #30251 Need to find the requested Evaluator first
     Dim reqEvaluatorNodes As IReadOnlyCollection(Of IInputArchiveNode) = reader.ChildrenOfType(GetType(Evaluator))
     If Not reqEvaluatorNodes.Count <= 1 Then
-      errLog.AddEntry(LogCategories.Errors, "There must be at most one evaluator in a solver node. Saving only the first listed evaluator.")
+      errLog.AddEntry(LogCategories.Error, "There must be at most one evaluator in a solver node. Saving only the first listed evaluator.")
     End If
 
     reqEvaluator = Common.Collections.UtilFuncs.First(reqEvaluatorNodes)

@@ -16,7 +16,7 @@ Partial Public Class XMLSerializer
   ''' Nesting is ModelTechnologySuboptionVariant &gt; ModelTechnologySuboption &gt;
   ''' TechnologySuboption. ParentID is added after the nested suboption, so it is the last child.
   ''' </summary>
-  Public Overridable Function WriteModelSuboptVariantData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteModelSuboptVariantData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                    Optional ByVal errLog As Log = Nothing) As Log
     Dim mElem As XmlNode = under.AddElement("ModelTechnologySuboptionVariant")
     errLog = WriteModelSuboptionData(reader, into, mElem, errLog)
@@ -28,7 +28,7 @@ Partial Public Class XMLSerializer
   ''' Same layout as the model variant, with SOS element names: the suboption wrapper first, then
   ''' ParentID last.
   ''' </summary>
-  Public Overridable Function WriteSOSSuboptVariantData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteSOSSuboptVariantData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                               Optional ByVal errLog As Log = Nothing) As Log
     Dim sosElem As XmlNode = under.AddElement("SOSTechnologySuboptionVariant")
     errLog = WriteSOSSuboptionData(reader, into, sosElem, errLog)
@@ -40,9 +40,9 @@ Partial Public Class XMLSerializer
   ''' The Variant elements are siblings placed after the nested TechnologySuboption element, not
   ''' inside it.
   ''' </summary>
-  Public Overridable Function WriteModelSuboptionData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteModelSuboptionData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                               Optional ByVal errLog As Log = Nothing) As Log
-    Dim suboptElem As Xml.XmlNode = under.AddElement("ModelTechnologySuboption")
+    Dim suboptElem As System.Xml.XmlNode = under.AddElement("ModelTechnologySuboption")
     errLog = WriteTechSuboptData(reader, into, suboptElem, errLog)
     ' GetObject's result is converted implicitly. A stored object of another type throws
     ' InvalidCastException, and Nothing throws in the For Each. An empty collection writes no
@@ -54,9 +54,9 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteSOSSuboptionData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteSOSSuboptionData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                               Optional ByVal errLog As Log = Nothing) As Log
-    Dim suboptElem As Xml.XmlNode = under.AddElement("SOSTechnologySuboption")
+    Dim suboptElem As System.Xml.XmlNode = under.AddElement("SOSTechnologySuboption")
     errLog = WriteTechSuboptData(reader, into, suboptElem, errLog)
     Dim variants As IReadOnlyCollection(Of Guid) = reader.GetObject("Variants")
     For Each vari As Guid In variants
@@ -69,7 +69,7 @@ Partial Public Class XMLSerializer
   ''' Child order is entity data, IsSelected, probability tables, effect and mod tables, then
   ''' equation modifications. All of them go under TechnologySuboption, not the caller's wrapper.
   ''' </summary>
-  Public Overridable Function WriteTechSuboptData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteTechSuboptData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                               Optional ByVal errLog As Log = Nothing) As Log
     Dim suboptElem As XmlNode = under.AddElement("TechnologySuboption")
     errLog = WriteEntityData(reader, into, suboptElem, errLog)
@@ -139,8 +139,8 @@ Partial Public Class XMLSerializer
   End Function
 
 
-  Public Overridable Function WriteEqModData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode, Optional ByVal errLog As Log = Nothing) As Log
-    Dim eqModElem As Xml.XmlNode = under.AddElement("EquationModification")
+  Public Overridable Function WriteEqModData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode, Optional ByVal errLog As Log = Nothing) As Log
+    Dim eqModElem As System.Xml.XmlNode = under.AddElement("EquationModification")
     errLog = Me.WriteEntityData(reader, into, eqModElem, errLog)
     ' Operation is read with a signed-byte getter and cast, so every value that reaches this
     ' line lies in -128 to 127.
@@ -154,7 +154,7 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteDblMapData(ByVal data As Tuple(Of Guid, Double, Dictionary(Of DateTime, IReadOnlyDateRangeMap(Of Double))), ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode, ByVal elemTag As String,
+  Public Overridable Function WriteDblMapData(ByVal data As Tuple(Of Guid, Double, Dictionary(Of DateTime, IReadOnlyDateRangeMap(Of Double))), ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode, ByVal elemTag As String,
                                             Optional ByVal errLog As Log = Nothing) As Log
 
     Logging.UtilFuncs.ValidateLog(errLog)
@@ -183,7 +183,7 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteDblMatrixData(ByVal data As Tuple(Of Guid, Double, Double, Double, IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double)), IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double)), IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double))), ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode, ByVal elemTag As String,
+  Public Overridable Function WriteDblMatrixData(ByVal data As Tuple(Of Guid, Double, Double, Double, IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double)), IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double)), IReadOnlyDictionary(Of DateTime, IReadOnlyDictionary(Of DateTime, Double))), ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode, ByVal elemTag As String,
                                             Optional ByVal errLog As Log = Nothing) As Log
     Logging.UtilFuncs.ValidateLog(errLog)
     ' The three default values come first, then three sections in a fixed order: implementation,
@@ -227,7 +227,7 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteDblModData(ByVal data As Tuple(Of Guid, Double, Double, IReadOnlyDictionary(Of DateTime, Double)), ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode, ByVal elemTag As String,
+  Public Overridable Function WriteDblModData(ByVal data As Tuple(Of Guid, Double, Double, IReadOnlyDictionary(Of DateTime, Double)), ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode, ByVal elemTag As String,
                                             Optional ByVal errLog As Log = Nothing) As Log
     Logging.UtilFuncs.ValidateLog(errLog)
     Dim xElem As XmlNode = under.AddElement(elemTag)
@@ -246,9 +246,9 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteTechOptionData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteTechOptionData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                   Optional ByVal errLog As Log = Nothing) As Log
-    Dim optionElem As Xml.XmlNode = under.AddElement("TechnologyOption")
+    Dim optionElem As System.Xml.XmlNode = under.AddElement("TechnologyOption")
     ' Here IsSingleUpdate and IsSelected are written before the entity data, the reverse of the
     ' suboption and variable writers.
     optionElem.AddElement("IsSingleUpdate", reader.GetBoolean("IsSingleUpdate"))
@@ -258,24 +258,24 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteSOSTechVarData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteSOSTechVarData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                   Optional ByVal errLog As Log = Nothing) As Log
     ' Wrapper layout is SOSTechnologyVariable > TechnologyVariable. The variable content always
     ' sits one level down.
-    Dim sosTechElem As Xml.XmlNode = under.AddElement("SOSTechnologyVariable")
+    Dim sosTechElem As System.Xml.XmlNode = under.AddElement("SOSTechnologyVariable")
     errLog = WriteTechVarData(reader, into, sosTechElem, errLog)
     Return errLog
   End Function
 
-  Public Overridable Function WriteModelTechVarData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteModelTechVarData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                     Optional ByVal errLog As Log = Nothing) As Log
 
-    Dim modelvarElem As Xml.XmlNode = under.AddElement("ModelTechnologyVariable")
+    Dim modelvarElem As System.Xml.XmlNode = under.AddElement("ModelTechnologyVariable")
     errLog = WriteTechVarData(reader, into, modelvarElem, errLog)
     Return errLog
   End Function
 
-  Public Overridable Function WriteTechVarData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteTechVarData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                Optional ByVal errLog As Log = Nothing) As Log
     Dim variableElem As XmlNode = under.AddElement("TechnologyVariable")
     errLog = WriteEntityData(reader, into, variableElem, errLog)
@@ -323,7 +323,7 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteSOSResourceData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteSOSResourceData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                    Optional ByVal errLog As Log = Nothing) As Log
 
     ' Wrapper layout is SOSResource > Resource, mirroring ModelResource.
@@ -332,7 +332,7 @@ Partial Public Class XMLSerializer
     Return errLog
   End Function
 
-  Public Overridable Function WriteModelResourceData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteModelResourceData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                    Optional ByVal errLog As Log = Nothing) As Log
 
     Dim resourceElem As XmlNode = under.AddElement("ModelResource")
@@ -344,7 +344,7 @@ Partial Public Class XMLSerializer
   ''' A resource carries no fields of its own here. Its content is whatever
   ''' WriteResponseFunctionData writes under the Resource element.
   ''' </summary>
-  Public Overridable Function WriteResourceData(ByVal reader As IInputArchiveNode, ByVal into As Xml.XmlDocument, ByVal under As Xml.XmlNode,
+  Public Overridable Function WriteResourceData(ByVal reader As IInputArchiveNode, ByVal into As System.Xml.XmlDocument, ByVal under As System.Xml.XmlNode,
                                                 Optional ByVal errLog As Log = Nothing) As Log
 
 

@@ -158,11 +158,29 @@ Partial Public Class XMLSerializer
 
     Dim nodes As IReadOnlyCollection(Of ArchiveNodeImpl) = fromArchvive.NodesOfType(GetType(TMODriver), True)
     ' Zero or several TMODriver nodes both throw, and the message includes the count found.
-    If nodes.Count <> 1 Then Throw New ApplicationError(Of Integer)("An incorrect number of archive nodes for type TMODriver (" & CStr(nodes.Count) & ") were found in the supplied archive.  There must be exactly 1.")
+    If nodes.Count <> 1 Then Throw New ApplicationError("An incorrect number of archive nodes for type TMODriver (" & CStr(nodes.Count) & ") were found in the supplied archive.  There must be exactly 1.")
 
     ' First is safe here because the count was just checked to be exactly 1.
     Return nodes.First 'By now, we know that there is one and only one.
 
+  End Function
+
+  ' The DateRange overloads below hide the module helpers of the same names, so these
+  ' forward to them.
+  Protected Shared Function AddElement(ByVal under As XmlNode, ByVal name As String) As XmlNode
+    Return XMLUtils.AddElement(under, name)
+  End Function
+
+  Protected Shared Function AddElement(Of T)(ByVal under As XmlNode, ByVal name As String, ByVal value As T) As XmlNode
+    Return XMLUtils.AddElement(Of T)(under, name, value)
+  End Function
+
+  Protected Shared Function AddElement(ByVal under As XmlNode, ByVal name As String, ByVal value As Date, ByVal format As String) As XmlNode
+    Return XMLUtils.AddElement(under, name, value, format)
+  End Function
+
+  Protected Shared Function AddAttribute(Of T)(ByVal under As XmlNode, ByVal name As String, ByVal value As T) As XmlAttribute
+    Return XMLUtils.AddAttribute(Of T)(under, name, value)
   End Function
 
   Protected Shared Function AddElement(ByVal under As XmlNode, ByVal name As String, ByVal value As DateRange) As XmlNode
@@ -176,7 +194,7 @@ Partial Public Class XMLSerializer
 
   Protected Shared Function ParseDateRange(ByVal txt As String, ByVal context As String, _
                                             ByVal errLog As Log, _
-                                            Optional ByVal failParseCat As LogCategories = LogCategories.Format) As DateRange
+                                            Optional ByVal failParseCat As LogCategories = LogCategories.Error) As DateRange
     Dim value As DateRange = Nothing
     ' Any exception from DateRange.Parse is caught, and the method then returns Nothing.
     Try

@@ -15,7 +15,7 @@ Imports System.Xml
 Imports System.Text.Json
 
 Partial Public Class XMLSerializer
-    Inherits Serialization.XMLSerializer
+    Inherits Common.Serialization.XMLSerializer
 
 #Region "Model Serialization"
 
@@ -45,10 +45,10 @@ Partial Public Class XMLSerializer
         ' different years gets two different start dates.
         Dim startDate As DateTime = New DateTime(DateTime.Now.Year, 1, 1)
 
-        Dim sdNode As XmlNode = XML.UtilFuncs.FindNode(modNode, startDateTag, errLog, LogCategories.Format, startDate)
+        Dim sdNode As XmlNode = XML.UtilFuncs.FindNode(modNode, startDateTag, errLog, LogCategories.Error, startDate)
 
         If sdNode IsNot Nothing Then
-            startDate = XML.UtilFuncs.ParseDate(sdNode.InnerText, "StartDate of Model", errLog, LogCategories.Format, startDate)
+            startDate = XML.UtilFuncs.ParseDate(sdNode.InnerText, "StartDate of Model", errLog, LogCategories.Error, startDate)
         End If
         writer.AddDate(startDateTag, startDate)
 
@@ -58,20 +58,20 @@ Partial Public Class XMLSerializer
         ' With none of the time elements present, the model is archived as 10 Monthly
         ' intervals starting on 1 January of the current year.
         Dim ints As Integer = defInts
-        Dim iNode As XmlNode = XML.UtilFuncs.FindNode(modNode, intsTag, errLog, LogCategories.Format, defInts)
+        Dim iNode As XmlNode = XML.UtilFuncs.FindNode(modNode, intsTag, errLog, LogCategories.Error, defInts)
         If iNode IsNot Nothing Then
-            ints = XML.UtilFuncs.ParseInteger(iNode.InnerText, "NumTimeIntervals of Model", errLog, LogCategories.Format, defInts)
+            ints = XML.UtilFuncs.ParseInteger(iNode.InnerText, "NumTimeIntervals of Model", errLog, LogCategories.Error, defInts)
         End If
 
         writer.AddInt32(intsTag, ints)
 
         Const timeUnitsTag As String = "TimeUnits"
-        Const defTimeUnits As Common.Time.TimeAccumulation.Units = Time.TimeAccumulation.Units.Monthly
+        Const defTimeUnits As Common.Time.TimeAccumulation.Units = Time.TimeAccumulation.Units.Months
 
         Dim tu As Common.Time.TimeAccumulation.Units = defTimeUnits
-        Dim tuNode As XmlNode = XML.UtilFuncs.FindNode(modNode, timeUnitsTag, errLog, LogCategories.Format, defTimeUnits)
+        Dim tuNode As XmlNode = XML.UtilFuncs.FindNode(modNode, timeUnitsTag, errLog, LogCategories.Error, defTimeUnits)
         If tuNode IsNot Nothing Then
-            tu = XML.UtilFuncs.ParseEnum(Of Common.Time.TimeAccumulation.Units)(tuNode.InnerText, "TimeUnits of Model", errLog, LogCategories.Format, defTimeUnits)
+            tu = XML.UtilFuncs.ParseEnum(Of Common.Time.TimeAccumulation.Units)(tuNode.InnerText, "TimeUnits of Model", errLog, LogCategories.Error, defTimeUnits)
         End If
 
         ' The enum is archived as a single byte, so every Units value must fit in 0 to 255.
@@ -83,9 +83,9 @@ Partial Public Class XMLSerializer
         Const defUtilization As Double = 1
 
         Dim util As Double = defUtilization
-        Dim utilizationNode As XmlNode = XML.UtilFuncs.FindNode(modNode, utilizationTag, errLog, LogCategories.Format, defUtilization)
+        Dim utilizationNode As XmlNode = XML.UtilFuncs.FindNode(modNode, utilizationTag, errLog, LogCategories.Error, defUtilization)
         If utilizationNode IsNot Nothing Then
-            util = XML.UtilFuncs.ParseDouble(utilizationNode.InnerText, "Utilization of Model", errLog, LogCategories.Format, defUtilization)
+            util = XML.UtilFuncs.ParseDouble(utilizationNode.InnerText, "Utilization of Model", errLog, LogCategories.Error, defUtilization)
         End If
         writer.AddDouble(utilizationTag, util)
 
@@ -93,10 +93,10 @@ Partial Public Class XMLSerializer
         Const defUseFns As Boolean = True
 
         Dim useFns As Boolean = defUseFns
-        Dim ufNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useFnsTag, errLog, LogCategories.Format, defUseFns)
+        Dim ufNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useFnsTag, errLog, LogCategories.Error, defUseFns)
 
         If ufNode IsNot Nothing Then
-            useFns = XML.UtilFuncs.ParseBoolean(ufNode.InnerText, "UseFunctions of Model", errLog, LogCategories.Format, defUseFns)
+            useFns = XML.UtilFuncs.ParseBoolean(ufNode.InnerText, "UseFunctions of Model", errLog, LogCategories.Error, defUseFns)
         End If
         writer.AddBoolean(useFnsTag, useFns)
 
@@ -106,10 +106,10 @@ Partial Public Class XMLSerializer
         ' to, so it must be read after UseFunctions. If UseFunctions is false and
         ' UseReliability is absent, reliability is also written as false.
         Dim useRel As Boolean = useFns
-        Dim urNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useRelTag, errLog, LogCategories.Format, useRel)
+        Dim urNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useRelTag, errLog, LogCategories.Error, useRel)
 
         If urNode IsNot Nothing Then
-            useRel = XML.UtilFuncs.ParseBoolean(urNode.InnerText, "UseReliability of Model", errLog, LogCategories.Format, useRel)
+            useRel = XML.UtilFuncs.ParseBoolean(urNode.InnerText, "UseReliability of Model", errLog, LogCategories.Error, useRel)
         End If
         writer.AddBoolean(useRelTag, useRel)
 
@@ -117,10 +117,10 @@ Partial Public Class XMLSerializer
         Const defUseRes As Boolean = True
 
         Dim useRes As Boolean = defUseRes
-        Dim ureNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useResTag, errLog, LogCategories.Format, defUseRes)
+        Dim ureNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useResTag, errLog, LogCategories.Error, defUseRes)
 
         If ureNode IsNot Nothing Then
-            useRes = XML.UtilFuncs.ParseBoolean(ureNode.InnerText, "UseResources of Model", errLog, LogCategories.Format, defUseRes)
+            useRes = XML.UtilFuncs.ParseBoolean(ureNode.InnerText, "UseResources of Model", errLog, LogCategories.Error, defUseRes)
         End If
         writer.AddBoolean(useResTag, useRes)
 
@@ -128,10 +128,10 @@ Partial Public Class XMLSerializer
         Const defUseSOD As Boolean = True
 
         Dim useSOD As Boolean = defUseSOD
-        Dim usodNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useSODTag, errLog, LogCategories.Format, defUseSOD)
+        Dim usodNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useSODTag, errLog, LogCategories.Error, defUseSOD)
 
         If usodNode IsNot Nothing Then
-            useSOD = XML.UtilFuncs.ParseBoolean(usodNode.InnerText, "UseSuboptionDependencies of Model", errLog, LogCategories.Format, defUseSOD)
+            useSOD = XML.UtilFuncs.ParseBoolean(usodNode.InnerText, "UseSuboptionDependencies of Model", errLog, LogCategories.Error, defUseSOD)
         End If
         writer.AddBoolean(useSODTag, useSOD)
 
@@ -139,10 +139,10 @@ Partial Public Class XMLSerializer
         Const defUseTOpt As Boolean = True
 
         Dim useTOpt As Boolean = defUseTOpt
-        Dim uptNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useTOptTag, errLog, LogCategories.Format, defUseTOpt)
+        Dim uptNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useTOptTag, errLog, LogCategories.Error, defUseTOpt)
 
         If uptNode IsNot Nothing Then
-            useTOpt = XML.UtilFuncs.ParseBoolean(uptNode.InnerText, "UseTechnologyOptions of Model", errLog, LogCategories.Format, defUseTOpt)
+            useTOpt = XML.UtilFuncs.ParseBoolean(uptNode.InnerText, "UseTechnologyOptions of Model", errLog, LogCategories.Error, defUseTOpt)
         End If
         writer.AddBoolean(useTOptTag, useTOpt)
 
@@ -150,10 +150,10 @@ Partial Public Class XMLSerializer
         Const defUseTVar As Boolean = True
 
         Dim useTVar As Boolean = defUseTVar
-        Dim uptVNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useTVarTag, errLog, LogCategories.Format, defUseTOpt)
+        Dim uptVNode As XmlNode = XML.UtilFuncs.FindNode(modNode, useTVarTag, errLog, LogCategories.Error, defUseTOpt)
 
         If uptVNode IsNot Nothing Then
-            useTVar = XML.UtilFuncs.ParseBoolean(uptVNode.InnerText, "UseTechnologyVariables of Model", errLog, LogCategories.Format, defUseTVar)
+            useTVar = XML.UtilFuncs.ParseBoolean(uptVNode.InnerText, "UseTechnologyVariables of Model", errLog, LogCategories.Error, defUseTVar)
         End If
         writer.AddBoolean(useTVarTag, useTVar)
 
@@ -161,10 +161,10 @@ Partial Public Class XMLSerializer
         Const defUseTArea As Boolean = True
 
         Dim useTArea As Boolean = defUseTArea
-        Dim uptNode2 As XmlNode = XML.UtilFuncs.FindNode(modNode, useTAreaTag, errLog, LogCategories.Format, defUseTOpt)
+        Dim uptNode2 As XmlNode = XML.UtilFuncs.FindNode(modNode, useTAreaTag, errLog, LogCategories.Error, defUseTOpt)
 
         If uptNode2 IsNot Nothing Then
-            useTArea = XML.UtilFuncs.ParseBoolean(uptNode2.InnerText, "UseTechnologyAreas of Model", errLog, LogCategories.Format, defUseTArea)
+            useTArea = XML.UtilFuncs.ParseBoolean(uptNode2.InnerText, "UseTechnologyAreas of Model", errLog, LogCategories.Error, defUseTArea)
         End If
         writer.AddBoolean(useTAreaTag, useTArea)
 
@@ -172,9 +172,9 @@ Partial Public Class XMLSerializer
         Const defIsSelected As Boolean = True
 
         Dim isSelected As Boolean = defIsSelected
-        Dim isSelectedNode As XmlNode = XML.UtilFuncs.FindNode(modNode, isSelectedTag, errLog, LogCategories.Format, defIsSelected)
+        Dim isSelectedNode As XmlNode = XML.UtilFuncs.FindNode(modNode, isSelectedTag, errLog, LogCategories.Error, defIsSelected)
         If isSelectedNode IsNot Nothing Then
-            isSelected = XML.UtilFuncs.ParseBoolean(isSelectedNode.InnerText, "Selected of Model", errLog, LogCategories.Format, defIsSelected)
+            isSelected = XML.UtilFuncs.ParseBoolean(isSelectedNode.InnerText, "Selected of Model", errLog, LogCategories.Error, defIsSelected)
         End If
         writer.AddBoolean(isSelectedTag, isSelected)
 
@@ -292,7 +292,7 @@ Partial Public Class XMLSerializer
     Public Overridable Function ReadConOrderData(ByVal reader As XmlNode, ByVal tag As String, Optional ByVal errLog As Log = Nothing) As Pair(Of IReadOnlyCollection(Of Guid), Log)
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim conOrder As XmlNode = XML.UtilFuncs.FindNode(reader, tag, errLog, LogCategories.Format, "Default Order")
+        Dim conOrder As XmlNode = XML.UtilFuncs.FindNode(reader, tag, errLog, LogCategories.Error, "Default Order")
         If conOrder Is Nothing Then
             ' Nothing rather than an empty list, so a missing order element can be told apart
             ' from an empty one.
@@ -352,14 +352,14 @@ Partial Public Class XMLSerializer
 
         Const tagBaseID As String = "MaintainBaselineSuboptID"
 
-        Dim buseNode As System.Xml.XmlNode = XML.UtilFuncs.FindNode(stoNode, tagBaseID, errLog, LogCategories.Serialization)
+        Dim buseNode As System.Xml.XmlNode = XML.UtilFuncs.FindNode(stoNode, tagBaseID, errLog, LogCategories.Error)
         ' MaintainBaselineSuboptID is optional. When it is absent or parses to Guid.Empty,
         ' nothing is written under that tag.
         If buseNode Is Nothing Then
             Return errLog
         End If
 
-        Dim bid As Guid = XML.UtilFuncs.ParseGuid(buseNode.InnerText, tagBaseID & " of SOSTechnologyOption", errLog, LogCategories.Serialization)
+        Dim bid As Guid = XML.UtilFuncs.ParseGuid(buseNode.InnerText, tagBaseID & " of SOSTechnologyOption", errLog, LogCategories.Error)
         If bid <> Guid.Empty Then
             writer.AddGuid(tagBaseID, bid)
         End If
@@ -448,14 +448,14 @@ Partial Public Class XMLSerializer
 
         Const tagBaseID As String = "MaintainBaselineSuboptID"
 
-        Dim buseNode As System.Xml.XmlNode = XML.UtilFuncs.FindNode(mtoNode, tagBaseID, errLog, LogCategories.Serialization)
+        Dim buseNode As System.Xml.XmlNode = XML.UtilFuncs.FindNode(mtoNode, tagBaseID, errLog, LogCategories.Error)
         ' Same optional handling as for SOS options. The baseline suboption ID is archived
         ' only when present and non-empty.
         If buseNode Is Nothing Then
             Return errLog
         End If
 
-        Dim bid As Guid = XML.UtilFuncs.ParseGuid(buseNode.InnerText, tagBaseID & " of ModelTechnologyOption", errLog, LogCategories.Serialization)
+        Dim bid As Guid = XML.UtilFuncs.ParseGuid(buseNode.InnerText, tagBaseID & " of ModelTechnologyOption", errLog, LogCategories.Error)
         If bid <> Guid.Empty Then
             writer.AddGuid(tagBaseID, bid)
         End If
@@ -529,9 +529,9 @@ Partial Public Class XMLSerializer
         ' written.
         Dim isExclusive As Boolean = False
 
-        Dim ieNode As XmlNode = XML.UtilFuncs.FindNode(tecAreaNode, IsExclusiveTag, errLog, LogCategories.Format, defIsExclusive)
+        Dim ieNode As XmlNode = XML.UtilFuncs.FindNode(tecAreaNode, IsExclusiveTag, errLog, LogCategories.Error, defIsExclusive)
         If ieNode IsNot Nothing Then
-            isExclusive = XML.UtilFuncs.ParseBoolean(ieNode.InnerText, "IsExclusive of TechnologyArea", errLog, LogCategories.Format, defIsExclusive)
+            isExclusive = XML.UtilFuncs.ParseBoolean(ieNode.InnerText, "IsExclusive of TechnologyArea", errLog, LogCategories.Error, defIsExclusive)
         End If
         writer.AddBoolean(IsExclusiveTag, isExclusive)
 

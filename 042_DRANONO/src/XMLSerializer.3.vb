@@ -25,7 +25,7 @@ Partial Public Class XMLSerializer
     Logging.UtilFuncs.ValidateLog(errLog)
 
     '#TechnologyVariable
-    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologyVariable", errLog, LogCategories.DevSpec)
+    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologyVariable", errLog, LogCategories.Error)
     If teNode Is Nothing Then
       Return errLog  'Nothing to process
     End If
@@ -36,21 +36,21 @@ Partial Public Class XMLSerializer
 #Region "IsSelected"
     Dim bSelected As Boolean = True
     ' A variable counts as selected unless an IsSelected node parses to False.
-    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, LogCategories.Key, bSelected)
-    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologyVariable", errLog, LogCategories.Key, bSelected)
+    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, LogCategories.Error, bSelected)
+    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologyVariable", errLog, LogCategories.Error, bSelected)
     writer.AddBoolean("IsSelected", bSelected)
 #End Region
 
 
 #Region "UsabilityProbs"
     Dim usabilityProbsNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "UseProb", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "UseProb", Nothing, LogCategories.Error)
     Dim _usabilityProbs As New SortedList(Of Date, Double)(usabilityProbsNodes.Count)
     For Each upNode As XmlNode In usabilityProbsNodes
-      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Date", errLog, LogCategories.DevSpec)
+      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Date", errLog, LogCategories.Error)
       If dateAttribute Is Nothing Then Continue For
 
-      Dim upDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of UseProb of TechnologyVariable", errLog, LogCategories.DevSpec)
+      Dim upDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of UseProb of TechnologyVariable", errLog, LogCategories.Error)
       ' A Date equal to Nothing is DateTime.MinValue. That value stands for an unparsed date here,
       ' so an entry dated exactly at the minimum is skipped too.
       If upDate = Nothing Then Continue For
@@ -59,8 +59,8 @@ Partial Public Class XMLSerializer
       Dim upValue As Double = 1.0
       ' 1.0 is the value kept when the Value attribute is absent. It is also the fallback handed
       ' to ParseDouble.
-      Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Value", errLog, LogCategories.Key, upValue)
-      If valueAttribute IsNot Nothing Then upValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of UseProb of TechnologyVariable", errLog, LogCategories.Key, upValue)
+      Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Value", errLog, LogCategories.Error, upValue)
+      If valueAttribute IsNot Nothing Then upValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of UseProb of TechnologyVariable", errLog, LogCategories.Error, upValue)
 
       'Now we can add the date value pair to the collection
       _usabilityProbs.Add(upDate, upValue)
@@ -70,19 +70,19 @@ Partial Public Class XMLSerializer
 
 #Region "ImplementabilityProbs"
     Dim implementabilityProbsNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "ImplProb", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "ImplProb", Nothing, LogCategories.Error)
     Dim _implementabilityProbs As New SortedList(Of Date, Double)(implementabilityProbsNodes.Count)
     For Each ipNode As XmlNode In implementabilityProbsNodes
-      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Date", errLog, LogCategories.DevSpec)
+      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Date", errLog, LogCategories.Error)
       If dateAttribute Is Nothing Then Continue For
 
-      Dim ipDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of ImplProb of TechnologyVariable", errLog, LogCategories.DevSpec)
+      Dim ipDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of ImplProb of TechnologyVariable", errLog, LogCategories.Error)
       If ipDate = Nothing Then Continue For
 
       'Have a value, now need to Parse it
       Dim ipValue As Double = 1.0
-      Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Value", errLog, LogCategories.Key, ipValue)
-      If valueAttribute IsNot Nothing Then ipValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of ImplProb of TechnologyVariable", errLog, LogCategories.Key, ipValue)
+      Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Value", errLog, LogCategories.Error, ipValue)
+      If valueAttribute IsNot Nothing Then ipValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of ImplProb of TechnologyVariable", errLog, LogCategories.Error, ipValue)
 
       'Now we can add the date value pair to the collection
       _implementabilityProbs.Add(ipDate, ipValue)
@@ -92,8 +92,8 @@ Partial Public Class XMLSerializer
 
 #Region "ValueType"
     Dim _valueType As TechnologyVariable.ValueTypeEnum = TechnologyVariable.ValueTypeEnum.Real
-    Dim valTypeNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "ValueType", errLog, LogCategories.Key, _valueType)
-    If valTypeNode IsNot Nothing Then _valueType = XML.UtilFuncs.ParseEnum(Of TechnologyVariable.ValueTypeEnum)(valTypeNode.InnerText, "ValueType of TechnologyVariable", errLog, LogCategories.Key, _valueType)
+    Dim valTypeNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "ValueType", errLog, LogCategories.Error, _valueType)
+    If valTypeNode IsNot Nothing Then _valueType = XML.UtilFuncs.ParseEnum(Of TechnologyVariable.ValueTypeEnum)(valTypeNode.InnerText, "ValueType of TechnologyVariable", errLog, LogCategories.Error, _valueType)
     ' The archive keeps ValueType in one byte, so every ValueTypeEnum value must lie in 0 to 255
     ' for this conversion to succeed.
     writer.AddByte("ValueType", CType(_valueType, Byte))
@@ -102,44 +102,44 @@ Partial Public Class XMLSerializer
 #Region "Precision"
     ' Nothing for an Integer is 0, so 0 is the fallback Precision handed to the lookup and parse.
     Dim _precision As Integer = Nothing
-    Dim precisionNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "Precision", errLog, LogCategories.Key, _precision)
-    If precisionNode IsNot Nothing Then _precision = XML.UtilFuncs.ParseInteger(precisionNode.InnerText, "Precision of TechnologyVariable", errLog, LogCategories.Key, _precision)
+    Dim precisionNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "Precision", errLog, LogCategories.Error, _precision)
+    If precisionNode IsNot Nothing Then _precision = XML.UtilFuncs.ParseInteger(precisionNode.InnerText, "Precision of TechnologyVariable", errLog, LogCategories.Error, _precision)
     writer.AddInt32("Precision", _precision)
 #End Region
 
 #Region "Baseline"
     ' Nothing for a Double is 0.0, so 0.0 is the fallback Baseline.
     Dim _baseline As Double = Nothing
-    Dim baselineNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "Baseline", errLog, LogCategories.Key, _baseline)
-    If baselineNode IsNot Nothing Then _baseline = XML.UtilFuncs.ParseDouble(baselineNode.InnerText, "Baseline of TechnologyVariable", errLog, LogCategories.Key, _baseline)
+    Dim baselineNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "Baseline", errLog, LogCategories.Error, _baseline)
+    If baselineNode IsNot Nothing Then _baseline = XML.UtilFuncs.ParseDouble(baselineNode.InnerText, "Baseline of TechnologyVariable", errLog, LogCategories.Error, _baseline)
     writer.AddDouble("Baseline", _baseline)
 #End Region
 
 #Region "Variable Ranges"
     Dim variableRangeNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "VariableRange", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "VariableRange", Nothing, LogCategories.Error)
     Dim _variableRanges As New DateRangeMap(Of Tuple(Of Double, Double))(variableRangeNodes.Count, True)
     For Each rnNode As XmlNode In variableRangeNodes
-      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(rnNode, "DateRange", errLog, LogCategories.DevSpec)
+      Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(rnNode, "DateRange", errLog, LogCategories.Error)
       If dateAttribute Is Nothing Then Continue For
 
-      Dim nsvDate As DateRange = Me.ParseDateRange(dateAttribute.Value, "DateRange of VariableRange of TechnologyVariable", errLog, LogCategories.DevSpec)
+      Dim nsvDate As DateRange = Me.ParseDateRange(dateAttribute.Value, "DateRange of VariableRange of TechnologyVariable", errLog, LogCategories.Error)
       If nsvDate Is Nothing Then Continue For
 
       'Now we need to find the Lower Bound Node
-      Dim lowerBoundNode As XmlNode = XML.UtilFuncs.FindNode(rnNode, "Lower", errLog, LogCategories.DevSpec)
+      Dim lowerBoundNode As XmlNode = XML.UtilFuncs.FindNode(rnNode, "Lower", errLog, LogCategories.Error)
       If lowerBoundNode Is Nothing Then Continue For
 
-      Dim lowerBound As Double = XML.UtilFuncs.ParseDouble(lowerBoundNode.InnerText, "Lower of VariableRange of TechnologyVariable", errLog, LogCategories.DevSpec)
+      Dim lowerBound As Double = XML.UtilFuncs.ParseDouble(lowerBoundNode.InnerText, "Lower of VariableRange of TechnologyVariable", errLog, LogCategories.Error)
       ' Double.MinValue is the value treated as a failed parse, so a bound written as exactly
       ' Double.MinValue drops the whole range.
       If lowerBound = Double.MinValue Then Continue For
 
       'Now we need to find the Upper Bound Node
-      Dim upperBoundNode As XmlNode = XML.UtilFuncs.FindNode(rnNode, "Upper", errLog, LogCategories.DevSpec)
+      Dim upperBoundNode As XmlNode = XML.UtilFuncs.FindNode(rnNode, "Upper", errLog, LogCategories.Error)
       If upperBoundNode Is Nothing Then Continue For
 
-      Dim upperBound As Double = XML.UtilFuncs.ParseDouble(upperBoundNode.InnerText, "Upper of VariableRange of TechnologyVariable", errLog, LogCategories.DevSpec)
+      Dim upperBound As Double = XML.UtilFuncs.ParseDouble(upperBoundNode.InnerText, "Upper of VariableRange of TechnologyVariable", errLog, LogCategories.Error)
       ' The same check applies to the upper bound. A range is added only when the date range and
       ' both bounds are read.
       If upperBound = Double.MinValue Then Continue For
@@ -167,7 +167,7 @@ Partial Public Class XMLSerializer
     Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     '#TechnologyOption
-    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologyOption", errLog, LogCategories.DevSpec)
+    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologyOption", errLog, LogCategories.Error)
     If teNode Is Nothing Then
       Return errLog  'Nothing to process
     End If
@@ -178,15 +178,15 @@ Partial Public Class XMLSerializer
 #Region "IsSingleUpdate"
     ' IsSingleUpdate falls back to False, while IsSelected just below falls back to True.
     Dim bSingleUpdate As Boolean = False
-    Dim bSingleUpdateNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSingleUpdate", errLog, Common.Logging.LogCategories.Key, bSingleUpdate)
-    If bSingleUpdateNode IsNot Nothing Then bSingleUpdate = XML.UtilFuncs.ParseBoolean(bSingleUpdateNode.InnerText, "IsSingleUpdate of TechnologyOption", errLog, Common.Logging.LogCategories.Key, bSingleUpdate)
+    Dim bSingleUpdateNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSingleUpdate", errLog, Common.Logging.LogCategories.Error, bSingleUpdate)
+    If bSingleUpdateNode IsNot Nothing Then bSingleUpdate = XML.UtilFuncs.ParseBoolean(bSingleUpdateNode.InnerText, "IsSingleUpdate of TechnologyOption", errLog, Common.Logging.LogCategories.Error, bSingleUpdate)
     writer.AddBoolean("IsSingleUpdate", bSingleUpdate)
 #End Region
 
 #Region "IsSelected"
     Dim bSelected As Boolean = True
-    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, Common.Logging.LogCategories.Key, bSelected)
-    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologyOption", errLog, Common.Logging.LogCategories.Key, bSelected)
+    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, Common.Logging.LogCategories.Error, bSelected)
+    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologyOption", errLog, Common.Logging.LogCategories.Error, bSelected)
     writer.AddBoolean("IsSelected", bSelected)
 #End Region
 
@@ -203,15 +203,15 @@ Partial Public Class XMLSerializer
     Logging.UtilFuncs.ValidateLog(errLog)
 
     'Find the ParentID
-    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ParentID", errLog, LogCategories.DevSpec)
+    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ParentID", errLog, LogCategories.Error)
     If parentIDNode Is Nothing Then Return errLog
-    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of ModelTechnologySuboptionVariant", errLog, LogCategories.DevSpec)
+    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of ModelTechnologySuboptionVariant", errLog, LogCategories.Error)
     ' A ParentID equal to Guid.Empty counts as a failure, and nothing is written.
     If parentID = Nothing Then Return errLog
     writer.AddGuid("ParentID", parentID)
 
     'Find the Model Technology Suboption
-    Dim modSubNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ModelTechnologySuboption", errLog, Logging.LogCategories.DevSpec)
+    Dim modSubNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ModelTechnologySuboption", errLog, Logging.LogCategories.Error)
     ' ParentID is already written by now, so a missing ModelTechnologySuboption node leaves the
     ' writer holding only ParentID.
     If modSubNode Is Nothing Then Return errLog
@@ -233,15 +233,15 @@ Partial Public Class XMLSerializer
     Logging.UtilFuncs.ValidateLog(errLog)
 
     'Find the ParentID
-    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ParentID", errLog, LogCategories.DevSpec)
+    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ParentID", errLog, LogCategories.Error)
     If parentIDNode Is Nothing Then Return errLog
-    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of SharedModelTechnologySuboption", errLog, LogCategories.DevSpec)
+    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of SharedModelTechnologySuboption", errLog, LogCategories.Error)
     ' Guid.Empty counts as an unparsed ParentID, and nothing is written.
     If parentID = Nothing Then Return errLog
     writer.AddGuid("ParentID", parentID)
 
     'Find the Model Technology Suboption
-    Dim modSubNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ModelTechnologySuboption", errLog, Logging.LogCategories.DevSpec)
+    Dim modSubNode As XmlNode = XML.UtilFuncs.FindNode(msoNode, "ModelTechnologySuboption", errLog, Logging.LogCategories.Error)
     ' ParentID is already written, so a missing suboption node leaves only ParentID in the writer.
     If modSubNode Is Nothing Then Return errLog
 
@@ -261,14 +261,14 @@ Partial Public Class XMLSerializer
     Logging.UtilFuncs.ValidateLog(errLog)
 
     'Find the ParentID
-    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(ssoNode, "ParentID", errLog, LogCategories.DevSpec)
+    Dim parentIDNode As XmlNode = XML.UtilFuncs.FindNode(ssoNode, "ParentID", errLog, LogCategories.Error)
     If parentIDNode Is Nothing Then Return errLog
-    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of SOSTechnologySuboptionVariant", errLog, LogCategories.DevSpec)
+    Dim parentID As Guid = XML.UtilFuncs.ParseGuid(parentIDNode.InnerText, "ParentID of SOSTechnologySuboptionVariant", errLog, LogCategories.Error)
     If parentID = Nothing Then Return errLog
     writer.AddGuid("ParentID", parentID)
 
     'Find the Shared Option Set Technology Suboption
-    Dim sosSubNode As XmlNode = XML.UtilFuncs.FindNode(ssoNode, "SOSTechnologySuboption", errLog, Logging.LogCategories.DevSpec)
+    Dim sosSubNode As XmlNode = XML.UtilFuncs.FindNode(ssoNode, "SOSTechnologySuboption", errLog, Logging.LogCategories.Error)
     ' ParentID is already written, so a missing SOSTechnologySuboption node leaves only ParentID
     ' in the writer.
     If sosSubNode Is Nothing Then Return errLog
@@ -288,10 +288,10 @@ Partial Public Class XMLSerializer
 #Region "Variant"
 
     Dim variantrNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(ssoNode, "Variant", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(ssoNode, "Variant", Nothing, LogCategories.Error)
     Dim _newVariants As New List(Of Guid)(variantrNodes.Count)
     For Each variantNode As XmlNode In variantrNodes
-      Dim _value As Guid = XML.UtilFuncs.ParseGuid(variantNode.InnerText, "Variant ID of SOSTechnologySuboption", errLog, LogCategories.DevSpec)
+      Dim _value As Guid = XML.UtilFuncs.ParseGuid(variantNode.InnerText, "Variant ID of SOSTechnologySuboption", errLog, LogCategories.Error)
       ' Guid.Empty counts as an unparsed ID and is skipped. Repeated IDs are kept, because a List
       ' allows duplicates.
       If _value = Nothing Then Continue For
@@ -326,7 +326,7 @@ Partial Public Class XMLSerializer
     Logging.UtilFuncs.ValidateLog(errLog)
 
     '#TechnologySuboption
-    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologySuboption", errLog, LogCategories.DevSpec)
+    Dim teNode As XmlNode = XML.UtilFuncs.FindNode(reader, "TechnologySuboption", errLog, LogCategories.Error)
     If teNode Is Nothing Then
       Return errLog  'Nothing to process
     End If
@@ -336,27 +336,27 @@ Partial Public Class XMLSerializer
 
 #Region "IsSelected"
     Dim bSelected As Boolean = True
-    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, LogCategories.Key, bSelected)
-    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologySuboption", errLog, LogCategories.Key, bSelected)
+    Dim bSelectedNode As XmlNode = XML.UtilFuncs.FindNode(teNode, "IsSelected", errLog, LogCategories.Error, bSelected)
+    If bSelectedNode IsNot Nothing Then bSelected = XML.UtilFuncs.ParseBoolean(bSelectedNode.InnerText, "IsSelected of TechnologySuboption", errLog, LogCategories.Error, bSelected)
     writer.AddBoolean("IsSelected", bSelected)
 #End Region
 
 
 #Region "UsabilityProbs"
     Dim usabilityProbsNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "UseProb", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "UseProb", Nothing, LogCategories.Error)
     Dim _usabilityProbs As New SortedList(Of Date, Double)(usabilityProbsNodes.Count)
     For Each upNode As XmlNode In usabilityProbsNodes
-        Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Date", errLog, LogCategories.DevSpec)
+        Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Date", errLog, LogCategories.Error)
         If dateAttribute Is Nothing Then Continue For
 
-        Dim upDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of UseProb of TechnologySuboption", errLog, LogCategories.DevSpec)
+        Dim upDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of UseProb of TechnologySuboption", errLog, LogCategories.Error)
         If upDate = Nothing Then Continue For
 
         'Have a value, now need to Parse it
         Dim upValue As Double = 1.0
-        Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Value", errLog, LogCategories.Key, upValue)
-        If valueAttribute IsNot Nothing Then upValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of UseProb of TechnologySuboption", errLog, LogCategories.Key, upValue)
+        Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(upNode, "Value", errLog, LogCategories.Error, upValue)
+        If valueAttribute IsNot Nothing Then upValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of UseProb of TechnologySuboption", errLog, LogCategories.Error, upValue)
 
       'Now we can add the date value pair to the collection
       _usabilityProbs.Add(upDate, upValue)
@@ -366,19 +366,19 @@ Partial Public Class XMLSerializer
 
 #Region "ImplementabilityProbs"
     Dim implementabilityProbsNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "ImplProb", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "ImplProb", Nothing, LogCategories.Error)
     Dim _implementabilityProbs As New SortedList(Of Date, Double)(implementabilityProbsNodes.Count)
     For Each ipNode As XmlNode In implementabilityProbsNodes
-        Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Date", errLog, LogCategories.DevSpec)
+        Dim dateAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Date", errLog, LogCategories.Error)
         If dateAttribute Is Nothing Then Continue For
 
-        Dim ipDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of ImplProb of TechnologySuboption", errLog, LogCategories.DevSpec)
+        Dim ipDate As Date = XML.UtilFuncs.ParseDate(dateAttribute.Value, "Date of ImplProb of TechnologySuboption", errLog, LogCategories.Error)
         If ipDate = Nothing Then Continue For
 
         'Have a value, now need to Parse it
         Dim ipValue As Double = 1.0
-        Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Value", errLog, LogCategories.Key, ipValue)
-        If valueAttribute IsNot Nothing Then ipValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of ImplProb of TechnologySuboption", errLog, LogCategories.Key, ipValue)
+        Dim valueAttribute As XmlAttribute = XML.UtilFuncs.FindAttribute(ipNode, "Value", errLog, LogCategories.Error, ipValue)
+        If valueAttribute IsNot Nothing Then ipValue = XML.UtilFuncs.ParseDouble(valueAttribute.Value, "Value of ImplProb of TechnologySuboption", errLog, LogCategories.Error, ipValue)
 
       'Now we can add the date value pair to the collection
       _implementabilityProbs.Add(ipDate, ipValue)
@@ -390,7 +390,7 @@ Partial Public Class XMLSerializer
 #Region "Constraint Effect"
 
     Dim constraintNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "ConstraintEffect", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "ConstraintEffect", Nothing, LogCategories.Error)
     Dim _newConstraintEffects As New List(Of Tuple(Of Guid, Double, Double, Double _
                                                  , IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)) _
                                                  , IReadOnlyDictionary(Of Date, IReadOnlyDictionary(Of Date, Double)) _
@@ -408,7 +408,7 @@ Partial Public Class XMLSerializer
 #Region "Complexity Downtime Mod"
 
     Dim downtimeModNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "CompDowntimeMod", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "CompDowntimeMod", Nothing, LogCategories.Error)
     Dim _newDowntimeMods As New List(Of Tuple(Of Guid, Double, Double, IReadOnlyDictionary(Of Date, Double)))(downtimeModNodes.Count)
     For Each dtNode As XmlNode In downtimeModNodes
       Dim newDTValues = Me.ReadDblModData(dtNode, "CompDowntimeMod", errLog)
@@ -423,7 +423,7 @@ Partial Public Class XMLSerializer
 #Region "Complexity Fail Rate Mod"
 
     Dim failRateModNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "CompFailRateMod", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "CompFailRateMod", Nothing, LogCategories.Error)
     Dim _newFailRateMods As New List(Of Tuple(Of Guid, Double, Double, IReadOnlyDictionary(Of Date, Double)))(failRateModNodes.Count)
     For Each frNode As XmlNode In failRateModNodes
       Dim newFRValues = Me.ReadDblModData(frNode, "CompFailRateMod", errLog)
@@ -437,7 +437,7 @@ Partial Public Class XMLSerializer
 #Region "Function-Based MOP Mod"
 
     Dim funcMOPModNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "FuncMOPMod", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "FuncMOPMod", Nothing, LogCategories.Error)
     Dim _newFuncMOPMods As New List(Of Tuple(Of Guid, Double, Double, IReadOnlyDictionary(Of Date, Double)))(funcMOPModNodes.Count)
     For Each fmNode As XmlNode In funcMOPModNodes
       Dim newFMValues = Me.ReadDblModData(fmNode, "FuncMOPMod", errLog)
@@ -450,7 +450,7 @@ Partial Public Class XMLSerializer
 
 #Region "Resource Effect"
     Dim resEffNodes As IReadOnlyCollection(Of XmlNode) _
-      = XML.UtilFuncs.FindNodes(teNode, "ResourceEffect", Nothing, LogCategories.DevSpec)
+      = XML.UtilFuncs.FindNodes(teNode, "ResourceEffect", Nothing, LogCategories.Error)
     Dim _newResourceEffects As New List(Of Tuple(Of Guid, Double, Dictionary(Of Date, IReadOnlyDateRangeMap(Of Double))))(resEffNodes.Count)
     For Each reNode As XmlNode In resEffNodes
       Dim newREValues = Me.ReadDblMapData(reNode, "ResourceEffect", errLog)
@@ -463,7 +463,7 @@ Partial Public Class XMLSerializer
 #End Region
 
 #Region "Equation Modifications"
-    Dim eqModNodes As IReadOnlyCollection(Of XmlNode) = XML.UtilFuncs.FindNodes(teNode, "EquationModification", Nothing, LogCategories.DevSpec)
+    Dim eqModNodes As IReadOnlyCollection(Of XmlNode) = XML.UtilFuncs.FindNodes(teNode, "EquationModification", Nothing, LogCategories.Error)
     'Add a Place Holder for each node and supply that to the Child Element's Read
     For Each eqModNode As XmlNode In eqModNodes
       ' A child node is added for every EquationModification element before that element is read.

@@ -39,7 +39,7 @@ Partial Public Class XMLSerializer
 
         'Read in the SOS Performance Measures.
         Dim perfMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(sfNode, "SOSPerformanceMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(sfNode, "SOSPerformanceMeasure", Nothing, LogCategories.Error)
         ' FindNodes gets no log here, so a function with zero measures is valid and silent.
         For Each perfMeasNode As Xml.XmlNode In perfMeasNodes
             ' The child starts out typed as the base SOSPerformanceMeasure.
@@ -52,7 +52,7 @@ Partial Public Class XMLSerializer
 
         'Read in the SOS Reliability Measures too.
         Dim relMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(sfNode, "SOSReliabilityMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(sfNode, "SOSReliabilityMeasure", Nothing, LogCategories.Error)
         For Each relMeasNode As Xml.XmlNode In relMeasNodes
             Dim relMeasWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(SOSReliabilityMeasure), "SOSReliabilityMeasure")
@@ -83,7 +83,7 @@ Partial Public Class XMLSerializer
 
         'Read in the Echelon Performance Measures.
         Dim perfMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(efNode, "EchelonPerformanceMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(efNode, "EchelonPerformanceMeasure", Nothing, LogCategories.Error)
         For Each perfMeasNode As Xml.XmlNode In perfMeasNodes
             Dim perfMeasWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(EchelonPerformanceMeasure), "EchelonPerformanceMeasure")
@@ -92,7 +92,7 @@ Partial Public Class XMLSerializer
 
         'Read in the Echelon Reliability Measures too.
         Dim relMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(efNode, "EchelonReliabilityMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(efNode, "EchelonReliabilityMeasure", Nothing, LogCategories.Error)
         For Each relMeasNode As Xml.XmlNode In relMeasNodes
             Dim relMeasWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(EchelonReliabilityMeasure), "EchelonReliabilityMeasure")
@@ -121,7 +121,7 @@ Partial Public Class XMLSerializer
 
         'Read in the Model Performance Measures.
         Dim perfMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(mfNode, "ModelPerformanceMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(mfNode, "ModelPerformanceMeasure", Nothing, LogCategories.Error)
         For Each perfMeasNode As Xml.XmlNode In perfMeasNodes
             Dim perfMeasWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(ModelPerformanceMeasure), "ModelPerformanceMeasure")
@@ -130,7 +130,7 @@ Partial Public Class XMLSerializer
 
         'Read in the Model Reliability Measures too.
         Dim relMeasNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(mfNode, "ModelReliabilityMeasure", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(mfNode, "ModelReliabilityMeasure", Nothing, LogCategories.Error)
         For Each relMeasNode As Xml.XmlNode In relMeasNodes
             Dim relMeasWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(ModelReliabilityMeasure), "ModelReliabilityMeasure")
@@ -156,7 +156,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of perf. measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         ' With no Type attribute the child node the caller already added keeps its base type
         ' and gets no data.
         If typeAttr Is Nothing Then Return errLog
@@ -168,7 +168,7 @@ Partial Public Class XMLSerializer
         Else
             ' An unknown Type is logged and nothing more is read. The child node added by the
             ' caller stays in the archive with its base type.
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown performance measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown performance measure type (""" & typeAttrString _
                             & """ encountered in SOS Performance Measure node.  ""MOP Value"" is the only currently acceptable value.")
             Return errLog
         End If
@@ -195,7 +195,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of reliability measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         If typeAttr Is Nothing Then Return errLog
         Dim typeAttrString As String = typeAttr.Value
 
@@ -211,7 +211,7 @@ Partial Public Class XMLSerializer
         Else
             ' The listed values must match the branches above. A new type needs a new branch
             ' and an update to this message.
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown reliability measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown reliability measure type (""" & typeAttrString _
                             & """ encountered in SOS Reliability Measure node." _
                             & "  Acceptable values are ""Availability"", ""MTBF"", " _
                                    & """Mean Annual Downtime"", and ""Mean Downtime"".")
@@ -240,7 +240,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of perf. measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         If typeAttr Is Nothing Then Return errLog
         Dim typeAttrString As String = typeAttr.Value
 
@@ -248,7 +248,7 @@ Partial Public Class XMLSerializer
         If typeAttrString = "MOP Value" Then
             writer.EntityType = GetType(MOPValueEchelonPerformanceMeasure)
         Else
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown performance measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown performance measure type (""" & typeAttrString _
                             & """ encountered in Echelon Performance Measure node.  ""MOP Value"" is the only currently acceptable value.")
             Return errLog
         End If
@@ -276,7 +276,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of reliability measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         If typeAttr Is Nothing Then Return errLog
         Dim typeAttrString As String = typeAttr.Value
 
@@ -290,7 +290,7 @@ Partial Public Class XMLSerializer
         ElseIf typeAttrString = "Mean Downtime" Then
             writer.EntityType = GetType(MeanDowntimeEchelonReliabilityMeasure)
         Else
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown reliability measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown reliability measure type (""" & typeAttrString _
                             & """ encountered in Echelon Reliability Measure node." _
                             & "  Acceptable values are ""Availability"", ""MTBF"", " _
                                    & """Mean Annual Downtime"", and ""Mean Downtime"".")
@@ -319,7 +319,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of perf. measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         If typeAttr Is Nothing Then Return errLog
         Dim typeAttrString As String = typeAttr.Value
 
@@ -327,7 +327,7 @@ Partial Public Class XMLSerializer
         If typeAttrString = "MOP Value" Then
             writer.EntityType = GetType(MOPValueModelPerformanceMeasure)
         Else
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown performance measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown performance measure type (""" & typeAttrString _
                             & """ encountered in Model Performance Measure node.  ""MOP Value"" is the only currently acceptable value.")
             Return errLog
         End If
@@ -355,7 +355,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of reliability measure this is.
         Dim typeAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(pmNode, "Type", errLog, LogCategories.Error)
         If typeAttr Is Nothing Then Return errLog
         Dim typeAttrString As String = typeAttr.Value
 
@@ -369,7 +369,7 @@ Partial Public Class XMLSerializer
         ElseIf typeAttrString = "Mean Downtime" Then
             writer.EntityType = GetType(MeanDowntimeModelReliabilityMeasure)
         Else
-            errLog.AddEntry(LogCategories.FileFormat, "Unknown reliability measure type (""" & typeAttrString _
+            errLog.AddEntry(LogCategories.Error, "Unknown reliability measure type (""" & typeAttrString _
                             & """ encountered in Model Reliability Measure node." _
                             & "  Acceptable values are ""Availability"", ""MTBF"", " _
                                    & """Mean Annual Downtime"", and ""Mean Downtime"".")
@@ -395,7 +395,7 @@ Partial Public Class XMLSerializer
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Access the Function node, which should be the first child node of the reader.
-        Dim funcNode As Xml.XmlNode = UtilFuncs.FindNode(reader, "Function", errLog, LogCategories.FileFormat)
+        Dim funcNode As Xml.XmlNode = Common.XML.UtilFuncs.FindNode(reader, "Function", errLog, LogCategories.Error)
 
         'Make sure that we did access the Function node before we proceed.
         If funcNode Is Nothing Then Return errLog
@@ -411,7 +411,7 @@ Partial Public Class XMLSerializer
         ' MOPUnits is optional. The empty string is handed to FindNode as the default and is
         ' written when the node is absent.
         Dim mopUnitsNode As Xml.XmlNode = _
-           UtilFuncs.FindNode(funcNode, "MOPUnits", errLog, LogCategories.FileFormatMinor, mopUnits)
+           Common.XML.UtilFuncs.FindNode(funcNode, "MOPUnits", errLog, LogCategories.Warning, mopUnits)
         If mopUnitsNode IsNot Nothing Then mopUnits = mopUnitsNode.InnerText
         writer.AddString("MOPUnits", mopUnits)
 
@@ -420,17 +420,17 @@ Partial Public Class XMLSerializer
         ' Baseline is optional and defaults to 0.0. The same value is the fallback given to
         ' ParseDouble when the text is present.
         Dim baselineNode As Xml.XmlNode = _
-           UtilFuncs.FindNode(funcNode, "Baseline", errLog, LogCategories.FileFormatMinor, baseline)
+           Common.XML.UtilFuncs.FindNode(funcNode, "Baseline", errLog, LogCategories.Warning, baseline)
         If baselineNode IsNot Nothing Then _
-           baseline = UtilFuncs.ParseDouble(baselineNode.InnerText, "Baseline of Function", errLog, _
-                                            LogCategories.FileFormatMinor, baseline)
+           baseline = Common.XML.UtilFuncs.ParseDouble(baselineNode.InnerText, "Baseline of Function", errLog, _
+                                            LogCategories.Warning, baseline)
         ' Baseline is always written, so readers of this archive node can count on the field
         ' existing.
         writer.AddDouble("Baseline", baseline)
 
         'Read in all the SimpleCutsets (if any).
         Dim scNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(funcNode, "SimpleCutset", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(funcNode, "SimpleCutset", Nothing, LogCategories.Error)
         ' FindNodes is called here with no log, so a function with no cutsets of a kind adds
         ' no log entry.
         For Each scNode As Xml.XmlNode In scNodes
@@ -441,7 +441,7 @@ Partial Public Class XMLSerializer
 
         'Read in all the ParallelCutsets (if any).
         Dim pcNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(funcNode, "ParallelCutset", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(funcNode, "ParallelCutset", Nothing, LogCategories.Error)
         For Each pcNode As Xml.XmlNode In pcNodes
             Dim pcWriter As IOutputArchiveNode = _
                writer.AddEmptyChildNode(GetType(ParallelCutset), "ParallelCutset")
@@ -450,7 +450,7 @@ Partial Public Class XMLSerializer
 
         'Read in all the MofNCutsets (if any).
         Dim mcNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(funcNode, "MofNCutset", Nothing, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(funcNode, "MofNCutset", Nothing, LogCategories.Error)
         ' Each child node is created with its base cutset type before reading.
         ' ReadCutsetVariety then renames it with the Current or Potential prefix.
         For Each mcNode As Xml.XmlNode In mcNodes
@@ -473,7 +473,7 @@ Partial Public Class XMLSerializer
 
         'Find out what kind of cutset this is.
         Dim varAttr As Xml.XmlAttribute = _
-           UtilFuncs.FindAttribute(csNode, "Variety", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindAttribute(csNode, "Variety", errLog, LogCategories.Error)
         ' With no Variety attribute the name is left unchanged. The callers do not check the
         ' returned log and go on reading the rest of the cutset.
         If varAttr Is Nothing Then Return errLog
@@ -491,7 +491,7 @@ Partial Public Class XMLSerializer
         Else
             ' An unrecognised variety is logged and the node name keeps its unprefixed form.
             ' Only the exact strings "Current" and "Potential" are accepted.
-            errLog.AddEntry(LogCategories.FileFormat, "Invalid cutset variety of """ & varAttrString _
+            errLog.AddEntry(LogCategories.Error, "Invalid cutset variety of """ & varAttrString _
                             & """ encountered.  Acceptable values are ""Current"" and ""Potential"".")
             Return errLog
         End If
@@ -522,9 +522,9 @@ Partial Public Class XMLSerializer
         Dim m As Integer = 1
         ' M defaults to 1 when the M node is absent. The same 1 is passed to ParseInteger as
         ' its fallback.
-        Dim mNode As Xml.XmlNode = UtilFuncs.FindNode(mcNode, "M", errLog, LogCategories.FileFormatMinor, m)
-        If mNode IsNot Nothing Then m = UtilFuncs.ParseInteger(mNode.InnerText, "M of MofNCutset", errLog, _
-                                                               LogCategories.FileFormatMinor, m)
+        Dim mNode As Xml.XmlNode = Common.XML.UtilFuncs.FindNode(mcNode, "M", errLog, LogCategories.Warning, m)
+        If mNode IsNot Nothing Then m = Common.XML.UtilFuncs.ParseInteger(mNode.InnerText, "M of MofNCutset", errLog, _
+                                                               LogCategories.Warning, m)
         ' M is written before TermIDs and TermQtys, so it precedes the compound cutset fields
         ' in the archive.
         writer.AddInt32("M", m)
@@ -568,7 +568,7 @@ Partial Public Class XMLSerializer
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Access the CompoundCutset node, which should be the first child node of the cutset Xml node.
-        Dim cutsetNode As Xml.XmlNode = UtilFuncs.FindNode(csNode, "CompoundCutset", errLog, LogCategories.FileFormat)
+        Dim cutsetNode As Xml.XmlNode = Common.XML.UtilFuncs.FindNode(csNode, "CompoundCutset", errLog, LogCategories.Error)
 
         'Make sure that we did access the Cutset node before we proceed.
         If cutsetNode Is Nothing Then Return errLog
@@ -578,7 +578,7 @@ Partial Public Class XMLSerializer
 
         'Determine how many term nodes there are now so that we can initialize the collections below.
         Dim termNodes As Common.Collections.IReadOnlyCollection(Of Xml.XmlNode) = _
-           UtilFuncs.FindNodes(cutsetNode, "Term", errLog, LogCategories.FileFormat)
+           Common.XML.UtilFuncs.FindNodes(cutsetNode, "Term", errLog, LogCategories.Error)
         ' Both collections are sized to the number of Term nodes found. Terms skipped for a
         ' missing or empty ID leave them with fewer entries than that count.
         Dim termIDs As New Common.Collections.List(Of System.Guid)(termNodes.Count)
@@ -588,14 +588,14 @@ Partial Public Class XMLSerializer
         For Each termNode As Xml.XmlNode In termNodes
             'Find the term's ID.
             Dim termIDAttr As Xml.XmlAttribute = _
-               UtilFuncs.FindAttribute(termNode, "ID", errLog, LogCategories.FileFormat)
+               Common.XML.UtilFuncs.FindAttribute(termNode, "ID", errLog, LogCategories.Error)
 
             'Skip to the next term if we couldn't find this term's ID.
             If termIDAttr Is Nothing Then Continue For
 
             'Parse the term's ID.
-            Dim termID As Guid = UtilFuncs.ParseGuid(termIDAttr.Value, "ID of Term of CompoundCutset", errLog, _
-                                                     LogCategories.FileFormat)
+            Dim termID As Guid = Common.XML.UtilFuncs.ParseGuid(termIDAttr.Value, "ID of Term of CompoundCutset", errLog, _
+                                                     LogCategories.Error)
 
             'Skip to the next term if the term's ID was actually null.
             If termID = Guid.Empty Then Continue For
@@ -606,10 +606,10 @@ Partial Public Class XMLSerializer
             ' FindAttribute and ParseInteger under the minor category, so an absent Qty still
             ' keeps the term.
             Dim qtyAttr As Xml.XmlAttribute = _
-               UtilFuncs.FindAttribute(termNode, "Qty", errLog, LogCategories.FileFormatMinor, qty)
+               Common.XML.UtilFuncs.FindAttribute(termNode, "Qty", errLog, LogCategories.Warning, qty)
             If qtyAttr IsNot Nothing Then _
-               qty = UtilFuncs.ParseInteger(qtyAttr.Value, "Qty of Term of CompoundCutset", errLog, _
-                                            LogCategories.FileFormatMinor, qty)
+               qty = Common.XML.UtilFuncs.ParseInteger(qtyAttr.Value, "Qty of Term of CompoundCutset", errLog, _
+                                            LogCategories.Warning, qty)
 
             'Add the term and its quantity to the dictionary.
             termIDs.Add(termID)
@@ -654,7 +654,7 @@ Partial Public Class XMLSerializer
 
         'Read in the component info, if there is any.
         Dim termNode As Xml.XmlNode = _
-           UtilFuncs.FindNode(scNode, "Term", errLog, LogCategories.FileFormatMinor, "No Term")
+           Common.XML.UtilFuncs.FindNode(scNode, "Term", errLog, LogCategories.Warning, "No Term")
 
         'Check whether we found a Term node before we proceed.
         If termNode Is Nothing Then
@@ -671,9 +671,9 @@ Partial Public Class XMLSerializer
             ' Here, unlike in compound cutsets, a term whose ID attribute is absent is not
             ' skipped. Guid.Empty stays in termID and is written as the TermID.
             Dim termIDAttr As Xml.XmlAttribute = _
-               UtilFuncs.FindAttribute(termNode, "ID", errLog, LogCategories.FileFormatMinor, termID)
-            If termIDAttr IsNot Nothing Then termID = UtilFuncs.ParseGuid(termIDAttr.Value, "Term ID of Simple Cutset", errLog, _
-                                                                         LogCategories.FileFormatMinor, termID)
+               Common.XML.UtilFuncs.FindAttribute(termNode, "ID", errLog, LogCategories.Warning, termID)
+            If termIDAttr IsNot Nothing Then termID = Common.XML.UtilFuncs.ParseGuid(termIDAttr.Value, "Term ID of Simple Cutset", errLog, _
+                                                                         LogCategories.Warning, termID)
 
             'Write the Term ID to the output archive node.
             writer.AddGuid("TermID", termID)
@@ -682,10 +682,10 @@ Partial Public Class XMLSerializer
             Dim qty As Integer = 1
             ' Qty defaults to 1 when the attribute is absent, matching the no-Term case above.
             Dim qtyAttr As Xml.XmlAttribute = _
-               UtilFuncs.FindAttribute(termNode, "Qty", errLog, LogCategories.FileFormatMinor, qty)
+               Common.XML.UtilFuncs.FindAttribute(termNode, "Qty", errLog, LogCategories.Warning, qty)
             If qtyAttr IsNot Nothing Then _
-               qty = UtilFuncs.ParseInteger(qtyAttr.Value, "Term Quantity of Simple Cutset", errLog, _
-                                            LogCategories.FileFormatMinor, qty)
+               qty = Common.XML.UtilFuncs.ParseInteger(qtyAttr.Value, "Term Quantity of Simple Cutset", errLog, _
+                                            LogCategories.Warning, qty)
 
             'Write the term Qty to the output archive node.
             writer.AddInt32("TermQty", qty)
@@ -706,7 +706,7 @@ Partial Public Class XMLSerializer
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Access the Cutset node, which should be the first child node of the reader.
-        Dim cutsetNode As Xml.XmlNode = UtilFuncs.FindNode(reader, "Cutset", errLog, LogCategories.FileFormat)
+        Dim cutsetNode As Xml.XmlNode = Common.XML.UtilFuncs.FindNode(reader, "Cutset", errLog, LogCategories.Error)
 
         'Read the Entity data.
         ReadEntityData(cutsetNode, writer, errLog)
@@ -742,7 +742,7 @@ Partial Public Class XMLSerializer
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Access the Component node, which should be the first child node of the reader.
-        Dim comp As Xml.XmlNode = UtilFuncs.FindNode(reader, "Component", errLog, LogCategories.FileFormat)
+        Dim comp As Xml.XmlNode = Common.XML.UtilFuncs.FindNode(reader, "Component", errLog, LogCategories.Error)
 
         'Read in the Entity data.
         ReadEntityData(comp, writer, errLog)
@@ -752,14 +752,14 @@ Partial Public Class XMLSerializer
         ' Downtime defaults to zero years. The default is passed along with both log
         ' categories to ReadTimeAccumulation.
         writer.AddObject("Downtime", ReadTimeAccumulation(comp, "Downtime", errLog, _
-                                                          LogCategories.FileFormatMinor, LogCategories.FileFormat, _
+                                                          LogCategories.Warning, LogCategories.Error, _
                                                           jDowntime))
 
         'Read in the Failure Rate.
-        Dim failRate As New FailureRate(0, FailureRate.UnitsEnum.MinutesPerYear)
-        ' FailureRate defaults to zero in MinutesPerYear and is read the same way as Downtime.
-        writer.AddObject("FailureRate", ReadFailureRate(comp, "FailureRate", errLog, LogCategories.FileFormatMinor, _
-                                     LogCategories.FileFormat, failRate))
+        Dim failRate As New FailureRate(0, FailureRate.UnitsEnum.FailuresPerYear)
+        ' FailureRate defaults to zero in FailuresPerYear and is read the same way as Downtime.
+        writer.AddObject("FailureRate", ReadFailureRate(comp, "FailureRate", errLog, LogCategories.Warning, _
+                                     LogCategories.Error, failRate))
 
         Return errLog
     End Function

@@ -29,7 +29,7 @@ Partial Public Class XMLSerializer
     Dim singularValueNodes = FindNodes(dataNode, "PeriodValue")
     ' Capacity is sized from the number of PeriodValue elements; the map is filled only with
     ' entries that pass every check below.
-    Dim responseMap As Common.Collections.DateRangeMap(Of Double) = New DateRangeMap(Of Double)(singularValueNodes.Count, True)
+    Dim responseMap As DateRangeMap(Of Double) = New DateRangeMap(Of Double)(singularValueNodes.Count, True)
     For Each periodValueNode In singularValueNodes
       Dim dateRangeAttrib As System.Xml.XmlAttribute = FindAttribute(periodValueNode, "DateRange", errLog)
       ' A PeriodValue without a DateRange attribute, or with one that does not parse, is dropped
@@ -50,7 +50,7 @@ Partial Public Class XMLSerializer
     ' CumulativeValue entries follow the same skip rules as PeriodValue but go into a separate
     ' map.
     Dim cumulativeNodes = FindNodes(dataNode, "CumulativeValue")
-    Dim cumulativeMap As Common.Collections.DateRangeMap(Of Double) = New DateRangeMap(Of Double)(singularValueNodes.Count, True)
+    Dim cumulativeMap As DateRangeMap(Of Double) = New DateRangeMap(Of Double)(singularValueNodes.Count, True)
     For Each cumulativeValueNode In cumulativeNodes
       Dim dateRangeAttrib As System.Xml.XmlAttribute = FindAttribute(cumulativeValueNode, "DateRange", errLog)
       If (dateRangeAttrib Is Nothing) Then Continue For
@@ -150,46 +150,46 @@ Partial Public Class XMLSerializer
     ' Each optional field starts with its default, and that default is also handed to FindNode
     ' along with the SerializationWarning category. An element that is present replaces the
     ' default.
-    Dim designNode As System.Xml.XmlNode = FindNode(childNode, "DesignFileName", errLog, LogCategories.SerializationWarning, designFileName)
+    Dim designNode As System.Xml.XmlNode = FindNode(childNode, "DesignFileName", errLog, LogCategories.Warning, designFileName)
     If Not designNode Is Nothing Then designFileName = designNode.InnerText
     writer.AddString("DesignFileName", designFileName)
 
     ' This connection string is the value written when LSCConnectionString is absent.
     Dim connectionString As String = "tcp://lsc:50051/EPCServer"
-    Dim connectionNode As System.Xml.XmlNode = FindNode(childNode, "LSCConnectionString", errLog, LogCategories.SerializationWarning, connectionString)
+    Dim connectionNode As System.Xml.XmlNode = FindNode(childNode, "LSCConnectionString", errLog, LogCategories.Warning, connectionString)
     If Not connectionNode Is Nothing Then connectionString = connectionNode.InnerText
     writer.AddString("LSCConnectionString", connectionString)
 
     Dim altName As String = String.Empty
-    Dim altNode As System.Xml.XmlNode = FindNode(childNode, "AlternateFileName", errLog, LogCategories.SerializationWarning, altName)
+    Dim altNode As System.Xml.XmlNode = FindNode(childNode, "AlternateFileName", errLog, LogCategories.Warning, altName)
     If Not altNode Is Nothing Then altName = altNode.InnerText
     writer.AddString("AlternateFileName", altName)
 
     Dim jobFolder As String = String.Empty
-    Dim jobNode As System.Xml.XmlNode = FindNode(childNode, "JobFolder", errLog, LogCategories.SerializationWarning, jobFolder)
+    Dim jobNode As System.Xml.XmlNode = FindNode(childNode, "JobFolder", errLog, LogCategories.Warning, jobFolder)
     If Not jobNode Is Nothing Then jobFolder = jobNode.InnerText
     writer.AddString("JobFolder", jobFolder)
 
     Dim copyBackFolder As String = String.Empty
-    Dim copyBackNode As System.Xml.XmlNode = FindNode(childNode, "CopyBackFolder", errLog, LogCategories.SerializationWarning, copyBackFolder)
+    Dim copyBackNode As System.Xml.XmlNode = FindNode(childNode, "CopyBackFolder", errLog, LogCategories.Warning, copyBackFolder)
     If Not copyBackNode Is Nothing Then copyBackFolder = copyBackNode.InnerText
     writer.AddString("CopyBackFolder", copyBackFolder)
 
     Dim autoDetectDependencies As Boolean = True
-    Dim autoDetectDepsNode As System.Xml.XmlNode = FindNode(childNode, "AutoDetectDependencies", errLog, LogCategories.SerializationWarning, autoDetectDependencies)
+    Dim autoDetectDepsNode As System.Xml.XmlNode = FindNode(childNode, "AutoDetectDependencies", errLog, LogCategories.Warning, autoDetectDependencies)
     If Not autoDetectDepsNode Is Nothing Then autoDetectDependencies = ParseBoolean(autoDetectDepsNode.InnerText, "AutoDetectDependencies of LSC Evaluator", errLog)
     writer.AddBoolean("AutoDetectDependencies", autoDetectDependencies)
 
     ' No log is passed, so missing FileToCopy elements add nothing to errLog. With no entries,
     ' an empty list is still written under "CopyFiles".
-    Dim copyFilesNodes = FindNodes(childNode, Nothing, LogCategories.None, "FileToCopy")
+    Dim copyFilesNodes = FindNodes(childNode, Nothing, LogCategories.Information, "FileToCopy")
     Dim files As List(Of String) = New List(Of String)(copyFilesNodes.Count)
     For Each copyFileNode In copyFilesNodes
       files.Add(copyFileNode.InnerText)
     Next
     writer.AddObject("CopyFiles", files)
 
-    Dim copyBackFilesNodes = FindNodes(childNode, Nothing, LogCategories.None, "FileToCopyBack")
+    Dim copyBackFilesNodes = FindNodes(childNode, Nothing, LogCategories.Information, "FileToCopyBack")
     ' A new list is built for the copy-back files instead of reusing the one already handed to
     ' AddObject.
     files = New List(Of String)(copyBackFilesNodes.Count)
@@ -242,13 +242,13 @@ Partial Public Class XMLSerializer
     ' IsBatchEvaluator and TrackVisitationStats both default to False when absent. The default
     ' is also passed to ParseBoolean.
     Dim isBatchEvaluator As Boolean = False
-    Dim batchNode As System.Xml.XmlNode = FindNode(datanode, "IsBatchEvaluator", errLog, LogCategories.SerializationWarning, isBatchEvaluator)
-    If Not batchNode Is Nothing Then isBatchEvaluator = ParseBoolean(batchNode.InnerText, "IsBatchEvaluator of Evaluator", errLog, LogCategories.SerializationWarning, isBatchEvaluator)
+    Dim batchNode As System.Xml.XmlNode = FindNode(datanode, "IsBatchEvaluator", errLog, LogCategories.Warning, isBatchEvaluator)
+    If Not batchNode Is Nothing Then isBatchEvaluator = ParseBoolean(batchNode.InnerText, "IsBatchEvaluator of Evaluator", errLog, LogCategories.Warning, isBatchEvaluator)
     writer.AddBoolean("IsBatchEvaluator", isBatchEvaluator)
 
     Dim trackVisitation As Boolean = False
-    Dim trackVisNode As System.Xml.XmlNode = FindNode(datanode, "TrackVisitationStats", errLog, LogCategories.SerializationWarning, trackVisitation)
-    If Not trackVisNode Is Nothing Then trackVisitation = ParseBoolean(trackVisNode.InnerText, "TrackVisitationStats of Evaluator", errLog, LogCategories.SerializationWarning, trackVisitation)
+    Dim trackVisNode As System.Xml.XmlNode = FindNode(datanode, "TrackVisitationStats", errLog, LogCategories.Warning, trackVisitation)
+    If Not trackVisNode Is Nothing Then trackVisitation = ParseBoolean(trackVisNode.InnerText, "TrackVisitationStats of Evaluator", errLog, LogCategories.Warning, trackVisitation)
     writer.AddBoolean("TrackVisitationStats", trackVisitation)
 
     ' Both helper child nodes are always added. If ExternalEvaluator or DirectEvaluator is
@@ -270,17 +270,17 @@ Partial Public Class XMLSerializer
 
     ' These pattern defaults apply when the element is absent.
     Dim paramFilePattern As String = "params#.in.xml"
-    Dim pfpNode As System.Xml.XmlNode = FindNode(childNode, "ParamFilePattern", errLog, LogCategories.SerializationWarning, paramFilePattern)
+    Dim pfpNode As System.Xml.XmlNode = FindNode(childNode, "ParamFilePattern", errLog, LogCategories.Warning, paramFilePattern)
     If Not pfpNode Is Nothing Then paramFilePattern = pfpNode.InnerText
     writer.AddString("ParamFilePattern", paramFilePattern)
 
     Dim resultFilePattern As String = "results#.out.xml"
-    Dim rfpNode As System.Xml.XmlNode = FindNode(childNode, "ResultFilePattern", errLog, LogCategories.SerializationWarning, resultFilePattern)
+    Dim rfpNode As System.Xml.XmlNode = FindNode(childNode, "ResultFilePattern", errLog, LogCategories.Warning, resultFilePattern)
     If Not rfpNode Is Nothing Then resultFilePattern = rfpNode.InnerText
     writer.AddString("ResultFilePattern", resultFilePattern)
 
     Dim evalDriver As String = String.Empty
-    Dim edNode As System.Xml.XmlNode = FindNode(childNode, "EvaluationDriver", errLog, LogCategories.SerializationWarning, evalDriver)
+    Dim edNode As System.Xml.XmlNode = FindNode(childNode, "EvaluationDriver", errLog, LogCategories.Warning, evalDriver)
     If Not edNode Is Nothing Then evalDriver = edNode.InnerText
     writer.AddString("EvaluationDriver", evalDriver)
 
@@ -289,20 +289,20 @@ Partial Public Class XMLSerializer
 
     ' "." is the default FileDirectory, taken as it stands with no path check here.
     Dim fileDir As String = "."
-    Dim fdNode As System.Xml.XmlNode = FindNode(childNode, "FileDirectory", errLog, LogCategories.SerializationWarning, fileDir)
+    Dim fdNode As System.Xml.XmlNode = FindNode(childNode, "FileDirectory", errLog, LogCategories.Warning, fileDir)
     If Not fdNode Is Nothing Then fileDir = fdNode.InnerText
     writer.AddString("FileDirectory", fileDir)
 
     Dim purgeFiles As Boolean = True
     ' The XML element name and the archive key are both "PergeFiles". A reader of the archive
     ' must use the same key.
-    Dim pfNode As System.Xml.XmlNode = FindNode(childNode, "PergeFiles", errLog, LogCategories.SerializationWarning, purgeFiles)
-    If Not pfNode Is Nothing Then purgeFiles = ParseBoolean(pfNode.InnerText, "PergeFiles of IndirectEvaluator", errLog, LogCategories.SerializationWarning, purgeFiles)
+    Dim pfNode As System.Xml.XmlNode = FindNode(childNode, "PergeFiles", errLog, LogCategories.Warning, purgeFiles)
+    If Not pfNode Is Nothing Then purgeFiles = ParseBoolean(pfNode.InnerText, "PergeFiles of IndirectEvaluator", errLog, LogCategories.Warning, purgeFiles)
     writer.AddBoolean("PergeFiles", purgeFiles)
 
     ' WindowStyle is stored as the raw string and is not checked against any set of values here.
     Dim windowStyle As String = "Hidden"
-    Dim wsNode As System.Xml.XmlNode = FindNode(childNode, "WindowStyle", errLog, LogCategories.SerializationWarning, windowStyle)
+    Dim wsNode As System.Xml.XmlNode = FindNode(childNode, "WindowStyle", errLog, LogCategories.Warning, windowStyle)
     If Not wsNode Is Nothing Then windowStyle = wsNode.InnerText
     writer.AddString("WindowStyle", windowStyle)
 
@@ -487,8 +487,8 @@ Partial Public Class XMLSerializer
 
     ' InstallIndividualRFFits defaults to True when absent.
     Dim install As Boolean = True
-    Dim instNode As System.Xml.XmlNode = FindNode(datanode, "InstallIndividualRFFits", errLog, LogCategories.SerializationWarning, install)
-    If Not instNode Is Nothing Then install = ParseBoolean(instNode.InnerText, "InstallIndividualRFFits of FitnessAssessor", errLog, LogCategories.SerializationWarning, install)
+    Dim instNode As System.Xml.XmlNode = FindNode(datanode, "InstallIndividualRFFits", errLog, LogCategories.Warning, install)
+    If Not instNode Is Nothing Then install = ParseBoolean(instNode.InnerText, "InstallIndividualRFFits of FitnessAssessor", errLog, LogCategories.Warning, install)
     writer.AddBoolean("InstallIndividualRFFits", install)
 
     ' The Normalizer is looked up inside the inner FitnessAssessor element, and its node becomes

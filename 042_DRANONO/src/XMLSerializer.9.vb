@@ -57,7 +57,7 @@ Partial Public Class XMLSerializer
 			reader, _
 			"QuadQuadQuadNormalizer", _
 			errLog, _
-			LogCategories.FileFormatError)
+			LogCategories.Error)
 
 		' If we didn't find the node, bail out.
 		If (dataNode Is Nothing) Then
@@ -70,7 +70,7 @@ Partial Public Class XMLSerializer
 
 		' Find and read all of the TypePack nodes
 		Dim typePackNode As IReadOnlyCollection(Of XmlNode) = _
-			FindNodes(dataNode, "TypePack", Nothing, LogCategories.FileFormatError)
+			FindNodes(dataNode, "TypePack", Nothing, LogCategories.Error)
 		' When no TypePack nodes exist, the loop does nothing and the writer still receives an
 		' empty dictionary under "TypePacks".
 		Dim typePacks As New Dictionary(Of Type, Dictionary(Of ResponseFunction.StiffnessLevel, _
@@ -78,13 +78,13 @@ Partial Public Class XMLSerializer
 				typePackNode.Count)
 		For Each oneNode As XmlNode In typePackNode
 			Dim typeAttr As XmlAttribute = FindAttribute(oneNode, "Type", errLog, _
-				LogCategories.FileFormatError)
+				LogCategories.Error)
 			If (typeAttr Is Nothing) Then Continue For
 			' Passing False makes GetType return Nothing instead of throwing. The name must be
 			' assembly-qualified unless the type lives in the calling assembly or mscorlib.
 			Dim aType As Type = Type.GetType(typeAttr.Value, False)
 			If (aType Is Nothing) Then
-				errLog.AddEntry(LogCategories.FileFormatError, _
+				errLog.AddEntry(LogCategories.Error, _
 				 "Unable to interpret """ & typeAttr.Value & """ as a usable type in TMO.")
 				Continue For
 			End If
@@ -100,16 +100,16 @@ Partial Public Class XMLSerializer
 
 		' Find and read all of the RespFuncPack nodes
 		Dim respFuncPackNode As IReadOnlyCollection(Of XmlNode) = _
-		 FindNodes(dataNode, "RespFuncPack", Nothing, LogCategories.FileFormatError)
+		 FindNodes(dataNode, "RespFuncPack", Nothing, LogCategories.Error)
 		Dim respFuncPacks As New Dictionary(Of Guid, Dictionary(Of ResponseFunction.StiffnessLevel, _
 			Dictionary(Of ResponseFunction.ValueBeyondObjective, QuadQuadQuadNormalizer.ParameterPack)))( _
 				typePackNode.Count)
 		For Each oneNode As XmlNode In respFuncPackNode
 			Dim idAttr As XmlAttribute = FindAttribute(oneNode, "ID", errLog, _
-				LogCategories.FileFormatError)
+				LogCategories.Error)
 			If (idAttr Is Nothing) Then Continue For
 			Dim id As Guid = ParseGuid(idAttr.Value, "ID of RespFuncPack", errLog, _
-				LogCategories.FileFormatError)
+				LogCategories.Error)
 			' Guid.Empty is taken as the failed-parse result, and such packs are skipped.
 			If (id = Guid.Empty) Then Continue For
 
@@ -141,60 +141,60 @@ Partial Public Class XMLSerializer
 
 		' Read in all of the data.
 		Dim limStiffNodes As IReadOnlyCollection(Of XmlNode) = _
-		 FindNodes(reader, "LimitStiffness", errLog, LogCategories.FileFormatError)
+		 FindNodes(reader, "LimitStiffness", errLog, LogCategories.Error)
 		Dim results As New Dictionary(Of ResponseFunction.StiffnessLevel, Dictionary(Of ResponseFunction.ValueBeyondObjective, _
 			QuadQuadQuadNormalizer.ParameterPack))(limStiffNodes.Count)
 		For Each oneNode As XmlNode In limStiffNodes
 
 			Dim valAttr As XmlAttribute = FindAttribute(oneNode, "Value", errLog, _
-				LogCategories.FileFormatError)
+				LogCategories.Error)
 			If (valAttr Is Nothing) Then Continue For
 			' The parsed level is used as returned. No failure value is checked here, unlike
 			' the A to G fields below.
 			Dim valueAtt As ResponseFunction.StiffnessLevel = ParseEnum(Of ResponseFunction.StiffnessLevel)( _
-			 valAttr.Value, "Value of LimitStiffness", errLog, LogCategories.FileFormatError)
+			 valAttr.Value, "Value of LimitStiffness", errLog, LogCategories.Error)
 			Dim pps As IReadOnlyCollection(Of XmlNode) = _
-				FindNodes(oneNode, "ParameterPack", errLog, LogCategories.FileFormatError)
+				FindNodes(oneNode, "ParameterPack", errLog, LogCategories.Error)
 			Dim packs As New Dictionary(Of ResponseFunction.ValueBeyondObjective, _
 				QuadQuadQuadNormalizer.ParameterPack)(pps.Count)
 
 			For Each ppn As XmlNode In pps
 
 				Dim vbaAttr As XmlAttribute = FindAttribute(ppn, "ValueBeyondObjective", errLog, _
-				 LogCategories.FileFormatError)
+				 LogCategories.Error)
 				If (vbaAttr Is Nothing) Then Continue For
 				Dim vbaVal As ResponseFunction.ValueBeyondObjective = ParseEnum(Of ResponseFunction.ValueBeyondObjective)( _
 				 vbaAttr.Value, "ValueBeyondObjective of ParameterPack", errLog, _
-				 LogCategories.FileFormatError)
+				 LogCategories.Error)
 				Dim aNode As XmlNode = _
-				FindNode(ppn, "A", errLog, LogCategories.FileFormatError)
+				FindNode(ppn, "A", errLog, LogCategories.Error)
 				If (aNode Is Nothing) Then Continue For
 				Dim aVal As Double = _
-				 ParseDouble(aNode.InnerText, "A of ParameterPack", errLog, LogCategories.FileFormatError)
+				 ParseDouble(aNode.InnerText, "A of ParameterPack", errLog, LogCategories.Error)
 				' Double.MinValue is taken as the failed-parse result. If any of A, B, C or G
 				' is missing or unreadable, the whole pack is dropped, not just that field. A
 				' stored value of exactly Double.MinValue is dropped the same way.
 				If (aVal = Double.MinValue) Then Continue For
 
-				Dim bNode As XmlNode = FindNode(ppn, "B", errLog, LogCategories.FileFormatError)
+				Dim bNode As XmlNode = FindNode(ppn, "B", errLog, LogCategories.Error)
 				If (bNode Is Nothing) Then Continue For
 
 				Dim bVal As Double = _
-				 ParseDouble(bNode.InnerText, "B of ParameterPack", errLog, LogCategories.FileFormatError)
+				 ParseDouble(bNode.InnerText, "B of ParameterPack", errLog, LogCategories.Error)
 				If (bVal = Double.MinValue) Then Continue For
 
-				Dim cNode As XmlNode = FindNode(ppn, "C", errLog, LogCategories.FileFormatError)
+				Dim cNode As XmlNode = FindNode(ppn, "C", errLog, LogCategories.Error)
 				If (cNode Is Nothing) Then Continue For
 
 				Dim cVal As Double = _
-				 ParseDouble(cNode.InnerText, "C of ParameterPack", errLog, LogCategories.FileFormatError)
+				 ParseDouble(cNode.InnerText, "C of ParameterPack", errLog, LogCategories.Error)
 				If (cVal = Double.MinValue) Then Continue For
 
-				Dim gNode As XmlNode = FindNode(ppn, "G", errLog, LogCategories.FileFormatError)
+				Dim gNode As XmlNode = FindNode(ppn, "G", errLog, LogCategories.Error)
 				If (gNode Is Nothing) Then Continue For
 
 				Dim gVal As Double = _
-				 ParseDouble(gNode.InnerText, "G of ParameterPack", errLog, LogCategories.FileFormatError)
+				 ParseDouble(gNode.InnerText, "G of ParameterPack", errLog, LogCategories.Error)
 				If (gVal = Double.MinValue) Then Continue For
 				' Dictionary.Add throws if one LimitStiffness holds two ParameterPack nodes
 				' with the same ValueBeyondObjective.
@@ -235,7 +235,7 @@ Partial Public Class XMLSerializer
 			reader, _
 			"Normalizer", _
 			errLog, _
-			LogCategories.FileFormatError)
+			LogCategories.Error)
 
 		' If we didn't find the node, bail out.
 		If (dataNode Is Nothing) Then
@@ -253,8 +253,8 @@ Partial Public Class XMLSerializer
 	 ByVal from As XmlNode, _
 	 ByVal elemTag As String, _
 	 ByVal errLog As Log, _
-	 Optional ByVal notFoundCat As LogCategories = LogCategories.FileFormatError, _
-	 Optional ByVal attrMissingCat As LogCategories = LogCategories.FileFormatError) As TimeAccumulation
+	 Optional ByVal notFoundCat As LogCategories = LogCategories.Error, _
+	 Optional ByVal attrMissingCat As LogCategories = LogCategories.Error) As TimeAccumulation
 
 		' Find the node that holds the data for the property.
 		Dim elemNode As XmlNode = _
@@ -331,8 +331,8 @@ Partial Public Class XMLSerializer
 	 ByVal from As XmlNode, _
 	 ByVal elemTag As String, _
 	 ByVal errLog As Log, _
-	 Optional ByVal notFoundCat As LogCategories = LogCategories.FileFormatError, _
-	 Optional ByVal attrMissingCat As LogCategories = LogCategories.FileFormatError) As FailureRate
+	 Optional ByVal notFoundCat As LogCategories = LogCategories.Error, _
+	 Optional ByVal attrMissingCat As LogCategories = LogCategories.Error) As FailureRate
 
 		' Find the node that holds the data for the property.
 		Dim elemNode As XmlNode = _
@@ -477,7 +477,7 @@ Partial Public Class XMLSerializer
 		' Returning here leaves the SolverRunInfo element with only its GUID and StringID. The
 		' solver and the log are not written.
 		If childCollection.Count = 0 Then
-			errLog.AddEntry(LogCategories.FileFormatError, "There must be exactly one system of systems " & _
+			errLog.AddEntry(LogCategories.Error, "There must be exactly one system of systems " & _
 							"in a solver run info node.  There are none.")
 			Return errLog
 		End If
@@ -495,7 +495,7 @@ Partial Public Class XMLSerializer
 		childCollection = reader.ChildrenOfType(GetType(SolverInterface), False)
 		' Returning here leaves the SoS written but no solver and no log.
 		If childCollection.Count = 0 Then
-			errLog.AddEntry(LogCategories.FileFormatError, "There must be exactly one solver interface " & _
+			errLog.AddEntry(LogCategories.Error, "There must be exactly one solver interface " & _
 							"node in a solver run info node.  There are none.")
 			Return errLog
 		End If
@@ -600,7 +600,7 @@ Partial Public Class XMLSerializer
 		Dim primarySoS As IInputArchiveNode = First(childCollection)
 		' First yields Nothing for an empty collection, which is what this check relies on.
 		If primarySoS Is Nothing Then
-			errLog.AddEntry(LogCategories.FileFormatError, "Unable to find primary system of systems " & _
+			errLog.AddEntry(LogCategories.Error, "Unable to find primary system of systems " & _
 			 "node in the supplied application archive node. Cannot load data.")
 			Return errLog
 		End If

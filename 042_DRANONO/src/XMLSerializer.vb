@@ -41,7 +41,7 @@ Partial Public Class XMLSerializer
             Dim appVersionObj As Object
             Dim appVersionVal As System.Version
 
-            Dim tmoExpCategory = LogCategories.FileSystem
+            Dim tmoExpCategory = LogCategories.Error
 
             ftObj = from.GlobalData.GetObject("FileType")
             If ftObj Is Nothing Then
@@ -79,7 +79,7 @@ Partial Public Class XMLSerializer
         Catch ex As Exception
             ' Exceptions are logged rather than rethrown, so callers must inspect the returned log
             ' to detect failure.
-            errLog.AddEntry(LogCategories.FileSystem,
+            errLog.AddEntry(LogCategories.Error,
                             "An exception of type " & ex.GetType().FullName & " was caught while attempting to write to xml file """ & Me.Filename & """ reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex) & """.")
         End Try
 
@@ -97,7 +97,7 @@ Partial Public Class XMLSerializer
             Dim fileVersion As Version
             Dim node As ArchiveNodeImpl
 
-            Dim tmoExpCategory = LogCategories.FileSystem
+            Dim tmoExpCategory = LogCategories.Error
 
             Const Input = "INPUT"
             Const Output = "OUTPUT"
@@ -149,7 +149,7 @@ Partial Public Class XMLSerializer
         Catch ex As Exception
             ' Any exception, including those from the driver readers, ends here, and the partial
             ' archive is left as it is.
-            errLog.AddEntry(LogCategories.FileSystem,
+            errLog.AddEntry(LogCategories.Error,
                             "An unhandled exception of type " & ex.GetType().FullName & " was caught while attempting to read from xml file """ & Me.Filename & """ reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex) & """.")
             Return errLog
         End Try
@@ -162,7 +162,7 @@ Partial Public Class XMLSerializer
     Public Overridable Function ReadDriverOutputData(ByVal reader As Xml.XmlNode, ByVal writer As IOutputArchiveNode, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim tmoExpCategory = LogCategories.FileSystem
+        Dim tmoExpCategory = LogCategories.Error
 
         Dim driverNode = Common.XML.UtilFuncs.FindNode(reader, "Driver", errLog, tmoExpCategory)
         If driverNode Is Nothing Then Return errLog
@@ -189,7 +189,7 @@ Partial Public Class XMLSerializer
     Public Overridable Function ReadSolverRunInfoData(ByVal reader As Xml.XmlNode, ByVal writer As IOutputArchiveNode, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim tmoExpCategory = LogCategories.FileSystem
+        Dim tmoExpCategory = LogCategories.Error
 
         Dim guidAttr = Common.XML.UtilFuncs.FindAttribute(reader, "GUID", errLog, tmoExpCategory)
         ' Without a GUID the run node stays empty, with no StringID, Notes, SOS or solver data.
@@ -238,7 +238,7 @@ Partial Public Class XMLSerializer
 
         Dim driverNode As Xml.XmlNode
 
-        driverNode = Common.XML.UtilFuncs.FindNode(reader, "Driver", errLog, LogCategories.FileSystem)
+        driverNode = Common.XML.UtilFuncs.FindNode(reader, "Driver", errLog, LogCategories.Error)
         If driverNode Is Nothing Then
             Return errLog
         End If
@@ -258,7 +258,7 @@ Partial Public Class XMLSerializer
     Public Overridable Function ReadSOSData(ByVal reader As Xml.XmlNode, ByVal writer As IOutputArchiveNode, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim tmoExpCategory = LogCategories.FileSystem
+        Dim tmoExpCategory = LogCategories.Error
 
         Dim sosNode = Common.XML.UtilFuncs.FindNode(reader, "SystemOfSystems", errLog, tmoExpCategory)
         If sosNode Is Nothing Then
@@ -419,7 +419,7 @@ Partial Public Class XMLSerializer
     Public Overridable Function ReadStructureNodeData(ByVal reader As Xml.XmlNode, ByVal writer As IOutputArchiveNode, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim tmoExpCategory = LogCategories.FileSystem
+        Dim tmoExpCategory = LogCategories.Error
 
         ' The node passed in is the parent, and the data is taken from its StructureNode child. An
         ' Echelon element must therefore contain its own StructureNode, or its entity data and
@@ -519,7 +519,7 @@ Partial Public Class XMLSerializer
 
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Dim tmoExpCategory = LogCategories.FileSystem
+        Dim tmoExpCategory = LogCategories.Error
 
         ' Write the data that is common with other derived classes
         ReadStructureNodeData(echNode, writer, errLog)

@@ -102,7 +102,7 @@ Public Class XMLSerializer1221340
     ValidateLog(errLog)
 
     ' A missing Driver element is logged as a run error rather than a format error.
-    Dim driverOutputNd As Xml.XmlNode = reader.FindNode("Driver", errLog, LogCategories.RunError)
+    Dim driverOutputNd As Xml.XmlNode = reader.FindNode("Driver", errLog, LogCategories.Error)
 
 
     ' This not being found means something failed prior to the output file
@@ -114,10 +114,10 @@ Public Class XMLSerializer1221340
 
     'Read each solver run and save its data to the output archive
     Dim solverRunInfoNodes As IReadOnlyCollection(Of Xml.XmlNode) =
-          driverOutputNd.FindNodes("SolverRunInfo", errLog, LogCategories.FileFormat)
+          driverOutputNd.FindNodes("SolverRunInfo", errLog, LogCategories.Error)
     ' Reading continues after this entry so that a view manager can still be loaded.
     If solverRunInfoNodes.Count = 0 Then
-      errLog.AddEntry(LogCategories.FileFormat, "No run records were found.  No data will be loaded.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "No run records were found.  No data will be loaded.", Nothing)
     End If
 
     For Each solverRunInfoNode As Xml.XmlNode In solverRunInfoNodes
@@ -127,7 +127,7 @@ Public Class XMLSerializer1221340
 
     'Read the result view manager if it exists
     Dim resultViewMgrNodes As IReadOnlyCollection(Of Xml.XmlNode) =
-          driverOutputNd.FindNodes("ResultViewManager", errLog, LogCategories.FileFormat)
+          driverOutputNd.FindNodes("ResultViewManager", errLog, LogCategories.Error)
 
     For Each rvmNd As Xml.XmlNode In resultViewMgrNodes
       Dim resultViewMgrIANd As IOutputArchiveNode = writer.AddEmptyChildNode(GetType(ResultViewManager), "ResultViewManager")
@@ -147,7 +147,7 @@ Public Class XMLSerializer1221340
 
     ' Read the information regarding the runs which the driver is managing
     Dim solverRunsNode As Xml.XmlNode =
-        rvmNode.FindNode("SolverRunInfos", errLog, LogCategories.FileFormat)
+        rvmNode.FindNode("SolverRunInfos", errLog, LogCategories.Error)
     ' Without this element no "SolverRunInfos" object is added to the archive node.
     If solverRunsNode Is Nothing Then Return ValidateLog(errLog)
 
@@ -157,7 +157,7 @@ Public Class XMLSerializer1221340
     For Each solverRunInfoNode As Xml.XmlNode In runInfoNodes
       Dim solverRunInfoGuidStr As String = solverRunInfoNode.InnerText
       Dim solverRunInfoGuid As Guid =
-          ParseGuid(solverRunInfoGuidStr, "ID of solver run information", errLog, LogCategories.FileFormat)
+          ParseGuid(solverRunInfoGuidStr, "ID of solver run information", errLog, LogCategories.Error)
       ' IDs are added in document order, so the write order of the runs is kept.
       solverRunInfos.Add(solverRunInfoGuid)
     Next
