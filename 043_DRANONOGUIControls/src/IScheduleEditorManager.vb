@@ -1,6 +1,6 @@
-Imports C = DRANONO.Common
-Imports uc = DRANONO.Common.Configuration
-Imports uz = DRANONO.Common.Zones
+Imports C = Common
+Imports uc = DRANONO
+Imports uz = DRANONO
 
 Public Interface IScheduleEditorManager
 #Region "Events"

@@ -1,26 +1,26 @@
 Imports System.Drawing.Drawing2D
 
 Imports DRANONO
-Imports DRANONO.Common.Extensions
-Imports DRANONO.Common.Time
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Tuples
+Imports Common.Extensions
+Imports Common.Time
+Imports Common.Collections
+Imports Common.Util
+Imports Common.Tuples
 
 Imports C1.Win.C1Chart
 Imports C1.Win.C1FlexGrid
 Imports C1Common
 
 ''' <summary>
-''' Holds only shared helpers; the private constructor blocks instances.
+''' Holds only shared helpers; as a module it cannot be instanced, and DefaultInitializeGrid also serves as an extension of a grid.
 ''' </summary>
-Public NotInheritable Class UtilFuncs
+Public Module UtilFuncs
 
     ''' <summary>
     ''' Each call attaches the handlers again, so calling it twice on one grid runs each handler
     ''' twice per event.
     ''' </summary>
-    Public Shared Sub DefaultInitializeGrid(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal manageRightClick As Boolean = True, Optional ByVal manageRowIndices As Boolean = True)
+    <System.Runtime.CompilerServices.Extension()> Public Sub DefaultInitializeGrid(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal manageRightClick As Boolean = True, Optional ByVal manageRowIndices As Boolean = True)
 
         'manage right click selection (likely the most useful behavior)
         If (manageRightClick = True) Then
@@ -39,7 +39,7 @@ Public NotInheritable Class UtilFuncs
     ''' the axis's current Min/Max. The axis range must be set before calling, because labels
     ''' are built from it.
     ''' </summary>
-    Public Shared Sub DefaultArrangeTimeAxis(ByVal gantt As C1.Win.C1Chart.C1Chart, ByVal tfp As ITimeframeProvider)
+    Public Sub DefaultArrangeTimeAxis(ByVal gantt As C1.Win.C1Chart.C1Chart, ByVal tfp As ITimeframeProvider)
         'set horizontal axis appearance
 
         '' Set appearance of x-axis (will appear on left due to fancy flip)
@@ -255,20 +255,20 @@ Public NotInheritable Class UtilFuncs
     ''' Applies date range formatting to the input DateRange dependent upon the current TimeUnits setting of the ITimeframeProvider.
     ''' Useful for YQ should ever need to arise. Not implemented everywhere possible that a date range is used to label something
     ''' </summary>
-    Public Shared Function FormatDateRange(ByVal tfp As ITimeframeProvider, ByVal dr As DateRange, ByVal ldFormat As String, ByVal udFormat As String, ByVal layout As String) As String
+    Public Function FormatDateRange(ByVal tfp As ITimeframeProvider, ByVal dr As DateRange, ByVal ldFormat As String, ByVal udFormat As String, ByVal layout As String) As String
         ' Only Quarter and Half rewrite placeholders: YQ/YH become the number, then every
         ' capital S becomes its suffix. For example, May gives "2" and "nd". Format strings
         ' passed here must not use S for anything else. Other units pass the formats through
         ' unchanged.
         Select Case tfp.TimeUnits
 
-            Case TimeAccumulation.Units.Quarter
+            Case TimeAccumulation.Units.QuarterYears
                 Dim lowerQuarter As Integer = GUI.Controls.UtilFuncs.Quarter(dr.Lower)
                 Dim upperQuarter As Integer = GUI.Controls.UtilFuncs.Quarter(dr.Upper)
                 ldFormat = ldFormat.Replace("YQ", lowerQuarter.ToString).Replace("S", GUI.Controls.UtilFuncs.NumSuffix(lowerQuarter))
                 udFormat = udFormat.Replace("YQ", upperQuarter.ToString).Replace("S", GUI.Controls.UtilFuncs.NumSuffix(upperQuarter))
 
-            Case TimeAccumulation.Units.Half
+            Case TimeAccumulation.Units.HalfYears
                 Dim lowerHalf As Integer = GUI.Controls.UtilFuncs.Half(dr.Lower)
                 Dim upperHalf As Integer = GUI.Controls.UtilFuncs.Half(dr.Upper)
                 ldFormat = ldFormat.Replace("YH", lowerHalf.ToString).Replace("S", GUI.Controls.UtilFuncs.NumSuffix(lowerHalf))
@@ -282,7 +282,7 @@ Public NotInheritable Class UtilFuncs
     ''' <summary>
     ''' Since DateTime does not yet support a property to return a quarter and half interval
     ''' </summary>
-    Public Shared ReadOnly Property Quarter(ByVal ofDate As DateTime) As Integer
+    Public ReadOnly Property Quarter(ByVal ofDate As DateTime) As Integer
         Get
             Dim mo As Integer = ofDate.Month
             ' Months 1–3 give 1, 4–6 give 2, 7–9 give 3, and 10–12 give 4.
@@ -290,7 +290,7 @@ Public NotInheritable Class UtilFuncs
         End Get
     End Property
 
-    Public Shared ReadOnly Property Half(ByVal ofDate As DateTime) As Integer
+    Public ReadOnly Property Half(ByVal ofDate As DateTime) As Integer
         Get
             Return If(ofDate.Month < 7, 1, 2)
         End Get
@@ -300,7 +300,7 @@ Public NotInheritable Class UtilFuncs
     ''' Only 1–3 get their own suffix; every other value gets "th", which covers quarters and
     ''' halves.
     ''' </summary>
-    Public Shared ReadOnly Property NumSuffix(ByVal ofQty As Integer) As String
+    Public ReadOnly Property NumSuffix(ByVal ofQty As Integer) As String
         Get
             Select Case ofQty
                 Case 1
@@ -320,26 +320,26 @@ Public NotInheritable Class UtilFuncs
     ''' or 7 for Half, and months 1, 4, 7 or 10 for Quarter. Week is never treated as aligned,
     ''' and unlisted units give False.
     ''' </summary>
-    Public Shared ReadOnly Property IsBlockStartTime(ByVal startDate As Date, ByVal units As TimeAccumulation.Units) As Boolean
+    Public ReadOnly Property IsBlockStartTime(ByVal startDate As Date, ByVal units As TimeAccumulation.Units) As Boolean
         Get
             Select Case units
-                Case TimeAccumulation.Units.Decade, TimeAccumulation.Units.Year
+                Case TimeAccumulation.Units.FiveYears, TimeAccumulation.Units.Years
                     Return startDate.Day = 1 AndAlso startDate.Month = 1
-                Case TimeAccumulation.Units.Half
+                Case TimeAccumulation.Units.HalfYears
                     Return startDate.Day = 1 AndAlso (startDate.Month - 1) Mod 6 = 0
-                Case TimeAccumulation.Units.Quarter
+                Case TimeAccumulation.Units.QuarterYears
                     Return startDate.Day = 1 AndAlso (startDate.Month - 1) Mod 3 = 0
-                Case TimeAccumulation.Units.Month
+                Case TimeAccumulation.Units.Months
                     Return startDate.Day = 1
-                Case TimeAccumulation.Units.Week
+                Case TimeAccumulation.Units.Weeks
                     Return False
-                Case TimeAccumulation.Units.Day
+                Case TimeAccumulation.Units.Days
                     Return startDate.Hour = 0
-                Case TimeAccumulation.Units.Minute
+                Case TimeAccumulation.Units.Minutes
                     Return startDate.Second = 0
-                Case TimeAccumulation.Units.Second
+                Case TimeAccumulation.Units.Seconds
                     Return startDate.Millisecond = 0
-                Case TimeAccumulation.Units.Millisecond
+                Case TimeAccumulation.Units.Milliseconds
                     Return True
                 Case Else : Return False
             End Select
@@ -353,7 +353,7 @@ Public NotInheritable Class UtilFuncs
     ''' <param name="tfp">An ITimeframeProvider object for which to get date format for the appropriate resolution</param>
     ''' <returns>A triple tuple containing first the lower date format string, then the upper date format string, then the string
     ''' holding the appropriate values for a Layout string.</returns>
-    Public Shared Function GetColumnDateFormat(ByVal tfp As ITimeframeProvider) As Common.Tuples.Tuple(Of String, String, String)
+    Public Function GetColumnDateFormat(ByVal tfp As ITimeframeProvider) As Common.Tuples.Tuple(Of String, String, String)
 
 
         ' Without a timeframe, a plain short-date interval format is used.
@@ -367,34 +367,34 @@ Public NotInheritable Class UtilFuncs
 
         If isStartOfBlock = True Then
             Select Case tu
-                Case TimeAccumulation.Units.Decade
+                Case TimeAccumulation.Units.FiveYears
                     Return MakeTuple("yyyy", "yyyy", "{0} - {1}")
-                Case TimeAccumulation.Units.Year
+                Case TimeAccumulation.Units.Years
                     Return MakeTuple("yyyy", "yyyy", "{0}")
-                Case TimeAccumulation.Units.Half
+                Case TimeAccumulation.Units.HalfYears
                     ' The quoted parts are literal text for DateTime formatting. YH and S are
                     ' replaced by FormatDateRange beforehand.
                     Return MakeTuple("YH""S"" ""Half"" ""'""yy", "YH""S"" ""Half"" ""'""yy", "{0}")
-                Case TimeAccumulation.Units.Quarter
+                Case TimeAccumulation.Units.QuarterYears
                     Return MakeTuple("YQ""S"" ""Qtr"" ""'""yy", "YQ""S"" ""Qtr"" ""'""yy", "{0}")
-                Case TimeAccumulation.Units.Month
+                Case TimeAccumulation.Units.Months
                     Return MakeTuple("MMM ""'""yy", "MMM ""'""yy", "{0}")
-                Case TimeAccumulation.Units.Week
+                Case TimeAccumulation.Units.Weeks
                     Return MakeTuple("M/d", "M/d/yy", "{0} - {1}")
-                Case TimeAccumulation.Units.Minute
+                Case TimeAccumulation.Units.Minutes
                     Return MakeTuple("M/d/yy H/m", "M/d/yy H/m", "{0}")
-                Case TimeAccumulation.Units.Second
+                Case TimeAccumulation.Units.Seconds
                     Return MakeTuple("M/d/yy H/m/s", "M/d/yy H/m/s", "{0}")
-                Case TimeAccumulation.Units.Millisecond
+                Case TimeAccumulation.Units.Milliseconds
                     Return MakeTuple("M/d/yy H/m/s.fff", "M/d/yy H/m/s.fff", "{0}")
                 Case Else : Return MakeTuple("d", "d", "[{0}, {1}]")
             End Select
         Else
             Select Case tu
                 ' These range cases depend on the numeric order of TimeAccumulation.Units.
-                Case TimeAccumulation.Units.Millisecond To TimeAccumulation.Units.Minute
+                Case TimeAccumulation.Units.Milliseconds To TimeAccumulation.Units.Minutes
                     Return MakeTuple("g", "g", "{0} - {1}")
-                Case TimeAccumulation.Units.Week To TimeAccumulation.Units.Decade
+                Case TimeAccumulation.Units.Weeks To TimeAccumulation.Units.FiveYears
                     Return MakeTuple("d", "d", "{0} - {1}")
                 Case Else
                     Return MakeTuple("d", "d", "[{0}, {1}]")
@@ -410,7 +410,7 @@ Public NotInheritable Class UtilFuncs
     ''' <param name="dr">The DateRange for which to consider and within which currently the provided ITimeframeProvider lies</param>
     ''' <param name="formatTup">The format information tuple that contains the three required format options for the FormatDateRange function</param>
     ''' <returns>The formatted string</returns>
-    Public Shared Function FormatDateRange(ByVal tfp As ITimeframeProvider, ByVal dr As DateRange, ByVal formatTup As Common.Tuples.Tuple(Of String, String, String)) As String
+    Public Function FormatDateRange(ByVal tfp As ITimeframeProvider, ByVal dr As DateRange, ByVal formatTup As Common.Tuples.Tuple(Of String, String, String)) As String
         Return FormatDateRange(tfp, dr, formatTup.First, formatTup.Second, formatTup.Third)
     End Function
 
@@ -422,6 +422,8 @@ Public NotInheritable Class UtilFuncs
         BottomRight = 4
         BottomLeft = 8
         All = TopLeft Or TopRight Or BottomRight Or BottomLeft
+        Left = TopLeft Or BottomLeft
+        Right = TopRight Or BottomRight
     End Enum
 
     ''' <summary>
@@ -430,7 +432,7 @@ Public NotInheritable Class UtilFuncs
     ''' and the caller owns the returned GraphicsPath. A radius of exactly half the width or
     ''' height is allowed: a 20×10 rectangle takes a radius up to 5.
     ''' </summary>
-    Public Shared Function DrawRoundedRectangle( _
+    Public Function DrawRoundedRectangle( _
      rect As Rectangle, radius As Single, Optional ByVal corners As RectangleCorners = RectangleCorners.All) As GraphicsPath
         Dim path As New GraphicsPath
 
@@ -478,13 +480,27 @@ Public NotInheritable Class UtilFuncs
     End Function
 
     ''' <summary>
+    ''' The colour seen where <paramref name="over"/> is painted on top of
+    ''' <paramref name="under"/> (source-over alpha compositing). For example, a half transparent
+    ''' red over opaque blue gives an opaque purple.
+    ''' </summary>
+    Public Function ComputeAlphaBlend(ByVal under As Color, ByVal over As Color) As Color
+        Dim aOver As Double = over.A / 255.0
+        Dim aUnder As Double = under.A / 255.0
+        Dim aOut As Double = aOver + aUnder * (1.0 - aOver)
+        If aOut <= 0 Then Return Color.Transparent
+        Dim mix = Function(cOver As Byte, cUnder As Byte) CInt(Math.Round((cOver * aOver + cUnder * aUnder * (1.0 - aOver)) / aOut))
+        Return Color.FromArgb(CInt(Math.Round(aOut * 255.0)), mix(over.R, under.R), mix(over.G, under.G), mix(over.B, under.B))
+    End Function
+
+    ''' <summary>
     ''' Gets the re-rangedString using the input font if the given width is not large enough to contain the whole thing.
     ''' If the input string fits within the width, returns the input string. Else, trims the string by one character etc
     ''' until there is enough room to add the ellipse at the end. 
     ''' Useful for axis labels, tooltips, or word bubbles that need
     ''' to fit into a narrow box.
     ''' </summary>
-    Public Shared Function TrimWithEllipsis(ByVal origString As String, ByVal maxWidth As Integer, ByVal stringFont As Font) As String
+    Public Function TrimWithEllipsis(ByVal origString As String, ByVal maxWidth As Integer, ByVal stringFont As Font) As String
         If String.IsNullOrEmpty(origString) Then Return origString
         Dim toMeasure As String = origString
         Dim mSize As New Size(maxWidth, 0)
@@ -517,7 +533,7 @@ Public NotInheritable Class UtilFuncs
     ''' <summary>
     ''' EnumerateTimeframe is called again for every candidate tick.
     ''' </summary>
-    Private Shared Function IsTickDate(d As DateTime, tfp As ITimeframeProvider) As Boolean
+    Private Function IsTickDate(d As DateTime, tfp As ITimeframeProvider) As Boolean
         If d = tfp.EndDate OrElse tfp.EnumerateTimeframe.Contains(d) = True Then
             Return True
         Else
@@ -529,7 +545,7 @@ Public NotInheritable Class UtilFuncs
     ''' Finer steps get finer formats. Months are counted as 30 days and years as 365. For
     ''' example, a 45-day step gives "M/d" and a 2-hour step gives "H:m".
     ''' </summary>
-    Private Shared Function FormatDate(ByVal d As DateTime, ByVal delta As TimeSpan) As String
+    Private Function FormatDate(ByVal d As DateTime, ByVal delta As TimeSpan) As String
         Dim seconds As Double = delta.TotalSeconds
         Dim minutes As Double = delta.TotalMinutes
         Dim hours As Double = delta.TotalHours
@@ -556,7 +572,7 @@ Public NotInheritable Class UtilFuncs
         Return datestring
     End Function
 
-    Private Sub New()
+    Sub New()
     End Sub
 
-End Class
+End Module

@@ -174,6 +174,7 @@ Public Class ucAllFeasibilityIndicators
 
 			newPage = New C1DockingTabPage()
 			Me._allPages.Add(newPage)
+			AddHandler newPage.Disposed, AddressOf tabPage_Disposed
 			' New pages always start in cdtMain, even when earlier pages have floated elsewhere.
 			Me.cdtMain.TabPages.Add(newPage)
 

@@ -23,7 +23,7 @@ Public Class ucAllFunctionContribPlots
     Protected Shared ReadOnly MMInvalidTermCountInput As LogMessageManager
 
     Shared Sub New()
-        MMInvalidTermCountInput = New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.Error _
+        MMInvalidTermCountInput = New LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK _
             , New Size(400, 100) _
             , Nothing _
             , "" _
@@ -32,7 +32,7 @@ Public Class ucAllFunctionContribPlots
             , True _
             , False _
             , "Invalid Term Count")
-        MMInvalidTermCountInput.Log = New Common.Logging.Log(Common.Logging.LogCategories.General Or Common.Logging.LogCategories.SCG _
+        MMInvalidTermCountInput.Log = New Common.Logging.Log(Common.Logging.LogCategories.Error _
                                                      , "The input to the max shown terms text field must be a non-negative number or the value -1 to show all terms.")
     End Sub
 
@@ -151,7 +151,7 @@ Public Class ucAllFunctionContribPlots
 
 
     <System.ComponentModel.Browsable(False)> _
-    Public Property CurrentDateRange As Common.Time.DateRange
+    Public Property CurrentDateRange As DateRange
         Get
             CurrentDateRange = plotUnavail.CurrentDateRange()
         End Get
@@ -165,11 +165,11 @@ Public Class ucAllFunctionContribPlots
     End Property
 
     <System.ComponentModel.Browsable(False)> _
-    Public Property UpgradeConfiguration As Modeling.SOSUpgradeConfiguration
+    Public Property UpgradeConfiguration As SOSUpgradeConfiguration
         Get
             UpgradeConfiguration = plotUnavail.UpgradeConfiguration
         End Get
-        Set(configuration As Modeling.SOSUpgradeConfiguration)
+        Set(configuration As SOSUpgradeConfiguration)
             If configuration Is UpgradeConfiguration Then Exit Property
             plotUnavail.UpgradeConfiguration = configuration
             plotFailRate.UpgradeConfiguration = configuration
@@ -441,7 +441,7 @@ Public Class ucAllFunctionContribPlots
                     Exit Sub
                 End If
 
-                Dim config As Modeling.SOSUpgradeConfiguration = plotUnavail.UpgradeConfiguration()
+                Dim config As SOSUpgradeConfiguration = plotUnavail.UpgradeConfiguration()
 
 
                 rows = Nothing
@@ -457,14 +457,14 @@ Public Class ucAllFunctionContribPlots
 
         ' RemoveHandler with a fresh delegate works because delegates compare equal when they
         ' share the same method and target.
-        AddHandler et.ChangedStringID, New UtilFuncs.EventHandler(Of IStringIdentified, ModifiedValueWithUndoEventArgs(Of String))(AddressOf eqTerm_ChangedStringID_ForGrid)
+        AddHandler et.ChangedStringID, New Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, ModifiedValueWithUndoEventArgs(Of String))(AddressOf eqTerm_ChangedStringID_ForGrid)
 
     End Sub
 
     Private Sub RemoveEqTermGridHandlers(ByVal et As IEquationTerm)
         If et Is Nothing Then Exit Sub
 
-        RemoveHandler et.ChangedStringID, New UtilFuncs.EventHandler(Of IStringIdentified, ModifiedValueWithUndoEventArgs(Of String))(AddressOf eqTerm_ChangedStringID_ForGrid)
+        RemoveHandler et.ChangedStringID, New Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, ModifiedValueWithUndoEventArgs(Of String))(AddressOf eqTerm_ChangedStringID_ForGrid)
 
 
     End Sub

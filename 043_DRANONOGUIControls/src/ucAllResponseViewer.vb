@@ -99,6 +99,7 @@ Public Class ucAllResponseViewer
         If Not _structPageMap.TryGetValue(forStruct, rngTab) Then
             rngTab = New C1DockingTabPage()
             _allPages.Add(rngTab)
+            AddHandler rngTab.Disposed, AddressOf tabPage_Disposed
             cdtMain.TabPages.Add(rngTab)
             ' cdtMain is shown again in case it was hidden.
             cdtMain.Visible = True

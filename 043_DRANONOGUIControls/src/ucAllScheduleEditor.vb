@@ -222,7 +222,7 @@ Partial Public Class ucAllScheduleEditor
             LoadSchedule(sos, SOS_UM_EXTRACT, newStructMap)
         End If
 
-        For Each mdl As SimpleCostComponentModel.Model In sos.SelectedModels
+        For Each mdl As Model In sos.SelectedModels
             Dim wasLoaded As Boolean = False
             If (Me.myViewMgr.IsSelected(mdl) AndAlso ((mdl.SelectedLocalTechnologyOptions.Count > 0 OrElse mdl.SelectedSharedTechnologyOptions.Count > 0) OrElse wasLoaded)) Then
                 LoadSchedule(mdl, New ModelUpgradeMapProviderExtractor(mdl), newStructMap)
@@ -418,6 +418,7 @@ Partial Public Class ucAllScheduleEditor
             'No tab page found...create it and add the schedule editor.
             tabPage = New C1.Win.C1Command.C1DockingTabPage()
             _allPages.Add(tabPage)
+            AddHandler tabPage.Disposed, AddressOf tabPage_Disposed
             cdtSchedules.TabPages.Add(tabPage)
 
             cdtSchedules.Visible = True

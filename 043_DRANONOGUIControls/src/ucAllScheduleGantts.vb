@@ -96,6 +96,7 @@ Public Class ucAllScheduleGantts
         If Not _structPageMap.TryGetValue(forStruct, tabPage) Then
             tabPage = New C1.Win.C1Command.C1DockingTabPage
             _allPages.Add(tabPage)
+            AddHandler tabPage.Disposed, AddressOf tabPage_Disposed
             cdtSchedules.TabPages.Add(tabPage)
             cdtSchedules.Visible = True
             ganttCont = New ucUpgradeSchedule(myViewMgr, rsExtract, umExtract)

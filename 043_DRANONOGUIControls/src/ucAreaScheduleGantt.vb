@@ -174,6 +174,7 @@ Partial Public Class ucAreaScheduleGantt
         If Not _structPageMap.TryGetValue(struct, tab) Then
             tab = New C1.Win.C1Command.C1DockingTabPage()
             _allPages.Add(tab)
+            AddHandler tab.Disposed, AddressOf tabPage_Disposed
             cdtSchedules.TabPages.Add(tab)
             cdtSchedules.Visible = True
         End If
@@ -368,7 +369,7 @@ Partial Public Class ucAreaScheduleGantt
                             Dim oStMap = ump.GetBaseUpgradeMap(tOpt)
                             Dim cIdx = colFixCt
                             For Each dRng In dRngEnum
-                                Dim tSub = oStMap.Map(dRng)
+                                Dim tSub = oStMap(dRng)
                                 ' Consecutive periods that map to the same suboption object hold
                                 ' equal values and merge into one span. That span is the bar
                                 ' DrawSuboptionCell draws, using GetMergedRange.
@@ -440,7 +441,7 @@ Partial Public Class ucAreaScheduleGantt
                                 Dim oStMap = ump.GetBaseUpgradeMap(tOpt)
                                 Dim cIdx = colFixCt
                                 For Each dRng In dRngEnum
-                                    Dim tSub = oStMap.Map(dRng)
+                                    Dim tSub = oStMap(dRng)
                                     schedGrid.Item(rowIdx, cIdx) = tSub
                                     cIdx += 1
                                 Next
@@ -596,7 +597,7 @@ Partial Public Class ucAreaScheduleGantt
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function FindTab(ofStruct As Entities.IEntity) As C1DockingTabPage
-        For Each tab In _allPages
+        For Each tab As C1DockingTabPage In _allPages
             If tab.Tag Is Nothing Then
                 ' grid isn't being used for anything, so just keep going
                 Continue For
@@ -1197,7 +1198,7 @@ Partial Public Class ucAreaScheduleGantt
         Dim dCellGrPath = dCellTup.Second
 
         If _dSpace IsNot Nothing AndAlso
-            tecOpt.IsAvailCh Then
+            tecOpt.IsSelected Then
 
             ' Shared model options take their flags and design-space submap from their parent
             ' option and its owner.
@@ -1397,7 +1398,7 @@ Partial Public Class ucAreaScheduleGantt
 
     Private Shared ReadOnly Property IsUsable(con As Constraint) As Boolean
         Get
-            Return con.EvaluationMode = ResponseFunction.EvaluationModeEnum.Normal AndAlso con.StringID <> "Total Probability"
+            Return con.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal AndAlso con.StringID <> "Total Probability"
         End Get
     End Property
 

@@ -125,21 +125,21 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
         ''' </summary>
         Private ReadOnly _plot As ucCostVsFitnessParetoPlot
 
-        Public Function Contains(item As Integer) As Boolean Implements Common.Collections.ICollection(Of Integer).Contains
+        Public Function Contains(item As Integer) As Boolean Implements Common.Collections.ICollection(Of Integer).Contains, System.Collections.Generic.ICollection(Of Integer).Contains, Common.Collections.IReadOnlyCollection(Of Integer).Contains
             Return Me._guts.Contains(item)
         End Function
 
-        Public Function Contains(item As Integer, comparer As IEqualityComparer(Of Integer)) As Boolean Implements Common.Collections.ICollection(Of Integer).Contains
+        Public Function Contains(item As Integer, comparer As IEqualityComparer(Of Integer)) As Boolean Implements Common.Collections.IReadOnlyCollection(Of Integer).Contains
             Return Me._guts.Contains(item)
         End Function
 
-        Public ReadOnly Property Count As Integer Implements Common.Collections.ICollection(Of Integer).Count
+        Public ReadOnly Property Count As Integer Implements Common.Collections.ICollection(Of Integer).Count, System.Collections.Generic.ICollection(Of Integer).Count, System.Collections.Generic.IReadOnlyCollection(Of Integer).Count
             Get
                 Return Me._guts.Count
             End Get
         End Property
 
-        Public Sub CopyTo(array() As Integer, arrayIndex As Integer) Implements Common.Collections.ICollection(Of Integer).CopyTo
+        Public Sub CopyTo(array() As Integer, arrayIndex As Integer) Implements System.Collections.Generic.ICollection(Of Integer).CopyTo, Common.Collections.IReadOnlyCollection(Of Integer).CopyTo
             Me._guts.CopyTo(array, arrayIndex)
         End Sub
 
@@ -414,7 +414,7 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
                 If Me._allIndices.TryGetValue(hilitedIdx - 1, uc) Then
                     ' Highlighted solutions that are hidden by the feasible-only filter, or
                     ' skipped for lack of fitness values, have no chart point and are ignored.
-                    Dim visIndex As Integer = Me._visSols.IndexOf(uc)
+                    Dim visIndex As Integer = Me._visSols.IndexOf(uc, Nothing)
                     If visIndex <> -1 Then highlight.HighlightItem(Me.chrtPareto.Points(0, visIndex))
                 End If
             Next

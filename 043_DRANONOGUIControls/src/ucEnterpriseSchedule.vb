@@ -1,6 +1,6 @@
 Imports C1.Win.C1Chart
 Imports C1Common.Chart
-Imports DRANONO.Common.Util
+Imports Common.Util
 
 Partial Public Class ucEnterpriseSchedule
     Inherits ucEnterpriseTechOptControl

@@ -14,7 +14,7 @@ Imports DRANONO
 Imports Common.Collections.CollectionExtensions
 
 Partial Public Class ucEnterpriseSuboptFreqChart
-    Inherits SolutionResultEditors.ucEnterpriseTechOptControl
+    Inherits ucEnterpriseTechOptControl
 
     ''' <summary>
     ''' Label and suboption for one drawn point, stored at that point's index.

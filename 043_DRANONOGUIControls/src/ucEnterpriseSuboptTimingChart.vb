@@ -460,12 +460,12 @@ Public Class ucEnterpriseSuboptTimingChart
             SetTooltip("")
             Return
         End If
-        Dim noteContent As String = UtilFuncs.PlainTextify(tecOpt.Notes)
+        Dim noteContent As String = Common.Util.UtilFuncs.PlainTextify(tecOpt.Notes)
         Dim noteIntro As String = String.Empty
         If Not String.IsNullOrEmpty(noteContent) Then
             noteIntro = Environment.NewLine + Environment.NewLine + noteContent
         End If
-        Dim lbl As String = UtilFuncs.HTML.Bold(tecOpt.Owner.StringID + "/" + tecOpt.StringID, True) + UtilFuncs.HTMLify(noteIntro, True)
+        Dim lbl As String = Common.Util.UtilFuncs.HTML.Bold(tecOpt.Owner.StringID + "/" + tecOpt.StringID, True) + Common.Util.UtilFuncs.HTMLify(noteIntro, True)
 
         SetTooltip(lbl)
     End Sub
@@ -479,13 +479,13 @@ Public Class ucEnterpriseSuboptTimingChart
         Dim drs As Collections.IReadOnlySortedIndexSet(Of DateRange) = myViewMgr.SystemOfSystems.EnumerateTimeframeRanges
         Dim ttDr = drs(series)
 
-        Dim noteContent As String = UtilFuncs.PlainTextify(subOpt.Notes)
+        Dim noteContent As String = Common.Util.UtilFuncs.PlainTextify(subOpt.Notes)
         Dim noteIntro As String = String.Empty
         If Not String.IsNullOrEmpty(noteContent) Then
             noteIntro = Environment.NewLine + Environment.NewLine + noteContent
         End If
-        Dim lbl As String = UtilFuncs.HTML.Bold(subOpt.StringID, True) _
-                            + UtilFuncs.HTMLify((": in " + value.ToString("0.##%") + " of solutions in " + ttDr.ToString + "." + noteIntro), True)
+        Dim lbl As String = Common.Util.UtilFuncs.HTML.Bold(subOpt.StringID, True) _
+                            + Common.Util.UtilFuncs.HTMLify((": in " + value.ToString("0.##%") + " of solutions in " + ttDr.ToString + "." + noteIntro), True)
 
         Me.SetTooltip(lbl)
     End Sub
@@ -493,7 +493,7 @@ Public Class ucEnterpriseSuboptTimingChart
         Me.toolTip.SetToolTip(chrtData, txt)
     End Sub
 
-    Private Default ReadOnly Property AlarmZoneAt(ByVal clientLoc As Drawing.Point) As AlarmZone
+    Protected Default ReadOnly Property AlarmZoneAt(ByVal clientLoc As Drawing.Point) As AlarmZone
         Get
             Dim zoneFound As AlarmZone = Nothing
             Dim reg As ChartRegionEnum = chrtData.ChartRegionFromCoord(clientLoc.X, clientLoc.Y)

@@ -295,7 +295,7 @@ Partial Public Class ucExtractSolutionData
         AddHandler gridData.GridChanged, AddressOf C1Common.FlexGrid.UtilFuncs.ManageRowIndices
 
         ' Shows ImprovementType values by enum name instead of number.
-        gridData.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridData.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
 
         ' The styles must be captured before ReloadDataGrid, which indexes _styles by 0 and 1 for
         ' alternate solutions.
@@ -923,7 +923,7 @@ Partial Public Class ucExtractSolutionData
             gridData.Cols("Response").Item(mainRow.Index) = "     Per-Period"
             For Each d In selTimes
                 Dim t As Double = 0
-                resp.PeriodValues.TryGetValue(d, t)
+                resp.PeriodValues.TryGetValue(d.Lower, t)
                 gridData.Cols(d.Lower.ToShortDateString)(mainRow.Index) = t
             Next
         End If
@@ -937,7 +937,7 @@ Partial Public Class ucExtractSolutionData
             gridData.Cols("Response").Item(mainRow.Index) = "     Cumulative"
             For Each d In selTimes
                 Dim t As Double = 0
-                resp.CumulativeValues.TryGetValue(d, t)
+                resp.CumulativeValues.TryGetValue(d.Lower, t)
                 gridData.Cols(d.Lower.ToShortDateString)(mainRow.Index) = t
             Next
         End If
@@ -988,7 +988,7 @@ Partial Public Class ucExtractSolutionData
         For Each d In selTimes
             Dim t As TechnologySuboption = Nothing
             ' Unlike response rows, a period with no suboption is left blank.
-            If Not roadmap.TryGetValue(d, t) Then Continue For
+            If Not roadmap.TryGetValue(d.Lower, t) Then Continue For
             mainRow.Item(d.Lower.ToShortDateString) = t.StringID
         Next
         currRowIndex += 1
@@ -1007,7 +1007,7 @@ Partial Public Class ucExtractSolutionData
         Dim selTimes = myViewMgr.SelectedTimePeriods
         For Each d In selTimes
             Dim t As Double = 0.0
-            If Not roadmap.TryGetValue(d, t) Then Continue For
+            If Not roadmap.TryGetValue(d.Lower, t) Then Continue For
             mainRow.Item(d.Lower.ToShortDateString) = t.ToString
         Next
     End Sub

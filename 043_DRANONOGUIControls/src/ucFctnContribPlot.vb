@@ -9,13 +9,13 @@ Imports DRANONO.Entities
 Imports DRANONO.Time
 Imports DRANONO.Collections
 Imports DRANONO.Events
-Imports DRANONO.Common
-Imports DRANONO.Common.GUI.Util
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Logging.GUI
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Identified
+Imports Common
+Imports Common.GUI.Util
+Imports Common.Logging
+Imports Common.Logging.GUI
+Imports Common.Collections
+Imports Common.Events
+Imports Common.Identified
 
 Public Class ucFctnContribPlot
 
@@ -23,12 +23,12 @@ Public Class ucFctnContribPlot
     ' Private Constants
 
     Protected Shared ReadOnly MMInvalidTermCountInput As LogMessageManager = _
-         New LogMessageManager(GraphicalMessageManager.Style.WholeRegion, New Size(400, 100), , , , 20, True, False, "Invalid Term Count") With _
-         {.Log = New Common.Logging.Log(LogCategories.UserInput, "The input to the max shown terms text field must be a non-negative number or the value " & _
+         New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(400, 100), , , , 20, True, False, "Invalid Term Count") With _
+         {.Log = New Common.Logging.Log(LogCategories.Error, "The input to the max shown terms text field must be a non-negative number or the value " & _
                                          "-1 to show all terms.")}
 
     Protected Shared ReadOnly MMCalcError As LogMessageManager = _
-         New LogMessageManager(GraphicalMessageManager.Style.WholeRegion, New Size(500, 200), , , , , True, False, "Calculation Error")
+         New LogMessageManager(GraphicalMessageManager.Style.OK, New Size(500, 200), , , , , True, False, "Calculation Error")
 
     '************************
     ' Types

@@ -244,7 +244,7 @@ Partial Public Class ucFeasibilityIndicator
 
       For Each de2 As KeyValuePair(Of DateRange, Double) In resps
         Dim dr As DateRange = de2.Key
-        If de1.Key.Intersects(dr) Then
+        If de1.Key.Overlaps(dr) Then
           Dim degSat As Double = respFunc.DegreeOfSatisfaction(de2.Value, rd, False)
           If degSat < 0 Then
             ' Only the overlap of the data range and the response range is weighted. It runs

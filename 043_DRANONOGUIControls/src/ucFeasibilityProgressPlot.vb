@@ -400,7 +400,7 @@ Partial Public Class ucFeasibilityProgressPlot
                If kvp.Value.RelativeImportance = 0 Then Continue For
 
                For Each ret As KeyValuePair(Of DateRange, Double) In resps
-                   If kvp.Key.Intersects(ret.Key) Then
+                   If kvp.Key.Overlaps(ret.Key) Then
                        ' A negative degree of satisfaction is a violation. It is weighted by the
                        ' overlap in days: -0.5 over a 10-day overlap adds 5.0 and one to the
                        ' count. Each overlapping response range counts separately, so one limit

@@ -40,7 +40,7 @@ Partial Public Class ucModelScheduleEditor
     ''' This field is shared by all instances, so invalid-input messages from every editor use one
     ''' manager.
     ''' </summary>
-    Protected Shared ReadOnly MMInvalidValueText As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.FlashOnce, New Size(500, 125), Nothing, "", "", -1, True, False, "Invalid Input")
+    Protected Shared ReadOnly MMInvalidValueText As Common.Logging.GUI.LogMessageManager = New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Invalid Input")
 
     Private WithEvents myModel As Model
     ''' <summary>
@@ -367,7 +367,7 @@ Partial Public Class ucModelScheduleEditor
         Dim dates As Common.Collections.SortedIndexSet(Of Date) = ocd.atDates
 
         Dim designMap As DesignSpaceMap = Me._dSpace.SubMap(Me.myModel)
-        Dim optIndex As Integer = Me.myModel.SelectedLocalTechnologyOptions.IndexOf(tecOpt)
+        Dim optIndex As Integer = Me.myModel.SelectedLocalTechnologyOptions.IndexOf(tecOpt.GUID)
         Dim subOptNum As Integer = tecOpt.ModelSuboptions.IndexOf(subOpt)
 
         Dim mcDesignMap = designMap.MultiChoiceOptionDesignSpaceMap
@@ -657,7 +657,7 @@ Partial Public Class ucModelScheduleEditor
         Dim tsm As ToolStripTextBox = CType(sender, ToolStripTextBox)
         Dim newVal As Double = 0
         If Not Double.TryParse(tsm.Text, newVal) Then
-            Dim log = New Common.Logging.Log(Common.Logging.LogCategories.UserSpecifiedInputError, "Unable to interpret """ & tsm.Text & """ as a number.")
+            Dim log = New Common.Logging.Log(Common.Logging.LogCategories.Error, "Unable to interpret """ & tsm.Text & """ as a number.")
             MMInvalidValueText.Show(log)
             args.Cancel = True
             Return
@@ -668,7 +668,7 @@ Partial Public Class ucModelScheduleEditor
             ' Both bounds are inclusive. Setting Cancel keeps focus in the text box until the
             ' value is valid.
             If newVal < vcd.range.First OrElse newVal > vcd.range.Second Then
-                Dim log = New Common.Logging.Log(Common.Logging.LogCategories.UserSpecifiedInputError, "The value " & CStr(newVal) & " is outside of the range of [" & CStr(vcd.range.First) & ", " & CStr(vcd.range.Second) & "] for " & vcd.tecVar.GetTypeAndIDString() & " in the chosen range.")
+                Dim log = New Common.Logging.Log(Common.Logging.LogCategories.Error, "The value " & CStr(newVal) & " is outside of the range of [" & CStr(vcd.range.First) & ", " & CStr(vcd.range.Second) & "] for " & vcd.tecVar.GetTypeAndIDString() & " in the chosen range.")
                 MMInvalidValueText.Show(log)
                 args.Cancel = True
                 Return

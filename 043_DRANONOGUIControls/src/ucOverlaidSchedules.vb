@@ -56,7 +56,7 @@ Partial Public Class ucOverlaidSchedules
       If myViewMgr.IsSelected(mdl) AndAlso _
          ((mdl.SelectedLocalTechnologyOptions.Count > 0) OrElse _
             (ctTotalsMod > 0)) Then
-        LoadSchedule(mdl, New Common.Entities.Sets.MultiSameModelResponseSetExtractor(mdl), New Common.Entities.Sets.MultiSameModelUpgradeMapProviderExtractor(mdl), newStructMap)
+        LoadSchedule(mdl, New MultiSameModelResponseSetExtractor(mdl), New MultiSameModelUpgradeMapProviderExtractor(mdl), newStructMap)
       End If
     Next
     ' Pages whose entity was not loaded in this pass are dropped. Any docking tab other than
@@ -96,6 +96,7 @@ Partial Public Class ucOverlaidSchedules
     If Not Me._structPageMap.TryGetValue(forStruct, tp) Then
       tp = New C1DockingTabPage
       Me._allPages.Add(tp)
+      AddHandler tp.Disposed, AddressOf tabPage_Disposed
       Me.cdtMain.TabPages.Add(tp)
       Me.cdtMain.Visible = True
       uc = New ucScheduleGanttWithConstraintOverlay(Me.myViewMgr, rsExtract, umExtract)
@@ -115,6 +116,7 @@ Partial Public Class ucOverlaidSchedules
   Private Sub ManageEnterpriseView()
     If Me._entSchedPage Is Nothing Then
       Me._entSchedPage = New C1DockingTabPage
+      AddHandler Me._entSchedPage.Disposed, AddressOf tabPage_Disposed
     Else
       ' Old content is cleared so a fresh enterprise schedule replaces it rather than stacking.
       Me._entSchedPage.Controls.Clear()

@@ -350,7 +350,7 @@ Partial Public Class ucParetoPlot3D
                         'need to make a new series
                         propToInd.Add(cdp, ptShapeInd)
                         _ser2SRIMap.Add(kvp.Key)
-                        _visSeriesInfo.Add(UtilFuncs.MakePair(cdp, New List(Of SOSUpgradeConfiguration)(kvp.Value.Count)))
+                        _visSeriesInfo.Add(Common.Util.UtilFuncs.MakePair(cdp, New List(Of SOSUpgradeConfiguration)(kvp.Value.Count)))
                     End If
                     'add solution
                     'add to current index list

@@ -1,9 +1,9 @@
 Imports C1.Win.C1Chart3D
 Imports DRANONO
-Imports DRANONO.Common
-Imports DRANONO.Common.Util
-Imports DRANONO.Common.Extensions
-Imports DRANONO.Common.Entities
+Imports Common
+Imports Common.Util
+Imports Common.Extensions
+Imports Common.Entities
 
 Partial Public Class ucParetoPlot3D
     Inherits ucViewManaged
@@ -94,7 +94,7 @@ Partial Public Class ucParetoPlot3D
         Dim cData As Chart3DData = chrtPareto.ChartGroups(0).ChartData
         ' With no series there is nothing to hit, so the chart lookup is skipped.
         If (cData.SetPoint.SeriesCollection.Count = 0) Then
-            Return UtilFuncs.MakePair(-1, -1)
+            Return Common.Util.UtilFuncs.MakePair(-1, -1)
         End If
 
         Dim iSer As Int32 = -1
@@ -103,19 +103,19 @@ Partial Public Class ucParetoPlot3D
             ' The series and point reported here are then checked against allowableDistance,
             ' so a point farther away than that is still rejected.
             If (Not cData.CoordToDataIndex(pixX, pixY, iSer, iPt)) Then
-                Return UtilFuncs.MakePair(-1, -1)
+                Return Common.Util.UtilFuncs.MakePair(-1, -1)
             End If
 
             Dim dblDist As [Double] = Me.GetPixelDistance(pixX, pixY, iSer, iPt)
             If (dblDist > allowableDistance) Then
-                Return UtilFuncs.MakePair(-1, -1)
+                Return Common.Util.UtilFuncs.MakePair(-1, -1)
             End If
 
-            Return UtilFuncs.MakePair(iSer, iPt)
+            Return Common.Util.UtilFuncs.MakePair(iSer, iPt)
         Catch
             ' Any exception from the chart lookup or index access is reported as (-1, -1), the
             ' same as a miss.
-            Return UtilFuncs.MakePair(-1, -1)
+            Return Common.Util.UtilFuncs.MakePair(-1, -1)
         End Try
     End Function
 

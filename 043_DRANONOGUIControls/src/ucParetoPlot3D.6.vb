@@ -169,7 +169,7 @@ Partial Public Class ucParetoPlot3D
           Dim omap = obj.Solution.GetBaseUpgradeMap(op)
           If omap Is Nothing Then Continue For
           Dim ts = omap(lastDR)
-          h = UtilFuncs.HashCombine(Of Integer, String)(h, ts.StringID())
+          h = Common.Util.UtilFuncs.HashCombine(Of Integer, String)(h, ts.StringID())
         Next
 
         For Each m In sos.Models
@@ -183,7 +183,7 @@ Partial Public Class ucParetoPlot3D
             Dim omap = umc.GetBaseUpgradeMap(mop)
             If omap Is Nothing Then Continue For
             Dim ts = omap(lastDR)
-            h = UtilFuncs.HashCombine(Of Integer, String)(h, ts.StringID())
+            h = Common.Util.UtilFuncs.HashCombine(Of Integer, String)(h, ts.StringID())
           Next
         Next
 
@@ -383,11 +383,11 @@ Partial Public Class ucParetoPlot3D
             Dim yTechSubOpt As TechnologySuboption = yMap(dr)
 
             If xTechSubOpt.GUID <> xPreviousTech Then
-              xHash = UtilFuncs.HashCombine(Of Integer, System.Guid)(xHash, xTechSubOpt.GUID())
+              xHash = Common.Util.UtilFuncs.HashCombine(Of Integer, System.Guid)(xHash, xTechSubOpt.GUID())
               xPreviousTech = xTechSubOpt.GUID
             End If
             If yTechSubOpt.GUID <> yPreviousTech Then
-              yHash = UtilFuncs.HashCombine(Of Integer, System.Guid)(yHash, yTechSubOpt.GUID())
+              yHash = Common.Util.UtilFuncs.HashCombine(Of Integer, System.Guid)(yHash, yTechSubOpt.GUID())
               yPreviousTech = yTechSubOpt.GUID
             End If
 
@@ -414,11 +414,11 @@ Partial Public Class ucParetoPlot3D
               Dim xt As TechnologySuboption = xMap(dr)
               Dim yt As TechnologySuboption = yMap(dr)
               If xt.GUID <> xPreviousTech Then
-                xHash = UtilFuncs.HashCombine(Of Integer, System.Guid)(xHash, xt.GUID())
+                xHash = Common.Util.UtilFuncs.HashCombine(Of Integer, System.Guid)(xHash, xt.GUID())
                 xPreviousTech = xt.GUID
               End If
               If yt.GUID <> yPreviousTech Then
-                yHash = UtilFuncs.HashCombine(Of Integer, System.Guid)(yHash, yt.GUID())
+                yHash = Common.Util.UtilFuncs.HashCombine(Of Integer, System.Guid)(yHash, yt.GUID())
                 yPreviousTech = yt.GUID
               End If
             Next

@@ -1,17 +1,17 @@
 Imports DRANONO
-Imports DRANONO.Common.Util.UtilFuncs
-Imports DRANONO.Common
+Imports Common.Util.UtilFuncs
+Imports Common
 Imports DRANONO.GUI
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.Drawing.Drawing2D
 Imports C1.Win.C1Chart3D
-Imports DRANONO.Common.GUI
-Imports DRANONO.Common.GUI.Chart3D
-Imports DRANONO.Common.GUI.Chart3D.Adornments
-Imports DRANONO.Common.GUI.Util
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Logging.GUI
+Imports Common.GUI
+Imports Common.GUI.Chart3D
+Imports Common.GUI.Chart3D.Adornments
+Imports Common.GUI.Util
+Imports Common.Logging
+Imports Common.Logging.GUI
 Imports Microsoft.Win32
 
 Partial Public Class ucParetoPlot3D

@@ -39,6 +39,8 @@ Partial Public Class ucParetoPlot3D
     Private _numDims As Integer
     Private _view As ViewEnum
     Private _ptSize As Integer
+    ''' <summary>The smallest number of solutions seen by a redraw; MaxValue until the first.</summary>
+    Private m_leastNumPoints As Integer = Integer.MaxValue
     'Details relating to the current visible series (feas filter, alphag, costguar, etc)
     Private _hideInfeasFilter As InfeasibilityVisibilityFilter
     Private _visSeriesInfo As Common.Collections.List(Of Common.Util.Pair(Of SolutionDisplayProperties, Common.Collections.List(Of SOSUpgradeConfiguration)))

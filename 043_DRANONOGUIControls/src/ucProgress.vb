@@ -1,6 +1,6 @@
-Imports DRANONO.Common.GUI.Util
-Imports DRANONO.Common.Logging.GUI
-Imports DRANONO.Common.Logging
+Imports Common.GUI.Util
+Imports Common.Logging.GUI
+Imports Common.Logging
 Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Drawing
@@ -19,7 +19,7 @@ Partial Public Class ucProgress
     Private _firstIt2Show As Integer = -1
     Private _lastIt2Show As Integer = -1
 
-    Protected Shared ReadOnly MMInvalidFirst2PlotInput As New LogMessageManager(GraphicalMessageManager.Style.Right, _
+    Protected Shared ReadOnly MMInvalidFirst2PlotInput As New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                             new Size(400, 100), _
                                                                             nothing, "", "", _
                                                                             20, _
@@ -65,7 +65,7 @@ Partial Public Class ucProgress
         _lastIt2Show = Integer.Parse(txtLastShown.Text)
         NeedImmediateRefresh = True
     End Sub
-    Private Sub txtLastShown_Validating(ByVal sender As Object, ByVal e As ComponentModel.CancelEventArgs) Handles txtLastShown.Validating
+    Private Sub txtLastShown_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtLastShown.Validating
 
         Dim val As Integer = 0
         ' TryParse rejects empty, non-numeric and out-of-range text. Cancelling keeps focus in

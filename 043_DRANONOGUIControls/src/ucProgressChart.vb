@@ -1,15 +1,15 @@
-Imports DRANONO.Common.GUI.Util
-Imports DRANONO.Common.Logging
+Imports Common.GUI.Util
+Imports Common.Logging
 Imports System.ComponentModel
 Imports System.Windows.Forms
 Imports System.Drawing
 Imports C1.Win.C1Command
 Imports C1.Win.C1Chart
 Imports System.Math
-Imports DRANONO.Common
-Imports DRANONO.Common.Logging.GUI
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.GUI.Chart3D
+Imports Common
+Imports Common.Logging.GUI
+Imports Common.Exceptions
+Imports Common.GUI.Chart3D
 
 Partial Public Class ucProgressChart
     ''' <summary>

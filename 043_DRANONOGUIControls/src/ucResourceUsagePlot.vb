@@ -6,7 +6,7 @@ Imports ChartFX.WinForms
 Imports System.ComponentModel
 
 Imports MR = Common.Numeric.MathExt
-Imports UF = Common.Color.UtilFuncs
+Imports UF = DRANONO.GUI.Controls.UtilFuncs
 Imports CC = Common.Collections
 
 Public Class ucResourceUsagePlot
@@ -593,8 +593,8 @@ Public Class ucResourceUsagePlot
 
     With chrtResLevels
       .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_usgSeries)) = VIS_ATTRS
-      If _limSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_limSeries.First)) = VIS_ATTRS
-      If _objSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_objSeries.First)) = VIS_ATTRS
+      If _limSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_limSeries.First.Value)) = VIS_ATTRS
+      If _objSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_objSeries.First.Value)) = VIS_ATTRS
       .LegendBox.SizeToFit()
     End With
   End Sub

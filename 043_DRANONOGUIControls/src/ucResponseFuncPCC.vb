@@ -772,14 +772,14 @@ Partial Public Class ucResponseFuncPCC
     ''' <summary>
     ''' Both overloads are default properties; Me(x) picks one by the argument's type.
     ''' </summary>
-    Private Default ReadOnly Property IsMyFilter(filter As ResultViewManager.ISolutionFilter) As Boolean
+    Protected Default ReadOnly Property IsMyFilter(filter As ResultViewManager.ISolutionFilter) As Boolean
         Get
             Dim iFilt As AxisFilter = TryCast(filter, AxisFilter)
             Return (iFilt IsNot Nothing) AndAlso _axFilters.ContainsValue(iFilt)
         End Get
     End Property
 
-    Private Default ReadOnly Property IsMyFilter(filter As ResultViewManager.IColorFilter) As Boolean
+    Protected Default ReadOnly Property IsMyFilter(filter As ResultViewManager.IColorFilter) As Boolean
         Get
             Return filter Is Me.myColorFilter
         End Get
@@ -845,7 +845,7 @@ Partial Public Class ucResponseFuncPCC
     ''' Not checked for ownership: removing or moving any color filter, including ours, resets line
     ''' colors.
     ''' </summary>
-    Private Sub myViewMgr_RemovedColorFilters(sender As ResultViewManager, args As ModifiedListWithUndoEventArgs(Of ResultViewManager.IColorFilter)) Handles myViewMgr.RemovedColorFilter, myViewMgr.MovedColorFilter
+    Private Sub myViewMgr_RemovedColorFilters(sender As ResultViewManager, args As EventArgs) Handles myViewMgr.RemovedColorFilter, myViewMgr.MovedColorFilter
         Me.ResetLineProps()
     End Sub
     Private Sub myViewMgr_UpdatedColorFilters(sender As ResultViewManager, args As SingleValueEventArgs(Of ResultViewManager.IColorFilter)) Handles myViewMgr.ColorFilterUpdated

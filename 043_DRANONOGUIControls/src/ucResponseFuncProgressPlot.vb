@@ -127,13 +127,13 @@ Partial Public Class ucResponseFuncProgressPlot
                 rd = myRespFunc.CumulativeResponseData(_dtRng)
             End If
         End If
-        Dim apImp As ImprovementType = ImprovementType.Neither
+        Dim apImp As ImprovementType = ImprovementType.SEEK_VALUE
         If applicable AndAlso myRespFunc IsNot Nothing AndAlso rd IsNot Nothing Then apImp = myRespFunc.ApparentImprovementType(rd)
 
         ' The upper line appears when no improvement direction is set or the data apparently
         ' improves downward. The lower line needs no direction or an upward one.
-        hasImprovementLimits = (applicable AndAlso (myRespFunc.ImprovementType = ImprovementType.Neither OrElse apImp = ImprovementType.Lower))
-        hasHeuristicObjectives = (applicable AndAlso (myRespFunc.ImprovementType = ImprovementType.Neither OrElse apImp = ImprovementType.Higher))
+        hasImprovementLimits = (applicable AndAlso (myRespFunc.ImprovementType = ImprovementType.SEEK_VALUE OrElse apImp = ImprovementType.MINIMIZE))
+        hasHeuristicObjectives = (applicable AndAlso (myRespFunc.ImprovementType = ImprovementType.SEEK_VALUE OrElse apImp = ImprovementType.MAXIMIZE))
 
         Dim lowerLimit As Double = Double.MinValue
         Dim upperLimit As Double = Double.MaxValue
@@ -342,11 +342,11 @@ Partial Public Class ucResponseFuncProgressPlot
                         Return fromResp.SingularValue
                     End If
                 Case ucResponseFuncProgressPlot.ResponseType.Period
-                    If Not fromResp.PeriodValues.TryGetValue(dtRng, value) Then
+                    If Not fromResp.PeriodValues.TryGetValue(dtRng.Lower, value) Then
                         Return Double.MinValue
                     End If
                 Case ucResponseFuncProgressPlot.ResponseType.Cumulative
-                    If Not fromResp.CumulativeValues.TryGetValue(dtRng, value) Then
+                    If Not fromResp.CumulativeValues.TryGetValue(dtRng.Lower, value) Then
                         Return Double.MinValue
                     End If
             End Select

@@ -657,14 +657,14 @@ Partial Public Class ucResponseGroupPCC
     ''' <summary>
     ''' Used as Me(filter): true only for axis filters held in this control's map.
     ''' </summary>
-    Default Private ReadOnly Property IsMyFilter(ByVal filter As ResultViewManager.ISolutionFilter) As Boolean
+    Default Protected ReadOnly Property IsMyFilter(ByVal filter As ResultViewManager.ISolutionFilter) As Boolean
         Get
             Dim axFilt As AxisFilter = TryCast(filter, AxisFilter)
             Return axFilt IsNot Nothing AndAlso _axFilters.ContainsValue(axFilt)
         End Get
     End Property
 
-    Default Private ReadOnly Property IsMyFilter(ByVal filter As ResultViewManager.IColorFilter) As Boolean
+    Default Protected ReadOnly Property IsMyFilter(ByVal filter As ResultViewManager.IColorFilter) As Boolean
         Get
             Return filter Is myColorFilter
         End Get
@@ -707,7 +707,7 @@ Partial Public Class ucResponseGroupPCC
     ''' There is no ownership check here. Removing or moving any color filter, this one included,
     ''' resets line properties.
     ''' </summary>
-    Private Sub myViewMgr_RemovedColorFilters(ByVal sender As ResultViewManager, ByVal args As ModifiedListWithUndoEventArgs(Of ResultViewManager.IColorFilter)) Handles myViewMgr.RemovedColorFilter, myViewMgr.MovedColorFilter
+    Private Sub myViewMgr_RemovedColorFilters(ByVal sender As ResultViewManager, ByVal args As EventArgs) Handles myViewMgr.RemovedColorFilter, myViewMgr.MovedColorFilter
         ResetLineProps()
     End Sub
 

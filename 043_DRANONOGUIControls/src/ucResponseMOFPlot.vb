@@ -72,7 +72,7 @@ Public Class ucResponseMOFPlot
 
     Public Overrides Sub RebuildChart()
 
-        If (Not Me(True)) Then
+        If (Not Me.Redraw(True)) Then
             Return
         End If
 

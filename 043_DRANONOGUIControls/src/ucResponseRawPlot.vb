@@ -122,7 +122,7 @@ Public Class ucResponseRawPlot
   Public Overrides Sub RebuildChart()
 
     ' make sure chart setup
-    If Not Me(True) Then Exit Sub
+    If Not Me.Redraw(True) Then Exit Sub
 
     ' cumulative response chart
     PlotChartData(chrtCumRespsC1, ResponseFunction.ResponseTypeEnum.Cumulative)
@@ -160,7 +160,7 @@ Public Class ucResponseRawPlot
     Dim showLimObj As Boolean = _showLimObj AndAlso singleRespFunctionAndResponse
     ' A Range improvement type needs a lower and an upper limit line. Any other type uses the
     ' single respData.Limit value.
-    Dim needBothLimits As Boolean = singleRespFunctionAndResponse AndAlso showLimObj AndAlso respFunction.ImprovementType = ImprovementType.Range
+    Dim needBothLimits As Boolean = singleRespFunctionAndResponse AndAlso showLimObj AndAlso respFunction.ImprovementType = ImprovementType.SEEK_VALUE
     ManageLimitSeriesVisibility(chart, needBothLimits)
 
     ' Every value series uses the first function's timeframe ranges. Each plotted function must
@@ -299,7 +299,7 @@ Public Class ucResponseRawPlot
     Dim singleRespFunctionAndResponse As Boolean = (myRespFuncs.Count = 1)
     Dim respFunction As ResponseFunction = myRespFuncs(0)
     Dim showLimObj As Boolean = _showLimObj AndAlso singleRespFunctionAndResponse
-    Dim needBothLimits As Boolean = singleRespFunctionAndResponse AndAlso showLimObj AndAlso respFunction.ImprovementType = ImprovementType.Range
+    Dim needBothLimits As Boolean = singleRespFunctionAndResponse AndAlso showLimObj AndAlso respFunction.ImprovementType = ImprovementType.SEEK_VALUE
     ManageLimitSeriesVisibility(chrtSingValC1, needBothLimits)
 
     ' First, the objective series
@@ -400,7 +400,7 @@ Public Class ucResponseRawPlot
       Dim resp As Response = _currRespSet.Response(respFunc)
       ' The Singular map holds exactly one entry, so the first entry is the function's single
       ' value.
-      Dim respVals As IReadOnlyDateRangeMap(Of Double) = GetResponseValues(resp, respFunc, ResponseFunction.ResponseTypeEnum.Singular)
+      Dim respVals As IReadOnlyDateRangeMap(Of Double) = GetResponseValues(resp, respFunc, ResponseFunction.ResponseTypeEnum.SingleValue)
 
       xDataArray(0) = respFunc.TimeframeProvider.EndDate
       yDataArray(0) = respVals(0).Value
@@ -427,7 +427,7 @@ Public Class ucResponseRawPlot
     ' Put the name in basetitle so that it shows up in the Three chart titles
     If myRespFuncs.Count = 1 Then
       ' The function name goes into the panel titles only when exactly one function is shown.
-      baseTitle = UtilFuncs.TypeNameUpper(myRespFuncs(0), "{0} ""{1}""") & " " & baseTitle
+      baseTitle = Common.Entities.UtilFuncs.TypeNameUpper(myRespFuncs(0), "{0} ""{1}""") & " " & baseTitle
     End If
 
     ' Three titles
@@ -496,7 +496,7 @@ Public Class ucResponseRawPlot
         Return respFunc.UseCumulativeResponses
       Case ResponseFunction.ResponseTypeEnum.PerPeriod
         Return respFunc.UsePeriodResponses
-      Case ResponseFunction.ResponseTypeEnum.Singular
+      Case ResponseFunction.ResponseTypeEnum.SingleValue
         Return respFunc.UseSingleValueResponse
       Case Else
         Return False
@@ -509,7 +509,7 @@ Public Class ucResponseRawPlot
         Return resp.CumulativeValues
       Case ResponseFunction.ResponseTypeEnum.PerPeriod
         Return resp.PeriodValues
-      Case ResponseFunction.ResponseTypeEnum.Singular
+      Case ResponseFunction.ResponseTypeEnum.SingleValue
         ' Wraps the single value in a one-entry map keyed by the whole timeframe range. This lets
         ' single values share the time-series code paths.
         Return New DateRangeMap(Of Double)(1, True) From {{respFunc.TimeframeProvider.DateRange, resp.SingularValue}}
@@ -525,7 +525,7 @@ Public Class ucResponseRawPlot
         Return respFunc.CumulativeResponseData
       Case ResponseFunction.ResponseTypeEnum.PerPeriod
         Return respFunc.PeriodResponseData
-      Case ResponseFunction.ResponseTypeEnum.Singular
+      Case ResponseFunction.ResponseTypeEnum.SingleValue
         ' Same one-entry wrapping as GetResponseValues, so Singular values and their data share
         ' the same key.
         Return New DateRangeMap(Of ResponseData)(1, True) From {{respFunc.TimeframeProvider.DateRange, respFunc.SingleValueResponseData}}
@@ -544,7 +544,7 @@ Public Class ucResponseRawPlot
     SelectPointStyle(sender, e, chrtPerRespsC1, ResponseFunction.ResponseTypeEnum.PerPeriod)
   End Sub
   Private Sub svPointStyle_Select(sender As Object, e As C1.Win.C1Chart.PointStyleSelectEventArgs)
-    SelectPointStyle(sender, e, chrtSingValC1, ResponseFunction.ResponseTypeEnum.Singular)
+    SelectPointStyle(sender, e, chrtSingValC1, ResponseFunction.ResponseTypeEnum.SingleValue)
   End Sub
   Private Sub SelectPointStyle(sender As Object, e As C1.Win.C1Chart.PointStyleSelectEventArgs, chrt As C1.Win.C1Chart.C1Chart, respType As ResponseFunction.ResponseTypeEnum)
     Dim point As C1.Win.C1Chart.PointStyle = CType(sender, C1.Win.C1Chart.PointStyle)

@@ -2,15 +2,15 @@ Option Explicit On
 Option Strict On
 
 Imports System.ComponentModel
-Imports DRANONO.Common.Entities
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Exceptions
-Imports DRANONO.Common.Undoing
+Imports Common.Entities
+Imports Common.Events
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Exceptions
+Imports Common.Undoing
 Imports DRANONO.Time
 Imports DRANONO.GUI.Controls.ucResponseViewPlot
-Imports DRANONO.Common.Identified
+Imports Common.Identified
 
 ''' <summary>
 ''' Base for chart panels that plot chosen response functions. It passes each list add, remove and
@@ -68,7 +68,7 @@ Public Class ucResponseViewPlot
 
 #End Region
 
-    Protected WithEvents myRespFuncs As New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(0, Common.Collections.SortType.Ascending)
+    Protected WithEvents myRespFuncs As New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(0, Common.Collections.SortType.Default)
     Protected _currRespSet As ResponseSet
     Private _redraw As Boolean = True
 

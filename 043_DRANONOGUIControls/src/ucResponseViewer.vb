@@ -1,7 +1,7 @@
 Imports C1.Win.C1FlexGrid
-Imports DRANONO.Common.Databinding
-Imports DRANONO.Common.Collections
-Imports DRANONO.Common.Events
+Imports Common.Databinding
+Imports Common.Collections
+Imports Common.Events
 
 Partial Public Class ucResponseViewer
     Inherits ucViewManaged
@@ -12,8 +12,8 @@ Partial Public Class ucResponseViewer
     ''' </summary>
     Protected Friend Class ToolTipTimer
         Inherits Timer
-        Public ent As DRANONO.Common.Entities.IEntity
-        Public Overloads Sub Start(ByVal ent As DRANONO.Common.Entities.IEntity)
+        Public ent As Common.Entities.IEntity
+        Public Overloads Sub Start(ByVal ent As Common.Entities.IEntity)
             Me.ent = ent
             MyBase.Start()
         End Sub
@@ -296,7 +296,7 @@ Partial Public Class ucResponseViewer
     Private Sub gridRFSResps_MouseEnterCell(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles gridRFSResps.MouseEnterCell
         ' Only cells holding an Entity start the delay; others leave the timer stopped by the
         ' last MouseLeaveCell.
-        Dim ent As DRANONO.Common.Entities.Entity = TryCast(gridRFSResps.Item(e.Row, e.Col), DRANONO.Common.Entities.Entity)
+        Dim ent As Common.Entities.Entity = TryCast(gridRFSResps.Item(e.Row, e.Col), Common.Entities.Entity)
         If ent IsNot Nothing Then
             tmrTooltip.Start(ent)
         End If

@@ -81,7 +81,7 @@ Partial Public Class ucScheduleEditor
 #Region " Locally-Displayed Messages "
 
    ' Note: this currently is not used.
-   Protected Shared ReadOnly MMInvalidValueText As New LogMessageManager(GraphicalMessageManager.Style.MessageBox, _
+   Protected Shared ReadOnly MMInvalidValueText As New LogMessageManager(GraphicalMessageManager.Style.OK, _
                                                                          New Size(500, 125), Nothing, _
                                                                          "", "", -1, True, False, _
                                                                          "Invalid Input")
@@ -509,7 +509,7 @@ Partial Public Class ucScheduleEditor
       Dim subOpt As TechnologySuboption = ocd.subOpt
       Dim atDates As SortedIndexSet(Of Date) = ocd.atDates
 
-      Dim subIndex As Integer = tecOpt.Suboptions.IndexOf(subOpt)
+      Dim subIndex As Integer = tecOpt.Suboptions.IndexOf(subOpt.GUID)
       Dim mcMap As MultiOptionDesignSpaceMap = _dsMap.MultiChoiceOptionDesignSpaceMap
       Dim scMap As SingleOptionDesignSpaceMap = _dsMap.SingleChoiceOptionDesignSpaceMap
       Dim uList As IList(Of Double) = myMgr.CurrentUpgradeList
@@ -928,7 +928,7 @@ Partial Public Class ucScheduleEditor
       End If
 
       ' Only care about right-click.
-      If e.Button <> Windows.Forms.MouseButtons.Right Then
+      If e.Button <> System.Windows.Forms.MouseButtons.Right Then
          Return
       End If
 

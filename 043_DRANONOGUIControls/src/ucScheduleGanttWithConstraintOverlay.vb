@@ -1281,7 +1281,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
     Private Shared ReadOnly Property IsUsable(con As Constraint) As Boolean
         Get
             Return Not con Is Nothing AndAlso con.IsSelected AndAlso
-                   con.EvaluationMode = ResponseFunction.EvaluationModeEnum.Response AndAlso
+                   con.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal AndAlso
                    con.StringID <> "Total Probability"
         End Get
     End Property

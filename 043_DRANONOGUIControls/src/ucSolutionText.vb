@@ -1,8 +1,8 @@
 Option Explicit On
 Option Infer Off
 Option Strict On
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Logging
+Imports Common.Events
+Imports Common.Logging
 Imports System.Text
 Imports DRANONO.GUI.Controls.ucResultViewManager
 

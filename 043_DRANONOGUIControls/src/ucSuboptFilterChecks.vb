@@ -181,6 +181,7 @@ Public Class ucSuboptFilterChecks
         If Not _structPageMap.TryGetValue(forStruct, ctp) Then
             ctp = New C1DockingTabPage
             _allPages.Add(ctp)
+            AddHandler ctp.Disposed, AddressOf tabPage_Disposed
             cdtMain.TabPages.Add(ctp)
             cdtMain.Visible = True
             p = New Panel With {.Dock = DockStyle.Fill, .AutoScroll = True}
@@ -358,7 +359,7 @@ Public Class ucSuboptFilterChecks
                 Dim toDict As IReadOnlyDateRangeMap(Of TechnologySuboption) = ump.GetBaseUpgradeMap(toOpt)
                 For Each trng As DateRange In selCache
                     Dim subInSol As TechnologySuboption = Nothing
-                    If Not toDict.TryGetValue(trng, subInSol) Then
+                    If Not toDict.TryGetValue(trng.Lower, subInSol) Then
                         Continue For
                     End If
                     ' NonGUIDEquals lets a run's own copy of the suboption match the one shown

@@ -588,7 +588,7 @@ Partial Public Class ucSuboptFreqChart
                 Dim x As Double = 0
                 chrtGrp.CoordToDataCoord(loc.X, loc.Y, x, y)
                 ' Highlighting happens only while the cursor is below the top of the bar.
-                If (y < CDouble(chrtGrp.ChartData.SeriesList(0).Y(ptIDs.pointIndex))) Then
+                If (y < CDbl(chrtGrp.ChartData.SeriesList(0).Y(ptIDs.pointIndex))) Then
                     Dim subopt As TechnologySuboption = _ptMetaData(ptIDs.pointIndex).Suboption
                     If subopt Is Nothing Then Return
                     InstallHighlightFilter(subopt, ptIDs.pointIndex)
@@ -630,7 +630,7 @@ Partial Public Class ucSuboptFreqChart
             ' The second tuple item is the value used to index _ptMetaData and the series Y data,
             ' and callers read that item. Requiring cdIndex = 0 and y at or below the bar value
             ' limits hits to the bar itself.
-            If atDP AndAlso cdIndex = 0 AndAlso y <= CDouble(nextChartGrp.ChartData.SeriesList(0).Y(sIndex)) Then
+            If atDP AndAlso cdIndex = 0 AndAlso y <= CDbl(nextChartGrp.ChartData.SeriesList(0).Y(sIndex)) Then
                 Return (pointIndex, sIndex)
             End If
 
@@ -654,14 +654,14 @@ Partial Public Class ucSuboptFreqChart
         If tecOpt Is Nothing Then
             SetTooltip("")
         Else
-            Dim cText As String = UtilFuncs.PlainTextify(tecOpt.Notes)
+            Dim cText As String = Common.Util.UtilFuncs.PlainTextify(tecOpt.Notes)
 
             Dim cPhrase As String = String.Empty
             If Not String.IsNullOrEmpty(cText) Then cPhrase = Environment.NewLine +
                     Environment.NewLine + cText
 
-            SetTooltip(UtilFuncs.HTML.Bold(UtilFuncs.EachWordUpper(tecOpt.GetTypeAndIDString()), True) &
-                                    UtilFuncs.HTMLify(cPhrase, True))
+            SetTooltip(Common.Util.UtilFuncs.HTML.Bold(Common.Util.UtilFuncs.EachWordUpper(tecOpt.GetTypeAndIDString()), True) &
+                                    Common.Util.UtilFuncs.HTMLify(cPhrase, True))
         End If
 
     End Sub
@@ -671,15 +671,15 @@ Partial Public Class ucSuboptFreqChart
             SetTooltip("")
         Else
             Dim useCt As Integer = CInt(ComputeUseDataValue(subOpt))
-            Dim cText As String = UtilFuncs.PlainTextify(subOpt.Notes)
+            Dim cText As String = Common.Util.UtilFuncs.PlainTextify(subOpt.Notes)
 
             Dim cPhrase As String = String.Empty
             If Not String.IsNullOrEmpty(cText) Then _
                 cPhrase = Environment.NewLine +
                     Environment.NewLine + cText
 
-            SetTooltip(UtilFuncs.HTML.Bold(subOpt.StringID, True) &
-                UtilFuncs.HTMLify(": in " & UtilFuncs.MakePluralPhrase(" solution", useCt, False, True) & "." & cPhrase, True))
+            SetTooltip(Common.Util.UtilFuncs.HTML.Bold(subOpt.StringID, True) &
+                Common.Util.UtilFuncs.HTMLify(": in " & Common.Util.UtilFuncs.MakePluralPhrase(" solution", useCt, False, True) & "." & cPhrase, True))
         End If
     End Sub
 

@@ -650,7 +650,7 @@ Public Class ucSuboptTimingChart
 
 #Region " Timing chart maximum and minimum computation "
 
-    Private Default ReadOnly Property AlarmZoneAt(clientLoc As Point) As AlarmZone
+    Protected Default ReadOnly Property AlarmZoneAt(clientLoc As Point) As AlarmZone
         Get
             Dim cRegion = chrtData.ChartRegionFromCoord(clientLoc.X, clientLoc.Y)
             If cRegion <> ChartRegionEnum.PlotArea Then
