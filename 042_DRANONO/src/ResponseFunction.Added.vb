@@ -162,7 +162,7 @@ Partial Public MustInherit Class ResponseFunction
         _selected = True
         _periodRespData = New DateRangeMap(Of ResponseData)(True)
         _cumRespData = New DateRangeMap(Of ResponseData)(True)
-        _dtDisplayFormat = If(PreferredFormat, DEFAULT_DATE_FORMAT)
+        _dtDisplayFormat = DEFAULT_DATE_FORMAT
     End Sub
 
     Protected Sub New(copy As ResponseFunction, forOwner As IEntity, forTmProvider As ITimeframeProvider, copyUID As Boolean)
@@ -439,7 +439,7 @@ Partial Public MustInherit Class ResponseFunction
         _cumRespData = If(cumMap Is Nothing, New DateRangeMap(Of ResponseData)(True), New DateRangeMap(Of ResponseData)(cumMap))
         _evalMode = CType(Common.Serialization.UtilFuncs.ExtractObject(Of Byte)(from, "EvaluationMode", CByte(EvaluationModeEnum.Internal), errLog, ctxt, ""), EvaluationModeEnum)
         _selected = Common.Serialization.UtilFuncs.ExtractObject(Of Boolean)(from, "IsSelected", True, errLog, ctxt, "")
-        If _dtDisplayFormat Is Nothing Then _dtDisplayFormat = If(PreferredFormat, DEFAULT_DATE_FORMAT)
+        If _dtDisplayFormat Is Nothing Then _dtDisplayFormat = DEFAULT_DATE_FORMAT
         Return errLog
     End Function
 

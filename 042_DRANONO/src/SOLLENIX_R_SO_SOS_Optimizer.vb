@@ -541,7 +541,7 @@ Public Class SOLLENIXFlatMOSOSOptimizer
                     Dim rgCount = responsegroups.Count
                     For i = 0 To rgCount - 1
                         ' Objective i matches the i-th group added in LoadProblemConfiguration.
-                        config.SetObjective(CUInt(i), iugc(responsegroups(i).StringID))
+                        config.SetObjective(CUInt(i), iugc(responsegroups(i).GetTypeAndIDString()))
                     Next
 
                     ' Post processing on the config to compute hard constraint violations and store them

@@ -1,0 +1,52 @@
+Imports Common.Logging
+Imports DRANONO
+
+<Collection("DRANONO runs")>
+Public Class DranonoTests
+    Private Shared Function Build(withOption As Boolean, ByRef m As Model) As SOLLENIXFlatMOSOSOptimizer
+        Dim sos As New SystemOfSystems() : m = New Model(sos, "Site") : sos.Models.Add(m)
+        m.CostConstraint.PeriodLimit(sos.DateRange) = 100 : m.CostConstraint.PeriodObjective(sos.DateRange) = 0
+        m.CostConstraint.CumulativeLimit(sos.DateRange) = 1000 : m.CostConstraint.CumulativeObjective(sos.DateRange) = 0
+        If withOption Then
+            Dim opt As New ModelTechnologyOption(m, "Radar") : m.LocalTechnologyOptions.Add(opt)
+            Dim upA As New ModelTechnologySuboption(opt, m, "A"), upB As New ModelTechnologySuboption(opt, m, "B")
+            opt.ModelSuboptions.Add(upA) : opt.ModelSuboptions.Add(upB)
+            For Each dt In sos.EnumerateTimeframe()
+                For Each p In {Tuple.Create(opt.ModelSuboptions(0), 0.8), Tuple.Create(upA, 0.9), Tuple.Create(upB, 0.99)}
+                    p.Item1.ImplementabilityProbability(dt) = p.Item2 : p.Item1.UsabilityProbability(dt) = p.Item2
+                Next
+                upA.ConstraintImplementationValueModifier(m.CostConstraint, dt, dt) = 40
+                upB.ConstraintImplementationValueModifier(m.CostConstraint, dt, dt) = 80
+            Next
+        End If
+        Dim solver As New SOLLENIXFlatMOSOSOptimizer(sos) With {.PopulationSize = 12, .MaxGenerations = 5, .RandomSeed = 7}
+        For Each rf As ResponseFunction In {m.CostConstraint, m.ProbabilityConstraint}
+            Dim g As New ResponseFunctionGroup(rf.StringID) : g.ResponseFunctions.Add(rf) : solver.ResponseFunctionGroups.Add(g)
+        Next
+        Return solver
+    End Function
+
+    <Fact>
+    Public Sub SmallSystemEvaluatesAndTheGAFindsAParetoSet()
+        Dim m As Model = Nothing : Dim solver = Build(True, m)
+        Assert.False(solver.SystemOfSystems.VerifyUsability(Nothing).HasErrors)
+        Assert.False(solver.VerifyUsability(Nothing).HasErrors)
+        Dim log As Log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+        Assert.False(log.HasErrors, String.Join(vbLf, log.Entries(LogCategories.Error)))
+        Assert.Equal(5, solver.CurrentStep)
+        Dim front = solver.AllData.HighestIterationData(0).Configurations
+        Assert.NotEmpty(front)
+        For Each c As SOSUpgradeConfiguration In front
+            Assert.True(c.HasResponses() AndAlso c.ModelUpgradeConfig(m).Response(m.CostConstraint).PeriodValues.Count > 0)
+            Assert.False(Double.IsNaN(c(solver.ResponseFunctionGroups(0).GetTypeAndIDString())))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AModelWithNoOptionsIsReported()
+        Dim m As Model = Nothing : Dim solver = Build(False, m)
+        Assert.Contains(solver.VerifyUsability(Nothing).Entries(LogCategories.Error), Function(e) e.ToString().Contains("solution space size is 1"))
+        Dim log As Log = solver.Setup(Nothing)
+        Assert.True(solver.IsCanceled)
+    End Sub
+End Class
