@@ -202,6 +202,8 @@ namespace C1.Win.C1Chart
         internal void RaiseAxisScroll(Axis axis)
         {
             AxisScroll?.Invoke(this, new AxisScrollEventArgs(axis.Id, axis.Min, axis.Max));
+            Scroll?.Invoke(this, new ScrollEventArgs(ScrollEventType.ThumbPosition, (int)Math.Round(axis.ScrollBar.Value),
+                axis.Id == AxisIdEnum.X ? ScrollOrientation.HorizontalScroll : ScrollOrientation.VerticalScroll));
         }
 
         private void DragInteraction(Point at)

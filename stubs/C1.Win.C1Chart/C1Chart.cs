@@ -71,6 +71,9 @@ namespace C1.Win.C1Chart
         public event ShowTooltipEventHandler ShowTooltip;
         public event TransformEventHandler Transform;
         public event AxisScrollEventHandler AxisScroll;
+        /// <summary>Raised with AxisScroll when the user scrolls an axis: horizontal for the X axis,
+        /// vertical for the Y axes, with the scroll bar's new (centre) value.</summary>
+        public event ScrollEventHandler Scroll;
 
         // ---------------------------------------------------------------- update control
 

@@ -153,7 +153,10 @@ namespace C1.Win.C1Command
         public Size ImageScalingSize { get; set; } = new Size(16, 16);
         public VisualStyle VisualStyle { get; set; } = VisualStyle.Custom;
         public VisualStyle VisualStyleBase { get; set; } = VisualStyle.System;
-        public IList<C1NavBarPanel> Panels => _panels.AsReadOnly();
+        /// <summary>Whether the bar offers its options menu (the stand-in draws none).</summary>
+        public bool ShowOptionsMenu { get; set; } = true;
+        /// <summary>The panels; adding or removing one adds or removes the panel control.</summary>
+        public IList<C1NavBarPanel> Panels => new PanelList(this);
         public IList<C1NavBarButton> Buttons => _panels.Select(p => p.Button).ToList().AsReadOnly();
 
         public C1NavBarPanel SelectedPanel
@@ -178,6 +181,31 @@ namespace C1.Win.C1Command
         {
             get => _selected == null ? -1 : _panels.IndexOf(_selected);
             set => SelectedPanel = value >= 0 && value < _panels.Count ? _panels[value] : null;
+        }
+
+        /// <summary>The bar's panels as a list whose changes go through the bar's controls.</summary>
+        private sealed class PanelList : IList<C1NavBarPanel>
+        {
+            private readonly C1NavBar _bar;
+            public PanelList(C1NavBar bar) { _bar = bar; }
+            public C1NavBarPanel this[int index] { get => _bar._panels[index]; set => throw new NotSupportedException(); }
+            public int Count => _bar._panels.Count;
+            public bool IsReadOnly => false;
+            public void Add(C1NavBarPanel item) => _bar.Controls.Add(item);
+            public void Clear() { foreach (var p in _bar._panels.ToList()) _bar.Controls.Remove(p); }
+            public bool Contains(C1NavBarPanel item) => _bar._panels.Contains(item);
+            public void CopyTo(C1NavBarPanel[] array, int arrayIndex) => _bar._panels.CopyTo(array, arrayIndex);
+            public IEnumerator<C1NavBarPanel> GetEnumerator() => _bar._panels.ToList().GetEnumerator();
+            IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+            public int IndexOf(C1NavBarPanel item) => _bar._panels.IndexOf(item);
+            public void Insert(int index, C1NavBarPanel item) => throw new NotSupportedException();
+            public bool Remove(C1NavBarPanel item)
+            {
+                if (!_bar._panels.Contains(item)) return false;
+                _bar.Controls.Remove(item);
+                return true;
+            }
+            public void RemoveAt(int index) => Remove(_bar._panels[index]);
         }
 
         public event EventHandler SelectedPanelChanged;
