@@ -641,7 +641,7 @@ Public Class BatterySpec : Inherits Specification
            Sub(v As Complex) _voltage = v, True)
     End Set
   End Property
-  Public Property RealVoltage() As Double
+  Public Property RealVoltage() As Double Implements IVoltageNode.RealVoltage
     Get
       Return _voltage.Real
     End Get
@@ -649,14 +649,14 @@ Public Class BatterySpec : Inherits Specification
       RealVoltage(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double
+  Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
     Set(ByVal value As Double)
       ' Keeps the current reactive part and replaces only the real part. With 1.0+0.05i, setting
       ' 0.98 gives 0.98+0.05i. It runs through Voltage(undos), so events and undo apply.
       Voltage(undos) = New Complex(value, _voltage.Imaginary)
     End Set
   End Property
-  Public Property ReactiveVoltage() As Double
+  Public Property ReactiveVoltage() As Double Implements IVoltageNode.ReactiveVoltage
     Get
       Return _voltage.Imaginary
     End Get
@@ -664,7 +664,7 @@ Public Class BatterySpec : Inherits Specification
       ReactiveVoltage(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double
+  Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
     Set(ByVal value As Double)
       ' Keeps the real part and replaces only the reactive part, through the same undoable path.
       Voltage(undos) = New Complex(_voltage.Real, value)
@@ -850,7 +850,7 @@ Public Class BatterySpec : Inherits Specification
     ' overwritten and no add or remove is attempted.
     Dim chrgs As IListWithUndo(Of Double) = [from].ChargeEfficiencies
     For i As Integer = 0 To chrgs.Count - 1
-      ChargeEfficiencies(i, undos) = chrgs(i)
+      ChargeEfficiencies.Item(i, undos) = chrgs(i)
     Next
   End Sub
   Public Sub TakeDischargeEfficiencies(ByVal [from] As BatterySpec, Optional ByVal undos As IUndoPack = Nothing)
@@ -860,7 +860,7 @@ Public Class BatterySpec : Inherits Specification
     ' The local is named chrgs, but it holds the discharge list of from.
     Dim chrgs As IListWithUndo(Of Double) = [from].DischargeEfficiencies
     For i As Integer = 0 To chrgs.Count - 1
-      DischargeEfficiencies(i, undos) = chrgs(i)
+      DischargeEfficiencies.Item(i, undos) = chrgs(i)
     Next
   End Sub
 
@@ -972,11 +972,11 @@ Public Class BatterySpec : Inherits Specification
     ' and the add/remove guards are never triggered. The source and target are expected to hold
     ' the same count.
     For i As Integer = 0 To (battspec.myChrgEffVals.Count - 1)
-      myChrgEffVals(i, undos) = battspec.myChrgEffVals(i)
+      myChrgEffVals.Item(i, undos) = battspec.myChrgEffVals(i)
     Next
 
     For i As Integer = 0 To (battspec.myDischrgEffVals.Count - 1)
-      myDischrgEffVals(i, undos) = battspec.myDischrgEffVals(i)
+      myDischrgEffVals.Item(i, undos) = battspec.myDischrgEffVals(i)
     Next
 
   End Sub

@@ -52,7 +52,7 @@ Imports Common
   ''' </summary>
   Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization,
                                                     Optional unitSys As Units.Managed.System = Nothing,
-                                                    Optional inHTML As Boolean = True) As String
+                                                    Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
     Get
       Return Me.VoltageReport(unitSys, inHTML)
     End Get
@@ -62,7 +62,7 @@ Imports Common
   ''' Gets a report of the voltage statistics.
   ''' </summary>
   Public Overridable ReadOnly Property VoltageReport(Optional unitSys As Units.Managed.System = Nothing,
-                                                    Optional inHTML As Boolean = True) As String
+                                                    Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
     Get
       ' With no unit system given, the report falls back to Driver.Units.WNTR.
       If unitSys Is Nothing Then unitSys = Driver.Units.WNTR
@@ -276,7 +276,7 @@ Imports Common
   ''' Gets the statistic on % of energy that came from a source during outages.
   ''' </summary>
   <Json.Serialization.JsonIgnore>
-  Default Public ReadOnly Property ChargeSourceAttributionStatistics(ofSrc As ChargeSources) As MinMaxWMean
+  Public ReadOnly Property ChargeSourceAttributionStatistics(ofSrc As ChargeSources) As MinMaxWMean
     Get
       Dim satObj As MinMaxWMean = Nothing
       ' When the source has no entry, TryGetValue leaves satObj at Nothing and that is what is
@@ -309,7 +309,7 @@ Imports Common
   ''' <summary>
   ''' Gets the low-level statistics which present the FailureStats for each of the WeatherFailureMode.
   ''' </summary>
-  Public ReadOnly Property FailureModeStatistics As IReadOnlyDictionary(Of Guid, FailureModeStatistics)
+  Public ReadOnly Property FailureModeStatistics As IReadOnlyDictionary(Of Guid, FailureModeStatistics) Implements IUnreliableStatistics.FailureModeStatistics
     Get
       Return Me._unrelStats.FailureModeStatistics
     End Get
@@ -378,7 +378,7 @@ Imports Common
   ''' <summary>
   ''' Gets the duration of outage statistics for the failure mode.
   ''' </summary>
-  Public ReadOnly Property OutageAttribution(ByVal forMode As FailureMode) As MinMaxMeanStat
+  Public ReadOnly Property OutageAttribution(ByVal forMode As FailureMode) As MinMaxMeanStat Implements IUnreliableStatistics.OutageAttribution
     Get
       Return Me._unrelStats.OutageAttribution(forMode)
     End Get

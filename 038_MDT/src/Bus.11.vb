@@ -12,7 +12,6 @@ Imports System.Reflection
 ''' <summary>
 ''' Represents a network bus where generators and loads can be physically connected.
 ''' </summary>
-<Common.Util.TypeName("bus")>
 Partial Public Class Bus
     Inherits Node
 
@@ -235,7 +234,7 @@ Partial Public Class Bus
             ' Each plain assignment gets its own undo pack named after the bus, so it becomes
             ' a single undo step. Callers that group several edits should use the indexed
             ' setter with a shared pack.
-            Priority(New UndoPack(Name)) = value
+            Priority(New UndoPack(StringID)) = value
         End Set
     End Property
 

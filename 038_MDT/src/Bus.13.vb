@@ -96,6 +96,23 @@ Partial Public Class Bus
       busRealize.LoadPropertyEntries(pe, sr, Me)
     End If
   End Sub
+
+  ''' <summary>
+  ''' Lists the assets of one kind on this bus under a "<paramref name="label"/>s" entry (the count),
+  ''' one sub-entry per asset giving its name and type. Nothing is added for a kind the bus does not
+  ''' hold. <paramref name="sr"/> is accepted for the callers' sake; the listing does not depend on it.
+  ''' </summary>
+  Private Shared Sub LoadAssets(Of T As IEntity)(sr As SiteRealization, assets As IEnumerable(Of T), pe As PropertyEntry,
+                                                label As String, Optional category As String = "Assets",
+                                                Optional labelIsAcronym As Boolean = False)
+    Dim items As New List(Of T)(assets)
+    If items.Count = 0 Then Return
+    Dim plural As String = Common.Util.UtilFuncs.Pluralize(label, labelIsAcronym, False)
+    Dim kindPE As PropertyEntry = pe.AddSubProperty(plural, items.Count, category, "The " & plural & " on this bus.")
+    For Each item In items
+      kindPE.AddSubProperty(item.StringID, item.TypeName, category)
+    Next
+  End Sub
 #End Region
 
 #Region "Equality"

@@ -25,7 +25,7 @@ Partial Public Class Bus
         Else
             ' Cancelling the add keeps the item out of the list; the reason names the item type
             ' and the clashing name.
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -46,7 +46,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -70,7 +70,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -92,7 +92,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -114,7 +114,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -131,7 +131,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -148,7 +148,7 @@ Partial Public Class Bus
         If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
             'VALID
         Else
-            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.STRUCTURE)
+            args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
         End If
     End Sub
 
@@ -237,10 +237,11 @@ Partial Public Class Bus
 #End Region
 
     ''' <summary>
-    ''' Sum of Capacity over all generators; an empty list gives 0.
+    ''' Sum of the baseline specification capacities over all generators; an empty list, or a
+    ''' generator without a baseline specification, adds 0.
     ''' </summary>
     Private Shared Function FixedGeneration(Of SpecT As GeneratorSpec, T As ISpecified(Of SpecT))(gens As IEnumerable(Of T)) As Double
-        Return gens.Sum(Function(dg) dg.Capacity)
+        Return gens.Sum(Function(dg) If(dg.BaselineSpecification Is Nothing, 0.0, dg.BaselineSpecification.Capacity))
     End Function
 
     ''' <summary>
@@ -270,10 +271,11 @@ Partial Public Class Bus
     End Function
 
     ''' <summary>
-    ''' Sum of MaxDischargePower over all generators; an empty list gives 0.
+    ''' Upper bound on output: each generator contributes its largest specification capacity, the
+    ''' counterpart of <see cref="MinPossibleGeneration"/>; an empty list gives 0.
     ''' </summary>
     Private Shared Function MaxPossibleGeneration(Of SpecT As GeneratorSpec, T As ISpecified(Of SpecT))(gens As IEnumerable(Of T)) As Double
-        Return gens.Sum(Function(dg) dg.MaxDischargePower)
+        Return gens.Sum(Function(dg) If(dg.Specifications.Count = 0, 0.0, dg.Specifications.Max(Function(s) s.Capacity)))
     End Function
 
 #End Region

@@ -48,7 +48,7 @@ Partial Public Class Bus
     ''' its owner.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.PRIORITY_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ValidationError,
+        LOGENTMGR.Prototype(ERRS.PRIORITY_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} of {1} cannot have a negative priority.",
             "All priority values must be greater than or equal to 0.  Negative values are not allowed.",
             New String() {"The type and name of this bus.", "The type and name of the owner of this bus."})

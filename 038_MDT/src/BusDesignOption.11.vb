@@ -8,7 +8,7 @@ Imports Common.Databinding
 Imports Common.Reflection.ReflectionTools
 Imports p3f = Common.Tuples.Flatten3.Of(Of String)
 
-Imports rSpecDicts = Common.Collections.Dictionary(Of Common.Tuples.Three(Of String, String, String), System.Guid)
+Imports rSpecDicts = Common.Collections.Dictionary(Of Common.Tuples.Tuple(Of String, String, String), System.Guid)
 Imports Common.DataManagement
 Imports Common.Collections
 Imports Common.Entities
@@ -57,15 +57,15 @@ Partial Public Class BusDesignOption
 
         ' Load sections are not loaded here. Only the generator, battery, inverter and UPS
         ' lists feed a realization.
-        LoadRealizationElements(myDGens, indices, numPieces, AddressOf rslt.SetDieselGenSpec)
-        LoadRealizationElements(myNGGens, indices, numPieces, AddressOf rslt.SetNaturalGasGenSpec)
-        LoadRealizationElements(myPGens, indices, numPieces, AddressOf rslt.SetPropaneGenSpec)
-        LoadRealizationElements(myWGens, indices, numPieces, AddressOf rslt.SetWindGenSpec)
-        LoadRealizationElements(myHGens, indices, numPieces, AddressOf rslt.SetHydroGenSpec)
-        LoadRealizationElements(mySGens, indices, numPieces, AddressOf rslt.SetSolarGenSpec)
-        LoadRealizationElements(myBats, indices, numPieces, AddressOf rslt.SetBatSpec)
-        LoadRealizationElements(myInverters, indices, numPieces, AddressOf rslt.SetInverterSpec)
-        LoadRealizationElements(myUPSs, indices, numPieces, AddressOf rslt.SetUPSSpec)
+        LoadRealizationElements(Of DieselGeneratorSpec, DieselGenerator)(myDGens, indices, numPieces, AddressOf rslt.AddDieselGenerator)
+        LoadRealizationElements(Of NaturalGasGeneratorSpec, NaturalGasGenerator)(myNGGens, indices, numPieces, AddressOf rslt.AddNaturalGasGenerator)
+        LoadRealizationElements(Of PropaneGeneratorSpec, PropaneGenerator)(myPGens, indices, numPieces, AddressOf rslt.AddPropaneGenerator)
+        LoadRealizationElements(Of WindGeneratorSpec, WindGenerator)(myWGens, indices, numPieces, AddressOf rslt.AddWindGenerator)
+        LoadRealizationElements(Of HydroGeneratorSpec, HydroGenerator)(myHGens, indices, numPieces, AddressOf rslt.AddHydroGenerator)
+        LoadRealizationElements(Of SolarGeneratorSpec, SolarGenerator)(mySGens, indices, numPieces, AddressOf rslt.AddSolarGenerator)
+        LoadRealizationElements(Of BatterySpec, Battery)(myBats, indices, numPieces, AddressOf rslt.AddBattery)
+        LoadRealizationElements(Of InverterSpec, Inverter)(myInverters, indices, numPieces, AddressOf rslt.AddInverter)
+        LoadRealizationElements(Of UPSSpec, UninterruptiblePowerSupply)(myUPSs, indices, numPieces, AddressOf rslt.AddUPS)
 
         ' The entry is added only after every load has run, so a load that throws leaves
         ' nothing cached. The caller's list object itself becomes the key and must not be
@@ -168,7 +168,7 @@ Partial Public Class BusDesignOption
     ''' </summary>
     Private Sub me_AddingLoadSection(sender As BusDesignOption, args As ModifyingListEventArgs(Of ILoadSection)) Handles Me.AddingLoadSection
         If Not CheckIDUniqueness(args.Item.StringID, myLoadSects) Then _
-        args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus design option.", Common.Logging.LogCategories.Validation)
+        args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus design option.", Common.Logging.LogCategories.Error)
     End Sub
     ''' <summary>
     ''' Adding or removing a load section does not call OnStructureChanged, so cached

@@ -73,43 +73,43 @@ Partial Public Class BusDesignOption
     Private Sub TieAllCollections()
         ' Each factory names a new item after the existing ones in its own collection,
         ' counting from 1, so default names do not collide within that type.
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myLoadSects, "LoadSections", "LoadSection",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myLoadSects, "LoadSections", "LoadSection",
                                                 Function() New LoadSection(Bus, _
                                                                            GenerateTempName(Of ILoadSection)( _
                                                                                 "Load Section", 1, myLoadSects, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myDGens, "DieselGenerators", "DieselGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myDGens, "DieselGenerators", "DieselGenerator",
                                                 Function() New DieselGenerator(Bus, _
                                                                                GenerateTempName(Of DieselGenerator)( _
                                                                                     "Diesel Generator", 1, myDGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myNGGens, "NaturalGasGenerators", "NaturalGasGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myNGGens, "NaturalGasGenerators", "NaturalGasGenerator",
                                                 Function() New NaturalGasGenerator(Bus, _
                                                             Common.Identified.UtilFuncs.GenerateTempName(Of NaturalGasGenerator)( _
                                                                     "Natural Gas Generator", 1, myNGGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myPGens, "PropaneGenerators", "PropaneGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myPGens, "PropaneGenerators", "PropaneGenerator",
                                                 Function() New PropaneGenerator(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of PropaneGenerator)( _
                                                                 "Propane Generator", 1, myPGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.mySGens, "SolarGenerators", "SolarGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.mySGens, "SolarGenerators", "SolarGenerator",
                                                 Function() New SolarGenerator(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of SolarGenerator)( _
                                                                 "Solar Generator", 1, mySGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myWGens, "WindGenerators", "WindGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myWGens, "WindGenerators", "WindGenerator",
                                                 Function() New WindGenerator(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of WindGenerator)( _
                                                                 "Wind Generator", 1, myWGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myHGens, "HydroGenerators", "HydroGenerator",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myHGens, "HydroGenerators", "HydroGenerator",
                                                 Function() New HydroGenerator(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of HydroGenerator)( _
                                                                 "Hydro Generator", 1, myHGens, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myBats, "Batteries", "Battery",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myBats, "Batteries", "Battery",
                                                 Function() New Battery(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of Battery)( _
                                                                 "Battery", 1, myBats, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myInverters, "Inverters", "Inverter",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myInverters, "Inverters", "Inverter",
                                                 Function() New Inverter(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of Inverter)( _
                                                                 "Inverter", 1, myInverters, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Me, Me.myUPSs, "UninterruptiblePowerSupplies", "UninterruptiblePowerSupply",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, Me.myUPSs, "UninterruptiblePowerSupplies", "UninterruptiblePowerSupply",
                                                 Function() New UninterruptiblePowerSupply(Bus, _
                                                         Common.Identified.UtilFuncs.GenerateTempName(Of UninterruptiblePowerSupply)( _
                                                                 "Uninterruptible Power Supply", 1, myUPSs, False, False)))
@@ -205,6 +205,11 @@ Partial Public Class BusDesignOption
         Return Common.Collections.UtilFuncs.IsNullOrEmpty(Of T)(col)
     End Function
 
+    ''' <summary>True when every one of <paramref name="cols"/> is Nothing or empty.</summary>
+    Private Shared Function IsNullOrEmpty(ParamArray cols As IEnumerable()) As Boolean
+        Return AllNullOrEmpty(cols)
+    End Function
+
 
     ''' <summary>
     ''' Replaces the specification collection of each item in the given dictionary with
@@ -215,7 +220,7 @@ Partial Public Class BusDesignOption
     ''' re-adding, there will be two subentities with the same parentkey and GUID.
     ''' It's keyed. And you can't add the same thing to the same keyed col twice.
     ''' </summary>
-    Private Shared Sub Install(Of ItemT As {ISpecified(Of SpecT)}, SpecT As {Specification})(fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
+    Private Shared Overloads Sub Install(Of ItemT As {ISpecified(Of SpecT)}, SpecT As {Specification})(fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                                                                                 intoCol As ICollection(Of ItemT))
         If fullCol IsNot Nothing Then
             For Each kvp As KeyValuePair(Of ItemT, SpecT) In fullCol
@@ -237,7 +242,7 @@ Partial Public Class BusDesignOption
         End If
     End Sub
 
-    Private Shared Sub Install(Of ItemT, SpecT As {Specification})(fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
+    Private Shared Overloads Sub Install(Of ItemT, SpecT As {Specification})(fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                                                                                 addMeth As Action(Of ItemT, SpecT),
                                                                                 removeMeth As Action(Of ItemT))
         If fullCol IsNot Nothing Then

@@ -20,8 +20,8 @@ Partial Public Class BusDesignOption
     Shared Sub New()
         ' Placeholders {0} to {2} match, in order, the three argument descriptions, so a
         ' caller logging this entry must supply all three values.
-        LOGENTMGR.Prototype(0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.INPUTERROR, "{0} cannot be used as the name for {1} because it duplicates the name of a bus defined in {2}.", "Busses, including those defined in design options, must have names that are unique to all other busses or potential busses.  The provided name duplicates an existing name already defined.", New String() {"The provided, unacceptable name.", "The type and name of the bus being renamed.", "The type and name of the entity owning a bus that is already using the supplied name."})
-        LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.INPUTERROR, "{0} is not part of a microgrid design option.", "This can happen when a bus design option is created but not explicitly added to a microgrid design option.", New String() {"The type and name of the this bus design option."})
+        LOGENTMGR.Prototype(0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot be used as the name for {1} because it duplicates the name of a bus defined in {2}.", "Busses, including those defined in design options, must have names that are unique to all other busses or potential busses.  The provided name duplicates an existing name already defined.", New String() {"The provided, unacceptable name.", "The type and name of the bus being renamed.", "The type and name of the entity owning a bus that is already using the supplied name."})
+        LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} is not part of a microgrid design option.", "This can happen when a bus design option is created but not explicitly added to a microgrid design option.", New String() {"The type and name of the this bus design option."})
         LOGENTMGR.AssertEntityType(GetType(BusDesignOption))
     End Sub
 
@@ -86,16 +86,16 @@ Partial Public Class BusDesignOption
 
 #Region "Equipment Collections"
 
-    Private WithEvents myLoadSects As New UIDObservableKeyedBindingListWithUndo(Of ILoadSection)(8, SortType.Ascending)
-    Private WithEvents myDGens As New UIDObservableKeyedBindingListWithUndo(Of DieselGenerator)(8, SortType.Ascending)
-    Private WithEvents myNGGens As New UIDObservableKeyedBindingListWithUndo(Of NaturalGasGenerator)(8, SortType.Ascending)
-    Private WithEvents myPGens As New UIDObservableKeyedBindingListWithUndo(Of PropaneGenerator)(8, SortType.Ascending)
-    Private WithEvents myWGens As New UIDObservableKeyedBindingListWithUndo(Of WindGenerator)(8, SortType.Ascending)
-    Private WithEvents myHGens As New UIDObservableKeyedBindingListWithUndo(Of HydroGenerator)(8, SortType.Ascending)
-    Private WithEvents mySGens As New UIDObservableKeyedBindingListWithUndo(Of SolarGenerator)(8, SortType.Ascending)
-    Private WithEvents myBats As New UIDObservableKeyedBindingListWithUndo(Of Battery)(8, SortType.Ascending)
-    Private WithEvents myInverters As New UIDObservableKeyedBindingListWithUndo(Of Inverter)(8, SortType.Ascending)
-    Private WithEvents myUPSs As New UIDObservableKeyedBindingListWithUndo(Of UninterruptiblePowerSupply)(8, SortType.Ascending)
+    Private WithEvents myLoadSects As New UIDObservableKeyedBindingListWithUndo(Of ILoadSection)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myDGens As New UIDObservableKeyedBindingListWithUndo(Of DieselGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myNGGens As New UIDObservableKeyedBindingListWithUndo(Of NaturalGasGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myPGens As New UIDObservableKeyedBindingListWithUndo(Of PropaneGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myWGens As New UIDObservableKeyedBindingListWithUndo(Of WindGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myHGens As New UIDObservableKeyedBindingListWithUndo(Of HydroGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents mySGens As New UIDObservableKeyedBindingListWithUndo(Of SolarGenerator)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myBats As New UIDObservableKeyedBindingListWithUndo(Of Battery)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myInverters As New UIDObservableKeyedBindingListWithUndo(Of Inverter)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myUPSs As New UIDObservableKeyedBindingListWithUndo(Of UninterruptiblePowerSupply)(8, Common.Collections.SortType.Ascending)
 
 #End Region
 #Region "Cache"

@@ -114,7 +114,7 @@ Partial Public Class BusDesignOption
             Get
                 ' Each category is handed over as its key sequence. Where ?. is used, a dictionary
                 ' that is Nothing is passed as Nothing instead of throwing.
-                Return Common.Collections.UtilFuncs.IsNullOrEmpty(New System.Collections.Generic.IEnumerable(Of Object)() {LoadSections, DieselGenerators?.Keys, NaturalGasGenerators?.Keys, WindGenerators?.Keys, HydroGenerators?.Keys, SolarGenerators?.Keys, Batteries?.Keys, Inverters?.Keys, UPSs?.Keys, PropaneGenerators.Keys})
+                Return AllNullOrEmpty(LoadSections, DieselGenerators?.Keys, NaturalGasGenerators?.Keys, WindGenerators?.Keys, HydroGenerators?.Keys, SolarGenerators?.Keys, Batteries?.Keys, Inverters?.Keys, UPSs?.Keys, PropaneGenerators.Keys)
             End Get
         End Property
 
@@ -243,6 +243,46 @@ Partial Public Class BusDesignOption
                     outTxt.Append(Common.Util.UtilFuncs.HTML.Newline(inHTML, 1))
                 End If
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Places the fixed pieces, each with its fixed specification, in a bus realization: load
+        ''' sections first, then the equipment. <paramref name="undos"/> is not used; a
+        ''' realization keeps no undo record.
+        ''' </summary>
+        Public Sub Install(ByVal into As BusRealization, ByVal undos As IUndoPack)
+            If LoadSections IsNot Nothing Then
+                For Each ls As ILoadSection In LoadSections
+                    into.AddLoadSection(ls)
+                Next
+            End If
+            For Each kv As KeyValuePair(Of Battery, BatterySpec) In Batteries
+                into.AddBattery(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of Inverter, InverterSpec) In Inverters
+                into.AddInverter(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of DieselGenerator, DieselGeneratorSpec) In DieselGenerators
+                into.AddDieselGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of NaturalGasGenerator, NaturalGasGeneratorSpec) In NaturalGasGenerators
+                into.AddNaturalGasGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of PropaneGenerator, PropaneGeneratorSpec) In PropaneGenerators
+                into.AddPropaneGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of SolarGenerator, SolarGeneratorSpec) In SolarGenerators
+                into.AddSolarGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of WindGenerator, WindGeneratorSpec) In WindGenerators
+                into.AddWindGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of HydroGenerator, HydroGeneratorSpec) In HydroGenerators
+                into.AddHydroGenerator(kv.Key, kv.Value)
+            Next
+            For Each kv As KeyValuePair(Of UninterruptiblePowerSupply, UPSSpec) In UPSs
+                into.AddUPS(kv.Key, kv.Value)
+            Next
         End Sub
 
         Public Sub Install(ByVal into As Bus)

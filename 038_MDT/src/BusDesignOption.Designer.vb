@@ -10,47 +10,47 @@ Partial Public Class BusDesignOption
 #Region "Solar Generators"
 
     'RemovingSolarGenerator
-    Public Event RemovingSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of SolarGenerator))
+    Public Event RemovingSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of SolarGenerator))
 
     'AfterRemovingSolarGenerator
-    Public Event AfterRemovingSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of SolarGenerator))
+    Public Event AfterRemovingSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of SolarGenerator))
 
     'RemovedSolarGenerator
-    Public Event RemovedSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, ModifiedListWithUndoEventArgs(Of SolarGenerator))
+    Public Event RemovedSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifiedListWithUndoEventArgs(Of SolarGenerator))
 
     'RemoveSolarGeneratorCanceled
-    Public Event RemoveSolarGeneratorCanceled As UtilFuncs.EventHandler(Of BusDesignOption, ModifyListCanceledEventArgs(Of SolarGenerator))
+    Public Event RemoveSolarGeneratorCanceled As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyListCanceledEventArgs(Of SolarGenerator))
 
     'MovingSolarGenerator
-    Public Event MovingSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, MovingListItemEventArgs(Of SolarGenerator))
+    Public Event MovingSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, MovingListItemEventArgs(Of SolarGenerator))
 
     'AfterMovingSolarGenerator
-    Public Event AfterMovingSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, MovingListItemEventArgs(Of SolarGenerator))
+    Public Event AfterMovingSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, MovingListItemEventArgs(Of SolarGenerator))
 
     'MovedSolarGenerator
-    Public Event MovedSolarGenerator As UtilFuncs.EventHandler(Of BusDesignOption, MovedListItemWithUndoEventArgs(Of SolarGenerator))
+    Public Event MovedSolarGenerator As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, MovedListItemWithUndoEventArgs(Of SolarGenerator))
 
     'MoveSolarGeneratorCanceled
-    Public Event MoveSolarGeneratorCanceled As UtilFuncs.EventHandler(Of BusDesignOption, MoveListItemCanceledEventArgs(Of SolarGenerator))
+    Public Event MoveSolarGeneratorCanceled As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, MoveListItemCanceledEventArgs(Of SolarGenerator))
 
 #End Region
 
 #Region "Battery"
 
     'AddingBattery
-    Public Event AddingBattery As UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
+    Public Event AddingBattery As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
 
     'AfterAddingBattery
-    Public Event AfterAddingBattery As UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
+    Public Event AfterAddingBattery As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
 
     'AddedBattery
-    Public Event AddedBattery As UtilFuncs.EventHandler(Of BusDesignOption, ModifiedListWithUndoEventArgs(Of Battery))
+    Public Event AddedBattery As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifiedListWithUndoEventArgs(Of Battery))
 
     'AddBatteryCanceled
-    Public Event AddBatteryCanceled As UtilFuncs.EventHandler(Of BusDesignOption, ModifyListCanceledEventArgs(Of Battery))
+    Public Event AddBatteryCanceled As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyListCanceledEventArgs(Of Battery))
 
     'RemovingBattery
-    Public Event RemovingBattery As UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
+    Public Event RemovingBattery As Common.Events.UtilFuncs.EventHandler(Of BusDesignOption, ModifyingListEventArgs(Of Battery))
 
 #End Region
 

@@ -10,7 +10,7 @@ Imports Distributions = Common.Numerics.Distributions
 Imports Numerics = Common.Numerics
 Imports Collections = Common.Collections
 Imports Undoing = Common.Undoing
-Imports Tuple = Common.Tuples.Tuple
+Imports Tuple = Common.Tuples.UtilFuncs
 
 Imports DT = TMO.Time.DateTime
 Imports TimeSpan = TMO.Time.TimeSpan

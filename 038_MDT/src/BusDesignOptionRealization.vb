@@ -365,7 +365,7 @@ Public Class BusDesignOptionRealization
 
   Public ReadOnly Property HasVariableFeatures As Boolean
     Get
-      Return Not IsNullOrEmpty(New IEnumerable(Of Object)() {_dGens?.Keys, _pGens?.Keys, _ngGens?.Keys, _wGens?.Keys, _sGens?.Keys, _hGens?.Keys, _bats?.Keys, _upss?.Keys, _invs?.Keys})
+      Return Not AllNullOrEmpty(_dGens?.Keys, _pGens?.Keys, _ngGens?.Keys, _wGens?.Keys, _sGens?.Keys, _hGens?.Keys, _bats?.Keys, _upss?.Keys, _invs?.Keys)
     End Get
   End Property
 
@@ -1076,7 +1076,7 @@ Public Class BusDesignOptionRealization
     ElseIf IsNullOrEmpty(fixedSet) Then
       Return dict
     Else
-      Return CopyTo(fixedSet, New UIDDictionary(Of ItemT, SpecT)(dict))
+      Return Common.Collections.UtilFuncs.CopyTo(fixedSet, New UIDDictionary(Of ItemT, SpecT)(dict))
     End If
   End Function
 

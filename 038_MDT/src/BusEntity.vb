@@ -55,20 +55,20 @@ Partial Public MustInherit Class BusEntity
 		' Prototype keys match the checks in CheckIsSinglyConnected: 0 is not connected, 1 is
 		' the wrong bus, and 2 is multiple busses. {0} is this asset, {1} its bus, {2} the
 		' microgrid, and {3} the other bus.
-		LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.CONFIG, "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
+		LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
 											   "It is possible to create connections that attach an item to a bus to which it is not assigned.  " &
 											   "This will cause errors in the simulation.",
 											   "The type and name of this asset.",
 											   "The type and name of the owner of this asset.",
 											   "The type and name of the microgrid owner of this asset.",
 											   "The type and name of the wrongly connected bus.")
-		LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.CONFIG, "{0} of {2}/{1} is not connected to its bus by paths.",
+		LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is not connected to its bus by paths.",
 											   "Tracing the graph of the asset indicates that the asset cannot be reached from its " &
 											   "assigned bus.",
 											   "The type and name of this asset.",
 											   "The type and name of the owner of this asset.",
 											   "The type and name of the microgrid owner of this asset.")
-		LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.CONFIG, "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
+		LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
 											   "It is possible to create connections that attach a bus specific item to more than one bus.  " &
 											   "This will cause errors in the simulation.",
 											   "The type and name of this asset.",
@@ -237,7 +237,7 @@ Partial Public MustInherit Class BusEntity
 			' Assigning the bus the entity already has does nothing: no events fire and no
 			' undo entry is made.
 			If b IsNot Me.Bus Then
-				UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me, StringID, "Bus", myBus, b, ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s), BUS_PROP, "Bus", BuildChangeDescription("bus", TypeName, Me.Bus, b), undos, Nothing, True)
+				UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me, StringID, "Bus", myBus, b, ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s), BUS_PROP, "Bus", Common.Undoing.UtilFuncs.BuildChangeDescription("bus", TypeName, Me.Bus, b), undos, Nothing, True)
 			End If
 		End Set
 	End Property
@@ -281,6 +281,22 @@ Partial Public MustInherit Class BusEntity
 	Public Sub New(ByVal copy As BusEntity, Optional ByVal copyUID As Boolean = False)
 		MyBase.New(copy, copyUID)
 		myBus = copy.myBus
+	End Sub
+
+	''' <summary>
+	''' The entity joins the bus's microgrid and takes the bus directly (no change events).
+	''' </summary>
+	Public Sub New(ByVal forBus As Bus, ByVal name As String, Optional ByVal needUndoMgr As Boolean = True, Optional ByVal needMapMgr As Boolean = True)
+		MyBase.New(forBus?.Microgrid, name, needUndoMgr, needMapMgr)
+		myBus = forBus
+	End Sub
+
+	''' <summary>
+	''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+	''' </summary>
+	Public Sub New(ByVal copy As BusEntity, ByVal forBus As Bus, Optional ByVal copyUID As Boolean = False)
+		MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+		myBus = forBus
 	End Sub
 
 #End Region

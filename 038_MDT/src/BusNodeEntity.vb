@@ -95,7 +95,7 @@ Partial Public MustInherit Class BusNodeEntity
             ' Assigning the same bus instance does nothing: no events are raised and no undo step
             ' is recorded.
             If Object.ReferenceEquals(b, Me.Bus) = False Then
-                UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me, StringID, "Bus", myBus, b, ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, AddressOf MyBase.RaisePropertyChanged, BUS_PROP, "Bus", BuildChangeDescription(Of Bus)("bus", TypeName, Me.Bus, b), undos, Nothing, True)
+                UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me, StringID, "Bus", myBus, b, ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, AddressOf MyBase.RaisePropertyChanged, BUS_PROP, "Bus", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Bus)("bus", TypeName, Me.Bus, b), undos, Nothing, True)
             End If
         End Set
     End Property
@@ -113,7 +113,7 @@ Partial Public MustInherit Class BusNodeEntity
     Public Overrides ReadOnly Property TestCanBeConnectedToByPath(ByVal other As IMicrogridNode) As Log
         Get
             TestCanBeConnectedToByPath = MyBase.TestCanBeConnectedToByPath(other)
-            If TypeOf (other) Is IBusEntity Then TestCanBeConnectedToByPath.AddEntry(LogCategories.RELATIONSHIP, "Bus assets cannot e directly connected to one another by paths.  " & Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & " and " & Common.Entities.UtilFuncs.GetTypeAndIDString(other) & " cannot be connected in this way.", Nothing)
+            If TypeOf (other) Is IBusEntity Then TestCanBeConnectedToByPath.AddEntry(LogCategories.Error, "Bus assets cannot e directly connected to one another by paths.  " & Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & " and " & Common.Entities.UtilFuncs.GetTypeAndIDString(other) & " cannot be connected in this way.", Nothing)
         End Get
     End Property
 
@@ -137,9 +137,9 @@ Partial Public MustInherit Class BusNodeEntity
 
         ' Prototype IDs 0, 1 and 2 are the numbers used in CheckIsSinglyConnected. The callers
         ' pass the asset, its bus and its microgrid, in that order, for {0}, {1} and {2}.
-        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.RELATIONSHIP, "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.", "It is possible to create connections that attach an item to a bus to which it is not assigned.  This will cause errors in the simulation.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.", "The type and name of the wrongly connected bus."})
-        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.RELATIONSHIP, "{0} of {2}/{1} is not connected to its bus by paths.", "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
-        LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.RELATIONSHIP, "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.", "It is possible to create connections that attach a bus specific item to more than one bus.  This will cause errors in the simulation.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
+        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.", "It is possible to create connections that attach an item to a bus to which it is not assigned.  This will cause errors in the simulation.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.", "The type and name of the wrongly connected bus."})
+        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is not connected to its bus by paths.", "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
+        LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.", "It is possible to create connections that attach a bus specific item to more than one bus.  This will cause errors in the simulation.", New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
 
         LOGENTMGR.AssertEntityType(GetType(BusNodeEntity))
     End Sub
@@ -291,6 +291,14 @@ Partial Public MustInherit Class BusNodeEntity
 
     Public Sub New(forBus As Bus)
         Me.New(forBus, String.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' The entity joins the bus's microgrid; it is not added to any of the bus's collections.
+    ''' </summary>
+    Public Sub New(forBus As Bus, name As String)
+        MyBase.New(forBus?.Microgrid, name)
+        myBus = forBus
     End Sub
 
     Public Sub New(copy As BusNodeEntity, Optional copyUID As Boolean = False)

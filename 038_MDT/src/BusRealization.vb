@@ -110,7 +110,7 @@ Public Class BusRealization
         res = ExecuteRealHash(res, _loadSects)
         ' Bus must be set here. Its StringID is folded in last, so identical device sets on
         ' different buses hash differently.
-        Return HashCombine(res, Bus.StringID)
+        Return Common.Util.UtilFuncs.HashCombine(res, Bus.StringID)
     End Function
 
 #Region "IHasLoadSections implementation"
@@ -885,7 +885,7 @@ Public Class BusRealization
         For Each k As KeyT In keys
             ' Both the asset's and its chosen spec's StringID go in, so changing only the spec of
             ' one asset changes the hash.
-            seed = HashCombine(seed, k.StringID, col(k).First.StringID)
+            seed = Common.Util.UtilFuncs.HashCombine(seed, k.StringID, col(k).First.StringID)
         Next
         Return seed
     End Function
@@ -896,7 +896,7 @@ Public Class BusRealization
         For Each k As KeyT In keys
             ' Only keys are hashed here, and this overload serves the load sections. Statistics
             ' play no part, so reloading statistics leaves the hash unchanged.
-            seed = HashCombine(seed, k.StringID)
+            seed = Common.Util.UtilFuncs.HashCombine(seed, k.StringID)
         Next
         Return seed
     End Function

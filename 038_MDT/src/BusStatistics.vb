@@ -134,7 +134,7 @@ Public Class BusStatistics
         ' not be Nothing, because b.Microgrid is read without a check.
         If sr Is Nothing Then Exit Sub
         Dim pus As PowerUtilityStatistics = sr.PowerUtilityStatistics
-        Dim mr As MicrogridRealization = sr?.Item(b.Microgrid)
+        Dim mr As MicrogridRealization = sr?(b.Microgrid)
         If mr Is Nothing Then Exit Sub
         Dim br As BusRealization = mr?.BusRealization(b)
         If br Is Nothing Then Exit Sub
@@ -168,7 +168,7 @@ Public Class BusStatistics
     ''' Loads data into the PropertyEntry for display
     ''' </summary>
     ''' <param name="pe">The PropertyEntry</param>
-    Public Overridable Sub LoadPropertyEntries(pe As PropertyEntry)
+    Public Overridable Sub LoadPropertyEntries(pe As PropertyEntry) Implements IVoltageStatistics.LoadPropertyEntries
         ' Unlike the site-based overload, this always adds the voltage entries, even when no
         ' results exist.
         GetVoltageStatisticProperties(Me, pe)

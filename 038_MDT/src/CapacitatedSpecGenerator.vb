@@ -200,7 +200,7 @@ Public MustInherit Class CapacitatedSpecGenerator
 
     ' A negative low bound is only logged; it is not changed.
     If LowCapacity < 0 Then
-      errLog.AddEntry(LogCategories.STRUCTURE, "The minimum capacity is less than 0.  Negative capacity values may result.")
+      errLog.AddEntry(LogCategories.Error, "The minimum capacity is less than 0.  Negative capacity values may result.")
     End If
 
     Return errLog
@@ -215,7 +215,7 @@ Public MustInherit Class CapacitatedSpecGenerator
     Global.Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     If HighCapacity < 0 Then
-      errLog.AddEntry(LogCategories.STRUCTURE, "The maximum capacity is less than 0.  Negative capacity values may result.")
+      errLog.AddEntry(LogCategories.Error, "The maximum capacity is less than 0.  Negative capacity values may result.")
     End If
 
     Return errLog
@@ -232,7 +232,7 @@ Public MustInherit Class CapacitatedSpecGenerator
     ' Equal bounds are exempt because MakeSpecs then uses a step of 1 and makes exactly one
     ' spec, whatever the increment is.
     If _lowCap <> _highCap AndAlso CapacityIncrement <= 0 Then
-      errLog.AddEntry(LogCategories.STRUCTURE, "The capacity increment is less than or equal to 0.  " &
+      errLog.AddEntry(LogCategories.Error, "The capacity increment is less than or equal to 0.  " &
                       "The increment must be a strictly positive number.")
     End If
 
@@ -250,7 +250,7 @@ Public MustInherit Class CapacitatedSpecGenerator
     ' Equal bounds pass this check. When low is above high, the loop in MakeSpecs runs zero
     ' times.
     If LowCapacity > HighCapacity Then
-      errLog.AddEntry(LogCategories.STRUCTURE, "The min capacity is greater than the max capacity.  " &
+      errLog.AddEntry(LogCategories.Error, "The min capacity is greater than the max capacity.  " &
         "It must be less or equal and should be strictly less than.")
     End If
 

@@ -123,7 +123,7 @@ Public WriteOnly Property SelectedRealization(undos As IUndoPack) As IComplexOpt
 		  _selectedRealization, r,
 		  ChangingRealizationEvent, AfterChangingRealizationEvent, ChangedRealizationEvent, ChangeRealizationCanceledEvent,
 		  Sub(s As String) Me.RaisePropertyChanged(s), DESIGNOPTREALIZATION_PROP,
-		  "realization change", BuildChangeDescription("Realization", Me, _selectedRealization, r), undos,
+		  "realization change", Common.Entities.UtilFuncs.BuildChangeDescription("Realization", Me, _selectedRealization, r), undos,
 		  Nothing, True
 		)
 	End Set

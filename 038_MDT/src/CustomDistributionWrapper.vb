@@ -151,9 +151,9 @@ Public Class CustomDistributionWrapper
 
     Public Overridable Property CurrentErrorBehavior As IDistribution.ErrorBehavior Implements IDistribution.CurrentErrorBehavior
         Get
-            ' Always reports ReturnNA, and the setter ignores any value given, whatever the
+            ' Always reports Ignore (bad values pass through as NaN), and the setter ignores any value given, whatever the
             ' wrapped distribution does.
-            Return IDistribution.ErrorBehavior.ReturnNA
+            Return IDistribution.ErrorBehavior.Ignore
         End Get
         Set(value As IDistribution.ErrorBehavior)
             'don't do anything

@@ -14,7 +14,7 @@ Public Class CustomSavedData : Implements ISerializable
    ''' Null values are never stored, because the setter removes the key instead, so IsEmpty counts
    ''' only real entries.
    ''' </summary>
-   Private _configEntries As New Dictionary(Of String, Object)(capacity:=10)
+   Private _configEntries As New Dictionary(Of String, Object)(10)
    Public Sub New()
    End Sub
    Public ReadOnly Property IsEmpty As Boolean

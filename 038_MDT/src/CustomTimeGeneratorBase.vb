@@ -45,7 +45,7 @@ Public Class CustomTimeGeneratorBase : Implements FragilityCurve.ITimeGenerator,
       Return x Is y
    End Function
 
-   Public Overridable Function GetHashCode(ByVal obj As CustomTimeGeneratorBase) As Integer Implements IEqualityComparer(Of CustomTimeGeneratorBase).GetHashCode
+   Public Overridable Overloads Function GetHashCode(ByVal obj As CustomTimeGeneratorBase) As Integer Implements IEqualityComparer(Of CustomTimeGeneratorBase).GetHashCode
       ' obj must not be Nothing.
       Return obj.GetHashCode
    End Function

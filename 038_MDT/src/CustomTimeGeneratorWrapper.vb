@@ -44,7 +44,7 @@ Public Class CustomTimeGeneratorWrapper : Implements FragilityCurve.ITimeGenerat
       Return If(x Is Nothing, y Is Nothing, x.Equals(CType(y, FragilityCurve.ITimeGenerator)))
    End Function
 
-   Public Overridable Function GetHashCode(ByVal obj As CustomTimeGeneratorWrapper) As Integer Implements System.Collections.Generic.IEqualityComparer(Of CustomTimeGeneratorWrapper).GetHashCode
+   Public Overridable Overloads Function GetHashCode(ByVal obj As CustomTimeGeneratorWrapper) As Integer Implements System.Collections.Generic.IEqualityComparer(Of CustomTimeGeneratorWrapper).GetHashCode
       ' obj must not be Nothing.
       Return obj.GetHashCode
    End Function

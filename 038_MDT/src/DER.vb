@@ -252,7 +252,7 @@ Public Class DER
 			UndoManager.ExecuteUndoablePropertyChange(Me, USED_SW_TAG, _usedSwitch, value,
 				ChangingUsedSwitchEvent, AfterChangingUsedSwitchEvent, ChangedUsedSwitchEvent, ChangeUsedSwitchCanceledEvent,
 				AddressOf RaisePropertyChanged, USEDSWITCH_PROP, "used switch change",
-				BuildChangeDescription(Of Boolean)("Used Switch", Me, UsedSwitch, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Boolean)("Used Switch", Me, UsedSwitch, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -273,7 +273,7 @@ Public Class DER
 			UndoManager.ExecuteUndoablePropertyChange(Me, GAS_FIRE_TAG, _gasFired, value,
 				ChangingGasFiredEvent, AfterChangingGasFiredEvent, ChangedGasFiredEvent, ChangeGasFiredCanceledEvent,
 				AddressOf RaisePropertyChanged, GASFIRED_PROP, "gas-fired change",
-				BuildChangeDescription(Of Boolean)("Gas-Fired", Me, GasFired, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Boolean)("Gas-Fired", Me, GasFired, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -307,7 +307,7 @@ Public Class DER
 				Sub(v As Double) ResetFixedCost(v),
 				ChangingFixedCostEvent, AfterChangingFixedCostEvent, ChangedFixedCostEvent, ChangeFixedCostCanceledEvent,
 				AddressOf RaisePropertyChanged, FIXEDCOST_PROP, "Upfront Fixed Capital Cost change",
-				BuildChangeDescription(Of Double)("upfront fixed capital cost", Me, FixedCost, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("upfront fixed capital cost", Me, FixedCost, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -332,7 +332,7 @@ Public Class DER
 				Sub(v As Double) ResetVariableCost(v),
 				ChangingVariableCostEvent, AfterChangingVariableCostEvent, ChangedVariableCostEvent, ChangeVariableCostCanceledEvent,
 				AddressOf RaisePropertyChanged, VARIABLECOST_PROP, "variable capital cost change",
-				BuildChangeDescription(Of Double)("Variable Capital Cost", Me, VariableCost, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Variable Capital Cost", Me, VariableCost, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -357,7 +357,7 @@ Public Class DER
 				Sub(v As Double) ResetFixedMaintenance(v),
 				ChangingFixedMaintenanceEvent, AfterChangingFixedMaintenanceEvent, ChangedFixedMaintenanceEvent, ChangeFixedMaintenanceCanceledEvent,
 				AddressOf RaisePropertyChanged, FIXEDMAINTENANCE_PROP, "annual maintenance cost change",
-				BuildChangeDescription(Of Double)("annual maintenance cost", Me, FixedMaintenance, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("annual maintenance cost", Me, FixedMaintenance, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -382,7 +382,7 @@ Public Class DER
 				Sub(v As Double) ResetSprintCap(v),
 				ChangingSprintCapEvent, AfterChangingSprintCapEvent, ChangedSprintCapEvent, ChangeSprintCapCanceledEvent,
 				AddressOf RaisePropertyChanged, SPRINTCAP_PROP, "nameplate capacity change",
-				BuildChangeDescription(Of Double)("nameplate capacity", Me, SprintCap, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("nameplate capacity", Me, SprintCap, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -407,7 +407,7 @@ Public Class DER
 				Sub(v As Double) ResetMinLoad(v),
 				ChangingMinLoadEvent, AfterChangingMinLoadEvent, ChangedMinLoadEvent, ChangeMinLoadCanceledEvent,
 				AddressOf RaisePropertyChanged, MINLOAD_PROP, "Minimum Load to operate change",
-				BuildChangeDescription(Of Double)("minimum load to operate", Me, MinLoad, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("minimum load to operate", Me, MinLoad, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -432,7 +432,7 @@ Public Class DER
 				Sub(v As Double) ResetEfficiency(v),
 				ChangingEfficiencyEvent, AfterChangingEfficiencyEvent, ChangedEfficiencyEvent, ChangeEfficiencyCanceledEvent,
 				AddressOf RaisePropertyChanged, EFFICIENCY_PROP, "efficiency change",
-				BuildChangeDescription(Of Double)(EFF_TAG, Me, Efficiency, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(EFF_TAG, Me, Efficiency, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -457,7 +457,7 @@ Public Class DER
 				Sub(v As Double) ResetMaxAnnualHours(v),
 				ChangingMaxAnnualHoursEvent, AfterChangingMaxAnnualHoursEvent, ChangedMaxAnnualHoursEvent, ChangeMaxAnnualHoursCanceledEvent,
 				AddressOf RaisePropertyChanged, MAXANNUALHOURS_PROP, "Maximum Annual Hours of DER Usage change",
-				BuildChangeDescription(Of Double)("maximum annual hours of DER usage", Me, MaxAnnualHours, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("maximum annual hours of DER usage", Me, MaxAnnualHours, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -482,7 +482,7 @@ Public Class DER
 				Sub(v As Double) ResetMinPurchase(v),
 				ChangingMinPurchaseEvent, AfterChangingMinPurchaseEvent, ChangedMinPurchaseEvent, ChangeMinPurchaseCanceledEvent,
 				AddressOf RaisePropertyChanged, MINPURCHASE_PROP, "Minimum DER Purchase Allowed change",
-				BuildChangeDescription(Of Double)("minimum DER purchase allowed", Me, MinPurchase, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("minimum DER purchase allowed", Me, MinPurchase, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -507,7 +507,7 @@ Public Class DER
 				Sub(v As Double) ResetMaxPurchase(v),
 				ChangingMaxPurchaseEvent, AfterChangingMaxPurchaseEvent, ChangedMaxPurchaseEvent, ChangeMaxPurchaseCanceledEvent,
 				AddressOf RaisePropertyChanged, MAXPURCHASE_PROP, "Maximum DER Purchase Allowed change",
-				BuildChangeDescription(Of Double)("maximum DER purchase allowed", Me, MaxPurchase, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("maximum DER purchase allowed", Me, MaxPurchase, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -532,7 +532,7 @@ Public Class DER
 			UndoManager.ExecuteUndoablePropertyChange(Me, NameOf(FuelType), _fuelType, value,
 				ChangingFuelTypeEvent, AfterChangingFuelTypeEvent, ChangedFuelTypeEvent, ChangeFuelTypeCanceledEvent,
 				AddressOf RaisePropertyChanged, FUELTYPE_PROP, "fuel type change",
-				BuildChangeDescription(Of FuelType)("Fuel Type", Me, _fuelType, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of FuelType)("Fuel Type", Me, _fuelType, value),
 				undos, Nothing, True)
 		End Set
 	End Property
@@ -557,7 +557,7 @@ Public Class DER
 				Sub(v As Double) ResetLifetime(v),
 				ChangingLifetimeEvent, AfterChangingLifetimeEvent, ChangedLifetimeEvent, ChangeLifetimeCanceledEvent,
 				AddressOf RaisePropertyChanged, LIFETIME_PROP, "equipment lifetime change",
-				BuildChangeDescription(Of Double)("Equipment Lifetime", Me, Lifetime, value),
+				Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Equipment Lifetime", Me, Lifetime, value),
 				undos, Nothing, True)
 		End Set
 	End Property

@@ -174,16 +174,15 @@ Public Class DailyDemandRate
     End Get
     Set(ByVal value As MonthEnum)
       ' Each plain assignment gets its own new UndoPack with an empty description.
-      Me(New UndoPack("")) = value
+      StartMonth(New UndoPack("")) = value
     End Set
   End Property
   Private _startMonth As MonthEnum
   ''' <summary>
-  ''' Default lets "Me(undos) = value" reach this setter, which is how the plain StartMonth setter
-  ''' calls it. Only one property of a class can be Default, so the other undo-aware setters are
-  ''' called by name.
+  ''' The plain StartMonth setter calls this undo-aware setter by name, as the other undo-aware
+  ''' setters are called.
   ''' </summary>
-  Default Public WriteOnly Property [StartMonth](ByVal undos As IUndoPack) As MonthEnum
+  Public WriteOnly Property [StartMonth](ByVal undos As IUndoPack) As MonthEnum
     Set(ByVal value As MonthEnum)
       ' Setting the current value skips the undo manager entirely, so no undo entry is recorded
       ' and no change events are raised.
@@ -514,17 +513,17 @@ Public Class DailyDemandRate
     ' already set when the prototypes are built here.
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(DailyDemandRate), False)
     LOGENTMGR.Prototype(ERRS.MISSING_START_MONTH) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA_INTEGRITY,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                               "{0} of {1} does not have a first node assigned.",
                               "A line must connect two nodes.  If a node has not been assigned to the first node slot, this error will result.  This says nothing about the second node.  It may be assigned or may also be missing.",
                               New String() {"The type and name of this line.", "The type and name of the owner of this line."})
     LOGENTMGR.Prototype(ERRS.MISSING_END_MONTH) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA_INTEGRITY,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                               "{0} of {1} does not have a second node assigned.",
                               "A line must connect two nodes.  If a node has not been assigned to the second node slot, this error will result.  This says nothing about the first node.  It may be assigned or may also be missing.",
                               New String() {"The type and name of this line.", "The type and name of the owner of this line."})
     LOGENTMGR.Prototype(ERRS.RATE_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA_INTEGRITY,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                               "Rate cannot have a negative value.",
                               "All rate values must be greater than or equal to 0.  Negative values are not allowed.",
                               New String() {})

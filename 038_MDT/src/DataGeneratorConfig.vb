@@ -220,7 +220,7 @@ Public Class DataGeneratorConfig
             ' Both are cycle counts across the span, as the omegas in DataGenerator expect.
             YearlyPeriod = inter.InYears
             DailyPeriods = inter.InDays
-            Period = periodCopy
+            Me.Period = periodCopy
 
             ' Sub-day units rebuild the count from a 365-day year, and "/" is floating
             ' division. Hourly steps of 1 give 8760, 15-minute steps give 35040, and 7-hour

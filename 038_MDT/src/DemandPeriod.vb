@@ -102,7 +102,7 @@ Public Class DemandPeriod : Inherits MonthHourInput
                             _demandPeriod, value, _
                             ChangingDemandPeriodEvent, AfterChangingDemandPeriodEvent, ChangedDemandPeriodEvent, ChangeDemandPeriodCanceledEvent, _
                             New Common.Util.UtilFuncs.UnarySub(Of String)(AddressOf MyBase.RaisePropertyChanged), DEMAND_PERIOD_PROP, "demand period change", _
-                            BuildChangeDescription(Of String)("Demand Period", Me, GetEnumDisplayValue(Of DemandPeriodEnum)(Me.cfc, "Name"), GetEnumDisplayValue(Of DemandPeriodEnum)(value, "Name")), undos)
+                            Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("Demand Period", Me, GetEnumDisplayValue(Of DemandPeriodEnum)(Me.cfc, "Name"), GetEnumDisplayValue(Of DemandPeriodEnum)(value, "Name")), undos)
             End If
         End Set
     End Property

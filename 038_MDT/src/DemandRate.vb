@@ -237,14 +237,14 @@ Public Class DemandRate
         Set(ByVal value As MonthEnum)
             ' Each plain assignment gets a fresh, unnamed UndoPack. Callers that want several
             ' changes undone as one should use the indexed setter with a shared pack.
-            Me(New UndoPack("")) = value
+            StartMonth(New UndoPack("")) = value
         End Set
     End Property
     ''' <summary>
-    ''' Default makes this the class indexer. Me(pack) = v and rate(pack) = v both set
-    ''' StartMonth, and the plain setter above relies on that.
+    ''' StartMonth(pack) = v sets StartMonth within the given pack; the plain setter above calls
+    ''' it with a fresh pack.
     ''' </summary>
-    Default Public WriteOnly Property StartMonth(ByVal undos As IUndoPack) As MonthEnum
+    Public WriteOnly Property StartMonth(ByVal undos As IUndoPack) As MonthEnum
         Set(ByVal value As MonthEnum)
             ' An equal value returns before any event is raised or any undo entry is created.
             If value = _startMonth Then Return
@@ -261,7 +261,7 @@ Public Class DemandRate
                                                                         AddressOf RaisePropertyChanged, _
                                                                         STARTMONTH_PROP, _
                                                                         "start month change", _
-                                                                        BuildChangeDescription("Start Month", Me, _
+                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("Start Month", Me, _
                                                                                                GetEnumDisplayValue(Of MonthEnum)(StartMonth), _
                                                                                                GetEnumDisplayValue(Of MonthEnum)(value)), _
                                                                         undos, Nothing, True)
@@ -289,7 +289,7 @@ Public Class DemandRate
                                                                         AddressOf RaisePropertyChanged, _
                                                                         ENDMONTH_PROP, _
                                                                         "end month change", _
-                                                                        BuildChangeDescription("End Month", Me, _
+                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("End Month", Me, _
                                                                                                GetEnumDisplayValue(Of MonthEnum)(EndMonth), _
                                                                                                GetEnumDisplayValue(Of MonthEnum)(value)), _
                                                                         undos, Nothing, True)
@@ -317,7 +317,7 @@ Public Class DemandRate
                                                                              AddressOf RaisePropertyChanged, _
                                                                              DEMANDTYPE_PROP, _
                                                                              "demand type change", _
-                                                                             BuildChangeDescription("Demand Type", Me, _
+                                                                             Common.Entities.UtilFuncs.BuildChangeDescription("Demand Type", Me, _
                                                                                                     GetEnumDisplayValue(Of DemandTypeEnum)(DemandType), _
                                                                                                     GetEnumDisplayValue(Of DemandTypeEnum)(value)), _
                                                                              undos, Nothing, True)
@@ -344,7 +344,7 @@ Public Class DemandRate
                                                                       ChangeStartHourCanceledEvent, _
                                                                       AddressOf RaisePropertyChanged, _
                                                                       START_HOUR_PROP, "start hour change", _
-                                                                      BuildChangeDescription("Start Hour", Me, _
+                                                                      Common.Entities.UtilFuncs.BuildChangeDescription("Start Hour", Me, _
                                                                                              GetEnumDisplayValue(Of HourEnum)(StartHour), _
                                                                                              GetEnumDisplayValue(Of HourEnum)(value)), _
                                                              undos, Nothing, True)
@@ -371,7 +371,7 @@ Public Class DemandRate
                                                                       ChangeEndHourCanceledEvent, _
                                                                       AddressOf RaisePropertyChanged, _
                                                                       END_HOUR_PROP, "end hour change", _
-                                                                      BuildChangeDescription("End Hour", Me, _
+                                                                      Common.Entities.UtilFuncs.BuildChangeDescription("End Hour", Me, _
                                                                                              GetEnumDisplayValue(Of HourEnum)(EndHour), _
                                                                                              GetEnumDisplayValue(Of HourEnum)(value, "ShortName")), _
                                                              undos, Nothing, True)
@@ -401,7 +401,7 @@ Public Class DemandRate
                                                                      ChangeDailyRateCanceledEvent, _
                                                                      AddressOf RaisePropertyChanged, _
                                                                      DAILY_RATE_PROP, "daily rate change", _
-                                                                     BuildChangeDescription("Daily Rate", Me, _
+                                                                     Common.Entities.UtilFuncs.BuildChangeDescription("Daily Rate", Me, _
                                                                                             DailyRate, value), _
                                                                      undos, Nothing, True)
         End Set
@@ -427,7 +427,7 @@ Public Class DemandRate
                                                                      ChangeMonthlyRateCanceledEvent, _
                                                                      AddressOf RaisePropertyChanged, _
                                                                      MONTHLY_RATE_PROP, "monthly rate change", _
-                                                                     BuildChangeDescription("Monthly Rate", Me, _
+                                                                     Common.Entities.UtilFuncs.BuildChangeDescription("Monthly Rate", Me, _
                                                                                             MonthlyRate, value), _
                                                                      undos, Nothing, True)
         End Set
@@ -737,13 +737,12 @@ Public Class DemandRate
             GetEnumDisplayValue(DemandTypeEnum.Off_Peak)), DemandTypeEnum)
         _dailyRate = ExtractDouble(from, DAY_RATE_TAG, 0, errLog, StringID)
         _monthlyRate = ExtractDouble(from, MON_RATE_TAG, 0, errLog, StringID)
-        ' When a tag is missing, the defaults given here apply. The missing-tag defaults are
-        ' MIN for start hour and HOUR_24 for end hour, while the constructor starts at HOUR_0
-        ' and HOUR_23.
-        _startHour = CType(ExtractByte(from, STRT_HR_TAG, HourEnum.MIN, errLog, StringID, _
-            GetEnumDisplayValue(HourEnum.MIN)), HourEnum)
-        _endHour = CType(ExtractByte(from, END_HR_TAG, HourEnum.HOUR_24, errLog, StringID, _
-            GetEnumDisplayValue(HourEnum.HOUR_24, "ShortName")), HourEnum)
+        ' When a tag is missing, the defaults given here apply: the whole day, HOUR_0 to HOUR_23,
+        ' as the constructor sets.
+        _startHour = CType(ExtractByte(from, STRT_HR_TAG, HourEnum.HOUR_0, errLog, StringID, _
+            GetEnumDisplayValue(HourEnum.HOUR_0)), HourEnum)
+        _endHour = CType(ExtractByte(from, END_HR_TAG, HourEnum.HOUR_23, errLog, StringID, _
+            GetEnumDisplayValue(HourEnum.HOUR_23, "ShortName")), HourEnum)
         Return errLog
     End Function
 

@@ -515,7 +515,7 @@ Public Class DemandStatistics
     For Each tierID As String In tierIDs
       ' Each tier's entry is taken from the matching member of fromStats, one dictionary per
       ' call.
-      CopyData(fromStats(tierID), tierID, Me._totalDS)
+      CopyData(fromStats.TotalDemandServed(tierID), tierID, Me._totalDS)
       CopyData(fromStats.TotalDemandNotServed(tierID), tierID, Me._totalDNS)
       CopyData(fromStats.PostStartupDemandServed(tierID), tierID, Me._postStartupDS)
       CopyData(fromStats.PostStartupDemandNotServed(tierID), tierID, Me._postStartupDNS)

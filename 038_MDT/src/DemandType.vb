@@ -41,7 +41,7 @@ Public Class DemandType : Inherits MonthHourInput
    ''' compile time. Passing Type.EmptyTypes selects the parameterless DemandType property, not
    ''' the overload that takes an undo pack.
    ''' </summary>
-   Private Shared ReadOnly DEMAND_TYPE_PROP As Reflection.PropertyInfo = GetType(DemandType).GetProperty(DEM_TYPE_TAG, Type.EmptyTypes)
+   Private Shared ReadOnly DEMAND_TYPE_PROP As System.Reflection.PropertyInfo = GetType(DemandType).GetProperty(DEM_TYPE_TAG, Type.EmptyTypes)
 
    Private Const DEM_TYPE_TAG As String = "DemandType"
 
@@ -83,10 +83,10 @@ Public Class DemandType : Inherits MonthHourInput
 
       errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
-      ' If the tag is absent, the value falls back to Peak rather than the field's Mid_Peak
-      ' default. Renaming the tag therefore silently turns every loaded period into Peak.
-      _demandType = CType(ExtractByte(from, DEM_TYPE_TAG, CByte(DemandTypeEnum.Peak), errLog, StringID,
-                                       GetEnumDisplayValue(DemandTypeEnum.Peak)), DemandTypeEnum)
+      ' If the tag is absent, the value falls back to On_Peak rather than the field's Mid_Peak
+      ' default. Renaming the tag therefore silently turns every loaded period into On_Peak.
+      _demandType = CType(ExtractByte(from, DEM_TYPE_TAG, CByte(DemandTypeEnum.On_Peak), errLog, StringID,
+                                       GetEnumDisplayValue(DemandTypeEnum.On_Peak)), DemandTypeEnum)
       Return errLog
    End Function
 
@@ -202,7 +202,7 @@ Public Class DemandType : Inherits MonthHourInput
                                                       ChangedDemandTypeEvent, ChangeDemandTypeCanceledEvent,
                                                       Sub(s) RaisePropertyChanged(s), DEMAND_TYPE_PROP,
                                                       "demand type change",
-                                                      BuildChangeDescription("Demand Type", Me,
+                                                      Common.Entities.UtilFuncs.BuildChangeDescription("Demand Type", Me,
                                                                              GetEnumDisplayValue(DemandType),
                                                                              GetEnumDisplayValue(value)), undos)
          End If

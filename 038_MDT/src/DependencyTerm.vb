@@ -43,17 +43,17 @@ Public Class DependencyTerm
     ''' Each prototype's {0} takes the term's type name.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_OPT_ENT) = MakePrototype(LogCategories.RUN_ERROR, "{0} does not have a defined option entity.",
+        LOGENTMGR.Prototype(ERRS.NO_OPT_ENT) = MakePrototype(LogCategories.Error, "{0} does not have a defined option entity.",
                               "A dependency term without a defined option entity is incomplete.",
                               "The type and name of the dependency term.")
-        LOGENTMGR.Prototype(ERRS.NO_SUBOPT_ENT) = MakePrototype(LogCategories.RUN_ERROR, "{0} does not have a defined suboption entity.",
+        LOGENTMGR.Prototype(ERRS.NO_SUBOPT_ENT) = MakePrototype(LogCategories.Error, "{0} does not have a defined suboption entity.",
                               "A dependency without a defined suboption entity is incomplete.",
                               "The type and name of the dependency term.")
-        LOGENTMGR.Prototype(ERRS.SUBOPT_ENT_NO_EXIST_CDO) = MakePrototype(LogCategories.RUN_ERROR, "The suboption entity of {0} references a realization of a complex option that is either taboo or ill-formatted",
+        LOGENTMGR.Prototype(ERRS.SUBOPT_ENT_NO_EXIST_CDO) = MakePrototype(LogCategories.Error, "The suboption entity of {0} references a realization of a complex option that is either taboo or ill-formatted",
                               "A dependency that references a design option realization does so by storing the name of the realization.  If the realization names change and this dependency is " &
                               "not updated, then this error can occur.  Similarly, if the referenced realization is made taboo and this term does not get updated, this error can occur.",
                               "The type and name of the dependency term.")
-        LOGENTMGR.Prototype(ERRS.SUBOPT_ENT_NO_EXIST_SPEC) = MakePrototype(LogCategories.RUN_ERROR, "The suboption entity of {0} references an assets allowable specification that is no longer in the list.",
+        LOGENTMGR.Prototype(ERRS.SUBOPT_ENT_NO_EXIST_SPEC) = MakePrototype(LogCategories.Error, "The suboption entity of {0} references an assets allowable specification that is no longer in the list.",
                               "A dependency that references an allowable specification that does not properly update when the list changes will cause this error.",
                               "The type and name of the dependency term.")
         LOGENTMGR.AssertEntityType(GetType(DependencyTerm))
@@ -97,11 +97,11 @@ Public Class DependencyTerm
         Set(value As IEntity)
             ' The default indexed property is the undoable OptionEntity setter; a fresh pack
             ' records this change on its own.
-            Me(New UndoPack("")) = value
+            OptionEntity(New UndoPack("")) = value
         End Set
     End Property
 
-    Default Public WriteOnly Property OptionEntity(undos As IUndoPack) As IEntity
+    Public WriteOnly Property OptionEntity(undos As IUndoPack) As IEntity
         Set(value As IEntity)
             ' Reference comparison, so assigning the current entity does nothing and records
             ' no undo.
@@ -110,7 +110,7 @@ Public Class DependencyTerm
                               myOptEnt, value, Sub(v) ResetOptionEntity(v),
                               ChangingOptionEntityEvent, AfterChangingOptionEntityEvent, ChangedOptionEntityEvent, ChangeOptionEntityCanceledEvent,
                               Sub(s) RaisePropertyChanged(s), OPT_ENT_PROP,
-                              "Option Entity", BuildChangeDescription("option entity", TypeName, OptionEntity, value),
+                              "Option Entity", Common.Undoing.UtilFuncs.BuildChangeDescription("option entity", TypeName, OptionEntity, value),
                               undos, Nothing, True)
         End Set
     End Property
@@ -138,7 +138,7 @@ Public Class DependencyTerm
                               _suboptEnt, value, Sub(v) ResetSuboptionEntity(v),
                               ChangingSuboptionEntityEvent, AfterChangingSuboptionEntityEvent, ChangedSuboptionEntityEvent, ChangeSuboptionEntityCanceledEvent,
                               Sub(s) RaisePropertyChanged(s), SUBOPT_ENT_PROP,
-                              "Suboption Entity", BuildChangeDescription("suboption entity", TypeName, SuboptionEntity, value),
+                              "Suboption Entity", Common.Undoing.UtilFuncs.BuildChangeDescription("suboption entity", TypeName, SuboptionEntity, value),
                               undos, Nothing, True)
         End Set
     End Property

@@ -294,7 +294,7 @@ Public Class DesignBasisThreat : Inherits FailureMode
     ' The base fields are written first and the hazards after them. Deserialize reads back in
     ' the same order, so the two must change together.
     errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
-    SerializeEntities(into, myHazards, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myHazards, typeTag, errLog)
     Return errLog
   End Function
   ''' <summary>
@@ -306,7 +306,7 @@ Public Class DesignBasisThreat : Inherits FailureMode
     errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
     ' Mirrors Serialize: base fields first, then the hazards, read into the list this threat
     ' already owns.
-    DeserializeEntities(typeTag, from, errLog, myHazards, False)
+    Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, myHazards, False)
     Return errLog
   End Function
 
@@ -322,7 +322,7 @@ Public Class DesignBasisThreat : Inherits FailureMode
     ' Hazard StringIDs must be unique within one threat. A duplicate is rejected with a
     ' semantic-category reason, and the list is left unchanged.
     If Not CheckIDUniqueness(args.Item.StringID, myHazards) Then
-      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the DBT.", LogCategories.SEMANTIC)
+      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the DBT.", LogCategories.Error)
     End If
   End Sub
   ''' <summary>
@@ -362,7 +362,7 @@ Public Class DesignBasisThreat : Inherits FailureMode
     ' Wires the hazard list to this threat's change events. The factory makes new hazards with a
     ' generated name that starts from "Hazard" and 1 and is worked out against the hazards
     ' already in the list.
-    TieObservableCollectionOfEntityWithUndo(Me, myHazards, "Hazards", "Hazard", Function() New Hazard(GenerateTempName("Hazard", 1, myHazards, False, False)))
+    Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, myHazards, "Hazards", "Hazard", Function() New Hazard(GenerateTempName("Hazard", 1, myHazards, False, False)))
   End Sub
 
   ''' <summary>

@@ -156,8 +156,8 @@ Public NotInheritable Class Units
 		Converter.AddConversion(Gallon, CubicFoot, 0.133681)
 
 		Converter.AddConversion(Minute, Second, 60.0)
-		Converter.AddConversion(Minute, Hour, 60.0)
-		Converter.AddConversion(Hour, Day, 24.0)
+		Converter.AddConversion(Hour, Minute, 60.0)
+		Converter.AddConversion(Day, Hour, 24.0)
 
 		' US pipe diameters depend on this factor, e.g. 0.5 ft = 6 in.
 		Converter.AddConversion(UnitManager.Foot(), UnitManager.Inch(), 12.0)
@@ -187,7 +187,7 @@ Public NotInheritable Class Units
 		' 1 psi = 6894.757 Pa, so 100 psi ≈ 689,476 Pa.
 		Converter.AddConversion(PSI, Pascal, 6894.7572932)
 
-              Converter.AddConversion(BTU, MMBTU, 1000000)
+              Converter.AddConversion(MMBTU, BTU, 1000000)
 
               Converter.AddConversion(UnitManager.Meter(), PSI, 1.4223)
 
@@ -271,7 +271,7 @@ Private Class MyBinSer
 	''' <param name="errLog">A log for errors, warnings, and information.</param>
 	Protected Overrides Function Serialize(ByVal typeTag As Object, ByVal native As Object, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
 
-		Common.Logging.ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 
 		Dim ext As String = IO.Path.GetExtension(Filename)
 
@@ -314,7 +314,7 @@ End Class
           ''' <param name="errLog">A log for errors, warnings, and information.</param>
           Protected Overrides Function Serialize(ByVal typeTag As Object, ByVal native As Object, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
 
-              Common.Logging.ValidateLog(errLog)
+              Common.Logging.UtilFuncs.ValidateLog(errLog)
 
               Dim ext As String = IO.Path.GetExtension(Filename)
 
@@ -345,7 +345,7 @@ End Class
           Protected Overrides Function CreateNativeRepresentation(ByVal typeTag As Object, ByVal ar As Common.Serialization.Archive, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Util.Pair(Of Object, Common.Logging.Log)
               ' The dispatcher builds no native form of its own; the version-specific serializer
               ' produces it.
-              Return Common.Util.UtilFuncs.MakePair(Of Object, Common.Logging.Log)(Nothing, Common.Logging.ValidateLog(errLog))
+              Return Common.Util.UtilFuncs.MakePair(Of Object, Common.Logging.Log)(Nothing, Common.Logging.UtilFuncs.ValidateLog(errLog))
           End Function
 
 	''' <summary>Determine the file version.</summary>
@@ -399,7 +399,7 @@ End Class
           Inherits Common.Serialization.VersionDispatchSerializer
 
           Protected Overrides Function CreateNativeRepresentation(ByVal typeTag As Object, ByVal ar As Common.Serialization.Archive, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Util.Pair(Of Object, Common.Logging.Log)
-              Return Common.Util.UtilFuncs.MakePair(Of Object, Common.Logging.Log)(Nothing, Common.Logging.ValidateLog(errLog))
+              Return Common.Util.UtilFuncs.MakePair(Of Object, Common.Logging.Log)(Nothing, Common.Logging.UtilFuncs.ValidateLog(errLog))
           End Function
 
           ''' <summary>Determine the file version.</summary>

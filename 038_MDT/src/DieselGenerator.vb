@@ -127,7 +127,7 @@ Public Class DieselGenerator
     ''' VerifyAllReferencesResolved.
     ''' </summary>
     Private Class ResolveData
-        Public Property TankIDs As ICollection(Of Guid)
+        Public Property TankIDs As System.Collections.Generic.ICollection(Of Guid)
     End Class
 
 
@@ -178,8 +178,8 @@ Public Class DieselGenerator
         MyBase.LoadPropertyEntries(pe, sr)
         ' sr is optional. When sr is Nothing or the bus has no realization, br and sdg are
         ' Nothing and only the base entries are loaded.
-        Dim br As BusRealization = sr?.MapRealizations.FindBusRealization(Bus)
-        Dim sdg As FuelBasedGeneratorStatistics = br?.GetDieselGeneratorStatistics(Me)
+        Dim br As BusRealization = sr?(Microgrid)?.BusRealization(Bus)
+        Dim sdg As FuelBasedGeneratorStatistics = br?.DieselGeneratorStatistics(Me)
         If (sdg IsNot Nothing) Then
             Dim sdgspec As DieselGeneratorSpec = br?.GetDieselGeneratorSpecification(Me)
             sdg.LoadFuelBasedGeneratorStatisticsPropertyEntries(pe, Me, sdgspec, sr, PropertyEntry.GAL_PER_OUTAGE_STYLE, PropertyEntry.ENERGY_PER_GAL_STYLE)
@@ -257,7 +257,7 @@ Public Class DieselGenerator
         If myTanks.Count = 0 Then
             ' The arguments follow the placeholders in order: {0} is this generator, {1} the
             ' bus and {2} the microgrid. The message reads as "microgrid/bus".
-            LOGENTMGR.AddEntryIf(ERRS.NO_TANKS, errLog, Me, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(ERRS.NO_TANKS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
         End If
 
         ' Both operands of And are always evaluated. An empty tank list passes both null-tank
@@ -268,9 +268,9 @@ Public Class DieselGenerator
             ' at least one tank is non-null but could still become null, which only warrants a
             ' warning.
             If CanOnlyHaveNullTanks() Then
-                LOGENTMGR.AddEntryIf(ERRS.NULL_TANK_ONLY, errLog, Me, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
+                LOGENTMGR.AddEntryIf(ERRS.NULL_TANK_ONLY, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
             ElseIf Not IsInComplexOption Then
-                LOGENTMGR.AddEntryIf(ERRS.CAN_HAVE_NULL_TANK, errLog, Me, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
+                LOGENTMGR.AddEntryIf(ERRS.CAN_HAVE_NULL_TANK, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
 
             End If
         End If
@@ -287,7 +287,7 @@ Public Class DieselGenerator
 
         ' Having a Bus is not enough: the bus's DieselGenerators must actually hold this GUID.
         If (Bus IsNot Nothing AndAlso Bus.DieselGenerators.ContainsKey(GUID)) Then Return errLog
-        LOGENTMGR.AddEntryIf(ERRS.UNOWNED, errLog, Me, FirstCharUpper(GetTypeAndIDString))
+        LOGENTMGR.AddEntryIf(ERRS.UNOWNED, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString))
         Return errLog
     End Function
 
@@ -308,7 +308,7 @@ Public Class DieselGenerator
     ''' <c>Nothing</c> otherwise.</returns>
     ''' <remarks></remarks>
     Public Overrides Function GetChosenSpecification(ByVal fromSR As SiteRealization) As DieselGeneratorSpec
-        Dim br As BusRealization = fromSR?.MapRealizations.FindBusRealization(Bus)
+        Dim br As BusRealization = fromSR?(Microgrid)?.BusRealization(Bus)
         Return br?.GetDieselGeneratorSpecification(Me)
     End Function
 
@@ -363,7 +363,7 @@ Public Class DieselGenerator
         _resDat = Nothing
 
         ' The list must exist before TieAllCollections, which wires its events.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(InitialBindingSize)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(8)
 
         TieAllCollections()
 
@@ -383,7 +383,7 @@ Public Class DieselGenerator
         _resDat = Nothing
 
         ' The list must exist before TieAllCollections, which wires its events.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(InitialBindingSize)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(8)
 
         TieAllCollections()
 
@@ -402,7 +402,7 @@ Public Class DieselGenerator
         myDriver = Driver.INSTANCE
         _resDat = Nothing
         ' The list must exist before TieAllCollections and before any tanks are copied in.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(InitialBindingSize)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(8)
         TieAllCollections()
 
         ' Tank objects can be shared only within one microgrid. A copy into another microgrid
@@ -410,7 +410,7 @@ Public Class DieselGenerator
         ' microgrid's tanks. When the source has no tanks, _resDat stays Nothing and
         ' resolution is skipped.
         If (copy.Microgrid Is myMicrogrid) Then
-            CopyTo(copy.myTanks, myTanks)
+            Common.Collections.UtilFuncs.CopyTo(copy.myTanks, myTanks)
         Else
             If (copy.myTanks.Count > 0) Then _resDat = New ResolveData() With {.TankIDs = copy.myTanks.ExtractUIDs(True)}
         End If
@@ -472,7 +472,7 @@ Public Class DieselGenerator
     End Function
 
     Private Overloads Sub TieAllCollections()
-        TieObservableCollectionOfEntityWithUndo(Me,
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me,
                                                 myTanks,
                                                 NameOf(Tanks),
                                                 "Tank",
@@ -555,7 +555,7 @@ Public Class DieselGenerator
 
         ' Tanks are matched through idMap, unlike Equals(Object), which ignores their GUIDs.
         Return MyBase.Equals(other, idMap) AndAlso
-            ItemListEquality(Of DieselTank, DieselTank)(o.myTanks, myTanks, idMap, True)
+            Common.Entities.UtilFuncs.ItemListEquality(Of DieselTank, DieselTank)(o.myTanks, myTanks, idMap, True)
     End Function
 
     Public Overrides Function NonGUIDEquals(ByVal other As IUniquelyIdentified) _
@@ -565,12 +565,12 @@ Public Class DieselGenerator
         If o Is Nothing Then Return False
 
         Return MyBase.NonGUIDEquals(other) AndAlso
-            ItemListEquality(Of DieselTank, DieselTank)(o.myTanks, myTanks, IUniquelyIdentified.NonGUIDComparer(Of DieselTank).INSTANCE)
+            Common.Collections.UtilFuncs.ItemListEquality(Of DieselTank, DieselTank)(o.myTanks, myTanks, IUniquelyIdentified.NonGUIDComparer(Of DieselTank).INSTANCE)
     End Function
 
     Public Shared Operator =(ByVal o1 As DieselGenerator, ByVal o2 As DieselGenerator) As Boolean
         Return (CType(o1, FossilGenerator(Of DieselGeneratorSpec)) = CType(o2, FossilGenerator(Of DieselGeneratorSpec))) AndAlso
-        ItemListEquality(Of DieselTank, DieselTank)(o1.myTanks,
+        Common.Collections.UtilFuncs.ItemListEquality(Of DieselTank, DieselTank)(o1.myTanks,
                                                     o2.myTanks,
                                                     IUniquelyIdentified.NonGUIDComparer(Of DieselTank).INSTANCE)
     End Operator
@@ -645,7 +645,7 @@ Public Class DieselGenerator
 
         If (_resDat.TankIDs IsNot Nothing AndAlso _resDat.TankIDs.Count > 0) Then
             ' {3} receives the listing of the IDs that are still unresolved.
-            LOGENTMGR.AddEntryIf(ERRS.UNRESOLVED_TANKS, errLog, Me, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), MakeListing(_resDat.TankIDs, True))
+            LOGENTMGR.AddEntryIf(ERRS.UNRESOLVED_TANKS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), MakeListing(_resDat.TankIDs, True))
         End If
 
         Return errLog
@@ -666,7 +666,7 @@ Public Class DieselGenerator
         Dim proto As LogEntryPrototype
 
         ' Setup the error log entries
-        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.CfgError, "{0} of {2}/{1} does not have any assigned diesel fuel tanks.", _
+        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {2}/{1} does not have any assigned diesel fuel tanks.", _
                                         "A diesel generator must have at least 1 fuel tank assigned.  If multiple tanks " _
                                            & "serve fuel to the generator, then there should be multiple tanks assigned.  " _
                                            & Environment.NewLine & Environment.NewLine _
@@ -677,7 +677,7 @@ Public Class DieselGenerator
                                                      "The type and name of the microgrid owner of this diesel generator."})
         LOGENTMGR.Prototype(ERRS.NO_TANKS) = proto
 
-        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.CfgWarning, "{0} of {2}/{1} has only the null diesel fuel tank assigned.", _
+        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning, "{0} of {2}/{1} has only the null diesel fuel tank assigned.", _
                                         "This message is generated when the only fuel tank allowed for a diesel generator " _
                                            & "is the null fuel tank.  It indicates that there is no fuel available to the " _
                                            & "generator.  If this is the intention then this warning can be ignored but be " _
@@ -687,7 +687,7 @@ Public Class DieselGenerator
                                                      "The type and name of the microgrid owner of this diesel generator."})
         LOGENTMGR.Prototype(ERRS.NULL_TANK_ONLY) = proto
 
-        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.CfgWarning, "{0} of {2}/{1} can be non-null and can be paired with the null tank.", _
+        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning, "{0} of {2}/{1} can be non-null and can be paired with the null tank.", _
                                         "This message is generated when it is possible for a non-null diesel generator " _
                                            & "to be paired with the null fuel tank.  For such configurations, no fuel will " _
                                            & "be available to the generator.  If this is the intention then this warning can " _
@@ -697,7 +697,7 @@ Public Class DieselGenerator
                                                      "The type and name of the microgrid owner of this diesel generator."})
         LOGENTMGR.Prototype(ERRS.CAN_HAVE_NULL_TANK) = proto
 
-        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.CfgWarning, "{0} of {2}/{1} was unable to resolve all diesel tank references from the current microgrid input.  The ID(s) not found are:{3}.", _
+        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning, "{0} of {2}/{1} was unable to resolve all diesel tank references from the current microgrid input.  The ID(s) not found are:{3}.", _
                                         "This issue can only be the result of a bug in the application.  Unfortunately, " _
                                             & "beyond the unique identifier, no other information about the unresolved tanks " _
                                             & "is available.  Please contact the developers with this issue.  In the meantime, " _
@@ -708,7 +708,7 @@ Public Class DieselGenerator
                                                      "The unique identifier(s) of the tank(s) that cannot be found."})
         LOGENTMGR.Prototype(ERRS.UNRESOLVED_TANKS) = proto
 
-        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.CfgError, "{0} is not part of a bus or a bus design option.", _
+        proto = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} is not part of a bus or a bus design option.", _
                                         "This can happen when a generator is created but not explicitly added to a bus or bus design option.", _
                                        New String() {"The type and name of the this generator."})
         LOGENTMGR.Prototype(ERRS.UNOWNED) = proto

@@ -34,7 +34,7 @@ Public Class DieselGeneratorSpecGenerator
     Get
       ' Since this comes from the same lookup MakeSpecs uses, the undo pack title shows the same
       ' name.
-      Return Global.Common.Util.GetTypeName(Of DieselGeneratorSpec)("Name")
+      Return Global.Common.Util.UtilFuncs.GetTypeName(Of DieselGeneratorSpec)("Name")
     End Get
   End Property
 

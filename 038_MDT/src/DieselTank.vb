@@ -18,7 +18,7 @@ Imports Common.Util
 <TypeNameAttribute("diesel tank")>
 Public Class DieselTank
    Inherits MicrogridNodeEntity
-   Implements ISpecified(Of DieselTankSpec), IGridComponent, ISpecifiedEntity
+   Implements ISpecified(Of DieselTankSpec), IGridComponent, ISpecifiedBase
 
 #Region "Attributes"
 
@@ -120,7 +120,7 @@ Public Class DieselTank
       End If
    End Sub
 
-   Public Overridable Sub LoadSpecificationPropertyEntries(ByVal pe As PropertyEntry, ByVal sr As SiteRealization)
+   Public Overridable Sub LoadSpecificationPropertyEntries(ByVal pe As PropertyEntry, ByVal sr As SiteRealization) Implements ISpecifiedBase.LoadSpecificationPropertyEntries
       UtilFuncs.LoadSpecificationPropertyEntries(Of DieselTankSpec)(Me, pe, sr)
    End Sub
 
@@ -152,13 +152,13 @@ Public Class DieselTank
 
 #Region "IMicrogridEntity(Of DieselTank)"
 
-   Public ReadOnly Property IsInComplexOption As Boolean Implements IMicrogridEntity.IsInComplexOption
+   Public ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
       Get
          Return ComplexOption IsNot Nothing
       End Get
    End Property
 
-   Public ReadOnly Property ComplexOption As IComplexOption Implements IMicrogridEntity.ComplexOption
+   Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
       Get
          Return FindMicrogridEntityComplexOption(Of DieselTank)(Me, Function(mdo) mdo.DieselTanks)
       End Get
@@ -192,7 +192,7 @@ Public Class DieselTank
       End Get
    End Property
 
-   Public ReadOnly Property NullSpecification As Specification Implements ISpecified(Of DieselTankSpec).NullSpecification, ISpecifiedBase.NullSpecification
+   Public ReadOnly Property NullSpecification As Specification Implements ISpecifiedBase.NullSpecification
       Get
          Return Driver.INSTANCE.NullDieselTankSpec
       End Get
@@ -217,7 +217,7 @@ Public Class DieselTank
          BaselineSpecification(New UndoPack("")) = value
       End Set
    End Property
-   Public WriteOnly Property BaselineSpecification(ByVal undos As IUndoPack) As DieselTankSpec
+   Public WriteOnly Property BaselineSpecification(ByVal undos As IUndoPack) As DieselTankSpec Implements ISpecified(Of DieselTankSpec).BaselineSpecification
       Set(ByVal value As DieselTankSpec)
          UndoManager.ExecuteUndoablePropertyChange(Of DieselTank, ISpecified(Of DieselTankSpec), DieselTankSpec)(Me, Me, "BaselineSpecification", _baselineSpec, value, Sub(v) ResetBaselineSpec(v), ChangingBaselineSpecificationEvent, AfterChangingBaselineSpecificationEvent, ChangedBaselineSpecificationEvent, ChangeBaselineSpecificationCanceledEvent, Sub(s) RaisePropertyChanged(s), BASELINE_SPEC_PROP, "baseline spec change", Common.Entities.UtilFuncs.BuildChangeDescription(Of DieselTankSpec)("Baseline Specification", Me, _baselineSpec, value), undos, Nothing, True)
       End Set
@@ -236,7 +236,7 @@ Public Class DieselTank
          RetrofitCost(New UndoPack("")) = value
       End Set
    End Property
-   Public WriteOnly Property RetrofitCost(ByVal undos As IUndoPack) As Decimal
+   Public WriteOnly Property RetrofitCost(ByVal undos As IUndoPack) As Decimal Implements ISpecifiedBase.RetrofitCost
       Set(ByVal value As Decimal)
          ' Assigning the current value records no undo step and raises no events. The other
          ' setters do not skip unchanged values.
@@ -342,7 +342,7 @@ Public Class DieselTank
    End Function
 #End Region
 
-   Public Function MakeTechnologyOption() As ModelTechnologyOption
+   Public Function MakeTechnologyOption() As ModelTechnologyOption Implements IOptionalEntity.MakeTechnologyOption
       ' With fewer than two specs there is nothing to choose between, so no option is built and
       ' callers get Nothing.
       If Specifications.Count < 2 Then Return Nothing
@@ -386,7 +386,7 @@ Public Class DieselTank
       LOGENTMGR.AssertEntityType(GetType(DieselTank))
    End Sub
 
-   Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasSpecifications
       ValidateLog(errLog)
 
       ' An empty list is an error. A list holding only the null spec is just a warning on the next
@@ -403,7 +403,7 @@ Public Class DieselTank
    ''' </summary>
    Private Shared ReadOnly BASELINE_SPEC_PROP As PropertyInfo = GetType(DieselTank).GetProperty("BaselineSpecification", Type.EmptyTypes)
 
-   Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasBaselineSpecification
       ValidateLog(errLog)
 
       If _baselineSpec Is Nothing Then LOGENTMGR.AddEntryIf(ERRS.NO_BASELINE_SPEC, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()))
@@ -416,7 +416,7 @@ Public Class DieselTank
    ''' </summary>
    Private Shared ReadOnly RETROFIT_COST_PROP As PropertyInfo = GetType(DieselTank).GetProperty(RETROFIT_COST_TAG, Type.EmptyTypes)
 
-   Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckRetrofitCost
       ValidateLog(errLog)
 
       ' Negative costs are allowed and only produce a warning; zero raises nothing.
@@ -545,7 +545,7 @@ Public Class DieselTank
       ' The baseline goes first as a child keyed by its GUID string, so it claims its GUID before
       ' SerializeEntities and is not written twice when it is also in Specifications.
       If TestSpecSerialize(BaselineSpecification) Then into.AddChild(BaselineSpecification, typeTag, BaselineSpecification.GUID.ToString, errLog)
-      SerializeEntities(into, Specifications, typeTag, errLog, Function(spec) TestSpecSerialize(spec))
+      Common.Entities.UtilFuncs.SerializeEntities(into, Specifications, typeTag, errLog, Function(spec) TestSpecSerialize(spec))
 
       ' When mySpecs is empty no ID list is written; on load ExtractIDList then falls back to
       ' Nothing, which IsFullyResolved treats as resolved.
@@ -566,7 +566,7 @@ Public Class DieselTank
       ' The spec copies stored in the file are kept only so GatherUnresolvedSpecifications can
       ' report them. The tank's live references are bound later, by ID, in ResolveAllReferences.
       Dim tmpSpecStore As New List(Of DieselTankSpec)(12)
-      DeserializeEntities(typeTag, from, errLog, tmpSpecStore, False)
+      Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, tmpSpecStore, False)
       ' Holds the saved IDs until ResolveAllReferences runs; until then mySpecs and the baseline
       ' are still what the constructor set.
       _resDat = New ResolveData() With {.SpecIDs = from.ExtractIDList(SPEC_IDS_TAG, "Diesel Tank Specification IDs", Nothing, "No Specifications Assigned"),
@@ -631,6 +631,21 @@ Public Class DieselTank
       If _resDat.IsFullyResolved Then _resDat = Nothing
    End Sub
 
+   ''' <summary>
+   ''' Binds the specification IDs read from a save to the specifications of the given master
+   ''' list, as ResolveAllReferences does with the driver's list.
+   ''' </summary>
+   Public Sub ResolveSpecificationReferences(ByVal masterList As IKeyedCollection(Of Guid, DieselTankSpec)) Implements ISpecified(Of DieselTankSpec).ResolveSpecificationReferences
+      If _resDat Is Nothing Then Return
+      If masterList.TryGetItem(_resDat.BaseSpecID, _baselineSpec) Then
+         _resDat.BaseSpecID = Guid.Empty
+      Else
+         masterList.TryGetItem(Guid.Empty, _baselineSpec)
+      End If
+      ResolveEntities(_resDat.SpecIDs, masterList, mySpecs, Nothing)
+      If _resDat.IsFullyResolved Then _resDat = Nothing
+   End Sub
+
    Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
       errLog = MyBase.VerifyAllReferencesResolved(errLog)
 
@@ -642,11 +657,11 @@ Public Class DieselTank
       Return errLog
    End Function
 
-   Public Overridable Sub ClearStoreSpecificationCaches()
+   Public Overridable Sub ClearStoreSpecificationCaches() Implements ISpecifiedBase.ClearStoreSpecificationCaches
       STORE_SPEC_IDS.Clear()
    End Sub
 
-   Public Overridable Function GatherUnresolvedSpecifications(Optional ByVal specList As IList(Of UnresolvedSpecInfo) = Nothing) As IReadOnlyList(Of UnresolvedSpecInfo)
+   Public Overridable Function GatherUnresolvedSpecifications(Optional ByVal specList As IList(Of UnresolvedSpecInfo) = Nothing) As IReadOnlyList(Of UnresolvedSpecInfo) Implements ISpecifiedBase.GatherUnresolvedSpecifications
       ' This also empties the shared save cache, which affects any serialization pass in progress.
       STORE_SPEC_IDS.Clear()
       If specList Is Nothing Then specList = New List(Of UnresolvedSpecInfo)(24)
@@ -763,7 +778,7 @@ Public Class DieselTank
    End Function
 
    Private Sub TieAllCollections()
-      TieObservableCollectionOfEntityWithUndo(Of Guid, DieselTank, DieselTankSpec)(Me, mySpecs, "Specifications", "Specification", Function() OnCreateNewSpec())
+      Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, DieselTank, DieselTankSpec)(Me, mySpecs, "Specifications", "Specification", Function() OnCreateNewSpec())
    End Sub
 
    Private Sub me_ChangingInitialQuantity(ByVal sender As DieselTank, ByVal args As ModifyingValueEventArgs(Of Double)) Handles Me.ChangingInitialQuantity

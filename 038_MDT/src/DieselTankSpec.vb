@@ -39,8 +39,8 @@ Public Class DieselTankSpec
   Shared Sub New()
     ' Prototypes are keyed by the ERRS values, and {0} is filled with the type-and-ID string
     ' passed in CheckCapacity.
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = MakePrototype(LogCategories.VALUERANGE, "{0} has a negative capacity value.", "Diesel tank capacity values must be greater than or equal to 0 and should be strictly greater.", {"The type and name of this diesel tank specification."})
-    LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = MakePrototype(LogCategories.VALUEMEANING, "{0} has an capacity value of zero.", "Diesel tank capacity values should be greater than 0.  They can be equal to zero if you wish for some reason to suggest that you will be paying for and installing a tank that holds no fuel.  If you are trying to suggest that there is actually no tank here at all, please use the No Tank specification.  If the specified input is indeed what you want, you can ignore this warning.", {"The type and name of this diesel tank specification."})
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = MakePrototype(LogCategories.Error, "{0} has a negative capacity value.", "Diesel tank capacity values must be greater than or equal to 0 and should be strictly greater.", {"The type and name of this diesel tank specification."})
+    LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = MakePrototype(LogCategories.Error, "{0} has an capacity value of zero.", "Diesel tank capacity values should be greater than 0.  They can be equal to zero if you wish for some reason to suggest that you will be paying for and installing a tank that holds no fuel.  If you are trying to suggest that there is actually no tank here at all, please use the No Tank specification.  If the specified input is indeed what you want, you can ignore this warning.", {"The type and name of this diesel tank specification."})
     LOGENTMGR.AssertEntityType(GetType(DieselTankSpec))
   End Sub
 
@@ -129,7 +129,7 @@ Public Class DieselTankSpec
       Me.UndoManager.ExecuteUndoablePropertyChange(Me,
                                                    CAP_TAG, _capacity, value,
                                                    ChangingCapacityEvent, AfterChangingCapacityEvent, ChangedCapacityEvent, ChangeCapacityCanceledEvent,
-                                                   AddressOf MyBase.RaisePropertyChanged, CAPACITY_PROP, "capacity change", BuildChangeDescription(CAP_TAG, Me, _capacity, value),
+                                                   AddressOf MyBase.RaisePropertyChanged, CAPACITY_PROP, "capacity change", Common.Entities.UtilFuncs.BuildChangeDescription(CAP_TAG, Me, _capacity, value),
                                                    undos, Nothing, True)
     End Set
   End Property
@@ -211,7 +211,7 @@ Public Class DieselTankSpec
 
     ' Without a caller's pack, one pack is built so the base copy and the capacity change undo
     ' together.
-    If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+    If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
 
     MyBase.CopyFrom(other, copyUID, undos)
 

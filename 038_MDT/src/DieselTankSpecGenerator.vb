@@ -40,7 +40,7 @@ Public Class DieselTankSpecGenerator
     Get
       ' This uses the same lookup as the undo pack title in MakeSpecs, so both show the same
       ' type name.
-      Return Common.Util.GetTypeName(Of DieselTankSpec)("Name")
+      Return Common.Util.UtilFuncs.GetTypeName(Of DieselTankSpec)("Name")
     End Get
   End Property
 

@@ -86,7 +86,7 @@ Public Class DiscreteEntry
                                                                     Sub(s) RaisePropertyChanged(s),
                                                                     [GetType]().GetProperty("Value", Type.EmptyTypes),
                                                                     "Value",
-                                                                    BuildChangeDescription("value",
+                                                                    Common.Undoing.UtilFuncs.BuildChangeDescription("value",
                                                                                            "Discrete Entry",
                                                                                            Me.Value,
                                                                                            value),
@@ -126,7 +126,7 @@ Public Class DiscreteEntry
                                                                     Sub(s) RaisePropertyChanged(s),
                                                                     [GetType]().GetProperty("Probability", Type.EmptyTypes),
                                                                     "Probability",
-                                                                    BuildChangeDescription("probability",
+                                                                    Common.Undoing.UtilFuncs.BuildChangeDescription("probability",
                                                                                            "Discrete Entry",
                                                                                            Me.Probability,
                                                                                            prob),
@@ -148,7 +148,7 @@ Public Class DiscreteEntry
     ' Zero is rejected as well as anything above one, so every usable entry has some chance of
     ' occurring.
     If _prob <= 0 OrElse _prob > 1 Then errLog.AddEntry(
-      LogCategories.DEFICIENCY,
+      LogCategories.Error,
       "The value " & _value & " has a probability of " & _prob & " which is " &
         "not in the range (0, 1].  All probabilities must be in that range.",
       Nothing

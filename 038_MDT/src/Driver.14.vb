@@ -72,10 +72,10 @@ Partial Public NotInheritable Class Driver
   ''' The first tier with this name wins, and Nothing is returned when no tier has it.
   ''' </summary>
   Public Function FindTier(ByVal name As String) As LoadTier
-    Return myLoadTiers.FirstOrDefault(Function(tp) tp.Name = name)
+    Return myLoadTiers.FirstOrDefault(Function(tp) tp.StringID = name)
   End Function
 
-  Public ReadOnly Property OutputDataToSave As Common.Collections.ICollection(Of Result.View.ResultViewManager)
+  Public ReadOnly Property OutputDataToSave As Common.Collections.ICollection(Of ResultViewManager)
     Get
       Return _output2Save
     End Get
@@ -87,7 +87,7 @@ Partial Public NotInheritable Class Driver
     End Get
   End Property
 
-  Public ReadOnly Property ResultViewManagers As IKeyedCollectionWithUndo(Of Guid, Result.View.ResultViewManager)
+  Public ReadOnly Property ResultViewManagers As IKeyedCollectionWithUndo(Of Guid, ResultViewManager)
     Get
       Return myViewManagers
     End Get
@@ -355,7 +355,7 @@ Partial Public NotInheritable Class Driver
   ''' path, so every backup of one file shares it, and ClearBackupFiles relies on that.
   ''' </summary>
   Public Shared Function MakeBackupFileName(ByVal fromFullPath As String, ByVal lastWriteTime As Long) As String
-    Return MakeBackupFileNameHash(fromFullPath) & " - " & lastWriteTime.ToString & Path.GetExtension(fromFullPath)
+    Return MakeBackupFileNameHash(fromFullPath) & " - " & lastWriteTime.ToString & IO.Path.GetExtension(fromFullPath)
   End Function
 
   Public Shared Function MakeFullBackupFileName(ByVal fromFullPath As String) As String
@@ -363,7 +363,7 @@ Partial Public NotInheritable Class Driver
     ' A file time counts 100-nanosecond intervals. Each saved state of the source file therefore
     ' gets its own backup name, while an unchanged file maps to the same name again.
     Dim d As Long = fi.LastWriteTime.ToFileTimeUtc
-    Return Path.Combine(MakeBackupDataDirectory, MakeBackupFileName(fromFullPath, d))
+    Return IO.Path.Combine(MakeBackupDataDirectory, MakeBackupFileName(fromFullPath, d))
   End Function
 
   Public Shared Function ClearBackupFiles(ByVal fromFullPath As String) As Boolean
@@ -376,7 +376,7 @@ Partial Public NotInheritable Class Driver
 
     ' GetFiles lists only the top level of the backup folder. Subfolders are not searched.
     For Each nextFile As String In Directory.GetFiles(backupDir)
-      Dim nextFileName As String = Path.GetFileName(nextFile)
+      Dim nextFileName As String = IO.Path.GetFileName(nextFile)
       ' This is a prefix test on the file name alone. The result is True if at least one file was
       ' deleted. An exception from File.Delete ends the loop, and files deleted before it stay
       ' deleted.
@@ -810,7 +810,7 @@ Partial Public NotInheritable Class Driver
   ''' Only the load tiers are verified here. Results go into errLog when one is passed.
   ''' </summary>
   Public Function CheckLoadTiers(Optional ByVal errLog As Logging.Log = Nothing) As Logging.Log
-    Return VerifyEntities(myLoadTiers, errLog)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myLoadTiers, errLog)
   End Function
 
 #End Region

@@ -97,7 +97,7 @@ Partial Public NotInheritable Class Driver
         myLoadTiers.Clear()
         ' The tiers are cleared first, so a repeated load replaces them instead of appending
         ' duplicates.
-        DeserializeEntities(Of LoadTier)(tag, from, errLog, myLoadTiers)
+        Common.Entities.UtilFuncs.DeserializeEntities(Of LoadTier)(tag, from, errLog, myLoadTiers, False)
 
         '-----deserialize the site----------------------
         Dim newSiteRes = from.ChildrenOfType(GetType(Site)).First.Deserialize(Of Site)(tag, errLog)
@@ -138,7 +138,7 @@ Partial Public NotInheritable Class Driver
         ' The lists are reset before adding, so the taboo tags afterwards are exactly those in the
         ' archive. An absent key extracts as Nothing and adds nothing.
         ResetLoggingTabooLists()
-        Dim tabooTags = ExtractObject(Of System.Collections.Generic.ICollection(Of String))(from, TABOO_TAGS_TAG, Nothing)
+        Dim tabooTags = ExtractObject(Of System.Collections.Generic.ICollection(Of String))(from, TABOO_TAGS_TAG, Nothing, errLog)
         If tabooTags IsNot Nothing Then
             For Each tabooTag In tabooTags
                 LogEntryRegistry.AddTabooTag(tabooTag)
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class Driver
         End If
         ' This extraction type must match the Dictionary(Of Type, List(Of String)) written by
         ' SaveInputData.
-        Dim tabooTypeTags = ExtractObject(Of Dictionary(Of Type, List(Of String)))(from, TABOO_TYPE_TAGS_TAG, Nothing)
+        Dim tabooTypeTags = ExtractObject(Of Dictionary(Of Type, List(Of String)))(from, TABOO_TYPE_TAGS_TAG, Nothing, errLog)
         If tabooTypeTags IsNot Nothing Then
             For Each kvp In tabooTypeTags
                 For Each typeTag In kvp.Value
@@ -200,7 +200,7 @@ Partial Public NotInheritable Class Driver
         into.AddChild(myPRMSettings, tag, myPRMSettings.GUID.ToString, errLog)
 
         '---serialize load tiers-------------------------
-        SerializeEntities(into, myLoadTiers, tag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myLoadTiers, tag, errLog)
 
         '---serialize MSC---
         into.AddChild(myMSC, tag, myMSC.GUID.ToString, errLog)
@@ -265,76 +265,76 @@ Partial Public NotInheritable Class Driver
 #Region "VerifyUsability"
 
     Public Function CheckLineSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myLineSpecs, errLog, Function(s) IsLineSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myLineSpecs, errLog, Function(s) IsLineSpecNotUsed(s))
     End Function
 
     Public Function CheckSwitchSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(mySwitchSpecs, errLog, Function(s) IsSwitchSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(mySwitchSpecs, errLog, Function(s) IsSwitchSpecNotUsed(s))
     End Function
 
     Public Function CheckDieselGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myDGenSpecs, errLog, Function(s) IsDieselGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myDGenSpecs, errLog, Function(s) IsDieselGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckDieselTankSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myDTankSpecs, errLog, Function(s) IsDieselTankSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myDTankSpecs, errLog, Function(s) IsDieselTankSpecNotUsed(s))
     End Function
 
     Public Function CheckPropaneTankSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myPTankSpecs, errLog, Function(s) IsPropaneTankSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myPTankSpecs, errLog, Function(s) IsPropaneTankSpecNotUsed(s))
     End Function
 
     Public Function CheckNaturalGasGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myNGGenSpecs, errLog, Function(s) IsNaturalGasGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myNGGenSpecs, errLog, Function(s) IsNaturalGasGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckPropaneGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myPGenSpecs, errLog, Function(s) IsPropaneGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myPGenSpecs, errLog, Function(s) IsPropaneGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckWindGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myWGenSpecs, errLog, Function(s) IsWindGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myWGenSpecs, errLog, Function(s) IsWindGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckHydroGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myHGenSpecs, errLog, Function(s) IsHydroGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myHGenSpecs, errLog, Function(s) IsHydroGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckSolarGeneratorSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(mySGenSpecs, errLog, Function(s) IsSolarGeneratorSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(mySGenSpecs, errLog, Function(s) IsSolarGeneratorSpecNotUsed(s))
     End Function
 
     Public Function CheckBatterySpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myBatSpecs, errLog, Function(s) IsBatterySpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myBatSpecs, errLog, Function(s) IsBatterySpecNotUsed(s))
     End Function
 
     Public Function CheckInverterSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myInvSpecs, errLog, Function(s) IsInverterSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myInvSpecs, errLog, Function(s) IsInverterSpecNotUsed(s))
     End Function
 
     Public Function CheckUninterruptiblePowerSupplySpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myUPSSpecs, errLog, Function(s) IsUPSSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myUPSSpecs, errLog, Function(s) IsUPSSpecNotUsed(s))
     End Function
 
     Public Function CheckTransformerSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myTransSpecs, errLog, Function(s) IsTransformerSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myTransSpecs, errLog, Function(s) IsTransformerSpecNotUsed(s))
     End Function
 
     Public Function CheckWaterPipeSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myWtrPipeSpecs, errLog, Function(s) IsWaterPipeSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myWtrPipeSpecs, errLog, Function(s) IsWaterPipeSpecNotUsed(s))
     End Function
 
     Public Function CheckWaterPumpSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myWtrPumpSpecs, errLog, Function(s) IsWaterPumpSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myWtrPumpSpecs, errLog, Function(s) IsWaterPumpSpecNotUsed(s))
     End Function
 
     Public Function CheckWaterTankSpecifications(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myWtrTankSpecs, errLog, Function(s) IsWaterTankSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myWtrTankSpecs, errLog, Function(s) IsWaterTankSpecNotUsed(s))
     End Function
 
     Public Function CheckWaterValveSpecifications(Optional errLog As Log = Nothing) As Log
 
-        Return VerifyEntities(myWtrValveSpecs, errLog, Function(s) IsWaterValveSpecNotUsed(s))
+        Return Common.Entities.UtilFuncs.VerifyEntities(myWtrValveSpecs, errLog, Function(s) IsWaterValveSpecNotUsed(s))
     End Function
 
     ''' <summary>
@@ -376,13 +376,13 @@ Partial Public NotInheritable Class Driver
 
         ' Simulation and parameter study check PRM, Site, the matching solver and the spec
         ' libraries, while sizing checks only the MSC and its solver.
-        If aType = AnalysisTypeEnum.SIMULATION OrElse aType = AnalysisTypeEnum.PARAMETER_STUDY Then
+        If aType = AnalysisTypeEnum.ISLANDED OrElse aType = AnalysisTypeEnum.PARAMETER_STUDY Then
 
             If Not PRMSettings Is Nothing Then PRMSettings.VerifyUsability(errLog)
             If Not Site Is Nothing Then Site.VerifyUsability(errLog)
             Select Case aType
 
-                Case AnalysisTypeEnum.SIMULATION
+                Case AnalysisTypeEnum.ISLANDED
                     ' includeSolver gates only the simulation solver and the MSC solver; the
                     ' parameter-study solver is always checked when present.
                     If includeSolver AndAlso Not Solver Is Nothing Then Solver.VerifyUsability(errLog)
@@ -447,9 +447,9 @@ Partial Public NotInheritable Class Driver
         Dim aSolver As DRANONO.SolverInterface = Nothing
         ' SIMULATION needs mySolver, PARAMETER_STUDY needs myParamStudySolver and SIZING needs
         ' myMSCSolver. Any other type leaves aSolver Nothing, and ClearIDMaps below then throws.
-        If type = AnalysisTypeEnum.SIMULATION OrElse type = AnalysisTypeEnum.PARAMETER_STUDY Then
+        If type = AnalysisTypeEnum.ISLANDED OrElse type = AnalysisTypeEnum.PARAMETER_STUDY Then
             Dim toSim As DRANONO.SolverInterface = Nothing
-            If type = AnalysisTypeEnum.SIMULATION Then
+            If type = AnalysisTypeEnum.ISLANDED Then
                 toSim = mySolver.Clone(clonedSite, False)
             ElseIf type = AnalysisTypeEnum.PARAMETER_STUDY Then
                 toSim = myParamStudySolver.Clone(clonedSite, True)
@@ -476,7 +476,7 @@ Partial Public NotInheritable Class Driver
             ' clone or wrapper. An IMDTSolver loads its own options, and any other solver gets the
             ' generic loaders.
             Dim solv As IMDTSolver = Nothing
-            If type = AnalysisTypeEnum.SIMULATION Then
+            If type = AnalysisTypeEnum.ISLANDED Then
                 solv = TryCast(mySolver, IMDTSolver)
             ElseIf type = AnalysisTypeEnum.PARAMETER_STUDY Then
                 solv = TryCast(myParamStudySolver, IMDTSolver)

@@ -32,7 +32,7 @@ Partial Public NotInheritable Class Driver
 
         'Read LoadTiers
         Dim loadedLoadTiers As New List(Of LoadTier)(4)
-        DeserializeEntities("OUTPUT", from, errLog, loadedLoadTiers, False)
+        Common.Entities.UtilFuncs.DeserializeEntities("OUTPUT", from, errLog, loadedLoadTiers, False)
         For Each ltr As LoadTier In loadedLoadTiers
             ' Load tiers already in the list are skipped without a log entry, unlike run infos
             ' and view managers.
@@ -69,7 +69,7 @@ Partial Public NotInheritable Class Driver
                 ' A mismatch is not fatal. The run info still goes through the duplicate check
                 ' below and can be added.
                 errLog.AddEntry(
-                          LogCategories.PotentialWarning,
+                          LogCategories.Warning,
                           "The input associated with the results of """ & sc.StringID &
                               """ does not exactly match the current input.  The results can " &
                               "still be viewed but you should be aware that they may or may " &
@@ -90,7 +90,7 @@ Partial Public NotInheritable Class Driver
                        Not msc.Site.NonGUIDEquals(Me.myMSC.Site) Then
 
                     errLog.AddEntry(
-                              LogCategories.PotentialWarning,
+                              LogCategories.Warning,
                               "The input associated with the results of """ & sc.StringID &
                                   """ does not exactly match the current input.  The results " &
                                   "can still be viewed but you should be aware that they may " &
@@ -106,7 +106,7 @@ Partial Public NotInheritable Class Driver
                 ' A duplicate result is skipped and only logged. Its solver container has
                 ' already been canceled, and the list keeps the existing entry.
                 errLog.AddEntry(
-                          LogCategories.PotentialWarning,
+                          LogCategories.Warning,
                           "The result set of """ & sc.StringID & """ exactly matches by " &
                               "GUID an existing result set.  While this does not strictly " &
                               "guarantee that they are the exact same results, it is " &
@@ -133,7 +133,7 @@ Partial Public NotInheritable Class Driver
             'Add the result viewer manager if not already present
             If myViewManagers.Contains(vmLogPair.First) Then
                 errLog.AddEntry(
-                          LogCategories.PotentialWarning,
+                          LogCategories.Warning,
                           "The result view manager """ & vmLogPair.First.StringID &
                               """ exactly matches by GUID an existing result view manager.  " &
                               "While this does not strictly guarantee that they are the " &
@@ -206,7 +206,7 @@ Partial Public NotInheritable Class Driver
         MyBase.Serialize("OUTPUT", into, asAppVersion, errLog)
 
         'Write LoadTiers
-        SerializeEntities(into, myLoadTiers, "OUTPUT", errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myLoadTiers, "OUTPUT", errLog)
 
         'Write each SolverRunInfo used by the view managers to save, only once each
         Dim savedRunInfos As New Common.Databinding.UIDHashSet(Of SolverRunInfo)(myRunInfos.Count)
@@ -419,7 +419,7 @@ Partial Public NotInheritable Class Driver
     Private Sub myRunInfos_AddedItem(sender As Object, args As ModifiedListEventArgs(Of SolverRunInfo)) Handles myRunInfos.AddedItem
         RaisePropertyChanged("SolverRunInfos")
         Dim undoPack As Common.Undoing.IUndoPack =
-            CreateUndoableListInsert(Of SolverRunInfo)(myRunInfos, AddedRunInfoEvent, args, Me, "")
+            Common.Entities.UtilFuncs.CreateUndoableListInsert(Of SolverRunInfo)(myRunInfos, AddedRunInfoEvent, args, Me, "")
         If undoPack IsNot Nothing Then
             RaiseEvent AddedRunInfo(Me, New ModifiedListWithUndoEventArgs(Of SolverRunInfo)(args, undoPack))
         End If
@@ -432,7 +432,7 @@ Partial Public NotInheritable Class Driver
     Private Sub myRunInfos_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of SolverRunInfo)) Handles myRunInfos.RemovedItem
         RaisePropertyChanged("SolverRunInfos")
         Dim undoPack As Common.Undoing.IUndoPack =
-            CreateCheckedUndoableListRemove(Of SolverRunInfo)(myRunInfos, RemovedRunInfoEvent, args, Me, "")
+            Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of SolverRunInfo)(myRunInfos, RemovedRunInfoEvent, args, Me, "")
         If undoPack IsNot Nothing Then
             RaiseEvent RemovedRunInfo(Me, New ModifiedListWithUndoEventArgs(Of SolverRunInfo)(args, undoPack))
         End If
@@ -445,7 +445,7 @@ Partial Public NotInheritable Class Driver
     Private Sub myViewManagers_AddedItem(sender As Object, args As ModifiedListEventArgs(Of ResultViewManager)) Handles myViewManagers.AddedItem
         RaisePropertyChanged("ViewManagers")
         Dim undoPack As Common.Undoing.IUndoPack =
-            CreateUndoableListInsert(Of ResultViewManager)(myViewManagers, AddedResultViewerEvent, args, Me, "")
+            Common.Entities.UtilFuncs.CreateUndoableListInsert(Of ResultViewManager)(myViewManagers, AddedResultViewerEvent, args, Me, "")
         If undoPack IsNot Nothing Then
             RaiseEvent AddedResultViewer(Me, New ModifiedListWithUndoEventArgs(Of ResultViewManager)(args, undoPack))
         End If
@@ -458,7 +458,7 @@ Partial Public NotInheritable Class Driver
     Private Sub myViewManagers_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of ResultViewManager)) Handles myViewManagers.RemovedItem
         RaisePropertyChanged("ViewManagers")
         Dim undoPack As Common.Undoing.IUndoPack =
-            CreateCheckedUndoableListRemove(Of ResultViewManager)(myViewManagers, RemovedResultViewerEvent, args, Me, "")
+            Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of ResultViewManager)(myViewManagers, RemovedResultViewerEvent, args, Me, "")
         If undoPack IsNot Nothing Then
             RaiseEvent RemovedResultViewer(Me, New ModifiedListWithUndoEventArgs(Of ResultViewManager)(args, undoPack))
         End If

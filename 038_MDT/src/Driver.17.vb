@@ -43,7 +43,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' rename made after the add is not seen here; pGenSpec_ChangingStringID, hooked up in
         ' the Added handler, covers that.
         If Not CheckIDUniqueness(args.Item.StringID, myPGenSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -73,10 +73,10 @@ Partial Public NotInheritable Class Driver : Inherits Entity
     ''' <param name="args">The arguments for the <seealso cref="Driver.AddingSolarGeneratorSpecification"/> event.</param>
     Private Sub me_AddingSolarGeneratorSpecification(sender As Driver, args As ModifyingListEventArgs(Of SolarGeneratorSpec))
         ' A duplicate StringID cancels the add with a reason logged under
-        ' LogCategories.Modify. The message names the type through EachWordUpper(TypeName) and
+        ' LogCategories.Error. The message names the type through EachWordUpper(TypeName) and
         ' quotes the rejected name.
         If Not CheckIDUniqueness(args.Item.StringID, mySGenSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -108,7 +108,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' The comparison set is myWGenSpecs alone, so a wind generator specification may share
         ' its name with an entry in another equipment collection.
         If Not CheckIDUniqueness(args.Item.StringID, myWGenSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -140,7 +140,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' Only the name held at add time is checked. Renames afterwards go through
         ' hGenSpec_ChangingStringID, which is attached only once the add completes.
         If Not CheckIDUniqueness(args.Item.StringID, myHGenSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -172,7 +172,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' Checked against myBatSpecs before insertion. Cancelling here stops the add itself,
         ' so no rename handler is attached for a rejected battery specification.
         If Not CheckIDUniqueness(args.Item.StringID, myBatSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -205,7 +205,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' invSpec_ChangingStringID is added by the Added handler and removed by the Removed
         ' handler.
         If Not CheckIDUniqueness(args.Item.StringID, myInvSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -237,7 +237,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' UPS specifications are checked against myUPSSpecs only, using the same message and
         ' log category as the other equipment types.
         If Not CheckIDUniqueness(args.Item.StringID, myUPSSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -269,7 +269,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' A transformer specification whose StringID is already in myTransSpecs is refused
         ' here rather than being added and then renamed.
         If Not CheckIDUniqueness(args.Item.StringID, myTransSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' Compared only with existing water pump specifications. Later renames are handled by
         ' wtrPumpSpec_ChangingStringID, not by this check.
         If Not CheckIDUniqueness(args.Item.StringID, myWtrPumpSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -333,7 +333,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' Compared only with myWtrTankSpecs, so a tank specification may share a name with an
         ' entry in another collection.
         If Not CheckIDUniqueness(args.Item.StringID, myWtrTankSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -363,9 +363,9 @@ Partial Public NotInheritable Class Driver : Inherits Entity
     ''' <param name="args">The arguments for the <seealso cref="Driver.AddingWaterValveSpecification"/> event.</param>
     Private Sub me_AddingWaterValveSpecification(sender As Driver, args As ModifyingListEventArgs(Of WaterValveSpec))
         ' Cancels the add of a water valve specification whose name already appears in
-        ' myWtrValveSpecs. The reason text is logged under LogCategories.Modify.
+        ' myWtrValveSpecs. The reason text is logged under LogCategories.Error.
         If Not CheckIDUniqueness(args.Item.StringID, myWtrValveSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -397,7 +397,7 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' Compared only with the current myWtrPipeSpecs. The rename hook
         ' wtrPipeSpec_ChangingStringID is attached only after a successful add.
         If Not CheckIDUniqueness(args.Item.StringID, myWtrPipeSpecs) Then _
-            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Modify)
+            args.CancelWithReason($"{EachWordUpper(args.Item.TypeName)} names must be unique and one with the name ""{args.Item.StringID}"" already exists in the master database.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -473,54 +473,54 @@ Partial Public NotInheritable Class Driver : Inherits Entity
         ' description used in messages. The singular string has the same stem as the Adding,
         ' Added and Removed event names handled above, as in WaterPipeSpecification and
         ' AddingWaterPipeSpecification, so keep them in step when renaming.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterPipeSpec)(Me, Me.myWtrPipeSpecs, "WaterPipeSpecifications", "WaterPipeSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterPipeSpec)(Me, Me.myWtrPipeSpecs, "WaterPipeSpecifications", "WaterPipeSpecification", "the master database",
             Function() New WaterPipeSpec(GenerateTempName(Of WaterPipeSpec)("Water Pipe Specification", 1, Me.myWtrPipeSpecs, False, False)))
         ' The factory is a lambda, so GenerateTempName runs again for each new entry and sees
         ' this collection as it stands then, not as it stood during setup. Only this one
         ' collection is passed in to name against.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterValveSpec)(Me, Me.myWtrValveSpecs, "WaterValveSpecifications", "WaterValveSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterValveSpec)(Me, Me.myWtrValveSpecs, "WaterValveSpecifications", "WaterValveSpecification", "the master database",
             Function() New WaterValveSpec(GenerateTempName(Of WaterValveSpec)("Water Valve Specification", 1, Me.myWtrValveSpecs, False, False)))
         ' The default-name base is "Water Tank Specification", which is shorter than the
         ' WaterStorageTankSpecification strings beside it, so new tanks are not named after
         ' the full type name.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterStorageTankSpec)(Me, Me.myWtrTankSpecs, "WaterStorageTankSpecifications", "WaterStorageTankSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterStorageTankSpec)(Me, Me.myWtrTankSpecs, "WaterStorageTankSpecifications", "WaterStorageTankSpecification", "the master database",
             Function() New WaterStorageTankSpec(GenerateTempName(Of WaterStorageTankSpec)("Water Tank Specification", 1, Me.myWtrTankSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterPumpSpec)(Me, Me.myWtrPumpSpecs, "WaterPumpSpecifications", "WaterPumpSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WaterPumpSpec)(Me, Me.myWtrPumpSpecs, "WaterPumpSpecifications", "WaterPumpSpecification", "the master database",
             Function() New WaterPumpSpec(GenerateTempName(Of WaterPumpSpec)("Water Pump Specification", 1, Me.myWtrPumpSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, TransformerSpec)(Me, Me.myTransSpecs, "TransformerSpecifications", "TransformerSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, TransformerSpec)(Me, Me.myTransSpecs, "TransformerSpecifications", "TransformerSpecification", "the master database",
             Function() New TransformerSpec(GenerateTempName(Of TransformerSpec)("Transformer Specification", 1, Me.myTransSpecs, False, False)))
         ' UPSSpec is registered under the spelled-out UninterruptiblePowerSupplySpecification
         ' strings, matching the me_...UninterruptiblePowerSupplySpecification handlers rather
         ' than the short type name.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, UPSSpec)(Me, Me.myUPSSpecs, "UninterruptiblePowerSupplySpecifications", "UninterruptiblePowerSupplySpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, UPSSpec)(Me, Me.myUPSSpecs, "UninterruptiblePowerSupplySpecifications", "UninterruptiblePowerSupplySpecification", "the master database",
             Function() New UPSSpec(GenerateTempName(Of UPSSpec)("Uninterruptible Power Supply Specification", 1, Me.myUPSSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, InverterSpec)(Me, Me.myInvSpecs, "InverterSpecifications", "InverterSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, InverterSpec)(Me, Me.myInvSpecs, "InverterSpecifications", "InverterSpecification", "the master database",
             Function() New InverterSpec(GenerateTempName(Of InverterSpec)("Inverter Specification", 1, Me.myInvSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, BatterySpec)(Me, Me.myBatSpecs, "BatterySpecifications", "BatterySpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, BatterySpec)(Me, Me.myBatSpecs, "BatterySpecifications", "BatterySpecification", "the master database",
             Function() New BatterySpec(GenerateTempName(Of BatterySpec)("Battery Specification", 1, Me.myBatSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, HydroGeneratorSpec)(Me, Me.myHGenSpecs, "HydroGeneratorSpecifications", "HydroGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, HydroGeneratorSpec)(Me, Me.myHGenSpecs, "HydroGeneratorSpecifications", "HydroGeneratorSpecification", "the master database",
             Function() New HydroGeneratorSpec(GenerateTempName(Of HydroGeneratorSpec)("Hydro Generator Specification", 1, Me.myHGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WindGeneratorSpec)(Me, Me.myWGenSpecs, "WindGeneratorSpecifications", "WindGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, WindGeneratorSpec)(Me, Me.myWGenSpecs, "WindGeneratorSpecifications", "WindGeneratorSpecification", "the master database",
             Function() New WindGeneratorSpec(GenerateTempName(Of WindGeneratorSpec)("Wind Generator Specification", 1, Me.myWGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, SolarGeneratorSpec)(Me, Me.mySGenSpecs, "SolarGeneratorSpecifications", "SolarGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, SolarGeneratorSpec)(Me, Me.mySGenSpecs, "SolarGeneratorSpecifications", "SolarGeneratorSpecification", "the master database",
             Function() New SolarGeneratorSpec(GenerateTempName(Of SolarGeneratorSpec)("Solar Generator Specification", 1, Me.mySGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, NaturalGasGeneratorSpec)(Me, Me.myNGGenSpecs, "NaturalGasGeneratorSpecifications", "NaturalGasGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, NaturalGasGeneratorSpec)(Me, Me.myNGGenSpecs, "NaturalGasGeneratorSpecifications", "NaturalGasGeneratorSpecification", "the master database",
             Function() New NaturalGasGeneratorSpec(GenerateTempName(Of NaturalGasGeneratorSpec)("Natural Gas Generator Specification", 1, Me.myNGGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, DieselTankSpec)(Me, Me.myDTankSpecs, "DieselTankSpecifications", "DieselTankSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, DieselTankSpec)(Me, Me.myDTankSpecs, "DieselTankSpecifications", "DieselTankSpecification", "the master database",
             Function() New DieselTankSpec(GenerateTempName(Of DieselTankSpec)("Diesel Tank Specification", 1, Me.myDTankSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, DieselGeneratorSpec)(Me, Me.myDGenSpecs, "DieselGeneratorSpecifications", "DieselGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, DieselGeneratorSpec)(Me, Me.myDGenSpecs, "DieselGeneratorSpecifications", "DieselGeneratorSpecification", "the master database",
             Function() New DieselGeneratorSpec(GenerateTempName(Of DieselGeneratorSpec)("Diesel Generator Specification", 1, Me.myDGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, PropaneTankSpec)(Me, Me.myPTankSpecs, "PropaneTankSpecifications", "PropaneTankSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, PropaneTankSpec)(Me, Me.myPTankSpecs, "PropaneTankSpecifications", "PropaneTankSpecification", "the master database",
             Function() New PropaneTankSpec(GenerateTempName(Of PropaneTankSpec)("Propane Tank Specification", 1, Me.myPTankSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, PropaneGeneratorSpec)(Me, Me.myPGenSpecs, "PropaneGeneratorSpecifications", "PropaneGeneratorSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, PropaneGeneratorSpec)(Me, Me.myPGenSpecs, "PropaneGeneratorSpecifications", "PropaneGeneratorSpecification", "the master database",
             Function() New PropaneGeneratorSpec(GenerateTempName(Of PropaneGeneratorSpec)("Propane Generator Specification", 1, Me.myPGenSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, SwitchSpec)(Me, Me.mySwitchSpecs, "SwitchSpecifications", "SwitchSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, SwitchSpec)(Me, Me.mySwitchSpecs, "SwitchSpecifications", "SwitchSpecification", "the master database",
             Function() New SwitchSpec(GenerateTempName(Of SwitchSpec)("Switch Specification", 1, Me.mySwitchSpecs, False, False)))
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, LineSpec)(Me, Me.myLineSpecs, "LineSpecifications", "LineSpecification", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, LineSpec)(Me, Me.myLineSpecs, "LineSpecifications", "LineSpecification", "the master database",
             Function() New LineSpec(GenerateTempName(Of LineSpec)("Line Specification", 1, Me.myLineSpecs, False, False)))
         ' Load tiers use the same wiring, but neither the property strings nor the
         ' default-name base carry a "Specification" suffix.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, LoadTier)(Me, Me.myLoadTiers, "LoadTiers", "LoadTier", "the master database",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Driver, LoadTier)(Me, Me.myLoadTiers, "LoadTiers", "LoadTier", "the master database",
             Function() New LoadTier(GenerateTempName(Of LoadTier)("Load Tier", 1, Me.myLoadTiers, False, False)))
     End Sub
 

@@ -40,7 +40,7 @@ Partial Public NotInheritable Class Driver
   ) As Log
 
     ' Validate input
-    Logging.ValidateLog(errLog)
+    Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Build hash sets to track the GUIDs in sdbDataSet.BatterySpecs that are also in myBatSpecs.
     Dim specGUIDs As New HashSet(Of Guid)(Math.Max(myBatSpecs.Count, sdbDataSet.BatterySpecs.Count))
@@ -174,7 +174,7 @@ Partial Public NotInheritable Class Driver
       ' Check if a Spec with a null GUID was found and add a message to the log if one was
       CheckForNullSpecFound(errLog,
                             specNeedsGUID,
-                            Sub() SyncEqpSpecificationsBat(),
+                            Nothing,
                             "battery")
 
       ' Now remove any entries in sdbDataSet with the GUIDs in guidsToDelete
@@ -194,7 +194,7 @@ Partial Public NotInheritable Class Driver
       ' returned log.
       errLog.AddEntry(LogCategories.Error,
                       "Error encountered while synchronizing Battery Specifications with the database reading: """ &
-                      Exceptions.ExtractFullMessage(ex, True, False) & """.",
+                      Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """.",
                       Nothing)
     End Try
 
@@ -218,7 +218,7 @@ Partial Public NotInheritable Class Driver
   ) As Log
 
     ' Validate input
-    Logging.ValidateLog(errLog)
+    Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Build hash sets to track the GUIDs in sdbDataSet.InverterSpecs that are also in myInvSpecs.
     Dim specGUIDs As New HashSet(Of Guid)(Math.Max(myInvSpecs.Count, sdbDataSet.InverterSpecs.Count))
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class Driver
       ' Check if a Spec with a null GUID was found and add a message to the log if one was
       CheckForNullSpecFound(errLog,
                             specNeedsGUID,
-                            Sub() SyncEqpSpecificationsInv(),
+                            Nothing,
                             "inverter")
 
       ' Now remove any entries in sdbDataSet with the GUIDs in guidsToDelete
@@ -301,7 +301,7 @@ Partial Public NotInheritable Class Driver
       ' does not run after any throw.
       errLog.AddEntry(LogCategories.Error,
                       "Error encountered while synchronizing Inverter Specifications with the database reading: """ &
-                      Exceptions.ExtractFullMessage(ex, True, False) & """.",
+                      Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """.",
                       Nothing)
     End Try
 
@@ -325,7 +325,7 @@ Partial Public NotInheritable Class Driver
   ) As Log
 
     ' Validate input
-    Logging.ValidateLog(errLog)
+    Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Build hash sets to track the GUIDs in sdbDataSet.UPSSpecs that are also in myUPSSpecs.
     Dim specGUIDs As New HashSet(Of Guid)(Math.Max(myUPSSpecs.Count, sdbDataSet.UPSSpecs.Count))
@@ -438,7 +438,7 @@ Partial Public NotInheritable Class Driver
       ' Check if a Spec with a null GUID was found and add a message to the log if one was
       CheckForNullSpecFound(errLog,
                             specNeedsGUID,
-                            Sub() SyncEqpSpecificationsUps(),
+                            Nothing,
                             "UPS")
 
       ' Now remove any entries in sdbDataSet with the GUIDs in guidsToDelete
@@ -456,7 +456,7 @@ Partial Public NotInheritable Class Driver
     Catch ex As Exception
       errLog.AddEntry(LogCategories.Error,
                       "Error encountered while synchronizing Uninterruptible Power Supply Specifications with the database reading: """ &
-                      Exceptions.ExtractFullMessage(ex, True, False) & """.",
+                      Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """.",
                       Nothing)
     End Try
 
@@ -480,7 +480,7 @@ Partial Public NotInheritable Class Driver
   ) As Log
 
     ' Validate input
-    Logging.ValidateLog(errLog)
+    Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Build hash sets to track the GUIDs in sdbDataSet.TransformerSpecs that are also in myTransSpecs.
     Dim specGUIDs As New HashSet(Of Guid)(Math.Max(myTransSpecs.Count, sdbDataSet.TransformerSpecs.Count))
@@ -548,7 +548,7 @@ Partial Public NotInheritable Class Driver
       ' Check if a Spec with a null GUID was found and add a message to the log if one was
       CheckForNullSpecFound(errLog,
                             specNeedsGUID,
-                            Sub() SyncEqpSpecificationsTrans(),
+                            Nothing,
                             "transformer")
 
       ' Now remove any entries in sdbDataSet with the GUIDs in guidsToDelete
@@ -568,7 +568,7 @@ Partial Public NotInheritable Class Driver
       ' inside the same Try.
       errLog.AddEntry(LogCategories.Error,
                       "Error encountered while synchronizing Transformer Specifications with the database reading: """ &
-                      Exceptions.ExtractFullMessage(ex, True, False) & """.",
+                      Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """.",
                       Nothing)
     End Try
 
@@ -592,7 +592,7 @@ Partial Public NotInheritable Class Driver
   ) As Log
 
     ' Validate input
-    Logging.ValidateLog(errLog)
+    Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Build hash sets to track the GUIDs in sdbDataSet.WaterPipeSpecs that are also in myWtrPipeSpecs.
     Dim specGUIDs As New HashSet(Of Guid)(Math.Max(myWtrPipeSpecs.Count, sdbDataSet.WaterPipeSpecs.Count))
@@ -661,7 +661,7 @@ Partial Public NotInheritable Class Driver
       ' Check if a Spec with a null GUID was found and add a message to the log if one was
       CheckForNullSpecFound(errLog,
                             specNeedsGUID,
-                            Sub() SyncEqpSpecificationsWtrPipe(),
+                            Nothing,
                             "water pipe")
 
       ' Now remove any entries in sdbDataSet with the GUIDs in guidsToDelete
@@ -679,7 +679,7 @@ Partial Public NotInheritable Class Driver
     Catch ex As Exception
       errLog.AddEntry(LogCategories.Error,
                       "Error encountered while synchronizing Water Pipe Specifications with the database reading: """ &
-                      Exceptions.ExtractFullMessage(ex, True, False) & """.",
+                      Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """.",
                       Nothing)
     End Try
 

@@ -11,14 +11,6 @@ Partial Public NotInheritable Class Driver
     Inherits Entity
 
     ''' <summary>
-    ''' These lists are keyed by GUID. TryGetItem on a row's GUID decides whether that row is
-    ''' kept, updated or deleted.
-    ''' </summary>
-    Private Property myWtrPumpSpecs As UIDObservableKeyedBindingListWithUndo(Of WaterPumpSpec)
-    Private Property myWtrTankSpecs As UIDObservableKeyedBindingListWithUndo(Of WaterStorageTankSpec)
-    Private Property myWtrValveSpecs As UIDObservableKeyedBindingListWithUndo(Of WaterValveSpec)
-
-    ''' <summary>
     ''' Deletes curve rows whose pump is missing from the model or whose pair the pump no longer
     ''' has, then inserts every model pair with no matching row. Existing rows are never
     ''' modified.
@@ -151,7 +143,7 @@ Partial Public NotInheritable Class Driver
             ' Every failure is logged and swallowed. An exception in the delete step skips
             ' both the inserts and the Update, and the caller learns of it only through the
             ' returned log.
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Pump Specification " &
                             "Flow Rate vs. Head values with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")
@@ -287,7 +279,7 @@ Partial Public NotInheritable Class Driver
             wHeadLossAdapter.Update(sdbDataSet.HeadLossValues)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Valve Specification " &
                             "Head Loss values with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")
@@ -361,8 +353,8 @@ Partial Public NotInheritable Class Driver
                     End With
 
                     '* Check pump type
-                    If wtrPumpSpec.PumpType <> CType(wpRow.Type, WaterPumpType) Then
-                        ' The stored Type is cast to WaterPumpType before comparing, so the
+                    If wtrPumpSpec.PumpType <> CType(wpRow.Type, WaterPumpSpec.Types) Then
+                        ' The stored Type is cast to WaterPumpSpec.Types before comparing, so the
                         ' model's enum value is the one kept.
                         wpRow.Type = wtrPumpSpec.PumpType
                     End If
@@ -408,7 +400,7 @@ Partial Public NotInheritable Class Driver
             CheckForNullSpecFound(
                 errLog,
                 nullSpecFound,
-                AddressOf MyClass.WarningWriteNullWaterPumpSpecIDToDB,
+                Nothing,
                 "water pump"
             )
 
@@ -430,7 +422,7 @@ Partial Public NotInheritable Class Driver
             SynchronizeHeadVsFlowrateValues(errLog)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Pump Specifications " &
                             "with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")
@@ -566,7 +558,7 @@ Partial Public NotInheritable Class Driver
             wVolVsLevAdapter.Update(sdbDataSet.VolumeVsLevelValues)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Tank Specification " &
                             "Volume vs. Level values with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")
@@ -648,7 +640,7 @@ Partial Public NotInheritable Class Driver
                     End If
 
                     '* Check if shape changed
-                    If wtrTankSpec.Shape <> CType(wtRow.Shape, WaterTankShape) Then
+                    If wtrTankSpec.Shape <> CType(wtRow.Shape, WaterStorageTankSpec.Shapes) Then
                         wtRow.Shape = wtrTankSpec.Shape
                     End If
 
@@ -685,7 +677,7 @@ Partial Public NotInheritable Class Driver
             CheckForNullSpecFound(
                 errLog,
                 nullSpecFound,
-                AddressOf MyClass.WarningWriteNullWaterTankSpecIDToDB,
+                Nothing,
                 "water tank"
             )
 
@@ -707,7 +699,7 @@ Partial Public NotInheritable Class Driver
             SynchronizeVolumeVsLevelValues(errLog)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Tank " &
                             "Specifications with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")
@@ -766,7 +758,7 @@ Partial Public NotInheritable Class Driver
                     End If
 
                     '* Check type
-                    If wtrValveSpec.ValveType <> CType(wvRow.Type, WaterValveType) Then
+                    If wtrValveSpec.ValveType <> CType(wvRow.Type, WaterValveSpec.Types) Then
                         wvRow.Type = wtrValveSpec.ValveType
                     End If
 
@@ -823,7 +815,7 @@ Partial Public NotInheritable Class Driver
             CheckForNullSpecFound(
                 errLog,
                 nullSpecFound,
-                AddressOf MyClass.WarningWriteNullWaterValveSpecIDToDB,
+                Nothing,
                 "water valve"
             )
 
@@ -845,7 +837,7 @@ Partial Public NotInheritable Class Driver
             SynchronizeHeadLossValues(errLog)
 
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.Exception,
+            errLog.AddEntry(LogCategories.Error,
                             "Error encountered while synchronizing Water Valve " &
                             "Specifications with the database reading: """ &
                             ExtractFullMessage(ex, True) & """.")

@@ -74,7 +74,7 @@ Partial Public NotInheritable Class Driver
 			Catch ex As Exception
 				' Exceptions are not rethrown; callers learn of failures only through the
 				' returned log.
-				errLog.AddEntry(LogCategories.Errors, $"Error encountered while synchronizing Failure Modes of {GetTypeAndIDString(r)} with the database reading: ""{ExtractFullMessage(ex, True, False)}"".", Nothing)
+				errLog.AddEntry(LogCategories.Error, $"Error encountered while synchronizing Failure Modes of {Common.Entities.UtilFuncs.GetTypeAndIDString(r)} with the database reading: ""{Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".", Nothing)
 			End Try
 
 		Next
@@ -322,6 +322,7 @@ Partial Public NotInheritable Class Driver
 		AssignNullSpecProperties("No Transformer", newTrans)
 		' The transformer style is stored as the enum name, not its numeric value.
 		newTrans.Type = Transformer.StyleEnum.Wye.ToString()
+		newTrans.Capacity = 0
 		newTrans.Resistance = 0
 		newTrans.Reactance = 0
 		newTrans.EndEdit()
@@ -446,7 +447,7 @@ Partial Public NotInheritable Class Driver
 		' Only the spec with an empty GUID is protected; removal of any other spec goes ahead.
 		If args.Item.GUID = Guid.Empty Then _
 		 args.CancelWithReason($"The null {entityType} specification is required by the application and thus cannot be removed.  " &
-		  "If removed from the DB independently, it will be re-added by the application.", LogCategories.Errors)
+		  "If removed from the DB independently, it will be re-added by the application.", LogCategories.Error)
 	End Sub
 
 	Private Shared Sub LoadDefaultTaboos()

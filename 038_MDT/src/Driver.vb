@@ -31,37 +31,36 @@ Partial Public NotInheritable Class Driver
     '''<summary>
     '''Subscribe to this event to perform some action after every <see cref="Site"/> is set.
     '''</summary>
-    <XmlIgnore()>
     Public Event ChangedSite As EventHandler(Of Driver, ModifiedValueEventArgs(Of Site))
 
     ''' <summary>
     ''' This Event will be triggered when a new solver is set.
     ''' </summary>
-    <XmlIgnore()> Public Event ChangedSolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of DRANONO.SolverInterface))
+    Public Event ChangedSolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of DRANONO.SolverInterface))
 
     'Parameter Study
     ''' <summary>
     ''' This Event will be triggered when a new solver is set.
     ''' </summary>
-    <XmlIgnore()> Public Event ChangedMSCSolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of MicrogridSizingSolver))
+    Public Event ChangedMSCSolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of MicrogridSizingSolver))
 
 
     ''' <summary>
     ''' This Event will be triggered when a new solver is set.
     ''' </summary>
-    <XmlIgnore()> Public Event ChangedParameterStudySolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of DRANONO.SolverInterface))
+    Public Event ChangedParameterStudySolver As EventHandler(Of Driver, ModifiedValueEventArgs(Of DRANONO.SolverInterface))
 
     ''' <inheritdoc cref="PRMSettings"/>
-    <XmlIgnore()> Public Event ChangedPRMSettings As EventHandler(Of Driver, ModifiedValueEventArgs(Of PRMSettings))
+    Public Event ChangedPRMSettings As EventHandler(Of Driver, ModifiedValueEventArgs(Of PRMSettings))
 
     ''' <inheritdoc cref="WNTRSettings"/>
-    <XmlIgnore()> Public Event ChangedWNTRSettings As EventHandler(Of Driver, ModifiedValueEventArgs(Of WNTRSettings))
+    Public Event ChangedWNTRSettings As EventHandler(Of Driver, ModifiedValueEventArgs(Of WNTRSettings))
 
     ''' <inheritdoc cref="MicrogridSizingCapability"/>
-    <XmlIgnore()> Public Event ChangedMSC As EventHandler(Of Driver, ModifiedValueEventArgs(Of MicrogridSizingCapability))
+    Public Event ChangedMSC As EventHandler(Of Driver, ModifiedValueEventArgs(Of MicrogridSizingCapability))
 
     ''' <inheritdoc cref="ParameterStudyConfig"/>
-    <XmlIgnore()> Public Event ChangedParameterStudyConfig As EventHandler(Of Driver, ModifiedValueEventArgs(Of ParameterStudyConfig))
+    Public Event ChangedParameterStudyConfig As EventHandler(Of Driver, ModifiedValueEventArgs(Of ParameterStudyConfig))
 
 #Region "Solver Run Information"
     ''<summary>

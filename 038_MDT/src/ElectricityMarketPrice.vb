@@ -130,16 +130,16 @@ Public Class ElectricityMarketPrice
     Set(ByVal value As MonthEnum)
       ' Each plain assignment gets its own fresh UndoPack and so becomes a separate undo step.
       ' To group several changes into one step, pass a shared pack to the IUndoPack overload.
-      Me(New UndoPack("")) = value
+      StartMonth(New UndoPack("")) = value
     End Set
     Get
       Return _startMonth
     End Get
   End Property
   ''' <summary>
-  ''' This overload is the class's Default property, so price(pack) = month sets the start month.
+  ''' price.StartMonth(pack) = month sets the start month within the given pack.
   ''' </summary>
-  Default Public WriteOnly Property StartMonth(ByVal undos As IUndoPack) As MonthEnum
+  Public WriteOnly Property StartMonth(ByVal undos As IUndoPack) As MonthEnum
     Set(ByVal value As MonthEnum)
       ' Assigning the current value again returns here with no events raised and nothing
       ' recorded for undo.
@@ -158,7 +158,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         STARTMONTH_PROP,
                                                                                         "start month change",
-                                                                                        BuildChangeDescription("Start Month", Me, GetEnumDisplayValue(StartMonth, "Name"), GetEnumDisplayValue(value, "Name")),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("Start Month", Me, GetEnumDisplayValue(StartMonth, "Name"), GetEnumDisplayValue(value, "Name")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -194,7 +194,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         ENDMONTH_PROP,
                                                                                         "end month change",
-                                                                                        BuildChangeDescription("End Month", Me, GetEnumDisplayValue(EndMonth, "Name"), GetEnumDisplayValue(value, "Name")),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("End Month", Me, GetEnumDisplayValue(EndMonth, "Name"), GetEnumDisplayValue(value, "Name")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -230,7 +230,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         DAYTYPE_PROP,
                                                                                         "day change",
-                                                                                        BuildChangeDescription("Day", Me, GetEnumDisplayValue(DayType, "Name"), GetEnumDisplayValue(value, "Name")),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("Day", Me, GetEnumDisplayValue(DayType, "Name"), GetEnumDisplayValue(value, "Name")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -266,7 +266,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         STARTHOUR_PROP,
                                                                                         "start hour change",
-                                                                                        BuildChangeDescription("Start Hour", Me, GetEnumDisplayValue(StartHour, "Name"), GetEnumDisplayValue(value, "Name")),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("Start Hour", Me, GetEnumDisplayValue(StartHour, "Name"), GetEnumDisplayValue(value, "Name")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -302,7 +302,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         ENDHOUR_PROP,
                                                                                         "end hour change",
-                                                                                        BuildChangeDescription("End Hour", Me, GetEnumDisplayValue(EndHour, "ShortName"), GetEnumDisplayValue(value, "ShortTime")),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription("End Hour", Me, GetEnumDisplayValue(EndHour, "ShortName"), GetEnumDisplayValue(value, "ShortTime")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -340,7 +340,7 @@ Public Class ElectricityMarketPrice
                                                                                         Sub(s) RaisePropertyChanged(s),
                                                                                         RATE_PROP,
                                                                                         "rate",
-                                                                                        BuildChangeDescription(RATE_TAG, Me, Rate, value),
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription(RATE_TAG, Me, Rate, value),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)

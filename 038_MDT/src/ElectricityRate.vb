@@ -88,13 +88,11 @@ Public Class ElectricityRate : Inherits MarketEntity
             Return _startMonth
         End Get
         Set(value As MonthEnum)
-            ' StartMonth(undos) is the class's Default property, so Me(...) reaches it. If the
-            ' Default modifier moves to another property, this line silently writes that
-            ' property instead.
-            Me(New UndoPack("")) = value
+            ' The plain setter goes through the undo-aware StartMonth(undos) overload.
+            StartMonth(New UndoPack("")) = value
         End Set
     End Property
-    Default Public WriteOnly Property StartMonth(undos As IUndoPack) As MonthEnum
+    Public WriteOnly Property StartMonth(undos As IUndoPack) As MonthEnum
         Set(value As MonthEnum)
             ' An unchanged value exits here, so no events fire and no undo step is recorded.
             If value = _startMonth Then Exit Property
@@ -104,7 +102,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, MonthEnum)(Me, STRT_MON_TAG, _startMonth, value,
                ChangingStartMonthEvent, AfterChangingStartMonthEvent, ChangedStartMonthEvent, ChangeStartMonthCanceledEvent,
                   Sub(s) RaisePropertyChanged(s), STARTMONTH_PROP, "start month change",
-                  BuildChangeDescription("Start Month", Me, GetEnumDisplayValue(StartMonth, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
+                  Common.Entities.UtilFuncs.BuildChangeDescription("Start Month", Me, GetEnumDisplayValue(StartMonth, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
         End Set
     End Property
     Private _startMonth As MonthEnum
@@ -124,7 +122,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, MonthEnum)(Me, END_MON_TAG, _endMonth, value,
                ChangingEndMonthEvent, AfterChangingEndMonthEvent, ChangedEndMonthEvent, ChangeEndMonthCanceledEvent,
                   Sub(s) RaisePropertyChanged(s), ENDMONTH_PROP, "end month change",
-                  BuildChangeDescription("End Month", Me, GetEnumDisplayValue(EndMonth, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
+                  Common.Entities.UtilFuncs.BuildChangeDescription("End Month", Me, GetEnumDisplayValue(EndMonth, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
         End Set
     End Property
     Private _endMonth As MonthEnum
@@ -144,7 +142,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, DemandPeriodEnum)(Me, DEM_PER_TAG, _demandPeriod, value,
                ChangingDemandPeriodEvent, AfterChangingDemandPeriodEvent, ChangedDemandPeriodEvent, ChangeDemandPeriodCanceledEvent,
                   Sub(s) RaisePropertyChanged(s), DEMANDPERIOD_PROP, "demand period change",
-                  BuildChangeDescription("Demand Period", Me, GetEnumDisplayValue(Me.DemandPeriod, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
+                  Common.Entities.UtilFuncs.BuildChangeDescription("Demand Period", Me, GetEnumDisplayValue(Me.DemandPeriod, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
         End Set
     End Property
     Private _demandPeriod As DemandPeriodEnum
@@ -165,7 +163,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, Double)(Me, RATE_TAG, _rate, value,
                ChangingRateEvent, AfterChangingRateEvent, ChangedRateEvent, ChangeRateCanceledEvent,
                Sub(s) RaisePropertyChanged(s), RATE_PROP, "rate change",
-               BuildChangeDescription(RATE_TAG, Me, Rate, value), undos, Nothing, True)
+               Common.Entities.UtilFuncs.BuildChangeDescription(RATE_TAG, Me, Rate, value), undos, Nothing, True)
         End Set
     End Property
     Private _rate As Double
@@ -185,7 +183,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, HourEnum)(Me, STRT_HR_TAG, _startHour, value,
                ChangingStartHourEvent, AfterChangingStartHourEvent, ChangedStartHourEvent, ChangeStartHourCanceledEvent,
                Sub(s) RaisePropertyChanged(s), START_HOUR_PROP, "start hour change",
-               BuildChangeDescription("Start Hour", Me, GetEnumDisplayValue(StartHour, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
+               Common.Entities.UtilFuncs.BuildChangeDescription("Start Hour", Me, GetEnumDisplayValue(StartHour, "Name"), GetEnumDisplayValue(value, "Name")), undos, Nothing, True)
         End Set
     End Property
     Protected _startHour As HourEnum
@@ -207,7 +205,7 @@ Public Class ElectricityRate : Inherits MarketEntity
             UndoManager.ExecuteUndoablePropertyChange(Of ElectricityRate, HourEnum)(Me, END_HR_TAG, _endHour, value,
                ChangingEndHourEvent, AfterChangingEndHourEvent, ChangedEndHourEvent, ChangeEndHourCanceledEvent,
                Sub(s) RaisePropertyChanged(s), END_HOUR_PROP, "end hour change",
-               BuildChangeDescription("End Hour", Me,
+               Common.Entities.UtilFuncs.BuildChangeDescription("End Hour", Me,
                                       GetEnumDisplayValue(EndHour, "ShortTime"),
                                       GetEnumDisplayValue(value, "ShortTime")), undos, Nothing, True)
         End Set

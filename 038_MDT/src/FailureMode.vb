@@ -232,7 +232,7 @@ Public Class FailureMode
             UndoManager.ExecuteUndoablePropertyChange(Me, MTTR_TAG, _mttrDist, value,
                 ChangingMTTREvent, AfterChangingMTTREvent, ChangedMTTREvent, ChangeMTTRCanceledEvent,
                 AddressOf MyBase.RaisePropertyChanged, MTTR_PROP, "MTTR change",
-                BuildChangeDescription(MTTR_TAG, Me, _mttrDist, value), undos, Nothing, True)
+                Common.Entities.UtilFuncs.BuildChangeDescription(MTTR_TAG, Me, _mttrDist, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -267,7 +267,7 @@ Public Class FailureMode
             UndoManager.ExecuteUndoablePropertyChange(Me, MTBF_TAG, _mtbfDist, dist,
                 ChangingMTBFEvent, AfterChangingMTBFEvent, ChangedMTBFEvent, ChangeMTBFCanceledEvent,
                 AddressOf MyBase.RaisePropertyChanged, MTBF_PROP, "MTBF change",
-                BuildChangeDescription(MTBF_TAG, Me, _mtbfDist, dist), undos, Nothing, True)
+                Common.Entities.UtilFuncs.BuildChangeDescription(MTBF_TAG, Me, _mtbfDist, dist), undos, Nothing, True)
         End Set
     End Property
     Private _mtbfDist As IDistribution
@@ -733,14 +733,14 @@ Public Class FailureMode
 
         ' Assign log entries
         LOGENTMGR.Prototype(ERRS.NO_MTTR) =
-            MakePrototype(LogCategories.Definition,
+            MakePrototype(LogCategories.Error,
                           "An MTTR distribution has not been defined for {0} of {1}.",
                           "A mean time to repair distribution must be supplied for all failure modes even if" &
                           " it is a fixed value or infinite.",
                           {"The type and name of this failure mode.", "The owner of this failure mode."})
 
         LOGENTMGR.Prototype(ERRS.NO_MTBF) =
-            MakePrototype(LogCategories.Definition,
+            MakePrototype(LogCategories.Error,
                           "An MTBF distribution has not been defined for {0} of {1}.",
                           "A mean time between failures distribution must be supplied for all failure modes.",
                           {"The type and name of this failure mode.", "The owner of this failure mode."})
@@ -749,7 +749,7 @@ Public Class FailureMode
         ' formatted percentage, matching the argument order passed to AddEntryIf in the
         ' checks.
         LOGENTMGR.Prototype(ERRS.MTBF_MAY_BE_NEG) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTBF distribution for {0} of {1} can produce negative values (~{2} chance).",
                           "A mean time between failures value must be greater than or equal to 0 " &
                           "and should generally be greater than 0.  " &
@@ -759,7 +759,7 @@ Public Class FailureMode
                            "The likelihood of a negative MTBF value being produced."})
 
         LOGENTMGR.Prototype(ERRS.MTBF_NON_POS) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTBF distribution for {0} of {1} cannot produce values greater than 0.",
                           "A mean time between failures value must be greater than or equal to 0 and " &
                           "should generally be greater than 0.  As such, it should be possible to " &
@@ -769,7 +769,7 @@ Public Class FailureMode
                           {"The type and name of this failure mode.", "The owner of this failure mode."})
 
         LOGENTMGR.Prototype(ERRS.MTBF_WILL_BE_NEG) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTBF distribution for {0} of {1} can only produce negative values.",
                           "A mean time between failures value must be greater than or equal to 0 and " &
                           "should generally be greater than 0.  As such, it should be possible to " &
@@ -781,7 +781,7 @@ Public Class FailureMode
                           {"The type and name of this failure mode.", "The owner of this failure mode."})
 
         LOGENTMGR.Prototype(ERRS.MTTR_MAY_BE_NEG) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTTR distribution for {0} of {1} can produce negative values (~{2} chance).",
                           "A mean time to repair value must be greater than or equal to 0 and should generally " &
                           "be greater " &
@@ -790,7 +790,7 @@ Public Class FailureMode
                           {"The type and name of this failure mode.", "The owner of this failure mode.",
                            "The likelihood of a negative MTTR value being produced."})
         LOGENTMGR.Prototype(ERRS.MTTR_NON_POS) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTTR distribution for {0} of {1} cannot produce values greater than 0.",
                           "A mean time to repair value must be greater than or equal to 0 and should generally " &
                           "be greater than 0.  As such, it should be possible to generate values that " &
@@ -800,7 +800,7 @@ Public Class FailureMode
                           {"The type and name of this failure mode.", "The owner of this failure mode."})
 
         LOGENTMGR.Prototype(ERRS.MTTR_WILL_BE_NEG) =
-            MakePrototype(LogCategories.Usage,
+            MakePrototype(LogCategories.Error,
                           "The MTTR distribution for {0} of {1} can only produce negative values.",
                           "A mean time to repair value must be greater than or equal to 0 and should generally " &
                           "be greater than 0.  As such, it should be possible to generate values that " &
@@ -813,7 +813,7 @@ Public Class FailureMode
         ' Filed under Definition, not Usage like the single-distribution entries, since the
         ' pair together can stall a simulation.
         LOGENTMGR.Prototype(ERRS.MTBF_AND_MTTR_NON_POS) =
-            MakePrototype(LogCategories.Definition,
+            MakePrototype(LogCategories.Error,
                           "Neither the MTBF or MTTR distributions for {0} of {1} can produce positive (greater " &
                           "than 0) values.",
                           "Noting that " &

@@ -76,11 +76,11 @@ Public MustInherit Class FossilGenerator(Of SpecT As {FossilGeneratorSpec, IVolt
             undos = New UndoPack
             ' Each plain assignment gets its own undo pack. Use the indexed setter to bundle
             ' this change with others into one undo step.
-            Me(undos) = value
+            ThermalLoad(undos) = value
         End Set
     End Property
 
-    Default Public WriteOnly Property ThermalLoad(ByVal undos As IUndoPack) As ThermalLoad
+    Public WriteOnly Property ThermalLoad(ByVal undos As IUndoPack) As ThermalLoad
         Set(value As ThermalLoad)
             ' THERM_LOAD_PROP was looked up with an empty parameter list, so it names the
             ' parameterless ThermalLoad and not this indexed overload. The description is
@@ -97,7 +97,7 @@ Public MustInherit Class FossilGenerator(Of SpecT As {FossilGeneratorSpec, IVolt
                                                     AddressOf RaisePropertyChanged,
                                                     THERM_LOAD_PROP,
                                                     "thermal load change",
-                                                    BuildChangeDescription("Thermal load", Me, myThermLoad, value), undos)
+                                                    Common.Entities.UtilFuncs.BuildChangeDescription("Thermal load", Me, myThermLoad, value), undos)
         End Set
     End Property
 
@@ -152,7 +152,7 @@ Public MustInherit Class FossilGenerator(Of SpecT As {FossilGeneratorSpec, IVolt
 
         ' Thermal loads are compared through idMap, so loads with remapped IDs can still
         ' match. Both being Nothing counts as equal.
-        Return EqualsMaybeNull(Me.myThermLoad, that.myThermLoad, idMap)
+        Return Common.Entities.UtilFuncs.EqualsMaybeNull(Me.myThermLoad, that.myThermLoad, idMap)
 
     End Function
 
@@ -299,7 +299,7 @@ Public MustInherit Class FossilGenerator(Of SpecT As {FossilGeneratorSpec, IVolt
         ' clear is recorded in the removal's own undo pack, so undoing the removal also
         ' restores the link.
         If (args.Item Is myThermLoad) Then
-            Me(args.UndoPack) = Nothing
+            ThermalLoad(args.UndoPack) = Nothing
         End If
     End Sub
 

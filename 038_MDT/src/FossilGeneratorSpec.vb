@@ -399,7 +399,7 @@ Public MustInherit Class FossilGeneratorSpec
         ' The target list must be at least as long as the source, because it cannot grow. Each
         ' write is validated and can be cancelled.
         For i = 0 To fuv.Count - 1
-            Me.FuelUseValues(i, undos) = fuv(i)
+            Me.FuelUseValues.Item(i, undos) = fuv(i)
         Next
     End Sub
 
@@ -422,7 +422,7 @@ Public MustInherit Class FossilGeneratorSpec
         If undos Is Nothing Then undos = New UndoPack("Copy all efficiency values from " & from.StringID & " to " & Me.StringID)
         Dim fuv = from.EfficiencyValues
         For i = 0 To fuv.Count - 1
-            Me.EfficiencyValues(i, undos) = fuv(i)
+            Me.EfficiencyValues.Item(i, undos) = fuv(i)
         Next
     End Sub
 
@@ -446,8 +446,8 @@ Public MustInherit Class FossilGeneratorSpec
         ' Start probabilities can differ in count, so the list is emptied and rebuilt rather
         ' than written by index.
         StartProbabilities.Clear(undos)
-        For Each val In from.StartProbabilities
-            StartProbabilities.Add(val, undos)
+        For Each p As Double In from.StartProbabilities
+            StartProbabilities.Add(p, undos)
         Next
     End Sub
 
@@ -479,7 +479,7 @@ Public MustInherit Class FossilGeneratorSpec
         For i = 0 To vals.Length - 1
             ' Only entries that differ are written, so a spec already at its defaults gets no
             ' events and no undo entries.
-            If Me.FuelUseValues(i) <> vals(i) Then Me.FuelUseValues(i, undos) = vals(i)
+            If Me.FuelUseValues(i) <> vals(i) Then Me.FuelUseValues.Item(i, undos) = vals(i)
         Next
     End Sub
 
@@ -495,7 +495,7 @@ Public MustInherit Class FossilGeneratorSpec
         If undos Is Nothing Then undos = New UndoPack("Change efficiency values of " & GetTypeAndIDString() & " to default values.")
         Dim vals = Me.DefaultEfficiencyValues
         For i = 0 To vals.Length - 1
-            If Me.EfficiencyValues(i) <> vals(i) Then Me.EfficiencyValues(i, undos) = vals(i)
+            If Me.EfficiencyValues(i) <> vals(i) Then Me.EfficiencyValues.Item(i, undos) = vals(i)
         Next
     End Sub
 
@@ -503,7 +503,7 @@ Public MustInherit Class FossilGeneratorSpec
         MyBase.LoadPropertyEntries(pe)
         ' The "p" format shows 0.15 as a percentage.
         pe.AddSubProperty("Recoverable Heat Rate", RecoverableHeatRate.ToString("p"),
-                          style:=PropertyEntry.PCT2_STYLE)
+                          propStyle:=PropertyEntry.PCT2_STYLE)
         pe.AddSubProperty("Efficiency Values",
                           UtilFuncs.FormatListToReadonlyStringList(EfficiencyValues, "0.##%"))
         pe.AddSubProperty("Fuel Use Values",
@@ -520,7 +520,7 @@ Public MustInherit Class FossilGeneratorSpec
         ' The value is stored in hours and shown in seconds: 10 / 3600 h times 3600 displays
         ' as 10 s.
         pe.AddSubProperty("Start Up Time", StartupTime * 3600,   'convert hr to sec
-                          style:=PropertyEntry.SECONDS_STYLE)
+                          propStyle:=PropertyEntry.SECONDS_STYLE)
     End Sub
 
     ''' <summary>
@@ -582,7 +582,7 @@ Public MustInherit Class FossilGeneratorSpec
             MyBase.UndoManager.ExecuteUndoablePropertyChange(Of FossilGeneratorSpec, IDistribution)(
                 Me, STRT_FAIL_MTTR_TAG, Me._startMTTRDist, value,
                 Me.ChangingStartFailureMTTREvent, Me.AfterChangingStartFailureMTTREvent, Me.ChangedStartFailureMTTREvent, Me.ChangeStartFailureMTTRCanceledEvent,
-                AddressOf MyBase.RaisePropertyChanged, STRT_FAIL_MTTR_PROP, "startup failure MTTR change", BuildChangeDescription(Of IDistribution)("startup failure MTTR", Me, _startMTTRDist, value),
+                AddressOf MyBase.RaisePropertyChanged, STRT_FAIL_MTTR_PROP, "startup failure MTTR change", Common.Entities.UtilFuncs.BuildChangeDescription(Of IDistribution)("startup failure MTTR", Me, _startMTTRDist, value),
                 undos, Nothing, True)
         End Set
     End Property
@@ -848,7 +848,7 @@ Public MustInherit Class FossilGeneratorSpec
             MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, STRT_TIME_TAG, Me._startupTime,
                 value, Me.ChangingStartupTimeEvent, Me.AfterChangingStartupTimeEvent, Me.ChangedStartupTimeEvent, Me.ChangeStartupTimeCanceledEvent,
                 AddressOf MyBase.RaisePropertyChanged, START_DELAY_PROP, "startup time change",
-                BuildChangeDescription("Startup Time", Me, Me._startupTime, value), undos, Nothing, True)
+                Common.Entities.UtilFuncs.BuildChangeDescription("Startup Time", Me, Me._startupTime, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -934,7 +934,7 @@ Public MustInherit Class FossilGeneratorSpec
             ' cancels negative values.
             Me.UndoManager.ExecuteUndoablePropertyChange(Me, REC_HEAT_RATE_TAG, Me._recHeatRate,
                 value, Me.ChangingRecoverableHeatRateEvent, Me.AfterChangingRecoverableHeatRateEvent, Me.ChangedRecoverableHeatRateEvent, Me.ChangeRecoverableHeatRateCanceledEvent,
-                AddressOf MyBase.RaisePropertyChanged, HEAT_RATE_PROP, "recoverable heat rate change", BuildChangeDescription("Recoverable heat rate", Me, Me._recHeatRate, value), undos, Nothing, True)
+                AddressOf MyBase.RaisePropertyChanged, HEAT_RATE_PROP, "recoverable heat rate change", Common.Entities.UtilFuncs.BuildChangeDescription("Recoverable heat rate", Me, Me._recHeatRate, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -1028,23 +1028,23 @@ Public MustInherit Class FossilGeneratorSpec
     Shared Sub New()
         ' Each ERRS value gets its prototype here, because the checks log by ERRS key.
         LOGENTMGR = New LogEntryManager(Of Integer)(GetType(FossilGeneratorSpec), False)
-        LOGENTMGR.Prototype(ERRS.INVALID_EFF_VAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.INVALID_EFF_VAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} has an invalid efficiency value.  Efficiencies must be in the range [0, 1] (0-100%)",
             "Efficiency values cannot be negative nor can they exceed 100%.  1 or more of the values in this generator specification is unusable.",
             {"The type and name of this fossil generator specification."})
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_FUEL_USE_VAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_FUEL_USE_VAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} has a negative fuel utilization value.",
             "Fuel utilization values must be greater than or equal to 0 and should generally be greater than 0.  1 or more of the values in this generator specification is unusable.",
             {"The type and name of this fossil generator specification."})
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_START_DELAY) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_START_DELAY) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} cannot have a negative startup time.",
             "The startup time is the time that must pass between when the command to start the generator is received and when the generator is capable of providing power (synchronization not included in this delay).  That value must be a non-negative number.  Otherwise, the generator would be capable of providing power before it is started.  Zero is an acceptable value for certain kinds of analyses where this delay is not of interest.",
             {"The type and name of this generator specification."})
-        LOGENTMGR.Prototype(ERRS.INVALID_START_PROB) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.INVALID_START_PROB) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} cannot have an invalid startup probability value.  Startup probabilities must be in the range [0, 1] (0-100%)",
             "Probabilities values cannot be negative nor can they exceed 100%.  1 or more of the values in this generator specification is unusable.",
             {"The type and name of this fossil generator specification."})
-        LOGENTMGR.Prototype(ERRS.NO_START_PROBS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.NO_START_PROBS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} has no start probability values entered.",
             "At least 1 entry must be made for start probability.",
             {"The type and name of this fossil generator specification."})
@@ -1054,7 +1054,7 @@ Public MustInherit Class FossilGeneratorSpec
             "{0} can fail to start but does not have a startup failure mean time to repair distribution.",
             "Without a mean time to repair distribution for startup failures, the islanded simulator will consider a generator to be out of service for the duration of a utility outage whenever all start attempts result in failure to start.  If this is the desired behavior, then this message can be safely ignored.",
             {"The type and name of this fossil generator specification."})
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_HEAT_RATE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION,
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_HEAT_RATE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} cannot have a negative recoverable heat rate.",
             "The heat rate is the amount of thermal energy that can be drawn of this generator as it operates.  A negative number would indicate that the generator absorbs heat as it operates which is not a supported operational scenario.",
             {"The type and name of this generator specification."})
@@ -1127,7 +1127,7 @@ Public MustInherit Class FossilGeneratorSpec
         ' list before its start probabilities are read back, and they would be lost.
         If other Is Me Then Return
         ' All changes below go into one pack, so the whole copy undoes as a unit.
-        If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+        If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
         ' The base part is copied first. If other is not a FossilGeneratorSpec, only the base
         ' part is copied.
         MyBase.CopyFrom(other, copyUID, undos)
@@ -1146,10 +1146,10 @@ Public MustInherit Class FossilGeneratorSpec
         ' Both specs must have efficiency and fuel use lists of equal length, because these
         ' lists cannot grow. Each indexed write passes through the ChangingItem validation.
         For i = 0 To fgs.myEffPerfVals.Count - 1
-            myEffPerfVals(i, undos) = fgs.myEffPerfVals(i)
+            myEffPerfVals.Item(i, undos) = fgs.myEffPerfVals(i)
         Next
         For i = 0 To fgs.myFuelUsePerfVals.Count - 1
-            myFuelUsePerfVals(i, undos) = fgs.myFuelUsePerfVals(i)
+            myFuelUsePerfVals.Item(i, undos) = fgs.myFuelUsePerfVals(i)
         Next
         For Each v In fgs.myStartProbs
             myStartProbs.Add(v, undos)
@@ -1321,7 +1321,7 @@ Public MustInherit Class FossilGeneratorSpec
         If capacity < data.First.Key Then Return data.First.Value
         If capacity > data.Last.Key Then Return data.Last.Value
 
-        Dim ndx = BinarySearch(data.Keys, capacity, 0, Integer.MaxValue)
+        Dim ndx = Common.Collections.UtilFuncs.BinarySearch(data.Keys, capacity, 0, Integer.MaxValue)
         ' Here and in the two clamps above, the array stored in data is returned itself, not a
         ' copy. Callers must therefore not alter the returned values.
         If ndx.Second Then Return data(capacity)
@@ -1370,7 +1370,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myFuelUsePerfVals_AddingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myFuelUsePerfVals.AddingItem
         args.CancelWithReason(
             "The number of values allowed for the fuel use values of " & Me.GetTypeAndIDString() & " is fixed at " & Me.DefaultFuelUseValues.Count &
-                        ".  Values cannot be added or removed.", LogCategories.VALIDATION)
+                        ".  Values cannot be added or removed.", LogCategories.Error)
     End Sub
 
     ''' <summary>
@@ -1387,7 +1387,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myFuelUsePerfVals_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myFuelUsePerfVals.RemovingItem
         args.CancelWithReason(
             "The number of values allowed for the fuel use values of " & Me.GetTypeAndIDString() & " is fixed at " & Me.DefaultFuelUseValues.Count &
-                        ".  Values cannot be added or removed.", LogCategories.VALIDATION)
+                        ".  Values cannot be added or removed.", LogCategories.Error)
     End Sub
 
     Private Sub myFuelUsePerfVals_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of Double)) Handles myFuelUsePerfVals.RemovedItem
@@ -1398,7 +1398,7 @@ Public MustInherit Class FossilGeneratorSpec
 
     Private Sub myFuelUsePerfVals_MovingItem(sender As Object, args As MovingListItemEventArgs(Of Double)) Handles myFuelUsePerfVals.MovingItem
         args.CancelWithReason(
-            "The fuel use values of " & Me.GetTypeAndIDString() & " are in a predefined order and cannot be moved around.", LogCategories.VALIDATION)
+            "The fuel use values of " & Me.GetTypeAndIDString() & " are in a predefined order and cannot be moved around.", LogCategories.Error)
     End Sub
 
     Private Sub myFuelUsePerfVals_MovedItem(sender As Object, args As MovedListItemEventArgs(Of Double)) Handles myFuelUsePerfVals.MovedItem
@@ -1461,7 +1461,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myEffPerfVals_AddingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myEffPerfVals.AddingItem
         args.CancelWithReason(
             "The number of values allowed for the efficiency values of " & Me.GetTypeAndIDString() & " is fixed at " & Me.DefaultEfficiencyValues.Count &
-                        ".  Values cannot be added or removed.", LogCategories.VALIDATION)
+                        ".  Values cannot be added or removed.", LogCategories.Error)
     End Sub
 
     Private Sub myEffPerfVals_AddedItem(sender As Object, args As ModifiedListEventArgs(Of Double)) Handles myEffPerfVals.AddedItem
@@ -1473,7 +1473,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myEffPerfVals_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myEffPerfVals.RemovingItem
         args.CancelWithReason(
             "The number of values allowed for the efficiency values of " & Me.GetTypeAndIDString() & " is fixed at " & Me.DefaultEfficiencyValues.Count &
-                        ".  Values cannot be added or removed.", LogCategories.VALIDATION)
+                        ".  Values cannot be added or removed.", LogCategories.Error)
     End Sub
 
     Private Sub myEffPerfVals_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of Double)) Handles myEffPerfVals.RemovedItem
@@ -1484,7 +1484,7 @@ Public MustInherit Class FossilGeneratorSpec
 
     Private Sub myEffPerfVals_MovingItem(sender As Object, args As MovingListItemEventArgs(Of Double)) Handles myEffPerfVals.MovingItem
         args.CancelWithReason(
-            "The efficiency values of " & Me.GetTypeAndIDString() & " are in a predefined order and cannot be moved around.", LogCategories.VALIDATION)
+            "The efficiency values of " & Me.GetTypeAndIDString() & " are in a predefined order and cannot be moved around.", LogCategories.Error)
     End Sub
 
     Private Sub myEffPerfVals_MovedItem(sender As Object, args As MovedListItemEventArgs(Of Double)) Handles myEffPerfVals.MovedItem
@@ -1535,7 +1535,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myStartProbs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myStartProbs.AddingItem
         If AddingStartProbabilityEvent Is Nothing Then Return
 
-        args.Context = MakeAdditionContext(Me, args.Index.ToOrdinal() & " start probability value of " & args.Item.ToString("p"))
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args.Index.ToOrdinal() & " start probability value of " & args.Item.ToString("p"))
 
         RaiseEvent AddingStartProbability(Me, args)
     End Sub
@@ -1562,7 +1562,7 @@ Public MustInherit Class FossilGeneratorSpec
     Private Sub myStartProbs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of Double)) Handles myStartProbs.RemovingItem
         If RemovingStartProbabilityEvent Is Nothing Then Return
 
-        args.Context = MakeRemovalContext(Me, args.Index.ToOrdinal() & " start probability value of " & args.Item.ToString("p"))
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, args.Index.ToOrdinal() & " start probability value of " & args.Item.ToString("p"))
 
         RaiseEvent RemovingStartProbability(Me, args)
     End Sub
@@ -1723,7 +1723,7 @@ Public MustInherit Class FossilGeneratorSpec
         ' Custom distributions are rejected for the start failure MTTR. Other distributions
         ' pass here and are checked later by CheckStartFailureMTTR.
         If Not UtilFuncs.IsACustomDistribution(args.NewValue) Then Return
-        args.CancelWithReason(MakeRejectChangingString(sender, args, "Start Failure MTTR"), LogCategories.VALIDATION)
+        args.CancelWithReason(MakeRejectChangingString(sender, args, "Start Failure MTTR"), LogCategories.Error)
     End Sub
 
     Public Overrides Function Serialize(ByVal typeTag As Object, ByVal into As IOutputArchiveNode, ByVal forAppVersion As Version, Optional ByVal errLog As Log = Nothing) As Log

@@ -79,7 +79,7 @@ Public MustInherit Class Fragile
 
     Public WriteOnly Property FragilityCurve(haz As Hazard, undos As IUndoPack) As FragilityCurve Implements IFragile.FragilityCurve
         Set(value As FragilityCurve)
-            myFragCurves(haz, undos) = value
+            myFragCurves.Item(haz, undos) = value
         End Set
     End Property
 
@@ -295,7 +295,7 @@ Public MustInherit Class Fragile
         ' The context is built only when the event has handlers. Because of the
         ' self-subscription above, that is always the case.
         If AddingFragilityCurveEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of Fragile, Hazard, FragilityCurve)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of Fragile, Hazard, FragilityCurve)(Me, args)
             RaiseEvent AddingFragilityCurve(Me, args)
         End If
     End Sub
@@ -306,7 +306,7 @@ Public MustInherit Class Fragile
 
     Private Sub myFragCurves_AddedItem(ByVal sender As Object, ByVal args As ModifiedDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.AddedItem
         RaisePropertyChanged(FRAG_CURVES_TAG)
-        Dim undos As IUndoPack = CreateUndoableDictionaryAdd(Of Hazard, FragilityCurve)(myFragCurves, AddedFragilityCurveEvent, args, GetTypeAndIDString(), "")
+        Dim undos As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableDictionaryAdd(Of Hazard, FragilityCurve)(myFragCurves, AddedFragilityCurveEvent, args, GetTypeAndIDString(), "")
         If undos IsNot Nothing Then RaiseEvent AddedFragilityCurve(Me, New ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve)(args, undos))
     End Sub
 
@@ -316,7 +316,7 @@ Public MustInherit Class Fragile
 
     Private Sub myFragCurves_RemovingItem(ByVal sender As Object, ByVal args As ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.RemovingItem
         If RemovingFragilityCurveEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of Fragile, Hazard, FragilityCurve)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of Fragile, Hazard, FragilityCurve)(Me, args)
             RaiseEvent RemovingFragilityCurve(Me, args)
         End If
     End Sub
@@ -327,7 +327,7 @@ Public MustInherit Class Fragile
 
     Private Sub myFragCurves_RemovedItem(ByVal sender As Object, ByVal args As ModifiedDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.RemovedItem
         RaisePropertyChanged(FRAG_CURVES_TAG)
-        Dim undos As IUndoPack = CreateUndoableDictionaryRemove(Of Hazard, FragilityCurve)(myFragCurves, RemovedFragilityCurveEvent, args, GetTypeAndIDString(), "")
+        Dim undos As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableDictionaryRemove(Of Hazard, FragilityCurve)(myFragCurves, RemovedFragilityCurveEvent, args, GetTypeAndIDString(), "")
         If undos IsNot Nothing Then RaiseEvent RemovedFragilityCurve(Me, New ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve)(args, undos))
     End Sub
 
@@ -346,7 +346,7 @@ Public MustInherit Class Fragile
         ' Each hazard may hold at most one curve. A second curve for the same hazard is
         ' cancelled with a reason instead of replacing the first, so changing a curve has to
         ' go through the indexer setter.
-        If fc IsNot Nothing Then args.CancelWithReason("A fragile element can have only 1 fragility for any given hazard.  " + FirstCharUpper(GetTypeAndIDString()) + " already has a fragility assigned to " + args.Dependent.GetTypeAndIDString() + "(" + fc.StringID + ")", LogCategories.ENTRYREQUIRESINTERVENTION)
+        If fc IsNot Nothing Then args.CancelWithReason("A fragile element can have only 1 fragility for any given hazard.  " + FirstCharUpper(GetTypeAndIDString()) + " already has a fragility assigned to " + args.Dependent.GetTypeAndIDString() + "(" + fc.StringID + ")", LogCategories.Error)
     End Sub
 
     Private Sub DuplicateAll(ByVal from As IReadOnlyDictionary(Of Hazard, FragilityCurve), ByVal into As IDictionary(Of Hazard, FragilityCurve), ByVal copyUID As Boolean)
@@ -399,7 +399,7 @@ Public MustInherit Class Fragile
                                                                  "A fragile entity that has no fragility curves will not break as a direct result of a hazard.",
                                                                  New String() {"If this is your intent for this entity, then you can safely ignore this message.",
                                                                                "The type and name of this fragile entity."})
-        LOGENTMGR.Prototype(ERRS.UNASSIGNED_FRAG_CURVE) = MakePrototype(LogCategories.ENTRYREQUIRESINTERVENTION,
+        LOGENTMGR.Prototype(ERRS.UNASSIGNED_FRAG_CURVE) = MakePrototype(LogCategories.Error,
                                                                         "{0}/{1} has not been assigned to a hazard.",
                                                                         "A fragility curve must be associated with a specific hazard.",
                                                                         New String() {"The type and name of this fragile entity."})

@@ -455,7 +455,7 @@ Public Class FragilityCurve : Inherits Entity
           AfterChangingMTTREvent, ChangedMTTREvent,
           ChangeMTTRCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s),
           MTTR_PROP, "MTTR change",
-          BuildChangeDescription(Of IDistribution)(MTTR_TAG, Me, _mttrDist, dist), undos)
+          Common.Entities.UtilFuncs.BuildChangeDescription(Of IDistribution)(MTTR_TAG, Me, _mttrDist, dist), undos)
 
     End Set
   End Property
@@ -493,7 +493,7 @@ Public Class FragilityCurve : Inherits Entity
           AfterChangingMTBFEvent, ChangedMTBFEvent,
           ChangeMTBFCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s),
           MTBF_PROP, "MTBF change",
-          BuildChangeDescription(Of ITimeGenerator)(NameOf(MTBF), Me, _mtbfDist, dist), undos)
+          Common.Entities.UtilFuncs.BuildChangeDescription(Of ITimeGenerator)(NameOf(MTBF), Me, _mtbfDist, dist), undos)
 
     End Set
   End Property
@@ -539,7 +539,7 @@ Public Class FragilityCurve : Inherits Entity
           AfterChangingProbabilityGeneratorEvent, ChangedProbabilityGeneratorEvent,
           ChangeProbabilityGeneratorCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s),
           PROB_GEN_PROP, "probability generator change",
-          BuildChangeDescription(Of IDistribution)("Probability Generator", Me, _probDist, dist), undos)
+          Common.Entities.UtilFuncs.BuildChangeDescription(Of IDistribution)("Probability Generator", Me, _probDist, dist), undos)
 
     End Set
   End Property
@@ -573,7 +573,7 @@ Public Class FragilityCurve : Inherits Entity
           AfterChangingFailureModeEvent, ChangedFailureModeEvent,
           ChangeFailureModeCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s),
           FAIL_MODE_PROP, "failure mode change",
-          BuildChangeDescription(Of FailureModeEnum)("Failure Mode", Me, _ftMode, ftMode), undos)
+          Common.Entities.UtilFuncs.BuildChangeDescription(Of FailureModeEnum)("Failure Mode", Me, _ftMode, ftMode), undos)
 
     End Set
   End Property
@@ -937,9 +937,9 @@ Public Class FragilityCurve : Inherits Entity
     ' Check for both being Nothing or their equals.
     Return MyBase.Equals(other, idMap) AndAlso
            _ftMode = eComp._ftMode AndAlso
-           _probDist.EqualsMaybeNull(eComp._probDist) AndAlso
-           _mttrDist.EqualsMaybeNull(eComp._mttrDist) AndAlso
-           _mtbfDist.EqualsMaybeNull(eComp._mtbfDist)
+           Common.Util.UtilFuncs.EqualsMaybeNull(_probDist, eComp._probDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(_mttrDist, eComp._mttrDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(_mtbfDist, eComp._mtbfDist)
 
   End Function
 
@@ -957,9 +957,9 @@ Public Class FragilityCurve : Inherits Entity
     ' Check for both being Nothing or their equals.
     Return MyBase.NonGUIDEquals(other) AndAlso
            _ftMode = eComp._ftMode AndAlso
-           _probDist.EqualsMaybeNull(eComp._probDist) AndAlso
-           _mttrDist.EqualsMaybeNull(eComp._mttrDist) AndAlso
-           _mtbfDist.EqualsMaybeNull(eComp._mtbfDist)
+           Common.Util.UtilFuncs.EqualsMaybeNull(_probDist, eComp._probDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(_mttrDist, eComp._mttrDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(_mtbfDist, eComp._mtbfDist)
 
   End Function
 
@@ -979,9 +979,9 @@ Public Class FragilityCurve : Inherits Entity
 
     ' Check for both being Nothing or their equals.
     Return o1._ftMode = o2._ftMode AndAlso
-           o1._probDist.EqualsMaybeNull(o2._probDist) AndAlso
-           o1._mttrDist.EqualsMaybeNull(o2._mttrDist) AndAlso
-           o1._mtbfDist.EqualsMaybeNull(o2._mtbfDist)
+           Common.Util.UtilFuncs.EqualsMaybeNull(o1._probDist, o2._probDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(o1._mttrDist, o2._mttrDist) AndAlso
+           Common.Util.UtilFuncs.EqualsMaybeNull(o1._mtbfDist, o2._mtbfDist)
 
   End Operator
 

@@ -62,7 +62,7 @@ Public Class FuelType
         ChangedFuelTypeEvent, ChangeFuelTypeCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
         FUEL_TYPE_PROP, "fuel type change",
-        BuildChangeDescription(Of String)("Fuel Type", Me, FuelType, value),
+        Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("Fuel Type", Me, FuelType, value),
         undos, Nothing, True)
     End Set
   End Property
@@ -112,7 +112,7 @@ Public Class FuelType
         ChangedRateEvent, ChangeRateCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
         RATE_PROP, "rate change",
-        BuildChangeDescription(Of Double)(RATE_TAG, Me, Rate, value),
+        Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(RATE_TAG, Me, Rate, value),
         undos, Nothing, True)
     End Set
   End Property
@@ -175,7 +175,7 @@ Public Class FuelType
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(FuelType), False)
     With LOGENTMGR
       .Prototype(ERRS.RATE_LT_0) = MakePrototype(
-        LogCategories.USER_ERROR, "Rate cannot have a negative value.",
+        LogCategories.Error, "Rate cannot have a negative value.",
           "All rate values must be greater than or equal to 0.  " &
           "Negative values are not allowed.")
       .AssertEntityType(GetType(FuelType))

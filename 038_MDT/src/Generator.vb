@@ -43,9 +43,9 @@ Public MustInherit Class Generator(Of SpecT As {Specification, IVoltageNode})
     End Get
   End Property
 
-  Public MustOverride ReadOnly Property ComplexOption As IComplexOption
+  Public MustOverride ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
 
-  Public Overridable ReadOnly Property IsInComplexOption As Boolean
+  Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
     Get
       ' True exactly when the generator belongs to a complex option.
       Return ComplexOption IsNot Nothing
@@ -63,21 +63,21 @@ Public MustInherit Class Generator(Of SpecT As {Specification, IVoltageNode})
     GetType(Generator(Of SpecT)).GetProperty(NETWORKED_TAG, Type.EmptyTypes)
   <EventAffiliatedValue, Description("Whether or not this generator has the controls and protection needed" &
                                      " to participate as a networked producer in a microgrid.")>
-  Public Property Networked As Boolean Implements IGridComponent.Networked
+  Public Property Networked As Boolean
     Get
       Return _networked
     End Get
     Set(value As Boolean)
       ' Each plain assignment gets its own undo pack. Use the indexed form to group several
       ' changes into one undo step.
-      Me(New UndoPack("")) = value
+      Networked(New UndoPack("")) = value
     End Set
   End Property
   ''' <summary>
   ''' New generators start out networked. Deserialize uses the same default when the tag is missing.
   ''' </summary>
   Private _networked As Boolean = True
-  Default Public WriteOnly Property Networked(undos As IUndoPack) As Boolean
+  Public WriteOnly Property Networked(undos As IUndoPack) As Boolean
     Set(value As Boolean)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of Generator(Of SpecT), Boolean)(
         Me,
@@ -85,7 +85,7 @@ Public MustInherit Class Generator(Of SpecT As {Specification, IVoltageNode})
         _networked, value,
         ChangingNetworkedEvent, AfterChangingNetworkedEvent, ChangedNetworkedEvent, ChangeNetworkedCanceledEvent,
         Sub(s) MyBase.RaisePropertyChanged(s), NETWORKED_PROP, "networked change",
-        BuildChangeDescription(NETWORKED_TAG, Me, _networked, value),
+        Common.Entities.UtilFuncs.BuildChangeDescription(NETWORKED_TAG, Me, _networked, value),
         undos, Nothing, True)
     End Set
   End Property
@@ -247,7 +247,7 @@ Public MustInherit Class Generator(Of SpecT As {Specification, IVoltageNode})
   Protected Sub SetAllVoltageLevels(value As Complex, undos As IUndoPack)
     For Each spec As SpecT In Specifications
       ' Each specification receives the same undo pack, so one undo reverts all of them together.
-      DirectCast(spec, IVoltageNode)(undos) = value
+      DirectCast(spec, IVoltageNode).Voltage(undos) = value
     Next
   End Sub
 
@@ -336,7 +336,7 @@ Public MustInherit Class Generator(Of SpecT As {Specification, IVoltageNode})
   ''' mixed-voltage prototype.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.MIXED_VOLTAGE) = LogUtilFuncs.MakePrototype(LogCategories.Settings,
+    LOGENTMGR.Prototype(ERRS.MIXED_VOLTAGE) = MakePrototype(LogCategories.Error,
       "{0} has multiple allowable specifications, " &
       "some of which have different voltage levels, and powerflow calculations are specified.",
       "Having different voltage levels for the same generator location will result in invalid voltage areas" &

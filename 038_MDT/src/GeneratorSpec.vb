@@ -28,7 +28,7 @@ Public MustInherit Class GeneratorSpec
     ''' EmptyTypes picks the parameterless Capacity, not the indexed Capacity(undos) overload
     ''' that shares its name. A name-only lookup would find two matches.
     ''' </summary>
-    Private Shared ReadOnly CAPACITY_PROP As PropertyInfo = GetType(GeneratorSpec).GetProperty(CAP_TAG, EmptyTypes)
+    Private Shared ReadOnly CAPACITY_PROP As PropertyInfo = GetType(GeneratorSpec).GetProperty(CAP_TAG, Type.EmptyTypes)
 
     Shared Sub New()
         LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = MakePrototype(LogCategories.Error,
@@ -86,7 +86,7 @@ Public MustInherit Class GeneratorSpec
                                                  End Sub,
                                                  CAPACITY_PROP,
                                                  "capacity change",
-                                                 BuildChangeDescription(CAP_TAG, Me, _capacity, value),
+                                                 Common.Entities.UtilFuncs.BuildChangeDescription(CAP_TAG, Me, _capacity, value),
                                                  undos)
         End Set
     End Property
@@ -142,7 +142,7 @@ Public MustInherit Class GeneratorSpec
                                          Sub(v As Complex) _voltage = v)
         End Set
     End Property
-    Public Property RealVoltage As Double
+    Public Property RealVoltage As Double Implements IVoltageNode.RealVoltage
         Get
             Return _voltage.Real
         End Get
@@ -150,7 +150,7 @@ Public MustInherit Class GeneratorSpec
             RealVoltage(New UndoPack()) = Value
         End Set
     End Property
-    Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double
+    Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
         Set(ByVal value As Double)
             ' Only the real part changes, and it goes through Voltage so the voltage events
             ' and undo still fire. For example, (120, 5) with RealVoltage = 240 becomes (240,
@@ -158,7 +158,7 @@ Public MustInherit Class GeneratorSpec
             Voltage(undos) = New Complex(value, _voltage.Imaginary)
         End Set
     End Property
-    Public Property ReactiveVoltage As Double
+    Public Property ReactiveVoltage As Double Implements IVoltageNode.ReactiveVoltage
         Get
             Return _voltage.Imaginary
         End Get
@@ -166,7 +166,7 @@ Public MustInherit Class GeneratorSpec
             ReactiveVoltage(New UndoPack()) = Value
         End Set
     End Property
-    Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double
+    Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
         Set(ByVal value As Double)
             ' Only the imaginary part changes. For example, (120, 5) with ReactiveVoltage = -3
             ' becomes (120, -3).
@@ -247,7 +247,7 @@ Public MustInherit Class GeneratorSpec
 
         ' One pack is built up front and passed to the base copy and to both setters below.
         ' Undoing the copy then reverts every copied field together.
-        If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+        If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
 
         MyBase.CopyFrom(other, copyUID, undos)
 

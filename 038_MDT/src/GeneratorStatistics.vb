@@ -7,6 +7,7 @@ Imports Common.Util
 Imports Common.Units.Managed
 Imports Common.Util.PropertyExtensions
 Imports Common.Util.UtilFuncs
+Imports Common.Util.UtilFuncs.HTML
 Imports MDT.DesignModeUtils
 Imports MDT.Time
 Imports universeBase
@@ -204,7 +205,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     End Property
 
     ''' <summary>Gets the statistics of the failure modes of this instance.</summary>
-    Public ReadOnly Property FailureModeStatistics As Common.Collections.IReadOnlyDictionary(Of Guid, FailureModeStatistics)
+    Public ReadOnly Property FailureModeStatistics As Common.Collections.IReadOnlyDictionary(Of Guid, FailureModeStatistics) Implements IUnreliableStatistics.FailureModeStatistics
         Get
             Return Me._unrelStats.FailureModeStatistics
         End Get
@@ -304,7 +305,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     ''' <summary>Gets the statistics for when the given failure mode was actually the reason for an outage.</summary>
     ''' <param name="forMode">The failure mode whose outage attribution statistics to get.</param>
     ''' <returns>The outage attribution statistics associated with the given failure mode.</returns>
-    Public ReadOnly Property OutageAttribution(forMode As FailureMode) As MinMaxMeanStat
+    Public ReadOnly Property OutageAttribution(forMode As FailureMode) As MinMaxMeanStat Implements IUnreliableStatistics.OutageAttribution
         Get
             Return Me._unrelStats.OutageAttribution(forMode)
         End Get
@@ -580,7 +581,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     ''' </summary>
     ''' <param name="unitSys">The <see cref="UnitSystem" /> to use.  Will use the Abstract units if Nothing.</param>
     ''' <param name="inHTML"><c>True</c> to include HTML decorations, <c>false</c> otherwise.</param>
-    Public Overridable Overloads ReadOnly Property VoltageReport(Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String
+    Public Overridable Overloads ReadOnly Property VoltageReport(Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
             Dim nwln As String = Newline(inHTML:=inHTML)
             Dim tb As String = Tab(inHTML)
@@ -616,7 +617,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     ''' <param name="realSite">The <see cref="SiteRealization">site realization</see> from where this instance was gathered.</param>
     ''' <param name="unitSys">The <see cref="UnitSystem" /> to use.  Will use the Abstract units if Nothing.</param>
     ''' <param name="inHTML"><c>True</c> to include HTML decorations, <c>false</c> otherwise.</param>
-    Public Overridable Overloads ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String
+    Public Overridable Overloads ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
             Return Me.VoltageReport(unitSys, inHTML)
         End Get

@@ -346,12 +346,12 @@ Public Class GridStatistics
         LoadLoadServicePropertyEntries(pus, pe)
 
         pe.AddSubProperty("Average Dispatch Attempts", _
-                          DispatchAttempts.cfi, _
+                          DispatchAttempts.Value, _
                           "Dispatching", _
                           "The average number of times generation dispatching occurred during any " & UtilFuncs.OutageOrDeployment & ".", _
                           PropertyEntry.PER_OUTAGE_STYLE)
         pe.AddSubProperty("Average Dispatch Changes", _
-                          DispatchChanges.cfi, _
+                          DispatchChanges.Value, _
                           "Dispatching", _
                           "The average number of times generation dispatching resulted " & _
                           "in a change to generator settings during any " & UtilFuncs.OutageOrDeployment & ".", _
@@ -591,7 +591,7 @@ Public Class GridStatistics
             ' Average and total solves are shown next to average and total calls, so the
             ' effect of cache hits is visible by comparing the two.
             pfSub.AddSubProperty("Average Number of Solves", _
-                                    PowerflowSolves.cfi, _
+                                    PowerflowSolves.Value, _
                                     "", _
                                     "The average number of times the powerflow solver was run " & _
                                     "during any " & UtilFuncs.OutageOrDeployment & " (excluding cache hits).", _
@@ -607,7 +607,7 @@ Public Class GridStatistics
                                  "during all " & Util.UtilFuncs.Pluralize(UtilFuncs.OutageOrDeployment) & " (excluding cache hits).")
 
             pfSub.AddSubProperty("Average Number of Calls", _
-                                  PowerflowCalls.cfi, _
+                                  PowerflowCalls.Value, _
                                     "", _
                                     "The average number of times the powerflow solve routine was called " & _
                                     "during any " & UtilFuncs.OutageOrDeployment & " (independent of cache hits).", _

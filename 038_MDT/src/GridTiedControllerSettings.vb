@@ -156,17 +156,15 @@ Public Class GridTiedControllerSettings
         Set(ByVal value As Boolean)
             ' Each plain assignment gets a fresh UndoPack of its own. To put several flag
             ' changes into one pack, call the indexed setters with the same IUndoPack.
-            Me(New UndoPack()) = value
+            TrackLineFailures(New UndoPack()) = value
         End Set
     End Property
 
     ''' <summary>
-    ''' This is the class's Default property, so Me(pack) = value means this setter. That is how
-    ''' the plain TrackLineFailures setter reaches it. A class may have only one Default
-    ''' property, so the other flags name their indexed setter explicitly. Removing Default
-    ''' breaks the plain setter.
+    ''' The plain TrackLineFailures setter reaches this setter by name, as the other flags name
+    ''' their indexed setters.
     ''' </summary>
-    Public Default WriteOnly Property TrackLineFailures(undos As IUndoPack) As Boolean
+    Public WriteOnly Property TrackLineFailures(undos As IUndoPack) As Boolean
         Set
             ' An assignment of the current value does nothing at all: no undo record, no event
             ' and no property-changed notice. The same rule applies to every flag.
@@ -177,7 +175,7 @@ Public Class GridTiedControllerSettings
                 ' are Nothing while no handler is attached, and they are read once here, so a
                 ' handler added during the change is not in that set. The Reset delegate
                 ' writes the field directly, with no equality check and no new undo record.
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_LINE_FAILS_TAG, _trackLineFails, value, Sub(v As Boolean) ResetTrackLineFailures(v), ChangingTrackLineFailuresEvent, AfterChangingTrackLineFailuresEvent, ChangedTrackLineFailuresEvent, ChangeTrackLineFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_LINE_FAIL_PROP, "Track Line Failures", BuildChangeDescription(Of Boolean)("track line failures", TypeName, _trackLineFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_LINE_FAILS_TAG, _trackLineFails, value, Sub(v As Boolean) ResetTrackLineFailures(v), ChangingTrackLineFailuresEvent, AfterChangingTrackLineFailuresEvent, ChangedTrackLineFailuresEvent, ChangeTrackLineFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_LINE_FAIL_PROP, "Track Line Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track line failures", TypeName, _trackLineFails, value), undos)
             End If
         End Set
     End Property
@@ -202,7 +200,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackTransformerFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackTransformerFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_TRANS_FAILS_TAG, _trackTransFails, value, Sub(v As Boolean) ResetTrackTransFailures(v), ChangingTrackTransformerFailuresEvent, AfterChangingTrackTransformerFailuresEvent, ChangedTrackTransformerFailuresEvent, ChangeTrackTransformerFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_TRANS_FAIL_PROP, "Track Transformer Failures", BuildChangeDescription(Of Boolean)("track transformer failures", TypeName, _trackTransFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_TRANS_FAILS_TAG, _trackTransFails, value, Sub(v As Boolean) ResetTrackTransFailures(v), ChangingTrackTransformerFailuresEvent, AfterChangingTrackTransformerFailuresEvent, ChangedTrackTransformerFailuresEvent, ChangeTrackTransformerFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_TRANS_FAIL_PROP, "Track Transformer Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track transformer failures", TypeName, _trackTransFails, value), undos)
             End If
         End Set
     End Property
@@ -226,7 +224,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackSwitchFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackSwitchFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_SW_FAILS_TAG, _trackSwitchFails, value, Sub(v As Boolean) ResetTrackSwitchFailures(v), ChangingTrackSwitchFailuresEvent, AfterChangingTrackSwitchFailuresEvent, ChangedTrackSwitchFailuresEvent, ChangeTrackSwitchFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_SW_FAIL_PROP, "Track Switch Failures", BuildChangeDescription(Of Boolean)("track switch failures", TypeName, _trackSwitchFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_SW_FAILS_TAG, _trackSwitchFails, value, Sub(v As Boolean) ResetTrackSwitchFailures(v), ChangingTrackSwitchFailuresEvent, AfterChangingTrackSwitchFailuresEvent, ChangedTrackSwitchFailuresEvent, ChangeTrackSwitchFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_SW_FAIL_PROP, "Track Switch Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track switch failures", TypeName, _trackSwitchFails, value), undos)
             End If
         End Set
     End Property
@@ -249,7 +247,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackUPSFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackUPSFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_UPS_FAILS_TAG, _trackUPSFails, value, Sub(v As Boolean) ResetTrackUPSFailures(v), ChangingTrackUPSFailuresEvent, AfterChangingTrackUPSFailuresEvent, ChangedTrackUPSFailuresEvent, ChangeTrackUPSFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_UPS_FAIL_PROP, "Track UPS Failures", BuildChangeDescription(Of Boolean)("track UPS failures", TypeName, _trackUPSFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_UPS_FAILS_TAG, _trackUPSFails, value, Sub(v As Boolean) ResetTrackUPSFailures(v), ChangingTrackUPSFailuresEvent, AfterChangingTrackUPSFailuresEvent, ChangedTrackUPSFailuresEvent, ChangeTrackUPSFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_UPS_FAIL_PROP, "Track UPS Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track UPS failures", TypeName, _trackUPSFails, value), undos)
             End If
         End Set
     End Property
@@ -272,7 +270,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackBatteryFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackBatteryFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_BAT_FAILS_TAG, _trackBatteryFails, value, Sub(v As Boolean) ResetTrackBatteryFailures(v), ChangingTrackBatteryFailuresEvent, AfterChangingTrackBatteryFailuresEvent, ChangedTrackBatteryFailuresEvent, ChangeTrackBatteryFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_BAT_FAIL_PROP, "Track Battery Failures", BuildChangeDescription(Of Boolean)("track battery failures", TypeName, _trackBatteryFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_BAT_FAILS_TAG, _trackBatteryFails, value, Sub(v As Boolean) ResetTrackBatteryFailures(v), ChangingTrackBatteryFailuresEvent, AfterChangingTrackBatteryFailuresEvent, ChangedTrackBatteryFailuresEvent, ChangeTrackBatteryFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_BAT_FAIL_PROP, "Track Battery Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track battery failures", TypeName, _trackBatteryFails, value), undos)
             End If
         End Set
     End Property
@@ -294,7 +292,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackWindGeneratorFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackWindGeneratorFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_WIND_FAILS_TAG, _trackWindFails, value, Sub(v As Boolean) ResetTrackWindFailures(v), ChangingTrackWindGeneratorFailuresEvent, AfterChangingTrackWindGeneratorFailuresEvent, ChangedTrackWindGeneratorFailuresEvent, ChangeTrackWindGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_WIND_FAIL_PROP, "Track Wind Generator Failures", BuildChangeDescription(Of Boolean)("track wind generator failures", TypeName, _trackWindFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_WIND_FAILS_TAG, _trackWindFails, value, Sub(v As Boolean) ResetTrackWindFailures(v), ChangingTrackWindGeneratorFailuresEvent, AfterChangingTrackWindGeneratorFailuresEvent, ChangedTrackWindGeneratorFailuresEvent, ChangeTrackWindGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_WIND_FAIL_PROP, "Track Wind Generator Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track wind generator failures", TypeName, _trackWindFails, value), undos)
             End If
         End Set
     End Property
@@ -317,7 +315,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackHydroGeneratorFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackHydroGeneratorFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_HYDRO_FAILS_TAG, _trackHydroFails, value, Sub(v As Boolean) ResetTrackHydroFailures(v), ChangingTrackHydroGeneratorFailuresEvent, AfterChangingTrackHydroGeneratorFailuresEvent, ChangedTrackHydroGeneratorFailuresEvent, ChangeTrackHydroGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_HYDRO_FAIL_PROP, "Track Hydro Generator Failures", BuildChangeDescription(Of Boolean)("track hydro generator failures", TypeName, _trackHydroFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_HYDRO_FAILS_TAG, _trackHydroFails, value, Sub(v As Boolean) ResetTrackHydroFailures(v), ChangingTrackHydroGeneratorFailuresEvent, AfterChangingTrackHydroGeneratorFailuresEvent, ChangedTrackHydroGeneratorFailuresEvent, ChangeTrackHydroGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_HYDRO_FAIL_PROP, "Track Hydro Generator Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track hydro generator failures", TypeName, _trackHydroFails, value), undos)
             End If
         End Set
     End Property
@@ -340,7 +338,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackSolarGeneratorFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackSolarGeneratorFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_SOL_FAILS_TAG, _trackSolarFails, value, Sub(v As Boolean) ResetTrackSolarFailures(v), ChangingTrackSolarGeneratorFailuresEvent, AfterChangingTrackSolarGeneratorFailuresEvent, ChangedTrackSolarGeneratorFailuresEvent, ChangeTrackSolarGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_SOLAR_FAIL_PROP, "Track Solar Generator Failures", BuildChangeDescription(Of Boolean)("track solar generator failures", TypeName, _trackSolarFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_SOL_FAILS_TAG, _trackSolarFails, value, Sub(v As Boolean) ResetTrackSolarFailures(v), ChangingTrackSolarGeneratorFailuresEvent, AfterChangingTrackSolarGeneratorFailuresEvent, ChangedTrackSolarGeneratorFailuresEvent, ChangeTrackSolarGeneratorFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_SOLAR_FAIL_PROP, "Track Solar Generator Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track solar generator failures", TypeName, _trackSolarFails, value), undos)
             End If
         End Set
     End Property
@@ -363,7 +361,7 @@ Public Class GridTiedControllerSettings
     Public WriteOnly Property TrackInverterFailures(undos As IUndoPack) As Boolean
         Set(ByVal value As Boolean)
             If value <> TrackInverterFailures Then
-                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_INV_FAILS_TAG, _trackInverterFails, value, Sub(v As Boolean) ResetTrackInverterFailures(v), ChangingTrackInverterFailuresEvent, AfterChangingTrackInverterFailuresEvent, ChangedTrackInverterFailuresEvent, ChangeTrackInverterFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_INV_FAIL_PROP, "Track Inverter Failures", BuildChangeDescription(Of Boolean)("track inverter failures", TypeName, _trackInverterFails, value), undos)
+                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TRACK_INV_FAILS_TAG, _trackInverterFails, value, Sub(v As Boolean) ResetTrackInverterFailures(v), ChangingTrackInverterFailuresEvent, AfterChangingTrackInverterFailuresEvent, ChangedTrackInverterFailuresEvent, ChangeTrackInverterFailuresCanceledEvent, Sub(s As String) RaisePropertyChanged(s), TRACK_INV_FAIL_PROP, "Track Inverter Failures", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Boolean)("track inverter failures", TypeName, _trackInverterFails, value), undos)
             End If
         End Set
     End Property

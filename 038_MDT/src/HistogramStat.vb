@@ -73,7 +73,7 @@ Public Class HistogramStat
     Public Sub AddLastNoSort(ByVal binVal As [Double], ByVal datVal As [Double])
         ' Callers must append in ascending bin order, since AddDataPoint only compares against the
         ' last entry.
-        _data.Add(UtilFuncs.MakePair(Of [Double], [Double])(binVal, datVal))
+        _data.Add(Common.Util.UtilFuncs.MakePair(Of [Double], [Double])(binVal, datVal))
     End Sub
 
     ''' <summary>

@@ -314,7 +314,7 @@ Public Class HydroGenerator
         If Not (MyBase.Equals(other, idMap)) Then Return False
 
         ' Now do ours
-        Return EqualsMaybeNull(Of HydroResource, HydroResource)(_hydroResource, tOther._hydroResource, idMap)
+        Return Common.Entities.UtilFuncs.EqualsMaybeNull(Of HydroResource, HydroResource)(_hydroResource, tOther._hydroResource, idMap)
     End Function
     Public Overrides Overloads Function NonGUIDEquals(ByVal other As IUniquelyIdentified) As Boolean
         ' Object equality
@@ -477,7 +477,7 @@ Public Class HydroGenerator
     ''' </summary>
     Shared Sub New()
         LOGENTMGR.Prototype(ERRS.NO_HYDRO_RESOURCE) =
-            MakePrototype(LogCategories.Usability Or LogCategories.Error,
+            MakePrototype(LogCategories.Error Or LogCategories.Error,
                           "{0} of {2}/{1} does not have an assigned hydro resource.",
                           "A hydro generator must have 1 hydro resource assigned.",
                           New String() {"The type and name of this hydro generator.",
@@ -492,7 +492,7 @@ Public Class HydroGenerator
                                         "The type and name of the microgrid owner of this hydro generator.",
                                         "The unique identifier of the hydro resource that cannot be found."})
         LOGENTMGR.Prototype(ERRS.UNOWNED) =
-            MakePrototype(LogCategories.Usability Or LogCategories.Error,
+            MakePrototype(LogCategories.Error Or LogCategories.Error,
                           "{0} is not part of a bus or a bus design option.",
                           "This can happen when a generator is created but not explicitly added to a bus or bus design option.",
                           New String() {"The type and name of the this generator."})

@@ -2,7 +2,7 @@ Imports Common
 Imports MDT.ModelEntityOptionBase
 Imports MDT.UtilFuncs
 
-Imports TMO = TransmissionModel.ModelObjects
+Imports TMO = DRANONO
 
 ''' <summary>
 ''' A class to represent options for hydro generators in microgrids.
@@ -169,7 +169,7 @@ Public Class HydroGeneratorSpecSuboption
         ' _resDat is cleared only when resolution succeeds, so its absence means the specification
         ' was found.
         If (_resDat Is Nothing) Then Return errLog
-        errLog.AddEntry(Logging.LogCategories.Errors, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString) & " failed to resolve specification with ID " & _resDat.SpecID.ToString, Nothing)
+        errLog.AddEntry(Logging.LogCategories.Error, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString) & " failed to resolve specification with ID " & _resDat.SpecID.ToString, Nothing)
         Return errLog
     End Function
 

@@ -19,7 +19,7 @@ Public Class HydroGeneratorSpecGenerator
   Public Overrides ReadOnly Property SpecificationTypeName() As String
     Get
       ' This is the same lookup MakeSpecs uses for the undo pack title, so the two names agree.
-      Return Global.Common.Util.GetTypeName(Of HydroGeneratorSpec)("Name")
+      Return Global.Common.Util.UtilFuncs.GetTypeName(Of HydroGeneratorSpec)("Name")
     End Get
   End Property
 

@@ -48,4 +48,10 @@ Public Interface ICapacityLimitedStatistics
     ' save to their owners' file structures.
     Sub LoadCapacityLimitedStatProperties(puStats As PowerUtilityStatistics, pe As PropertyEntry)
 
+    ''' <summary>The histogram of the time intervals of overload.</summary>
+    Property OverloadHistogram As HistogramStat
+    ''' <summary>A text report of the overload statistics.</summary>
+    ReadOnly Property OverloadReport(Optional inHTML As Boolean = True) As String
+    ReadOnly Property OverloadReport(realSite As SiteRealization, Optional inHTML As Boolean = True) As String
+
 End Interface

@@ -83,4 +83,6 @@ Public Interface IDemandStatistics
 
 #End Region
 
+    ReadOnly Property TotalDemandServed(tier As String) As MinMaxMeanMoment
+
 End Interface

@@ -39,4 +39,11 @@ Public Interface IElevated
 
 #End Region
 
+    ''' <summary>Checks the stored elevation and logs any problem into <paramref name="errLog"/>.</summary>
+    Function CheckElevation(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
+    ''' <summary>The elevation expressed in the given unit system.</summary>
+    Function ConvertElevation(toSys As Common.Units.Managed.System) As Double
+    ''' <summary>The elevation converted from one unit system into another.</summary>
+    Function ConvertElevation(fromSys As Common.Units.Managed.System, toSys As Common.Units.Managed.System) As Double
+
 End Interface

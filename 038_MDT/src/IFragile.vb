@@ -24,25 +24,25 @@ Public Interface IFragile
     ' === FRAGILITY CURVE ADD EVENTS ===
     ' fired before, during, after, and subsequent to 
     ' a fragility curve can be added to this earthquake fragility specification.
-    Event AddingFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
+    Event AddingFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
     ''' <summary>
     ''' The events carry a Hazard key with a FragilityCurve value, the same pairing used by the
     ''' FragilityCurves dictionary. Only AddedFragilityCurve carries undo information.
     ''' </summary>
-    Event AfterAddingFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
-    Event AddedFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
-    Event AddFragilityCurveCanceled As UtilFuncs.EventHandler(Of IFragile, ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve))
+    Event AfterAddingFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
+    Event AddedFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
+    Event AddFragilityCurveCanceled As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve))
 
     ' === FRAGILITY CURVE REMOVE EVENTS ===
     ' fired before, during, after, and subsequent to 
     ' a fragility curve is removed from the earthquake fragility specification.
-    Event RemovingFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
+    Event RemovingFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
     ''' <summary>
     ''' Removal mirrors the add events with the same Hazard and FragilityCurve payload.
     ''' </summary>
-    Event AfterRemovingFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
-    Event RemovedFragilityCurve As UtilFuncs.EventHandler(Of IFragile, ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
-    Event RemoveFragilityCurveCanceled As UtilFuncs.EventHandler(Of IFragile, ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve))
+    Event AfterRemovingFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve))
+    Event RemovedFragilityCurve As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
+    Event RemoveFragilityCurveCanceled As Common.Events.UtilFuncs.EventHandler(Of IFragile, ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve))
 
 #End Region
 

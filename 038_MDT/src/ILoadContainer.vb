@@ -18,79 +18,79 @@ Public Interface ILoadContainer
 #Region " LOAD DATA SET EVENTS "
 
     ' === ADD DATA SET ===
-    Event AddingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
+    Event AddingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
     ''' <summary>
     ''' AddingLoadDataSet and AfterAddingLoadDataSet share the modifying list args, and only
     ''' AddedLoadDataSet carries undo information.
     ''' </summary>
-    Event AfterAddingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
-    Event AddedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
-    Event AddLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier))
+    Event AfterAddingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
+    Event AddedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
+    Event AddLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier))
 
     ' === REMOVE DATA SET ===
-    Event RemovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
+    Event RemovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
     ''' <summary>
     ''' Removal mirrors the add events with the same LoadDataWithTier payload.
     ''' </summary>
-    Event AfterRemovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
-    Event RemovedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
-    Event RemoveLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier))
+    Event AfterRemovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier))
+    Event RemovedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
+    Event RemoveLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier))
 
     ' === MOVING DROPDATASET ===
-    Event MovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
+    Event MovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
     ''' <summary>
     ''' Moves use their own args types, MovingListItem, MovedListItemWithUndo and
     ''' MoveListItemCanceled, because a move changes position rather than membership.
     ''' </summary>
-    Event AfterMovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
-    Event MovedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovedListItemWithUndoEventArgs(Of LoadDataWithTier))
-    Event MoveLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, MoveListItemCanceledEventArgs(Of LoadDataWithTier))
+    Event AfterMovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
+    Event MovedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovedListItemWithUndoEventArgs(Of LoadDataWithTier))
+    Event MoveLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MoveListItemCanceledEventArgs(Of LoadDataWithTier))
 
 #End Region
 
 #Region " INTERVAL PARAMETERS EVENTS "
 
     ' === INTERVAL CHANGES === 
-    Event ChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
+    Event ChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
     ''' <summary>
     ''' Interval and IntervalUnits raise separate event sets. SetPeriodAndInterval below sets
     ''' both, together with the period values, in one call.
     ''' </summary>
-    Event AfterChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-    Event ChangedInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
-    Event ChangeIntervalCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
+    Event AfterChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
+    Event ChangedInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
+    Event ChangeIntervalCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
 
     ''' <summary>
     ''' The units are TimeAccumulation.Units values. AllowedIntervalUnits lists the ones this
     ''' container offers.
     ''' </summary>
-    Event ChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-    Event AfterChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-    Event ChangedIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units))
-    Event ChangeIntervalUnitsCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
+    Event ChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Event AfterChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Event ChangedIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units))
+    Event ChangeIntervalUnitsCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
 
     ' === PERIOD CHANGES ===
-    Event ChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
+    Event ChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
     ''' <summary>
     ''' Period and PeriodUnits raise separate event sets, just like the interval pair.
     ''' </summary>
-    Event AfterChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-    Event ChangedPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
-    Event ChangePeriodCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
+    Event AfterChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
+    Event ChangedPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
+    Event ChangePeriodCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
 
-    Event ChangingPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-    Event AfterChangingPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-    Event ChangedPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units))
-    Event ChangePeriodUnitsCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
+    Event ChangingPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Event AfterChangingPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Event ChangedPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units))
+    Event ChangePeriodUnitsCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
 
     ' === START DAY CHANGES ===
-    Event ChangingStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
+    Event ChangingStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
     ''' <summary>
     ''' The start day uses DayTypeEnum, which numbers Sunday as 1.
     ''' </summary>
-    Event AfterChangingStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
-    Event ChangedStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of DayTypeEnum))
-    Event ChangeStartDayCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of DayTypeEnum))
+    Event AfterChangingStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
+    Event ChangedStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of DayTypeEnum))
+    Event ChangeStartDayCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of DayTypeEnum))
 
 #End Region
 
@@ -353,5 +353,12 @@ Public Interface ILoadContainer
     Function GatherAllStoredLoadPaths(Optional into As HashSet(Of String) = Nothing) As HashSet(Of String)
 
 #End Region
+
+    ''' <summary>Tests a proposed interval without storing it.</summary>
+    Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log
+    ''' <summary>Tests a proposed period without storing it.</summary>
+    Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log
+    ''' <summary>Tests a proposed start day without storing it.</summary>
+    Function TestStartDay(potential As DayTypeEnum, Optional errLog As Log = Nothing) As Log
 
 End Interface

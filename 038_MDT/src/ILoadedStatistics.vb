@@ -109,4 +109,12 @@ Public Interface ILoadedStatistics
     ''' </summary>
     Overloads Sub CopyFrom(fromStats As ILoadedStatistics)
 
+    ReadOnly Property TotalLoadServed(tier As Integer) As MinMaxMeanMoment
+    ''' <summary>Totals over all tiers.</summary>
+    ReadOnly Property TotalLoadServed As Double
+    ReadOnly Property TotalLoadNotServed As Double
+    ReadOnly Property PostStartupLoadServed As Double
+    ReadOnly Property PostStartupLoadNotServed As Double
+    ReadOnly Property OutagesOnlyLoadNotServed As Double
+
 End Interface

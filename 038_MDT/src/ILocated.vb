@@ -26,5 +26,5 @@ Public Interface ILocated
     Event ChangingLocation As Common.Events.UtilFuncs.EventHandler(Of ILocated, ModifyingValueEventArgs(Of PointF))
     Event AfterChangingLocation As Common.Events.UtilFuncs.EventHandler(Of ILocated, ModifyingValueEventArgs(Of PointF))
     Event ChangedLocation As Common.Events.UtilFuncs.EventHandler(Of ILocated, ModifiedValueWithUndoEventArgs(Of PointF))
-    Event ChangeLocationCanceled As UtilFuncs.EventHandler(Of ILocated, ModifyValueCanceledEventArgs(Of PointF))
+    Event ChangeLocationCanceled As Common.Events.UtilFuncs.EventHandler(Of ILocated, ModifyValueCanceledEventArgs(Of PointF))
 End Interface

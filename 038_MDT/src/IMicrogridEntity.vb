@@ -15,10 +15,10 @@ Public Interface IMicrogridEntity
     ''' The ISiteEntity Install and Clone overloads are inherited too, so implementers must
     ''' supply those for both Site and Microgrid.
     ''' </summary>
-    Event ChangingMicrogrid As UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
-    Event AfterChangingMicrogrid As UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
-    Event ChangedMicrogrid As UtilFuncs.EventHandler(Of IMicrogridEntity, ModifiedValueWithUndoEventArgs(Of Microgrid))
-    Event ChangeMicrogridCanceled As UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyValueCanceledEventArgs(Of Microgrid))
+    Event ChangingMicrogrid As Common.Events.UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
+    Event AfterChangingMicrogrid As Common.Events.UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
+    Event ChangedMicrogrid As Common.Events.UtilFuncs.EventHandler(Of IMicrogridEntity, ModifiedValueWithUndoEventArgs(Of Microgrid))
+    Event ChangeMicrogridCanceled As Common.Events.UtilFuncs.EventHandler(Of IMicrogridEntity, ModifyValueCanceledEventArgs(Of Microgrid))
 
     ''' <summary>
     ''' Returns the Microgrid instance that the inheriting object is inside

@@ -456,23 +456,23 @@ Public Class INPImporter
     ''' <param name="inpFile">The file path to the WNTR INP file to be converted to a JSON.</param>
     ''' <returns>The file path to the JSON.</returns>
     Private Function ConvertToJSON(inpFile As String, errLog As Log) As String
-        Dim folderName As String = Path.GetDirectoryName(inpFile)
-        Dim baseName As String = Path.GetFileNameWithoutExtension(inpFile)
+        Dim folderName As String = IO.Path.GetDirectoryName(inpFile)
+        Dim baseName As String = IO.Path.GetFileNameWithoutExtension(inpFile)
         ' The JSON is written beside the INP file with the same base name. This path is returned
         ' even when the script fails, because failures are only logged.
-        Dim jsonFile As String = Path.Combine(folderName, baseName) & ".json"
+        Dim jsonFile As String = IO.Path.Combine(folderName, baseName) & ".json"
 
         ' The interpreter and script are expected under a "python" folder next to this assembly.
         ' Both are checked, and ApplicationError is thrown before any process starts.
         Dim cwd As String = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
-        Dim pythonDir As String = Path.Combine(cwd, "python")
+        Dim pythonDir As String = IO.Path.Combine(cwd, "python")
 
         'The location where the python converter can be found.
-        Dim pyHome As String = Path.Combine(Path.Combine(pythonDir, "lib", "site-packages"), "inp2json.py")
+        Dim pyHome As String = IO.Path.Combine(IO.Path.Combine(pythonDir, "lib", "site-packages"), "inp2json.py")
         If Not File.Exists(pyHome) Then Throw New ApplicationError("Unable to find the inp2json.py script at " & pyHome & ".  Cannot convert INP file to JSON for parsing.")
 
         'Determine where the python scripts are located.
-        Dim pyScript As String = Path.Combine(pythonDir, "python.exe")
+        Dim pyScript As String = IO.Path.Combine(pythonDir, "python.exe")
         If Not File.Exists(pyScript) Then Throw New ApplicationError("Unable to find the python.exe file at " & pyScript & ".  Cannot convert INP file to JSON for parsing.")
 
         'Setup the python script to be executed.
@@ -596,7 +596,7 @@ Public Class INPImporter
         ' Only an array of exactly two numbers is read. Anything else is logged and the unfilled
         ' pair is returned. [3.5, 12] gives First 3.5 and Second 12.
         If jsonElem.GetArrayLength <> 2 Then
-            errLog.AddEntry(LogCategories.PROGRAM, "Element with other than two entries sent into method for reading a pair of values.  " & jsonElem.ToString, Nothing)
+            errLog.AddEntry(LogCategories.Error, "Element with other than two entries sent into method for reading a pair of values.  " & jsonElem.ToString, Nothing)
             Return rtnPair
         End If
 
@@ -682,7 +682,7 @@ Public Class INPImporter
                     ' hourly period count. Extra multipliers are dropped, and an unknown pattern
                     ' name leaves the list as created.
                     For idx As Integer = 0 To Math.Min(pattern.Count, intoJunct.NumTimePeriods(TimeAccumulation.Units.Hours)) - 1
-                        wDem.LoadDataList(idx) = pattern(idx)
+                        wDem.LoadDataList()(idx) = pattern(idx)
                     Next
                 End If
 
@@ -787,13 +787,13 @@ Public Class INPImporter
                 ' multiplier of 1.
                 If String.IsNullOrEmpty(patName) Then
                     reservoir.SetPeriodAndInterval(1, TimeAccumulation.Units.Hours, 1, TimeAccumulation.Units.Hours, Nothing, True)
-                    reservoir.LoadDataList(0) = 1
+                    reservoir.LoadDataList()(0) = 1
                 Else
                     Dim pattern As List(Of Double) = FindPattern(patName)
 
                     If pattern IsNot Nothing Then
                         For idx As Integer = 0 To Math.Min(reservoir.NumTimePeriods(TimeAccumulation.Units.Hours), pattern.Count) - 1
-                            Dim newMult As Double = reservoir.LoadDataList(idx)
+                            Dim newMult As Double = reservoir.LoadDataList()(idx)
                             Dim oldMult = pattern(idx)
                         Next
                     End If
@@ -837,7 +837,7 @@ Public Class INPImporter
                 ' The tank stays in the network either way; when unmatched it is queued with the
                 ' same rounded values used for matching.
                 If spec Is Nothing Then
-                    specLog.AddEntry(LogCategories.DOWNGRADE, "Unable to match a specification to tank " & tankName & " read in from the import file.", Nothing)
+                    specLog.AddEntry(LogCategories.Information, "Unable to match a specification to tank " & tankName & " read in from the import file.", Nothing)
                     _tankSpecs2Build.Add(tank, New TankSpecInfo(diam, shape, False, minLvl, maxLvl, minVolume, volCurve))
                 Else
                     tank.BaselineSpecification = spec
@@ -962,7 +962,7 @@ Public Class INPImporter
                 Dim spec As WaterPumpSpec = MatchPumpSpec(pmpType, power, curve)
 
                 If spec Is Nothing Then
-                    specLog.AddEntry(LogCategories.DOWNGRADE, "Unable to match a specification to pump " & pumpName & " read in from the import file.", Nothing)
+                    specLog.AddEntry(LogCategories.Information, "Unable to match a specification to pump " & pumpName & " read in from the import file.", Nothing)
                     _pumpSpecs2Build.Add(pump, New PumpSpecInfo(power, pmpType, curve))
                 Else
                     pump.BaselineSpecification = spec
@@ -1177,7 +1177,7 @@ Public Class INPImporter
 
                 Dim spec As WaterValveSpec = MatchValveSpec(diam, vType, minorLoss, initSetting, curve)
                 If spec Is Nothing Then
-                    specLog.AddEntry(LogCategories.DOWNGRADE, "Unable to match a specification to valve " & valveName & " read in from the import file.", Nothing)
+                    specLog.AddEntry(LogCategories.Information, "Unable to match a specification to valve " & valveName & " read in from the import file.", Nothing)
                     _valveSpecs2Build.Add(valve, New ValveSpecInfo(diam, minorLoss, vType, initSetting, curve))
                 Else
                     valve.BaselineSpecification = spec
@@ -1234,7 +1234,7 @@ Public Class INPImporter
                 Dim spec As WaterPipeSpec = MatchPipeSpec(diam, roughness, minorLoss)
 
                 If spec Is Nothing Then
-                    specLog.AddEntry(LogCategories.DOWNGRADE, "Unable to match a specification to pipe " & pipeName & " read in from the import file.", Nothing)
+                    specLog.AddEntry(LogCategories.Information, "Unable to match a specification to pipe " & pipeName & " read in from the import file.", Nothing)
                     _pipeSpecs2Build.Add(pipe, New PipeSpecInfo(diam, minorLoss, roughness))
                 Else
                     pipe.BaselineSpecification = spec

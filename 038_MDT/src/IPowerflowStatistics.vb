@@ -56,4 +56,8 @@ Public Interface IPowerflowStatistics
     ''' </summary>
     Sub LoadPowerflowPropertyEntries(pe As PropertyEntry, Optional withLosses As Boolean = True)
 
+    ''' <summary>A text report of the power flow statistics.</summary>
+    ReadOnly Property PowerflowReport(Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String
+    ReadOnly Property PowerflowReport(realSite As SiteRealization, Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String
+
 End Interface

@@ -8,4 +8,10 @@ Public Interface IRealizationTabooFilter
     ''' </summary>
     ReadOnly Property Description As String
 
+    ''' <summary>
+    ''' True when <paramref name="real"/> is to be marked taboo. Default, as callers write
+    ''' filter(realization).
+    ''' </summary>
+    Default ReadOnly Property Test(real As IComplexOptionRealization) As Boolean
+
 End Interface

@@ -15,14 +15,14 @@ Public Interface IRegularPeriodData
     ''' The LoadDataList events carry a whole IListWithUndo and cover replacing the list. The
     ''' LoadDataListItem events carry a single Double and cover changing one element.
     ''' </summary>
-    Event ChangedLoadDataList As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifiedValueWithUndoEventArgs(Of IListWithUndo(Of Double)))
-    Event AfterChangingLoadDataList As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingValueEventArgs(Of IListWithUndo(Of Double)))
-    Event ChangeLoadDataListCanceled As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyValueCanceledEventArgs(Of IListWithUndo(Of Double)))
-    Event ChangingLoadDataList As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingValueEventArgs(Of IListWithUndo(Of Double)))
-    Event ChangingLoadDataListItem As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingListValueEventArgs(Of Double))
-    Event AfterChangingLoadDataListItem As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingListValueEventArgs(Of Double))
-    Event ChangedLoadDataListItem As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifiedListValueWithUndoEventArgs(Of Double))
-    Event ChangeLoadDataListItemCanceled As UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyListValueCanceledEventArgs(Of Double))
+    Event ChangedLoadDataList As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifiedValueWithUndoEventArgs(Of IListWithUndo(Of Double)))
+    Event AfterChangingLoadDataList As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingValueEventArgs(Of IListWithUndo(Of Double)))
+    Event ChangeLoadDataListCanceled As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyValueCanceledEventArgs(Of IListWithUndo(Of Double)))
+    Event ChangingLoadDataList As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingValueEventArgs(Of IListWithUndo(Of Double)))
+    Event ChangingLoadDataListItem As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingListValueEventArgs(Of Double))
+    Event AfterChangingLoadDataListItem As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyingListValueEventArgs(Of Double))
+    Event ChangedLoadDataListItem As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifiedListValueWithUndoEventArgs(Of Double))
+    Event ChangeLoadDataListItemCanceled As Common.Events.UtilFuncs.EventHandler(Of IRegularPeriodData, ModifyListValueCanceledEventArgs(Of Double))
 
     ReadOnly Property Owner As ILoadContainer
 

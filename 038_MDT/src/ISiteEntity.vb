@@ -62,9 +62,9 @@ Public Interface ISiteEntity
     ''' is separate: it reports removal from a site and passes an UndoPackEventArgs.
     ''' IMicrogridEntity and IWaterEntity add their own event sets for network membership.
     ''' </summary>
-    Event ChangingSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site))
-    Event AfterChangingSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site))
-    Event ChangedSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifiedValueWithUndoEventArgs(Of Site))
-    Event ChangeSiteCanceled As UtilFuncs.EventHandler(Of ISiteEntity, ModifyValueCanceledEventArgs(Of Site))
+    Event ChangingSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site))
+    Event AfterChangingSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site))
+    Event ChangedSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifiedValueWithUndoEventArgs(Of Site))
+    Event ChangeSiteCanceled As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyValueCanceledEventArgs(Of Site))
 
 End Interface

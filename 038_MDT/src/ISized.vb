@@ -22,8 +22,8 @@ Public Interface ISized
     ''' <summary>
     ''' The events carry the proposed SizeF, the undo-bearing result, or the cancellation.
     ''' </summary>
-    Event ChangingSize As UtilFuncs.EventHandler(Of ISized, ModifyingValueEventArgs(Of SizeF))
-    Event AfterChangingSize As UtilFuncs.EventHandler(Of ISized, ModifyingValueEventArgs(Of SizeF))
-    Event ChangedSize As UtilFuncs.EventHandler(Of ISized, ModifiedValueWithUndoEventArgs(Of SizeF))
-    Event ChangeSizeCanceled As UtilFuncs.EventHandler(Of ISized, ModifyValueCanceledEventArgs(Of SizeF))
+    Event ChangingSize As Common.Events.UtilFuncs.EventHandler(Of ISized, ModifyingValueEventArgs(Of SizeF))
+    Event AfterChangingSize As Common.Events.UtilFuncs.EventHandler(Of ISized, ModifyingValueEventArgs(Of SizeF))
+    Event ChangedSize As Common.Events.UtilFuncs.EventHandler(Of ISized, ModifiedValueWithUndoEventArgs(Of SizeF))
+    Event ChangeSizeCanceled As Common.Events.UtilFuncs.EventHandler(Of ISized, ModifyValueCanceledEventArgs(Of SizeF))
 End Interface

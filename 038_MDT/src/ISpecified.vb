@@ -17,24 +17,24 @@ Public Interface ISpecified(Of SpecT As Specification)
     ''' Each change to Specifications has four events: before, after-changing, completed with
     ''' undo data, and canceled.
     ''' </summary>
-    Event AddingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
-    Event AfterAddingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
-    Event AddedSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedListWithUndoEventArgs(Of SpecT))
-    Event AddSpecificationCanceled As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyListCanceledEventArgs(Of SpecT))
+    Event AddingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
+    Event AfterAddingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
+    Event AddedSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedListWithUndoEventArgs(Of SpecT))
+    Event AddSpecificationCanceled As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyListCanceledEventArgs(Of SpecT))
 
-    Event RemovingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
-    Event AfterRemovingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
-    Event RemovedSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedListWithUndoEventArgs(Of SpecT))
-    Event RemoveSpecificationCanceled As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyListCanceledEventArgs(Of SpecT))
+    Event RemovingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
+    Event AfterRemovingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingListEventArgs(Of SpecT))
+    Event RemovedSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedListWithUndoEventArgs(Of SpecT))
+    Event RemoveSpecificationCanceled As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyListCanceledEventArgs(Of SpecT))
 
     ''' <summary>
     ''' Moving changes order. RetrofitCost is described relative to the first available
     ''' specification, so order matters.
     ''' </summary>
-    Event MovingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovingListItemEventArgs(Of SpecT))
-    Event AfterMovingSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovingListItemEventArgs(Of SpecT))
-    Event MovedSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovedListItemWithUndoEventArgs(Of SpecT))
-    Event MoveSpecificationCanceled As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MoveListItemCanceledEventArgs(Of SpecT))
+    Event MovingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovingListItemEventArgs(Of SpecT))
+    Event AfterMovingSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovingListItemEventArgs(Of SpecT))
+    Event MovedSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MovedListItemWithUndoEventArgs(Of SpecT))
+    Event MoveSpecificationCanceled As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), MoveListItemCanceledEventArgs(Of SpecT))
 
 #End Region
 
@@ -44,10 +44,10 @@ Public Interface ISpecified(Of SpecT As Specification)
     ''' Same four-event pattern for BaselineSpecification, typed as SpecT rather than
     ''' Specification.
     ''' </summary>
-    Event ChangingBaselineSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingValueEventArgs(Of SpecT))
-    Event AfterChangingBaselineSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingValueEventArgs(Of SpecT))
-    Event ChangedBaselineSpecification As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedValueWithUndoEventArgs(Of SpecT))
-    Event ChangeBaselineSpecificationCanceled As UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyValueCanceledEventArgs(Of SpecT))
+    Event ChangingBaselineSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingValueEventArgs(Of SpecT))
+    Event AfterChangingBaselineSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyingValueEventArgs(Of SpecT))
+    Event ChangedBaselineSpecification As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifiedValueWithUndoEventArgs(Of SpecT))
+    Event ChangeBaselineSpecificationCanceled As Common.Events.UtilFuncs.EventHandler(Of ISpecified(Of SpecT), ModifyValueCanceledEventArgs(Of SpecT))
 
 #End Region
 
@@ -74,5 +74,8 @@ Public Interface ISpecified(Of SpecT As Specification)
     '''</summary>
     '''<remarks></remarks>
     Function GetChosenSpecification(fromSR As SiteRealization) As SpecT
+
+    ''' <summary>Resolves the specification references read from a save against the master list.</summary>
+    Sub ResolveSpecificationReferences(masterList As IKeyedCollection(Of Guid, SpecT))
 
 End Interface

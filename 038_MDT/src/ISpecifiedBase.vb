@@ -17,10 +17,10 @@ Public Interface ISpecifiedBase
     ''' <summary>
     ''' RetrofitCost is a Decimal, and these events carry Decimal values throughout.
     ''' </summary>
-    Event ChangingRetrofitCost As UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyingValueEventArgs(Of Decimal))
-    Event AfterChangingRetrofitCost As UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyingValueEventArgs(Of Decimal))
-    Event ChangedRetrofitCost As UtilFuncs.EventHandler(Of ISpecifiedBase, ModifiedValueWithUndoEventArgs(Of Decimal))
-    Event ChangeRetrofitCostCanceled As UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyValueCanceledEventArgs(Of Decimal))
+    Event ChangingRetrofitCost As Common.Events.UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyingValueEventArgs(Of Decimal))
+    Event AfterChangingRetrofitCost As Common.Events.UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyingValueEventArgs(Of Decimal))
+    Event ChangedRetrofitCost As Common.Events.UtilFuncs.EventHandler(Of ISpecifiedBase, ModifiedValueWithUndoEventArgs(Of Decimal))
+    Event ChangeRetrofitCostCanceled As Common.Events.UtilFuncs.EventHandler(Of ISpecifiedBase, ModifyValueCanceledEventArgs(Of Decimal))
 
 #End Region
 

@@ -18,20 +18,20 @@ Public Interface IUnreliable(Of FMT As FailureMode)
     ''' FailureModes changes raise four events each for add, remove and move: before,
     ''' after-changing, completed with undo data, and canceled.
     ''' </summary>
-    Event AddingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
-    Event AfterAddingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
-    Event AddedFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifiedListWithUndoEventArgs(Of FMT))
-    Event AddFailureModeCanceled As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyListCanceledEventArgs(Of FMT))
+    Event AddingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
+    Event AfterAddingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
+    Event AddedFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifiedListWithUndoEventArgs(Of FMT))
+    Event AddFailureModeCanceled As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyListCanceledEventArgs(Of FMT))
 
-    Event RemovingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
-    Event AfterRemovingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
-    Event RemovedFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifiedListWithUndoEventArgs(Of FMT))
-    Event RemoveFailureModeCanceled As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyListCanceledEventArgs(Of FMT))
+    Event RemovingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
+    Event AfterRemovingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyingListEventArgs(Of FMT))
+    Event RemovedFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifiedListWithUndoEventArgs(Of FMT))
+    Event RemoveFailureModeCanceled As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), ModifyListCanceledEventArgs(Of FMT))
 
-    Event MovingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovingListItemEventArgs(Of FMT))
-    Event AfterMovingFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovingListItemEventArgs(Of FMT))
-    Event MovedFailureMode As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovedListItemWithUndoEventArgs(Of FMT))
-    Event MoveFailureModeCanceled As UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MoveListItemCanceledEventArgs(Of FMT))
+    Event MovingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovingListItemEventArgs(Of FMT))
+    Event AfterMovingFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovingListItemEventArgs(Of FMT))
+    Event MovedFailureMode As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MovedListItemWithUndoEventArgs(Of FMT))
+    Event MoveFailureModeCanceled As Common.Events.UtilFuncs.EventHandler(Of IUnreliable(Of FMT), MoveListItemCanceledEventArgs(Of FMT))
 
 #End Region
 

@@ -45,4 +45,9 @@ Public Interface IUnreliableStatistics
     ''' </summary>
     Sub LoadUnreliableStatProperties(Of FMT As FailureMode)(unrel As IUnreliable(Of FMT), spec As IUnreliable(Of FailureMode), pe As PropertyEntry, Optional dtCat As String = "Failure Statistics")
 
+    ''' <summary>The statistics of every failure mode, keyed by the mode's GUID.</summary>
+    ReadOnly Property FailureModeStatistics As IReadOnlyDictionary(Of Guid, FailureModeStatistics)
+    ''' <summary>The outage durations attributed to a failure mode.</summary>
+    ReadOnly Property OutageAttribution(forMode As FailureMode) As MinMaxMeanStat
+
 End Interface

@@ -30,4 +30,8 @@ Public Interface IVoltageStatistics
     ''' </summary>
     Sub LoadPropertyEntries(pe As PropertyEntry)
 
+    ''' <summary>A text report of the voltage statistics.</summary>
+    ReadOnly Property VoltageReport(Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String
+    ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String
+
 End Interface

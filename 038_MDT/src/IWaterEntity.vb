@@ -13,10 +13,10 @@ Public Interface IWaterEntity
     ''' These events cover changes to WaterNetwork, apart from the inherited Site events.
     ''' Implementers must also supply the inherited ISiteEntity Install and Clone overloads.
     ''' </summary>
-    Event ChangingWaterNetwork As UtilFuncs.EventHandler(Of IWaterEntity, ModifyingValueEventArgs(Of WaterNetwork))
-    Event AfterChangingWaterNetwork As UtilFuncs.EventHandler(Of IWaterEntity, ModifyingValueEventArgs(Of WaterNetwork))
-    Event ChangedWaterNetwork As UtilFuncs.EventHandler(Of IWaterEntity, ModifiedValueWithUndoEventArgs(Of WaterNetwork))
-    Event ChangeWaterNetworkCanceled As UtilFuncs.EventHandler(Of IWaterEntity, ModifyValueCanceledEventArgs(Of WaterNetwork))
+    Event ChangingWaterNetwork As Common.Events.UtilFuncs.EventHandler(Of IWaterEntity, ModifyingValueEventArgs(Of WaterNetwork))
+    Event AfterChangingWaterNetwork As Common.Events.UtilFuncs.EventHandler(Of IWaterEntity, ModifyingValueEventArgs(Of WaterNetwork))
+    Event ChangedWaterNetwork As Common.Events.UtilFuncs.EventHandler(Of IWaterEntity, ModifiedValueWithUndoEventArgs(Of WaterNetwork))
+    Event ChangeWaterNetworkCanceled As Common.Events.UtilFuncs.EventHandler(Of IWaterEntity, ModifyValueCanceledEventArgs(Of WaterNetwork))
 
     ''' <summary>
     ''' Returns the Water instance that the inheriting object is inside

@@ -22,7 +22,7 @@ Public Class Inverter
   Shared Sub New()
     ' The prototype is registered once for the type, before any instance can log an UNOWNED entry.
     LOGENTMGR.Prototype(ERRS.UNOWNED) = Common.Logging.UtilFuncs.MakePrototype(
-      Common.Logging.LogCategories.Ownership,
+      Common.Logging.LogCategories.Error,
       "{0} is not part of a bus or a bus design option.",
       "This can happen when an inverter is created but not explicitly added to a bus or bus design option.",
       {"The type and name of the this inverter."})
@@ -88,12 +88,12 @@ Public Class Inverter
     End Get
   End Property
 
-  Public Overrides Sub LoadPropertyEntries(pe As Common.PropertyEntry,
+  Public Overrides Sub LoadPropertyEntries(pe As PropertyEntry,
                                            Optional sr As SiteRealization = Nothing)
     MyBase.LoadPropertyEntries(pe, sr)
     ' Any missing link, whether no site realization or no realization for this microgrid or bus,
     ' yields Nothing and the statistics entries are skipped.
-    Dim br As BusRealization = sr?(Microgrid)?(Bus)
+    Dim br As BusRealization = sr?(Microgrid)?.BusRealization(Bus)
     Dim ss As UnreliableOperableStatistics = br?.InverterStatistics(Me)
     ' br is known to be set here because ss is only non-null when br is.
     ss?.LoadUnreliableOperablePropertyEntries(Of FailureMode)(Me,
@@ -106,7 +106,7 @@ Public Class Inverter
   Public Overrides Function GetChosenSpecification(
       fromSR As SiteRealization) As InverterSpec
     ' Returns Nothing when no realization exists for this inverter's microgrid or bus.
-    Dim br As BusRealization = fromSR?(Microgrid)?(Bus)
+    Dim br As BusRealization = fromSR?(Microgrid)?.BusRealization(Bus)
     Return br?.InverterSpecification(Me)
   End Function
 
@@ -116,14 +116,14 @@ Public Class Inverter
     End Get
   End Property
 
-  Public Overrides ReadOnly Property NullSpecification As Common.Specification
+  Public Overrides ReadOnly Property NullSpecification As Specification
     Get
       Return Driver.INSTANCE.NullInverterSpec
     End Get
   End Property
 
   Public Overrides ReadOnly Property AllSpecifications As _
-      IEnumerable(Of Common.Specification)
+      IEnumerable(Of Specification)
     Get
       Return Driver.INSTANCE.InverterSpecifications
     End Get
@@ -141,7 +141,7 @@ Public Class Inverter
     Get
       ' The complex option is found by searching each bus design option's Inverters collection for
       ' this inverter.
-      Return Me.FindBusEntityComplexOption(Of Inverter)(Function(bdo)
+      Return FindBusEntityComplexOption(Of Inverter)(Me, Function(bdo)
                                                           Return bdo.Inverters
                                                         End Function)
     End Get
@@ -151,12 +151,12 @@ Public Class Inverter
 
   Public Overloads Overrides Sub Install(into As Bus,
                                          Optional undos As IUndoPack = Nothing)
-    Me.InstallBusEntity(Of Inverter)(into, Function(b) b.Inverters, undos)
+    InstallBusEntity(Of Inverter)(Me, into, Function(b) b.Inverters, undos)
   End Sub
 
   Public Overloads Overrides Sub Install(into As Microgrid,
                                          Optional undos As IUndoPack = Nothing)
-    Me.InstallBusEntity(into, "Inverter", undos)
+    InstallBusEntity(Me, into, "Inverter", undos)
   End Sub
 
 
@@ -165,7 +165,7 @@ Public Class Inverter
 #Region "Methods"
 
   Public Overloads Overrides Sub Install(into As Site, Optional undos As IUndoPack = Nothing)
-    Me.InstallMicrogridEntity(into, "Inverter", undos)
+    InstallMicrogridEntity(Me, into, "Inverter", undos)
   End Sub
 
   Public Overrides Function MakeTechnologyOption() As ModelTechnologyOption

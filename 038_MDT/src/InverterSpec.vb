@@ -104,7 +104,7 @@ Public Class InverterSpec
         End Set
     End Property
 
-    Public Overloads Property RealVoltage As Double
+    Public Overloads Property RealVoltage As Double Implements IVoltageNode.RealVoltage
         Get
             Return _voltage.Real
         End Get
@@ -113,7 +113,7 @@ Public Class InverterSpec
         End Set
     End Property
 
-    Public Overloads WriteOnly Property RealVoltage(undos As IUndoPack) As Double
+    Public Overloads WriteOnly Property RealVoltage(undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
         Set(value As Double)
             ' Only the real part changes. The current imaginary part is kept and the write
             ' goes through Voltage(undos), so events and undo still apply. For example, 230+5i
@@ -122,7 +122,7 @@ Public Class InverterSpec
         End Set
     End Property
 
-    Public Overloads Property ReactiveVoltage As Double
+    Public Overloads Property ReactiveVoltage As Double Implements IVoltageNode.ReactiveVoltage
         Get
             Return _voltage.Imaginary
         End Get
@@ -131,7 +131,7 @@ Public Class InverterSpec
         End Set
     End Property
 
-    Public Overloads WriteOnly Property ReactiveVoltage(undos As IUndoPack) As Double
+    Public Overloads WriteOnly Property ReactiveVoltage(undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
         Set(value As Double)
             ' Only the imaginary part changes. For example, 230+5i with a value of 0 gives
             ' 230+0i.

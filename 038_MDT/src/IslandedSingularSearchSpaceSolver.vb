@@ -3,7 +3,7 @@ Imports Common.Collections
 Imports Common.Databinding
 Imports Common.Events
 Imports Common.Logging
-Imports TMO = TransmissionModel.ModelObjects
+Imports TMO = DRANONO
 Imports Common.Undoing
 Imports Common.Util
 Imports Common.Exceptions
@@ -157,7 +157,7 @@ Public Class IslandedSingularSearchSpaceSolver
     ''' on first use of the class.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.CriticalErrors, "The islanded singular search space solver cannot be used on a search space size of {0}.", "The islanded singular search space solver can only be used when the size of the search space is 1.", New String() {"The invalid search space size."})
+        LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Critical, "The islanded singular search space solver cannot be used on a search space size of {0}.", "The islanded singular search space solver can only be used when the size of the search space is 1.", New String() {"The invalid search space size."})
         LOGENTMGR.AssertEntityType(GetType(IslandedSingularSearchSpaceSolver))
     End Sub
 
@@ -228,7 +228,7 @@ Public Class IslandedSingularSearchSpaceSolver
         Catch ex As Exception
             ' Any failure is logged instead of thrown. The iteration is then not added, but the
             ' step counter below still advances.
-            errLog.AddEntry(Logging.LogCategories.Errors, "Exception of type " & ex.GetType().FullName() & " was caught while evaluating design reading: """ & Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """.", Nothing)
+            errLog.AddEntry(Logging.LogCategories.Error, "Exception of type " & ex.GetType().FullName() & " was caught while evaluating design reading: """ & Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """.", Nothing)
         End Try
         Me.SetCurrentStep(Me.CurrentStep() + 1)
         ' This always returns False. Per the remarks, only True proceeds to another step, so the

@@ -221,20 +221,19 @@ Public Class Line
             Return myFirstNode
         End Get
         Set(value As IMicrogridNode)
-            ' Me(...) is the Default indexed property FirstNode(undos); SecondNode has no
-            ' Default and is called by name. Each plain assignment creates its own UndoPack,
-            ' so it is a separate undo unit.
-            Me(New UndoPack) = value
+            ' FirstNode(undos) and SecondNode(undos) are called by name. Each plain
+            ' assignment creates its own UndoPack, so it is a separate undo unit.
+            FirstNode(New UndoPack) = value
         End Set
     End Property
     ''' <param name="undos">IUndoPack appended with undos that reverse the changings.</param>
-    Default Public WriteOnly Property FirstNode(undos As IUndoPack) As IMicrogridNode
+    Public WriteOnly Property FirstNode(undos As IUndoPack) As IMicrogridNode
         Set(value As IMicrogridNode)
             UndoManager.ExecuteUndoablePropertyChange(
               Me, NameOf(FirstNode), myFirstNode, value, AddressOf ResetFirstNode, ChangingFirstNodeEvent, AfterChangingFirstNodeEvent,
               ChangedFirstNodeEvent, ChangeFirstNodeCanceledEvent, AddressOf RaisePropertyChanged,
               FIRSTNODE_PROP, "first node change",
-              BuildChangeDescription(Of IMicrogridNode)("First Node", Me, myFirstNode, value),
+              Common.Entities.UtilFuncs.BuildChangeDescription(Of IMicrogridNode)("First Node", Me, myFirstNode, value),
               undos, Nothing, True)
         End Set
     End Property
@@ -268,7 +267,7 @@ Public Class Line
               Me, NameOf(SecondNode), mySecondNode, value, AddressOf ResetSecondNode, ChangingSecondNodeEvent, AfterChangingSecondNodeEvent,
               ChangedSecondNodeEvent, ChangeSecondNodeCanceledEvent, AddressOf RaisePropertyChanged,
               SECONDNODE_PROP, "second node change",
-              BuildChangeDescription(Of IMicrogridNode)("Second Node", Me, mySecondNode, value),
+              Common.Entities.UtilFuncs.BuildChangeDescription(Of IMicrogridNode)("Second Node", Me, mySecondNode, value),
               undos, Nothing, True)
         End Set
     End Property
@@ -306,7 +305,7 @@ Public Class Line
             If otherThan Is myFirstNode Then
                 SecondNode(undos) = value
             Else
-                Me(undos) = value
+                FirstNode(undos) = value
             End If
         End Set
     End Property
@@ -348,7 +347,7 @@ Public Class Line
         ' ends hold the same node.
         Dim temp As IMicrogridNode = Me.SecondNode
         SecondNode(undos) = Me.FirstNode
-        Me(undos) = temp
+        FirstNode(undos) = temp
     End Sub
 
     ''' <summary>
@@ -373,8 +372,8 @@ Public Class Line
         RemoveHandler ChangedSecondNode, AddressOf me_ChangedSecondNode
         Try
             ' Set the nodes...
-            Me(undos) = firstNode
-            SecondNode(undos) = secondNode
+            Me.FirstNode(undos) = firstNode
+            Me.SecondNode(undos) = secondNode
         Finally
             ' ...always re-hook event handlers.
             AddHandler ChangedFirstNode, AddressOf me_ChangedFirstNode
@@ -620,7 +619,7 @@ Public Class Line
         ' The With initializer runs before the setter, so Location is read from the node being
         ' removed. The line keeps a blank placeholder end instead of Nothing, and the change
         ' is recorded in the removal's undo pack.
-        Me(args.UndoPack) = New Microgrid.BlankNode(myMicrogrid) With
+        FirstNode(args.UndoPack) = New Microgrid.BlankNode(myMicrogrid) With
                                 {.Location = myFirstNode.Location}
     End Sub
 
@@ -650,7 +649,7 @@ Public Class Line
             args.CancelWithReason("Electrical lines cannot be connected to " &
                                   Pluralize(Common.Entities.UtilFuncs.GetTypeName(args.NewValue), False, True) &
                                   $" under any circumstances.  Cannot connect {GetTypeAndIDString()}" &
-                                  $" to {Common.Entities.UtilFuncs.GetTypeAndIDString(args.NewValue)}.", LogCategories.ENTITY)
+                                  $" to {Common.Entities.UtilFuncs.GetTypeAndIDString(args.NewValue)}.", LogCategories.Error)
         End If
 
     End Sub
@@ -672,7 +671,7 @@ Public Class Line
             args.CancelWithReason("Electrical lines cannot be connected to " &
                                   Pluralize(Common.Entities.UtilFuncs.GetTypeName(args.NewValue), False, True) &
                                   $" under any circumstances.  Cannot connect {GetTypeAndIDString()}" &
-                                  $" to {Common.Entities.UtilFuncs.GetTypeAndIDString(args.NewValue)}.", LogCategories.ENTITY)
+                                  $" to {Common.Entities.UtilFuncs.GetTypeAndIDString(args.NewValue)}.", LogCategories.Error)
         End If
 
     End Sub
@@ -713,7 +712,7 @@ Public Class Line
                                                      _length, value,
                                                      ChangingLengthEvent, AfterChangingLengthEvent, ChangedLengthEvent, ChangeLengthCanceledEvent,
                                                      AddressOf RaisePropertyChanged, LENGTH_PROP,
-                                                     "length change", BuildChangeDescription(LENGTH_TAG, Me, _length, value),
+                                                     "length change", Common.Entities.UtilFuncs.BuildChangeDescription(LENGTH_TAG, Me, _length, value),
                                                      undos, Nothing, True)
         End Set
     End Property
@@ -915,7 +914,7 @@ Public Class Line
         ' The missing-node prototypes are also kept in fields, because CompressLogEntries
         ' needs their Tags. They carry a bulk message for the compressed form.
         _NoFirstNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(
-            LogCategories.ENTITY,
+            LogCategories.Error,
             "{0} of {1} does not have a 1st node assigned.",
             "A line must connect two nodes.  If a node has not been assigned to the first node slot, this error will result. This  says nothing about the second node.  It may be assigned or may also be missing.",
             "{0} lines do not have a 1st node assigned.",
@@ -925,7 +924,7 @@ Public Class Line
         LOGENTMGR.Prototype(CInt(ERRS.MISSING_FIRST_NODE)) = NoFirstNodePrototype
 
         _NoSecondNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(
-            LogCategories.ENTITY,
+            LogCategories.Error,
             "{0} of {1} does not have a 2nd node assigned.",
             "A line must connect two nodes.  If a node has not been assigned to the second node slot, this error will result.  This says nothing about the first node.  It may be assigned or may also be missing.",
             "{0} lines do not have a 2nd node assigned.",
@@ -935,7 +934,7 @@ Public Class Line
         LOGENTMGR.Prototype(CInt(ERRS.MISSING_SECOND_NODE)) = NoSecondNodePrototype
 
         LOGENTMGR.Prototype(CInt(ERRS.SAME_NODE)) = Common.Logging.UtilFuncs.MakePrototype(
-            LogCategories.ENTITY,
+            LogCategories.Error,
             "{0} of {1} has ""{2}"" for both the 1st and 2nd nodes.",
             "A line must connect two different nodes.  A line that originates and terminates at the same node is useless in the MDT.",
             New String() {"The type and name of this line.",
@@ -956,7 +955,7 @@ Public Class Line
                           "The type and name of the owner of this line."})
 
         LOGENTMGR.Prototype(CInt(ERRS.UNOWNED)) = Common.Logging.UtilFuncs.MakePrototype(
-            LogCategories.ENTITY,
+            LogCategories.Error,
             "{0} is not part of a microgrid or a microgrid design option.",
             "This can happen when a line is created but not explicitly added to a microgrid or microgrid design option.",
             New String() {"The type and name of the this line."})
@@ -981,7 +980,7 @@ Public Class Line
     ''' <summary>
     ''' Returns true if this line belongs to a complex option.
     ''' </summary>
-    Public ReadOnly Property IsInComplexOption As Boolean
+    Public ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
         Get
             Return ComplexOption IsNot Nothing
         End Get
@@ -989,7 +988,7 @@ Public Class Line
     ''' <summary>
     ''' The complex option is searched on every access; it is not cached.
     ''' </summary>
-    Public ReadOnly Property ComplexOption As IComplexOption Implements IMicrogridEntity.ComplexOption
+    Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
         Get
             Return UtilFuncs.FindMicrogridEntityComplexOption(Of Line)(Me, Function(mdo As MicrogridDesignOption) mdo.Lines)
         End Get
@@ -1187,7 +1186,7 @@ Public Class Line
             Me._length = otherLine._length AndAlso
             CompareNodes(Me.myFirstNode, otherLine.myFirstNode, EqualityComparer(Of IMicrogridNode).Default) AndAlso
             CompareNodes(Me.mySecondNode, otherLine.mySecondNode, EqualityComparer(Of IMicrogridNode).Default) AndAlso
-            Util.EqualsMaybeNull(Of MicrogridDesignOptionNodeInsertion, MicrogridDesignOptionNodeInsertion)(Me.ParentNodeInsertion, otherLine.ParentNodeInsertion, Nothing)
+            Util.UtilFuncs.EqualsMaybeNull(Of MicrogridDesignOptionNodeInsertion, MicrogridDesignOptionNodeInsertion)(Me.ParentNodeInsertion, otherLine.ParentNodeInsertion, Nothing)
     End Function
 
     ''' <inheritdoc/>
@@ -1229,7 +1228,7 @@ Public Class Line
             o1._length = o2._length AndAlso
             CompareNodes(o1.myFirstNode, o2.myFirstNode) AndAlso
             CompareNodes(o1.mySecondNode, o2.mySecondNode) AndAlso
-            Util.EqualsMaybeNull(Of MicrogridDesignOptionNodeInsertion, MicrogridDesignOptionNodeInsertion)(o1.ParentNodeInsertion, o2.ParentNodeInsertion, Identified.UniquelyIdentifiedComparer(Of MicrogridDesignOptionNodeInsertion).INSTANCE)
+            Util.UtilFuncs.EqualsMaybeNull(Of MicrogridDesignOptionNodeInsertion, MicrogridDesignOptionNodeInsertion)(o1.ParentNodeInsertion, o2.ParentNodeInsertion, Identified.UniquelyIdentifiedComparer(Of MicrogridDesignOptionNodeInsertion).INSTANCE)
 
     End Operator
 

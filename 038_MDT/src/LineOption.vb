@@ -1,5 +1,5 @@
 Imports Common
-Imports TMO = TransmissionModel.ModelObjects
+Imports TMO = DRANONO
 
 ''' <summary>
 ''' A class to represent options for lines in a microgrid design problem.

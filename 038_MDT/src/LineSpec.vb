@@ -222,7 +222,7 @@ Public Class LineSpec
                                                                                               Me.ChangingImpedanceEvent, Me.AfterChangingImpedanceEvent, Me.ChangedImpedanceEvent, Me.ChangeImpedanceCanceledEvent,
                                                                                               Sub(s) Me.RaisePropertyChanged(s), IMPEDANCE_PROP,
                                                                                               "impedance change",
-                                                                                              BuildChangeDescription(IMP_TAG, Me, Me._impedance, value), undos,
+                                                                                              Common.Entities.UtilFuncs.BuildChangeDescription(IMP_TAG, Me, Me._impedance, value), undos,
                                                                                               Nothing, True)
         End Set
     End Property
@@ -366,7 +366,7 @@ Public Class LineSpec
                                                                                    Me.ChangingCapacityEvent, Me.AfterChangingCapacityEvent, Me.ChangedCapacityEvent, Me.ChangeCapacityCanceledEvent,
                                                                                    Sub(s) Me.RaisePropertyChanged(s), CAPACITY_PROP,
                                                                                    "capacity change",
-                                                                                   BuildChangeDescription(CAP_TAG, Me, Me._capacity, value), undos,
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(CAP_TAG, Me, Me._capacity, value), undos,
                                                                                    Nothing, True)
         End Set
     End Property
@@ -464,7 +464,7 @@ Public Class LineSpec
         If (other Is Me) Then Return
         ' A missing pack is built here, so the base copy and the two setters below all record
         ' into one pack and undo as a unit.
-        If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+        If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
 
         MyBase.CopyFrom(other, copyUID, undos)
 

@@ -44,7 +44,7 @@ Public Class LineSpecGenerator
     Get
       ' The name comes from the spec class, matching the undo pack title MakeSpecs builds for
       ' this batch.
-      Return Global.Common.Util.GetTypeName(Of LineSpec)("Name")
+      Return Global.Common.Util.UtilFuncs.GetTypeName(Of LineSpec)("Name")
     End Get
   End Property
 

@@ -115,10 +115,10 @@ Public Class LoadDataWithTier
     ''' log NO_TIER or UNRESOLVED_TIER.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.DATA, "{0} does not have an assigned tier.",
+        LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.Error, "{0} does not have an assigned tier.",
                                                           "A load configuration must have a tier assigned for the purposes of accounting power reliability.",
                                                           New String() {"The type and name of this load configuration."})
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.GUI, "{0} was unable to resolve its load tier. The ID not found is {2}",
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.Information, "{0} was unable to resolve its load tier. The ID not found is {2}",
                                                                   "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved load tier is available.  Please contact the developers with this issue.  In the meantime, you will have to reassign the resource to this generator.",
                                                                   New String() {"The type and name of this load configuration.", "The unique identifier of the load tier that cannot be found."})
         LOGENTMGR.AssertEntityType(GetType(LoadDataWithTier))
@@ -239,7 +239,7 @@ Public Class LoadDataWithTier
                                                         ChangingLoadTierEvent, AfterChangingLoadTierEvent, ChangedLoadTierEvent, ChangeLoadTierCanceledEvent,
                                                         AddressOf MyBase.RaisePropertyChanged,
                                                         LOAD_TIER_PROP, "tier type change",
-                                                        BuildChangeDescription(Of LoadTier)("Tier Type", Me, _tierType, value),
+                                                        Common.Entities.UtilFuncs.BuildChangeDescription(Of LoadTier)("Tier Type", Me, _tierType, value),
                                                         undos, Nothing, True)
         End Set
     End Property
@@ -316,7 +316,7 @@ Public Class LoadDataWithTier
                                                     ChangedStoredConfigurationEvent, ChangeStoredConfigurationCanceledEvent,
                                                     AddressOf MyBase.RaisePropertyChanged,
                                                     STORED_CONFIG_PROP, "stored configuration change",
-                                                    BuildChangeDescription(Of StoredTierLoadConfiguration)("Stored configuration", Me, _storedProfile, value),
+                                                    Common.Entities.UtilFuncs.BuildChangeDescription(Of StoredTierLoadConfiguration)("Stored configuration", Me, _storedProfile, value),
                                                     undos, Nothing, True)
         End Set
     End Property
@@ -502,7 +502,7 @@ Public Class LoadDataWithTier
 
         Dim sTiers As New List(Of StoredTierLoadConfiguration)(1)
         ' Only the first stored configuration read is used; any further ones are ignored.
-        DeserializeEntities(typeTag, from, errLog, sTiers, False)
+        Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, sTiers, False)
 
         If sTiers.Count > 0 Then
             ' The profile loads its own data into a separate log, which is merged into errLog.
@@ -647,7 +647,7 @@ Public Class LoadDataWithTier
 
         ' ChangingLoadTier cannot cancel, so this only adds a confirmation message to the
         ' change's log.
-        If _storedProfile IsNot Nothing Then args.Log.AddEntry(LogCategories.GUI, "Modifying this load tier will remove the stored profile setting.  Do you wish to continue?", Nothing)
+        If _storedProfile IsNot Nothing Then args.Log.AddEntry(LogCategories.Information, "Modifying this load tier will remove the stored profile setting.  Do you wish to continue?", Nothing)
     End Sub
 
     Private Sub me_ChangedLoadTier(sender As LoadDataWithTier, args As ModifiedValueWithUndoEventArgs(Of LoadTier)) Handles Me.ChangedLoadTier
@@ -666,7 +666,7 @@ Public Class LoadDataWithTier
         If Owner.LoadDataSets.Count <> 0 AndAlso Not Owner.TestSynchronicity(newProf) Then
             ' not synchro   , check if there is space for tiers
             If Owner.LoadDataSets(0) IsNot Me Then
-                args.CancelWithReason("Failed to match stored load data in " & newProf.StringID & " to the interval and period of " & Common.Entities.UtilFuncs.GetTypeAndIDString(Owner) & " which has other load tiers defined.", LogCategories.DATA)
+                args.CancelWithReason("Failed to match stored load data in " & newProf.StringID & " to the interval and period of " & Common.Entities.UtilFuncs.GetTypeAndIDString(Owner) & " which has other load tiers defined.", LogCategories.Error)
             End If
         End If
     End Sub
@@ -763,7 +763,7 @@ Public Class LoadDataWithTier
         If _storedProfile IsNot Nothing Then
             ' Replacing the whole list warns only while a profile is set; the changed handler
             ' then clears it.
-            args.Log.AddEntry(LogCategories.GUI, "Modifying this data set will remove the stored profile setting.  Do you wish to continue?", Nothing)
+            args.Log.AddEntry(LogCategories.Information, "Modifying this data set will remove the stored profile setting.  Do you wish to continue?", Nothing)
         End If
     End Sub
 
@@ -771,7 +771,7 @@ Public Class LoadDataWithTier
         Handles Me.ChangingLoadDataListItem
         ' no more stored profile
         If _storedProfile IsNot Nothing Then
-            args.Log.AddEntry(LogCategories.GUI, "Modifying this data set will remove the stored profile setting.  Do you wish to continue?", Nothing)
+            args.Log.AddEntry(LogCategories.Information, "Modifying this data set will remove the stored profile setting.  Do you wish to continue?", Nothing)
         End If
     End Sub
 

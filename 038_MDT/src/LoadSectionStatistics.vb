@@ -110,7 +110,7 @@ Public Class LoadSectionStatistics
 
 
 #Disable Warning BC40027 ' Return type of function 'get_TotalLoadServed' is not CLS-compliant.
-    Public ReadOnly Property TotalLoadServed(tier As Integer) As MinMaxMeanMoment
+    Public ReadOnly Property TotalLoadServed(tier As Integer) As MinMaxMeanMoment Implements ILoadedStatistics.TotalLoadServed
         Get
             Return _lsImpl.TotalLoadServed(tier)
         End Get
@@ -185,7 +185,7 @@ Public Class LoadSectionStatistics
     ''' </summary>
     <Json.Serialization.JsonIgnore()> Private ReadOnly Property HasDropHistogramData As Boolean
         Get
-            If Common.Collections.IsNullOrEmpty(_dropData) Then Return False
+            If Common.Collections.UtilFuncs.IsNullOrEmpty(_dropData) Then Return False
             For Each pair In _dropData
                 If pair.Second.Count > 0 Then Return True
             Next
@@ -201,31 +201,31 @@ Public Class LoadSectionStatistics
         _lsImpl.AddPostStartupDropDataRecord(tier, min, max, sum, count, variance)
     End Sub
 #Disable Warning BC40027 ' Return type of function 'get_TotalLoadServed' is not CLS-compliant.
-    Public ReadOnly Property TotalLoadServed() As Double
+    Public ReadOnly Property TotalLoadServed() As Double Implements ILoadedStatistics.TotalLoadServed
         Get
             Return _lsImpl.TotalLoadServed()
         End Get
     End Property
 #Enable Warning BC40027 ' Return type of function 'get_TotalLoadServed' is not CLS-compliant.
 #Disable Warning BC40027 ' Return type of function 'get_TotalLoadNotServed' is not CLS-compliant.
-    Public ReadOnly Property TotalLoadNotServed() As Double
+    Public ReadOnly Property TotalLoadNotServed() As Double Implements ILoadedStatistics.TotalLoadNotServed
         Get
             Return _lsImpl.TotalLoadNotServed()
         End Get
     End Property
 #Enable Warning BC40027 ' Return type of function 'get_TotalLoadNotServed' is not CLS-compliant.
-    Public ReadOnly Property PostStartupLoadServed() As Double
+    Public ReadOnly Property PostStartupLoadServed() As Double Implements ILoadedStatistics.PostStartupLoadServed
         Get
             Return _lsImpl.PostStartupLoadServed()
         End Get
     End Property
-    Public ReadOnly Property PostStartupLoadNotServed() As Double
+    Public ReadOnly Property PostStartupLoadNotServed() As Double Implements ILoadedStatistics.PostStartupLoadNotServed
         Get
             Return _lsImpl.PostStartupLoadNotServed()
         End Get
     End Property
 
-    Public ReadOnly Property OutagesOnlyLoadNotServed() As Double
+    Public ReadOnly Property OutagesOnlyLoadNotServed() As Double Implements ILoadedStatistics.OutagesOnlyLoadNotServed
         Get
             Return _lsImpl.OutagesOnlyLoadNotServed()
         End Get
@@ -325,10 +325,10 @@ Public Class LoadSectionStatistics
     ''' decimals, so a mean of 229.98765 prints as 229.988.
     ''' </summary>
     Public Overridable ReadOnly Property VoltageReport(Optional unitSys As Units.Managed.System = Nothing,
-                                            Optional inHTML As Boolean = True) As String
+                                            Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            Dim newLine As String = Util.HTML.Newline(inHTML, 1)
-            Dim tab As String = Util.HTML.Tab(inHTML, 1)
+            Dim newLine As String = Util.UtilFuncs.HTML.Newline(inHTML, 1)
+            Dim tab As String = Util.UtilFuncs.HTML.Tab(inHTML, 1)
 
 
             ' With no unit system given, Driver.Units.WNTR supplies the voltage unit label. Only
@@ -341,29 +341,29 @@ Public Class LoadSectionStatistics
             If inHTML Then str.Append("<html>")
             ' GetHeaderText is called with no site, so the header is always the short "Voltage
             ' Statistics:".
-            str.Append(Util.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
+            str.Append(Util.UtilFuncs.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
             If inHTML Then str.Append("<hr>")
 
             Dim mean As Double = Math.Round(_voltage.Mean, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Mean: ", inHTML)).Append(mean).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Mean: ", inHTML)).Append(mean).Append(voltageUnitStr).Append(newLine)
 
             Dim min As Double = Math.Round(_voltage.Min, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Min: ", inHTML)).Append(min).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Min: ", inHTML)).Append(min).Append(voltageUnitStr).Append(newLine)
 
             Dim max As Double = Math.Round(_voltage.Max, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Max: ", inHTML)).Append(max).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Max: ", inHTML)).Append(max).Append(voltageUnitStr).Append(newLine)
 
             ' A NaN weighted standard deviation, which Math.Sqrt gives for a negative variance,
             ' prints as "----". The unit label still follows it.
             Dim sd As String = UtilFuncs.NaNValueStr(_voltage.WeightedStandardDeviation, Function(v) Math.Round(v, 3).ToString(), "----")
-            str.Append(tab).Append(Util.HTML.Bold("Standard Deviation: ", inHTML)).Append(sd).Append(voltageUnitStr)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Standard Deviation: ", inHTML)).Append(sd).Append(voltageUnitStr)
             If inHTML Then str.Append("</html>")
 
             Return str.ToString
         End Get
     End Property
     Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Units.Managed.System = Nothing,
-                                            Optional inHTML As Boolean = True) As String
+                                            Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
             Return VoltageReport(unitSys, inHTML)
         End Get

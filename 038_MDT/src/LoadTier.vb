@@ -32,7 +32,7 @@ Public Class LoadTier
     Private Shared ReadOnly LOGENTMGR As LogEntryManager(Of Integer) = New LogEntryManager(Of Integer)(GetType(LoadTier), False)
 
     Shared Sub New()
-        LOGENTMGR(ERRS.PRIORITY_LT_0) = MakePrototype(LogCategories.PROPERTY_ERR, "{0} cannot have a negative priority.", "All priority values must be greater than or equal to 0.  Negative values are not allowed.", "The type and name of this load tier.")
+        LOGENTMGR.Prototype(ERRS.PRIORITY_LT_0) = MakePrototype(LogCategories.Error, "{0} cannot have a negative priority.", "All priority values must be greater than or equal to 0.  Negative values are not allowed.", "The type and name of this load tier.")
 
         LOGENTMGR.AssertEntityType(GetType(LoadTier))
     End Sub
@@ -57,7 +57,7 @@ Public Class LoadTier
     ''' Looked up by the same tag name. Type.EmptyTypes selects the parameterless Priority, not
     ''' the indexed write-only overload. Renaming the property breaks this lookup.
     ''' </summary>
-    Private Shared ReadOnly PRIORITY_PROP As Reflection.PropertyInfo = GetType(LoadTier).GetProperty(PRIORITY_TAG, Type.EmptyTypes)
+    Private Shared ReadOnly PRIORITY_PROP As System.Reflection.PropertyInfo = GetType(LoadTier).GetProperty(PRIORITY_TAG, Type.EmptyTypes)
 
     ''' <summary>
     ''' Shared sequence for new tiers: the first tier built by name gets 0, the next 1, and so
@@ -116,7 +116,7 @@ Public Class LoadTier
             ' built before the change, while Priority still holds the old value.
             UndoManager.ExecuteUndoablePropertyChange(Of LoadTier, Integer)(Me, Me.StringID, PRIORITY_TAG, _priority, value, Sub(v)
                                                                                                                              ResetPriority(v)
-                                                                                                                         End Sub, ChangingPriorityEvent, AfterChangingPriorityEvent, ChangedPriorityEvent, ChangePriorityCanceledEvent, Sub(s) RaisePropertyChanged(s), PRIORITY_PROP, "priority change", BuildChangeDescription(Of Integer)(PRIORITY_TAG, Me, Me.Priority, value), undos)
+                                                                                                                         End Sub, ChangingPriorityEvent, AfterChangingPriorityEvent, ChangedPriorityEvent, ChangePriorityCanceledEvent, Sub(s) RaisePropertyChanged(s), PRIORITY_PROP, "priority change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Integer)(PRIORITY_TAG, Me, Me.Priority, value), undos)
         End Set
     End Property
 
@@ -193,7 +193,7 @@ Public Class LoadTier
 
         ' The setter accepts negative values, so they are only reported here. {0} in the
         ' prototype receives the tier's type and ID string.
-        If Me.Priority < 0 Then LOGENTMGR.AddEntryIf(ERRS.PRIORITY_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(GetTypeAndIDString))
+        If Me.Priority < 0 Then LOGENTMGR.AddEntryIf(ERRS.PRIORITY_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString))
 
         Return errLog
     End Function

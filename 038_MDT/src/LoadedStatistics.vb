@@ -187,7 +187,7 @@ Public Class LoadedStatistics
     ''' <value>
     ''' The total amount of load served across all tiers (MW-hr).
     ''' </value>
-    Public ReadOnly Property TotalLoadServed As Double
+    Public ReadOnly Property TotalLoadServed As Double Implements ILoadedStatistics.TotalLoadServed
         Get
             ' Nothing entries left by tier padding count as zero, so the all-tier total does
             ' not fail on gaps.
@@ -216,7 +216,7 @@ Public Class LoadedStatistics
     ''' <value>
     ''' The total load not served across all tiers (MWHr).
     ''' </value>
-    Public ReadOnly Property TotalLoadNotServed As Double
+    Public ReadOnly Property TotalLoadNotServed As Double Implements ILoadedStatistics.TotalLoadNotServed
         Get
             Return _totalLNS.Sum(Function(x) If(x Is Nothing, 0, x.Sum))
         End Get
@@ -243,7 +243,7 @@ Public Class LoadedStatistics
     ''' <value>
     ''' The post startup load served (MWHr).
     ''' </value>
-    Public ReadOnly Property PostStartupLoadServed As Double
+    Public ReadOnly Property PostStartupLoadServed As Double Implements ILoadedStatistics.PostStartupLoadServed
         Get
             Return _postStartupLS.Sum(Function(x) If(x Is Nothing, 0, x.Sum))
         End Get
@@ -270,7 +270,7 @@ Public Class LoadedStatistics
     ''' <value>
     ''' The post startup load not served.
     ''' </value>
-    Public ReadOnly Property PostStartupLoadNotServed As Double
+    Public ReadOnly Property PostStartupLoadNotServed As Double Implements ILoadedStatistics.PostStartupLoadNotServed
         Get
             Return _postStartupLNS.Sum(Function(x) If(x Is Nothing, 0, x.Sum))
         End Get
@@ -297,7 +297,7 @@ Public Class LoadedStatistics
     ''' <value>
     ''' The outage load not served (MWHr)
     ''' </value>
-    Public ReadOnly Property OutagesOnlyLoadNotServed As Double
+    Public ReadOnly Property OutagesOnlyLoadNotServed As Double Implements ILoadedStatistics.OutagesOnlyLoadNotServed
         Get
             Return _outOnlyLNS.Sum(Function(x) If(x Is Nothing, 0, x.Sum))
         End Get

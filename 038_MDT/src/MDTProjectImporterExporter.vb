@@ -19,9 +19,9 @@ Public Class MDTProjectImporterExporter
     Private Event OnNeedImportUserInput(impExp As IImporter, args As ImporterExporterInputArgs) _
         Implements IImporter.OnNeedUserInput
 
-    Public Event BinaryFileExtracted As UtilFuncs.EventHandler(Of MDTProjectImporterExporter, SingleValueEventArgs(Of String))
+    Public Event BinaryFileExtracted As Common.Events.UtilFuncs.EventHandler(Of MDTProjectImporterExporter, SingleValueEventArgs(Of String))
 
-    Public Event BinaryFileRead As UtilFuncs.EventHandler(Of MDTProjectImporterExporter, SingleValueEventArgs(Of String))
+    Public Event BinaryFileRead As Common.Events.UtilFuncs.EventHandler(Of MDTProjectImporterExporter, SingleValueEventArgs(Of String))
 
 
 #Region " Class MyBinSer "
@@ -67,7 +67,7 @@ Public Class MDTProjectImporterExporter
     Const RESVR_FLDR_TAG As String = "reservoir"
 
     ' Enables class to suppress asking user multiple times if files should be imported when they exist
-    Private _lastOverwriteResp As OperationResult = OperationResult.ALL
+    Private _lastOverwriteResp As OperationResult = OperationResult.NOTSHOWN
 
     Shared Sub New()
         DATA_DIRS.Add(WATER_FLDR_TAG, Driver.MakeDemandDataDirectory())
@@ -98,7 +98,7 @@ Public Class MDTProjectImporterExporter
         If (resp <> OperationResult.YES) Then Return outLog
 
         Const BIN_EXT As String = ".mbf"
-        Dim binFilePath As String = Path.ChangeExtension(toFile, BIN_EXT)
+        Dim binFilePath As String = IO.Path.ChangeExtension(toFile, BIN_EXT)
 
         ' 1) Export model file first
         Dim ser As New MyBinSer(binFilePath)
@@ -123,8 +123,8 @@ Public Class MDTProjectImporterExporter
 
         _lastOverwriteResp =
             If(OnNeedImportUserInputEvent Is Nothing,
-               OperationResult.YES_TO_ALL,
-               OperationResult.ALL)
+               OperationResult.YESTOALL,
+               OperationResult.NOTSHOWN)
 
         Using zipToOpen As New FileStream(fromFile, FileMode.Open)
             Using zis As New ZipInputStream(zipToOpen)
@@ -133,8 +133,8 @@ Public Class MDTProjectImporterExporter
                 Dim fromZE As ZipEntry = zis.GetNextEntry()
                 Do Until fromZE Is Nothing
 
-                    If (Path.GetExtension(fromZE.Name) = ".mbf") Then
-                        folder = ExtractModelFile(zis, fromZE, Path.GetDirectoryName(fromFile), outLog)
+                    If (IO.Path.GetExtension(fromZE.Name) = ".mbf") Then
+                        folder = ExtractModelFile(zis, fromZE, IO.Path.GetDirectoryName(fromFile), outLog)
                     Else
                         ReadResourceFile(zis, fromZE, outLog)
                     End If
@@ -159,7 +159,7 @@ Public Class MDTProjectImporterExporter
 
         If (Me.CountDataFiles(dataFiles) > 0) Then Return OperationResult.YES
 
-        Dim msgLog = New Log(LogCategories.INFO,
+        Dim msgLog = New Log(LogCategories.Information,
                  "Your model does not use any externally stored data files." &
                  "  Therefore it is not necessary to export a project to share your full model." +
                  "  Synchronization of your specifications is handled automatically in the model file." +
@@ -187,7 +187,7 @@ Public Class MDTProjectImporterExporter
             Return args.Response
 
         Else
-            Return OperationResult.CONTINUE
+            Return OperationResult.YES
         End If
 
     End Function
@@ -199,7 +199,7 @@ Public Class MDTProjectImporterExporter
                                         errLog As Log) As String
 
         ' 1) Extract file, even overwriting per design
-        Dim fileName As String = Path.Combine(fPath, fromZE.Name)
+        Dim fileName As String = IO.Path.Combine(fPath, fromZE.Name)
         EnsureInsideFolder(fPath, fileName)
         Dim buf() As Byte = New Byte(4095) {}
 
@@ -233,7 +233,7 @@ Public Class MDTProjectImporterExporter
         ManageUnresolvedSpecifications(errLog)
 
         RaiseEvent BinaryFileRead(Me, New SingleValueEventArgs(Of String)(fileName))
-        errLog.AddEntry(LogCategories.RESULTS,
+        errLog.AddEntry(LogCategories.Information,
                             "Unpacked binary input file " + fileName, Nothing)
 
     End Sub
@@ -244,33 +244,33 @@ Public Class MDTProjectImporterExporter
                                    errLog As Log)
 
         ' 0) Get file path from stored file name
-        Dim di As String = Path.GetDirectoryName(fromZE.Name)
-        Dim fileName As String = Path.GetFileName(fromZE.Name)
-        Dim finalPath As String = Path.Combine(DATA_DIRS(di), fileName)
+        Dim di As String = IO.Path.GetDirectoryName(fromZE.Name)
+        Dim fileName As String = IO.Path.GetFileName(fromZE.Name)
+        Dim finalPath As String = IO.Path.Combine(DATA_DIRS(di), fileName)
         EnsureInsideFolder(DATA_DIRS(di), finalPath)
 
         Dim buf() As Byte = New Byte(4095) {}
 
         ' 1) Make sure file to imported does not exist *or* user allows overwrite
-        Dim askAboutOverwrite As Boolean = _lastOverwriteResp <> OperationResult.YES_TO_ALL
+        Dim askAboutOverwrite As Boolean = _lastOverwriteResp <> OperationResult.YESTOALL
         Dim fileExists As Boolean = File.Exists(finalPath)
         Dim guiIsRunning As Boolean = Not OnNeedImportUserInputEvent Is Nothing
 
         ' If model is being imported via command line, we can overwrite by default,
         ' as the user would have already been consulted via the import file selection dialog
         If (askAboutOverwrite _
-            AndAlso _lastOverwriteResp <> OperationResult.NO_TO_ALL) Then
+            AndAlso _lastOverwriteResp <> OperationResult.NOTOALL) Then
 
             If (fileExists) Then
 
                 ' File exists on machine
                 If (guiIsRunning) Then
 
-                    Dim msgLog = New Log(LogCategories.CHECKS,
+                    Dim msgLog = New Log(LogCategories.Error,
                                 "File " & fileName & " already exists on your computer.  Press ""Yes"" to replace or ""No"" to skip.")
 
                     _lastOverwriteResp = RaiseNeedImportUserInput(msgLog,
-                                                                           Style.YES_NO_ALL,
+                                                                           Style.YES_NO_YESTOALL_NOTOALL,
                                                                            "Duplicate Data Files Found",
                                                                            errLog)
 
@@ -282,17 +282,17 @@ Public Class MDTProjectImporterExporter
 
         ' 2) Write from stream
         If (Not fileExists OrElse (_lastOverwriteResp = OperationResult.YES) _
-            OrElse _lastOverwriteResp = OperationResult.YES_TO_ALL) Then
+            OrElse _lastOverwriteResp = OperationResult.YESTOALL) Then
 
             Using fs As FileStream = File.Create(finalPath)
                 StreamUtils.Copy(zipStream, fs, buf)
             End Using
 
-            errLog.AddEntry(LogCategories.RESULTS,
+            errLog.AddEntry(LogCategories.Information,
                                 "Unpacked resource file " + finalPath, Nothing)
 
         Else ' Skip it
-            errLog.AddEntry(LogCategories.RESULTS,
+            errLog.AddEntry(LogCategories.Information,
                                 "Skipped unpacking of resource file " + finalPath, Nothing)
         End If
 
@@ -310,11 +310,11 @@ Public Class MDTProjectImporterExporter
 
         Try
 
-            ZipFile(zipStream, binFilePath, Path.GetFileName(binFilePath), "Primary Model File")
+            ZipFile(zipStream, binFilePath, IO.Path.GetFileName(binFilePath), "Primary Model File")
 
             For Each dirEntry As KeyValuePair(Of String, HashSet(Of String)) In dataFiles
                 For Each fPath As String In dirEntry.Value
-                    ZipFile(zipStream, fPath, dirEntry.Key & "/" & Path.GetFileName(fPath))
+                    ZipFile(zipStream, fPath, dirEntry.Key & "/" & IO.Path.GetFileName(fPath))
                 Next
             Next
 
@@ -390,7 +390,7 @@ Public Class MDTProjectImporterExporter
 
         If (Not OnNeedImportUserInputEvent Is Nothing) Then
 
-            Dim msgLog = New Log(LogCategories.NONE, "Process Unresolved Specs")
+            Dim msgLog = New Log(LogCategories.Information, "Process Unresolved Specs")
             RaiseNeedImportUserInput(msgLog, Style.OK, "Process Unresolved Specs", errLog)
 
         End If
@@ -401,12 +401,12 @@ Public Class MDTProjectImporterExporter
 
     Private Shared Sub EnsureInsideFolder(baseDir As String, filePath As String)
 
-        Dim baseFull As String = Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir))
-        If Not baseFull.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
-            baseFull &= Path.DirectorySeparatorChar
+        Dim baseFull As String = IO.Path.GetFullPath(If(String.IsNullOrEmpty(baseDir), ".", baseDir))
+        If Not baseFull.EndsWith(IO.Path.DirectorySeparatorChar.ToString()) Then
+            baseFull &= IO.Path.DirectorySeparatorChar
         End If
 
-        Dim targetFull As String = Path.GetFullPath(filePath)
+        Dim targetFull As String = IO.Path.GetFullPath(filePath)
         If Not targetFull.StartsWith(baseFull, StringComparison.OrdinalIgnoreCase) Then
             Throw New InvalidDataException("Project file entry " & filePath & " lies outside of " & baseFull)
         End If

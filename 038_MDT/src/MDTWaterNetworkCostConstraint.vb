@@ -88,17 +88,17 @@ Public Class MDTWaterNetworkCostConstraint
 #Region "Evaluation"
 
     ''' <summary>
-    ''' Returns a single summed cost. Without the COST flag, or with no roadmaps, the response
+    ''' Returns a single summed cost. Without the IMPLEMENTATION flag, or with no roadmaps, the response
     ''' is 0.
     ''' </summary>
-    Public Overrides Function Evaluate(Of TechOptT As {Class, StrategyTechnologyOption},
-                                        SuboptT As {Class, TechnologySuboption})(roadmaps As IReadOnlyDictionary(Of TechOptT, IReadOnlyDateRangeMap(Of SuboptT)),
+    Public Overrides Function Evaluate(Of TechOptT As TechnologyOption,
+                                        SuboptT As TechnologySuboption)(roadmaps As IReadOnlyDictionary(Of TechOptT, IReadOnlyDateRangeMap(Of SuboptT)),
                                         Optional calcs As CALCULATION_COMPONENTS = CALCULATION_COMPONENTS.ALL) As Response
 
         Dim aggregatedPurchCost As Decimal = 0
 
-        ' Requires every bit of COST to be present in calcs, not just any one of them.
-        If (calcs And CALCULATION_COMPONENTS.COST) = CALCULATION_COMPONENTS.COST Then
+        ' Requires the IMPLEMENTATION bit to be present in calcs, not just any one of them.
+        If (calcs And CALCULATION_COMPONENTS.IMPLEMENTATION) = CALCULATION_COMPONENTS.IMPLEMENTATION Then
             'aggregate actions
             For Each kvp In roadmaps
 
@@ -126,15 +126,15 @@ Public Class MDTWaterNetworkCostConstraint
     ''' Returns one value spanning the whole site date range: the summed purchase cost of every
     ''' value in soSels.
     ''' </summary>
-    Public Overrides Function GetRelevantEffects(Of SuboptT As {Class, TechnologySuboption})(soSels As IReadOnlyDateRangeMap(Of SuboptT), so As SuboptT,
+    Public Overrides Function GetRelevantEffects(Of SuboptT As TechnologySuboption)(soSels As IReadOnlyDateRangeMap(Of SuboptT), so As SuboptT,
                                                                                              Optional calcs As CALCULATION_COMPONENTS = CALCULATION_COMPONENTS.ALL) As IReadOnlyDateRangeMap(Of Double)
 
-        Dim requiresCalc = ((calcs And CALCULATION_COMPONENTS.COST) = CALCULATION_COMPONENTS.COST)
+        Dim requiresCalc = ((calcs And CALCULATION_COMPONENTS.IMPLEMENTATION) = CALCULATION_COMPONENTS.IMPLEMENTATION)
 
         Dim fullRange = Me.Site.DateRange
         Dim relevantEffects As New DateRangeMap(Of Double)(1, True)
 
-        ' Without COST the full range still gets an entry, with value 0, rather than an empty
+        ' Without IMPLEMENTATION the full range still gets an entry, with value 0, rather than an empty
         ' map.
         If Not requiresCalc Then
             relevantEffects.AddLastNoConflict(fullRange, 0)
@@ -209,7 +209,7 @@ Public Class MDTWaterNetworkCostConstraint
         MyBase.New(forWN, name, units)
         ' Minimized single-value total. Period and cumulative responses are off. The prototype
         ' constructor below repeats these settings and must stay in step.
-        EvaluationMode = ResponseFunction.EvaluationModeEnum.CUMULATIVE_COMBINED_RATE
+        EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ImprovementType = ImprovementType.MINIMIZE
         UseCumulativeResponses = False
         UsePeriodResponses = False
@@ -218,7 +218,7 @@ Public Class MDTWaterNetworkCostConstraint
 
     Public Sub New(forProto As Prototype, forWN As WaterNetwork)
         MyBase.New(forProto, forWN)
-        EvaluationMode = ResponseFunction.EvaluationModeEnum.CUMULATIVE_COMBINED_RATE
+        EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ImprovementType = ImprovementType.MINIMIZE
         UseCumulativeResponses = False
         UsePeriodResponses = False

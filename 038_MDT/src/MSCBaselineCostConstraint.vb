@@ -74,7 +74,7 @@ Public Class MSCBaselineCostConstraint
     End Function
     Public Sub New(forModel As MSCModel)
         MyBase.New(forModel)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ' This response function, when defined by the end user, will always be minimized
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False
@@ -83,7 +83,7 @@ Public Class MSCBaselineCostConstraint
     End Sub
     Public Sub New(forModel As MSCModel, name As String, Optional units As String = "")
         MyBase.New(forModel, name, units)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ' This response function, when defined by the end user, will always be minimized
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False

@@ -24,26 +24,26 @@ Partial Public Class MSCBattery
     ''' one handler can serve both. Changed carries undo data, and the Canceled event has its
     ''' own argument type.
     ''' </summary>
-    Public Event ChangingMustPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
-    Public Event AfterChangingMustPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
-    Public Event ChangedMustPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Boolean))
-    Public Event ChangeMustPurchaseCanceled As UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Boolean))
+    Public Event ChangingMustPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
+    Public Event AfterChangingMustPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
+    Public Event ChangedMustPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Boolean))
+    Public Event ChangeMustPurchaseCanceled As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Boolean))
 
     ''' <summary>
     ''' The capacity events carry Double values and follow the same pattern as MustPurchase.
     ''' </summary>
-    Public Event ChangingEnergyMaxCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
-    Public Event AfterChangingEnergyMaxCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
-    Public Event ChangedEnergyMaxCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Double))
-    Public Event ChangeEnergyMaxCapacityCanceled As UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Double))
+    Public Event ChangingEnergyMaxCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event AfterChangingEnergyMaxCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event ChangedEnergyMaxCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Double))
+    Public Event ChangeEnergyMaxCapacityCanceled As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Double))
 
-    Public Event ChangingPowerMinCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
-    Public Event AfterChangingPowerMinCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
-    Public Event ChangedPowerMinCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Double))
-    Public Event ChangePowerMinCapacityCanceled As UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Double))
+    Public Event ChangingPowerMinCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event AfterChangingPowerMinCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event ChangedPowerMinCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Double))
+    Public Event ChangePowerMinCapacityCanceled As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Double))
 
-    Public Event ChangingPowerMaxCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
-    Public Event AfterChangingPowerMaxCapacity As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event ChangingPowerMaxCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
+    Public Event AfterChangingPowerMaxCapacity As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Double))
 
 
 #End Region

@@ -41,7 +41,7 @@ Partial Public Class MSCBattery
         End Get
         Set(value As Boolean)
             ' Each plain assignment gets its own new undo pack, so it is undone on its own.
-            Me(New Common.Undoing.UndoPack("")) = value
+            AllowPurchase(New Common.Undoing.UndoPack("")) = value
         End Set
     End Property
 
@@ -49,7 +49,7 @@ Partial Public Class MSCBattery
     ''' This default indexed setter lets a caller group this change with others in an existing undo
     ''' pack, as in battery(pack) = True.
     ''' </summary>
-    Default Public WriteOnly Property AllowPurchase(undos As Common.Undoing.IUndoPack) As Boolean
+    Public WriteOnly Property AllowPurchase(undos As Common.Undoing.IUndoPack) As Boolean
         Set(value As Boolean)
             ' The undo manager is called only when the value actually differs, so assigning the
             ' current value adds no undo step and raises no events. The description is built from

@@ -39,7 +39,7 @@ Partial Public Class MSCBattery
             ' arguments are evaluated before the change runs, so the description holds the old
             ' value and the new one.
             If value <> _mustPurchase Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, MUST_PUR_TAG, _mustPurchase, value, ChangingMustPurchaseEvent, AfterChangingMustPurchaseEvent, ChangedMustPurchaseEvent, ChangeMustPurchaseCanceledEvent, Sub(s As String) RaisePropertyChanged(s), MUSTPURCHASE_PROP, "must investments change", BuildChangeDescription(Of Boolean)("Must Investments", Me, MustPurchase, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, MUST_PUR_TAG, _mustPurchase, value, ChangingMustPurchaseEvent, AfterChangingMustPurchaseEvent, ChangedMustPurchaseEvent, ChangeMustPurchaseCanceledEvent, Sub(s As String) RaisePropertyChanged(s), MUSTPURCHASE_PROP, "must investments change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Boolean)("Must Investments", Me, MustPurchase, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -69,7 +69,7 @@ Partial Public Class MSCBattery
             ' NaN is True, a NaN assignment always passes the guard. The setter itself does not
             ' reject negative input; the Test functions only log negative values.
             If value <> _energyMaxCapacity Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_MAX_TAG, _energyMaxCapacity, value, Sub(v As Double) ResetEnergyMaxPurchase(v), ChangingEnergyMaxCapacityEvent, AfterChangingEnergyMaxCapacityEvent, ChangedEnergyMaxCapacityEvent, ChangeEnergyMaxCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYMAXCAPACITY_PROP, "energy max purchase change", BuildChangeDescription(Of Double)("Energy Max Purchase", Me, EnergyMaxCapacity, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_MAX_TAG, _energyMaxCapacity, value, Sub(v As Double) ResetEnergyMaxPurchase(v), ChangingEnergyMaxCapacityEvent, AfterChangingEnergyMaxCapacityEvent, ChangedEnergyMaxCapacityEvent, ChangeEnergyMaxCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYMAXCAPACITY_PROP, "energy max purchase change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Energy Max Purchase", Me, EnergyMaxCapacity, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -93,7 +93,7 @@ Partial Public Class MSCBattery
             ' The Reset callback for _energyLifetime is ResetEnergyLifetime. The summary gives the
             ' unit as years.
             If value <> _energyLifetime Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_LIFE_TAG, _energyLifetime, value, Sub(v As Double) ResetEnergyLifetime(v), ChangingEnergyLifetimeEvent, AfterChangingEnergyLifetimeEvent, ChangedEnergyLifetimeEvent, ChangeEnergyLifetimeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYLIFETIME_PROP, "energy lifetime change", BuildChangeDescription(Of Double)("Energy Lifetime", Me, EnergyLifetime, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_LIFE_TAG, _energyLifetime, value, Sub(v As Double) ResetEnergyLifetime(v), ChangingEnergyLifetimeEvent, AfterChangingEnergyLifetimeEvent, ChangedEnergyLifetimeEvent, ChangeEnergyLifetimeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYLIFETIME_PROP, "energy lifetime change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Energy Lifetime", Me, EnergyLifetime, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -117,7 +117,7 @@ Partial Public Class MSCBattery
             ' The Reset callback for _energyFixedCost is ResetEnergyFixedCost. TestEnergyFixedCost
             ' reports negative values separately.
             If value <> _energyFixedCost Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_FIXED_COST_TAG, _energyFixedCost, value, Sub(v As Double) ResetEnergyFixedCost(v), ChangingEnergyFixedCostEvent, AfterChangingEnergyFixedCostEvent, ChangedEnergyFixedCostEvent, ChangeEnergyFixedCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYFIXEDCOST_PROP, "energy fixed cost change", BuildChangeDescription(Of Double)("Energy Fixed Cost", Me, EnergyFixedCost, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_FIXED_COST_TAG, _energyFixedCost, value, Sub(v As Double) ResetEnergyFixedCost(v), ChangingEnergyFixedCostEvent, AfterChangingEnergyFixedCostEvent, ChangedEnergyFixedCostEvent, ChangeEnergyFixedCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYFIXEDCOST_PROP, "energy fixed cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Energy Fixed Cost", Me, EnergyFixedCost, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -141,7 +141,7 @@ Partial Public Class MSCBattery
             ' The Reset callback for _energyFixedMaintenance is ResetEnergyMaintCost. Keep it in
             ' step with CheckEnergyMaintCost when renaming.
             If value <> _energyFixedMaintenance Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_FIXED_MAINT_TAG, _energyFixedMaintenance, value, Sub(v As Double) ResetEnergyMaintCost(v), ChangingEnergyFixedMaintenanceEvent, AfterChangingEnergyFixedMaintenanceEvent, ChangedEnergyFixedMaintenanceEvent, ChangeEnergyFixedMaintenanceCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYFIXEDMAINTENANCE_PROP, "energy maintenance cost change", BuildChangeDescription(Of Double)("Energy Maintenance Cost", Me, EnergyFixedMaintenance, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_FIXED_MAINT_TAG, _energyFixedMaintenance, value, Sub(v As Double) ResetEnergyMaintCost(v), ChangingEnergyFixedMaintenanceEvent, AfterChangingEnergyFixedMaintenanceEvent, ChangedEnergyFixedMaintenanceEvent, ChangeEnergyFixedMaintenanceCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYFIXEDMAINTENANCE_PROP, "energy maintenance cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Energy Maintenance Cost", Me, EnergyFixedMaintenance, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -164,7 +164,7 @@ Partial Public Class MSCBattery
         Set(value As Double)
             ' The Reset callback for _energyVariableCost is ResetEnergyVariableCost.
             If value <> _energyVariableCost Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_VAR_COST_TAG, _energyVariableCost, value, Sub(v As Double) ResetEnergyVariableCost(v), ChangingEnergyVariableCostEvent, AfterChangingEnergyVariableCostEvent, ChangedEnergyVariableCostEvent, ChangeEnergyVariableCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYVARIABLECOST_PROP, "energy variable cost change", BuildChangeDescription(Of Double)("Energy Variable Cost", Me, EnergyVariableCost, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ENG_VAR_COST_TAG, _energyVariableCost, value, Sub(v As Double) ResetEnergyVariableCost(v), ChangingEnergyVariableCostEvent, AfterChangingEnergyVariableCostEvent, ChangedEnergyVariableCostEvent, ChangeEnergyVariableCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), ENERGYVARIABLECOST_PROP, "energy variable cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Energy Variable Cost", Me, EnergyVariableCost, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -188,7 +188,7 @@ Partial Public Class MSCBattery
             ' The Reset callback for PowerMaxCapacity is ResetPowerMaxPurchase. The undo label and
             ' description call it "Maximum Capacity Allowed", without "power".
             If value <> _powerMaxCapacity Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_MAX_CAP_TAG, _powerMaxCapacity, value, Sub(v As Double) ResetPowerMaxPurchase(v), ChangingPowerMaxCapacityEvent, AfterChangingPowerMaxCapacityEvent, ChangedPowerMaxCapacityEvent, ChangePowerMaxCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERMAXCAPACITY_PROP, "maximum capacity allowed change", BuildChangeDescription(Of Double)("Maximum Capacity Allowed", Me, PowerMaxCapacity, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_MAX_CAP_TAG, _powerMaxCapacity, value, Sub(v As Double) ResetPowerMaxPurchase(v), ChangingPowerMaxCapacityEvent, AfterChangingPowerMaxCapacityEvent, ChangedPowerMaxCapacityEvent, ChangePowerMaxCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERMAXCAPACITY_PROP, "maximum capacity allowed change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Maximum Capacity Allowed", Me, PowerMaxCapacity, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -212,7 +212,7 @@ Partial Public Class MSCBattery
             ' The Reset callback for PowerMinCapacity is ResetPowerMinPurchase. The label is
             ' "Minimum Capacity Allowed".
             If value <> _powerMinCapacity Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_MIN_CAP_TAG, _powerMinCapacity, value, Sub(v As Double) ResetPowerMinPurchase(v), ChangingPowerMinCapacityEvent, AfterChangingPowerMinCapacityEvent, ChangedPowerMinCapacityEvent, ChangePowerMinCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERMINCAPACITY_PROP, "minimum capacity allowed change", BuildChangeDescription(Of Double)("Minimum Capacity Allowed", Me, PowerMinCapacity, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_MIN_CAP_TAG, _powerMinCapacity, value, Sub(v As Double) ResetPowerMinPurchase(v), ChangingPowerMinCapacityEvent, AfterChangingPowerMinCapacityEvent, ChangedPowerMinCapacityEvent, ChangePowerMinCapacityCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERMINCAPACITY_PROP, "minimum capacity allowed change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Minimum Capacity Allowed", Me, PowerMinCapacity, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -236,7 +236,7 @@ Partial Public Class MSCBattery
             ' The label and description say "Equipment Lifetime", not "Power Lifetime". Search by
             ' these strings when matching UI or log text to this property.
             If value <> _powerLifetime Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_LIFE_TAG, _powerLifetime, value, Sub(v As Double) ResetPowerLifetime(v), ChangingPowerLifetimeEvent, AfterChangingPowerLifetimeEvent, ChangedPowerLifetimeEvent, ChangePowerLifetimeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERLIFETIME_PROP, "equipment lifetime change", BuildChangeDescription(Of Double)("Equipment Lifetime", Me, PowerLifetime, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_LIFE_TAG, _powerLifetime, value, Sub(v As Double) ResetPowerLifetime(v), ChangingPowerLifetimeEvent, AfterChangingPowerLifetimeEvent, ChangedPowerLifetimeEvent, ChangePowerLifetimeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERLIFETIME_PROP, "equipment lifetime change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Equipment Lifetime", Me, PowerLifetime, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -259,7 +259,7 @@ Partial Public Class MSCBattery
         Set(value As Double)
             ' The label for PowerFixedCost is "Upfront Fixed Capital Cost".
             If value <> _powerFixedCost Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_FIXED_COST_TAG, _powerFixedCost, value, Sub(v As Double) ResetPowerFixedCost(v), ChangingPowerFixedCostEvent, AfterChangingPowerFixedCostEvent, ChangedPowerFixedCostEvent, ChangePowerFixedCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERFIXEDCOST_PROP, "upfront fixed capital cost change", BuildChangeDescription(Of Double)("Upfront Fixed Capital Cost", Me, PowerFixedCost, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_FIXED_COST_TAG, _powerFixedCost, value, Sub(v As Double) ResetPowerFixedCost(v), ChangingPowerFixedCostEvent, AfterChangingPowerFixedCostEvent, ChangedPowerFixedCostEvent, ChangePowerFixedCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERFIXEDCOST_PROP, "upfront fixed capital cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Upfront Fixed Capital Cost", Me, PowerFixedCost, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -283,7 +283,7 @@ Partial Public Class MSCBattery
             ' The label for PowerFixedMaintenance is "Annual Maintenance Cost". Its Reset callback
             ' is ResetPowerMaintCost.
             If value <> _powerFixedMaintenance Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_FIXED_MAINT_TAG, _powerFixedMaintenance, value, Sub(v As Double) ResetPowerMaintCost(v), ChangingPowerFixedMaintenanceEvent, AfterChangingPowerFixedMaintenanceEvent, ChangedPowerFixedMaintenanceEvent, ChangePowerFixedMaintenanceCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERFIXEDMAINTENANCE_PROP, "annual maintenance cost change", BuildChangeDescription(Of Double)("Annual Maintenance Cost", Me, PowerFixedMaintenance, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_FIXED_MAINT_TAG, _powerFixedMaintenance, value, Sub(v As Double) ResetPowerMaintCost(v), ChangingPowerFixedMaintenanceEvent, AfterChangingPowerFixedMaintenanceEvent, ChangedPowerFixedMaintenanceEvent, ChangePowerFixedMaintenanceCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERFIXEDMAINTENANCE_PROP, "annual maintenance cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Annual Maintenance Cost", Me, PowerFixedMaintenance, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -306,7 +306,7 @@ Partial Public Class MSCBattery
         Set(value As Double)
             ' The label for PowerVariableCost is "Upfront Variable Capital Cost".
             If value <> _powerVariableCost Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_VAR_COST_TAG, _powerVariableCost, value, Sub(v As Double) ResetPowerVariableCost(v), ChangingPowerVariableCostEvent, AfterChangingPowerVariableCostEvent, ChangedPowerVariableCostEvent, ChangePowerVariableCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERVARIABLECOST_PROP, "upfront variable capital cost change", BuildChangeDescription(Of Double)("Upfront Variable Capital Cost", Me, PowerVariableCost, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_VAR_COST_TAG, _powerVariableCost, value, Sub(v As Double) ResetPowerVariableCost(v), ChangingPowerVariableCostEvent, AfterChangingPowerVariableCostEvent, ChangedPowerVariableCostEvent, ChangePowerVariableCostCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERVARIABLECOST_PROP, "upfront variable capital cost change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Upfront Variable Capital Cost", Me, PowerVariableCost, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -330,7 +330,7 @@ Partial Public Class MSCBattery
             ' The Reset callback is ResetChargingEfficiency. No Check or Test function in this
             ' file covers this value.
             If value <> _flowBatteryEffCharge Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_CHRG_TAG, _flowBatteryEffCharge, value, Sub(v As Double) ResetChargingEfficiency(v), ChangingFlowBatteryEffChargeEvent, AfterChangingFlowBatteryEffChargeEvent, ChangedFlowBatteryEffChargeEvent, ChangeFlowBatteryEffChargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFCHARGE_PROP, "charging efficiency change", BuildChangeDescription(Of Double)("Charging Efficiency", Me, FlowBatteryEffCharge, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_CHRG_TAG, _flowBatteryEffCharge, value, Sub(v As Double) ResetChargingEfficiency(v), ChangingFlowBatteryEffChargeEvent, AfterChangingFlowBatteryEffChargeEvent, ChangedFlowBatteryEffChargeEvent, ChangeFlowBatteryEffChargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFCHARGE_PROP, "charging efficiency change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Charging Efficiency", Me, FlowBatteryEffCharge, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -354,7 +354,7 @@ Partial Public Class MSCBattery
             ' The Reset callback is ResetDischargingEfficiency. No Check or Test function in this
             ' file covers this value.
             If value <> _flowBatteryEffDischarge Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_DISCHRG_TAG, _flowBatteryEffDischarge, value, Sub(v As Double) ResetDischargingEfficiency(v), ChangingFlowBatteryEffDischargeEvent, AfterChangingFlowBatteryEffDischargeEvent, ChangedFlowBatteryEffDischargeEvent, ChangeFlowBatteryEffDischargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFDISCHARGE_PROP, "discharging efficiency change", BuildChangeDescription(Of Double)("Discharging Efficiency", Me, FlowBatteryEffDischarge, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_DISCHRG_TAG, _flowBatteryEffDischarge, value, Sub(v As Double) ResetDischargingEfficiency(v), ChangingFlowBatteryEffDischargeEvent, AfterChangingFlowBatteryEffDischargeEvent, ChangedFlowBatteryEffDischargeEvent, ChangeFlowBatteryEffDischargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFDISCHARGE_PROP, "discharging efficiency change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Discharging Efficiency", Me, FlowBatteryEffDischarge, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -378,7 +378,7 @@ Partial Public Class MSCBattery
             ' The Reset callback is ResetChargeLost. The value is stored exactly as given, with no
             ' scaling applied here.
             If value <> _flowBatteryEffDecay Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_DECAY_TAG, _flowBatteryEffDecay, value, Sub(v As Double) ResetChargeLost(v), ChangingFlowBatteryEffDecayEvent, AfterChangingFlowBatteryEffDecayEvent, ChangedFlowBatteryEffDecayEvent, ChangeFlowBatteryEffDecayCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFDECAY_PROP, "Fraction of Energy Lost per Hour", BuildChangeDescription(Of Double)("fraction of energy lost per hour", Me, FlowBatteryEffDecay, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_EFF_DECAY_TAG, _flowBatteryEffDecay, value, Sub(v As Double) ResetChargeLost(v), ChangingFlowBatteryEffDecayEvent, AfterChangingFlowBatteryEffDecayEvent, ChangedFlowBatteryEffDecayEvent, ChangeFlowBatteryEffDecayCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYEFFDECAY_PROP, "Fraction of Energy Lost per Hour", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("fraction of energy lost per hour", Me, FlowBatteryEffDecay, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -401,7 +401,7 @@ Partial Public Class MSCBattery
         Set(value As Double)
             ' The Reset callback is ResetMinStateOfCharge. The value is stored exactly as given.
             If value <> _flowBatteryMinStateOfCharge Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_MIN_SOC_TAG, _flowBatteryMinStateOfCharge, value, Sub(v As Double) ResetMinStateOfCharge(v), ChangingFlowBatteryMinStateOfChargeEvent, AfterChangingFlowBatteryMinStateOfChargeEvent, ChangedFlowBatteryMinStateOfChargeEvent, ChangeFlowBatteryMinStateOfChargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYMINSTATEOFCHARGE_PROP, "minimum state of charge change", BuildChangeDescription(Of Double)("Minimum State of Charge", Me, FlowBatteryMinStateOfCharge, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, FLOW_BAT_MIN_SOC_TAG, _flowBatteryMinStateOfCharge, value, Sub(v As Double) ResetMinStateOfCharge(v), ChangingFlowBatteryMinStateOfChargeEvent, AfterChangingFlowBatteryMinStateOfChargeEvent, ChangedFlowBatteryMinStateOfChargeEvent, ChangeFlowBatteryMinStateOfChargeCanceledEvent, Sub(s As String) RaisePropertyChanged(s), FLOWBATTERYMINSTATEOFCHARGE_PROP, "minimum state of charge change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Minimum State of Charge", Me, FlowBatteryMinStateOfCharge, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -426,7 +426,7 @@ Partial Public Class MSCBattery
             ' The ratio is stored as entered. Nothing here derives it from PowerMaxCapacity or
             ' EnergyMaxCapacity, and changing those does not update it.
             If value <> _powerEnergyRatio Then _
-                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_ENG_RAT_TAG, _powerEnergyRatio, value, Sub(v As Double) ResetPowerEnergyRatio(v), ChangingPowerEnergyRatioEvent, AfterChangingPowerEnergyRatioEvent, ChangedPowerEnergyRatioEvent, ChangePowerEnergyRatioCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERENERGYRATIO_PROP, "power/energy ratio change", BuildChangeDescription(Of Double)("Power/Energy Ratio", Me, PowerEnergyRatio, value), undos, Nothing, True)
+                                UndoManager.ExecuteUndoablePropertyChange(Me, StringID, POW_ENG_RAT_TAG, _powerEnergyRatio, value, Sub(v As Double) ResetPowerEnergyRatio(v), ChangingPowerEnergyRatioEvent, AfterChangingPowerEnergyRatioEvent, ChangedPowerEnergyRatioEvent, ChangePowerEnergyRatioCanceledEvent, Sub(s As String) RaisePropertyChanged(s), POWERENERGYRATIO_PROP, "power/energy ratio change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Power/Energy Ratio", Me, PowerEnergyRatio, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -475,7 +475,7 @@ Partial Public Class MSCBattery
         ValidateLog(errLog)
         ' The message argument is the type-and-ID string with its first character upper-cased, so
         ' the log text starts with a capital letter.
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryEnergyVarCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.ENERGYVARIABLECOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -489,7 +489,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestEnergyFixedCost(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryEnergyFixCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.ENERGYFIXEDCOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -507,7 +507,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestEnergyMaintCost(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryEnergyMaintCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.ENERGYMAINTCOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -521,7 +521,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestEnergyLifetime(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryEnergyLifetimeNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.ENERGYLIFETIME_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -539,7 +539,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestEnergyMaxPurchase(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryEnergyMaxCapacityNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.ENERGYMAXPURCHASE_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -553,7 +553,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestPowerVariableCost(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryPowerVarCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERVARIABLECOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -567,7 +567,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestPowerFixedCost(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryPowerFixCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERFIXEDCOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -584,7 +584,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestPowerMaintCost(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryPowerMaintCostNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERMAINTCOST_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -598,7 +598,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestPowerLifetime(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryPowerLifetimeNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERLIFETIME_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -616,7 +616,7 @@ Partial Public Class MSCBattery
     ''' </summary>
     Public Overridable Function TestPowerMaxPurchase(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(LogEntryKey.MSCBatteryPowerMaxCapacityNegative, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERMAXPURCHASE_LT_0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function

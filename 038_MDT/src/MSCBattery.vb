@@ -11,13 +11,13 @@ Partial Public Class MSCBattery
 #Region " Events "
 
     ''' <summary> Occurs before allow purchase is changed. </summary>
-    Public Event ChangingAllowPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
+    Public Event ChangingAllowPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
     ''' <summary> Occurs after allow purchase is changed. </summary>
-    Public Event AfterChangingAllowPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
+    Public Event AfterChangingAllowPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyingValueEventArgs(Of Boolean))
     ''' <summary> Occurs when allow purchase is valid after being changed. </summary>
-    Public Event ChangedAllowPurchase As UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Boolean))
+    Public Event ChangedAllowPurchase As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifiedValueWithUndoEventArgs(Of Boolean))
     ''' <summary> Occurs when changing allow purchase is canceled. </summary>
-    Public Event ChangeAllowPurchaseCanceled As UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Boolean))
+    Public Event ChangeAllowPurchaseCanceled As Common.Events.UtilFuncs.EventHandler(Of MSCBattery, ModifyValueCanceledEventArgs(Of Boolean))
 
 #End Region ' Events
 

@@ -201,7 +201,7 @@ Public MustInherit Class MSCConstraint
 
     Public Sub New(forModel As MSCModel, name As String, Optional units As String = "")
         MyBase.New(forModel, name, units)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ' This response function, when defined by the end user, will always be minimized
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False
@@ -224,7 +224,7 @@ Public MustInherit Class MSCConstraint
         ' The copy is always set to MINIMIZE, whatever the source had. Prefix is copied so the
         ' copy reads and writes the same files.
         MyBase.New(copy, forModel, copyUID)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False
         Me.UsePeriodResponses = False

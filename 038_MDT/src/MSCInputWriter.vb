@@ -105,7 +105,7 @@ Public Class MSCInputWriter
         Dim allText As String = Nothing
 
         If Not My.Computer.FileSystem.FileExists(templateDatFullPathName) Then
-            errLog.AddEntry(LogCategories.Input, "The MSC input file template " & templateDatFullPathName & " does not exist.", Nothing)
+            errLog.AddEntry(LogCategories.Error, "The MSC input file template " & templateDatFullPathName & " does not exist.", Nothing)
         Else
             ' Code page 1252 matches WriteFile, so characters outside ASCII round-trip between
             ' template and output.
@@ -132,7 +132,7 @@ Public Class MSCInputWriter
         If allText.Contains(oldText) Then
             Return allText.Replace("{" & oldText & "}", newText)
         Else
-            errlog.AddEntry(LogCategories.Input, "The string '" & oldText & "' was not found in the MSCInputTemplate.dat.", Nothing)
+            errlog.AddEntry(LogCategories.Error, "The string '" & oldText & "' was not found in the MSCInputTemplate.dat.", Nothing)
             Return allText
         End If
 

@@ -78,7 +78,7 @@ Public Class MSCInvestmentsCostConstraint
     End Function
     Public Sub New(forModel As MSCModel)
         MyBase.New(forModel)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ' This response function, when defined by the end user, will always be minimized
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False
@@ -87,7 +87,7 @@ Public Class MSCInvestmentsCostConstraint
     End Sub
     Public Sub New(forModel As MSCModel, name As String, Optional units As String = "")
         MyBase.New(forModel, name, units)
-        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+        Me.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal
         ' This response function, when defined by the end user, will always be minimized
         Me.ImprovementType = ImprovementType.MINIMIZE
         Me.UseCumulativeResponses = False

@@ -43,7 +43,7 @@ Public Class MSCModel
     End Sub
 
     Public Sub New(forMSC As MicrogridSizingCapability)
-        MyBase.New(forMSC.SystemOfSystems)
+        MyBase.New(forMSC.SystemOfSystems, String.Empty)
         Me.myMSC = forMSC
     End Sub
 
@@ -75,6 +75,6 @@ Public Class MSCModel
     End Sub
 
     Public Sub New(forSOS As SystemOfSystems)
-        MyBase.New(forSOS)
+        MyBase.New(forSOS, String.Empty)
     End Sub
 End Class

@@ -146,50 +146,50 @@ Public Class MSCSolarGenerator
   ''' </summary>
   Shared Sub New()
     LOGENTMGR.Prototype(ERRS.FIXEDCOST_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                      "{0} cannot have a negative fixed cost.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.VARIABLECOST_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                      "{0} cannot have a negative variable cost.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.MAINTENANCECOST_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} cannot have a negative maintenance cost.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a negative maintenance cost.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.LIFETIME_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} cannot have a negative lifetime.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a negative lifetime.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.MAXIMUMPURCHASE_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} cannot have a negative maximum purchase allowed.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a negative maximum purchase allowed.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.MINIMUMPURCHASE_LT_0) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} cannot have a negative minimum purchase allowed.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a negative minimum purchase allowed.",
                      "All solar generator values must be greater than or equal to 0.  Negative values are not " _
                      & "allowed.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.MIN_GT_MAX) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} cannot have a minimum power purchase that is greater than the maximum.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a minimum power purchase that is greater than the maximum.",
                      "The maximum power purchase allowed must be greater than or equal to the minimum.",
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.NO_SOLAR_RESOURCE) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA, "{0} does not have an assigned solar resource.",
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} does not have an assigned solar resource.",
                      "A solar technology must have 1 solar resource assigned.",
                      {"The type and name of this MSC solar technology."})
 
@@ -202,7 +202,7 @@ Public Class MSCSolarGenerator
                      {"The type and name of this solar generator."})
 
     LOGENTMGR.Prototype(ERRS.MUST_PURCHASE_NO_ALLOW) =
-      Common.Logging.UtilFuncs.MakePrototype(LogCategories.DATA,
+      Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                      "{0} is marked ""Must Purchase"" and also marked ""Do Not Allow Purchase"". This is a " _
                      & "contradiction.",
                      "If purchase is not allowed, then the ""Must Purchase"" property must not be set.",
@@ -250,16 +250,15 @@ Public Class MSCSolarGenerator
     Set(value As Boolean)
       ' Each plain assignment gets a fresh UndoPack and so becomes its own undo step. Callers
       ' that group several changes into one step use the indexed overload with a shared pack.
-      Me(New UndoPack(String.Empty)) = value
+      AllowPurchase(New UndoPack(String.Empty)) = value
     End Set
   End Property
 
   ''' <summary>
-  ''' This property is declared Default, so Me(undos) = value and instance(undos) = value both set
-  ''' AllowPurchase. Making another property the default would retarget those assignments,
-  ''' including the one in the setter above.
+  ''' AllowPurchase(undos) = value sets AllowPurchase within the given pack; the setter above
+  ''' calls it with a fresh pack.
   ''' </summary>
-  Default Public Overloads WriteOnly Property AllowPurchase(undos As IUndoPack) As Boolean
+  Public Overloads WriteOnly Property AllowPurchase(undos As IUndoPack) As Boolean
     Set(value As Boolean)
       ' An unchanged value returns early, raising no events and recording no undo step.
       If value <> _allowPurchase Then
@@ -277,7 +276,7 @@ Public Class MSCSolarGenerator
                                                                                       RaisePropertyChanged(s),
                                                                                     ALLOWPURCHASE_PROP,
                                                                                     "allow investments change",
-                                                                                    BuildChangeDescription(
+                                                                                    Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                       "Allow Investments",
                                                                                       Me, Me.AllowPurchase, value),
                                                                                     undos)
@@ -307,7 +306,7 @@ Public Class MSCSolarGenerator
                                                                                       RaisePropertyChanged(s),
                                                                                     MUSTPURCHASE_PROP,
                                                                                     "must investments change",
-                                                                                    BuildChangeDescription(
+                                                                                    Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                       "Must Investments",
                                                                                       Me, Me.MustPurchase, value),
                                                                                     undos)
@@ -339,7 +338,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    MAXCAPACITY_PROP,
                                                                                    "maximum capacity allowed change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Maximum Capacity Allowed",
                                                                                      Me, Me.MaxCapacity, value), undos)
       End If
@@ -368,7 +367,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    MINCAPACITY_PROP,
                                                                                    "minimum capacity allowed change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Minimum Capacity Allowed",
                                                                                      Me, Me.MinCapacity, value), undos)
       End If
@@ -397,7 +396,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    LIFETIME_PROP,
                                                                                    "equipment lifetime change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Equipment Lifetime", Me,
                                                                                      Me.Lifetime, value), undos)
       End If
@@ -426,7 +425,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    FIXEDCOST_PROP,
                                                                                    "upfront fixed capital cost change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Upfront Fixed Capital Cost",
                                                                                      Me, Me.FixedCost, value), undos)
       End If
@@ -456,7 +455,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    FIXEDMAINTENANCE_PROP,
                                                                                    "annual maintenance cost change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Annual Maintenance Cost", Me,
                                                                                      Me.FixedMaintenance, value),
                                                                                    undos)
@@ -486,7 +485,7 @@ Public Class MSCSolarGenerator
                                                                                      RaisePropertyChanged(s),
                                                                                    VARIABLECOST_PROP,
                                                                                    "upfront variable capital cost change",
-                                                                                   BuildChangeDescription(
+                                                                                   Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                      "Upfront Variable Capital Cost",
                                                                                      Me, Me.VariableCost, value), undos
                                                                                    )
@@ -522,7 +521,7 @@ Public Class MSCSolarGenerator
                                                                                           RaisePropertyChanged(s),
                                                                                         SOLARRESOURCE_PROP,
                                                                                         "solar resource profile change",
-                                                                                        BuildChangeDescription(
+                                                                                        Common.Entities.UtilFuncs.BuildChangeDescription(
                                                                                           "solar resource profile",
                                                                                           Me, _solarInsolation, value),
                                                                                         undos)

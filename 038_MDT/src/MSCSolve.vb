@@ -107,7 +107,7 @@ Public Class MicrogridSizingSolver
 
   Shared Sub New()
     ' Entry 0 reports a search space size other than 1. The size fills the {0} placeholder.
-    LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Initialization, _
+    LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Information, _
       "The microgrid sizing solver cannot be used on a search space size of {0}.", _
       "The microgrid sizing search space solver can only be used when the size of the search space is 1.", _
       "The invalid search space size.")
@@ -267,7 +267,7 @@ Public Class MicrogridSizingSolver
     Catch ex As Exception
       ' If an exception reaches this point, the configuration is not added to Solutions, and the
       ' failure appears only as a log entry.
-      errLog.AddEntry(Log.DEFAULT_CATEGORY, "Exception of type " & ex.GetType.FullName & " was caught while evaluating design reading: """ & ExtractFullMessage(ex, True, True) & """.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "Exception of type " & ex.GetType.FullName & " was caught while evaluating design reading: """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, True) & """.", Nothing)
     End Try
     ' The step counter advances whether or not the evaluation succeeded.
     SetCurrentStep(CurrentStep + 1)
@@ -544,7 +544,7 @@ Public Class MSCEvaluator
   ''' <param name="forModel">The system of systems for which the evaluator is being created.</param>
   Public Sub New(ByVal forModel As SystemOfSystems)
     ' The evaluator's name comes from the "Name" entry of its type name attribute.
-    Me.New(forModel, Util.GetTypeName(Of MSCEvaluator)("Name"))
+    Me.New(forModel, Util.UtilFuncs.GetTypeName(Of MSCEvaluator)("Name"))
   End Sub
 
   ''' <summary>

@@ -88,9 +88,9 @@ Public Class MSCUpgradeConfiguration
         into.AddString(BASE_COST_STR_TAG, BaselineCostStr)
         into.AddString(INV_COST_STR_TAG, Me.InvestmentCostStr)
 
-        SerializeEntities(Of MSCInvestmentOutput)(into, ContInvestments, typeTag, errLog)
-        SerializeEntities(Of MSCInvestmentOutput)(into, WindInvestments, typeTag, errLog)
-        SerializeEntities(Of MSCInvestmentOutput)(into, DERInvestments, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(Of MSCInvestmentOutput)(into, ContInvestments, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(Of MSCInvestmentOutput)(into, WindInvestments, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(Of MSCInvestmentOutput)(into, DERInvestments, typeTag, errLog)
 
         Return errLog
     End Function
@@ -104,7 +104,7 @@ Public Class MSCUpgradeConfiguration
         ' Saved list membership is not restored. Each item is routed only by its IsDER and IsWind
         ' flags.
         Dim allInvs As New ObservableBindingList(Of MSCInvestmentOutput)
-        DeserializeEntities(Of MSCInvestmentOutput)(typeTag, from, errLog, allInvs, False, New Object() {})
+        Common.Entities.UtilFuncs.DeserializeEntities(Of MSCInvestmentOutput)(typeTag, from, errLog, allInvs, False, New Object() {})
 
         For Each inv In allInvs
             ' IsDER is tested first, so an item flagged both DER and wind goes to DERInvestments.

@@ -139,7 +139,7 @@ Public Class MSCWindGenerator
 		Set(ByVal value As Boolean)
 			' Setting the current value again records no undo entry and raises no events.
 			If value <> Me._usedSwitch Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Boolean)(Me, USED_SW_TAG, _usedSwitch, value, ChangingUsedSwitchEvent, AfterChangingUsedSwitchEvent, ChangedUsedSwitchEvent, ChangeUsedSwitchCanceledEvent, AddressOf MyBase.RaisePropertyChanged, USEDSWITCH_PROP, "used switch change", BuildChangeDescription("Used Switch", Me, UsedSwitch, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Boolean)(Me, USED_SW_TAG, _usedSwitch, value, ChangingUsedSwitchEvent, AfterChangingUsedSwitchEvent, ChangedUsedSwitchEvent, ChangeUsedSwitchCanceledEvent, AddressOf MyBase.RaisePropertyChanged, USEDSWITCH_PROP, "used switch change", Common.Entities.UtilFuncs.BuildChangeDescription("Used Switch", Me, UsedSwitch, value), undos)
 			End If
 		End Set
 	End Property
@@ -177,7 +177,7 @@ Public Class MSCWindGenerator
 			If value <> Me._fixedCost Then
 				' ResetFixedCost is handed to the undo manager as the direct field writer.
 				' Unlike this setter, it raises no events and runs no validation.
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, FIX_COST_TAG, _fixedCost, value, AddressOf ResetFixedCost, ChangingFixedCostEvent, AfterChangingFixedCostEvent, ChangedFixedCostEvent, ChangeFixedCostCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FIXEDCOST_PROP, "Upfront Fixed Capital Cost change", BuildChangeDescription("upfront fixed capital cost", Me, FixedCost, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, FIX_COST_TAG, _fixedCost, value, AddressOf ResetFixedCost, ChangingFixedCostEvent, AfterChangingFixedCostEvent, ChangedFixedCostEvent, ChangeFixedCostCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FIXEDCOST_PROP, "Upfront Fixed Capital Cost change", Common.Entities.UtilFuncs.BuildChangeDescription("upfront fixed capital cost", Me, FixedCost, value), undos)
 			End If
 		End Set
 	End Property
@@ -207,7 +207,7 @@ Public Class MSCWindGenerator
 	Public WriteOnly Property FixedMaintenance(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			If value <> Me._fixedMaintenance Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, FIX_MAINT_TAG, _fixedMaintenance, value, AddressOf ResetFixedMaintenance, ChangingFixedMaintenanceEvent, AfterChangingFixedMaintenanceEvent, ChangedFixedMaintenanceEvent, ChangeFixedMaintenanceCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FIXEDMAINTENANCE_PROP, "annual maintenance cost change", BuildChangeDescription("Annual Maintenance Cost", Me, FixedMaintenance, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, FIX_MAINT_TAG, _fixedMaintenance, value, AddressOf ResetFixedMaintenance, ChangingFixedMaintenanceEvent, AfterChangingFixedMaintenanceEvent, ChangedFixedMaintenanceEvent, ChangeFixedMaintenanceCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FIXEDMAINTENANCE_PROP, "annual maintenance cost change", Common.Entities.UtilFuncs.BuildChangeDescription("Annual Maintenance Cost", Me, FixedMaintenance, value), undos)
 			End If
 		End Set
 	End Property
@@ -237,7 +237,7 @@ Public Class MSCWindGenerator
 	Public WriteOnly Property SprintCap(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			If value <> Me._sprintCap Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, SPRNT_CAP_TAG, _sprintCap, value, AddressOf ResetSprintCap, ChangingSprintCapEvent, AfterChangingSprintCapEvent, ChangedSprintCapEvent, ChangeSprintCapCanceledEvent, AddressOf MyBase.RaisePropertyChanged, SPRINTCAP_PROP, "sprint capacity change", BuildChangeDescription("Sprint Capacity", Me, SprintCap, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, SPRNT_CAP_TAG, _sprintCap, value, AddressOf ResetSprintCap, ChangingSprintCapEvent, AfterChangingSprintCapEvent, ChangedSprintCapEvent, ChangeSprintCapCanceledEvent, AddressOf MyBase.RaisePropertyChanged, SPRINTCAP_PROP, "sprint capacity change", Common.Entities.UtilFuncs.BuildChangeDescription("Sprint Capacity", Me, SprintCap, value), undos)
 			End If
 		End Set
 	End Property
@@ -268,7 +268,7 @@ Public Class MSCWindGenerator
 	Public WriteOnly Property MaxPurchase(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			If value <> Me._maxPurchase Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, MAX_PURCH_TAG, _maxPurchase, value, AddressOf ResetMaxPurchase, ChangingMaxPurchaseEvent, AfterChangingMaxPurchaseEvent, ChangedMaxPurchaseEvent, ChangeMaxPurchaseCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MAXPURCHASE_PROP, "Maximum units of wind technology purchase allowed change", BuildChangeDescription("maximum units of wind technology purchase allowed", Me, MaxPurchase, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, MAX_PURCH_TAG, _maxPurchase, value, AddressOf ResetMaxPurchase, ChangingMaxPurchaseEvent, AfterChangingMaxPurchaseEvent, ChangedMaxPurchaseEvent, ChangeMaxPurchaseCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MAXPURCHASE_PROP, "Maximum units of wind technology purchase allowed change", Common.Entities.UtilFuncs.BuildChangeDescription("maximum units of wind technology purchase allowed", Me, MaxPurchase, value), undos)
 			End If
 		End Set
 	End Property
@@ -299,7 +299,7 @@ Public Class MSCWindGenerator
 	Public WriteOnly Property MinPurchase(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			If value <> Me._minPurchase Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, MIN_PURCH_TAG, _minPurchase, value, AddressOf ResetMinPurchase, ChangingMinPurchaseEvent, AfterChangingMinPurchaseEvent, ChangedMinPurchaseEvent, ChangeMinPurchaseCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MINPURCHASE_PROP, "Minimum units of wind technology purchase allowed change", BuildChangeDescription("minimum units of wind technology purchase allowed", Me, MinPurchase, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, Me.StringID, MIN_PURCH_TAG, _minPurchase, value, AddressOf ResetMinPurchase, ChangingMinPurchaseEvent, AfterChangingMinPurchaseEvent, ChangedMinPurchaseEvent, ChangeMinPurchaseCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MINPURCHASE_PROP, "Minimum units of wind technology purchase allowed change", Common.Entities.UtilFuncs.BuildChangeDescription("minimum units of wind technology purchase allowed", Me, MinPurchase, value), undos)
 			End If
 		End Set
 	End Property
@@ -331,7 +331,7 @@ Public Class MSCWindGenerator
 		Set(ByVal value As WindResource)
 			' This setter has no equality guard, so every assignment is passed to the undo
 			' manager, including one that repeats the current profile.
-			MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, WindResource)(Me, "WindResource", _windResource, value, ChangingWindResourceEvent, AfterChangingWindResourceEvent, ChangedWindResourceEvent, ChangeWindResourceCanceledEvent, AddressOf MyBase.RaisePropertyChanged, WIND_RESOURCE_PROP, "wind resource profile change", BuildChangeDescription("Wind Resource Profile", Me, Me._windResource, value), undos)
+			MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, WindResource)(Me, "WindResource", _windResource, value, ChangingWindResourceEvent, AfterChangingWindResourceEvent, ChangedWindResourceEvent, ChangeWindResourceCanceledEvent, AddressOf MyBase.RaisePropertyChanged, WIND_RESOURCE_PROP, "wind resource profile change", Common.Entities.UtilFuncs.BuildChangeDescription("Wind Resource Profile", Me, Me._windResource, value), undos)
 		End Set
 	End Property
 
@@ -375,7 +375,7 @@ Public Class MSCWindGenerator
 	Public WriteOnly Property Lifetime(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			If value <> Me._lifetime Then
-				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, StringID, LIFETIME_TAG, _lifetime, value, AddressOf ResetLifetime, ChangingLifetimeEvent, AfterChangingLifetimeEvent, ChangedLifetimeEvent, ChangeLifetimeCanceledEvent, AddressOf MyBase.RaisePropertyChanged, LIFETIME_PROP, "equipment lifetime change", BuildChangeDescription("Equipment Lifetime", Me, Me.Lifetime, value), undos)
+				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of MSCWindGenerator, Double)(Me, StringID, LIFETIME_TAG, _lifetime, value, AddressOf ResetLifetime, ChangingLifetimeEvent, AfterChangingLifetimeEvent, ChangedLifetimeEvent, ChangeLifetimeCanceledEvent, AddressOf MyBase.RaisePropertyChanged, LIFETIME_PROP, "equipment lifetime change", Common.Entities.UtilFuncs.BuildChangeDescription("Equipment Lifetime", Me, Me.Lifetime, value), undos)
 			End If
 		End Set
 	End Property
@@ -792,37 +792,37 @@ Public Class MSCWindGenerator
 	''' </summary>
 	Private Shared ReadOnly LOGENTMGR As LogEntryManager(Of Integer) = New LogEntryManager(Of Integer)(GetType(MSCWindGenerator), False)
 	Shared Sub New()
-		LOGENTMGR.Prototype(ERRS.FIXEDCOST_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.FIXEDCOST_LT_0) = MakePrototype(LogCategories.Error, _
 		 "{0} cannot have a negative upfront fixed capital cost value.", _
 		 "The upfront fixed capital cost value must be greater than or equal to 0.  Negative values are not allowed.", _
 				   "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.FIXEDMAINTENANCE_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.FIXEDMAINTENANCE_LT_0) = MakePrototype(LogCategories.Error, _
 				"{0} cannot have a negative annual maintenance cost value.", _
 				"The annual maintenance cost value must be greater than or equal to 0.  Negative values are not allowed.", _
 						  "The type and name of this Wind Technology.")
 		' This entry checks SprintCap, although its message text calls the value nameplate
 		' capacity.
-		LOGENTMGR.Prototype(ERRS.SPRINTCAP_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.SPRINTCAP_LT_0) = MakePrototype(LogCategories.Error, _
 				"{0} cannot have a negative nameplate capacity value.", _
 				"The nameplate capacity value must be greater than or equal to 0.  Negative values are not allowed.", _
 						  "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.MAXPURCHASE_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.MAXPURCHASE_LT_0) = MakePrototype(LogCategories.Error, _
 				"{0} cannot have a negative maximum units of wind technology purchase allowed value.", _
 				"The maximum units of wind technology purchase allowed value must be greater than or equal to 0.  Negative values are not allowed.", _
 						  "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.MINPURCHASE_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.MINPURCHASE_LT_0) = MakePrototype(LogCategories.Error, _
 				"{0} cannot have a negative minimum purchase allowed.", _
 				"The minimum units of wind technology purchase allowed value must be greater than or equal to 0.  Negative values are not allowed.", _
 						  "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.MIN_GT_MAX) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.MIN_GT_MAX) = MakePrototype(LogCategories.Error, _
 				"{0} cannot have a minimum purchase quantity that is greater than the maximum.", _
 				"The maximum purchase quantity allowed must be greater than or equal to the minimum.", _
 						  "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.LIFETIME_LT_0) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.LIFETIME_LT_0) = MakePrototype(LogCategories.Error, _
 		 "{0} cannot have a negative equipment lifetime value.", _
 		 "The equipment lifetime value must be greater than or equal to 0.  Negative values are not allowed.", _
 				   "The type and name of this Wind Technology.")
-		LOGENTMGR.Prototype(ERRS.NO_WIND_RESOURCE) = MakePrototype(LogCategories.SAVERESTORE, _
+		LOGENTMGR.Prototype(ERRS.NO_WIND_RESOURCE) = MakePrototype(LogCategories.Error, _
 			"{0} does not have a wind capacity profile assigned.", _
 			"A wind technology must have 1 wind capacity profile assigned.", _
 			"The type and name of this Wind Technology.")

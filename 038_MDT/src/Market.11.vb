@@ -48,10 +48,10 @@ Partial Public Class Market
         End Set
     End Property
     ''' <summary>
-    ''' This is the only Default property here. Setting market(undos) = x on a Market object
-    ''' therefore sets the electricity carbon emission rate.
+    ''' market.CarbonEmissionRate(undos) = x sets the electricity carbon emission rate within the
+    ''' given pack.
     ''' </summary>
-    Default Public WriteOnly Property CarbonEmissionRate(undos As IUndoPack) As Double
+    Public WriteOnly Property CarbonEmissionRate(undos As IUndoPack) As Double
         Set(ByVal value As Double)
             ' <> on Double compares exact values. NaN is never equal to itself, so assigning NaN
             ' counts as a change even when the field already holds NaN.
@@ -90,7 +90,7 @@ Partial Public Class Market
     End Property
     ''' <summary>
     ''' This follows the same pattern as CarbonEmissionRate(undos), using the natural gas tag,
-    ''' events and property name. It is not Default, so it needs to be named explicitly.
+    ''' events and property name.
     ''' </summary>
     Public WriteOnly Property NGCarbonEmissionRate(undos As IUndoPack) As Double
         Set(ByVal value As Double)

@@ -102,7 +102,7 @@ Partial Public Class Market
                                                                          Sub(s) RaisePropertyChanged(s),
                                                                          EXCESSSALEPRICE_PROP,
                                                                          "Excess Sales Price",
-                                                                         Entities.BuildChangeDescription("excess sales price ", Me, Me.ExcessSalePrice, value),
+                                                                         Entities.UtilFuncs.BuildChangeDescription("excess sales price ", Me, Me.ExcessSalePrice, value),
                                                                          undos,
                                                                          Nothing,
                                                                          True)
@@ -146,7 +146,7 @@ Partial Public Class Market
                                                                          Sub(s) RaisePropertyChanged(s),
                                                                          SIMPLEPURCHASEPRICE_PROP,
                                                                          "Simple Purchase/Sales Price",
-                                                                         Entities.BuildChangeDescription("simple purchase/sales price ", Me, Me.SimplePurchasePrice, value),
+                                                                         Entities.UtilFuncs.BuildChangeDescription("simple purchase/sales price ", Me, Me.SimplePurchasePrice, value),
                                                                          undos,
                                                                          Nothing,
                                                                          True)
@@ -171,7 +171,7 @@ Partial Public Class Market
                                                                           Sub(s) RaisePropertyChanged(s),
                                                                           CONSTRAIN_SALES_PROP,
                                                                           CONSTRAIN_SALES_TAG,
-                                                                          Entities.BuildChangeDescription("constrain sales", Me, Me.ConstrainSales, value),
+                                                                          Entities.UtilFuncs.BuildChangeDescription("constrain sales", Me, Me.ConstrainSales, value),
                                                                           undos,
                                                                           Nothing,
                                                                           True)
@@ -266,15 +266,15 @@ Partial Public Class Market
     ''' be chained onto one log.
     ''' </summary>
     Public Overridable Function TestCarbonEmissionRate(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Zero passes, and only strictly negative values are logged. NaN also passes, because any
         ' comparison with NaN is false.
         If potential < 0 Then
             ' Entry 0 is this check's key in LOGENTMGR. The checks in this class use 0 through 10,
             ' one number each, so a new check needs an unused number. The MSC's name is only read
             ' when the value is negative.
-            LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -284,11 +284,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestNGCarbonEmissionRate(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule as TestCarbonEmissionRate, logged under entry 1.
-            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -298,11 +298,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestMonthlyElectricFee(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 2.
-            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -312,11 +312,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestMonthlyNGBasicFee(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 3.
-            LOGENTMGR.AddEntryIf(3, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(3, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -326,11 +326,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestMonthlyNGDieselFee(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 4.
-            LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -340,11 +340,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestContractDemandCharge(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 5.
-            LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -354,11 +354,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestStandbyCharge(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 6.
-            LOGENTMGR.AddEntryIf(6, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(6, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -368,11 +368,11 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function TestCarbonTax(potential As Double, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 7.
-            LOGENTMGR.AddEntryIf(7, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(7, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -383,15 +383,15 @@ Partial Public Class Market
     ''' <param name="errLog">Log to add messages to, or Nothing if one should be created.</param>
     ''' <returns> The log holding any messages. </returns>
     Public Overridable Function CheckHasElectricityRates(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' When ExcessSalePriceIsDifferent is true, an empty electricity rate list is not reported.
         If Me.ExcessSalePriceIsDifferent Then Return errLog
 
         ' Only an empty collection is reported here. Rates that exist but are unusable are
         ' reported by CheckElectricityRates.
         If Me.myElectricityRates.Count = 0 Then
-            LOGENTMGR.AddEntryIf(8, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(8, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -402,7 +402,7 @@ Partial Public Class Market
     ''' <param name="errLog">Log to add messages to, or Nothing if one should be created.</param>
     ''' <returns> The log holding any messages. </returns>
     Public Overridable Function CheckElectricityRates(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Every rate is verified even after one fails, so the log collects all of their problems
         ' in one pass.
         For Each item In Me.myElectricityRates
@@ -439,13 +439,13 @@ Partial Public Class Market
     ''' <param name="errLog">Log to add messages to, or Nothing if one should be created.</param>
     ''' <returns> The log holding any messages. </returns>
     Public Overridable Function CheckHasDemandRates(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Unlike the electricity rate check, this one has no exemption. An empty demand rate list
         ' is always reported.
         If Me.myDemandRates.Count = 0 Then
             ' Entry 9 is reserved for this check.
-            LOGENTMGR.AddEntryIf(9, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(9, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -456,7 +456,7 @@ Partial Public Class Market
     ''' <param name="errLog">Log to add messages to, or Nothing if one should be created.</param>
     ''' <returns> The log holding any messages. </returns>
     Public Overridable Function CheckDemandRates(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Every demand rate is verified, and failures do not stop the loop.
         For Each item In Me.myDemandRates
             item.VerifyUsability(errLog)
@@ -465,23 +465,23 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function CheckElectricityRateNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
-        Return Entities.CheckNotesForToDos(Me.ElectricityRates, toDoLog, ignoreCase)
+        Return Entities.UtilFuncs.CheckNotesForToDos(Me.ElectricityRates, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckDemandRateNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
-        Return Entities.CheckNotesForToDos(Me.DemandRates, toDoLog, ignoreCase)
+        Return Entities.UtilFuncs.CheckNotesForToDos(Me.DemandRates, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckNaturalGasPriceNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
-        Return Entities.CheckNotesForToDos(Me.NaturalGasPrices, toDoLog, ignoreCase)
+        Return Entities.UtilFuncs.CheckNotesForToDos(Me.NaturalGasPrices, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckElectricityMarketPriceNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
-        Return Entities.CheckNotesForToDos(Me.ElectricityMarketPrices, toDoLog, ignoreCase)
+        Return Entities.UtilFuncs.CheckNotesForToDos(Me.ElectricityMarketPrices, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckFuelTypeNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
-        Return Entities.CheckNotesForToDos(Me.FuelTypes, toDoLog, ignoreCase)
+        Return Entities.UtilFuncs.CheckNotesForToDos(Me.FuelTypes, toDoLog, ignoreCase)
     End Function
 
     Public Overrides Function CheckNotesForToDos(Optional toDoLog As Common.Logging.Log = Nothing, Optional ignoreCase As Boolean = True) As Common.Logging.Log
@@ -501,20 +501,20 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function CheckElectricityPrice(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         Return errLog
     End Function
 
     Public Overridable Function CheckExcessElectricityPrice(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        errLog = Common.Logging.ValidateLog(errLog)
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' This check applies only when net metering is on and a separate excess sale price is set.
         ' If either is off, nothing is logged.
         If Not Me.UseNetMetering OrElse Not Me._excessSalePriceDiffers Then Return errLog
         ' The comparison is exact. An excess price of 0.12 against a simple price of 0.12 is
         ' reported, but 0.12 against 0.1200001 is not.
         If Me._excessSalePrice = Me.SimplePurchasePrice Then
-            LOGENTMGR.AddEntryIf(10, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString),
-                                 Util.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
+            LOGENTMGR.AddEntryIf(10, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+                                 Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
     End Function
@@ -594,11 +594,11 @@ Partial Public Class Market
             otherMarket._excessSalePrice = Me._excessSalePrice AndAlso
             otherMarket._simplePurchaseSalePrice = Me._simplePurchaseSalePrice AndAlso
             otherMarket._constrainSales = Me._constrainSales AndAlso
-            Entities.ItemListEquality(Of ElectricityRate, ElectricityRate)(otherMarket.myElectricityRates, Me.myElectricityRates, idMap, True) AndAlso
-            Entities.ItemListEquality(Of DemandRate, DemandRate)(otherMarket.myDemandRates, Me.myDemandRates, idMap, True) AndAlso
-            Entities.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(otherMarket.myNaturalGasPrices, Me.myNaturalGasPrices, idMap, True) AndAlso
-            Entities.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(otherMarket.myElectricityMarketPrices, Me.myElectricityMarketPrices, idMap, True) AndAlso
-            Entities.ItemListEquality(Of FuelType, FuelType)(otherMarket.myFuelTypes, Me.myFuelTypes, idMap, True)
+            Entities.UtilFuncs.ItemListEquality(Of ElectricityRate, ElectricityRate)(otherMarket.myElectricityRates, Me.myElectricityRates, idMap, True) AndAlso
+            Entities.UtilFuncs.ItemListEquality(Of DemandRate, DemandRate)(otherMarket.myDemandRates, Me.myDemandRates, idMap, True) AndAlso
+            Entities.UtilFuncs.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(otherMarket.myNaturalGasPrices, Me.myNaturalGasPrices, idMap, True) AndAlso
+            Entities.UtilFuncs.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(otherMarket.myElectricityMarketPrices, Me.myElectricityMarketPrices, idMap, True) AndAlso
+            Entities.UtilFuncs.ItemListEquality(Of FuelType, FuelType)(otherMarket.myFuelTypes, Me.myFuelTypes, idMap, True)
     End Function
 
     ''' <summary>
@@ -630,11 +630,11 @@ Partial Public Class Market
             otherMarket._excessSalePrice = Me._excessSalePrice AndAlso
             otherMarket._simplePurchaseSalePrice = Me._simplePurchaseSalePrice AndAlso
             otherMarket._constrainSales = Me._constrainSales AndAlso
-            Common.Collections.ItemListEquality(Of ElectricityRate, ElectricityRate)(otherMarket.myElectricityRates, Me.myElectricityRates, Identified.IUniquelyIdentified.NonGUIDComparer(Of ElectricityRate).INSTANCE) AndAlso
-            Common.Collections.ItemListEquality(Of DemandRate, DemandRate)(otherMarket.myDemandRates, Me.myDemandRates, Identified.IUniquelyIdentified.NonGUIDComparer(Of DemandRate).INSTANCE) AndAlso
-            Common.Collections.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(otherMarket.myNaturalGasPrices, Me.myNaturalGasPrices, Identified.IUniquelyIdentified.NonGUIDComparer(Of NaturalGasPrice).INSTANCE) AndAlso
-            Common.Collections.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(otherMarket.myElectricityMarketPrices, Me.myElectricityMarketPrices, Identified.IUniquelyIdentified.NonGUIDComparer(Of ElectricityMarketPrice).INSTANCE) AndAlso
-            Common.Collections.ItemListEquality(Of FuelType, FuelType)(otherMarket.myFuelTypes, Me.myFuelTypes, Identified.IUniquelyIdentified.NonGUIDComparer(Of FuelType).INSTANCE)
+            Common.Collections.UtilFuncs.ItemListEquality(Of ElectricityRate, ElectricityRate)(otherMarket.myElectricityRates, Me.myElectricityRates, Identified.IUniquelyIdentified.NonGUIDComparer(Of ElectricityRate).INSTANCE) AndAlso
+            Common.Collections.UtilFuncs.ItemListEquality(Of DemandRate, DemandRate)(otherMarket.myDemandRates, Me.myDemandRates, Identified.IUniquelyIdentified.NonGUIDComparer(Of DemandRate).INSTANCE) AndAlso
+            Common.Collections.UtilFuncs.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(otherMarket.myNaturalGasPrices, Me.myNaturalGasPrices, Identified.IUniquelyIdentified.NonGUIDComparer(Of NaturalGasPrice).INSTANCE) AndAlso
+            Common.Collections.UtilFuncs.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(otherMarket.myElectricityMarketPrices, Me.myElectricityMarketPrices, Identified.IUniquelyIdentified.NonGUIDComparer(Of ElectricityMarketPrice).INSTANCE) AndAlso
+            Common.Collections.UtilFuncs.ItemListEquality(Of FuelType, FuelType)(otherMarket.myFuelTypes, Me.myFuelTypes, Identified.IUniquelyIdentified.NonGUIDComparer(Of FuelType).INSTANCE)
     End Function
 
 #End Region 'Comparisons
@@ -670,11 +670,11 @@ Partial Public Class Market
                 o1._excessSalePrice = o2._excessSalePrice AndAlso
                 o1._simplePurchaseSalePrice = o2._simplePurchaseSalePrice AndAlso
                 o1._constrainSales = o2._constrainSales AndAlso
-                Common.Collections.ItemListEquality(Of ElectricityRate, ElectricityRate)(o1.myElectricityRates, o2.myElectricityRates, Nothing) AndAlso
-                Common.Collections.ItemListEquality(Of DemandRate, DemandRate)(o1.myDemandRates, o2.myDemandRates, Nothing) AndAlso
-                Common.Collections.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(o1.myNaturalGasPrices, o2.myNaturalGasPrices, Nothing) AndAlso
-                Common.Collections.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(o1.myElectricityMarketPrices, o2.myElectricityMarketPrices, Nothing) AndAlso
-                Common.Collections.ItemListEquality(Of FuelType, FuelType)(o1.myFuelTypes, o2.myFuelTypes, Nothing)
+                Common.Collections.UtilFuncs.ItemListEquality(Of ElectricityRate, ElectricityRate)(o1.myElectricityRates, o2.myElectricityRates, Nothing) AndAlso
+                Common.Collections.UtilFuncs.ItemListEquality(Of DemandRate, DemandRate)(o1.myDemandRates, o2.myDemandRates, Nothing) AndAlso
+                Common.Collections.UtilFuncs.ItemListEquality(Of NaturalGasPrice, NaturalGasPrice)(o1.myNaturalGasPrices, o2.myNaturalGasPrices, Nothing) AndAlso
+                Common.Collections.UtilFuncs.ItemListEquality(Of ElectricityMarketPrice, ElectricityMarketPrice)(o1.myElectricityMarketPrices, o2.myElectricityMarketPrices, Nothing) AndAlso
+                Common.Collections.UtilFuncs.ItemListEquality(Of FuelType, FuelType)(o1.myFuelTypes, o2.myFuelTypes, Nothing)
         Else
             Return False
         End If

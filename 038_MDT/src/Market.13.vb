@@ -38,11 +38,11 @@ Partial Public Class Market
 
     ' No MonthlyDemandRate records are written. A file loaded in the old form and saved again
     ' holds only the converted DemandRate list.
-    Call SerializeEntities(Of ElectricityRate)(into, myElectricityRates, typeTag, errLog)
-    Call SerializeEntities(Of DemandRate)(into, myDemandRates, typeTag, errLog)
-    Call SerializeEntities(Of NaturalGasPrice)(into, myNaturalGasPrices, typeTag, errLog)
-    Call SerializeEntities(Of ElectricityMarketPrice)(into, myElectricityMarketPrices, typeTag, errLog)
-    Call SerializeEntities(Of FuelType)(into, myFuelTypes, typeTag, errLog)
+    Call Common.Entities.UtilFuncs.SerializeEntities(Of ElectricityRate)(into, myElectricityRates, typeTag, errLog)
+    Call Common.Entities.UtilFuncs.SerializeEntities(Of DemandRate)(into, myDemandRates, typeTag, errLog)
+    Call Common.Entities.UtilFuncs.SerializeEntities(Of NaturalGasPrice)(into, myNaturalGasPrices, typeTag, errLog)
+    Call Common.Entities.UtilFuncs.SerializeEntities(Of ElectricityMarketPrice)(into, myElectricityMarketPrices, typeTag, errLog)
+    Call Common.Entities.UtilFuncs.SerializeEntities(Of FuelType)(into, myFuelTypes, typeTag, errLog)
 
     Return errLog
   End Function
@@ -71,7 +71,7 @@ Partial Public Class Market
 
     ' Each child is built with this market as its constructor argument, so loaded rates point back
     ' to their owner.
-    Call DeserializeEntities(Of ElectricityRate)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of ElectricityRate)(
       typeTag, from, errLog, myElectricityRates,
       False, New Object() {Me})
     ' The legacy list is a throwaway holder. It is never stored on the market, so the old records
@@ -79,10 +79,10 @@ Partial Public Class Market
     Dim mdrs As New UIDObservableKeyedBindingListWithUndo(Of MonthlyDemandRate)
     ' The legacy records are read before the DemandRate records but are only used once both reads
     ' are done, because the conversion depends on whether DemandRate came back empty.
-    Call DeserializeEntities(Of MonthlyDemandRate)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of MonthlyDemandRate)(
       typeTag, from, errLog, mdrs,
       False, New Object() {Me})
-    Call DeserializeEntities(Of DemandRate)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of DemandRate)(
       typeTag, from, errLog, myDemandRates,
       False, New Object() {Me})
     ' Older files keep demand rates as MonthlyDemandRate records. They are converted only when the
@@ -105,13 +105,13 @@ Partial Public Class Market
         myDemandRates.Add(dr)
       Next
     End If
-    Call DeserializeEntities(Of NaturalGasPrice)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of NaturalGasPrice)(
       typeTag, from, errLog, myNaturalGasPrices,
       False, New Object() {Me})
-    Call DeserializeEntities(Of ElectricityMarketPrice)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of ElectricityMarketPrice)(
       typeTag, from, errLog, myElectricityMarketPrices,
       False, New Object() {Me})
-    Call DeserializeEntities(Of FuelType)(
+    Call Common.Entities.UtilFuncs.DeserializeEntities(Of FuelType)(
       typeTag, from, errLog, myFuelTypes,
       False, New Object() {Me})
     Return errLog
@@ -230,13 +230,13 @@ Partial Public Class Market
     ' A duplicate name cancels the add, but the code does not return. Listeners below still
     ' receive the args, now carrying the cancel reason.
     If Not Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, Me.myElectricityRates) Then
-      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.VALIDATION)
+      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.Error)
     End If
 
     ' The context is built only when someone is subscribed, so adds with no listeners skip that
     ' work.
     If AddingElectricityRateEvent IsNot Nothing Then
-      args.Context = MakeAdditionContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args)
       RaiseEvent AddingElectricityRate(Me, args)
     End If
   End Sub
@@ -265,7 +265,7 @@ Partial Public Class Market
 
   Private Sub myElectricityRates_RemovingItem(sender As Object, args As Events.ModifyingListEventArgs(Of ElectricityRate)) Handles myElectricityRates.RemovingItem
     If RemovingElectricityRateEvent IsNot Nothing Then
-      args.Context = MakeRemovalContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, args)
       RaiseEvent RemovingElectricityRate(Me, args)
     End If
   End Sub
@@ -293,7 +293,7 @@ Partial Public Class Market
 
   Private Sub myElectricityRates_MovingItem(sender As Object, args As Databinding.MovingListItemEventArgs(Of ElectricityRate)) Handles myElectricityRates.MovingItem
     If MovingElectricityRateEvent IsNot Nothing Then
-      args.Context = MakeMovingItemContext(Of ElectricityRate)(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of ElectricityRate)(Me, args)
       RaiseEvent MovingElectricityRate(Me, args)
     End If
   End Sub
@@ -308,7 +308,7 @@ Partial Public Class Market
     ' A move's undo pack is built only when there are listeners to receive it, so unobserved moves
     ' cannot be undone through this event.
     If MovedElectricityRateEvent IsNot Nothing Then
-      Dim moveElectricityRate As IUndoPack = CreateComplementaryMethodUndoForMove(Of ElectricityRate)(Me, myElectricityRates, args)
+      Dim moveElectricityRate As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of ElectricityRate)(Me, myElectricityRates, args)
       RaiseEvent MovedElectricityRate(Me, New Databinding.MovedListItemWithUndoEventArgs(Of ElectricityRate)(args, moveElectricityRate))
     End If
   End Sub
@@ -335,11 +335,11 @@ Partial Public Class Market
     ' This is the same rule as for electricity rates. DemandRate names need only be unique within
     ' the demand rate list, not across every list on the market.
     If Not Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, Me.myDemandRates) Then
-      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.VALIDATION)
+      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.Error)
     End If
 
     If AddingDemandRateEvent IsNot Nothing Then
-      args.Context = MakeAdditionContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args)
       RaiseEvent AddingDemandRate(Me, args)
     End If
   End Sub
@@ -367,7 +367,7 @@ Partial Public Class Market
 
   Private Sub myDemandRates_RemovingItem(sender As Object, args As Events.ModifyingListEventArgs(Of DemandRate)) Handles myDemandRates.RemovingItem
     If RemovingDemandRateEvent IsNot Nothing Then
-      args.Context = MakeRemovalContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, args)
       RaiseEvent RemovingDemandRate(Me, args)
     End If
   End Sub
@@ -391,7 +391,7 @@ Partial Public Class Market
 
   Private Sub myDemandRates_MovingItem(sender As Object, args As Databinding.MovingListItemEventArgs(Of DemandRate)) Handles myDemandRates.MovingItem
     If MovingDemandRateEvent IsNot Nothing Then
-      args.Context = MakeMovingItemContext(Of DemandRate)(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of DemandRate)(Me, args)
       RaiseEvent MovingDemandRate(Me, args)
     End If
   End Sub
@@ -406,7 +406,7 @@ Partial Public Class Market
     If MovedDemandRateEvent IsNot Nothing Then
       ' The undo is built from the list and the move args together, so it must be created before
       ' any later move changes the list order.
-      Dim moveDemandRate As IUndoPack = CreateComplementaryMethodUndoForMove(Of DemandRate)(Me, myDemandRates, args)
+      Dim moveDemandRate As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of DemandRate)(Me, myDemandRates, args)
       RaiseEvent MovedDemandRate(Me, New Databinding.MovedListItemWithUndoEventArgs(Of DemandRate)(args, moveDemandRate))
     End If
   End Sub
@@ -433,11 +433,11 @@ Partial Public Class Market
     ' Natural gas price names must be unique within their own list. A clash cancels the add, but
     ' listeners are still notified.
     If Not Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, Me.myNaturalGasPrices) Then
-      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.VALIDATION)
+      args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the market.", LogCategories.Error)
     End If
 
     If AddingNaturalGasPriceEvent IsNot Nothing Then
-      args.Context = MakeAdditionContext(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args)
       RaiseEvent AddingNaturalGasPrice(Me, args)
     End If
   End Sub

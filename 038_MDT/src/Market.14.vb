@@ -42,15 +42,15 @@ Partial Public Class Market
 
         ' Prototype 10 is only a warning, while 9 and 8 reject the input. Each takes two
         ' arguments: this market, then its owner.
-        LOGENTMGR.Prototype(10) = MakePrototype(LogCategories.INPUTWARNING,
+        LOGENTMGR.Prototype(10) = MakePrototype(LogCategories.Warning,
             "{0} of {1} has an excess sales price that equals the regular sales price.",
             "This is no different than not stipulating that the excess sales price is different from the regular price.  The excess price will be ignored.  If this is the desired input, then this warning can be safely ignored.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})
-        LOGENTMGR.Prototype(9) = MakePrototype(LogCategories.INPUTREJECTION,
+        LOGENTMGR.Prototype(9) = MakePrototype(LogCategories.Error,
             "{0} of {1} must have at least 1 demand rate defined.",
             "Without at least 1 demand rate defined, the solver cannot solve.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})
-        LOGENTMGR.Prototype(8) = MakePrototype(LogCategories.INPUTREJECTION,
+        LOGENTMGR.Prototype(8) = MakePrototype(LogCategories.Error,
             "{0} of {1} must have at least 1 electricity rate defined.",
             "Without at least 1 electricity rate defined, the solver cannot solve.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})
@@ -117,7 +117,7 @@ Partial Public Class Market
     Private Sub myNaturalGasPrices_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of NaturalGasPrice)) Handles myNaturalGasPrices.RemovingItem
         'set the context
         If RemovingNaturalGasPriceEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of Market, NaturalGasPrice)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of Market, NaturalGasPrice)(Me, args)
             RaiseEvent RemovingNaturalGasPrice(Me, args)
         End If
     End Sub
@@ -137,7 +137,7 @@ Partial Public Class Market
 
         ' The Removed event goes out only when an undo pack comes back. A Nothing pack means
         ' no event, although PropertyChanged has already been raised.
-        Dim myUndo As IUndoPack = CreateCheckedUndoableListRemove(Of NaturalGasPrice)(myNaturalGasPrices, RemovedNaturalGasPriceEvent, args, Me)
+        Dim myUndo As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of NaturalGasPrice)(myNaturalGasPrices, RemovedNaturalGasPriceEvent, args, Me)
         If myUndo IsNot Nothing Then
             RaiseEvent RemovedNaturalGasPrice(Me, New ModifiedListWithUndoEventArgs(Of NaturalGasPrice)(args, myUndo))
         End If
@@ -155,7 +155,7 @@ Partial Public Class Market
         If MovingNaturalGasPriceEvent IsNot Nothing Then
             ' The context is made only when a listener exists, which avoids the work when
             ' nobody handles the move.
-            args.Context = MakeMovingItemContext(Of NaturalGasPrice)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of NaturalGasPrice)(Me, args)
 
             'raise the relevant event
             RaiseEvent MovingNaturalGasPrice(Me, args)
@@ -173,7 +173,7 @@ Partial Public Class Market
         RaisePropertyChanged(NameOf(NaturalGasPrices))
         ' The move undo is built inside the If, so it is only created when someone handles
         ' MovedNaturalGasPrice.
-        If MovedNaturalGasPriceEvent IsNot Nothing Then RaiseEvent MovedNaturalGasPrice(Me, New MovedListItemWithUndoEventArgs(Of NaturalGasPrice)(args, CreateComplementaryMethodUndoForMove(Me, myNaturalGasPrices, args)))
+        If MovedNaturalGasPriceEvent IsNot Nothing Then RaiseEvent MovedNaturalGasPrice(Me, New MovedListItemWithUndoEventArgs(Of NaturalGasPrice)(args, Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myNaturalGasPrices, args)))
 
     End Sub
 
@@ -203,11 +203,11 @@ Partial Public Class Market
         If Not CheckIDUniqueness(Of ElectricityMarketPrice)(args.Item.StringID, myElectricityMarketPrices) Then
             ' The doubled quotes put literal quotes round the name. For a name Grid the text
             ' ends: one with the name "Grid" already exists in the market.
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique and one with the name " & $"""{args.Item.StringID}"" already exists in the market.", LogCategories.INPUTREJECTION)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique and one with the name " & $"""{args.Item.StringID}"" already exists in the market.", LogCategories.Error)
         End If
 
         If AddingElectricityMarketPriceEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of Market, ElectricityMarketPrice)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of Market, ElectricityMarketPrice)(Me, args)
             RaiseEvent AddingElectricityMarketPrice(Me, args)
         End If
 
@@ -228,7 +228,7 @@ Partial Public Class Market
 
         ' Insert undo has no checked variant here, unlike removal, which uses
         ' CreateCheckedUndoableListRemove.
-        Dim myUndo As IUndoPack = CreateUndoableListInsert(Of ElectricityMarketPrice)(myElectricityMarketPrices, AddedElectricityMarketPriceEvent, args, Me)
+        Dim myUndo As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(Of ElectricityMarketPrice)(myElectricityMarketPrices, AddedElectricityMarketPriceEvent, args, Me)
         If myUndo IsNot Nothing Then
             RaiseEvent AddedElectricityMarketPrice(Me, New ModifiedListWithUndoEventArgs(Of ElectricityMarketPrice)(args, myUndo))
         End If
@@ -245,7 +245,7 @@ Partial Public Class Market
 
         'set the context
         If RemovingElectricityMarketPriceEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of Market, ElectricityMarketPrice)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of Market, ElectricityMarketPrice)(Me, args)
             RaiseEvent RemovingElectricityMarketPrice(Me, args)
         End If
 
@@ -263,7 +263,7 @@ Partial Public Class Market
         RemoveHandler args.Item.ChangingStringID, AddressOf electricityMarketPrice_ChangingStringID
         RaisePropertyChanged(NameOf(ElectricityMarketPrices))
 
-        Dim myUndo As IUndoPack = CreateCheckedUndoableListRemove(Of ElectricityMarketPrice)(myElectricityMarketPrices, RemovedElectricityMarketPriceEvent, args, Me)
+        Dim myUndo As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of ElectricityMarketPrice)(myElectricityMarketPrices, RemovedElectricityMarketPriceEvent, args, Me)
         If myUndo IsNot Nothing Then
             RaiseEvent RemovedElectricityMarketPrice(Me, New ModifiedListWithUndoEventArgs(Of ElectricityMarketPrice)(args, myUndo))
         End If
@@ -279,7 +279,7 @@ Partial Public Class Market
     Private Sub myElectricityMarketPrices_MovingItem(sender As Object, args As MovingListItemEventArgs(Of ElectricityMarketPrice)) Handles myElectricityMarketPrices.MovingItem
         'set the context
         If MovingElectricityMarketPriceEvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of ElectricityMarketPrice)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of ElectricityMarketPrice)(Me, args)
 
             'raise the relevant event
             RaiseEvent MovingElectricityMarketPrice(Me, args)
@@ -296,7 +296,7 @@ Partial Public Class Market
 
         RaisePropertyChanged(NameOf(ElectricityMarketPrices))
         ' The undo is built only when MovedElectricityMarketPrice has a listener.
-        If MovedElectricityMarketPriceEvent IsNot Nothing Then RaiseEvent MovedElectricityMarketPrice(Me, New MovedListItemWithUndoEventArgs(Of ElectricityMarketPrice)(args, CreateComplementaryMethodUndoForMove(Me, myElectricityMarketPrices, args)))
+        If MovedElectricityMarketPriceEvent IsNot Nothing Then RaiseEvent MovedElectricityMarketPrice(Me, New MovedListItemWithUndoEventArgs(Of ElectricityMarketPrice)(args, Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myElectricityMarketPrices, args)))
 
     End Sub
 
@@ -319,18 +319,18 @@ Partial Public Class Market
 
     ''' <summary>
     ''' These handlers are named for fuel prices but handle myFuelTypes. List notifications go
-    ''' out under FuelPrices, and the events under FuelType names.
+    ''' out under FuelTypes, and the events under FuelType names.
     ''' </summary>
     Private Sub myFuelPrices_AddingItem(sender As Object, args As ModifyingListEventArgs(Of FuelType)) Handles myFuelTypes.AddingItem
 
         ' A duplicate name cancels the add but does not return, so Adding listeners still see
         ' the canceled args.
         If Not CheckIDUniqueness(Of FuelType)(args.Item.StringID, myFuelTypes) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique and one with the name " & $"""{args.Item.StringID}"" already exists in the market.", LogCategories.INPUTREJECTION)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique and one with the name " & $"""{args.Item.StringID}"" already exists in the market.", LogCategories.Error)
         End If
 
         If AddingFuelTypeEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of Market, FuelType)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of Market, FuelType)(Me, args)
             RaiseEvent AddingFuelType(Me, args)
         End If
 
@@ -347,10 +347,10 @@ Partial Public Class Market
         ' Paired with the RemoveHandler in myFuelPrices_RemovedItem, so every fuel entry in
         ' the list has exactly one rename handler.
         AddHandler args.Item.ChangingStringID, AddressOf fuelPrice_ChangingStringID
-        RaisePropertyChanged(NameOf(FuelPrices))
+        RaisePropertyChanged(NameOf(FuelTypes))
 
         ' The Added event is raised only when an undo pack comes back.
-        Dim myUndo As IUndoPack = CreateUndoableListInsert(Of FuelType)(myFuelTypes, AddedFuelTypeEvent, args, Me)
+        Dim myUndo As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(Of FuelType)(myFuelTypes, AddedFuelTypeEvent, args, Me)
         If myUndo IsNot Nothing Then
             RaiseEvent AddedFuelType(Me, New ModifiedListWithUndoEventArgs(Of FuelType)(args, myUndo))
         End If
@@ -367,7 +367,7 @@ Partial Public Class Market
 
         'set the context
         If RemovingFuelTypeEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of Market, FuelType)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of Market, FuelType)(Me, args)
             RaiseEvent RemovingFuelType(Me, args)
         End If
 
@@ -383,9 +383,9 @@ Partial Public Class Market
 
         ' Detached so that a removed fuel entry no longer routes renames to this market.
         RemoveHandler args.Item.ChangingStringID, AddressOf fuelPrice_ChangingStringID
-        RaisePropertyChanged(NameOf(FuelPrices))
+        RaisePropertyChanged(NameOf(FuelTypes))
 
-        Dim myUndo As IUndoPack = CreateCheckedUndoableListRemove(Of FuelType)(myFuelTypes, RemovedFuelTypeEvent, args, Me)
+        Dim myUndo As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of FuelType)(myFuelTypes, RemovedFuelTypeEvent, args, Me)
         If myUndo IsNot Nothing Then
             RaiseEvent RemovedFuelType(Me, New ModifiedListWithUndoEventArgs(Of FuelType)(args, myUndo))
         End If
@@ -401,7 +401,7 @@ Partial Public Class Market
     Private Sub myFuelPrices_MovingItem(sender As Object, args As MovingListItemEventArgs(Of FuelType)) Handles myFuelTypes.MovingItem
         'set the context
         If MovingFuelTypeEvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of FuelType)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of FuelType)(Me, args)
 
             'raise the relevant event
             RaiseEvent MovingFuelType(Me, args)
@@ -416,9 +416,9 @@ Partial Public Class Market
 
     Private Sub myFuelPrices_MovedItem(sender As Object, args As MovedListItemEventArgs(Of FuelType)) Handles myFuelTypes.MovedItem
 
-        RaisePropertyChanged(NameOf(FuelPrices))
+        RaisePropertyChanged(NameOf(FuelTypes))
         ' The undo is built only when MovedFuelType has a listener.
-        If MovedFuelTypeEvent IsNot Nothing Then RaiseEvent MovedFuelType(Me, New MovedListItemWithUndoEventArgs(Of FuelType)(args, CreateComplementaryMethodUndoForMove(Me, myFuelTypes, args)))
+        If MovedFuelTypeEvent IsNot Nothing Then RaiseEvent MovedFuelType(Me, New MovedListItemWithUndoEventArgs(Of FuelType)(args, Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myFuelTypes, args)))
 
     End Sub
 
@@ -440,7 +440,7 @@ Partial Public Class Market
     ''' the capability's ID map. Add runs before AbsorbFrom, so the map learns only of clones
     ''' that reached the list call.
     ''' </summary>
-    Private Sub DuplicateAll(Of ET As {IStringIdentified, IMarketEntity})(from As Common.Collections.IReadOnlyCollection(Of ET),
+    Private Sub DuplicateAll(Of ET As {IEntity, IMarketEntity})(from As Common.Collections.IReadOnlyCollection(Of ET),
                                                                           into As Common.Collections.IKeyedCollection(Of Guid, ET),
                                                                           copyUID As Boolean)
         For Each old In from

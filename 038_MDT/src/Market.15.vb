@@ -65,6 +65,12 @@ Partial Public Class Market
         ' The base copy runs first so the inherited entity state exists before the market
         ' fields are set.
         MyBase.New(copy, forMSC, copyUID)
+        ' This market's own lists, as New(msc, name) makes them, for the duplicates below.
+        myElectricityRates = New UIDObservableKeyedBindingListWithUndo(Of ElectricityRate)(8, Common.Collections.SortType.Default)
+        myDemandRates = New UIDObservableKeyedBindingListWithUndo(Of DemandRate)(8, Common.Collections.SortType.Default)
+        myNaturalGasPrices = New UIDObservableKeyedBindingListWithUndo(Of NaturalGasPrice)(8, Common.Collections.SortType.Default)
+        myElectricityMarketPrices = New UIDObservableKeyedBindingListWithUndo(Of ElectricityMarketPrice)(8, Common.Collections.SortType.Default)
+        myFuelTypes = New UIDObservableKeyedBindingListWithUndo(Of FuelType)(8, Common.Collections.SortType.Default)
 
         ' These fields are Doubles and Booleans, so plain assignment gives independent values.
         _carbonEmissionRate = copy._carbonEmissionRate

@@ -32,6 +32,11 @@ Public Class MaxStat
 #Region "Methods"
 
 #Region "Constructors"
+    ''' <summary>No observation yet: the maximum starts at 0.</summary>
+    Public Sub New()
+        Me.New(0.0R)
+    End Sub
+
     Public Sub New(ByVal max As Double)
         Me.Max = max
     End Sub

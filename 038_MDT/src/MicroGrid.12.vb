@@ -19,27 +19,20 @@ Partial Public Class Microgrid
     Implements ISiteEntity
 
     ''' <summary>
-    ''' These use ISiteEntity, not Microgrid, as the sender type because an event that implements an
-    ''' interface event must have exactly the delegate type the interface declares.
-    ''' </summary>
-    Public Event ChangingSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site)) Implements ISiteEntity.ChangingSite
-    Public Event AfterChangingSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site)) Implements ISiteEntity.AfterChangingSite
-    Public Event ChangedSite As UtilFuncs.EventHandler(Of ISiteEntity, ModifiedValueWithUndoEventArgs(Of Site)) Implements ISiteEntity.ChangedSite
-    Public Event ChangeSiteCanceled As UtilFuncs.EventHandler(Of ISiteEntity, ModifyValueCanceledEventArgs(Of Site)) Implements ISiteEntity.ChangeSiteCanceled
-    ''' <summary>
     ''' Because of WithEvents, assigning a new list to any of these fields moves the Handles
     ''' bindings from the old list to the new one. Handlers stay attached only to the list the field
-    ''' currently holds.
+    ''' currently holds. Every entity collection starts with capacity 8 and keeps its items in
+    ''' ascending order.
     ''' </summary>
-    Private WithEvents myLines As UIDObservableKeyedBindingListWithUndo(Of MDTLine)
-    Private WithEvents myNodes As UIDObservableKeyedBindingListWithUndo(Of Node)
-    Private WithEvents myBusses As UIDObservableKeyedBindingListWithUndo(Of MDTBus)
-    Private WithEvents mySwitches As UIDObservableKeyedBindingListWithUndo(Of MDTSwitch)
-    Private WithEvents myTransformers As UIDObservableKeyedBindingListWithUndo(Of Transformer)
-    Private WithEvents myThermLoads As UIDObservableKeyedBindingListWithUndo(Of ThermalLoad)
-    Private WithEvents myDesOpts As UIDObservableKeyedBindingListWithUndo(Of MicrogridDesignOption)
-    Private WithEvents myDieselTanks As UIDObservableKeyedBindingListWithUndo(Of DieselTank)
-    Private WithEvents myPropaneTanks As UIDObservableKeyedBindingListWithUndo(Of PropaneTank)
-    Private WithEvents myNecDeps As UIDObservableKeyedBindingListWithUndo(Of MicrogridNecessitationDependency)
-    Private WithEvents myGroups As UIDObservableKeyedBindingListWithUndo(Of MicrogridNodeGroup)
+    Private WithEvents myLines As New UIDObservableKeyedBindingListWithUndo(Of MDTLine)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myNodes As New UIDObservableKeyedBindingListWithUndo(Of Node)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myBusses As New UIDObservableKeyedBindingListWithUndo(Of MDTBus)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents mySwitches As New UIDObservableKeyedBindingListWithUndo(Of MDTSwitch)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myTransformers As New UIDObservableKeyedBindingListWithUndo(Of Transformer)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myThermLoads As New UIDObservableKeyedBindingListWithUndo(Of ThermalLoad)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myDesOpts As New UIDObservableKeyedBindingListWithUndo(Of MicrogridDesignOption)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myDieselTanks As New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myPropaneTanks As New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myNecDeps As New UIDObservableKeyedBindingListWithUndo(Of MicrogridNecessitationDependency)(8, Common.Collections.SortType.Ascending)
+    Private WithEvents myGroups As New UIDObservableKeyedBindingListWithUndo(Of MicrogridNodeGroup)(8, Common.Collections.SortType.Ascending)
 End Class

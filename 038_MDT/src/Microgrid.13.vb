@@ -18,7 +18,6 @@ Partial Public Class Microgrid
   Implements ISiteEntity
 
 
-  Public Property FreezeLineNames As Boolean
 
   Public Property Site As Site Implements ISiteEntity.Site
     Get

@@ -420,7 +420,7 @@ Partial Class Microgrid
                                                                                    ChangedSpinningReserveEvent, ChangeSpinningReserveCanceledEvent,
                                                                                    Sub(s) MyBase.RaisePropertyChanged(s),
                                                                                    SPIN_RES_PROP, "Spinning Reserve",
-                                                                                   BuildChangeDescription("spinning reserve", TypeName, SpinningReserve, value), undos, Nothing, True)
+                                                                                   Common.Undoing.UtilFuncs.BuildChangeDescription("spinning reserve", TypeName, SpinningReserve, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -445,7 +445,7 @@ Partial Class Microgrid
                                                                                      ChangedMinRunningFossilGeneratorsEvent, ChangeMinRunningFossilGeneratorsCanceledEvent,
                                                                                      Sub(s) MyBase.RaisePropertyChanged(s),
                                                                                      MIN_RUN_FOS_GEN_PROP, "Minimum Running Fossil Generators",
-                                                                                     BuildChangeDescription("minimum running fossil generators", TypeName, MinRunningFossilGenerators, value), undos, Nothing, True)
+                                                                                     Common.Undoing.UtilFuncs.BuildChangeDescription("minimum running fossil generators", TypeName, MinRunningFossilGenerators, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -516,9 +516,9 @@ Partial Class Microgrid
         ' The shortfall check above compares an Integer count with a UInteger minimum, which
         ' VB widens to Long, so neither side can overflow or wrap. For example, 2 generators
         ' against a minimum of 3 logs entry 9 with 2 and 3. Entry 10 is added only when
-        ' FindFossilOffTimeMetric returns a metric whose improvement type is increase while a
+        ' FindFossilOffTimeMetric returns a metric whose improvement type is MAXIMIZE while a
         ' minimum above 0 is set. No metric means no entry.
-        If offTime IsNot Nothing AndAlso offTime.ImprovementType = ImprovementType.increase AndAlso MinRunningFossilGenerators > 0 Then _
+        If offTime IsNot Nothing AndAlso offTime.ImprovementType = ImprovementType.MAXIMIZE AndAlso MinRunningFossilGenerators > 0 Then _
             LOGENTMGR.AddEntryIf(10, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), _minRunningFossilGens)
 
         'return the log

@@ -151,7 +151,7 @@ Partial Public Class Microgrid
 			undos = New UndoPack(
 				"Connect all loads to their busses on " & Me.GetTypeAndIDString() &
 				If(includeSwitch, " with switches.", "."),
-				ICompoundUndoable.BehaviorType.UndoCompletely)
+				ICompoundUndoable.BehaviorType.Sequential)
 		' Paths are built once, before any load is attached, so a load section is checked only
 		' against paths that existed at the start. Paths created inside the loop are not added
 		' to this list.
@@ -176,7 +176,7 @@ Partial Public Class Microgrid
 			undos = New UndoPack(
 			"Attach " & toLS.GetTypeAndIDString() & " to " & fromBus.GetTypeAndIDString() & " for " &
 			Me.GetTypeAndIDString() & If(includeSwitch, " with a switch.", "."),
-			ICompoundUndoable.BehaviorType.UndoCompletely)
+			ICompoundUndoable.BehaviorType.Sequential)
 		If (includeSwitch) Then
 			CreateLoadPathWithSwitch(fromBus, toLS, undos)
 		Else

@@ -87,8 +87,8 @@ Partial Public Class Microgrid
     End If
 
     ' Only the tiers returned by UsedLoadTiers(False) are listed. The load for each tier is
-    ' looked up through GetLoadAtTier as the entries are built.
-    UtilFuncs.GetLoadProperties(pe, FixedLoadValues, UsedLoadTiers(False), Function(lt) GetLoadAtTier(lt), Nothing, "Load")
+    ' looked up through FixedLoadValues(tier) as the entries are built.
+    UtilFuncs.GetLoadProperties(pe, FixedLoadValues, UsedLoadTiers(False), Function(lt As LoadTier) FixedLoadValues(lt), Nothing, "Load")
 
     If myBusses.Count > 0 Then
       For Each aBus In myBusses
@@ -261,7 +261,7 @@ Partial Public Class Microgrid
   ''' </summary>
   ''' <param name="other">The other Entity to compare to</param>
   ''' <returns>True if they are equal, or both null; False otherwise</returns>
-  Public Overrides Overloads Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
+  Public Overrides Overloads Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean Implements IUniquelyIdentified.NonGUIDEquals
     If other Is Me Then Return True
     Dim that = TryCast(other, Microgrid)
     If that Is Nothing Then Return False

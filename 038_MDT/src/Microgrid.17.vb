@@ -87,7 +87,7 @@ Partial Public Class Microgrid
 
         ' This passes the log through as given, without ValidateLog. When errLog is Nothing, no
         ' log is created here.
-        Return VerifyEntities(myNecDeps, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myNecDeps, errLog, Nothing)
 
     End Function
 
@@ -100,19 +100,19 @@ Partial Public Class Microgrid
     ''' <remarks></remarks>
     Public Overridable Function CheckNodeGroups(Optional errLog As Log = Nothing) As Log
 
-        Return VerifyEntities(myGroups, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myGroups, errLog, Nothing)
 
     End Function
 
     Public Overridable Function CheckSwitches(Optional errLog As Log = Nothing) As Log
 
-        Return VerifyEntities(mySwitches, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(mySwitches, errLog, Nothing)
 
     End Function
 
     Public Overridable Function CheckTransformers(Optional errLog As Log = Nothing) As Log
 
-        Return VerifyEntities(myTransformers, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myTransformers, errLog, Nothing)
 
     End Function
 
@@ -816,9 +816,9 @@ Partial Public Class Microgrid
         ElseIf firstLine.ConnectsTo(Nd2) Then
             firstLine.OtherNode(Nd2, undos) = Nd1
         Else
-            ' The default indexed property sets the line's first node. Its second node is set
+            ' FirstNode(undos) sets the line's first node. Its second node is set
             ' next.
-            firstLine(undos) = Nd1 : firstLine.SecondNode(undos) = Nd2
+            firstLine.FirstNode(undos) = Nd1 : firstLine.SecondNode(undos) = Nd2
         End If
         'Get Rid of the name on the line (if it was not added to specified group).
         firstLine.ResetToDefaultName(undos)

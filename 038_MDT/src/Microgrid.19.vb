@@ -48,7 +48,7 @@ Partial Public Class Microgrid
         ' options.
         If (_validateNames AndAlso Not CheckIDUniqueness(args.Item.StringID, Me.myDesOpts)) Then _
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ &
-                                  args.Item.StringID & """ already exists in the microgrid.", LogCategories.RETAINEDDATA)
+                                  args.Item.StringID & """ already exists in the microgrid.", LogCategories.Information)
     End Sub
 
 
@@ -79,7 +79,7 @@ Partial Public Class Microgrid
         ' thermal loads.
         If (_validateNames AndAlso Not CheckIDUniqueness(args.Item.StringID, Me.myThermLoads)) Then _
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ &
-                                  args.Item.StringID & """ already exists in the microgrid.", LogCategories.RETAINEDDATA)
+                                  args.Item.StringID & """ already exists in the microgrid.", LogCategories.Information)
     End Sub
 
 
@@ -163,11 +163,11 @@ Partial Public Class Microgrid
         ' With no design options, the given collection itself is returned, not a copy. Callers
         ' must not rely on getting a separate instance.
         If (IsNullOrEmpty(myDesOpts)) Then Return assetCol
-        Dim rVal As New UIDKeyedCollectionWithUndo(Of AssetT)(assetCol, 0) ' create the copy of the collection
+        Dim rVal As New UIDObservableKeyedBindingListWithUndo(Of AssetT)(assetCol, 0) ' create the copy of the collection
         For Each mdo As MicrogridDesignOption In Me.myDesOpts
             ' Each design option's assets are copied into the new collection, so assetCol
             ' itself is not extended.
-            CopyTo(Of AssetT, UIDKeyedCollectionWithUndo(Of AssetT))(mdoExtractor(mdo), rVal)
+            Common.Collections.UtilFuncs.CopyTo(Of AssetT, UIDObservableKeyedBindingListWithUndo(Of AssetT))(mdoExtractor(mdo), rVal)
         Next
         Return rVal
     End Function
@@ -247,9 +247,9 @@ Partial Public Class Microgrid
         ' The base name joins both endpoint IDs. For example, bus "B1" and load "L1" give Line
         ' "B1 - L1".
         n = GenerateTempName(String.Concat("Line """, fromBus.StringID, " - ", toLS.StringID, """"), 1, Me.myLines, True, False)
-        ' The indexed default property set with undos links the bus as one end. The load
+        ' FirstNode(undos) links the bus as one end. The load
         ' becomes the second node.
-        ln = New Line(Me, n) With {.Length = 1} : ln(undos) = fromBus : ln.SecondNode(undos) = DirectCast(toLS, IMicrogridNode)
+        ln = New Line(Me, n) With {.Length = 1} : ln.FirstNode(undos) = fromBus : ln.SecondNode(undos) = DirectCast(toLS, IMicrogridNode)
         ' With undos not Nothing, the add is enlisted there rather than executed directly, as
         ' described for the undos parameter.
         Me.myLines.Add(ln, undos)
@@ -269,14 +269,14 @@ Partial Public Class Microgrid
 
         n = GenerateTempName(String.Concat("Switch """, fromBus.StringID, " - ", toLS.StringID, """"), 1, Me.mySwitches, True, False)
         ' The new load path starts with its switch open.
-        swtch1 = New Switch(Me, n) With {.DefaultState = Switch.DefaultStateEnum.OPEN}
+        swtch1 = New Switch(Me, n) With {.DefaultState = Switch.DefaultStateEnum.NormallyOpen}
         ' The switch goes into the microgrid before the lines that reference it are created.
         Me.mySwitches.Add(swtch1, undos)   'create the switch for the load
 
         n = GenerateTempName(String.Concat("Line """, fromBus.StringID, " - ", toLS.StringID, """ A"), 1, Me.myLines, True, False) 'create a line from the bus to the critload
         ' Line A runs from the bus to the switch. Its link to the new switch is set in the
         ' initializer, while the link to the existing bus goes through undos.
-        ln = New Line(Me, n) With {.Length = 1, .SecondNode = swtch1} : ln(undos) = fromBus
+        ln = New Line(Me, n) With {.Length = 1, .SecondNode = swtch1} : ln.FirstNode(undos) = fromBus
         Me.myLines.Add(ln, undos)   'create the line for the load and link to the switch
         n = GenerateTempName(String.Concat("Line """, fromBus.StringID, " - ", toLS.StringID, """ B"), 1, Me.myLines, True, False)
         ' Line B runs from the switch to the load. Again the switch link is set directly, and
@@ -305,7 +305,7 @@ Partial Public Class Microgrid
         If (includeComplexOpts) Then
             ' This covers every design option in the microgrid, not a chosen subset.
             For Each mdo As MicrogridDesignOption In Me.myDesOpts
-                CopyTo(Of ItemT, UIDKeyedCollection(Of ItemT))(mdoGetFunc(mdo), rVal)
+                Common.Collections.UtilFuncs.CopyTo(Of ItemT, UIDKeyedCollection(Of ItemT))(mdoGetFunc(mdo), rVal)
             Next
         End If
         Return rVal
@@ -360,7 +360,7 @@ Partial Public Class Microgrid
         For Each cnst As ModelConstraint In MyBase.Constraints
             ' This counts each constraint whose runtime type passes IsA against ofType. The
             ' result is zero when the model has no constraints.
-            If (IsA(cnst.GetType, ofType, False)) Then rVal += 1
+            If (Common.Reflection.UtilFuncs.IsA(cnst.GetType, ofType, False)) Then rVal += 1
         Next
         Return rVal
     End Function

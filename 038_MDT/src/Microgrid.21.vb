@@ -56,17 +56,17 @@ Partial Public Class Microgrid
     ' named, so "node" stays singular.
     If busEntity Is pth.Node1 Then
       numNodeDups = 1
-      otherIDstr = GetTypeAndIDString(pth.Node2)
+      otherIDstr = Common.Entities.UtilFuncs.GetTypeAndIDString(pth.Node2)
     ElseIf busEntity Is pth.Node2 Then
       numNodeDups = 1
-      otherIDstr = GetTypeAndIDString(pth.Node1)
+      otherIDstr = Common.Entities.UtilFuncs.GetTypeAndIDString(pth.Node1)
     Else
       ' The entity sits inside the path, so both terminals are named. The node count covers only
       ' non-null terminals, which keeps "node"/"nodes" in agreement with the list.
       If pth.Node1 IsNot Nothing Then numNodeDups += 1
       If pth.Node2 IsNot Nothing Then numNodeDups += 1
-      Dim IdStr1 As String = GetTypeAndIDString(pth.Node1)
-      Dim IdStr2 As String = GetTypeAndIDString(pth.Node2)
+      Dim IdStr1 As String = Common.Entities.UtilFuncs.GetTypeAndIDString(pth.Node1)
+      Dim IdStr2 As String = Common.Entities.UtilFuncs.GetTypeAndIDString(pth.Node2)
       ' The joining " and " is left out when the first terminal yields an empty string, so the
       ' text does not start with a bare conjunction.
       otherIDstr = IdStr1 & If(String.IsNullOrEmpty(IdStr1), "", " and ") & IdStr2
@@ -75,9 +75,9 @@ Partial Public Class Microgrid
     ' These five arguments fill placeholders {0} to {4} of prototype 4. The message uses {2},
     ' the defining bus, twice.
     LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry,
-                         GetTypeAndIDString(busEntity),
+                         Common.Entities.UtilFuncs.GetTypeAndIDString(busEntity),
                          Me.GetTypeAndIDString(),
-                         GetTypeAndIDString(busEntity.Bus),
+                         Common.Entities.UtilFuncs.GetTypeAndIDString(busEntity.Bus),
                          PluralizeIf("node", numNodeDups),
                          otherIDstr)
   End Sub
@@ -96,10 +96,10 @@ Partial Public Class Microgrid
       ' Groups with a missing endpoint are skipped, so unconnected lines that merely share
       ' Nothing ends are not reported as duplicates.
       If badGroup(0).FirstNode IsNot Nothing AndAlso badGroup(0).SecondNode IsNot Nothing Then
-        Dim lineNames As String = String.Join(", ", badGroup.Select(Function(a) GetTypeAndIDString(a)))
+        Dim lineNames As String = String.Join(", ", badGroup.Select(Function(a) Common.Entities.UtilFuncs.GetTypeAndIDString(a)))
         ' Prototype 5 expects exactly these four arguments, in order: microgrid, start node, end
         ' node, line list.
-        LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString(), GetTypeAndIDString(badGroup(0).FirstNode), GetTypeAndIDString(badGroup(0).SecondNode), lineNames)
+        LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString(), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).FirstNode), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).SecondNode), lineNames)
       End If
     Next
     Return errLog

@@ -23,27 +23,6 @@ Partial Public Class Microgrid
 
 #Region "Fields"
 
-    ''' <summary>
-    ''' The default spinning reserve is 0.15. The copy constructor overwrites it with the
-    ''' source's value.
-    ''' </summary>
-    Private _spinReserve As Double = 0.15
-
-    ''' <summary>
-    ''' Every entity collection starts with capacity 8 and keeps its items in ascending order.
-    ''' </summary>
-    Private Property myLines As New UIDObservableKeyedBindingListWithUndo(Of Line)(8, SortType.Ascending)
-    Private Property myNodes As New UIDObservableKeyedBindingListWithUndo(Of Node)(8, SortType.Ascending)
-    Private Property myBusses As New UIDObservableKeyedBindingListWithUndo(Of Bus)(8, SortType.Ascending)
-    Private Property mySwitches As New UIDObservableKeyedBindingListWithUndo(Of Switch)(8, SortType.Ascending)
-    Private Property myTransformers As New UIDObservableKeyedBindingListWithUndo(Of Transformer)(8, SortType.Ascending)
-    Private Property myThermLoads As New UIDObservableKeyedBindingListWithUndo(Of ThermalLoad)(8, SortType.Ascending)
-    Private Property myDesOpts As New UIDObservableKeyedBindingListWithUndo(Of MicrogridDesignOption)(8, SortType.Ascending)
-    Private Property myDieselTanks As New UIDObservableKeyedBindingListWithUndo(Of DieselTank)(8, SortType.Ascending)
-    Private Property myPropaneTanks As New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(8, SortType.Ascending)
-    Private Property myNecDeps As New UIDObservableKeyedBindingListWithUndo(Of MicrogridNecessitationDependency)(8, SortType.Ascending)
-    Private Property myGroups As New UIDObservableKeyedBindingListWithUndo(Of MicrogridNodeGroup)(8, SortType.Ascending)
-
     Public Property FreezeLineNames As Boolean = False
 
 #End Region 'Fields

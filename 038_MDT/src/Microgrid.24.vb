@@ -183,7 +183,7 @@ Partial Public Class MicrogridDesignOption
             End Try
         End Function
 
-        Public Sub New(ByVal mg As Microgrid, Optional ByVal desc As String = "", Optional behav As ICompoundUndoable.BehaviorType = ICompoundUndoable.BehaviorType.None)
+        Public Sub New(ByVal mg As Microgrid, Optional ByVal desc As String = "", Optional behav As ICompoundUndoable.BehaviorType = ICompoundUndoable.BehaviorType.Sequential)
             MyBase.New(desc, behav)
             _Microgrid = mg
         End Sub

@@ -362,7 +362,7 @@ Public MustInherit Class MicrogridConstraint
 	Public Class Prototype
 		Inherits ConstraintPrototype(Of MicrogridConstraint, Microgrid)
 
-		Public Sub New(implType As Type, implName As String, Optional units As String = "", Optional impType As ImprovementType = ImprovementType.Maximize, Optional evalMode As ResponseFunction.EvaluationModeEnum = ResponseFunction.EvaluationModeEnum.Cumulative)
+		Public Sub New(implType As Type, implName As String, Optional units As String = "", Optional impType As ImprovementType = ImprovementType.Maximize, Optional evalMode As ResponseFunction.EvaluationModeEnum = ResponseFunction.EvaluationModeEnum.Internal)
 			MyBase.New(implType, implName, units, impType, evalMode)
 		End Sub
 

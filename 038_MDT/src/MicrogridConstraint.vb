@@ -283,7 +283,7 @@ Public MustInherit Class MicrogridNodeEntity
     AddressOf MyBase.RaisePropertyChanged,
     MicrogridNodeEntity.MG_PROP,
     "Microgrid",
-    BuildChangeDescription(Of Microgrid)("microgrid", Me.TypeName, Me.Microgrid, mg),
+    Common.Undoing.UtilFuncs.BuildChangeDescription(Of Microgrid)("microgrid", Me.TypeName, Me.Microgrid, mg),
     undos,
     Nothing,
     True)

@@ -251,15 +251,15 @@ Public Class MicrogridControllerSettings
         Set
             ' Routes a plain assignment through the undo-aware setter with a fresh UndoPack.
             ' Every change then takes the same event, validation and undo path.
-            Me(New UndoPack("")) = Value
+            ControllerType(New UndoPack("")) = Value
         End Set
     End Property
 
     ''' <summary>
-    ''' This is the class's Default property, so Me(undos) = value sets the controller type. The
-    ''' other properties use their named undo overloads.
+    ''' ControllerType(undos) = value sets the controller type within the given pack, like the
+    ''' other properties' named undo overloads.
     ''' </summary>
-    Default Public WriteOnly Property ControllerType(undos As IUndoPack) As ControllerTypeEnum
+    Public WriteOnly Property ControllerType(undos As IUndoPack) As ControllerTypeEnum
         Set
             ' Assigning the current value skips the whole call. That raises no events and
             ' records no undo step.
@@ -271,7 +271,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeControllerTypeCanceledEvent,
                                                           Sub(s) RaisePropertyChanged(s), CONTROLLER_PROP,
                                                           "Controller Type",
-                                                          BuildChangeDescription(Of ControllerTypeEnum)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of ControllerTypeEnum)(
                                                               "controller type", TypeName, _controller, Value),
                                                           undos, Nothing, True)
             End If
@@ -307,7 +307,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeGeneratorRestartDelayCanceledEvent,
                                                           Sub(s) RaisePropertyChanged(s), GEN_RESTART_PROP,
                                                           "Generator Restart Delay",
-                                                          BuildChangeDescription(Of Double)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of Double)(
                                                               "generator restart delay", TypeName, _genRestartDelay,
                                                               Value),
                                                           undos, Nothing, True)
@@ -338,7 +338,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeBusSyncDelayCanceledEvent, Sub(s) RaisePropertyChanged(s),
                                                           BUS_SYNC_PROP,
                                                           "Bus Synchronization Delay",
-                                                          BuildChangeDescription(Of Double)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of Double)(
                                                               "bus synchronization delay", TypeName, _busSyncDelay,
                                                               Value),
                                                           undos, Nothing, True)
@@ -372,7 +372,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeGeneratorSyncDelayCanceledEvent,
                                                           Sub(s) RaisePropertyChanged(s), GEN_SYNC_PROP,
                                                           "Generator Synchronization Delay",
-                                                          BuildChangeDescription(Of Double)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of Double)(
                                                               "generator synchronization delay", TypeName, _genSyncDelay,
                                                               Value),
                                                           undos, Nothing, True)
@@ -407,7 +407,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeMinimumPowerDispatchThresholdCanceledEvent,
                                                           Sub(s) RaisePropertyChanged(s), DISPATCH_THRESH_PROP,
                                                           "Minimum Power Dispatch Threshold",
-                                                          BuildChangeDescription(Of Double)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of Double)(
                                                               "minimum power dispatch threshold", TypeName,
                                                               _minPowDispatchThresh, Value),
                                                           undos, Nothing, True)
@@ -440,7 +440,7 @@ Public Class MicrogridControllerSettings
                                                           ChangeForecastDurationCanceledEvent,
                                                           Sub(s) RaisePropertyChanged(s), FORECAST_DUR_PROP,
                                                           "Forecast Duration",
-                                                          BuildChangeDescription(Of Double)(
+                                                          Common.Undoing.UtilFuncs.BuildChangeDescription(Of Double)(
                                                               "forecast duration", TypeName, _forecastDur, Value),
                                                           undos, Nothing, True)
             End If
@@ -859,7 +859,7 @@ Public Class MicrogridControllerSettings
         ' Range-check message for a negative bus sync delay. The second string gives the
         ' reason shown to the user.
         LOGENTMGR.Prototype(ERRS.BUS_SYNC_LT_0) =
-                               MakePrototype(LogCategories.RANGECHECK,
+                               MakePrototype(LogCategories.Error,
                                              "The synchronization delay for energized busses for {0} cannot " &
                                              "be less than zero.",
                                              "The delay value must be no less than zero.  A negative value " &
@@ -869,7 +869,7 @@ Public Class MicrogridControllerSettings
                                              "The type of this controller.")
 
         LOGENTMGR.Prototype(ERRS.GEN_SYNC_LT_0) =
-                               MakePrototype(LogCategories.RANGECHECK,
+                               MakePrototype(LogCategories.Error,
                                              "The synchronization delay for generators for {0} cannot be less " &
                                              "than zero.",
                                              "The delay value must be no less than zero.  A negative value " &
@@ -878,7 +878,7 @@ Public Class MicrogridControllerSettings
                                              "The type of this controller.")
 
         LOGENTMGR.Prototype(ERRS.GEN_RESTART_LT_0) =
-                               MakePrototype(LogCategories.RANGECHECK,
+                               MakePrototype(LogCategories.Error,
                                              "The delay for restart attempts on generators of {0} cannot be " &
                                              "less than zero.",
                                              "The delay value must be no less than zero.  A negative value " &
@@ -887,14 +887,14 @@ Public Class MicrogridControllerSettings
                                              "The type of this controller.")
 
         LOGENTMGR.Prototype(ERRS.DISPATCH_THRESH_LT_0) =
-                               MakePrototype(LogCategories.RANGECHECK,
+                               MakePrototype(LogCategories.Error,
                                              "The minimum power generator dispatch threshold for {0} cannot be " &
                                              "less than zero.",
                                              "The minimum power required of the generators (as a percentage) " &
                                              "that will initiate a dispatch must be no less than zero.",
                                              "The type of this controller.")
         LOGENTMGR.Prototype(ERRS.FORECAST_DUR_LT_0) =
-                               MakePrototype(LogCategories.RANGECHECK,
+                               MakePrototype(LogCategories.Error,
                                              "The time period over which to forecast when doing dispatch for {0} " &
                                              "cannot be less than zero.",
                                              "The forecast duration value must be no less than zero.  A negative " &

@@ -194,14 +194,14 @@ Public MustInherit Class MicrogridDependency
         Set(ByVal value As IEntity)
             ' This goes through the default indexed setter with a fresh UndoPack, so a plain
             ' assignment is recorded and raised the same way as an explicit undoable edit.
-            Me(New UndoPack("")) = value
+            TargetOption(New UndoPack("")) = value
         End Set
     End Property
 
     ''' <summary>
     ''' Sets the option of the target term, recording the change in <paramref name="undos"/>.
     ''' </summary>
-    Default Public WriteOnly Property TargetOption(ByVal undos As IUndoPack) As IEntity
+    Public WriteOnly Property TargetOption(ByVal undos As IUndoPack) As IEntity
         Set(ByVal value As IEntity)
             ' Only the same instance counts as no change. In that case nothing is raised and no
             ' undo entry is recorded.
@@ -333,7 +333,7 @@ Public MustInherit Class MicrogridDependency
     ''' </summary>
     Public Overridable Function CheckTerms(Optional ByVal errLog As Log = Nothing) As Log
         ' Checks each term on its own and adds any findings to the same log.
-        Return VerifyEntities(myTerms, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myTerms, errLog)
     End Function
 
     ''' <summary>
@@ -417,7 +417,7 @@ Public MustInherit Class MicrogridDependency
         ' Either target may be Nothing, so the target comparison tolerates null on either side.
         If Not EqualsMaybeNull(myTarget, omd.myTarget) Then _
             Return False
-        Return ItemListEquality(myTerms, omd.myTerms)
+        Return Common.Collections.UtilFuncs.ItemListEquality(myTerms, omd.myTerms)
     End Function
 
     ''' <summary>
@@ -433,7 +433,7 @@ Public MustInherit Class MicrogridDependency
             Return False
         ' Terms are compared with a comparer that ignores their GUIDs, so copies made with new IDs
         ' can still match.
-        Return ItemListEquality(myTerms, omd.myTerms, IUniquelyIdentified.NonGUIDComparer(Of DependencyTerm).INSTANCE)
+        Return Common.Collections.UtilFuncs.ItemListEquality(myTerms, omd.myTerms, IUniquelyIdentified.NonGUIDComparer(Of DependencyTerm).INSTANCE)
     End Function
 
     ''' <summary>
@@ -446,7 +446,7 @@ Public MustInherit Class MicrogridDependency
         If Not CType(o1, Entity) = CType(o2, Entity) Then Return False
         If Not EqualsMaybeNull(o1.myTarget, o2.myTarget) Then _
             Return False
-        Return ItemListEquality(o1.myTerms, o2.myTerms)
+        Return Common.Collections.UtilFuncs.ItemListEquality(o1.myTerms, o2.myTerms)
     End Operator
 
     ''' <summary>
@@ -464,7 +464,7 @@ Public MustInherit Class MicrogridDependency
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
         'the target term and the terms are always serialized
         into.AddChild(myTarget, typeTag, TARGET_TERM_TAG, errLog)
-        SerializeEntities(into, myTerms, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myTerms, typeTag, errLog)
         Return errLog
     End Function
 
@@ -621,7 +621,7 @@ Public MustInherit Class MicrogridDependency
         Handles myTerms.AddingItem
         ' The context text is built only when someone listens to AddingDependencyTerm.
         If AddingDependencyTermEvent Is Nothing Then Exit Sub
-        args.Context = MakeAdditionContext(Of MicrogridDependency)(Me, "term")
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of MicrogridDependency)(Me, "term")
         RaiseEvent AddingDependencyTerm(Me, args)
     End Sub
 
@@ -655,7 +655,7 @@ Public MustInherit Class MicrogridDependency
         Handles myTerms.RemovingItem
         ' The context text is built only when someone listens to RemovingDependencyTerm.
         If RemovingDependencyTermEvent Is Nothing Then Exit Sub
-        args.Context = MakeRemovalContext(Of MicrogridDependency)(Me, "term")
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of MicrogridDependency)(Me, "term")
         RaiseEvent RemovingDependencyTerm(Me, args)
     End Sub
 
@@ -706,7 +706,7 @@ Public MustInherit Class MicrogridDependency
         ' Property change is raised before this check, but the undo for a move is built only when
         ' someone listens to MovedDependencyTerm.
         If MovedDependencyTermEvent Is Nothing Then Exit Sub
-        Dim pack As IUndoPack = CreateComplementaryMethodUndoForMove(Me, myTerms, args)
+        Dim pack As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myTerms, args)
         RaiseEvent MovedDependencyTerm(Me, New MovedListItemWithUndoEventArgs(Of DependencyTerm)(args, pack))
     End Sub
 

@@ -19,26 +19,12 @@ Partial Public Class MicrogridDesignOption
     Implements IOptionalEntity
     Implements IComplexOption
 
-    ''' <inheritdoc />
-    Public Event AfterRemovingTabooRealization As EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) Implements IComplexOption.AfterRemovingTabooRealization
 
-    ''' <inheritdoc />
-    Public Event RemovedTabooRealization As EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String)) Implements IComplexOption.RemovedTabooRealization
 
-    ''' <inheritdoc />
-    Public Event RemoveTabooRealizationCanceled As EventHandler(Of IComplexOption, ModifyListCanceledEventArgs(Of String)) Implements IComplexOption.RemoveTabooRealizationCanceled
 
-    ''' <inheritdoc />
-    Public Event ChangingColor As EventHandler(Of IComplexOption, ModifyingValueEventArgs(Of Color)) Implements IComplexOption.ChangingColor
 
-    ''' <inheritdoc />
-    Public Event AfterChangingColor As EventHandler(Of IComplexOption, ModifyingValueEventArgs(Of Color)) Implements IComplexOption.AfterChangingColor
 
-    ''' <inheritdoc />
-    Public Event ChangedColor As EventHandler(Of IComplexOption, ModifiedValueWithUndoEventArgs(Of Color)) Implements IComplexOption.ChangedColor
 
-    ''' <inheritdoc />
-    Public Event ChangeColorCanceled As EventHandler(Of IComplexOption, ModifyValueCanceledEventArgs(Of Color)) Implements IComplexOption.ChangeColorCanceled
 
     ''' <summary>
     ''' All nodes.

@@ -253,7 +253,7 @@ Partial Public Class MicrogridDesignOption
     Public Sub Unmake(Optional ByVal undos As IUndoPack = Nothing) Implements IComplexOption.Unmake
         ' Without a pack, a new one is made with KeepAllParents behaviour, so the whole unmake
         ' forms one undo entry.
-        If undos Is Nothing Then undos = New UndoPack("Unmake " + GetTypeAndIDString(), ICompoundUndoable.BehaviorType.KeepAllParents)
+        If undos Is Nothing Then undos = New UndoPack("Unmake " + GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
 
         ' Added before any part moves, so the taboo set is restored through the same pack as
         ' the transfers.

@@ -444,7 +444,7 @@ Partial Public Class MicrogridDesignOption
         ' Every IsTaboo change made in the loop below is recorded in this one pack.
         Dim up As New TabooFilterUndoPack(Me, _
                                           "Apply """ & tester.Description & """ filter to all realizations of " & GetTypeAndIDString(),
-                                          ICompoundUndoable.BehaviorType.OnlyDoWhenAppliedToParent)
+                                          ICompoundUndoable.BehaviorType.Sequential)
         ' When current taboo marks are kept, only non-taboo realizations are tested, so existing
         ' marks stay. Otherwise every realization is tested and its mark is replaced by the filter
         ' result. ToList copies the realizations before any mark changes.
@@ -458,39 +458,39 @@ Partial Public Class MicrogridDesignOption
 #Region "Verification (IVerifiable)"
 
     Public Overridable Function CheckLines(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myLines, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myLines, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckNodes(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myNodes, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myNodes, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckBusDesignOptions(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myBusOpts, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myBusOpts, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckSwitches(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(mySwitches, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(mySwitches, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckTransformers(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myTransformers, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myTransformers, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckDieselTanks(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myDieselTanks, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myDieselTanks, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckPropaneTanks(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myPropaneTanks, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myPropaneTanks, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckThermalLoads(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myThermalLoads, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myThermalLoads, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckNodeInsertions(Optional ByVal errLog As Log = Nothing) As Log
-        Return VerifyEntities(myInsertions, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myInsertions, errLog, Nothing)
     End Function
 
     Public Overridable Function CheckForEmptyOption(Optional ByVal errLog As Log = Nothing) As Log Implements IComplexOption.CheckForEmptyOption

@@ -278,11 +278,11 @@ Partial Public Class MicrogridDesignOption
 
     Dim ind = 0
 
-    AddRealizationParts(myLines, indices, ind, AddressOf ret.AddLineSpec)
-    AddRealizationParts(myTransformers, indices, ind, AddressOf ret.AddTransformerSpec)
-    AddRealizationParts(mySwitches, indices, ind, AddressOf ret.AddSwitchSpec)
-    AddRealizationParts(myDieselTanks, indices, ind, AddressOf ret.AddDieselTankSpec)
-    AddRealizationParts(myPropaneTanks, indices, ind, AddressOf ret.AddPropaneTankSpec)
+    AddRealizationParts(Of Line, LineSpec)(myLines, indices, ind, AddressOf ret.AddLineSpec)
+    AddRealizationParts(Of Transformer, TransformerSpec)(myTransformers, indices, ind, AddressOf ret.AddTransformerSpec)
+    AddRealizationParts(Of Switch, SwitchSpec)(mySwitches, indices, ind, AddressOf ret.AddSwitchSpec)
+    AddRealizationParts(Of DieselTank, DieselTankSpec)(myDieselTanks, indices, ind, AddressOf ret.AddDieselTankSpec)
+    AddRealizationParts(Of PropaneTank, PropaneTankSpec)(myPropaneTanks, indices, ind, AddressOf ret.AddPropaneTankSpec)
 
     ' Each bus option reads its own slice of the same index list. bdoMap must hold every bus
     ' option, or the lookup throws.
@@ -324,7 +324,7 @@ Partial Public Class MicrogridDesignOption
                                                                 ByVal into As IKeyedCollection(Of Guid, ET),
                                                                 ByVal copyUID As Boolean)
     For Each f In from
-      Dim cl = DirectCast(f.Clone(Me.Microgrid, copyUID), ET)
+      Dim cl = DirectCast(CType(f, IMicrogridEntity).Clone(Me.Microgrid, copyUID), ET)
       into.Add(cl)
       IDMapManager.AbsorbFrom(cl)
       If Not copyUID Then
@@ -378,7 +378,7 @@ Partial Public Class MicrogridDesignOption
   Private Sub me_RemovingItem_ClearTaboo(ByVal sender As IEntity, ByVal args As ReasonedCancelEventArgs)
     If myTabooReals.Count > 0 Then
       args.AddEntry("Removal of this item will result in the removal of all stored selection settings for the inclusion " &
-                    "of the realizations of " & GetTypeAndIDString() & ".", LogCategories.ALL)
+                    "of the realizations of " & GetTypeAndIDString() & ".", LogCategories.Information)
     End If
   End Sub
   Private Sub me_AddedRemovedItem_ClearTaboo(ByVal sender As IEntity, ByVal args As UndoPackEventArgs)
@@ -452,7 +452,7 @@ Partial Public Class MicrogridDesignOption
   ''' the asset's specifications are cut to that single one, which makes it a fixed part, and the
   ''' asset is added.
   ''' </summary>
-  Private Shared Sub Install(Of ItemT As ISpecified(Of SpecT), SpecT As Specification)(ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
+  Private Shared Overloads Sub Install(Of ItemT As ISpecified(Of SpecT), SpecT As Specification)(ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                                                                                        ByVal intoCol As ICollection(Of ItemT))
     If fullCol Is Nothing Then Return
     For Each kvp In fullCol
@@ -470,7 +470,7 @@ Partial Public Class MicrogridDesignOption
   ''' Same rule as the other overload, but the caller supplies the add and remove actions. A Nothing
   ''' map does nothing.
   ''' </summary>
-  Private Shared Sub Install(Of ItemT, SpecT As Specification)(ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
+  Private Shared Overloads Sub Install(Of ItemT, SpecT As Specification)(ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                                                                ByVal addMeth As Action(Of ItemT, SpecT),
                                                                ByVal removeMeth As Action(Of ItemT))
     If fullCol Is Nothing Then Return

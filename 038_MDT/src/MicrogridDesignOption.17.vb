@@ -24,15 +24,6 @@ Partial Public Class MicrogridDesignOption
   ''' </summary>
   Private Shared ReadOnly COLOR_PROP As PropertyInfo = GetType(MicrogridDesignOption).GetProperty(COLOR_TAG, Type.EmptyTypes)
 
-  Private Property myNodes As UIDObservableKeyedBindingListWithUndo(Of Node)
-  Private Property myBusOpts As BusOptionMap
-  Private Property myLines As UIDObservableKeyedBindingListWithUndo(Of Line)
-  Private Property mySwitches As UIDObservableKeyedBindingListWithUndo(Of [Switch])
-  Private Property myTransformers As UIDObservableKeyedBindingListWithUndo(Of Transformer)
-  Private Property myDieselTanks As UIDObservableKeyedBindingListWithUndo(Of DieselTank)
-  Private Property myPropaneTanks As UIDObservableKeyedBindingListWithUndo(Of PropaneTank)
-  Private Property myThermalLoads As UIDObservableKeyedBindingListWithUndo(Of ThermalLoad)
-  Private Property myInsertions As UIDObservableKeyedBindingListWithUndo(Of MicrogridDesignOptionNodeInsertion)
 
   ''' <summary>
   ''' Every list is cleared through the same undo pack, so the whole clear can be reversed
@@ -162,7 +153,7 @@ Partial Public Class MicrogridDesignOption
       Return MyBase.Redo()
     End Function
 
-    Public Sub New(ByVal mdo As MicrogridDesignOption, Optional desc As String = "", Optional behav As ICompoundUndoable.BehaviorType = ICompoundUndoable.BehaviorType.Normal)
+    Public Sub New(ByVal mdo As MicrogridDesignOption, Optional desc As String = "", Optional behav As ICompoundUndoable.BehaviorType = ICompoundUndoable.BehaviorType.Sequential)
       MyBase.New(desc, behav)
       _mdo = mdo
     End Sub

@@ -11,7 +11,7 @@ Partial Public Class MicrogridDesignOption
     ''' Handlers receive the sender typed as IComplexOption rather than MicrogridDesignOption,
     ''' because this event implements the interface member.
     ''' </summary>
-    Public Event PreviousRealizationsInvalidated As UtilFuncs.EventHandler(Of IComplexOption, InvalidateRealizationsEventArgs) Implements IComplexOption.PreviousRealizationsInvalidated
+    Public Event PreviousRealizationsInvalidated As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, InvalidateRealizationsEventArgs) Implements IComplexOption.PreviousRealizationsInvalidated
 
 #Region "Line"
 

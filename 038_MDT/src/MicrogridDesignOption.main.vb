@@ -95,7 +95,7 @@ Partial Public Class MicrogridDesignOption
 		Public ReadOnly Property IsEmpty As Boolean
 			Get
 				Return (Me Is EMPTY) AndAlso
-					   IsNullOrEmpty(Me.Transformers.Keys, Me.Lines.Keys, Me.Nodes, Me.ThermalLoads,
+					   AllNullOrEmpty(Me.Transformers.Keys, Me.Lines.Keys, Me.Nodes, Me.ThermalLoads,
 									  Me.Switches.Keys, Me.Insertions,
 									  Me.DieselTanks.Keys, Me.PropaneTanks.Keys)
 			End Get
@@ -128,7 +128,7 @@ Partial Public Class MicrogridDesignOption
 				If Me.Insertions.Count > 1 OrElse writeSingularHeaders Then _
 					 outTxt.Append(tabs).Append("Node Insertions:").Append(Util.UtilFuncs.HTML.Newline(inHTML))
 				For Each inserted In Me.Insertions
-					outTxt.Append(moreTabs).Append(EachWordUpper(inserted.Node.StringID)).Append(" into ").Append(inserted.Line.StringID).Append(NewlineStrForReports(
+					outTxt.Append(moreTabs).Append(EachWordUpper(inserted.Node.StringID)).Append(" into ").Append(inserted.Line.StringID).Append(Util.UtilFuncs.HTML.Newline(
 																											  inHTML))
 				Next
 				outTxt.AppendLine()
@@ -152,15 +152,30 @@ Partial Public Class MicrogridDesignOption
 		Public Sub Install(into As MicrogridRealization)
 			' Each kind is passed with a setter and a remover so that the shared Install can
 			' add or drop entries in the realization.
-			MicrogridDesignOption.Install(Me.Transformers, Sub(t, s) into.Transformer(t) = s, Sub(t) into.RemoveTransformer(t))
-			MicrogridDesignOption.Install(Me.DieselTanks, Sub(t, s) into.DieselTank(t) = s, Sub(t) into.RemoveDieselTank(t))
-			MicrogridDesignOption.Install(Me.PropaneTanks, Sub(t, s) into.PropaneTank(t) = s, Sub(t) into.RemovePropaneTank(t))
+			MicrogridDesignOption.Install(Me.Transformers, Sub(t, s)
+														into.RemoveTransformer(t)
+														into.AddTransformer(t, s)
+													End Sub, Sub(t) into.RemoveTransformer(t))
+			MicrogridDesignOption.Install(Me.DieselTanks, Sub(t, s)
+														into.RemoveDieselTank(t)
+														into.AddDieselTank(t, s)
+													End Sub, Sub(t) into.RemoveDieselTank(t))
+			MicrogridDesignOption.Install(Me.PropaneTanks, Sub(t, s)
+														into.RemovePropaneTank(t)
+														into.AddPropaneTank(t, s)
+													End Sub, Sub(t) into.RemovePropaneTank(t))
 
 			For Each lNode In ThermalLoads
 				into.AddThermalLoad(lNode)
 			Next
-			MicrogridDesignOption.Install(Me.Lines, Sub(t, s) into.Line(t) = s, Sub(t) into.RemoveLine(t))
-			MicrogridDesignOption.Install(Me.Switches, Sub(t, s) into.Switch(t) = s, Sub(t) into.RemoveSwitch(t))
+			MicrogridDesignOption.Install(Me.Lines, Sub(t, s)
+														into.RemoveLine(t)
+														into.AddLine(t, s)
+													End Sub, Sub(t) into.RemoveLine(t))
+			MicrogridDesignOption.Install(Me.Switches, Sub(t, s)
+														into.RemoveSwitch(t)
+														into.AddSwitch(t, s)
+													End Sub, Sub(t) into.RemoveSwitch(t))
 
 			For Each n In Nodes
 				into.AddNode(n)
@@ -232,8 +247,8 @@ Partial Public Class MicrogridDesignOption
 					'Copy the specs to the new line
 					l1.Specifications.Clear()
 					l2.Specifications.Clear()
-					CopyTo(origSpecs, l1.Specifications)
-					CopyTo(origSpecs, l2.Specifications)
+					Common.Collections.UtilFuncs.CopyTo(origSpecs, l1.Specifications)
+					Common.Collections.UtilFuncs.CopyTo(origSpecs, l2.Specifications)
 					'Copy done
 					into.Lines.Add(l1)
 					into.Lines.Add(l2)

@@ -139,28 +139,28 @@ Public Class MicrogridDesignOptionNodeInsertion
     Shared Sub New()
         With LOGENTMGR
             .Prototype(ERRS.NO_LINE) =
-                MakePrototype(LogCategories.Value,
+                MakePrototype(LogCategories.Error,
                               "{0} does not have a line assigned.",
                               "A line must assigned to a node insertion.  Breaking lines is the only " &
                                   "means of inserting a node.",
                               "The type and name of this node insertion definition.")
 
             .Prototype(ERRS.NO_NODE) =
-                MakePrototype(LogCategories.Value,
+                MakePrototype(LogCategories.Error,
                               "{0} does not have a node assigned.",
                               "A node must assigned to a node insertion.  The specified node is what will be " &
                                   "inserted at the specified location along the specified line.",
                               "The type and name of this node insertion definition.")
 
             .Prototype(ERRS.NEGATIVE_BREAK_PT) =
-                MakePrototype(LogCategories.Value,
+                MakePrototype(LogCategories.Error,
                               "{0} has a negative break point.",
                               "The break point is the distance along the specified line at which the node " &
                                   "insertion will occur.  It cannot be a negative number.",
                               "The type and name of this node insertion definition.")
 
             .Prototype(ERRS.BREAK_PT_TOO_LARGE) =
-                MakePrototype(LogCategories.Value,
+                MakePrototype(LogCategories.Error,
                               "{0} has a break location larger than the length of the specified line ({1}).",
                               "The break point is the distance along the specified line at which the node " &
                                   "insertion will occur.  It cannot be greater than the length of the line.",
@@ -168,7 +168,7 @@ Public Class MicrogridDesignOptionNodeInsertion
                               "The length of the specified line.")
 
             .Prototype(ERRS.UNOWNED) =
-                MakePrototype(LogCategories.Value,
+                MakePrototype(LogCategories.Error,
                               "{0} is not part of a microgrid design option.",
                               "This can happen when a node insertion is created but not explicitly added to " &
                                   "a microgrid design option.",
@@ -237,7 +237,7 @@ Public Class MicrogridDesignOptionNodeInsertion
                                                       ChangedBreakPointEvent, ChangeBreakPointCanceledEvent,
                                                       AddressOf MyBase.RaisePropertyChanged, BREAK_PT_PROP,
                                                       "break point change",
-                                                      BuildChangeDescription("Break Point", Me, _breakPt, value),
+                                                      Common.Entities.UtilFuncs.BuildChangeDescription("Break Point", Me, _breakPt, value),
                                                       undos, Nothing, True)
         End Set
     End Property
@@ -292,7 +292,7 @@ Public Class MicrogridDesignOptionNodeInsertion
                                                       ChangedLineEvent, ChangeLineCanceledEvent,
                                                       AddressOf MyBase.RaisePropertyChanged, LINE_PROP,
                                                       "line change",
-                                                      BuildChangeDescription("Line", Me, myLine, value),
+                                                      Common.Entities.UtilFuncs.BuildChangeDescription("Line", Me, myLine, value),
                                                       undos, Nothing, True)
         End Set
     End Property
@@ -334,7 +334,7 @@ Public Class MicrogridDesignOptionNodeInsertion
                                                       ChangedNodeEvent, ChangeNodeCanceledEvent,
                                                       AddressOf MyBase.RaisePropertyChanged, NODE_PROP,
                                                       "node change",
-                                                      BuildChangeDescription("Node", Me, myNode, value),
+                                                      Common.Entities.UtilFuncs.BuildChangeDescription("Node", Me, myNode, value),
                                                       undos, Nothing, True)
         End Set
     End Property
@@ -946,7 +946,7 @@ Public Class MicrogridDesignOptionNodeInsertion
         ' handler.
         If args.NewValue < 0 Then _
             args.CancelWithReason("Node insertion break points must be non-negative and no larger than the " &
-                                      "length of the associated line.", LogCategories.Value)
+                                      "length of the associated line.", LogCategories.Error)
     End Sub
 
 #Region "Constructors"

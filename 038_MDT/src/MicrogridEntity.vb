@@ -89,7 +89,7 @@ Public MustInherit Class MicrogridEntity
             ' raises none itself.
             UndoManager.ExecuteUndoablePropertyChange(Of IMicrogridEntity, Microgrid)(Me, StringID, NameOf(Microgrid), myMicrogrid, mg,
                                                                                       ChangingMicrogridEvent, AfterChangingMicrogridEvent, ChangedMicrogridEvent, ChangeMicrogridCanceledEvent,
-                                                                                      Sub(s As String) MyBase.RaisePropertyChanged(s), MG_PROP, NameOf(Microgrid), BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Me.Microgrid, mg), undos)
+                                                                                      Sub(s As String) MyBase.RaisePropertyChanged(s), MG_PROP, NameOf(Microgrid), Common.Undoing.UtilFuncs.BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Me.Microgrid, mg), undos)
         End Set
     End Property
 

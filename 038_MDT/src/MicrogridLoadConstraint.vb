@@ -243,7 +243,7 @@ Public MustInherit Class MicrogridLoadConstraint
                                                Sub(s) RaisePropertyChanged(s),
                                                PHASE_PROP,
                                                PHASE_TAG,
-                                               BuildChangeDescription(Of PHASE_ENUM)("phase", Me, Me.Phase, value),
+                                               Common.Entities.UtilFuncs.BuildChangeDescription(Of PHASE_ENUM)("phase", Me, Me.Phase, value),
                                                undos,
                                                Nothing,
                                                True)
@@ -283,7 +283,7 @@ Public MustInherit Class MicrogridLoadConstraint
                                                Sub(s) RaisePropertyChanged(s),
                                                TIER_PROP,
                                                "Load Tier",
-                                               BuildChangeDescription(Of LoadTier)("load tier", Me, Me.LoadTier, value),
+                                               Common.Entities.UtilFuncs.BuildChangeDescription(Of LoadTier)("load tier", Me, Me.LoadTier, value),
                                                undos,
                                                Nothing,
                                                True)
@@ -358,21 +358,21 @@ Public MustInherit Class MicrogridLoadConstraint
     Shared Sub New()
         ' The argument lists passed to AddEntryIf must match these placeholders in order: {0} is
         ' the constraint, {1} is its microgrid, and {2} is the phase, tier or GUID.
-        LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.INPUT_ERROR,
+        LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.Error,
             "{0} of {1} does not have an assigned load tier.",
             "Load related metrics must be targeted at specific tiers of load and a tier has not been assigned to this one.",
             New String() {"The type and name of this metric.", "The type and name of the owner of this metric."})
-        LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.INPUT_ERROR,
+        LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.Error,
             "{0} of {1} does not allow use of phase {2}",
             "Different load metrics may allow application of a limited subset of possible simulation phases.  This one does not allow the one specified.",
             New String() {"The type and name of this metric.", "The type and name of the owner of this metric.", "The phase that is not allowed by this load metric."})
-        LOGENTMGR.Prototype(ERRS.TIER_NOT_USED_IN_MG) = MakePrototype(LogCategories.INPUT_ERROR,
+        LOGENTMGR.Prototype(ERRS.TIER_NOT_USED_IN_MG) = MakePrototype(LogCategories.Error,
             "{0} of {1} has {2} assigned as the load tier which is not used in the Microgrid.",
             "Inspection of all loads in the indicated microgrid has shown that the currently assigned tier is not present.  Because of this, it is an error to assign a metric to control it.",
             New String() {"The type and name of this metric.", "The type and name of the owner of this metric.", "The type and name of the assigned load tier."})
         ' This entry is raised only from VerifyAllReferencesResolved, after ResolveAllReferences
         ' could not find the saved ID.
-        LOGENTMGR.Prototype(ERRS.URESOLVED_LOAD_TIER) = MakePrototype(LogCategories.DATA_ERROR,
+        LOGENTMGR.Prototype(ERRS.URESOLVED_LOAD_TIER) = MakePrototype(LogCategories.Error,
             "{0} of {1} was unable to resolve the load tier using the current load tier list.  The ID not found is {2}.",
             "This issue occurs when changes are made to the load tier list such that a previously used tier is no longer found.  Unfortunately, beyond the unique identifier, no other information about the missing tier is available.  It is recommended that you re-assess the tier for this constraint and create any needed tiers anew.",
             New String() {"The type and name of this load constraint.", "The type and name of the microgrid owner of this load constraint.", "The unique identifier of the tier that cannot be found."})

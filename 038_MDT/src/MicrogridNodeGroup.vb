@@ -50,7 +50,7 @@ Public Class MicrogridNodeGroup
   ''' format argument is the type-and-ID string from CheckIsOwned.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(ELog_CatEnum.Components,
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error,
                                                        "{0} has not been added to a Microgrid.",
                                                        "This can happen when a node group is created but not explicitly added to a microgrid.",
                                                        {"The type and name of this node group."})
@@ -126,7 +126,7 @@ Public Class MicrogridNodeGroup
                                                                                    ChangeMicrogridCanceledEvent,
                                                                                    Sub(s As String) MyBase.RaisePropertyChanged(s),
                                                                                    MG_PROP, "Microgrid",
-                                                                                   BuildChangeDescription("microgrid", TypeName, Me.Microgrid, mg),
+                                                                                   Common.Undoing.UtilFuncs.BuildChangeDescription("microgrid", TypeName, Me.Microgrid, mg),
                                                                                    undos, Nothing, True)
       End If
     End Set

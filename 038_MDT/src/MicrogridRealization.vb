@@ -1153,7 +1153,7 @@ Public Class MicrogridRealization
         Dim gr As New Graph()
 
         For Each nd As Node In _nodes.Keys
-            gr.Add(New GNode(nd))
+            gr.Add(New GNode(nd, INullable.NullStatusEnum.CannotBeNull))
         Next
 
         LoadGraphNodes(_switches, gr)
@@ -1163,7 +1163,7 @@ Public Class MicrogridRealization
         End If
 
         For Each br As BusRealization In BusRealizations
-            gr.Add(New GNode(br.Bus))
+            gr.Add(New GNode(br.Bus, INullable.NullStatusEnum.CannotBeNull))
 
             LoadGraphNodes(br.AllDieselGeneratorInfo, gr)
             LoadGraphNodes(br.AllNaturalGasGeneratorInfo, gr)
@@ -1176,7 +1176,7 @@ Public Class MicrogridRealization
             LoadGraphNodes(br.AllInverterInfo, gr)
 
             For Each ls As ILoadSection In br.LoadSections
-                gr.Add(New GNode(ls))
+                gr.Add(New GNode(ls, INullable.NullStatusEnum.CannotBeNull))
             Next
         Next
 
@@ -1185,8 +1185,8 @@ Public Class MicrogridRealization
             ' consulted here.
             If Not l.IsNull Then
                 Dim le As New GEdge(l, Nothing, Nothing)
-                Dim g1 As GNode = gr.GraphNode(l.FirstNode)
-                Dim g2 As GNode = gr.GraphNode(l.SecondNode)
+                Dim g1 As GNode = gr(l.FirstNode)
+                Dim g2 As GNode = gr(l.SecondNode)
 
                 ' A line end with no asset in the graph gets a BlankNode at that end's
                 ' location, so every edge has a node at both ends.
@@ -1247,7 +1247,7 @@ Public Class MicrogridRealization
         sortedKeys.Sort(StringIdentifiedComparer(Of KeyT).INSTANCE)
 
         For Each ent As KeyT In sortedKeys
-            seed = HashCombine(seed, ent.StringID, col(ent).First.StringID)
+            seed = Common.Util.UtilFuncs.HashCombine(seed, ent.StringID, col(ent).First.StringID)
         Next
 
         Return seed
@@ -1262,7 +1262,7 @@ Public Class MicrogridRealization
         sortedKeys.Sort(StringIdentifiedComparer(Of KeyT).INSTANCE)
 
         For Each ent As KeyT In sortedKeys
-            seed = HashCombine(seed, ent.StringID)
+            seed = Common.Util.UtilFuncs.HashCombine(seed, ent.StringID)
         Next
 
         Return seed
@@ -1432,10 +1432,10 @@ Public Class MicrogridRealization
     Private Shared Function MakeDictionary(Of T As IUniquelyIdentified, StatT)(fromList As IEnumerable(Of T), Optional skipNulls As Boolean = True) As Dictionary(Of T, StatT)
         Dim retDict As New UIDDictionary(Of T, StatT)(fromList.Count)
 
-        For Each t As T In fromList
+        For Each itm As T In fromList
             ' Nothing entries are skipped unless skipNulls is False, and every statistics
             ' value starts as Nothing.
-            If t IsNot Nothing OrElse Not skipNulls Then retDict.Add(t, Nothing)
+            If itm IsNot Nothing OrElse Not skipNulls Then retDict.Add(itm, Nothing)
         Next
 
         Return retDict
@@ -1444,7 +1444,7 @@ Public Class MicrogridRealization
     Private Shared Function MakeDictionary(Of T As {ISpecified(Of SpecT), IUniquelyIdentified}, SpecT As Specification, StatT)(fromList As IReadOnlyCollection(Of T), Optional skipNulls As Boolean = True) As Dictionary(Of T, Tuple(Of SpecT, StatT))
         Dim retDict As New UIDDictionary(Of T, Tuple(Of SpecT, StatT))(fromList.Count)
 
-        For Each t As T In fromList
+        For Each itm As T In fromList
             Dim defSpec As SpecT = Nothing
 
             ' An asset with exactly one specification has no choice to make, so that
@@ -1452,13 +1452,13 @@ Public Class MicrogridRealization
             ' for a design option to fill. When the single specification IsNull and skipNulls
             ' is set, the asset is left out entirely, so it is absent from every total, the
             ' graph and the saved statistics.
-            If t.Specifications.Count = 1 Then
-                defSpec = t.Specifications(0)
+            If itm.Specifications.Count = 1 Then
+                defSpec = itm.Specifications(0)
 
                 If defSpec.IsNull AndAlso skipNulls Then Continue For
             End If
 
-            retDict.Add(t, New Tuple(Of SpecT, StatT)(defSpec, Nothing))
+            retDict.Add(itm, New Tuple(Of SpecT, StatT)(defSpec, Nothing))
         Next
 
         Return retDict

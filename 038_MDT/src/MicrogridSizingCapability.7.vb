@@ -31,7 +31,7 @@ Partial Public Class MicrogridSizingCapability
                                                                       ChangingMaxPaybackPeriodEvent, AfterChangingMaxPaybackPeriodEvent, ChangedMaxPaybackPeriodEvent, ChangeMaxPaybackPeriodCanceledEvent, _
                                                                       New UnarySub(Of String)(AddressOf RaisePropertyChanged), MAXPAYBACKPERIOD_PROP, _
                                                                                             "Maximum number of years to payback microgrid purchases", _
-                                                                      BuildChangeDescription(Of Double)("maximum number of years to payback microgrid purchases", Me, MaxPaybackPeriod, value), undos, Nothing, True)
+                                                                      Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("maximum number of years to payback microgrid purchases", Me, MaxPaybackPeriod, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -54,7 +54,7 @@ Partial Public Class MicrogridSizingCapability
         UndoManager.ExecuteUndoablePropertyChange(Of MicrogridSizingCapability, Double)(Me, INT_RATE_TAG, _interestRate, value, _
                                                                                        ChangingInterestRateEvent, AfterChangingInterestRateEvent, ChangedInterestRateEvent, ChangeInterestRateCanceledEvent, _
                                                                                        New UnarySub(Of String)(AddressOf RaisePropertyChanged), INTERESTRATE_PROP, "Interest rate for microgrid purchases", _
-                                                                        BuildChangeDescription(Of Double)("interest rate for microgrid purchases", Me, InterestRate, value), undos, Nothing, True)
+                                                                        Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("interest rate for microgrid purchases", Me, InterestRate, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -75,7 +75,7 @@ Partial Public Class MicrogridSizingCapability
         UndoManager.ExecuteUndoablePropertyChange(Of MicrogridSizingCapability, Solvers)(Me, SOLVER_TAG, _solver, value, _
                                                                                           ChangingSolverEvent, AfterChangingSolverEvent, ChangedSolverEvent, ChangeSolverCanceledEvent, _
                                                                                           New UnarySub(Of String)(AddressOf RaisePropertyChanged), SOLVER_PROP, "Solver for solving the MILP", _
-                                                                                          BuildChangeDescription(Of Solvers)("solver for solving the MILP", Me, Me.Solver, value), undos, Nothing, True)
+                                                                                          Common.Entities.UtilFuncs.BuildChangeDescription(Of Solvers)("solver for solving the MILP", Me, Me.Solver, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -103,10 +103,10 @@ Partial Public Class MicrogridSizingCapability
     Get
       ' Returns on the first DER or wind generator with UsedSwitch set; with both lists empty the
       ' result rests on solar and battery purchase alone.
-      For Each d In myDERs
-        If d.UsedSwitch Then Return True
+      For Each der As DER In myDERs
+        If der.UsedSwitch Then Return True
       Next
-      For Each w In myWindGenerators
+      For Each w As MSCWindGenerator In myWindGenerators
         If w.UsedSwitch Then Return True
       Next
       Return SolarGenerator.AllowPurchase OrElse Battery.AllowPurchase
@@ -296,11 +296,11 @@ Partial Public Class MicrogridSizingCapability
     Return (typedOther._maxPaybackPeriod = _maxPaybackPeriod) _
         AndAlso (typedOther._interestRate = _interestRate) _
         AndAlso (typedOther._solver = _solver) _
-        AndAlso IDMapEqualsMaybeNull(Of Market)(typedOther.myMarket, myMarket, idMap) _
-        AndAlso IDMapEqualsMaybeNull(Of MSCBattery)(typedOther.myBattery, myBattery, idMap) _
-        AndAlso IDMapEqualsMaybeNull(Of MSCSolarGenerator)(typedOther.mySolarGenerator, mySolarGenerator, idMap) _
-        AndAlso IDMapEqualsMaybeNull(Of MSCBaselineCostConstraint)(typedOther.BaselineCostConstraint, BaselineCostConstraint, idMap) _
-        AndAlso IDMapEqualsMaybeNull(Of MSCInvestmentsCostConstraint)(typedOther.InvestmentsCostConstraint, InvestmentsCostConstraint, idMap) _
+        AndAlso Common.Entities.UtilFuncs.IDMapEqualsMaybeNull(Of Market)(typedOther.myMarket, myMarket, idMap) _
+        AndAlso Common.Entities.UtilFuncs.IDMapEqualsMaybeNull(Of MSCBattery)(typedOther.myBattery, myBattery, idMap) _
+        AndAlso Common.Entities.UtilFuncs.IDMapEqualsMaybeNull(Of MSCSolarGenerator)(typedOther.mySolarGenerator, mySolarGenerator, idMap) _
+        AndAlso Common.Entities.UtilFuncs.IDMapEqualsMaybeNull(Of MSCBaselineCostConstraint)(typedOther.BaselineCostConstraint, BaselineCostConstraint, idMap) _
+        AndAlso Common.Entities.UtilFuncs.IDMapEqualsMaybeNull(Of MSCInvestmentsCostConstraint)(typedOther.InvestmentsCostConstraint, InvestmentsCostConstraint, idMap) _
         AndAlso Common.Entities.UtilFuncs.ItemListEquality(Of DER, DER)(typedOther.myDERs, myDERs, idMap, True) _
         AndAlso Common.Entities.UtilFuncs.ItemListEquality(Of MSCWindGenerator, MSCWindGenerator)(typedOther.myWindGenerators, myWindGenerators, idMap, True)
   End Function
@@ -359,8 +359,8 @@ Partial Public Class MicrogridSizingCapability
     into.AddChild(myMarket, typeTag, myMarket.GUID.ToString, errLog)
     into.AddChild(myBattery, typeTag, myBattery.GUID.ToString, errLog)
     into.AddChild(mySolarGenerator, typeTag, mySolarGenerator.GUID.ToString, errLog)
-    SerializeEntities(into, myDERs, typeTag, errLog)
-    SerializeEntities(into, myWindGenerators, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myDERs, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myWindGenerators, typeTag, errLog)
     into.AddChild(myMicrogrid, typeTag, myMicrogrid.GUID.ToString, errLog)
 
     into.AddDouble(MAX_PAY_PER_TAG, _maxPaybackPeriod)
@@ -404,8 +404,8 @@ Partial Public Class MicrogridSizingCapability
     _solver = CType(ExtractInt32(from, SOLVER_TAG, 1, errLog, StringID, "GLPK"), Solvers)
 
     ' DERs and wind generators are read with this entity as owner, after the scalar values.
-    DeserializeEntities(typeTag, from, errLog, myDERs, False, Me)
-    DeserializeEntities(typeTag, from, errLog, myWindGenerators, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, myDERs, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, myWindGenerators, False, Me)
 
     ' MicroGrid
     nodes = from.ChildrenOfType(GetType(Microgrid), False)
@@ -484,7 +484,7 @@ Partial Public Class MicrogridSizingCapability
     ' The Event backing field is Nothing when no handler is attached, so the context is only built
     ' when someone listens.
     If (AddingDEREvent IsNot Nothing) Then
-      args.Context = MakeAdditionContext(Of MicrogridSizingCapability, DER)(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of MicrogridSizingCapability, DER)(Me, args)
       RaiseEvent AddingDER(Me, args)
     End If
   End Sub
@@ -497,7 +497,7 @@ Partial Public Class MicrogridSizingCapability
     ' Each added DER's name changes are routed to DER_ChangingStringID.
     AddHandler args.Item.ChangingStringID, AddressOf DER_ChangingStringID
     RaisePropertyChanged("DERs")
-    Dim undoUnit As IUndoPack = CreateUndoableListInsert(CType(myDERs, IListWithUndo(Of DER)), AddedDEREvent, args, Me, "")
+    Dim undoUnit As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(CType(myDERs, IListWithUndo(Of DER)), AddedDEREvent, args, Me, "")
     ' AddedDER is raised only when an undo unit was created for the insert.
     If (undoUnit IsNot Nothing) Then RaiseEvent AddedDER(Me, New ModifiedListWithUndoEventArgs(Of DER)(args, undoUnit))
   End Sub
@@ -509,7 +509,7 @@ Partial Public Class MicrogridSizingCapability
   Private Sub myDERs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of DER)) Handles myDERs.RemovingItem
     If (RemovingDEREvent IsNot Nothing) Then
       ' The removal context is only built when RemovingDER has listeners.
-      args.Context = MakeRemovalContext(Of MicrogridSizingCapability, DER)(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of MicrogridSizingCapability, DER)(Me, args)
       RaiseEvent RemovingDER(Me, args)
     End If
   End Sub

@@ -92,7 +92,7 @@ Partial Public Class MicrogridSizingCapability
         LOGENTMGR.Prototype(ERRS.SOLVER_GUROBI) = MakePrototype(LogCategories.Warning,
             "The selected MILP solver is Gurobi.  This will only work if you have a licensed installation of Gurobi.  It is not included in the MDT.",
             "Gurobi is a commercial solver and is not distributed with the MDT. If you have it installed and licensed, then the MDT can call it to solve the sizing input MILP.")
-        LOGENTMGR.Prototype(ERRS.NO_LOADS) = MakePrototype(NotDisplayed,
+        LOGENTMGR.Prototype(ERRS.NO_LOADS) = MakePrototype(LogCategories.Verbose,
             "The Microgrid sizing input does Not contain any loads.",
             "Sizing optimization cannot be done without load profiles.")
         LOGENTMGR.AssertEntityType(GetType(MicrogridSizingCapability))
@@ -291,7 +291,7 @@ Partial Public Class MicrogridSizingCapability
         RaisePropertyChanged(NameOf(DERs))
 
         ' Raise the undo part of the CollectionChanged to other listeners.
-        Dim mypack As IUndoPack = CreateCheckedUndoableListRemove(Of DER)(myDERs, RemovedDEREvent, args, Me, "")
+        Dim mypack As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of DER)(myDERs, RemovedDEREvent, args, Me, "")
         ' The undo pack can be Nothing, and then RemovedDER is not raised at all.
         If mypack IsNot Nothing Then
             RaiseEvent RemovedDER(Me,
@@ -312,7 +312,7 @@ Partial Public Class MicrogridSizingCapability
 
         ' Raise the event to other listeners.
         If MovingDEREvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of DER)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of DER)(Me, args)
             RaiseEvent MovingDER(Me, args)
         End If
     End Sub
@@ -332,7 +332,7 @@ Partial Public Class MicrogridSizingCapability
         If MovedDEREvent IsNot Nothing Then
             ' The undo pack for a move is built only when MovedDER has subscribers. Without
             ' them no undo is recorded.
-            Dim mypack As IUndoPack = CreateComplementaryMethodUndoForMove(Of DER)(Me, myDERs, args)
+            Dim mypack As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of DER)(Me, myDERs, args)
             RaiseEvent MovedDER(Me, New MovedListItemWithUndoEventArgs(Of DER)(args, mypack))
         End If
     End Sub
@@ -361,12 +361,12 @@ Partial Public Class MicrogridSizingCapability
         'Make sure that the name for the MSCWindGenerator is unique.
         If Not CheckIDUniqueness(Of MSCWindGenerator)(args.Item.StringID, myWindGenerators) Then
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the MSC.",
-                                  NotDisplayed)
+                                  LogCategories.Verbose)
         End If
 
         ' Raise the event to other listeners.
         If AddingWindGeneratorEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of MicrogridSizingCapability, MSCWindGenerator)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of MicrogridSizingCapability, MSCWindGenerator)(Me, args)
             RaiseEvent AddingWindGenerator(Me, args)
         End If
     End Sub
@@ -389,7 +389,7 @@ Partial Public Class MicrogridSizingCapability
         RaisePropertyChanged(NameOf(WindGenerators))
 
         ' Raise the undo part of the CollectionChanged to other listeners.
-        Dim mypack As IUndoPack = CreateUndoableListInsert(Of MSCWindGenerator)(myWindGenerators, AddedWindGeneratorEvent, args, Me, "")
+        Dim mypack As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(Of MSCWindGenerator)(myWindGenerators, AddedWindGeneratorEvent, args, Me, "")
         ' The undo pack can be Nothing, and then AddedWindGenerator is not raised.
         If mypack IsNot Nothing Then
             RaiseEvent AddedWindGenerator(Me, New ModifiedListWithUndoEventArgs(Of MSCWindGenerator)(args, mypack))
@@ -406,7 +406,7 @@ Partial Public Class MicrogridSizingCapability
 
         ' Raise the event to other listeners.
         If RemovingWindGeneratorEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of MicrogridSizingCapability, MSCWindGenerator)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of MicrogridSizingCapability, MSCWindGenerator)(Me, args)
             RaiseEvent RemovingWindGenerator(Me, args)
         End If
     End Sub
@@ -425,7 +425,7 @@ Partial Public Class MicrogridSizingCapability
         RaisePropertyChanged(NameOf(WindGenerators))
 
         ' Raise the undo part of the CollectionChanged to other listeners.
-        Dim mypack As IUndoPack = CreateCheckedUndoableListRemove(Of MSCWindGenerator)(myWindGenerators, RemovedWindGeneratorEvent, args, Me, "")
+        Dim mypack As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of MSCWindGenerator)(myWindGenerators, RemovedWindGeneratorEvent, args, Me, "")
         ' The undo pack can be Nothing, and then RemovedWindGenerator is not raised.
         If mypack IsNot Nothing Then
             RaiseEvent RemovedWindGenerator(Me,
@@ -443,7 +443,7 @@ Partial Public Class MicrogridSizingCapability
 
         ' Raise the event to other listeners.
         If MovingWindGeneratorEvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of MSCWindGenerator)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of MSCWindGenerator)(Me, args)
             RaiseEvent MovingWindGenerator(Me, args)
         End If
     End Sub
@@ -462,7 +462,7 @@ Partial Public Class MicrogridSizingCapability
         ' Raise the undo part of the CollectionChanged to other listeners.
         If MovedWindGeneratorEvent IsNot Nothing Then
             ' The undo pack for a move is built only when MovedWindGenerator has subscribers.
-            Dim mypack As IUndoPack = CreateComplementaryMethodUndoForMove(Of MSCWindGenerator)(Me, myWindGenerators, args)
+            Dim mypack As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of MSCWindGenerator)(Me, myWindGenerators, args)
             RaiseEvent MovedWindGenerator(Me, New MovedListItemWithUndoEventArgs(Of MSCWindGenerator)(args, mypack))
         End If
     End Sub
@@ -503,14 +503,14 @@ Partial Public Class MicrogridSizingCapability
         ' and then if UIDs are not preserved, map the original ID to the new one.
 
         For Each e0 As ET In from
-            Dim e As ET = CType(e0.Clone(Me, copyUID), ET)
+            Dim e As ET = CType(CType(e0, IMSCEntity).Clone(Me, copyUID), ET)
             [into].Add(e)
-            DirectCast(IDMapManager, IDMapManager).AbsorbFrom(e)
+            IDMapManager.AbsorbFrom(e)
 
             ' When UIDs are kept, the clone has the source GUID, so no old-to-new entry is
             ' needed.
             If Not copyUID Then _
-                DirectCast(IDMapManager, IDMapManager)(e0) = e.GUID
+                IDMapManager(e0) = e.GUID
         Next
     End Sub
 

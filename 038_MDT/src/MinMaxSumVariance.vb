@@ -56,6 +56,11 @@ Public Class MinMaxSumVariance
 
 
 #Region "Constructors"
+    ''' <summary>Empty statistics: no observations, zero sum and variance.</summary>
+    Public Sub New()
+        Me.New(0.0R, 0.0R, 0.0R, 0UL, 0.0R, 0.0R)
+    End Sub
+
     Public Sub New(ByVal min As Double, ByVal max As Double, ByVal sum As Double, ByVal count As ULong, _
                    ByVal immediateMean As Double, ByVal variance As Double)
         MyBase.New(min, max, sum, count)

@@ -45,6 +45,11 @@ Public Class MinMaxWMeanMoment
 
 #Region "Constructors"
 
+    ''' <summary>Empty statistics: no observations, all sums and moments zero.</summary>
+    Public Sub New()
+        Me.New(0.0R, 0.0R, 0.0R, 0UL, 0.0R, 0.0R, 0.0R, 0.0R)
+    End Sub
+
     ''' <summary>
     ''' Every argument except weightedVariance goes to MinMaxWMean in the same order.
     ''' </summary>

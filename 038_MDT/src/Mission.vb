@@ -82,7 +82,7 @@ Public Class Mission
   ''' The field initializer gives every mission an empty top node. Deserialization and cross-site
   ''' copies replace it once references are resolved.
   ''' </summary>
-  Private WithEvents myMFTree As New AndNode(Nothing)       'The internal representation of the mission (which may be just when loaded if external references cannot be resolved immediately).
+  Private WithEvents myMFTree As New AndNode()       'The internal representation of the mission (which may be just when loaded if external references cannot be resolved immediately).
 
   Private _priority As Integer        'The priority of this mission.
 
@@ -177,24 +177,24 @@ Public Class Mission
       If otherMissionNode Is Me Then
 
         'Trying to put this mission in under itself would cause inifinite recursion.
-        args.CancelWithReason(GetTypeAndIDString() & " cannot be added as a node under itself.", LogCategories.RESULTSINTERNAL)
+        args.CancelWithReason(GetTypeAndIDString() & " cannot be added as a node under itself.", LogCategories.Information)
       Else
 
         'Cannot include other missions in a mission.
-        args.CancelWithReason("Missions cannot be added as nodes under other missions. " & FirstCharUpper(otherMissionNode.GetTypeAndIDString()) & " cannot be added as a node under " & GetTypeAndIDString() & ".", LogCategories.RESULTSINTERNAL)
+        args.CancelWithReason("Missions cannot be added as nodes under other missions. " & FirstCharUpper(otherMissionNode.GetTypeAndIDString()) & " cannot be added as a node under " & GetTypeAndIDString() & ".", LogCategories.Information)
       End If
 
       'Cancel adding any other non-mission-function, non-mission operator node.
     ElseIf item.ParentNode IsNot Nothing AndAlso Not (IsMissionFunctionTopNode(item) OrElse IsMissionFunctionLevelOperatorNode(item)) Then
       Dim msg As String = GetNodeText(item)
-      args.CancelWithReason(FirstCharUpper(msg) & " cannot be added to " & GetTypeAndIDString() & ". Only mission function or operator nodes containing only mission functions or operators can be added to a mission.", LogCategories.RESULTSINTERNAL)
+      args.CancelWithReason(FirstCharUpper(msg) & " cannot be added to " & GetTypeAndIDString() & ". Only mission function or operator nodes containing only mission functions or operators can be added to a mission.", LogCategories.Information)
     End If
 
     'Cancel adding any non-mission function node to this mission.
     If IsA(Of ITreeNode(Of Object))(item, GetType(OperatorNode), False) AndAlso Not IsOperatorNodeContainingOnlyMissionFunctions(item) Then
       ' This check is separate from the chain above. It applies to any operator node, including
       ' one that has no parent yet.
-      args.CancelWithReason("Only mission function or operator nodes containing only mission functions can be added to " & GetTypeAndIDString() & ".  The supplied node contains non mission function elements.", LogCategories.RESULTSINTERNAL)
+      args.CancelWithReason("Only mission function or operator nodes containing only mission functions can be added to " & GetTypeAndIDString() & ".  The supplied node contains non mission function elements.", LogCategories.Information)
     End If
   End Sub
 
@@ -217,7 +217,7 @@ Public Class Mission
 
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return GetTypeName(Me, "Name")
+      Return Common.Util.UtilFuncs.GetTypeName(Me, "Name")
     End Get
   End Property
 
@@ -670,7 +670,7 @@ Public Class Mission
     ' new one. Nested operator nodes then get their handlers as they are added below.
     ' ResolveAllReferences may run more than once, and each run builds a fresh tree from the
     ' same saved data, so an earlier run's nodes are dropped rather than duplicated.
-    myMFTree = New AndNode(Nothing) With {.CheckForMultipleChildren = False}
+    myMFTree = New AndNode() With {.CheckForMultipleChildren = False}
 
     'Read the node(s) under the top node into the new mission tree.
     ReadAndInstallNodes(topNode1, myMFTree)
@@ -712,7 +712,7 @@ Public Class Mission
     Select Case TType
       ' These names must match the TypeName values MakeNode wrote. Changing a type's name would
       ' make saved trees fail to load.
-      Case GetTypeName(Of MissionFunction)("Name")
+      Case Common.Util.UtilFuncs.GetTypeName(Of MissionFunction)("Name")
         ' The saved GUID is mapped through the site before the lookup, because a mission
         ' function's ID after loading need not equal the ID that was written.
         Dim srcID As Guid = fromNode.Value.Second, resID As Guid = mySite.ResolveID(srcID)
@@ -723,14 +723,14 @@ Public Class Mission
         otn.Value = mF
         Return (otn, False)
 
-      Case GetTypeName(Of AndNode)("Name")
-        Return (New AndNode(Nothing), True)
+      Case Common.Util.UtilFuncs.GetTypeName(Of AndNode)("Name")
+        Return (New AndNode(), True)
 
-      Case GetTypeName(Of OrNode)("Name")
-        Return (New OrNode(Nothing), True)
+      Case Common.Util.UtilFuncs.GetTypeName(Of OrNode)("Name")
+        Return (New OrNode(), True)
 
-      Case GetTypeName(Of MofNNode)("Name")
-        Return (New MofNNode(Nothing), True)
+      Case Common.Util.UtilFuncs.GetTypeName(Of MofNNode)("Name")
+        Return (New MofNNode(), True)
 
     End Select
 

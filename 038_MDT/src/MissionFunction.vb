@@ -366,7 +366,7 @@ Public Class MissionFunction : Inherits SiteEntity
     If mg Is Nothing Then Return
     ' All load removals for this microgrid's busses are gathered in one series pack and added to
     ' the caller's pack as a single entry, so they undo together.
-    Dim myUndos As New UndoPack(ICompoundUndoable.BehaviorType.Series)
+    Dim myUndos As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
     For Each b As Bus In mg.Busses
       OnBusRemoved(b, myUndos)
     Next
@@ -437,7 +437,7 @@ Public Class MissionFunction : Inherits SiteEntity
     ' AddingLoadSectionNodeEvent is the event's backing delegate and is Nothing when nothing is
     ' subscribed. The text context is only built for listeners.
     If AddingLoadSectionNodeEvent Is Nothing Then Exit Sub
-    args.Context = MakeAdditionContext(Me, GetNodeText(args.Item))
+    args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, GetNodeText(args.Item))
     RaiseEvent AddingLoadSectionNode(Me, args)
   End Sub
 
@@ -449,7 +449,7 @@ Public Class MissionFunction : Inherits SiteEntity
     MyBase.RaisePropertyChanged("MissionFunctions")
     ' Every addition at any depth gets an undo entry. AddedLoadSectionNode is raised only when one
     ' was created.
-    Dim undos As IUndoPack = CreateUndoableTreeNodeInsert(Of Object)(args, Me.GetTypeAndIDString, Function(n As ITreeNode(Of Object)) GetNodeText(n), "")
+    Dim undos As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableTreeNodeInsert(Of Object)(args, Me.GetTypeAndIDString, Function(n As ITreeNode(Of Object)) GetNodeText(n), "")
     Dim opNode As DRANONO.OperatorNode = TryCast(args.Item, DRANONO.OperatorNode)
     If opNode IsNot Nothing Then
       ' Nested operator nodes send their events to these same handlers, so an edit at any depth
@@ -467,7 +467,7 @@ Public Class MissionFunction : Inherits SiteEntity
     ' As with adding, the removal context is built only when RemovingLoadSectionNode has
     ' listeners.
     If RemovingLoadSectionNodeEvent Is Nothing Then Exit Sub
-    args.Context = MakeRemovalContext(Me, GetNodeText(args.Item))
+    args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, GetNodeText(args.Item))
     RaiseEvent RemovingLoadSectionNode(Me, args)
   End Sub
 
@@ -477,7 +477,7 @@ Public Class MissionFunction : Inherits SiteEntity
 
   Private Sub myLoadTree_RemovedChild(ByVal sender As ITreeNode(Of Object), ByVal args As ModifiedTreeNodeEventArgs(Of Object)) Handles myLoadTree.RemovedChild
     MyBase.RaisePropertyChanged("MissionFunctions")
-    Dim undoData As ValueTuple(Of IUndoPack, IUndoable) = CreateUndoableTreeNodeRemove(Of Object)(args, Me.GetTypeAndIDString, Function(n As ITreeNode(Of Object)) GetNodeText(n), "")
+    Dim undoData As ValueTuple(Of IUndoPack, IUndoable) = Common.Entities.UtilFuncs.CreateUndoableTreeNodeRemove(Of Object)(args, Me.GetTypeAndIDString, Function(n As ITreeNode(Of Object)) GetNodeText(n), "")
     Dim undos As IUndoPack = undoData.Item1
     Dim undo As IUndoable = undoData.Item2
     ' Disables redo only for removals made while _redoDisabled is set.

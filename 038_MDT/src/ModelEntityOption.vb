@@ -71,7 +71,7 @@ Public MustInherit Class ModelEntityOption(Of EntityT As IEntity) : Inherits Mod
   Protected Shared Function CloneIf(Of T As {IMicrogridEntity, Entity})(item As T, forMG As Microgrid, Optional copyUID As Boolean = True) As T
     ' For the item's own microgrid the same object is returned, shared and not copied.
     If forMG Is item.Microgrid Then Return item
-    Dim newItem As T = item.Clone(forMG, copyUID)
+    Dim newItem As T = CType(CType(item, IMicrogridEntity).Clone(forMG, copyUID), T)
     ' References are resolved before returning so the clone is usable in its new microgrid.
     newItem.ResolveAllReferences()
     Return newItem
@@ -85,7 +85,7 @@ Public MustInherit Class ModelEntityOption(Of EntityT As IEntity) : Inherits Mod
   Protected Shared Function CloneIf(Of T As {IBusEntity, Entity})(item As T, forBus As Bus, Optional copyUID As Boolean = True) As T
     ' For the item's own bus the same object is returned, shared and not copied.
     If forBus Is item.Bus Then Return item
-    Dim newItem As T = item.Clone(forBus, copyUID)
+    Dim newItem As T = CType(CType(item, IBusEntity).Clone(forBus, copyUID), T)
     newItem.ResolveAllReferences()
     Return newItem
   End Function

@@ -180,7 +180,7 @@ Public Class MonthlyDemandRate : Inherits MarketEntity
                                                   ChangedStartMonthEvent, ChangeStartMonthCanceledEvent,
                                                   Sub(s) RaisePropertyChanged(s), STARTMONTH_PROP,
                                                   "start month change",
-                                                  BuildChangeDescription(Of MonthEnum)("Start Month",
+                                                  Common.Entities.UtilFuncs.BuildChangeDescription(Of MonthEnum)("Start Month",
                                                                                        Me, Me.StartMonth, value),
                                                   undos)
       End If
@@ -205,7 +205,7 @@ Public Class MonthlyDemandRate : Inherits MarketEntity
                                                   ChangedEndMonthEvent, ChangeEndMonthCanceledEvent,
                                                   Sub(s) RaisePropertyChanged(s), ENDMONTH_PROP,
                                                   "end month change",
-                                                  BuildChangeDescription(Of MonthEnum)("End Month", Me, Me.EndMonth, value),
+                                                  Common.Entities.UtilFuncs.BuildChangeDescription(Of MonthEnum)("End Month", Me, Me.EndMonth, value),
                                                   undos)
       End If
     End Set
@@ -229,7 +229,7 @@ Public Class MonthlyDemandRate : Inherits MarketEntity
                                                   ChangedDemandTypeEvent, ChangeDemandTypeCanceledEvent,
                                                   Sub(s) RaisePropertyChanged(s), DEMANDTYPE_PROP,
                                                   "demand type change",
-                                                  BuildChangeDescription(Of String)("Demand Type", Me, GetEnumDisplayValue(Me.DemandType), GetEnumDisplayValue(value)),
+                                                  Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("Demand Type", Me, GetEnumDisplayValue(Me.DemandType), GetEnumDisplayValue(value)),
                                                   undos)
       End If
     End Set
@@ -255,7 +255,7 @@ Public Class MonthlyDemandRate : Inherits MarketEntity
                                                                                 ChangedRateEvent, ChangeRateCanceledEvent,
                                                                                 Sub(s) RaisePropertyChanged(s), RATE_PROP,
                                                                                 RATE_TAG,
-                                                                                BuildChangeDescription(Of Double)("rate", Me, _rate, value),
+                                                                                Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("rate", Me, _rate, value),
                                                                                 undos)
       End If
     End Set

@@ -28,7 +28,7 @@ Public Class NaturalGasGenerator
     End Enum
 
     Shared Sub New()
-        LOGENTMGR(ERRS.UNOWNED) = MakePrototype(LogCategories.PROPERTY_ERR, "{0} is not part of a bus or a bus design option.", "This can happen when a generator is created but not explicitly explicitly added to a bus or bus design option.", "The type and name of the this generator.")
+        LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error, "{0} is not part of a bus or a bus design option.", "This can happen when a generator is created but not explicitly explicitly added to a bus or bus design option.", "The type and name of the this generator.")
 
         LOGENTMGR.AssertEntityType(GetType(NaturalGasGenerator))
     End Sub
@@ -127,7 +127,7 @@ Public Class NaturalGasGenerator
         If Me.IsInComplexOption Then Return errLog
         If Me.Bus IsNot Nothing AndAlso Me.Bus.NaturalGasGenerators.ContainsKey(Me.GUID) Then Return errLog
 
-        LOGENTMGR.AddEntryIf(ERRS.UNOWNED, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(GetTypeAndIDString))
+        LOGENTMGR.AddEntryIf(ERRS.UNOWNED, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString))
 
         Return errLog
     End Function

@@ -19,7 +19,7 @@ Public Class NaturalGasGeneratorSpecGenerator
   Public Overrides ReadOnly Property SpecificationTypeName() As String
     Get
       ' This matches the type name used in the undo pack title built by MakeSpecs.
-      Return Global.Common.Util.GetTypeName(Of NaturalGasGeneratorSpec)("Name")
+      Return Global.Common.Util.UtilFuncs.GetTypeName(Of NaturalGasGeneratorSpec)("Name")
     End Get
   End Property
 

@@ -121,9 +121,9 @@ Public Class NaturalGasPrice
   ''' overload taking an IUndoPack; looking it up by name alone would match both and throw
   ''' AmbiguousMatchException.
   ''' </summary>
-  Private Shared ReadOnly STARTMONTH_PROP As Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(STRT_MON_TAG, Type.EmptyTypes)
-  Private Shared ReadOnly ENDMONTH_PROP As Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(END_MON_TAG, Type.EmptyTypes)
-  Private Shared ReadOnly RATE_PROP As Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(RATE_TAG, Type.EmptyTypes)
+  Private Shared ReadOnly STARTMONTH_PROP As System.Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(STRT_MON_TAG, Type.EmptyTypes)
+  Private Shared ReadOnly ENDMONTH_PROP As System.Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(END_MON_TAG, Type.EmptyTypes)
+  Private Shared ReadOnly RATE_PROP As System.Reflection.PropertyInfo = GetType(NaturalGasPrice).GetProperty(RATE_TAG, Type.EmptyTypes)
   Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(NaturalGasPrice), False)
 
   ''' <summary>
@@ -249,7 +249,7 @@ Public Class NaturalGasPrice
     End Set
   End Property
 
-  Default Public WriteOnly Property StartMonth(undos As IUndoPack) As MonthEnum
+  Public WriteOnly Property StartMonth(undos As IUndoPack) As MonthEnum
     Set(ByVal value As MonthEnum)
       ' The description is built before the change is applied, so Me.StartMonth here is still
       ' the old month. Handlers of the changing event can cancel the change before _startMonth
@@ -267,8 +267,8 @@ Public Class NaturalGasPrice
                                                                                         "start month change",
                                                                                         Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("Start Month",
                                                                                                                                                   Me,
-                                                                                                                                                  GetEnumDisplayValue(Of MonthEnum)(Me.StartMonth, NameOf(EnumDisplay.Name)),
-                                                                                                                                                  GetEnumDisplayValue(Of MonthEnum)(value, NameOf(EnumDisplay.Name))),
+                                                                                                                                                  GetEnumDisplayValue(Of MonthEnum)(Me.StartMonth, "Name"),
+                                                                                                                                                  GetEnumDisplayValue(Of MonthEnum)(value, "Name")),
                                                                                         undos,
                                                                                         Nothing,
                                                                                         True)
@@ -308,8 +308,8 @@ Public Class NaturalGasPrice
                                                                                           "end month change",
                                                                                           Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("End Month",
                                                                                                                                                     Me,
-                                                                                                                                                    GetEnumDisplayValue(Of MonthEnum)(Me.EndMonth, NameOf(EnumDisplay.Name)),
-                                                                                                                                                    GetEnumDisplayValue(Of MonthEnum)(value, NameOf(EnumDisplay.Name))),
+                                                                                                                                                    GetEnumDisplayValue(Of MonthEnum)(Me.EndMonth, "Name"),
+                                                                                                                                                    GetEnumDisplayValue(Of MonthEnum)(value, "Name")),
                                                                                           undos,
                                                                                           Nothing,
                                                                                           True)
@@ -560,8 +560,8 @@ Public Class NaturalGasPrice
     ' Fields are written directly here, so no events fire, no undo entry is made and the rate is
     ' not tested. A negative rate read from an archive stays until VerifyUsability reports it.
     ' Missing tags fall back to byte 1, byte 12 and rate 0.0.
-    Me._startMonth = CType(Common.Serialization.UtilFuncs.ExtractByte(from, STRT_MON_TAG, CByte(1), errLog, Me.StringID, GetEnumDisplayValue(Of MonthEnum)(CType(CByte(1), MonthEnum), NameOf(EnumDisplay.Name))), MonthEnum)
-    Me._endMonth = CType(Common.Serialization.UtilFuncs.ExtractByte(from, END_MON_TAG, CByte(12), errLog, Me.StringID, GetEnumDisplayValue(Of MonthEnum)(CType(CByte(12), MonthEnum), NameOf(EnumDisplay.Name))), MonthEnum)
+    Me._startMonth = CType(Common.Serialization.UtilFuncs.ExtractByte(from, STRT_MON_TAG, CByte(1), errLog, Me.StringID, GetEnumDisplayValue(Of MonthEnum)(CType(CByte(1), MonthEnum), "Name")), MonthEnum)
+    Me._endMonth = CType(Common.Serialization.UtilFuncs.ExtractByte(from, END_MON_TAG, CByte(12), errLog, Me.StringID, GetEnumDisplayValue(Of MonthEnum)(CType(CByte(12), MonthEnum), "Name")), MonthEnum)
     Me._rate = Common.Serialization.UtilFuncs.ExtractDouble(from, RATE_TAG, 0.0, errLog, Me.StringID, "")
 
     Return errLog

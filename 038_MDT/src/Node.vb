@@ -203,7 +203,7 @@ Public Class Node
         End Set
     End Property
 
-    Public Property RealVoltage As Double
+    Public Property RealVoltage As Double Implements IVoltageNode.RealVoltage
         Get
             Return _voltage.Real
         End Get
@@ -212,7 +212,7 @@ Public Class Node
         End Set
     End Property
 
-    Public WriteOnly Property RealVoltage(undos As IUndoPack) As Double
+    Public WriteOnly Property RealVoltage(undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
         Set(value As Double)
             ' Only the real part changes. The imaginary part comes from the current value,
             ' e.g. (230, 5) with RealVoltage = 240 gives (240, 5). The write goes through
@@ -222,7 +222,7 @@ Public Class Node
         End Set
     End Property
 
-    Public Property ReactiveVoltage As Double
+    Public Property ReactiveVoltage As Double Implements IVoltageNode.ReactiveVoltage
         Get
             Return _voltage.Imaginary
         End Get
@@ -231,7 +231,7 @@ Public Class Node
         End Set
     End Property
 
-    Public WriteOnly Property ReactiveVoltage(undos As IUndoPack) As Double
+    Public WriteOnly Property ReactiveVoltage(undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
         Set(value As Double)
             ' Only the imaginary part changes, e.g. (230, 5) with ReactiveVoltage = -3 gives
             ' (230, -3). The write goes through Voltage.
@@ -389,7 +389,7 @@ Public Class Node
     Shared Sub New()
 
         ' Shared field initializers run before this body, so LOGENTMGR already exists here.
-        LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LOG_UNOWNED,
+        LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error,
                                                          "{0} is not part of a microgrid or a microgrid design option.",
                                                          "This can happen when a node is created but not explicitly added to a microgrid or microgrid design option.",
                                                          New String() {"The type and name of the this node."})

@@ -66,10 +66,10 @@ Public Class NodeStatistics
     ''' the unit label only. Unlike the LoadSectionStatistics version, no html tags wrap the text.
     ''' </summary>
     Public Overridable ReadOnly Property VoltageReport(Optional unitSys As Units.Managed.System = Nothing,
-                                            Optional inHTML As Boolean = True) As String
+                                            Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            Dim newLine As String = Util.HTML.Newline(inHTML, 1)
-            Dim tab As String = Util.HTML.Tab(inHTML, 1)
+            Dim newLine As String = Util.UtilFuncs.HTML.Newline(inHTML, 1)
+            Dim tab As String = Util.UtilFuncs.HTML.Tab(inHTML, 1)
 
 
             If (unitSys Is Nothing) Then unitSys = Driver.Units.WNTR
@@ -79,27 +79,27 @@ Public Class NodeStatistics
 
 
             ' Called without a site, so the header is always the short form.
-            str.Append(Util.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
+            str.Append(Util.UtilFuncs.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
             If inHTML Then str.Append("<hr>")
 
             Dim mean As Double = Math.Round(_voltage.Mean, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Mean: ", inHTML)).Append(mean).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Mean: ", inHTML)).Append(mean).Append(voltageUnitStr).Append(newLine)
 
             Dim min As Double = Math.Round(_voltage.Min, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Min: ", inHTML)).Append(min).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Min: ", inHTML)).Append(min).Append(voltageUnitStr).Append(newLine)
 
             Dim max As Double = Math.Round(_voltage.Max, 3)
-            str.Append(tab).Append(Util.HTML.Bold("Max: ", inHTML)).Append(max).Append(voltageUnitStr).Append(newLine)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Max: ", inHTML)).Append(max).Append(voltageUnitStr).Append(newLine)
 
             ' A NaN deviation prints as "----", still followed by the unit label.
             Dim sd As String = UtilFuncs.NaNValueStr(_voltage.WeightedStandardDeviation, Function(v) Math.Round(v, 3).ToString(), "----")
-            str.Append(tab).Append(Util.HTML.Bold("Standard Deviation: ", inHTML)).Append(sd).Append(voltageUnitStr)
+            str.Append(tab).Append(Util.UtilFuncs.HTML.Bold("Standard Deviation: ", inHTML)).Append(sd).Append(voltageUnitStr)
 
             Return str.ToString
         End Get
     End Property
     Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Units.Managed.System = Nothing,
-                                            Optional inHTML As Boolean = True) As String
+                                            Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
             Return VoltageReport(unitSys, inHTML)
         End Get

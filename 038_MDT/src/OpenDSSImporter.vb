@@ -102,7 +102,7 @@ Public Class OpenDSSImporter
   Public Overrides Function [Import](fromFile As System.String) As Log
 
     _tabooDSSFiles.Clear()
-    _filePath = Path.GetDirectoryName(fromFile)
+    _filePath = IO.Path.GetDirectoryName(fromFile)
 
     Dim importUndos As UndoPack = New UndoPack($"Install imported circuits from ""{fromFile}"".", ICompoundUndoable.BehaviorType.Sequential)
 
@@ -110,12 +110,12 @@ Public Class OpenDSSImporter
     ' only when none exists, and that creation is recorded in the undo pack.
     _mg = Driver.INSTANCE.Site.Microgrids.FirstOrDefault()
     If _mg Is Nothing Then
-      _mg = New Microgrid(Driver.INSTANCE.Site, Path.GetFileName(fromFile))
+      _mg = New Microgrid(Driver.INSTANCE.Site, IO.Path.GetFileName(fromFile))
       Driver.INSTANCE.Site.Models.Add(_mg, importUndos)
     End If
 
     Dim warnLog As New Log()
-    Dim args As New ImporterExporterInputArgs(New Log(), GraphicalMessageManager.Style.YesNoCancel, INSTALL_SWITCH_MSG, warnLog)
+    Dim args As New ImporterExporterInputArgs(New Log(), GraphicalMessageManager.Style.YES_NO_CANCEL, INSTALL_SWITCH_MSG, warnLog)
     RaiseNeedUserInput(args)
     Dim response As GraphicalMessageManager.OperationResult = args.Response
     ' Any answer other than Yes, including Cancel, imports without load switches.
@@ -138,7 +138,7 @@ Public Class OpenDSSImporter
     ParseDSSFile(fromFile, undos, retLog)
     ResolveTransformerSpecs()
     ' The first element is always Nothing; Import returns only the log.
-    Return UtilFuncs.MakePair(Of WaterNetwork, Log)(Nothing, retLog)
+    Return Common.Util.UtilFuncs.MakePair(Of WaterNetwork, Log)(Nothing, retLog)
   End Function
 
   ''' <summary>
@@ -693,7 +693,7 @@ Public Class OpenDSSImporter
     ' Skips the eight characters of "redirect". The path is resolved against the directory of
     ' the top-level file. The redirected file is fully parsed before the next line of this file.
     Dim redirString As String = line.Trim().Substring(8).Trim()
-    redirString = Path.Combine(_filePath, redirString)
+    redirString = IO.Path.Combine(_filePath, redirString)
     ParseDSSFile(redirString, undos, errLog)
   End Sub
 
@@ -701,7 +701,7 @@ Public Class OpenDSSImporter
     ' Skips the nine characters of "buscoords". The path is resolved the same way as for
     ' redirect.
     Dim coordStr As String = line.Trim().Substring(9).Trim()
-    coordStr = Path.Combine(_filePath, coordStr)
+    coordStr = IO.Path.Combine(_filePath, coordStr)
     ParseCoordFile(coordStr, undos, errLog)
   End Sub
 
@@ -1075,7 +1075,7 @@ Public Class OpenDSSImporter
     Dim ln As New LoadDataWithTier(lName, ls, 0.0) With {.LoadTier = Driver.INSTANCE.LoadTiers(1)}
     ' The apparent power is stored as the only data point, index 0, of a load with a 1-hour
     ' period and interval.
-    ln.LoadDataList(0, undos) = apparPower
+    ln.LoadDataList().Item(0, undos) = apparPower
     ls.LoadDataSets.Add(ln)
     busPick.LoadSections.Add(ls)
 

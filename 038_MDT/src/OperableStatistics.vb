@@ -82,7 +82,12 @@ Public Class OperableStatistics
     Public Sub CopyFrom(fromStats As IOperableStatistics) Implements IOperableStatistics.CopyFrom
         _opTime = New MinMaxSumVariance(fromStats.OperatingDuration)
         _nonOpTime = New MinMaxSumVariance(fromStats.NonOperatingDuration)
-        OperationalCost = fromStats.OperationalCost
+        ' IOperableStatistics only sets the cost, so it is read from the two classes that keep one.
+        If TypeOf fromStats Is OperableStatistics Then
+            OperationalCost = DirectCast(fromStats, OperableStatistics).OperationalCost
+        ElseIf TypeOf fromStats Is CapacityLimitedUnreliableOperableStatistics Then
+            OperationalCost = DirectCast(fromStats, CapacityLimitedUnreliableOperableStatistics).OperationalCost
+        End If
     End Sub
 
 #Region "Serialization"

@@ -1007,7 +1007,9 @@ Public Class PRMMicrogridSettings
 			' flattened into one map from tank UID to flag under a single tag. Deserialize
 			' keeps only these UIDs until ResolveAllReferences(Site) maps them back to tanks.
 			Dim UIDs As System.Collections.Generic.Dictionary(Of Guid, Boolean) = ExtractUIDs(_dFuelSettings)
-			ExtractUIDs(_pFuelSettings, UIDs)
+			For Each kv As KeyValuePair(Of PropaneTank, Boolean) In _pFuelSettings
+				UIDs.Add(If(kv.Key Is Nothing, Guid.Empty, kv.Key.GUID), kv.Value)
+			Next
 			into.AddObject(INF_FUEL_SET_TAG, UIDs)
 		End If
 
@@ -1042,15 +1044,15 @@ Public Class PRMMicrogridSettings
 		' Only the first child of each type is kept, and any extra children are ignored. If
 		' none is found, the field keeps the value it already had.
 		Dim CCSets As New List(Of StartupControllerSettings)(1)
-		DeserializeEntities(typeTag, from, errLog, CCSets)
+		Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, CCSets, False)
 		If CCSets.Count > 0 Then _startContSets = CCSets(0)
 
 		Dim mgContSets As New List(Of MicrogridControllerSettings)(1)
-		DeserializeEntities(typeTag, from, errLog, mgContSets)
+		Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, mgContSets, False)
 		If mgContSets.Count > 0 Then _mgContSets = mgContSets(0)
 
 		Dim gtSets As New List(Of GridTiedControllerSettings)(1)
-		DeserializeEntities(typeTag, from, errLog, gtSets)
+		Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, gtSets, False)
 		If gtSets.Count > 0 Then _gtContSets = gtSets(0)
 
 
@@ -1058,7 +1060,7 @@ Public Class PRMMicrogridSettings
 		' first becomes diesel and the second becomes propane. If only one is found, it is
 		' always taken as diesel.
 		Dim rsSets As New List(Of RefuelingStrategySettings)(1)
-		DeserializeEntities(typeTag, from, errLog, rsSets)
+		Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, rsSets, False)
 		If rsSets.Count > 0 Then _dieselRefuelStratSets = rsSets(0)
 		If rsSets.Count > 1 Then _propaneRefuelStratSets = rsSets(1)
 
@@ -1325,7 +1327,7 @@ Public Class PRMMicrogridSettings
 			Dim found As Boolean = False
 			For Each other As KeyValuePair(Of ItemT, Boolean) In o2
 				'Compare items at the same index
-				If ent.Key.Equals(other.Key) Then
+				If Object.Equals(ent.Key, other.Key) Then
 					'Found the corresponding item... check if they are equal
 					If ent.Value <> other.Value Then Return False Else found = True
 					Exit For
@@ -1438,7 +1440,7 @@ Public Class PRMMicrogridSettings
 			_dFuelSettings.Remove(args.Item)
 			' Undoing the removal re-adds the tank with the value it had before it was
 			' removed.
-			args.UndoPack.Add(New UndoableDictionaryAdd(Of DieselTank, Boolean)(_dFuelSettings, args.Item, value, _
+			args.UndoPack.Add(New UndoableDictionaryRemove(Of DieselTank, Boolean)(_dFuelSettings, args.Item, value, _
 				"Remove fuel simulation record for " & args.Item.GetTypeAndIDString() & "."))
 		End If
 	End Sub
@@ -1466,7 +1468,7 @@ Public Class PRMMicrogridSettings
 			'Only remove if it exists
 
 			_pFuelSettings.Remove(args.Item)
-			args.UndoPack.Add(New UndoableDictionaryAdd(Of PropaneTank, Boolean)(_pFuelSettings, args.Item, value, _
+			args.UndoPack.Add(New UndoableDictionaryRemove(Of PropaneTank, Boolean)(_pFuelSettings, args.Item, value, _
 				"Remove fuel simulation record for " & args.Item.GetTypeAndIDString() & "."))
 		End If
 	End Sub
@@ -1599,7 +1601,7 @@ Public Class PRMMicrogridSettings
 		''' <summary>
 		''' Holds the data to resolve the fuel use setting.
 		''' </summary>
-		Public Property FuelUseDat As IDictionary(Of Guid, Boolean)
+		Public Property FuelUseDat As System.Collections.Generic.IDictionary(Of Guid, Boolean)
 
 		''' <summary>
 		''' Holds the id of the grid in which to place this entity

@@ -275,7 +275,7 @@ Public Class PRMSettings
 	Shared Sub New()
 		' Every ERRS id needs a prototype before an entry can be added. NON_POSITIVE_SIM_YEARS
 		' is an input error, while the other three are only warnings.
-		LOGENTMGR.Prototype(ERRS.NON_POSITIVE_SIM_YEARS) = MakePrototype(LogCategories.INPUT, "The number of years of islanded simulation must be greater than 0.", "The islanded simulator must operate for a positive amount of time.  Generally, this amount of time should be long enough so that many replications of the modeled utility outage occur.")
+		LOGENTMGR.Prototype(ERRS.NON_POSITIVE_SIM_YEARS) = MakePrototype(LogCategories.Error, "The number of years of islanded simulation must be greater than 0.", "The islanded simulator must operate for a positive amount of time.  Generally, this amount of time should be long enough so that many replications of the modeled utility outage occur.")
 		LOGENTMGR.Prototype(ERRS.IGNORE_RELIABILITY) = MakePrototype(LogCategories.WARNING, "There are reliability inputs (failure modes) in the model but the simulator is set to ignore them.", "There are reliability inputs but they will be ignored during a solve.  If this is the intent, then this warning can be safely ignored.")
 		LOGENTMGR.Prototype(ERRS.IGNORE_FRAGILITY) = MakePrototype(LogCategories.WARNING, "There are fragility inputs (fragility curves) in the model but the simulator is set to ignore them.", "There are fragility inputs but they will be ignored during a solve.  If this is the intent, then this warning can be safely ignored.")
 		LOGENTMGR.Prototype(ERRS.NEED_PF_CALCS) = MakePrototype(LogCategories.WARNING, "Powerflow calculations are Not specified but are needed by 1 Or more microgrids.", "One Or more of the modeled microgrids require powerflow calculations in order to populate some configured metrics.  However, the islanded simulator Is Not configured to compute these values.  To fix this, either choose the appropriate powerflow calculations or remove any powerflow dependent metrics from all microgrids.")
@@ -374,14 +374,14 @@ Public Class PRMSettings
 		Set(value As Double)
 			' A plain assignment still runs through the undoable path, using a fresh undo pack
 			' of its own.
-			Me(New UndoPack("")) = value
+			SimulationYears(New UndoPack("")) = value
 		End Set
 	End Property
 
 	''' <summary>
 	''' Set the # of years to simulate for.
 	''' </summary>
-	Default Public WriteOnly Property SimulationYears(ByVal undos As IUndoPack) As Double
+	Public WriteOnly Property SimulationYears(ByVal undos As IUndoPack) As Double
 		Set(ByVal value As Double)
 			' Assigning the current value is a no-op, so no events fire and no undo entry is
 			' recorded.
@@ -392,7 +392,7 @@ Public Class PRMSettings
 				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of PRMSettings, Double)(Me, Me.StringID, SIM_YRS_TAG, _simYears, value,
 					Sub(v) ResetSimulationYears(v), ChangingSimulationYearsEvent, AfterChangingSimulationYearsEvent, ChangedSimulationYearsEvent,
 					ChangeSimulationYearsCanceledEvent, AddressOf MyBase.RaisePropertyChanged, SIM_YEARS_PROP,
-					"simulation years change", BuildChangeDescription(Of Double)("Simulation Years", Me, _simYears, value), undos, Nothing, True)
+					"simulation years change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Simulation Years", Me, _simYears, value), undos, Nothing, True)
 			End If
 		End Set
 	End Property
@@ -433,7 +433,7 @@ Public Class PRMSettings
 				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of PRMSettings, PowerflowTypeEnum)(Me, Me.StringID, PF_TYPE_TAG, _pfType, value,
 					Sub(v) ResetPowerflowType(v), ChangingPowerflowTypeEvent, AfterChangingPowerflowTypeEvent, ChangedPowerflowTypeEvent,
 					ChangePowerflowTypeCanceledEvent, AddressOf MyBase.RaisePropertyChanged, PF_TYPE_PROP, "powerflow type change",
-					BuildChangeDescription(Of PowerflowTypeEnum)("Powerflow Type", Me, _pfType, value), undos, Nothing, True)
+					Common.Entities.UtilFuncs.BuildChangeDescription(Of PowerflowTypeEnum)("Powerflow Type", Me, _pfType, value), undos, Nothing, True)
 
 			End If
 
@@ -480,7 +480,7 @@ Public Class PRMSettings
 				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of PRMSettings, PowerflowPrecisionEnum)(Me, Me.StringID, PF_PREC_TAG, _pfPrec, value,
 					Sub(v) ResetPowerflowPrecision(v), ChangingPowerflowPrecisionEvent, AfterChangingPowerflowPrecisionEvent, ChangedPowerflowPrecisionEvent,
 					ChangePowerflowPrecisionCanceledEvent, AddressOf MyBase.RaisePropertyChanged, PF_PREC_PROP, "powerflow precision change",
-					BuildChangeDescription(Of PowerflowPrecisionEnum)("Powerflow Precision", Me, _pfPrec, value), undos, Nothing, True)
+					Common.Entities.UtilFuncs.BuildChangeDescription(Of PowerflowPrecisionEnum)("Powerflow Precision", Me, _pfPrec, value), undos, Nothing, True)
 			End If
 
 		End Set
@@ -515,7 +515,7 @@ Public Class PRMSettings
 				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of PRMSettings, Boolean)(Me, Me.StringID, USE_REL_TAG, _useReliability, value,
 					Sub(v) ResetUseReliability(v), ChangingUseReliabilityEvent, AfterChangingUseReliabilityEvent, ChangedUseReliabilityEvent,
 					ChangeUseReliabilityCanceledEvent, AddressOf MyBase.RaisePropertyChanged, USE_RELIABILITY_PROP, "use reliability change",
-					BuildChangeDescription(Of Boolean)("Use Reliability", Me, _useReliability, value), undos, Nothing, True)
+					Common.Entities.UtilFuncs.BuildChangeDescription(Of Boolean)("Use Reliability", Me, _useReliability, value), undos, Nothing, True)
 			End If
 
 		End Set
@@ -566,7 +566,7 @@ Public Class PRMSettings
 				MyBase.UndoManager.ExecuteUndoablePropertyChange(Of PRMSettings, Boolean)(Me, Me.StringID, USE_FRAG_TAG, _useFragility, value,
 					Sub(v) ResetUseFragility(v), ChangingUseFragilityEvent, AfterChangingUseFragilityEvent, ChangedUseFragilityEvent,
 					ChangeUseFragilityCanceledEvent, AddressOf MyBase.RaisePropertyChanged, USE_FRAGILITY_PROP, "use fragility change",
-					BuildChangeDescription(Of Boolean)("Use Fragility", Me, _useFragility, value), undos, Nothing, True)
+					Common.Entities.UtilFuncs.BuildChangeDescription(Of Boolean)("Use Fragility", Me, _useFragility, value), undos, Nothing, True)
 			End If
 
 		End Set
@@ -724,7 +724,7 @@ Public Class PRMSettings
 	''' Check to see if the microgrid settings is valid.
 	''' </summary>
 	Public Overridable Function CheckMicrogridSettings(Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-		Return VerifyEntities(Me.myMGSettings, errLog, Nothing)
+		Return Common.Entities.UtilFuncs.VerifyEntities(Me.myMGSettings, errLog, Nothing)
 
 	End Function
 
@@ -828,7 +828,7 @@ Public Class PRMSettings
 
 		' Microgrid settings are written after the scalar fields and read back in the same
 		' order in Deserialize.
-		SerializeEntities(into, myMGSettings, typeTag, errLog)
+		Common.Entities.UtilFuncs.SerializeEntities(into, myMGSettings, typeTag, errLog)
 
 		Return errLog
 
@@ -881,7 +881,7 @@ Public Class PRMSettings
 		' bound later, in ResolveAllReferences. Each deserialization replaces any data still
 		' waiting from an earlier load or copy.
 		_resDat = New ResolveData() With {.MGSettings = New Common.Databinding.UIDKeyedCollection(Of PRMMicrogridSettings)()}
-		DeserializeEntities(typeTag, from, errLog, _resDat.MGSettings, False)
+		Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, _resDat.MGSettings, False)
 
 		Return errLog
 
@@ -1031,7 +1031,7 @@ Public Class PRMSettings
 		' Zero is rejected along with negatives, because a run needs a positive length. The
 		' reason given matches the NON_POSITIVE_SIM_YEARS log text.
 		If (args.NewValue <= 0.0) Then
-			args.CancelWithReason("The number of years of islanded simulation must be greater than 0.", LogCategories.INPUT)
+			args.CancelWithReason("The number of years of islanded simulation must be greater than 0.", LogCategories.Error)
 		End If
 
 	End Sub

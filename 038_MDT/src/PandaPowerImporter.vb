@@ -64,20 +64,20 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
   REM Overridden methods
   Public Overrides Function Import(fromFile As String) As Log
     REM Install the circuits from file.  Store new model in _mg.
-    _filePath = Path.GetDirectoryName(fromFile)
+    _filePath = IO.Path.GetDirectoryName(fromFile)
     Dim importUndos As New UndoPack("Install imported circuits from """ & fromFile & """.", ICompoundUndoable.BehaviorType.Sequential)
     ' Imports go into the first existing microgrid. A new one, named after the file, is created
     ' only when the site has none.
     _mg = Driver.INSTANCE.Site.Microgrids.FirstOrDefault
     If _mg Is Nothing Then
-      _mg = New Microgrid(driver.INSTANCE.Site, Path.GetFileName(fromFile))
+      _mg = New Microgrid(driver.INSTANCE.Site, IO.Path.GetFileName(fromFile))
       driver.INSTANCE.Site.Models.Add(_mg, importUndos)
 
     End If
 
     Dim errLog As New Log
     REM Determine whether we should be installing load switches
-    Dim int As New ImporterExporterInputArgs(New Log(), GraphicalMessageManager.Style.Choice, INSTALL_SWITCH_MSG, errLog)
+    Dim int As New ImporterExporterInputArgs(New Log(), GraphicalMessageManager.Style.OK, INSTALL_SWITCH_MSG, errLog)
     ' The user is asked before anything is parsed. Only an answer of Yes turns on load switches.
     RaiseNeedUserInput(int)
     Dim response As GraphicalMessageManager.OperationResult = int.Response
@@ -134,7 +134,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseBus(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim busElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim busElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim nomVoltage As Double = 0
 
@@ -161,7 +161,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseLine(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim lineElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim lineElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim fBusIndex As Integer = -1
     Dim tBusIndex As Integer = -1
@@ -208,7 +208,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseTransformer(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim trafoElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim trafoElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim hvBusIndex As Integer = -1
     Dim lvBusIndex As Integer = -1
@@ -382,7 +382,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseSwitch(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim switchElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim switchElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim busIndex As Integer = -1
     Dim elementIndex As Integer = -1
@@ -444,7 +444,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseGenerator(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim genElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim genElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim busIndex As Integer = -1
     Dim powMW As Double = 0
@@ -510,7 +510,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   Private Sub ParseLoad(dataRowElem As JsonElement, colVec As List(Of JsonElement), index As Integer, undos As IUndoPack)
     REM Come up with only the needed options
-    Dim loadElems As List(Of JsonElement) = dataRowElem.EnumerateArray().ToList()
+    Dim loadElems As New List(Of JsonElement)(dataRowElem.EnumerateArray())
     Dim name As String = String.Empty
     Dim powSet As Double = 0
     Dim busIndex As Integer = -1
@@ -539,14 +539,14 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
     Dim l As LoadSection = New LoadSection(myBus, name) With {
       .Period = 1,
       .Interval = 1,
-      .PeriodUnits = TimeAccumulation.Units.Minute,
-      .IntervalUnits = TimeAccumulation.Units.Minute,
+      .PeriodUnits = TimeAccumulation.Units.Minutes,
+      .IntervalUnits = TimeAccumulation.Units.Minutes,
       .Notes = $"Imported from PandaPower.  Index = {index}"
     }
     Dim ld As New LoadDataWithTier(name, l, 0) With {.LoadTier = Driver.INSTANCE.LoadTiers(1) }
     ' Stored demand is scaling times p_mw times 1000, for example 0.2 MW at scaling 0.5 gives 100.
     ' A missing "scaling" column counts as 1.
-    ld.LoadDataList(0) = scale * powSet * 1000
+    ld.LoadDataList()(0) = scale * powSet * 1000
     l.LoadDataSets.Add(ld)
     myBus.LoadSections.Add(l, undos)
 
@@ -581,9 +581,9 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
     Using dataDoc As JsonDocument = JsonDocument.Parse(tabularElem.GetString())
       Dim dataMainNode As JsonElement = dataDoc.RootElement
       Dim columns As JsonElement = GetProperty(dataMainNode, "columns")
-      Dim colVec As List(Of JsonElement) = columns.EnumerateArray().ToList()
+      Dim colVec As New List(Of JsonElement)(columns.EnumerateArray())
       Dim index As JsonElement = GetProperty(dataMainNode, "index")
-      Dim indVec As List(Of JsonElement) = index.EnumerateArray().ToList()
+      Dim indVec As New List(Of JsonElement)(index.EnumerateArray())
       Dim data As JsonElement = GetProperty(dataMainNode, "data")
       Dim ind As Integer = 0
       For Each item In (data.EnumerateArray())

@@ -27,6 +27,7 @@ Partial Public Class ParameterStudyConfig
     ''' Unlike the selection maps, this value can be replaced wholesale, and the setter stores
     ''' Nothing without a check.
     ''' </summary>
+    <System.ComponentModel.Browsable(False)>
     Public Property DesOptOfEntity As IComplexOption
         Get
             Return _DesOptOfEntity

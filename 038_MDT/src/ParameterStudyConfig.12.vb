@@ -259,7 +259,7 @@ Partial Public Class ParameterStudyConfig
         If AddingLineSpecEvent Is Nothing Then Return
         ' The context is set on the list's own args object before it is passed on, so listeners
         ' here and the list see the same context.
-        args.Context = MakeAdditionContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)
         RaiseEvent AddingLineSpec(Me, args)
     End Sub
 
@@ -272,7 +272,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myLineSpecs_AddedItem(sender As Object, args As ModifiedListEventArgs(Of LineSpec))
         ' Line specs build their undo record through CreateUndoableListInsert. The other spec
         ' kinds build it inline through ResolveUndoPack.
-        Dim undoPack As IUndoPack = CreateUndoableListInsert(
+        Dim undoPack As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(
             CType(sender, UIDObservableKeyedBindingListWithUndo(Of LineSpec)), AddedLineSpecEvent, args, "Parameter Study", "")
         RaiseEvent AddedLineSpec(Me, New ModifiedListWithUndoEventArgs(Of LineSpec)(args, undoPack))
     End Sub
@@ -285,7 +285,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myLineSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of LineSpec))
         ' The context is only built when someone is listening to RemovingLineSpec.
         If RemovingLineSpecEvent Is Nothing Then Return
-        args.Context = MakeRemovalContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)
         RaiseEvent RemovingLineSpec(Me, args)
     End Sub
 
@@ -304,7 +304,7 @@ Partial Public Class ParameterStudyConfig
             ' The record keeps the item and its former index, so undo can put the spec back at the
             ' same position.
             undoPack.Add(New CheckedUndoableListRemove(Of LineSpec)(list, args.Item, args.Index,
-                                                                    MakeRemovalContext("Parameter Study", args)))
+                                                                    Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)))
             RaiseEvent RemovedLineSpec(Me, New ModifiedListWithUndoEventArgs(Of LineSpec)(args, undoPack))
         End If
     End Sub
@@ -316,7 +316,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myDieselGenSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of DieselGeneratorSpec))
         ' The context is only built when AddingDieselGenSpec has subscribers.
         If AddingDieselGenSpecEvent Is Nothing Then Return
-        args.Context = MakeAdditionContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)
         RaiseEvent AddingDieselGenSpec(Me, args)
     End Sub
 
@@ -334,7 +334,7 @@ Partial Public Class ParameterStudyConfig
         If undoPack IsNot Nothing Then
             ' The item and index let undo take out exactly the spec that was inserted.
             undoPack.Add(New UndoableListInsert(Of DieselGeneratorSpec)(list, args.Item, args.Index,
-                                                                        MakeAdditionContext("Parameter Study", args)))
+                                                                        Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)))
             RaiseEvent AddedDieselGeneratorSpec(Me, New ModifiedListWithUndoEventArgs(Of DieselGeneratorSpec)(args, undoPack))
         End If
     End Sub
@@ -346,7 +346,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myDieselGenSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of DieselGeneratorSpec))
         ' The context is only built when RemovingDieselGeneratorSpec has subscribers.
         If RemovingDieselGeneratorSpecEvent Is Nothing Then Return
-        args.Context = MakeRemovalContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)
         RaiseEvent RemovingDieselGeneratorSpec(Me, args)
     End Sub
 
@@ -362,7 +362,7 @@ Partial Public Class ParameterStudyConfig
         Dim undoPack As IUndoPack = ResolveUndoPack(list, RemovedDieselGeneratorSpecEvent)
 
         If undoPack IsNot Nothing Then
-            undoPack.Add(New CheckedUndoableListRemove(Of DieselGeneratorSpec)(list, args.Item, args.Index, MakeRemovalContext("Parameter Study", args)))
+            undoPack.Add(New CheckedUndoableListRemove(Of DieselGeneratorSpec)(list, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)))
             RaiseEvent RemovedDieselGeneratorSpec(Me, New ModifiedListWithUndoEventArgs(Of DieselGeneratorSpec)(args, undoPack))
         End If
     End Sub
@@ -374,7 +374,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myPropaneGenSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of PropaneGeneratorSpec))
         ' The context is only built when AddingPropaneGenSpec has subscribers.
         If AddingPropaneGenSpecEvent Is Nothing Then Return
-        args.Context = MakeAdditionContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)
         RaiseEvent AddingPropaneGenSpec(Me, args)
     End Sub
 
@@ -391,7 +391,7 @@ Partial Public Class ParameterStudyConfig
 
         If undoPack IsNot Nothing Then
             undoPack.Add(New UndoableListInsert(Of PropaneGeneratorSpec)(list, args.Item, args.Index,
-                                                                        MakeAdditionContext("Parameter Study", args)))
+                                                                        Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)))
             RaiseEvent AddedPropaneGeneratorSpec(Me, New ModifiedListWithUndoEventArgs(Of PropaneGeneratorSpec)(args, undoPack))
         End If
     End Sub
@@ -403,7 +403,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub myPropaneGenSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of PropaneGeneratorSpec))
         ' The context is only built when RemovingPropaneGeneratorSpec has subscribers.
         If RemovingPropaneGeneratorSpecEvent Is Nothing Then Return
-        args.Context = MakeRemovalContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)
         RaiseEvent RemovingPropaneGeneratorSpec(Me, args)
     End Sub
 
@@ -419,7 +419,7 @@ Partial Public Class ParameterStudyConfig
         Dim undoPack As IUndoPack = ResolveUndoPack(list, RemovedPropaneGeneratorSpecEvent)
 
         If undoPack IsNot Nothing Then
-            undoPack.Add(New CheckedUndoableListRemove(Of PropaneGeneratorSpec)(list, args.Item, args.Index, MakeRemovalContext("Parameter Study", args)))
+            undoPack.Add(New CheckedUndoableListRemove(Of PropaneGeneratorSpec)(list, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext("Parameter Study", args)))
             RaiseEvent RemovedPropaneGeneratorSpec(Me, New ModifiedListWithUndoEventArgs(Of PropaneGeneratorSpec)(args, undoPack))
         End If
     End Sub
@@ -431,7 +431,7 @@ Partial Public Class ParameterStudyConfig
     Private Sub mySwitchSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of SwitchSpec))
         ' The context is only built when AddingSwitchSpec has subscribers.
         If AddingSwitchSpecEvent Is Nothing Then Return
-        args.Context = MakeAdditionContext("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)
         RaiseEvent AddingSwitchSpec(Me, args)
     End Sub
 

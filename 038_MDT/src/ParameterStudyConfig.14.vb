@@ -34,7 +34,7 @@ Partial Public Class ParameterStudyConfig
             ' The step goes into the pack before the event is raised, so listeners receive a pack
             ' that already holds this removal, and any step they add comes after it. args.Index is
             ' kept so an undo can put the item back at its old position.
-            aPack.Add(New CheckedUndoableListRemove(Of UPSSpec)(aList, args.Item, args.Index, MakeRemovalContext(Of UPSSpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of UPSSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of UPSSpec)("Parameter Study", args)))
             RaiseEvent RemovedUPSSpec(Me, New ModifiedListWithUndoEventArgs(Of UPSSpec)(args, aPack))
         End If
     End Sub
@@ -56,7 +56,7 @@ Partial Public Class ParameterStudyConfig
         If AddingInverterSpecEvent IsNot Nothing Then
             ' The context is stored on the same args instance that is raised next, so
             ' AddingInverterSpec listeners find it in args.Context.
-            args.Context = MakeAdditionContext(Of InverterSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of InverterSpec)("Parameter Study", args)
             RaiseEvent AddingInverterSpec(Me, args)
         End If
     End Sub
@@ -77,7 +77,7 @@ Partial Public Class ParameterStudyConfig
             ' A fresh addition context is built here rather than read from the Adding args. The
             ' Adding handler only sets one when it has listeners, and those args are a different
             ' object from these.
-            aPack.Add(New UndoableListInsert(Of InverterSpec)(aList, args.Item, args.Index, MakeAdditionContext(Of InverterSpec)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of InverterSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of InverterSpec)("Parameter Study", args)))
             RaiseEvent AddedInverterSpec(Me, New ModifiedListWithUndoEventArgs(Of InverterSpec)(args, aPack))
         End If
     End Sub
@@ -88,7 +88,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myInverterSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of InverterSpec))
         If RemovingInverterSpecEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of InverterSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of InverterSpec)("Parameter Study", args)
             RaiseEvent RemovingInverterSpec(Me, args)
         End If
     End Sub
@@ -103,7 +103,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' The removal step is recorded before RemovedInverterSpec is raised, with the old
             ' index kept for the undo. Without a pack the event is skipped.
-            aPack.Add(New CheckedUndoableListRemove(Of InverterSpec)(aList, args.Item, args.Index, MakeRemovalContext(Of InverterSpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of InverterSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of InverterSpec)("Parameter Study", args)))
             RaiseEvent RemovedInverterSpec(Me, New ModifiedListWithUndoEventArgs(Of InverterSpec)(args, aPack))
         End If
     End Sub
@@ -117,7 +117,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myTransformerSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of TransformerSpec))
         If AddingTransformerSpecEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of TransformerSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of TransformerSpec)("Parameter Study", args)
             RaiseEvent AddingTransformerSpec(Me, args)
         End If
     End Sub
@@ -132,7 +132,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' Same order as the other Added handlers: the insert step is recorded first, then the
             ' pack travels with the event.
-            aPack.Add(New UndoableListInsert(Of TransformerSpec)(aList, args.Item, args.Index, MakeAdditionContext(Of TransformerSpec)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of TransformerSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of TransformerSpec)("Parameter Study", args)))
             RaiseEvent AddedTransformerSpec(Me, New ModifiedListWithUndoEventArgs(Of TransformerSpec)(args, aPack))
         End If
     End Sub
@@ -143,7 +143,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myTransformerSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of TransformerSpec))
         If RemovingTransformerSpecEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of TransformerSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of TransformerSpec)("Parameter Study", args)
             RaiseEvent RemovingTransformerSpec(Me, args)
         End If
     End Sub
@@ -157,7 +157,7 @@ Partial Public Class ParameterStudyConfig
         Dim aPack As IUndoPack = ResolveUndoPack(Of TransformerSpec)(aList, RemovedTransformerSpecEvent)
         If aPack IsNot Nothing Then
             ' Without a pack, no removal step is recorded and RemovedTransformerSpec stays silent.
-            aPack.Add(New CheckedUndoableListRemove(Of TransformerSpec)(aList, args.Item, args.Index, MakeRemovalContext(Of TransformerSpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of TransformerSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of TransformerSpec)("Parameter Study", args)))
             RaiseEvent RemovedTransformerSpec(Me, New ModifiedListWithUndoEventArgs(Of TransformerSpec)(args, aPack))
         End If
     End Sub
@@ -171,7 +171,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myDieselTankSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of DieselTankSpec))
         If AddingDieselTankSpecEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of DieselTankSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of DieselTankSpec)("Parameter Study", args)
             RaiseEvent AddingDieselTankSpec(Me, args)
         End If
     End Sub
@@ -186,7 +186,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' The insert is recorded at args.Index so that undoing it removes the item from the
             ' slot it was added to.
-            aPack.Add(New UndoableListInsert(Of DieselTankSpec)(aList, args.Item, args.Index, MakeAdditionContext(Of DieselTankSpec)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of DieselTankSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of DieselTankSpec)("Parameter Study", args)))
             RaiseEvent AddedDieselTankSpec(Me, New ModifiedListWithUndoEventArgs(Of DieselTankSpec)(args, aPack))
         End If
     End Sub
@@ -197,7 +197,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myDieselTankSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of DieselTankSpec))
         If RemovingDieselTankSpecEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of DieselTankSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of DieselTankSpec)("Parameter Study", args)
             RaiseEvent RemovingDieselTankSpec(Me, args)
         End If
     End Sub
@@ -212,7 +212,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' The removal context is rebuilt here and does not depend on whether
             ' RemovingDieselTankSpec had listeners.
-            aPack.Add(New CheckedUndoableListRemove(Of DieselTankSpec)(aList, args.Item, args.Index, MakeRemovalContext(Of DieselTankSpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of DieselTankSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of DieselTankSpec)("Parameter Study", args)))
             RaiseEvent RemovedDieselTankSpec(Me, New ModifiedListWithUndoEventArgs(Of DieselTankSpec)(args, aPack))
         End If
     End Sub
@@ -226,7 +226,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myPropaneTankSpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of PropaneTankSpec))
         If AddingPropaneTankSpecEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of PropaneTankSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of PropaneTankSpec)("Parameter Study", args)
             RaiseEvent AddingPropaneTankSpec(Me, args)
         End If
     End Sub
@@ -239,7 +239,7 @@ Partial Public Class ParameterStudyConfig
         Dim aList As UIDObservableKeyedBindingListWithUndo(Of PropaneTankSpec) = DirectCast(sender, UIDObservableKeyedBindingListWithUndo(Of PropaneTankSpec))
         Dim aPack As IUndoPack = ResolveUndoPack(Of PropaneTankSpec)(aList, AddedPropaneTankSpecEvent)
         If aPack IsNot Nothing Then
-            aPack.Add(New UndoableListInsert(Of PropaneTankSpec)(aList, args.Item, args.Index, MakeAdditionContext(Of PropaneTankSpec)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of PropaneTankSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of PropaneTankSpec)("Parameter Study", args)))
             RaiseEvent AddedPropaneTankSpec(Me, New ModifiedListWithUndoEventArgs(Of PropaneTankSpec)(args, aPack))
         End If
     End Sub
@@ -250,7 +250,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myPropaneTankSpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of PropaneTankSpec))
         If RemovingPropaneTankSpecEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of PropaneTankSpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of PropaneTankSpec)("Parameter Study", args)
             RaiseEvent RemovingPropaneTankSpec(Me, args)
         End If
     End Sub
@@ -265,7 +265,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' The removal step goes into the pack before listeners see it in
             ' RemovedPropaneTankSpec.
-            aPack.Add(New CheckedUndoableListRemove(Of PropaneTankSpec)(aList, args.Item, args.Index, MakeRemovalContext(Of PropaneTankSpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of PropaneTankSpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of PropaneTankSpec)("Parameter Study", args)))
             RaiseEvent RemovedPropaneTankSpec(Me, New ModifiedListWithUndoEventArgs(Of PropaneTankSpec)(args, aPack))
         End If
     End Sub
@@ -279,7 +279,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myBatterySpecs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of BatterySpec))
         If AddingBatterySpecEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of BatterySpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of BatterySpec)("Parameter Study", args)
             RaiseEvent AddingBatterySpec(Me, args)
         End If
     End Sub
@@ -292,7 +292,7 @@ Partial Public Class ParameterStudyConfig
         Dim aList As UIDObservableKeyedBindingListWithUndo(Of BatterySpec) = DirectCast(sender, UIDObservableKeyedBindingListWithUndo(Of BatterySpec))
         Dim aPack As IUndoPack = ResolveUndoPack(Of BatterySpec)(aList, AddedBatterySpecEvent)
         If aPack IsNot Nothing Then
-            aPack.Add(New UndoableListInsert(Of BatterySpec)(aList, args.Item, args.Index, MakeAdditionContext(Of BatterySpec)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of BatterySpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of BatterySpec)("Parameter Study", args)))
             RaiseEvent AddedBatterySpec(Me, New ModifiedListWithUndoEventArgs(Of BatterySpec)(args, aPack))
         End If
     End Sub
@@ -303,7 +303,7 @@ Partial Public Class ParameterStudyConfig
 
     Private Sub myBatterySpecs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of BatterySpec))
         If RemovingBatterySpecEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of BatterySpec)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of BatterySpec)("Parameter Study", args)
             RaiseEvent RemovingBatterySpec(Me, args)
         End If
     End Sub
@@ -318,7 +318,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' Same rule as the other spec lists: no pack means no undo step and no
             ' RemovedBatterySpec event.
-            aPack.Add(New CheckedUndoableListRemove(Of BatterySpec)(aList, args.Item, args.Index, MakeRemovalContext(Of BatterySpec)("Parameter Study", args)))
+            aPack.Add(New CheckedUndoableListRemove(Of BatterySpec)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of BatterySpec)("Parameter Study", args)))
             RaiseEvent RemovedBatterySpec(Me, New ModifiedListWithUndoEventArgs(Of BatterySpec)(args, aPack))
         End If
     End Sub
@@ -336,7 +336,7 @@ Partial Public Class ParameterStudyConfig
         If AddingDesignOptionRealizationEvent IsNot Nothing Then
             ' "Parameter Study" labels every context built in this class. Changing it here alone
             ' would make design option entries read differently from the spec lists.
-            args.Context = MakeAdditionContext(Of IComplexOptionRealization)("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of IComplexOptionRealization)("Parameter Study", args)
             RaiseEvent AddingDesignOptionRealization(Me, args)
         End If
     End Sub
@@ -354,7 +354,7 @@ Partial Public Class ParameterStudyConfig
         If aPack IsNot Nothing Then
             ' The insert step is in the pack before AddedDesignOptionRealization is raised. If no
             ' pack is resolved, neither happens.
-            aPack.Add(New UndoableListInsert(Of IComplexOptionRealization)(aList, args.Item, args.Index, MakeAdditionContext(Of IComplexOptionRealization)("Parameter Study", args)))
+            aPack.Add(New UndoableListInsert(Of IComplexOptionRealization)(aList, args.Item, args.Index, Common.Entities.UtilFuncs.MakeAdditionContext(Of IComplexOptionRealization)("Parameter Study", args)))
             RaiseEvent AddedDesignOptionRealization(Me, New ModifiedListWithUndoEventArgs(Of IComplexOptionRealization)(args, aPack))
         End If
     End Sub

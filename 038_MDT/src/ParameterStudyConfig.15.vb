@@ -72,11 +72,6 @@ Partial Public Class ParameterStudyConfig
     Private ReadOnly _desOpts As _
         New UIDDictionary(Of IComplexOption, Common.Collections.IList(Of IComplexOptionRealization))(5)
 
-    ''' <summary>
-    ''' Hidden from property grids. Stays Nothing until set.
-    ''' </summary>
-    <Browsable(False)>
-    Public Property DesOptOfEntity As IComplexOption = Nothing
 
 #Region " Design Option "
 
@@ -105,7 +100,7 @@ Partial Public Class ParameterStudyConfig
         If RemovingDesignOptionRealizationEvent Is Nothing Then Return
         ' The context is set before raising so that handlers of the removing notice already see it
         ' labelled "Parameter Study".
-        args.Context = MakeRemovalContext(Of IComplexOptionRealization)("Parameter Study", args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of IComplexOptionRealization)("Parameter Study", args)
         RaiseEvent RemovingDesignOptionRealization(Me, args)
     End Sub
 
@@ -126,7 +121,7 @@ Partial Public Class ParameterStudyConfig
         ' The undo record keeps the removed item, its former index and the same "Parameter Study"
         ' context given on the removing notice.
         undoPack.Add(New CheckedUndoableListRemove(Of IComplexOptionRealization)(
-                     mySender, args.Item, args.Index, MakeRemovalContext(Of IComplexOptionRealization)("Parameter Study", args)))
+                     mySender, args.Item, args.Index, Common.Entities.UtilFuncs.MakeRemovalContext(Of IComplexOptionRealization)("Parameter Study", args)))
         ' Raised only after the record is in the pack, so handlers receive a pack that already
         ' holds this removal.
         RaiseEvent RemovedDesignOptionRealization(Me, New ModifiedListWithUndoEventArgs(Of IComplexOptionRealization)(args, undoPack))

@@ -53,46 +53,46 @@ Public Class Path
   Private Shared ReadOnly Property NoSecondNodePrototype As LogEntryPrototype
 
   Shared Sub New()
-    NoFirstNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.USABILITY_WARNING_CATEGORY _
+    NoFirstNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.Warning _
                                                            , "Path {0} does not have a 1st node assigned." _
                                                            , "Paths must ultimately connect two items.  This path is not fully specified because it is missing one or both terminal nodes." _
                                                            , "{0} paths are missing a first node assignment." _
                                                            , {"The path descriptor."})
     LOGENTMGR.Prototype(ERRS.MISSING_1ST_NODE) = NoFirstNodePrototype
 
-    NoSecondNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.USABILITY_WARNING_CATEGORY _
+    NoSecondNodePrototype = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.Warning _
                                                             , "Path {0} does not have a 2nd node assigned." _
                                                             , "Paths must ultimately connect two items.  This path is not fully specified because it is missing one or both terminal nodes." _
                                                             , "{0} paths are missing a second node assignment." _
                                                             , {"The path descriptor."})
     LOGENTMGR.Prototype(ERRS.MISSING_2ND_NODE) = NoSecondNodePrototype
 
-    LOGENTMGR.Prototype(ERRS.MULTIPLE_TRANSFORMERS_WITH_POWERFLOW) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.MULTIPLE_TRANSFORMERS_WITH_POWERFLOW) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                              , "Path {0} contains more than 1 transformer and powerflow calculations are specified.  You must put a node (or bus) between each transformer." _
                                                                                              , "Because of the way that the devices are specified and the powerflow calculations are done, all transformers must be separated by nodes or busses.  To fix this issue, add a node or bus between all transformers on the path.  Doing so will result in explicit specification of the voltage level between the transformers." _
                                                                                              , {"The path descriptor."})
-    LOGENTMGR.Prototype(ERRS.VOLTAGE_NOT_TRANSFORMED) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.VOLTAGE_NOT_TRANSFORMED) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                 , "Path {0} contains no transformers, is attached to nodes of different voltage levels, and powerflow calculations are specified.  You must put a transformer on this path or correct the voltages." _
                                                                                 , "Because of the way that the devices are specified and the powerflow calculations are done, nodes of different nominal voltage levels connected together will result in incorrect powerflows.  To fix this issue, add a transformer to the path or change 1 or both of the voltages to be equal." _
                                                                                 , {"The path descriptor."})
-    LOGENTMGR.Prototype(ERRS.TRANSFORMER_WITH_NO_EFFECT) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_WARNING_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.TRANSFORMER_WITH_NO_EFFECT) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning _
                                                                                    , "Path {0} contains at least 1 transformer but the node voltages on either side are the same.  The transformer is not changing the voltage levels." _
                                                                                    , "The transformer on the path is having no effect on voltage. If this is your intent, you can safely ignore this warning. Otherwise, you may need to change the voltage of one of the connecting nodes." _
                                                                                    , {"The path descriptor."})
-    LOGENTMGR.Prototype(ERRS.TOO_MANY_INVERTERS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.TOO_MANY_INVERTERS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                 , "Path {0} contains more than one inverter. The simulation limits the number of inverters to 0 or 1." _
                                                                                 , "The simulation that does performance and reliability currently only supports paths with no more than 1 inverter on them." _
                                                                                 , {"The path descriptor."})
-    LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE_POSSIBLE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE_POSSIBLE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                 , "Path {0} can be realized with no {1} and powerflow calculations are specified." _
                                                                                 , "Considering the lines, switches, and transformers of this path and their allowable specifications, it is possible for this path to be configured in such a way that it has no impedance (or resistance).  This is a problem because powerflow calculations have been specified and they are not able to properly handle the case of zero impedance." _
                                                                                 , {"The path descriptor.", "Either ""impedance"" or ""resistance"" depending on powerflow type."})
-    LOGENTMGR.Prototype(ERRS.CYCLIC) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.CYCLIC) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                 , "Path {0} both begins and ends on the same node {1}." _
                                                                                 , "Paths must ultimately connect two different items.  This path connects an item to itself which is not allowed even if it has assets along it." _
                                                                                 , {"The path descriptor.", "The name of the node that is both the beginning and end of this path."})
 
-    LOGENTMGR.Prototype(ERRS.CONNECTS_TWO_BUS_ASSETS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.USABILITY_CATEGORY _
+    LOGENTMGR.Prototype(ERRS.CONNECTS_TWO_BUS_ASSETS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error _
                                                                                 , "Path {0} directly connects two bus assets ({1} and {2}) which is not allowed." _
                                                                                 , "Because of the way the MDT works, bus assets can only be connected to busses with or without intermediate assets (transformers, switches, etc.).  A path with both terminus on bus nodes is invalid." _
                                                                                 , {"The path descriptor.", "The type and name of the first bus node of this path.", "The type and name of the second bus node of this path."})
@@ -445,7 +445,7 @@ Public Class Path
 
     ' Zero impedance only matters to powerflow, so without powerflow nothing is checked.
     Select Case Driver.INSTANCE.PRMSettings.PowerflowType
-      Case PRMSettings.PowerflowTypeEnum.NO_POWERFLOW : Return errLog
+      Case PRMSettings.PowerflowTypeEnum.None : Return errLog
       Case Else
         'Do nothing
     End Select
@@ -865,11 +865,11 @@ Public Class Path
       Return False
     End If
 
-    If (Not ItemSetEquality(Lines, other.Lines) OrElse
-        Not ItemSetEquality(Transformers, other.Transformers) OrElse
-        Not ItemSetEquality(Switches, other.Switches) OrElse
-        Not ItemSetEquality(Inverters, other.Inverters) OrElse
-        Not ItemSetEquality(UPSs, other.UPSs)) Then
+    If (Not Common.Collections.UtilFuncs.ItemSetEquality(Lines, other.Lines) OrElse
+        Not Common.Collections.UtilFuncs.ItemSetEquality(Transformers, other.Transformers) OrElse
+        Not Common.Collections.UtilFuncs.ItemSetEquality(Switches, other.Switches) OrElse
+        Not Common.Collections.UtilFuncs.ItemSetEquality(Inverters, other.Inverters) OrElse
+        Not Common.Collections.UtilFuncs.ItemSetEquality(UPSs, other.UPSs)) Then
       Return False
     End If
 

@@ -221,7 +221,7 @@ Public Class PlacementDistribution
         End If
     End Function
 
-    Public Overloads Function Equals(other As IDistribution) As Boolean Implements IDistribution.Equals, IEquatable(Of IDistribution).Equals
+    Public Overloads Function Equals(other As IDistribution) As Boolean Implements IDistribution.Equals
         Dim otherD As PlacementDistribution = TryCast(other, PlacementDistribution)
         If otherD Is Nothing Then
             Return False
@@ -242,7 +242,7 @@ Public Class PlacementDistribution
         Return obj.GetHashCode()
     End Function
 
-    Public Overrides Function ToString() As String Implements IDistribution.ToString
+    Public Overrides Function ToString() As String
         Return ToDetailString()
     End Function
 
@@ -288,27 +288,27 @@ Public Class PlacementDistribution
 
         If myInitDist IsNot Nothing Then
             If Not ALLOWED_SUB_DISTS.Contains(myInitDist.TypeName) Then
-                errLog.AddEntry(LogCategories.ModelInvariant,
+                errLog.AddEntry(LogCategories.Error,
                                 "A placement distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(myInitDist.TypeName) &
                                 " distribution as an initial distribution.")
             Else
                 myInitDist.CheckDistribution(errLog)
             End If
         Else
-            errLog.AddEntry(LogCategories.ModelInvariant,
+            errLog.AddEntry(LogCategories.Error,
                             "An initial distribution has not yet been defined.")
         End If
 
         If mySubseqDist IsNot Nothing Then
             If Not ALLOWED_SUB_DISTS.Contains(mySubseqDist.TypeName) Then
-                errLog.AddEntry(LogCategories.ModelInvariant,
+                errLog.AddEntry(LogCategories.Error,
                                 "A placement distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(mySubseqDist.TypeName) &
                                 " distribution as an subsequent distribution.")
             Else
                 mySubseqDist.CheckDistribution(errLog)
             End If
         Else
-            errLog.AddEntry(LogCategories.ModelInvariant,
+            errLog.AddEntry(LogCategories.Error,
                             "A subsequent distribution has not yet been defined.")
         End If
 
@@ -433,7 +433,7 @@ Public Class PlacementDistribution
     ''' </summary>
     Public Property CurrentErrorBehavior As IDistribution.ErrorBehavior Implements IDistribution.CurrentErrorBehavior
         Get
-            Return IDistribution.ErrorBehavior.AsOptimistic
+            Return IDistribution.ErrorBehavior.Ignore
         End Get
         Set(value As IDistribution.ErrorBehavior)
             'do nothing. we don't support this, so just ignore attempts to set the property.

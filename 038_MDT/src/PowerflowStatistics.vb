@@ -30,7 +30,7 @@ Public Class PowerflowStatistics
     End Property
 
     'HTML Formatted strings
-    Public Overridable ReadOnly Property PowerflowReport(Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String
+    Public Overridable ReadOnly Property PowerflowReport(Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String Implements IPowerflowStatistics.PowerflowReport
         Get
             ' Separators and bold markup depend on inHTML, so the same text serves both plain and
             ' HTML reports.
@@ -88,7 +88,7 @@ Public Class PowerflowStatistics
             Return rbu.ToString
         End Get
     End Property
-    Public Overridable ReadOnly Property PowerflowReport(realSite As SiteRealization, Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String
+    Public Overridable ReadOnly Property PowerflowReport(realSite As SiteRealization, Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String Implements IPowerflowStatistics.PowerflowReport
         Get
             Return PowerflowReport(inHTML, includeLosses)
         End Get

@@ -108,7 +108,7 @@ Public Class PropaneGenerator
         ' The text shows microgrid before bus, so "{0} of {2}/{1}" reads as generator of
         ' microgrid/bus. NO_TANKS and UNOWNED are result notes, while the other entries are input
         ' warnings.
-        LOGENTMGR.Prototype(ERRS.NO_TANKS) = MakePrototype(LogCategories.RESULTS_ISSUE Or LogCategories.VERBOSE_NOTE,
+        LOGENTMGR.Prototype(ERRS.NO_TANKS) = MakePrototype(LogCategories.Error Or LogCategories.Verbose,
             "{0} of {2}/{1} does not have any assigned propane fuel tanks.",
             "A propane generator must have at least 1 fuel tank assigned.  If multiple tanks serve fuel to the generator, then there should be multiple tanks assigned.  " & Environment.NewLine & Environment.NewLine &
                 "If there are truly no tanks for it, use the null propane tank but be warned that doing so may result in the generator being unusable in the analysis.",
@@ -116,14 +116,14 @@ Public Class PropaneGenerator
              "The type and name of the owner of this propane generator.",
              "The type and name of the microgrid owner of this propane generator."})
 
-        LOGENTMGR.Prototype(ERRS.NULL_TANK_ONLY) = MakePrototype(LogCategories.INPUTS_ISSUE Or LogCategories.MINOR_WARNING,
+        LOGENTMGR.Prototype(ERRS.NULL_TANK_ONLY) = MakePrototype(LogCategories.Error Or LogCategories.Warning,
             "{0} of {2}/{1} has only the null propane fuel tank assigned.",
             "This message is generated when the only fuel tank allowed for a propane generator is the null fuel tank.  It indicates that there is no fuel available to the generator.  If this is the intention then this warning can be ignored but be warned that the generator may be unusable in any analyses.",
             {"The type and name of this propane generator.",
              "The type and name of the owner of this propane generator.",
              "The type and name of the microgrid owner of this propane generator."})
 
-        LOGENTMGR.Prototype(ERRS.CAN_HAVE_NULL_TANK) = MakePrototype(LogCategories.INPUTS_ISSUE Or LogCategories.MINOR_WARNING,
+        LOGENTMGR.Prototype(ERRS.CAN_HAVE_NULL_TANK) = MakePrototype(LogCategories.Error Or LogCategories.Warning,
             "{0} of {2}/{1} can be non-null and can be paired with the null tank.",
             "This message is generated when it is possible for a non-null propane generator to be paired with the null fuel tank.  For such configurations, no fuel will be available to the generator.  If this is the intention then this warning can be ignored but be warned that the generator may be unusable in any analyses.",
             {"The type and name of this propane generator.",
@@ -131,7 +131,7 @@ Public Class PropaneGenerator
              "The type and name of the microgrid owner of this propane generator."})
 
         ' {3} is filled with a listing of the tank IDs that were left over after resolution.
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TANKS) = MakePrototype(LogCategories.INPUTS_ISSUE Or LogCategories.MINOR_WARNING,
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TANKS) = MakePrototype(LogCategories.Error Or LogCategories.Warning,
             "{0} of {2}/{1} was unable to resolve all propane tank references from the current microgrid input.  The ID(s) not found are:{3}.",
             "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved tanks is available.  Please contact the developers with this issue.  In the meantime, you will have to reassign the tanks to this generator.",
             {"The type and name of this propane generator.",
@@ -139,7 +139,7 @@ Public Class PropaneGenerator
              "The type and name of the microgrid owner of this propane generator.",
              "The unique identifier(s) of the tank(s) that cannot be found."})
 
-        LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.RESULTS_ISSUE Or LogCategories.VERBOSE_NOTE,
+        LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error Or LogCategories.Verbose,
             "{0} is not part of a bus or a bus design option.",
             "This can happen when a generator is created but not explicitly added to a bus or bus design option.",
             {"The type and name of the this generator."})
@@ -157,7 +157,7 @@ Public Class PropaneGenerator
         ''' <summary>
         ''' Gets or sets the tank identifiers that are to be resolved.
         ''' </summary>
-        Public Property TankIDs As ICollection(Of Guid)
+        Public Property TankIDs As System.Collections.Generic.ICollection(Of Guid)
 
     End Class
 
@@ -176,7 +176,7 @@ Public Class PropaneGenerator
     ''' </summary>
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return GetTypeName(Of PropaneGenerator)(Me, NameOf(Name))
+            Return GetTypeName(Of PropaneGenerator)(Me, "Name")
         End Get
     End Property
 
@@ -644,7 +644,7 @@ Public Class PropaneGenerator
         ' that case TankIDs is expected to be Nothing, which VerifyAllReferencesResolved accepts
         ' without logging.
         _resDat = New ResolveData
-        _resDat.TankIDs = ExtractIDList(from, TANK_IDS_TAG,, Nothing, "Propane Tank IDs")
+        _resDat.TankIDs = ExtractIDList(from, TANK_IDS_TAG, StringID, Nothing, "Propane Tank IDs")
 
         Return errLog
 
@@ -658,7 +658,7 @@ Public Class PropaneGenerator
 
         MyBase.ResolveAllReferences()
 
-        ResolveSpecificationReferences(Of PropaneGeneratorSpec)(Driver.INSTANCE.PropaneGeneratorSpecifications)
+        ResolveSpecificationReferences(Driver.INSTANCE.PropaneGeneratorSpecifications)
 
         ' _resDat is set only by Deserialize, or by the copy constructor when copying tanks across
         ' microgrids. In every other case there is nothing to resolve.
@@ -666,13 +666,13 @@ Public Class PropaneGenerator
             ' The microgrid's own tanks are searched first. Whatever IDs are still left in TankIDs
             ' afterwards are treated as unresolved, both by the design-option search below and by
             ' VerifyAllReferencesResolved.
-            ResolveEntities(Of PropaneTank, ICollection(Of Guid))(_resDat.TankIDs,
+            ResolveEntities(Of PropaneTank, System.Collections.Generic.ICollection(Of Guid))(_resDat.TankIDs,
                                                                   myMicrogrid.PropaneTanks, myTanks, Function(id) myMicrogrid.ResolveID(id))
 
             ' Design options are searched only for IDs the microgrid itself did not resolve.
             If Not IsNullOrEmpty(_resDat.TankIDs) Then
                 For Each mgdo In myMicrogrid.DesignOptions
-                    ResolveEntities(Of PropaneTank, ICollection(Of Guid))(_resDat.TankIDs,
+                    ResolveEntities(Of PropaneTank, System.Collections.Generic.ICollection(Of Guid))(_resDat.TankIDs,
                                                                           mgdo.PropaneTanks, myTanks, Function(id) mgdo.ResolveID(id))
                     ' The search stops as soon as no IDs remain, so later design options are never
                     ' searched needlessly.
@@ -781,7 +781,7 @@ Public Class PropaneGenerator
     ''' </summary>
     Private Sub TieAllCollections()
 
-        TieObservableCollectionOfEntityWithUndo(Me, myTanks, NameOf(Tanks), "Tank",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Me, myTanks, NameOf(Tanks), "Tank",
                                        Function() OnCreatePropaneTank())
 
     End Sub
@@ -853,7 +853,7 @@ Public Class PropaneGenerator
         myDriver = Driver.INSTANCE
         ' The tank list must exist before TieAllCollections runs, because tying hooks into this
         ' instance. Every new generator starts with the null specification as its baseline.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(ONE_BYTE_NBITS, SortType.Ascending)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(8, SortType.Ascending)
         TieAllCollections()
         BaselineSpecification = Driver.INSTANCE.NullPropaneGeneratorSpec
 
@@ -878,7 +878,7 @@ Public Class PropaneGenerator
         myDriver = Driver.INSTANCE
         ' Same setup order as the microgrid constructor: create the list, tie it, then set the
         ' null baseline.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(ONE_BYTE_NBITS, SortType.Ascending)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(8, SortType.Ascending)
         TieAllCollections()
         BaselineSpecification = Driver.INSTANCE.NullPropaneGeneratorSpec
 
@@ -911,7 +911,7 @@ Public Class PropaneGenerator
         myDriver = Driver.INSTANCE
         ' The list is created and tied before tanks are copied into it, so the copy goes through
         ' the tied collection.
-        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(ONE_BYTE_NBITS, SortType.Ascending)
+        myTanks = New UIDObservableKeyedBindingListWithUndo(Of PropaneTank)(8, SortType.Ascending)
         TieAllCollections()
 
         ' When the copy stays in the same microgrid, it references the very same tank instances.
@@ -919,7 +919,7 @@ Public Class PropaneGenerator
         ' kept, and ResolveAllReferences looks them up in the new microgrid. Until then the copy's
         ' tank list is empty.
         If copy.Microgrid Is myMicrogrid Then
-            CopyTo(copy.myTanks, myTanks)
+            Common.Collections.UtilFuncs.CopyTo(copy.myTanks, myTanks)
         Else
             ' Save tank data when we copy to a different microgrid for later resolution.
             If copy.myTanks.Count > 0 Then

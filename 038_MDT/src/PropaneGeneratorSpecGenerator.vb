@@ -19,7 +19,7 @@ Public Class PropaneGeneratorSpecGenerator
   Public Overrides ReadOnly Property SpecificationTypeName() As String
     Get
       ' This is the same type name lookup that MakeSpecs uses for the undo pack title.
-      Return Global.Common.Util.GetTypeName(Of PropaneGeneratorSpec)("Name")
+      Return Global.Common.Util.UtilFuncs.GetTypeName(Of PropaneGeneratorSpec)("Name")
     End Get
   End Property
 

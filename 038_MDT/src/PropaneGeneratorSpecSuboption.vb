@@ -55,7 +55,7 @@ Public Class PropaneGeneratorSpecSuboption
     If _resDat Is Nothing Then
       Return errLog
     Else
-      errLog.AddEntry(LogCategories.ModelError, Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString()) & " failed to resolve specification with ID " & _resDat.SpecID.ToString(), Nothing)
+      errLog.AddEntry(LogCategories.Error, Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString()) & " failed to resolve specification with ID " & _resDat.SpecID.ToString(), Nothing)
       Return errLog
     End If
 

@@ -20,7 +20,7 @@ Imports Common.Util
 <TypeName("propane tank")>
 Public Class PropaneTank
    Inherits MicrogridNodeEntity
-   Implements ISpecified(Of PropaneTankSpec), IGridComponent, ISpecifiedEntity
+   Implements ISpecified(Of PropaneTankSpec), IGridComponent, ISpecifiedBase
 
 #Region "Events"
 
@@ -297,7 +297,7 @@ Public Class PropaneTank
    ''' <param name="fromSR">The site realiztion from which to obtain the specification for this propane tank</param>
    ''' <returns>The chosen specification of this propane tank from the given <see cref="SiteRealization">site
    ''' realiztion</see> if it is in the site realization; otherwise, <c>Nothing</c></returns>
-   Public Overridable Function GetChosenSpecification(fromSR As SiteRealization) As PropaneTankSpec
+   Public Overridable Function GetChosenSpecification(fromSR As SiteRealization) As PropaneTankSpec Implements ISpecified(Of PropaneTankSpec).GetChosenSpecification
       Dim mgr As MicrogridRealization
 
       ' The null-conditional index yields Nothing when fromSR is Nothing, and the next ?.
@@ -334,7 +334,7 @@ Public Class PropaneTank
    ''' <see cref="SiteRealization.MakeDesignSiteRealization">null</see> or is not part of any microgrids, no
    ''' specification information will be loaded, if your application suppors specification properties of a given
    ''' asset.</remarks>
-   Public Overridable Sub LoadSpecificationPropertyEntries(pe As PropertyEntry, sr As SiteRealization)
+   Public Overridable Sub LoadSpecificationPropertyEntries(pe As PropertyEntry, sr As SiteRealization) Implements ISpecifiedBase.LoadSpecificationPropertyEntries
       Call UtilFuncs.LoadSpecificationPropertyEntries(Me, pe, sr)
    End Sub
 
@@ -400,7 +400,7 @@ Public Class PropaneTank
    ''' <remarks>Override this by supplying a collection of specifacations in the overriding type in any way
    ''' programatically desired.</remarks>
    Public ReadOnly Property BaseSpecifications As IReadOnlyKeyedCollection(Of Guid, Specification) _
-      Implements ISpecified.BaseSpecifications
+      Implements ISpecifiedBase.BaseSpecifications
       Get
          ' A new view over mySpecs is made on each call.
          Return New KeyedCollectionBaseView(Of Guid, PropaneTankSpec, Specification)(mySpecs)
@@ -413,7 +413,7 @@ Public Class PropaneTank
    ''' <remarks>Override this by supplying a base specification in the overriding type in any way programatically
    ''' desired but it must be the same value that is returned by the
    ''' <see cref="BaselineSpecification">BaselineSpecification property</see>.</remarks>
-   Public ReadOnly Property BaseBaselineSpecification As Specification Implements ISpecified.BaseBaselineSpecification
+   Public ReadOnly Property BaseBaselineSpecification As Specification Implements ISpecifiedBase.BaseBaselineSpecification
       Get
          ' Must return the same value as BaselineSpecification.
          Return BaselineSpecification
@@ -446,7 +446,7 @@ Public Class PropaneTank
    ''' <returns>A null specification</returns>
    ''' <remarks>Examples of a null specification include the null propane tank specification for a propane tank, gas
    ''' boiler specification for a gas boiler, etc.</remarks>
-   Public ReadOnly Property NullSpecification As Specification Implements ISpecified.NullSpecification
+   Public ReadOnly Property NullSpecification As Specification Implements ISpecifiedBase.NullSpecification
       Get
          ' The one shared null specification from the driver.
          Return Driver.INSTANCE.NullPropaneTankSpec
@@ -459,7 +459,7 @@ Public Class PropaneTank
    ''' <remarks>The base implementation draws from the static databases of propane tank specifications within the
    ''' central driver class.  Overrides may draw from elsewhere if needed.  Limiting the databases to which this
    ''' function has access can be used as a method to constrain options.</remarks>
-   Public ReadOnly Property AllSpecifications As IEnumerable(Of Specification) Implements ISpecified.AllSpecifications
+   Public ReadOnly Property AllSpecifications As IEnumerable(Of Specification) Implements ISpecifiedBase.AllSpecifications
       Get
          ' Every specification in the driver's database, not only those allowed for this tank.
          Return Driver.INSTANCE.PropaneTankSpecifications
@@ -487,7 +487,7 @@ Public Class PropaneTank
    ''' <param name="undos">The undo manager under which to execute the set action</param>
    ''' <param name="value">What to set the baseline specification of the propane tank to</param>
    ''' <remarks></remarks>
-   Public WriteOnly Property BaselineSpecification(undos As IUndoPack) As PropaneTankSpec
+   Public WriteOnly Property BaselineSpecification(undos As IUndoPack) As PropaneTankSpec Implements ISpecified(Of PropaneTankSpec).BaselineSpecification
       Set(value As PropaneTankSpec)
          ' ResetBaselineSpec is the callback that writes the field for this change.
          ' PropertyChanged is raised through the base class for BASELINE_SPEC_PROP.
@@ -532,7 +532,7 @@ Public Class PropaneTank
    ''' <param name="undos">The undo manager under which to execute the set action</param>
    ''' <param name="value">What to set the retrofit cost of the propane tank to</param>
    <Description("The conversion cost of going from an existing asset to this specified asset.")>
-   Public WriteOnly Property RetrofitCost(undos As IUndoPack) As Decimal
+   Public WriteOnly Property RetrofitCost(undos As IUndoPack) As Decimal Implements ISpecifiedBase.RetrofitCost
       Set(value As Decimal)
          ' Equal values skip the undo manager entirely, so assigning the current cost records
          ' no undo step and raises no change events.
@@ -564,7 +564,7 @@ Public Class PropaneTank
    ''' <returns><c>True</c> if the propane tank has a specified specification; <c>False</c> otherwise</returns>
    ''' <remarks>If the propane tank has a fixed specification then the optimization needs not try to
    ''' determine its ratings.  Otherwise, the optimization will consider variations of differnet ratings.</remarks>
-   Public ReadOnly Property IsFixed As Boolean Implements ISpecified.IsFixed
+   Public ReadOnly Property IsFixed As Boolean Implements ISpecifiedBase.IsFixed
       Get
          ' Exactly one allowed specification leaves the optimization nothing to choose. Zero
          ' specifications is not fixed.
@@ -742,7 +742,7 @@ Public Class PropaneTank
    ''' be controlled; otherwise, <c>Nothing</c> is returned.</returns>
    ''' <remarks>This function is used in getting a model.  If the propane tank has fewer than two specifications then
    ''' there is no control over it.  It therefore cannot be considered for control.</remarks>
-   Public Function MakeTechnologyOption() As ModelTechnologyOption Implements IGridComponent.MakeTechnologyOption
+   Public Function MakeTechnologyOption() As ModelTechnologyOption  Implements IOptionalEntity.MakeTechnologyOption
       Dim toRet As PropaneTankOption
 
       ' With one specification the tank is fixed, and with none there is nothing to choose
@@ -764,7 +764,7 @@ Public Class PropaneTank
    ''' <c>Nothing</c>, a new log is created otherwise it is returned.</returns>
    ''' <remarks>This function warns if there are no propane tank specifications and informs if the only
    ''' specification in the collection is the null specification.</remarks>
-   Public Overridable Function CheckHasSpecifications(Optional errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasSpecifications(Optional errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasSpecifications
       ValidateLog(errLog)
       If mySpecs.Count = 0 Then _
          LOGENTMGR.AddEntryIf _
@@ -783,7 +783,7 @@ Public Class PropaneTank
    ''' <param name="errLog">Where to log errors and other message regarding the state of the setup parameters of
    ''' this propane tank</param>
    ''' <returns>The log to which any message is logged.</returns>
-   Public Overridable Function CheckHasBaselineSpecification(Optional errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasBaselineSpecification(Optional errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasBaselineSpecification
       ValidateLog(errLog)
       ' The null specification counts as assigned. Only Nothing triggers this error.
       If _baselineSpec Is Nothing Then _
@@ -796,7 +796,7 @@ Public Class PropaneTank
    ''' <summary>Checks that the retrofit cost of a propane tank is zero or greater</summary>
    ''' <param name="errLog">Where to log errors, warnings, and other information</param>
    ''' <returns>The log to which any message is logged.</returns>
-   Public Overridable Function CheckRetrofitCost(Optional errLog As Log = Nothing) As Log
+   Public Overridable Function CheckRetrofitCost(Optional errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckRetrofitCost
       ValidateLog(errLog)
       ' Registered as a warning, not an error, so a negative cost does not by itself make the
       ' tank unusable.
@@ -903,7 +903,7 @@ Public Class PropaneTank
       ' Apart from the base comparison, this applies the same rules as the = operator:
       ' specifications and baseline by reference, quantity and cost by value.
       Return opc IsNot Nothing AndAlso
-             ItemListEquality(opc.mySpecs, mySpecs, REC(Of PropaneTankSpec)()) AndAlso
+             Common.Collections.UtilFuncs.ItemListEquality(opc.mySpecs, mySpecs, REC(Of PropaneTankSpec)()) AndAlso
              opc._initQuant = _initQuant AndAlso
              opc._retrofitCost = _retrofitCost AndAlso
              opc._baselineSpec Is _baselineSpec
@@ -921,7 +921,7 @@ Public Class PropaneTank
       ' Same field rules as Equals(IEntity, GUIDMapManager). Only the base comparison differs,
       ' ignoring GUIDs.
       Return opc IsNot Nothing AndAlso
-             ItemListEquality(opc.mySpecs, mySpecs, REC(Of PropaneTankSpec)()) AndAlso
+             Common.Collections.UtilFuncs.ItemListEquality(opc.mySpecs, mySpecs, REC(Of PropaneTankSpec)()) AndAlso
              opc._initQuant = _initQuant AndAlso
              opc._retrofitCost = _retrofitCost AndAlso
              opc._baselineSpec Is _baselineSpec
@@ -937,7 +937,7 @@ Public Class PropaneTank
       If Not (DirectCast(o1, SiteNodeEntity) = DirectCast(o2, SiteNodeEntity)) Then Return False
       ' Specifications are compared with a reference comparer. Two tanks holding equal but
       ' distinct specification objects are therefore unequal.
-      If Not ItemListEquality(o1.mySpecs, o2.mySpecs, REC(Of PropaneTankSpec)()) Then Return False
+      If Not Common.Collections.UtilFuncs.ItemListEquality(o1.mySpecs, o2.mySpecs, REC(Of PropaneTankSpec)()) Then Return False
       Return _
          o1._initQuant = o2._initQuant AndAlso o1._retrofitCost = o2._retrofitCost AndAlso
          o1._baselineSpec Is o2._baselineSpec
@@ -970,7 +970,7 @@ Public Class PropaneTank
       ' SerializeEntities below skips it.
       If TestSpecSerialize(BaselineSpecification) Then _
          into.AddChild(BaselineSpecification, typeTag, BaselineSpecification.GUID.ToString, errLog)
-      SerializeEntities(into, Specifications, typeTag, errLog, AddressOf TestSpecSerialize)
+      Common.Entities.UtilFuncs.SerializeEntities(into, Specifications, typeTag, errLog, AddressOf TestSpecSerialize)
       ' The ID list covers every allowed specification, including those whose bodies were
       ' skipped, so loading can rebuild the set from IDs alone. An empty set writes no ID list
       ' at all.
@@ -989,7 +989,7 @@ Public Class PropaneTank
       ' The base data is read first, and errLog is carried through the rest of the load.
       errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
       spcs = New List(Of PropaneTankSpec)(12)
-      DeserializeEntities(typeTag, from, errLog, spcs, False)
+      Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, spcs, False)
       ' Only IDs are taken at load time. The actual specifications are bound later by
       ' ResolveAllReferences against the driver's database. The bodies read from the archive
       ' are kept in StoredSpecs so that GatherUnresolvedSpecifications can hand back any the
@@ -1056,6 +1056,21 @@ Public Class PropaneTank
    End Sub
 
    ''' <summary>
+   ''' Binds the specification IDs read from a save to the specifications of the given master
+   ''' list, as ResolveAllReferences does with the driver's list.
+   ''' </summary>
+   Public Sub ResolveSpecificationReferences(ByVal masterList As IKeyedCollection(Of Guid, PropaneTankSpec)) Implements ISpecified(Of PropaneTankSpec).ResolveSpecificationReferences
+      If _resDat Is Nothing Then Return
+      If masterList.TryGetItem(_resDat.BaseSpecID, _baselineSpec) Then
+         _resDat.BaseSpecID = Guid.Empty
+      Else
+         masterList.TryGetItem(Guid.Empty, _baselineSpec)
+      End If
+      ResolveEntities(_resDat.SpecIDs, masterList, mySpecs, Nothing)
+      If _resDat.IsFullyResolved Then _resDat = Nothing
+   End Sub
+
+   ''' <summary>
    ''' Reports whatever ResolveAllReferences could not bind. When _resDat is Nothing, everything
    ''' resolved or nothing was loaded, and only the base checks add messages.
    ''' </summary>
@@ -1079,7 +1094,7 @@ Public Class PropaneTank
    ''' process.</summary>
    ''' <remarks>This function is expected to be called after deserialization is completed.  It insures that memory
    ''' allocated in caches is returned in a timely way.</remarks>
-   Public Overridable Sub ClearStoreSpecificationCaches()
+   Public Overridable Sub ClearStoreSpecificationCaches() Implements ISpecifiedBase.ClearStoreSpecificationCaches
       ' Clears a set shared by all propane tanks, not just this one. Until it is cleared,
       ' specifications already written are skipped by every later Serialize call.
       STORE_SPEC_IDS.Clear()
@@ -1092,7 +1107,7 @@ Public Class PropaneTank
    ''' </summary>
    Public Overridable Function _
       GatherUnresolvedSpecifications(Optional specList As IList(Of UnresolvedSpecInfo) = Nothing) _
-      As IReadOnlyList(Of UnresolvedSpecInfo)
+      As IReadOnlyList(Of UnresolvedSpecInfo) Implements ISpecifiedBase.GatherUnresolvedSpecifications
       ' Clearing the shared set here means the next Serialize call on any tank writes every
       ' specification body again.
       STORE_SPEC_IDS.Clear()

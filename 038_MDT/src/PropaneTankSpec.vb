@@ -90,7 +90,7 @@ Public Class PropaneTankSpec
   Public WriteOnly Property Capacity(undos As IUndoPack) As Double
     Set(value As Double)
       ' Built before the change runs, so the description records the value being replaced.
-      Dim desc As String = BuildChangeDescription(Of Double)(CAP_TAG, Me, _capacity, value)
+      Dim desc As String = Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(CAP_TAG, Me, _capacity, value)
       ' Hands over all four capacity events and CAPACITY_PROP; Changing subscribers may alter the
       ' value before it is stored.
       UndoManager.ExecuteUndoablePropertyChange(Of PropaneTankSpec, Double)(Me, CAP_TAG, _capacity, value,
@@ -200,7 +200,7 @@ Public Class PropaneTankSpec
     If (other Is Me) Then Return
     ' Without a pack from the caller, one pack covers the whole copy, so the base fields and
     ' capacity undo together.
-    If (undos Is Nothing) Then undos = BuildCopyFromUndoPack(other, Me)
+    If (undos Is Nothing) Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
 
     Call MyBase.CopyFrom(other, copyUID, undos)
 
@@ -442,7 +442,7 @@ Public Class PropaneTankSpec
   Public Overrides ReadOnly Property TypeName As String
     Get
       ' Short type name for display in the user interface.
-      Return Me.GetTypeName(Of PropaneTankSpec)("Name")
+      Return GetTypeName(Of PropaneTankSpec)(Me, "Name")
     End Get
   End Property 'TypeName
 
@@ -485,12 +485,12 @@ Public Class PropaneTankSpec
   <CodeAnalysis.SuppressMessage("Microsoft.Performance", "CA1810")>
   Shared Sub New()
     ' {0} receives the type and ID string that CheckCapacity passes in.
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = MakePrototype(LogCategories.SETTINGS,
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = MakePrototype(LogCategories.Error,
       "{0} has a negative capacity value.",
       "Propane tank capacity values must be greater than or equal to 0 and should be strictly greater.",
       New String() {"The type and name of this propane tank specification."})
     ' Zero is only a sanity warning, because a zero-capacity tank is allowed on purpose.
-    LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = MakePrototype(LogCategories.SANITY,
+    LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = MakePrototype(LogCategories.Error,
       "{0} has an capacity value of zero.",
       "Propane tank capacity values should be greater than 0.  They can be equal to zero if you wish for some reason to suggest that you will be paying for and installing a tank that holds no fuel.  If you are trying to suggest that there is actually no tank here at all, please use the No Tank specification.  If the specified input is indeed what you want, you can ignore this warning.",
       New String() {"The type and name of this propane tank specification."})

@@ -220,7 +220,7 @@ Public Class PropertyEntry
 
 #End Region
 
-    Public Function AddSubProperty(ByVal name As String, ByVal value As Object, Optional ByVal category As String = "", Optional ByVal desc As String = "", Optional ByVal propStyle As PropertyStyle = Nothing,
+    Public Function AddSubProperty(ByVal name As String, Optional ByVal value As Object = Nothing, Optional ByVal category As String = "", Optional ByVal desc As String = "", Optional ByVal propStyle As PropertyStyle = Nothing,
                                    Optional ByVal valueTip As String = Nothing, Optional ByVal nameTip As String = Nothing) As PropertyEntry
         ' Swap the shared empty list for a private one before adding. Otherwise the new child
         ' would show up under every entry that has no children yet.
@@ -427,6 +427,11 @@ Public Class PropertyStyle
 
 
 #Disable Warning IDE1006 ' Naming Styles
+    ''' <summary>A style with a name and a format only: no colour and no units.</summary>
+    Public Sub New(ByVal name As String, ByVal format As String)
+        Me.New(name, format, System.Drawing.Color.Empty, "")
+    End Sub
+
     Public Sub New(ByVal name As String, ByVal format As String, ByVal units As String)
         ' Color.Empty marks that no colour was chosen.
         Me.New(name, format, System.Drawing.Color.Empty, units)

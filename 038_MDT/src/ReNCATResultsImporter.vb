@@ -61,7 +61,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
     Public Overrides Function Import(fromFile As String) As Log
         ' Only the directory is kept, and it is used only in log messages.
         _filePath = IO.Path.GetDirectoryName(fromFile)
-        Dim undos As New UndoPack($"Install imported microgrids from ""{fromFile}"".", ICompoundUndoable.BehaviorType.AllPlusComposites)
+        Dim undos As New UndoPack($"Install imported microgrids from ""{fromFile}"".", ICompoundUndoable.BehaviorType.Sequential)
         ' Imports go into the first existing microgrid. A new one, named after the file, is
         ' created only when the site has none, and that creation is recorded in the undo pack.
         _mg = Driver.INSTANCE.Site.Microgrids.FirstOrDefault
@@ -76,7 +76,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
     Protected Overridable Function Deserialize(fromFile As String, undos As IUndoPack) As Log
         Dim errLog As New Log
         If Not IO.File.Exists(fromFile) Then
-            errLog.AddEntry(LogCategories.SYSTEM_ERR, $"Unable to find ReNCAT file ""{fromFile}"".")
+            errLog.AddEntry(LogCategories.Error, $"Unable to find ReNCAT file ""{fromFile}"".")
             Return errLog
         End If
 
@@ -136,7 +136,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
             ' No solutions means there is nothing to build. With exactly one, it is used
             ' without prompting. With several, the user must choose.
             If solnCandidates.Count = 0 Then
-                errLog.AddEntry(LogCategories.WARN, $"No Microgrid solutions found in {_filePath}")
+                errLog.AddEntry(LogCategories.Warning, $"No Microgrid solutions found in {_filePath}")
                 Return
             ElseIf solnCandidates.Count > 1 Then
                 Dim key = GetSolutionFromUser(solnCandidates, errLog)
@@ -148,7 +148,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                 ' The chooser returns an Object, so its text is matched back against the
                 ' solution names.
                 If Not solnCandidates.TryGetValue(key.ToString(), value) Then
-                    errLog.AddEntry(LogCategories.WARN, $"The chosen solution {key.ToString()}is not one of the options.  Exiting.")
+                    errLog.AddEntry(LogCategories.Warning, $"The chosen solution {key.ToString()}is not one of the options.  Exiting.")
                     Return
                 End If
 
@@ -172,17 +172,17 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
         Catch ex As Exception
             ' Any failure ends the import as a warning. Buses, loads and lines added before
             ' the failure stay in the microgrid.
-            errLog.AddEntry(LogCategories.WARN, $"Failed to import ReNCAT File.  Error encountered is ""{Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".")
+            errLog.AddEntry(LogCategories.Warning, $"Failed to import ReNCAT File.  Error encountered is ""{Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".")
         End Try
     End Sub
 
     Private Function GetSolutionFromUser(configs As Dictionary(Of String, JsonElement), errLog As Log) As Object
-        Dim lookupArgs As New ImporterExporterInputArgs(MakeSolutionNameLog(configs), GUI.Util.GraphicalMessageManager.Style.Choose, INPUT_MSG, errLog)
+        Dim lookupArgs As New ImporterExporterInputArgs(MakeSolutionNameLog(configs), GUI.Util.GraphicalMessageManager.Style.OK, INPUT_MSG, errLog)
         RaiseNeedUserInput(lookupArgs)
 
         Dim answer = lookupArgs.Answer
         If answer Is Nothing Then
-            errLog.AddEntry(LogCategories.WARN, $"No solution was selected.  Exiting.")
+            errLog.AddEntry(LogCategories.Warning, $"No solution was selected.  Exiting.")
             Return Nothing
         End If
         Return answer
@@ -192,7 +192,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
         Dim rv As New Log
 
         For Each kvp As KeyValuePair(Of String, JsonElement) In fromConfigs
-            rv.AddEntry(LogCategories.RESULTS, kvp.Key)
+            rv.AddEntry(LogCategories.Information, kvp.Key)
         Next
 
         Return rv
@@ -226,7 +226,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                     ' are later looked up by "tag/message". A quantity of 3 lists "Name (1 of
                     ' 3)" through "Name (3 of 3)", and a quantity of 1 lists just "Name".
                     Dim msg As String = If(genQty > 1, $"{genName} ({i} of {genQty})", genName)
-                    rv.AddEntry(LogCategories.RESULTS, msg, sgPrefix)
+                    rv.AddEntry(LogCategories.Information, msg, sgPrefix)
                 Next
             Next
         Next
@@ -240,7 +240,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
             ' Existing power sources are listed for a type choice too. A source whose line is
             ' in no subgrid is tagged "Subgrid -1".
             Dim psSubGrid As Integer = FindSubgrid(purchGenOpts.Keys, psLine)
-            rv.AddEntry(LogCategories.RESULTS, psName, $"Subgrid {psSubGrid}")
+            rv.AddEntry(LogCategories.Information, psName, $"Subgrid {psSubGrid}")
         Next
 
         Return rv
@@ -377,8 +377,8 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                     ' facility's load_kW value.
                     .Period = 1
                     .Interval = 1
-                    .PeriodUnits = Common.Time.TimeAccumulation.Units.Year
-                    .IntervalUnits = Common.Time.TimeAccumulation.Units.Year
+                    .PeriodUnits = Common.Time.TimeAccumulation.Units.Years
+                    .IntervalUnits = Common.Time.TimeAccumulation.Units.Years
                 End With
 
                 containingBus.LoadSections.Add(lSection)
@@ -386,7 +386,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                     .LoadTier = Driver.INSTANCE.LoadTiers(1)
                 }
                 lSection.LoadDataSets.Add(loadData)
-                loadData.LoadDataList(0) = load
+                loadData.LoadDataList()(0) = load
 
                 'Add a line between the bus and the LoadSection
                 Dim nLine As New Line(_mg) With {
@@ -753,12 +753,12 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
             purchGenOpts.Add(pSGE, ReadPurchasedGenerators(pSGE, errLog))
         Next
 
-        Dim msgArgs As New ImporterExporterInputArgs(MakeGeneratorNameLog(purchGenOpts), GUI.Util.GraphicalMessageManager.Style.Chooser, GEN_TYPE_MSG, errLog)
+        Dim msgArgs As New ImporterExporterInputArgs(MakeGeneratorNameLog(purchGenOpts), GUI.Util.GraphicalMessageManager.Style.OK, GEN_TYPE_MSG, errLog)
         RaiseNeedUserInput(msgArgs)
 
         Dim answer = msgArgs.Answer
         If answer Is Nothing Then
-            errLog.AddEntry(LogCategories.SYSTEM_ERR, "No generator type selections were made.  Using the default of natural gas for all generators.")
+            errLog.AddEntry(LogCategories.Error, "No generator type selections were made.  Using the default of natural gas for all generators.")
             ' With no answer, the same "tag/message" keys are built from the prompt entries
             ' and all are set to natural gas. Lookups then behave as if the user had chosen
             ' that type for every generator.
@@ -777,7 +777,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
     Private Sub ParseServices(errLog As Log, undos As IUndoPack)
         If _allServices.Count = 0 Then Return
         ' The prompt carries an empty log, so only the question itself is shown.
-        Dim msgArgs As New ImporterExporterInputArgs(New Log, GUI.Util.GraphicalMessageManager.Style.YesNo, READ_MISSION_MSG, errLog)
+        Dim msgArgs As New ImporterExporterInputArgs(New Log, GUI.Util.GraphicalMessageManager.Style.YES_NO, READ_MISSION_MSG, errLog)
         RaiseNeedUserInput(msgArgs)
 
         Dim answer = msgArgs.Response
@@ -871,7 +871,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
         Catch ex As Exception
             ' A missing service model is logged and Nothing is returned instead of an empty
             ' dictionary.
-            errLog.AddEntry(LogCategories.WARN, $"Unable to find ""/serviceModel/serviceLevels"" in the provided JSON file {_filePath}")
+            errLog.AddEntry(LogCategories.Warning, $"Unable to find ""/serviceModel/serviceLevels"" in the provided JSON file {_filePath}")
             Return Nothing
         End Try
 
@@ -889,7 +889,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                 lines.Add(GetProperty(lineData, "id").GetString(), lineData)
             Next
         Catch ex As Exception
-            errLog.AddEntry(LogCategories.WARN, $"Unable to find ""/infrastructures/{itemTag}"" in the provided JSON file {_filePath}")
+            errLog.AddEntry(LogCategories.Warning, $"Unable to find ""/infrastructures/{itemTag}"" in the provided JSON file {_filePath}")
             ' A missing section is logged and Nothing is returned instead of an empty
             ' dictionary.
             Return Nothing

@@ -68,7 +68,7 @@ Public Class RefuelingStrategySettings
   Shared Sub New()
 
     LOGENTMGR.Prototype(ERRS.REFUELING_PER_LE_0) =
-                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.PARAMETER_ERROR,
+                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                    "The period between diesel refueling events for {0} cannot " &
                                                    "be less than or equal to zero.",
                                                    "The period between refueling events must be greater than " &
@@ -77,7 +77,7 @@ Public Class RefuelingStrategySettings
                                                    {"The type of this refueler."})
 
     LOGENTMGR.Prototype(ERRS.REFUELING_TOD_LT_0) =
-                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.PARAMETER_ERROR,
+                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                    "The refueling time of day for diesel tanks for {0} cannot be " &
                                                    "less than zero.",
                                                    "The time of day is the number of hours from midnight at which " &
@@ -88,7 +88,7 @@ Public Class RefuelingStrategySettings
                                                    {"The type of this refueler."})
 
     LOGENTMGR.Prototype(ERRS.REFUELING_TOD_GE_24) =
-                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.PARAMETER_ERROR,
+                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                    "The refueling time of day for diesel tanks for {0} cannot be" &
                                                    " greater than or equal to 24.",
                                                    "The time of day is the number of hours from midnight at " &
@@ -98,7 +98,7 @@ Public Class RefuelingStrategySettings
                                                    {"The type of this refueler."})
 
     LOGENTMGR.Prototype(ERRS.INVALID_REFUELING_QTY) =
-                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.PARAMETER_ERROR,
+                           Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                                                    "The refueling quantity of {0} for diesel tanks for {1} is " &
                                                    "invalid. The value must be greater than or equal to 0 or " &
                                                    "equal to -1 to indicate that there is no limit on refueling " &

@@ -116,7 +116,7 @@ Public MustInherit Class RegularPeriodDataEntity
                                                          ChangingLoadDataListEvent, AfterChangingLoadDataListEvent,
                                                          ChangedLoadDataListEvent, ChangeLoadDataListCanceledEvent,
                                                          Sub(s) MyBase.RaisePropertyChanged(s), LOADDATA_PROP, "load data change",
-                                                         BuildChangeDescription(Of IListWithUndo(Of Double))("Load data", Me,
+                                                         Common.Entities.UtilFuncs.BuildChangeDescription(Of IListWithUndo(Of Double))("Load data", Me,
                                                                            myLoadData, value), undos, Nothing, True)
     End Set
   End Property
@@ -250,7 +250,7 @@ Public MustInherit Class RegularPeriodDataEntity
     Dim o As RegularPeriodDataEntity = TryCast(other, RegularPeriodDataEntity)
     If o Is Nothing Then Return False
     If Not MyBase.Equals(other, idMap) Then Return False
-    Return ItemListEquality(Of Double, Double)(Me.myLoadData, o.myLoadData, Nothing)
+    Return Common.Collections.UtilFuncs.ItemListEquality(Of Double, Double)(Me.myLoadData, o.myLoadData, Nothing)
   End Function
 
   ''' <inheritdoc/>
@@ -259,7 +259,7 @@ Public MustInherit Class RegularPeriodDataEntity
     Dim o As RegularPeriodDataEntity = TryCast(other, RegularPeriodDataEntity)
     If o Is Nothing Then Return False
     If Not MyBase.NonGUIDEquals(other) Then Return False
-    Return ItemListEquality(Of Double, Double)(Me.myLoadData, o.myLoadData, Nothing)
+    Return Common.Collections.UtilFuncs.ItemListEquality(Of Double, Double)(Me.myLoadData, o.myLoadData, Nothing)
   End Function
 
   ''' <summary>
@@ -271,7 +271,7 @@ Public MustInherit Class RegularPeriodDataEntity
   Public Shared Overloads Operator =(ByVal o1 As RegularPeriodDataEntity, ByVal o2 As RegularPeriodDataEntity) As Boolean
     ' Identity is compared first; the values are compared only when the identity matches.
     If Not DirectCast(o1, Entity) = DirectCast(o2, Entity) Then Return False 'The identifying information in Entity should be good enough.
-    Return ItemListEquality(Of Double, Double)(o1.myLoadData, o2.myLoadData, Nothing)
+    Return Common.Collections.UtilFuncs.ItemListEquality(Of Double, Double)(o1.myLoadData, o2.myLoadData, Nothing)
   End Operator
 
   ''' <summary>

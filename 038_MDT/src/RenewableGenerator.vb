@@ -17,7 +17,7 @@ Public MustInherit Class RenewableGenerator(Of SpecT As {Specification, IVoltage
 
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return UtilFuncs.GetTypeName(Of RenewableGenerator(Of SpecT))(Me, "Name")
+            Return Common.Util.UtilFuncs.GetTypeName(Of RenewableGenerator(Of SpecT))(Me, "Name")
         End Get
     End Property
 #End Region

@@ -38,7 +38,7 @@ Public MustInherit Class ResourcedCapacityStatistics
                                                      count:=0,
                                                      variance:=0)
 
-    Public Property OverloadHistogram() As HistogramStat = New HistogramStat
+    Public Property OverloadHistogram() As HistogramStat = New HistogramStat Implements ICapacityLimitedStatistics.OverloadHistogram
 
     <Json.Serialization.JsonIgnore>
     Public ReadOnly Property HasCapacityOverloads As Boolean Implements ICapacityLimitedStatistics.HasCapacityOverloads
@@ -47,7 +47,7 @@ Public MustInherit Class ResourcedCapacityStatistics
         End Get
     End Property
 
-    Public Overridable Sub LoadCapacityLimitedStatProperties(puStats As PowerUtilityStatistics, pe As PropertyEntry) Implements ICapacityLimitedStatistics.LoadCapacityLimitedStatProperites
+    Public Overridable Sub LoadCapacityLimitedStatProperties(puStats As PowerUtilityStatistics, pe As PropertyEntry)  Implements ICapacityLimitedStatistics.LoadCapacityLimitedStatProperties
         UtilFuncs.LoadCapacityLimitedPropertyEntries(Me, puStats, pe)
     End Sub
 

@@ -37,11 +37,11 @@ Public Class ResourcedLoadedStatistics
         End Get
     End Property
 
-    Public Sub AddPostStartupDBTEnergyAvailabilityRecord(tier As Integer, binVal As Double, count As ULong)
+    Public Sub AddPostStartupDBTEnergyAvailabilityRecord(tier As Integer, binVal As Double, count As ULong) Implements ILoadedStatistics.AddPostStartupDBTEnergyAvailabilityRecord
         _lsImpl.AddPostStartupDBTEnergyAvailabilityRecord(tier, binVal, count)
     End Sub
 
-    Public Sub AddOverallDBTEnergyAvailabilityRecord(tier As Integer, binVal As Double, count As ULong)
+    Public Sub AddOverallDBTEnergyAvailabilityRecord(tier As Integer, binVal As Double, count As ULong) Implements ILoadedStatistics.AddOverallDBTEnergyAvailabilityRecord
         _lsImpl.AddOverallDBTEnergyAvailabilityRecord(tier, binVal, count)
     End Sub
 
@@ -260,7 +260,7 @@ Public Class ResourcedLoadedStatistics
     ''' Passes this object as the loaded statistics source, along with the caller's outage
     ''' statistics.
     ''' </summary>
-    Public Overridable Sub LoadLoadServicePropertyEntries(puStats As UnreliableStatistics, pe As PropertyEntry)
+    Public Overridable Sub LoadLoadServicePropertyEntries(puStats As UnreliableStatistics, pe As PropertyEntry) Implements ILoadedStatistics.LoadLoadServicePropertyEntries
         UtilFuncs.LoadLoadServicePropertyEntries(Me, puStats, pe)
     End Sub
 

@@ -600,8 +600,8 @@ Public Class ResourcedStatistics
         End With
         Dim totalOutageTime = sr.PowerUtilityStatistics.OutageDuration.Sum
         ' The histogram is written under the penetration entry and labelled as a share of
-        ' outage or deployment time. The omitted arguments take WriteHistogram's defaults.
-        UtilFuncs.WriteHistogram(RenewablesPenetrationHistogram, renewablePenetration, , , , PropertyEntry.PCT2_STYLE, $"Histogram (% of {UtilFuncs.DBTOrDeployment(True)} Time)")
+        ' outage or deployment time. Bins are shares of the total outage time.
+        UtilFuncs.WriteHistogram(RenewablesPenetrationHistogram, renewablePenetration, "", totalOutageTime, "0.00%", PropertyEntry.PCT2_STYLE, $"Histogram (% of {UtilFuncs.DBTOrDeployment(True)} Time)")
     End Sub
 
 #End Region 'Property Entries

@@ -401,7 +401,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overridable Function TestDieselFuelCost(potential As Double, Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ID.DieselFuelCost_OOB, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.DIESEL_COST_LT_0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
@@ -414,7 +414,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overridable Function TestDieselDeliveryCharge(potential As Double, Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ID.DieselDeliveryCharge_OOB, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.DIESEL_DEL_CHG_LT_0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
@@ -424,7 +424,7 @@ Partial Public Class Site
 
     Public Overridable Function TestPropaneFuelCost(potential As Double, Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ID.DieselFuelCost_OOB, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.PROPANE_COST_LT_0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
@@ -437,7 +437,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overridable Function TestPropaneDeliveryCharge(potential As Double, Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ID.PropaneDeliveryCharge_OOB, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.PROPANE_DEL_CHG_LT_0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
@@ -450,7 +450,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overridable Function TestNaturalGasCost(potential As Double, Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ID.NatGasCost_OOB, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.NAT_GAS_COST_LT_0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
@@ -540,7 +540,7 @@ Partial Public Class Site
 
     Public Overridable Function CheckNodeGroups(Optional errLog As Log = Nothing) As Log
         ' Nothing is passed as the last argument, and node-group entries go into errLog.
-        Return VerifyEntities(myGroups, errLog, Nothing)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myGroups, errLog, Nothing)
     End Function
 
 #End Region 'Checks - Plural
@@ -555,7 +555,7 @@ Partial Public Class Site
     Public Overrides Function VerifyUsability(Optional errLog As Log = Nothing) As Log
         errLog = MyBase.VerifyUsability(errLog)
         _utility.VerifyUsability(errLog)
-        VerifyEntities(errLog, myWindResources, mySolarResources, myHydroResources,
+        Common.Entities.UtilFuncs.VerifyEntities(errLog, myWindResources, mySolarResources, myHydroResources,
                        myMissions, myMissionFuncs, myNecDeps)
         ' Node groups go through CheckNodeGroups rather than the VerifyEntities call above.
         ' That way the same check is reached whether it runs alone or as part of this pass.

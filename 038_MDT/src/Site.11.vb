@@ -8,7 +8,6 @@ Imports Common.Logging
 Imports Common.Reflection
 Imports Common.Serialization
 Imports DRANONO
-Imports Common = Common
 
 Partial Public Class Site : Inherits SystemOfSystems
 
@@ -109,14 +108,14 @@ Partial Public Class Site : Inherits SystemOfSystems
     ' it finds.
     Call into.AddChild(_utility, typeTag, _utility.GUID.ToString(), newEL)
 
-    Call SerializeEntities(into, myWindResources, typeTag, newEL)
-    Call SerializeEntities(into, mySolarResources, typeTag, newEL)
-    Call SerializeEntities(into, myHydroResources, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myWindResources, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, mySolarResources, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myHydroResources, typeTag, newEL)
 
-    Call SerializeEntities(into, myMissions, typeTag, newEL)
-    Call SerializeEntities(into, myMissionFuncs, typeTag, newEL)
-    Call SerializeEntities(into, myGroups, typeTag, newEL)
-    Call SerializeEntities(into, myNecDeps, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myMissions, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myMissionFuncs, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myGroups, typeTag, newEL)
+    Call Common.Entities.UtilFuncs.SerializeEntities(into, myNecDeps, typeTag, newEL)
 
     Call into.AddDouble(DIESEL_COST_TAG, _dieselFuelCost)
     Call into.AddDouble(DIESEL_DEL_CHRG_TAG, _dieselDeliveryCharge)
@@ -145,16 +144,16 @@ Partial Public Class Site : Inherits SystemOfSystems
     ' on even when a load throws.
     SuspendNameChecking()
     Try
-      Call DeserializeEntities(typeTag, from, newEL, myWindResources)
-      Call DeserializeEntities(typeTag, from, newEL, mySolarResources)
-      Call DeserializeEntities(typeTag, from, newEL, myHydroResources)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myWindResources, False)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, mySolarResources, False)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myHydroResources, False)
 
       ' These entity types are built with the site as owner, so Me is passed in. Resources are
       ' built without one.
-      Call DeserializeEntities(typeTag, from, newEL, myMissions, Me)
-      Call DeserializeEntities(typeTag, from, newEL, myMissionFuncs, Me)
-      Call DeserializeEntities(typeTag, from, newEL, myGroups, Me)
-      Call DeserializeEntities(typeTag, from, newEL, myNecDeps, Me)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myMissions, False, Me)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myMissionFuncs, False, Me)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myGroups, False, Me)
+      Call Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, newEL, myNecDeps, False, Me)
     Finally
       ResumeNameChecking()
     End Try
@@ -279,14 +278,14 @@ Partial Public Class Site : Inherits SystemOfSystems
   Private Sub TieAllCollections()
     ' Each collection gets undo support and a factory. New items get a temporary name that is
     ' generated against that same collection, starting from 1.
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SolarResource)(Me, mySolarResources, NameOf(SolarResources), NameOf(SolarResource), Function() New SolarResource(GenerateTempName(Of SolarResource)("Solar Resource", 1, mySolarResources, False, False)))
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, WindResource)(Me, myWindResources, NameOf(WindResources), NameOf(WindResource), Function() New WindResource(GenerateTempName(Of WindResource)("Wind Resource", 1, myWindResources, False, False)))
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, HydroResource)(Me, myHydroResources, NameOf(HydroResources), NameOf(HydroResource), Function() New HydroResource(GenerateTempName(Of HydroResource)("Hydro Resource", 1, myHydroResources, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SolarResource)(Me, mySolarResources, NameOf(SolarResources), NameOf(SolarResource), Function() New SolarResource(GenerateTempName(Of SolarResource)("Solar Resource", 1, mySolarResources, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, WindResource)(Me, myWindResources, NameOf(WindResources), NameOf(WindResource), Function() New WindResource(GenerateTempName(Of WindResource)("Wind Resource", 1, myWindResources, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, HydroResource)(Me, myHydroResources, NameOf(HydroResources), NameOf(HydroResource), Function() New HydroResource(GenerateTempName(Of HydroResource)("Hydro Resource", 1, myHydroResources, False, False)))
 
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, Mission)(Me, myMissions, NameOf(Missions), NameOf(Mission), Function() New Mission(Me, GenerateTempName(Of Mission)("Mission", 1, myMissions, False, False)))
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, MissionFunction)(Me, myMissionFuncs, NameOf(MissionFunctions), NameOf(MissionFunction), Function() New MissionFunction(Me, GenerateTempName(Of MissionFunction)("Mission Function", 1, myMissionFuncs, False, False)))
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SiteNodeGroup)(Me, myGroups, NameOf(NodeGroups), NameOf(NodeGroup), Function() New SiteNodeGroup(Me, GenerateTempName(Of SiteNodeGroup)("Node Group", 1, myGroups, False, False)))
-    Call TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SiteNecessitationDependency)(Me, myNecDeps, NameOf(Dependencies), "NecessitationDependency", Function() New SiteNecessitationDependency(Me, GenerateTempName(Of SiteNecessitationDependency)("Dependency", 1, myNecDeps, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, Mission)(Me, myMissions, NameOf(Missions), NameOf(Mission), Function() New Mission(Me, GenerateTempName(Of Mission)("Mission", 1, myMissions, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, MissionFunction)(Me, myMissionFuncs, NameOf(MissionFunctions), NameOf(MissionFunction), Function() New MissionFunction(Me, GenerateTempName(Of MissionFunction)("Mission Function", 1, myMissionFuncs, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SiteNodeGroup)(Me, myGroups, NameOf(NodeGroups), NameOf(NodeGroup), Function() New SiteNodeGroup(Me, GenerateTempName(Of SiteNodeGroup)("Node Group", 1, myGroups, False, False)))
+    Call Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Site, SiteNecessitationDependency)(Me, myNecDeps, NameOf(NecessitationDependencies), "NecessitationDependency", Function() New SiteNecessitationDependency(Me, GenerateTempName(Of SiteNecessitationDependency)("Dependency", 1, myNecDeps, False, False)))
 
   End Sub
 
@@ -330,7 +329,7 @@ Partial Public Class Site : Inherits SystemOfSystems
 
   Private Sub solarResource_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
     ' Renames are tested against solar resources only. A wind resource may share the name.
-    Call entity_ChangingStringID(Of Guid, SolarResource)(who, Me, mySolarResources, "Solar Resource", args)
+    Call UtilFuncs.entity_ChangingStringID(Of Guid, SolarResource)(who, Me, mySolarResources, "Solar Resource", args)
   End Sub
 
   ''' <remarks>All work is done by TieObservableCollectionOfEntityWithUndo</remarks>
@@ -352,7 +351,7 @@ Partial Public Class Site : Inherits SystemOfSystems
   End Sub
 
   Private Sub windResource_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    Call entity_ChangingStringID(Of Guid, WindResource)(who, Me, myWindResources, "Wind Resource", args)
+    Call UtilFuncs.entity_ChangingStringID(Of Guid, WindResource)(who, Me, myWindResources, "Wind Resource", args)
   End Sub
 
   ''' <remarks>All work is done by TieObservableCollectionOfEntityWithUndo</remarks>
@@ -374,7 +373,7 @@ Partial Public Class Site : Inherits SystemOfSystems
   End Sub
 
   Private Sub hydroResource_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    Call entity_ChangingStringID(Of Guid, HydroResource)(who, Me, myHydroResources, "Hydro Resource", args)
+    Call UtilFuncs.entity_ChangingStringID(Of Guid, HydroResource)(who, Me, myHydroResources, "Hydro Resource", args)
   End Sub
 
 
@@ -397,7 +396,7 @@ Partial Public Class Site : Inherits SystemOfSystems
   End Sub
 
   Private Sub mission_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    Call entity_ChangingStringID(Of Guid, Mission)(who, Me, myMissions, "Mission", args)
+    Call UtilFuncs.entity_ChangingStringID(Of Guid, Mission)(who, Me, myMissions, "Mission", args)
   End Sub
 
 
@@ -420,7 +419,7 @@ Partial Public Class Site : Inherits SystemOfSystems
   End Sub
 
   Private Sub missionFunc_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    Call entity_ChangingStringID(Of Guid, MissionFunction)(who, Me, myMissionFuncs, "Mission Function", args)
+    Call UtilFuncs.entity_ChangingStringID(Of Guid, MissionFunction)(who, Me, myMissionFuncs, "Mission Function", args)
   End Sub
 
 

@@ -13,7 +13,6 @@ Imports Common.Util
 Imports Common.Util.Convert
 Imports Common.Util.UtilFuncs
 Imports NotImplExc = Common.Backpack.NotImplementedException
-Imports Std = System
 Imports System.Reflection
 Imports System.Xml.Linq
 Imports System.Xml.Serialization
@@ -108,7 +107,7 @@ Partial Public Class Site
     Dim asMg = TryCast(args.Item, Microgrid), asWN = TryCast(args.Item, WaterNetwork)
 
     If asMg Is Nothing AndAlso asWN Is Nothing _
-  Then args.CancelWithReason("Cannot add models that are not microgrids or water networks to Sites", LogCategories.ERR)
+  Then args.CancelWithReason("Cannot add models that are not microgrids or water networks to Sites", LogCategories.Error)
 
     ' This runs even after the error cancel above, but a model that is neither type leaves asWN
     ' Nothing, so that cancel stands.
@@ -151,11 +150,11 @@ Partial Public Class Site
   End Sub
 
   Private Sub necDep_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    entity_ChangingStringID(Of Guid, SiteNecessitationDependency)(CType(who, SiteNecessitationDependency), Me, myNecDeps, "Dependency", args)
+    UtilFuncs.entity_ChangingStringID(Of Guid, SiteNecessitationDependency)(CType(who, SiteNecessitationDependency), Me, myNecDeps, "Dependency", args)
   End Sub
 
   Private Sub nodeGroup_ChangingStringID(who As IStringIdentified, args As ModifyingValueEventArgs(Of String))
-    entity_ChangingStringID(Of Guid, SiteNodeGroup)(CType(who, SiteNodeGroup), Me, myGroups, "Group", args)
+    UtilFuncs.entity_ChangingStringID(Of Guid, SiteNodeGroup)(CType(who, SiteNodeGroup), Me, myGroups, "Group", args)
   End Sub
 
   Private Sub me_AddedConstraint(sender As TMO.SystemOfSystems,
@@ -209,27 +208,27 @@ Partial Public Class Site
 #Region "Constructors"
 
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.NO_MGS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.NO_MGS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "There must be at least 1 microgrid defined for a Site.",
       "No microgrid analysis and optimization can occur for a site that has no microgrids.  Please add at least 1 microgrid.",
       New String() {})
-    LOGENTMGR.Prototype(ERRS.DIESEL_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.DIESEL_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} cannot have a negative diesel fuel cost.",
       "Diesel fuel costs are constrained to be greater than or equal to 0.  Negative values are not allowed.",
       New String() {"The type and name of this site."})
-    LOGENTMGR.Prototype(ERRS.DIESEL_DEL_CHG_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.DIESEL_DEL_CHG_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} cannot have a negative diesel delivery charge.",
       "Diesel delivery charges are constrained to be greater than or equal to 0.  Negative values are not allowed.",
       New String() {"The type and name of this site."})
-    LOGENTMGR.Prototype(ERRS.PROPANE_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.PROPANE_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} cannot have a negative propane fuel cost.",
       "Propane fuel costs are constrained to be greater than or equal to 0.  Negative values are not allowed.",
       New String() {"The type and name of this site."})
-    LOGENTMGR.Prototype(ERRS.PROPANE_DEL_CHG_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.PROPANE_DEL_CHG_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} cannot have a negative propane delivery charge.",
       "Propane delivery charges are constrained to be greater than or equal to 0.  Negative values are not allowed.",
       New String() {"The type and name of this site."})
-    LOGENTMGR.Prototype(ERRS.NAT_GAS_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERR,
+    LOGENTMGR.Prototype(ERRS.NAT_GAS_COST_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} cannot have a negative natural gas cost.",
       "Natural gas costs are constrained to be greater than or equal to 0.  Negative values are not allowed.",
       New String() {"The type and name of this site."})

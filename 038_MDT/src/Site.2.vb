@@ -25,12 +25,12 @@ Partial Public Class Site
     '''   Event raised after a solar resource has been added
     '''   to the system.
     ''' </summary>
-    Public Event AddedSolarResource As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of SolarResource))
+    Public Event AddedSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after an attempt to add a solar resource has been canceled.
     ''' </summary>
-    Public Event AddSolarResourceCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of SolarResource))
+    Public Event AddSolarResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of SolarResource))
 
 #End Region ' Adding
 
@@ -40,24 +40,24 @@ Partial Public Class Site
     '''   Event raised before a solar resource has been removed
     '''   from the system.
     ''' </summary>
-    Public Event RemovingSolarResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
+    Public Event RemovingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after a solar resource has been removed
     '''   from the system.
     ''' </summary>
-    Public Event AfterRemovingSolarResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
+    Public Event AfterRemovingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after a solar resource has been removed
     '''   from the system.
     ''' </summary>
-    Public Event RemovedSolarResource As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of SolarResource))
+    Public Event RemovedSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after an attempt to remove a solar resource has been canceled.
     ''' </summary>
-    Public Event RemoveSolarResourceCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of SolarResource))
+    Public Event RemoveSolarResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of SolarResource))
 
 #End Region ' Removing
 
@@ -66,23 +66,23 @@ Partial Public Class Site
     ''' <summary>
     '''   Event raised before a solar resource is moved to another position.
     ''' </summary>
-    Public Event MovingSolarResource As UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of SolarResource))
+    Public Event MovingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after a solar resource is moved to another position.
     ''' </summary>
-    Public Event AfterMovingSolarResource As UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of SolarResource))
+    Public Event AfterMovingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after an solar resource has been moved in the list of current
     '''   solar resources.
     ''' </summary>
-    Public Event MovedSolarResource As UtilFuncs.EventHandler(Of Site, MovedListItemWithUndoEventArgs(Of SolarResource))
+    Public Event MovedSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovedListItemWithUndoEventArgs(Of SolarResource))
 
     ''' <summary>
     '''   Event raised after an attempt to move a solar resource has been canceled.
     ''' </summary>
-    Public Event MoveSolarResourceCanceled As UtilFuncs.EventHandler(Of Site, MoveListItemCanceledEventArgs(Of SolarResource))
+    Public Event MoveSolarResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, MoveListItemCanceledEventArgs(Of SolarResource))
 
 #End Region ' Moving
 
@@ -93,24 +93,24 @@ Partial Public Class Site
     ''' <summary>
     '''   Event raised before a wind resource is added to the system.
     ''' </summary>
-    Public Event AddingWindResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of WindResource))
+    Public Event AddingWindResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of WindResource))
 
     ''' <summary>
     '''   Event raised after a wind resource has been added to the system.
     ''' </summary>
-    Public Event AfterAddingWindResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of WindResource))
+    Public Event AfterAddingWindResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of WindResource))
 
 
     ''' <summary>
     '''   Event raised after a wind resource has been added
     '''   to the system.
     ''' </summary>
-    Public Event AddedWindResource As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of WindResource))
+    Public Event AddedWindResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of WindResource))
 
     ''' <summary>
     '''   Event raised after an attempt to add a wind resource has been canceled.
     ''' </summary>
-    Public Event AddWindResourceCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of WindResource))
+    Public Event AddWindResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of WindResource))
 
 
 #End Region ' Wind Resources

@@ -29,64 +29,64 @@ Partial Public Class Site
    ''' <summary>
    ''' Raised after removing a hydro resource from the list, but before reordering the items. With undo support.
    ''' </summary>
-   Public Event RemovedHydroResource As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of HydroResource))
+   Public Event RemovedHydroResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of HydroResource))
    ''' <summary>
    ''' Raised after a ´remove hydro resource´ was canceled. This happens if the event´s handler sets the cancel flag of a CancelEventArgs to True. Before the operation could be canceled.
    ''' </summary>
-   Public Event RemoveHydroResourceCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of HydroResource))
+   Public Event RemoveHydroResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of HydroResource))
 
    ''' <summary>
    ''' Raised while moving a ´HydroResource´ item inside the list.
    ''' </summary>
-   Public Event MovingHydroResource As UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of HydroResource))
+   Public Event MovingHydroResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of HydroResource))
    ''' <summary>
    ''' Raised after moving an item inside the list. This happens after the confirmation dialog.
    ''' </summary>
-   Public Event AfterMovingHydroResource As UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of HydroResource))
+   Public Event AfterMovingHydroResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovingListItemEventArgs(Of HydroResource))
    ''' <summary>
    ''' Raised after moving an item inside the list. And after refreshing the list. With undo support.
    ''' </summary>
-   Public Event MovedHydroResource As UtilFuncs.EventHandler(Of Site, MovedListItemWithUndoEventArgs(Of HydroResource))
+   Public Event MovedHydroResource As Common.Events.UtilFuncs.EventHandler(Of Site, MovedListItemWithUndoEventArgs(Of HydroResource))
    ''' <summary>
    ''' Raised after a ´move item´ was canceled. This happens if the event´s handler sets the cancel flag of a CancelEventArgs to True. Before the operation could be canceled.
    ''' </summary>
-   Public Event MoveHydroResourceCanceled As UtilFuncs.EventHandler(Of Site, MoveListItemCanceledEventArgs(Of HydroResource))
+   Public Event MoveHydroResourceCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, MoveListItemCanceledEventArgs(Of HydroResource))
 
 
    ''' <summary>
    ''' Raised before adding mission.
    ''' </summary>
-   Public Event AddingMission As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
+   Public Event AddingMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after adding mission to the list, but before reordering the items.
    ''' </summary>
-   Public Event AfterAddingMission As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
+   Public Event AfterAddingMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after adding mission to the list and after reordering the items. With undo support.
    ''' </summary>
-   Public Event AddedMission As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of Mission))
+   Public Event AddedMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after an ´add mission´ was canceled. This happens if the event´s handler sets the cancel flag of a CancelEventArgs to True. Before the operation could be canceled.
    ''' </summary>
-   Public Event AddMissionCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of Mission))
+   Public Event AddMissionCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of Mission))
 
 
    ''' <summary>
    ''' Raised after removing mission from the list, but before reordering the items.
    ''' </summary>
-   Public Event RemovingMission As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
+   Public Event RemovingMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after removing mission from the list and after reordering the items.
    ''' </summary>
-   Public Event AfterRemovingMission As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
+   Public Event AfterRemovingMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after removing mission from the list and after reordering the items. With undo support.
    ''' </summary>
-   Public Event RemovedMission As UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of Mission))
+   Public Event RemovedMission As Common.Events.UtilFuncs.EventHandler(Of Site, ModifiedListWithUndoEventArgs(Of Mission))
    ''' <summary>
    ''' Raised after a ´remove mission´ was canceled. This happens if the event´s handler sets the cancel flag of a CancelEventArgs to True. Before the operation could be canceled.
    ''' </summary>
-   Public Event RemoveMissionCanceled As UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of Mission))
+   Public Event RemoveMissionCanceled As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyListCanceledEventArgs(Of Mission))
 
 #End Region
 End Class

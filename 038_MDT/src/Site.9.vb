@@ -153,7 +153,7 @@ Partial Public Class Site
                                                              ChangeDieselFuelCostCanceledEvent,
                                                              Sub(s) RaisePropertyChanged(s), DIESEL_FUEL_COST_PROP,
                                                              "diesel fuel cost change",
-                                                             Function() BuildChangeDescription(Of Double)(NameOf(DieselFuelCost),
+                                                             Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(NameOf(DieselFuelCost),
                                                                                                           Me, Me.DieselFuelCost,
                                                                                                           setVal), undos, Nothing, True)
             End If
@@ -201,7 +201,7 @@ Partial Public Class Site
                                                              Sub(s) RaisePropertyChanged(s),
                                                              DIESEL_DEL_CHRG_PROP,
                                                              "diesel delivery charge change",
-                                                             Function() BuildChangeDescription(Of Double)(
+                                                             Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(
                                                                             NameOf(DieselDeliveryCharge),
                                                                             Me, DieselDeliveryCharge,
                                                                             setVal), undos, Nothing, True)
@@ -245,7 +245,7 @@ Partial Public Class Site
                                                              ChangePropaneFuelCostCanceledEvent,
                                                              Sub(s) RaisePropertyChanged(s), PROPANE_FUEL_COST_PROP,
                                                              "propane fuel cost change",
-                                                             Function() BuildChangeDescription(Of Double)(NameOf(PropaneFuelCost),
+                                                             Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(NameOf(PropaneFuelCost),
                                                                                                           Me, Me.PropaneFuelCost,
                                                                                                           setVal), undos, Nothing, True)
             End If
@@ -291,7 +291,7 @@ Partial Public Class Site
                                                              Sub(s) RaisePropertyChanged(s),
                                                              PROPANE_DEL_CHRG_PROP,
                                                              "propane delivery charge change",
-                                                             Function() BuildChangeDescription(Of Double)(
+                                                             Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(
                                                                             NameOf(PropaneDeliveryCharge),
                                                                             Me, PropaneDeliveryCharge,
                                                                             setVal), undos, Nothing, True)
@@ -336,7 +336,7 @@ Partial Public Class Site
                                                              ChangeNaturalGasCostCanceledEvent,
                                                              Sub(s) RaisePropertyChanged(s), NAT_GAS_COST_PROP,
                                                              "natural gas cost change",
-                                                             Function() BuildChangeDescription(Of Double)(NameOf(NaturalGasCost),
+                                                             Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(NameOf(NaturalGasCost),
                                                                                                           Me, Me.NaturalGasCost,
                                                                                                           setVal), undos, Nothing, True)
             End If

@@ -64,8 +64,8 @@ Partial Public Class Site
     ''' <summary>
     ''' Both events share one handler signature, so a single method can handle either.
     ''' </summary>
-    Public Event AddingSolarResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
-    Public Event AfterAddingSolarResource As UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
+    Public Event AddingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
+    Public Event AfterAddingSolarResource As Common.Events.UtilFuncs.EventHandler(Of Site, ModifyingListEventArgs(Of SolarResource))
 
 #End Region ' Events
 

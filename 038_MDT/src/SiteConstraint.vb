@@ -105,11 +105,11 @@ Public MustInherit Class SiteConstraint
   End Sub
   Public Sub New(ByVal forSite As Site, ByVal name As String, Optional units As String = "")
     ' Constraints built by name default to Maximize, while Prototype defaults to Minimize.
-    MyBase.New(forSite, name, units, ImprovementType.Maximize, True, True, False, ResponseFunction.EvaluationModeEnum.Automatic)
+    MyBase.New(forSite, name, units, ImprovementType.Maximize, True, True, False, ResponseFunction.EvaluationModeEnum.Internal)
     mySite = forSite
   End Sub
   Public Sub New(ByVal forProto As Prototype, forSite As Site)
-    MyBase.New(forSite, forProto.StringID, forProto.Units, forProto.ImprovementType, forProto.UsePeriodResponses, forProto.UseCumulativeResponses, forProto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.Automatic)
+    MyBase.New(forSite, forProto.StringID, forProto.Units, forProto.ImprovementType, forProto.UsePeriodResponses, forProto.UseCumulativeResponses, forProto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.Internal)
     mySite = forSite
   End Sub
   Public Sub New(ByVal copy As SiteConstraint, Optional copyUID As Boolean = False)
@@ -125,7 +125,7 @@ Public MustInherit Class SiteConstraint
   Public Class Prototype
     Inherits ConstraintPrototype(Of SiteConstraint, Site)
 
-    Public Sub New(implType As Type, implName As String, Optional units As String = "", Optional impType As ImprovementType = ImprovementType.Minimize, Optional evalMode As ResponseFunction.EvaluationModeEnum = ResponseFunction.EvaluationModeEnum.Automatic)
+    Public Sub New(implType As Type, implName As String, Optional units As String = "", Optional impType As ImprovementType = ImprovementType.Minimize, Optional evalMode As ResponseFunction.EvaluationModeEnum = ResponseFunction.EvaluationModeEnum.Internal)
       MyBase.New(implType, implName, units, impType, evalMode)
     End Sub
 

@@ -171,11 +171,11 @@ Public Class SiteDataResource
     ''' seeds the joined text.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = MakePrototype(LogCategories.RELATIONSHIP,
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = MakePrototype(LogCategories.Error,
                                                                     "{0} cannot have a zero or negative data interval.",
                                                                     "The data interval must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
                                                                     {"The type and name of this data resource."})
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = MakePrototype(LogCategories.RELATIONSHIP,
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = MakePrototype(LogCategories.Error,
                                                                   "{0} cannot have a zero or negative data period.",
                                                                   "The data period must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
                                                                   {"The type and name of this data resource."})
@@ -187,7 +187,7 @@ Public Class SiteDataResource
         For i As Integer = 1 To ALLOWED_INTERVAL_UNITS.Count - 1
             intervalUnitsText = intervalUnitsText & ", " & ALLOWED_INTERVAL_UNITS(i).ToString
         Next
-        LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = MakePrototype(LogCategories.RELATIONSHIP,
+        LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = MakePrototype(LogCategories.Error,
                                                                          "{0} has invalid interval units assigned {1}.",
                                                                          "The data interval time units must be chosen from the list of allowable units.  They are: " & intervalUnitsText & ".",
                                                                          {"The type and name of this data resource.", "The invalid units."})
@@ -196,11 +196,11 @@ Public Class SiteDataResource
         For i As Integer = 1 To ALLOWED_PERIOD_UNITS.Count - 1
             periodUnitsText = periodUnitsText & ", " & ALLOWED_PERIOD_UNITS(i).ToString
         Next
-        LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = MakePrototype(LogCategories.RELATIONSHIP,
+        LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = MakePrototype(LogCategories.Error,
                                                                        "{0} has invalid period units assigned {1}.",
                                                                        "The data period time units must be chosen from the list of allowable units.  They are: " & periodUnitsText & ".",
                                                                        {"The type and name of this data resource.", "The invalid units."})
-        LOGENTMGR.Prototype(ERRS.INTERVAL_LT_PERIOD) = MakePrototype(LogCategories.RELATIONSHIP,
+        LOGENTMGR.Prototype(ERRS.INTERVAL_LT_PERIOD) = MakePrototype(LogCategories.Error,
                                                                      "{0} cannot have a total interval of data that is smaller than the period.",
                                                                      "The data interval is the total time over which data is input and must be greater than the period which is the time in between data points in the series.",
                                                                      {"The type and name of this data resource."})
@@ -216,24 +216,26 @@ Public Class SiteDataResource
             Return _interval
         End Get
         Set(ByVal value As Integer)
-            ' A bare property set gets its own undo pack. Use Set_Interval with a shared pack
+            ' A bare property set gets its own undo pack. Use Interval(undos) with a shared pack
             ' to group several changes into one undo step.
-            Set_Interval(New UndoPack(), value)
+            Interval(New UndoPack()) = value
         End Set
     End Property
-    Public Overloads Sub Set_Interval(undos As IUndoPack, value As Integer)
-        ' The positive-value rule is enforced by me_ChangingInterval, which cancels the change
-        ' through the ChangingInterval event. A ChangedInterval that is not canceled triggers
-        ' a data resize through me_CausesDataListResize.
-        UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, StringID, INTERVAL_TAG,
-                                                                              _interval, value,
-                                                                              ChangingIntervalEvent, AfterChangingIntervalEvent,
-                                                                              ChangedIntervalEvent, ChangeIntervalCanceledEvent,
-                                                                              Sub(s As String) MyBase.RaisePropertyChanged(s), INTERVAL_PROP,
-                                                                              "interval change",
-                                                                              BuildChangeDescription(INTERVAL_TAG, Me, _interval, value),
-                                                                              undos, Nothing, True)
-    End Sub
+    Public WriteOnly Overloads Property Interval(undos As IUndoPack) As Integer Implements ILoadContainer.Interval
+        Set(value As Integer)
+            ' The positive-value rule is enforced by me_ChangingInterval, which cancels the change
+            ' through the ChangingInterval event. A ChangedInterval that is not canceled triggers
+            ' a data resize through me_CausesDataListResize.
+            UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, StringID, INTERVAL_TAG,
+                                                                                  _interval, value,
+                                                                                  ChangingIntervalEvent, AfterChangingIntervalEvent,
+                                                                                  ChangedIntervalEvent, ChangeIntervalCanceledEvent,
+                                                                                  Sub(s As String) MyBase.RaisePropertyChanged(s), INTERVAL_PROP,
+                                                                                  "interval change",
+                                                                                  Common.Entities.UtilFuncs.BuildChangeDescription(INTERVAL_TAG, Me, _interval, value),
+                                                                                  undos, Nothing, True)
+        End Set
+    End Property
 
     ''' <summary>
     ''' Verifies that the current interval is a valid value and logs an error message if it is not.
@@ -268,7 +270,7 @@ Public Class SiteDataResource
     ''' <param name="potential"> The potential value to check. </param>
     ''' <param name="errLog"> (Optional) The log to which to write messages. </param>
     ''' <returns> A log indicating the error if the potential value is not valid. </returns>
-    Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log
+    Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestInterval
         ValidateLog(errLog)
 
         ' Zero is rejected along with negatives, since a zero span would hold no data.
@@ -288,21 +290,23 @@ Public Class SiteDataResource
             Return _intervalUnits
         End Get
         Set(ByVal value As TimeAccumulation.Units)
-            Set_IntervalUnits(New UndoPack(), value)
+            IntervalUnits(New UndoPack()) = value
         End Set
     End Property
-    Public Overloads Sub Set_IntervalUnits(undos As IUndoPack, value As TimeAccumulation.Units)
-        ' Units are not vetted when set. Only CheckIntervalUnits, run from VerifyUsability,
-        ' flags units outside ALLOWED_INTERVAL_UNITS.
-        UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, StringID, INT_UNITS_TAG,
-                                                                              _intervalUnits, value,
-                                                                              ChangingIntervalUnitsEvent, AfterChangingIntervalUnitsEvent,
-                                                                              ChangedIntervalUnitsEvent, ChangeIntervalUnitsCanceledEvent,
-                                                                              Sub(s As String) MyBase.RaisePropertyChanged(s), INTERVAL_UNITS_PROP,
-                                                                              "interval units change",
-                                                                              BuildChangeDescription("Interval Units", Me, _intervalUnits, value),
-                                                                              undos, Nothing, True)
-    End Sub
+    Public WriteOnly Overloads Property IntervalUnits(undos As IUndoPack) As TimeAccumulation.Units Implements ILoadContainer.IntervalUnits
+        Set(value As TimeAccumulation.Units)
+            ' Units are not vetted when set. Only CheckIntervalUnits, run from VerifyUsability,
+            ' flags units outside ALLOWED_INTERVAL_UNITS.
+            UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, StringID, INT_UNITS_TAG,
+                                                                                  _intervalUnits, value,
+                                                                                  ChangingIntervalUnitsEvent, AfterChangingIntervalUnitsEvent,
+                                                                                  ChangedIntervalUnitsEvent, ChangeIntervalUnitsCanceledEvent,
+                                                                                  Sub(s As String) MyBase.RaisePropertyChanged(s), INTERVAL_UNITS_PROP,
+                                                                                  "interval units change",
+                                                                                  Common.Entities.UtilFuncs.BuildChangeDescription("Interval Units", Me, _intervalUnits, value),
+                                                                                  undos, Nothing, True)
+        End Set
+    End Property
 
     Public Overridable Function CheckIntervalUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckIntervalUnits
         ValidateLog(errLog)
@@ -328,7 +332,7 @@ Public Class SiteDataResource
         End Get
     End Property
 
-    Public Overridable Function CheckIntervalGreaterThanPeriod(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckIntervalGreaterThanPeriod
+    Public Overridable Function CheckIntervalGreaterThanPeriod(Optional errLog As Log = Nothing) As Log
 
         ValidateLog(errLog)
 
@@ -387,21 +391,23 @@ Public Class SiteDataResource
             Return _period
         End Get
         Set(ByVal value As Integer)
-            Set_Period(New UndoPack(), value)
+            Period(New UndoPack()) = value
         End Set
     End Property
-    Public Overloads Sub Set_Period(undos As IUndoPack, value As Integer)
-        ' Like Set_Interval, this passes every value to the undo manager; me_ChangingPeriod
-        ' cancels values of zero or less.
-        UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, StringID, PERIOD_TAG,
-                                                                              _period, value,
-                                                                              ChangingPeriodEvent, AfterChangingPeriodEvent,
-                                                                              ChangedPeriodEvent, ChangePeriodCanceledEvent,
-                                                                              Sub(s As String) MyBase.RaisePropertyChanged(s), PERIOD_PROP,
-                                                                              "period change",
-                                                                              BuildChangeDescription(PERIOD_TAG, Me, _period, value),
-                                                                              undos, Nothing, True)
-    End Sub
+    Public WriteOnly Overloads Property Period(undos As IUndoPack) As Integer Implements ILoadContainer.Period
+        Set(value As Integer)
+            ' Like Interval(undos), this passes every value to the undo manager; me_ChangingPeriod
+            ' cancels values of zero or less.
+            UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, StringID, PERIOD_TAG,
+                                                                                  _period, value,
+                                                                                  ChangingPeriodEvent, AfterChangingPeriodEvent,
+                                                                                  ChangedPeriodEvent, ChangePeriodCanceledEvent,
+                                                                                  Sub(s As String) MyBase.RaisePropertyChanged(s), PERIOD_PROP,
+                                                                                  "period change",
+                                                                                  Common.Entities.UtilFuncs.BuildChangeDescription(PERIOD_TAG, Me, _period, value),
+                                                                                  undos, Nothing, True)
+        End Set
+    End Property
 
     ''' <summary>
     ''' Verifies that the Link Period is a valid value and logs an error message if it is not.
@@ -419,7 +425,7 @@ Public Class SiteDataResource
     ''' member without error.
     ''' </summary>
     ''' <returns>A log indicating the error if the potential value is not valid.</returns>
-    Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log
+    Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestPeriod
 
         ValidateLog(errLog)
 
@@ -439,19 +445,21 @@ Public Class SiteDataResource
             Return _periodUnits
         End Get
         Set(ByVal value As TimeAccumulation.Units)
-            Set_PeriodUnits(New UndoPack(), value)
+            PeriodUnits(New UndoPack()) = value
         End Set
     End Property
-    Public Overloads Sub Set_PeriodUnits(undos As IUndoPack, value As TimeAccumulation.Units)
-        UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, StringID, PER_UNITS_TAG,
-                                                                              _periodUnits, value,
-                                                                              ChangingPeriodUnitsEvent, AfterChangingPeriodUnitsEvent,
-                                                                              ChangedPeriodUnitsEvent, ChangePeriodUnitsCanceledEvent,
-                                                                              Sub(s As String) MyBase.RaisePropertyChanged(s), PERIOD_UNITS_PROP,
-                                                                              "period units change",
-                                                                              BuildChangeDescription("Period Units", Me, _periodUnits, value),
-                                                                              undos, Nothing, True)
-    End Sub
+    Public WriteOnly Overloads Property PeriodUnits(undos As IUndoPack) As TimeAccumulation.Units Implements ILoadContainer.PeriodUnits
+        Set(value As TimeAccumulation.Units)
+            UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, StringID, PER_UNITS_TAG,
+                                                                                  _periodUnits, value,
+                                                                                  ChangingPeriodUnitsEvent, AfterChangingPeriodUnitsEvent,
+                                                                                  ChangedPeriodUnitsEvent, ChangePeriodUnitsCanceledEvent,
+                                                                                  Sub(s As String) MyBase.RaisePropertyChanged(s), PERIOD_UNITS_PROP,
+                                                                                  "period units change",
+                                                                                  Common.Entities.UtilFuncs.BuildChangeDescription("Period Units", Me, _periodUnits, value),
+                                                                                  undos, Nothing, True)
+        End Set
+    End Property
 
     Public Overridable Function CheckPeriodUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckPeriodUnits
         ValidateLog(errLog)
@@ -509,25 +517,27 @@ Public Class SiteDataResource
             Return _startDay
         End Get
         Set(ByVal value As DayTypeEnum)
-            Set_StartDay(New UndoPack(), value)
+            StartDay(New UndoPack()) = value
         End Set
     End Property
-    Public Overloads Sub Set_StartDay(undos As IUndoPack, value As DayTypeEnum)
-        ' Only StartDay skips an unchanged value here, so setting the same day raises no
-        ' events and records no undo entry.
-        If value <> _startDay Then
-            UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, DayTypeEnum)(Me, StringID, START_DAY_TAG,
-                                                                                      _startDay, value,
-                                                                                      ChangingStartDayEvent, AfterChangingStartDayEvent,
-                                                                                      ChangedStartDayEvent, ChangeStartDayCanceledEvent,
-                                                                                      Sub(s As String) MyBase.RaisePropertyChanged(s), STARTDAY_PROP,
-                                                                                      "Start Day",
-                                                                                      BuildChangeDescription("start day", Me,
-                                                                                                             GetEnumDisplayValue(StartDay, "Name"),
-                                                                                                             GetEnumDisplayValue(value, "Name")),
-                                                                                      undos, Nothing, True)
-        End If
-    End Sub
+    Public WriteOnly Overloads Property StartDay(undos As IUndoPack) As DayTypeEnum Implements ILoadContainer.StartDay
+        Set(value As DayTypeEnum)
+            ' Only StartDay skips an unchanged value here, so setting the same day raises no
+            ' events and records no undo entry.
+            If value <> _startDay Then
+                UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, DayTypeEnum)(Me, StringID, START_DAY_TAG,
+                                                                                          _startDay, value,
+                                                                                          ChangingStartDayEvent, AfterChangingStartDayEvent,
+                                                                                          ChangedStartDayEvent, ChangeStartDayCanceledEvent,
+                                                                                          Sub(s As String) MyBase.RaisePropertyChanged(s), STARTDAY_PROP,
+                                                                                          "Start Day",
+                                                                                          Common.Entities.UtilFuncs.BuildChangeDescription("start day", Me,
+                                                                                                                 GetEnumDisplayValue(StartDay, "Name"),
+                                                                                                                 GetEnumDisplayValue(value, "Name")),
+                                                                                          undos, Nothing, True)
+            End If
+        End Set
+    End Property
 
     ''' <summary> Checks if this StartDay value is valid. </summary>
     ''' <param name="errLog"> (Optional) The log to which to write messages. </param>
@@ -540,7 +550,7 @@ Public Class SiteDataResource
     ''' <param name="potential"> The potential value to check.  </param>
     ''' <param name="errLog">    (Optional) The log to which to write messages. </param>
     ''' <returns> A Log. </returns>
-    Public Overridable Function TestStartDay(potential As DayTypeEnum, Optional errLog As Log = Nothing) As Log
+    Public Overridable Function TestStartDay(potential As DayTypeEnum, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestStartDay
         ' Any DayTypeEnum value is accepted, so this adds no entries.
         ValidateLog(errLog)
 
@@ -618,7 +628,7 @@ Public Class SiteDataResource
         Get
             ' Builds a new collection on every call, always holding exactly this object.
             ' Changes made to the returned collection are not kept.
-            Return New UIDKeyedCollectionWithUndo(Of LoadDataWithTier)({Me})
+            Return New UIDObservableKeyedBindingListWithUndo(Of LoadDataWithTier)({Me})
         End Get
     End Property
 
@@ -671,10 +681,10 @@ Public Class SiteDataResource
         Try
             ' Each value is still validated on its own by its Changing event. Only
             ' VerifyUsability checks that the pair is consistent once all four are set.
-            Set_Interval(undos, interval)
-            Set_IntervalUnits(undos, intervalUnits)
-            Set_Period(undos, period)
-            Set_PeriodUnits(undos, periodUnits)
+            Me.Interval(undos) = interval
+            Me.IntervalUnits(undos) = intervalUnits
+            Me.Period(undos) = period
+            Me.PeriodUnits(undos) = periodUnits
 
         Finally
             ' Runs in Finally so that notices and resizing are restored even if a setter
@@ -714,7 +724,7 @@ Public Class SiteDataResource
     ''' <summary>
     ''' Gets the Resource Data list.
     ''' </summary>
-    Public Property ResourceData As IListWithUndo(Of Double) Implements IResourceDataConsumer.ResourceData
+    Public Property ResourceData As IListWithUndo(Of Double)
         Get
             Return LoadDataList
         End Get
@@ -722,15 +732,17 @@ Public Class SiteDataResource
             LoadDataList = value
         End Set
     End Property
-    Public Overloads Sub Set_ResourceData(undos As IUndoPack, value As IListWithUndo(Of Double)) Implements IResourceDataContainer.Set_ResourceData
-        Set_LoadDataList(undos, value)
-    End Sub
+    Public WriteOnly Property ResourceData(undos As IUndoPack) As IListWithUndo(Of Double)
+        Set(value As IListWithUndo(Of Double))
+            LoadDataList(undos) = value
+        End Set
+    End Property
 
 #End Region 'LoadDataDataContainer
 
 #Region " ALLOWED PERIODS "
 
-    Public ReadOnly Property AllowedPeriodUnits() As IEnumerable(Of TimeAccumulation.Units) Implements IResourceDataContainer.AllowedPeriodUnits
+    Public ReadOnly Property AllowedPeriodUnits() As IEnumerable(Of TimeAccumulation.Units) Implements ILoadContainer.AllowedPeriodUnits
         Get
             Return ALLOWED_PERIOD_UNITS
         End Get
@@ -740,7 +752,7 @@ Public Class SiteDataResource
 
 #Region " ALLOWED INTERVALS "
 
-    Public ReadOnly Property AllowedIntervalUnits() As IEnumerable(Of TimeAccumulation.Units) Implements IResourceDataContainer.AllowedIntervalUnits
+    Public ReadOnly Property AllowedIntervalUnits() As IEnumerable(Of TimeAccumulation.Units) Implements ILoadContainer.AllowedIntervalUnits
         Get
             Return ALLOWED_INTERVAL_UNITS
         End Get
@@ -753,7 +765,7 @@ Public Class SiteDataResource
     ''' <summary> Gathers the data resources used by this sub resources.  Adds them to the passed set. </summary>
     ''' <param name="into"> [out] (optional) The set into which to add results. </param>
     ''' <returns> A HashSet. </returns>
-    Public Function GatherAllStoredLoadPaths(Optional into As HashSet(Of String) = Nothing) As HashSet(Of String)
+    Public Function GatherAllStoredLoadPaths(Optional into As HashSet(Of String) = Nothing) As HashSet(Of String) Implements ILoadContainer.GatherAllStoredLoadPaths
         ' A caller-supplied set is filled in place and returned. The set removes duplicate
         ' paths.
         If into Is Nothing Then into = New HashSet(Of String)(3)
@@ -888,7 +900,7 @@ Public Class SiteDataResource
         Get
             ' A tier this resource does not carry reports zero for all three values instead of
             ' this resource's own values.
-            If Not HasLoadOfType(ofTier) Then Return MakeTuple(0.0, 0.0, 0.0)
+            If Not HasLoadOfType(ofTier) Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
 
             Return LoadValues
         End Get
@@ -932,7 +944,7 @@ Public Class SiteDataResource
         For Each datCur As LoadDataWithTier In LoadDataSets
             ' Resizes to the count in hours (the NumTimePeriods default). The 0 argument is
             ' passed as the second parameter of ResizeDataList.
-            datCur.Set_LoadDataList(undos, datCur.ResizeDataList(NumTimePeriods, 0))
+            datCur.LoadDataList(undos) = datCur.ResizeDataList(NumTimePeriods, 0)
         Next
 
     End Sub
@@ -942,7 +954,7 @@ Public Class SiteDataResource
         ' canceled with a logged reason.
         If LoadDataSets.Count >= MaxDataSets Then args.CancelWithReason(FirstCharUpper(GetTypeAndIDString) & " already has the " & _
                                                                         "maximum allowable number of data sets (" & _
-                                                                        MaxDataSets.ToString & ").", LogCategories.RELATIONSHIP)
+                                                                        MaxDataSets.ToString & ").", LogCategories.Error)
     End Sub
 
 #End Region 'Private

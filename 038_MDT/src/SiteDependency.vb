@@ -71,10 +71,10 @@ Public MustInherit Class SiteDependency
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(SiteDependency))
     ' Messages take {0} as this dependency's type and ID and {1} as the owner's. The Check*
     ' methods pass arguments in that order.
-    LOGENTMGR.Prototype(ERRS.NO_TARGET_OPT) = MakePrototype(LogCategories.INCOMPLETE_DEF, "{0}, of {1} does not have a defined target option.", "A dependency without a defined target option is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
-    LOGENTMGR.Prototype(ERRS.NO_TARGET_SUBOPT) = MakePrototype(LogCategories.INCOMPLETE_DEF, "{0}, of {1} does not have a defined target suboption.", "A dependency without a defined target suboption is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
-    LOGENTMGR.Prototype(ERRS.NO_TERMS) = MakePrototype(LogCategories.INCOMPLETE_DEF, "{0}, of {1} does not have any terms defined.", "A dependency without any defined terms is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.INCOMPLETE_DEF, "{0} has not been added to the Microgrid.", "This can happen when a dependency instance is created but not explicitly added to a microgrid.", {"The type and name of this microgrid dependency."})
+    LOGENTMGR.Prototype(ERRS.NO_TARGET_OPT) = MakePrototype(LogCategories.Error, "{0}, of {1} does not have a defined target option.", "A dependency without a defined target option is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
+    LOGENTMGR.Prototype(ERRS.NO_TARGET_SUBOPT) = MakePrototype(LogCategories.Error, "{0}, of {1} does not have a defined target suboption.", "A dependency without a defined target suboption is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
+    LOGENTMGR.Prototype(ERRS.NO_TERMS) = MakePrototype(LogCategories.Error, "{0}, of {1} does not have any terms defined.", "A dependency without any defined terms is incomplete.", {"The type and name of the dependency.", "The type and name of the microgrid owner of this dependency."})
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error, "{0} has not been added to the Microgrid.", "This can happen when a dependency instance is created but not explicitly added to a microgrid.", {"The type and name of this microgrid dependency."})
 
     LOGENTMGR.AssertEntityType(GetType(SiteDependency))
   End Sub
@@ -144,7 +144,7 @@ Public MustInherit Class SiteDependency
                                                                             myTarget.OptionEntity, value,
                                                                             Sub(v As IEntity) myTarget.OptionEntity = v, ChangingTargetOptionEvent, AfterChangingTargetOptionEvent, ChangedTargetOptionEvent, ChangeTargetOptionCanceledEvent,
                                                                             Sub(s As String) RaisePropertyChanged(s), OPT_ENT_PROP, "Target Option",
-                                                                            BuildChangeDescription(Of IEntity)("target option", TypeName, TargetOption, value), undos)
+                                                                            Common.Undoing.UtilFuncs.BuildChangeDescription(Of IEntity)("target option", TypeName, TargetOption, value), undos)
     End Set
   End Property
 #End Region
@@ -167,7 +167,7 @@ Public MustInherit Class SiteDependency
                                                                             myTarget.SuboptionEntity, value,
                                                                             Sub(v As Object) myTarget.SuboptionEntity = v, ChangingTargetSuboptionEvent, AfterChangingTargetSuboptionEvent, ChangedTargetSuboptionEvent, ChangeTargetSuboptionCanceledEvent,
                                                                             Sub(s As String) RaisePropertyChanged(s), SUBOPT_ENT_PROP, "Target Suboption",
-                                                                            BuildChangeDescription(Of Object)("target suboption", TypeName, TargetSuboption, value), undos)
+                                                                            Common.Undoing.UtilFuncs.BuildChangeDescription(Of Object)("target suboption", TypeName, TargetSuboption, value), undos)
     End Set
   End Property
 #End Region
@@ -213,7 +213,7 @@ Public MustInherit Class SiteDependency
     Return errLog
   End Function
   Public Overridable Function CheckTerms(Optional errLog As Log = Nothing) As Log
-    Return VerifyEntities(myTerms, errLog)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myTerms, errLog)
   End Function
 
   ''' <summary>
@@ -275,7 +275,7 @@ Public MustInherit Class SiteDependency
     Dim dep As SiteDependency = TryCast(other, SiteDependency)
     If (dep Is Nothing) Then Return False
     If Not EqualsMaybeNull(myTarget, dep.myTarget) Then Return False
-    If Not ItemListEquality(myTerms, dep.myTerms) Then Return False
+    If Not Common.Collections.UtilFuncs.ItemListEquality(myTerms, dep.myTerms) Then Return False
     Return True
   End Function
 
@@ -286,7 +286,7 @@ Public MustInherit Class SiteDependency
     If (dep Is Nothing) Then Return False
     If Not NonGUIDEqualsMaybeNull(myTarget, dep.myTarget) Then Return False
     ' Terms are compared without their GUIDs, so copies made without copyUID can still match.
-    If Not ItemListEquality(myTerms, dep.myTerms, IUniquelyIdentified.NonGUIDComparer(Of DependencyTerm).INSTANCE) Then Return False
+    If Not Common.Collections.UtilFuncs.ItemListEquality(myTerms, dep.myTerms, IUniquelyIdentified.NonGUIDComparer(Of DependencyTerm).INSTANCE) Then Return False
     Return True
   End Function
 
@@ -296,7 +296,7 @@ Public MustInherit Class SiteDependency
     ' again.
     If Not (o1 = CType(o2, Entity)) Then Return False
     If Not EqualsMaybeNull(o1.myTarget, o2.myTarget) Then Return False
-    If Not ItemListEquality(o1.myTerms, o2.myTerms) Then Return False
+    If Not Common.Collections.UtilFuncs.ItemListEquality(o1.myTerms, o2.myTerms) Then Return False
     Return True
   End Operator
 
@@ -313,7 +313,7 @@ Public MustInherit Class SiteDependency
     ' The target is written as a child tagged TargetTerm. The load side relies on this tag to tell
     ' it apart from the terms.
     into.AddChild(myTarget, typeTag, TARGET_TERM_TAG, errLog)
-    SerializeEntities(into, myTerms, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myTerms, typeTag, errLog)
     Return errLog
   End Function
 
@@ -458,7 +458,7 @@ Public MustInherit Class SiteDependency
     ' The context text is built only when someone listens. The cast throws if the args do not
     ' derive from ReasonedCancelEventArgs.
     If (AddingDependencyTermEvent IsNot Nothing) Then
-      DirectCast(args, ReasonedCancelEventArgs).Context = MakeAdditionContext(Of SiteDependency)(Me, "term")
+      DirectCast(args, ReasonedCancelEventArgs).Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of SiteDependency)(Me, "term")
       RaiseEvent AddingDependencyTerm(Me, args)
     End If
   End Sub
@@ -484,7 +484,7 @@ Public MustInherit Class SiteDependency
 #Region "Removing"
   Private Sub myTerms_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of DependencyTerm)) Handles myTerms.RemovingItem
     If (RemovingDependencyTermEvent IsNot Nothing) Then
-      DirectCast(args, ReasonedCancelEventArgs).Context = MakeRemovalContext(Of SiteDependency)(Me, "term")
+      DirectCast(args, ReasonedCancelEventArgs).Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of SiteDependency)(Me, "term")
       RaiseEvent RemovingDependencyTerm(Me, args)
     End If
   End Sub
@@ -519,7 +519,7 @@ Public MustInherit Class SiteDependency
     RaisePropertyChanged("DependencyTerms")
     ' The move undo is built only when a listener exists to receive it.
     If (MovedDependencyTermEvent IsNot Nothing) Then
-      Dim uPack = CreateComplementaryMethodUndoForMove(Of DependencyTerm)(Me, Me.myTerms, args)
+      Dim uPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of DependencyTerm)(Me, Me.myTerms, args)
       RaiseEvent MovedDependencyTerm(Me, New MovedListItemWithUndoEventArgs(Of DependencyTerm)(args, uPack))
     End If
   End Sub

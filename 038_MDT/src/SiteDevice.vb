@@ -30,7 +30,7 @@ Public Class BatteryOption
 
         ' The two lambdas are the battery-specific hooks for the shared routine. One removes
         ' the battery from a bus, the other assigns its specification on a bus.
-        InstallBusEntitySpec(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveBattery(ent), Sub(b, ent, spec) b.BatterySpecification(ent) = spec)
+        InstallBusEntitySpec(Of Battery, BatteryOption, BatterySpec)(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveBattery(ent), Sub(b, ent, spec) b.BatterySpecification(ent) = spec)
     End Sub
 
     Public Overrides Function ComputePurchaseCost(subOpt As ModelTechnologySuboption) As Decimal
@@ -169,7 +169,7 @@ Public Class BatterySpecSuboption
         ' Pending data left after resolution means the specification ID matched nothing, which
         ' is logged as an internal error.
         If _resDat IsNot Nothing Then _
-            errLog.AddEntry(LogCategories.INTERNAL_ERROR, $"{Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString)} failed to resolve specification with ID {_resDat.SpecID.ToString}",
+            errLog.AddEntry(LogCategories.Error, $"{Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString)} failed to resolve specification with ID {_resDat.SpecID.ToString}",
                             Nothing)
 
         Return errLog
@@ -196,7 +196,7 @@ Public Class DieselGeneratorOption
     Public Overrides Sub Install(subOpt As ModelTechnologySuboption, into As MicrogridRealization)
         ' Same shared install routine as for batteries, with hooks that remove a diesel
         ' generator from a bus and set its specification.
-        InstallBusEntitySpec(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveDieselGenerator(ent), Sub(b, ent, spec) b.DieselGeneratorSpecification(ent) = spec)
+        InstallBusEntitySpec(Of DieselGenerator, DieselGeneratorOption, DieselGeneratorSpec)(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveDieselGenerator(ent), Sub(b, ent, spec) b.DieselGeneratorSpecification(ent) = spec)
     End Sub
 
 
@@ -320,7 +320,7 @@ Public Class DieselGeneratorSpecSuboption
         ' Everything resolved, so there is nothing to log.
         If _resDat Is Nothing Then Return errLog
 
-        errLog.AddEntry(LogCategories.INTERNAL_ERROR, $"{Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString)} failed to resolve specification with ID {_resDat.SpecID.ToString}",
+        errLog.AddEntry(LogCategories.Error, $"{Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString)} failed to resolve specification with ID {_resDat.SpecID.ToString}",
                             Nothing)
 
         Return errLog

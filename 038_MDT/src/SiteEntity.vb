@@ -36,7 +36,7 @@ Public MustInherit Class SiteEntity : Inherits Entity : Implements ISiteEntity
    Public MustOverride Sub Install(into As Site, Optional undos As IUndoPack = Nothing) _
       Implements ISiteEntity.Install
 
-   Public MustOverride Function Clone(forSite As Site, _
+   Public MustOverride Overloads Function Clone(forSite As Site, _
                                       Optional ByVal copyUID As Boolean = False) As ISiteEntity _
       Implements ISiteEntity.Clone
 
@@ -69,7 +69,7 @@ Public MustInherit Class SiteEntity : Inherits Entity : Implements ISiteEntity
                                                          AddressOf MyBase.RaisePropertyChanged,
                                                          SITE_PROP,
                                                          "Site",
-                                                         BuildChangeDescription(Of Site)("site", Me.TypeName, Me.Site, ns),
+                                                         Common.Undoing.UtilFuncs.BuildChangeDescription(Of Site)("site", Me.TypeName, Me.Site, ns),
                                                          undos,
                                                          ReferenceEqualityComparer(Of Site).INSTANCE,
                                                          True)

@@ -64,7 +64,7 @@ Public MustInherit Class SiteMissionConstraint
       If value Is _mission Then Return
       ' Mission is read here before the change, so the description shows the old value and the new
       ' one. ResetMission is the callback that writes the field.
-      MyBase.UndoManager.ExecuteUndoablePropertyChange(Of SiteMissionConstraint, Mission)(Me, StringID, NameOf(Mission), _mission, value, AddressOf ResetMission, ChangingMissionEvent, AfterChangingMissionEvent, ChangedMissionEvent, ChangeMissionCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MISSION_PROP, "mission change", BuildChangeDescription(NameOf(Mission), Me, Mission, value), undos, Nothing, True)
+      MyBase.UndoManager.ExecuteUndoablePropertyChange(Of SiteMissionConstraint, Mission)(Me, StringID, NameOf(Mission), _mission, value, AddressOf ResetMission, ChangingMissionEvent, AfterChangingMissionEvent, ChangedMissionEvent, ChangeMissionCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MISSION_PROP, "mission change", Common.Entities.UtilFuncs.BuildChangeDescription(NameOf(Mission), Me, Mission, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -119,18 +119,18 @@ Public MustInherit Class SiteMissionConstraint
   ''' manager already exists when the prototypes are assigned.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.NO_MISSION) = MakePrototype(LogCategories.Configuration, _
-        desc:="{0} of {1} does not have an assigned mission.", _
-        diag:="Mission related metrics must be targeted at specific missions and a mission has not been assigned to this one.", _
-        comments:={"The type and name of this metric.", "The type and name of the owner of this metric."})
-    LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.Configuration, _
-        desc:="{0} of {1} does not allow use of phase {2}", _
-        diag:="Different mission metrics may allow application of a limited subset of possible simulation phases.  This one does not allow the one specified.", _
-        comments:={"The type and name of this metric.", "The type and name of the owner of this metric.", "The phase that is not allowed by this mission metric."})
-    LOGENTMGR.Prototype(ERRS.URESOLVED_MISSION) = MakePrototype(LogCategories.Inconsistency, _
-        desc:="{0} of {1} was unable to resolve the mission using the current mission list.  The ID not found is {2}.", _
-        diag:="This issue occurs when one or more of the missions that existed when this metric was created can no longer be found.  Unfortunately, beyond the unique identifier, no other information about the missing mission is available.  It is recommended that you re-assess the mission for this constraint and create any needed missions anew.", _
-        comments:={"The type and name of this mission constraint.", "The type and name of the site owner of this mission constraint.", "The unique identifier of the mission that cannot be found."})
+    LOGENTMGR.Prototype(ERRS.NO_MISSION) = MakePrototype(LogCategories.Error, _
+        "{0} of {1} does not have an assigned mission.", _
+        "Mission related metrics must be targeted at specific missions and a mission has not been assigned to this one.", _
+        {"The type and name of this metric.", "The type and name of the owner of this metric."})
+    LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.Error, _
+        "{0} of {1} does not allow use of phase {2}", _
+        "Different mission metrics may allow application of a limited subset of possible simulation phases.  This one does not allow the one specified.", _
+        {"The type and name of this metric.", "The type and name of the owner of this metric.", "The phase that is not allowed by this mission metric."})
+    LOGENTMGR.Prototype(ERRS.URESOLVED_MISSION) = MakePrototype(LogCategories.Error, _
+        "{0} of {1} was unable to resolve the mission using the current mission list.  The ID not found is {2}.", _
+        "This issue occurs when one or more of the missions that existed when this metric was created can no longer be found.  Unfortunately, beyond the unique identifier, no other information about the missing mission is available.  It is recommended that you re-assess the mission for this constraint and create any needed missions anew.", _
+        {"The type and name of this mission constraint.", "The type and name of the site owner of this mission constraint.", "The unique identifier of the mission that cannot be found."})
     LOGENTMGR.AssertEntityType(GetType(SiteMissionConstraint))
   End Sub
   Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(SiteMissionConstraint), False)

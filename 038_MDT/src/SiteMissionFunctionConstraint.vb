@@ -203,7 +203,7 @@ Public MustInherit Class SiteMissionFunctionConstraint
                                                                                                           AddressOf MyBase.RaisePropertyChanged,
                                                                                                           PHASE_PROP,
                                                                                                           PHASE_TAG,
-                                                                                                          BuildChangeDescription("phase", Me, Phase, value),
+                                                                                                          Common.Entities.UtilFuncs.BuildChangeDescription("phase", Me, Phase, value),
                                                                                                           undos,
                                                                                                           Nothing,
                                                                                                           True)
@@ -262,7 +262,7 @@ Public MustInherit Class SiteMissionFunctionConstraint
                                                                                                                AddressOf MyBase.RaisePropertyChanged,
                                                                                                                MISSION_FUNC_PROP,
                                                                                                                "Mission Function",
-                                                                                                               BuildChangeDescription("mission function", Me, Me.MissionFunction, value),
+                                                                                                               Common.Entities.UtilFuncs.BuildChangeDescription("mission function", Me, Me.MissionFunction, value),
                                                                                                                undos,
                                                                                                                Nothing,
                                                                                                                True)
@@ -405,7 +405,7 @@ Public MustInherit Class SiteMissionFunctionConstraint
 
         ' The mission functions are compared through idMap, so functions with different GUIDs can
         ' still count as equal when the map relates them. Two Nothing values also compare equal.
-        Return (Me._phase = met._phase) AndAlso EqualsMaybeNull(Of MissionFunction, MissionFunction)(Me._missFunc, met._missFunc, idMap)
+        Return (Me._phase = met._phase) AndAlso Common.Entities.UtilFuncs.EqualsMaybeNull(Of MissionFunction, MissionFunction)(Me._missFunc, met._missFunc, idMap)
     End Function
     ''' <summary>
     ''' Compares this metric for equality to another, not including any unique identifiers explicitly or implicitly.
@@ -593,15 +593,15 @@ Public MustInherit Class SiteMissionFunctionConstraint
         ' The shared constructor runs before any instance exists, so every prototype is registered
         ' before the first check can log an entry. The {n} placeholders are filled, in order, by
         ' the trailing arguments passed to AddEntryIf.
-        LOGENTMGR.Prototype(ERRS.NO_MISSION_FUNC) = MakePrototype(LogCategories.Usability Or LogCategories.Errors,
+        LOGENTMGR.Prototype(ERRS.NO_MISSION_FUNC) = MakePrototype(LogCategories.Error Or LogCategories.Error,
                                                                   "{0} of {1} does not have an assigned mission function.",
                                                                   "Mission function related metrics must be targeted at specific mission functions and a mission function has not been assigned to this one.",
                                                                   New String() {"The type and name of this metric.", "The type and name of the owner of this metric."})
-        LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.Usability Or LogCategories.Errors,
+        LOGENTMGR.Prototype(ERRS.INVALID_PHASE) = MakePrototype(LogCategories.Error Or LogCategories.Error,
                                                                 "{0} of {1} does not allow use of phase {2}",
                                                                 "Different mission function metrics may allow application of a limited subset of possible simulation phases.  This one does not allow the one specified.",
                                                                 New String() {"The type and name of this metric.", "The type and name of the owner of this metric.", "The phase that is not allowed by this mission function metric."})
-        LOGENTMGR.Prototype(ERRS.URESOLVED_MISSION_FUNC) = MakePrototype(LogCategories.Errors,
+        LOGENTMGR.Prototype(ERRS.URESOLVED_MISSION_FUNC) = MakePrototype(LogCategories.Error,
                                                                          "{0} of {1} was unable to resolve the mission function using the current mission function list.  The ID not found is {2}.",
                                                                          "This issue occurs when one or more of the mission functions that existed when this metric was created can no longer be found.  Unfortunately, beyond the unique identifier, no other information about the missing mission function is available.  It is recommended that you re-assess the mission function for this constraint and create any needed mission functions anew.",
                                                                          New String() {"The type and name of this mission function constraint.", "The type and name of the site owner of this mission function constraint.", "The unique identifier of the mission function that cannot be found."})

@@ -40,7 +40,7 @@ Public MustInherit Class SiteNodeEntity : Inherits SiteEntity
 #Region "Nodal"
 
     Public MustOverride ReadOnly Property MinConnections As Integer _
-        Implements INode(Of Link).MinConnections
+        Implements INode.MinConnections
 
 #Region "Location"
 

@@ -8,7 +8,7 @@ Imports Common.Serialization
 Imports Common.Util
 
 Imports DRANONO
-Imports TMO.ResultViewManager
+Imports DRANONO.ResultViewManager
 
 ''' <summary>
 ''' Holds one upgrade plan for the main site. It builds the realized site from that plan when
@@ -141,10 +141,9 @@ Public Class SiteUpgradeConfiguration
             ' shows the violation analysis in rose.
             Dim fullySatisfied As Boolean = depn.IsFullyFeasible(res, True)
 
-            Dim dependStyle As PropertyStyle = New PropertyStyle(
-                    bgColor:=If(fullySatisfied, Color.LightGreen, Color.MistyRose),
-                    preferredFormat:=depn.PreferredFormat,
-                    units:=depn.Units)
+            Dim dependStyle As PropertyStyle = New PropertyStyle("", depn.PreferredFormat,
+                    If(fullySatisfied, System.Drawing.Color.LightGreen, System.Drawing.Color.MistyRose),
+                    depn.Units)
 
             Dim satisfyStr As String = If(fullySatisfied, "Satisfied", "Unsatisfied")
             Dim violationAnalysis As SuboptionDependency.ViolationAnalysis = depn.Analyze(Me)

@@ -117,7 +117,7 @@ Public Class SolarGenerator
     Set(value As SolarResource)
       ' A plain assignment gets a new, separate undo pack. To group this change with others in
       ' one undo step, set the indexed SolarResource(undos) property instead.
-      Me(New UndoPack("")) = value
+      SolarResource(New UndoPack("")) = value
     End Set
 
   End Property
@@ -126,7 +126,7 @@ Public Class SolarGenerator
   ''' Sets the solar resource associated with this solar generator.
   ''' </summary>
   ''' <param name="undos">The undo pack to use to store the undoing information.</param>
-  Default Public WriteOnly Property SolarResource(undos As IUndoPack) As SolarResource
+  Public WriteOnly Property SolarResource(undos As IUndoPack) As SolarResource
     Set(value As SolarResource)
       ' SOLAR_RESOURCE_PROP was looked up with no index parameters, so it refers to the plain
       ' SolarResource property, not this indexed one. The change description is built from
@@ -134,7 +134,7 @@ Public Class SolarGenerator
       UndoManager.ExecuteUndoablePropertyChange(Me, "SolarResource", _solarResource, value, ChangingSolarResourceEvent, AfterChangingSolarResourceEvent,
                                               ChangedSolarResourceEvent, ChangeSolarResourceCanceledEvent,
                                               Sub(s) RaisePropertyChanged(s), SOLAR_RESOURCE_PROP, "solar resource change",
-                                              BuildChangeDescription("Solar Resource", Me, _solarResource, value), undos, Nothing, True)
+                                              Common.Entities.UtilFuncs.BuildChangeDescription("Solar Resource", Me, _solarResource, value), undos, Nothing, True)
     End Set
 
   End Property
@@ -161,18 +161,18 @@ Public Class SolarGenerator
     ' Each prototype is keyed by an ERRS value. The order of its parameter descriptions must
     ' match the argument order passed to AddEntryIf. The message text shows {2} before {1}, so
     ' the microgrid is printed ahead of the bus.
-    LOGENTMGR.Prototype(ERRS.NO_SOLAR_RESOURCE) = MakePrototype(LogCategories.InputError, "{0} of {2}/{1} does not have an assigned solar resource.",
+    LOGENTMGR.Prototype(ERRS.NO_SOLAR_RESOURCE) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} does not have an assigned solar resource.",
                                                                 "A solar generator must have 1 solar resource assigned.",
                                                                 {"The type and name of this solar generator.",
                                                                  "The type and name of the owner of this solar generator.",
                                                                  "The type and name of the microgrid owner of this solar generator."})
-    LOGENTMGR.Prototype(ERRS.UNRESOLVED_RESOURCE) = MakePrototype(LogCategories.InternalError, "{0} of {2}/{1} was unable to resolve the solar resource references from the current site input.  The ID not found is {3}.",
+    LOGENTMGR.Prototype(ERRS.UNRESOLVED_RESOURCE) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} was unable to resolve the solar resource references from the current site input.  The ID not found is {3}.",
                                                                   "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved solar resource is available. Please contact the developers with this issue.  In the meantime, you will have to reassign the resource to this generator.",
                                                                   {"The type and name of this solar generator.",
                                                                    "The type and name of the owner of this solar generator.",
                                                                    "The type and name of the microgrid owner of this solar generator.",
                                                                    "The unique identifier of the solar resource that cannot be found."})
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.InputError, "{0} is not part of a bus or a bus design option.",
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error, "{0} is not part of a bus or a bus design option.",
                                                       "This can happen when a generator is created but not explicitly added to a bus or bus design option.",
                                                       {"The type and name of the this generator."})
     LOGENTMGR.AssertEntityType(GetType(SolarGenerator))
@@ -567,7 +567,7 @@ Public Class SolarGenerator
 
     ' Here the resource is compared through idMap, so resources with different GUIDs can still
     ' match when the map pairs them.
-    Return EqualsMaybeNull(_solarResource, o._solarResource, idMap)
+    Return Common.Entities.UtilFuncs.EqualsMaybeNull(_solarResource, o._solarResource, idMap)
 
   End Function
 
@@ -755,7 +755,7 @@ Public Class SolarGenerator
     If _solarResource IsNot Nothing AndAlso args.Item.GUIDEquals(_solarResource) Then
       ' Clearing through the removal's undo pack lets an undo of the site removal restore this
       ' link in the same step.
-      Me(args.UndoPack) = Nothing
+      SolarResource(args.UndoPack) = Nothing
 
     End If
 

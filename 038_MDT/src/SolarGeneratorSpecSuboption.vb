@@ -40,7 +40,7 @@ Public Class SolarGeneratorSpecSuboption
         errLog = MyBase.VerifyAllReferencesResolved(errLog)
         If _resDat IsNot Nothing Then
             ' Only reached when ResolveAllReferences found no specification with this ID.
-            errLog.AddEntry(LogCategories.ErrorCat, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & " failed to resolve specification with ID " & _resDat.SpecID.ToString())
+            errLog.AddEntry(LogCategories.Error, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & " failed to resolve specification with ID " & _resDat.SpecID.ToString())
         End If
         Return errLog
     End Function

@@ -128,7 +128,7 @@ Public Class Solver
   ''' The design's tag holds its SiteUpgradeConfiguration. An untagged design has not been
   ''' evaluated yet. A tagged one is returned as True without being simulated again.
   ''' </summary>
-  Public Overrides Function SOLLENIXEvaluate(ByVal des As MDesign, ByVal injections As System.Collections.Generic.List(Of SOLLENIX.FrontEnd.Managed.MDesign)) As Boolean
+  Public Overrides Function Evaluate(ByVal des As MDesign, ByVal injections As System.Collections.Generic.List(Of SOLLENIX.FrontEnd.Managed.MDesign)) As Boolean
     'For now we ignore injections.
 
     Dim sol As SiteUpgradeConfiguration = TryCast(des.GetTag(), SiteUpgradeConfiguration)
@@ -262,7 +262,7 @@ Public Class Solver
     If Not MyBase.StoreDiscards AndAlso _
        Me.ShouldRecommendStoringDiscards Then
 
-      LOGENTMGR.AddEntryIf(ERRS.SHOULD_STORE_DISCARDS, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.SHOULD_STORE_DISCARDS, errLog, Me, MDT.Driver.LogEntryRegistry)
     End If
 
     Return errLog

@@ -109,7 +109,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(value As EngCapUnitsEnum)
             _energyUnits = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyUnits))
         End Set
     End Property
 
@@ -122,7 +122,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _lowChrgRate = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(LowChargeRate))
         End Set
     End Property
 
@@ -135,7 +135,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _highChrgRate = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(HighChargeRate))
         End Set
     End Property
 
@@ -148,7 +148,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _chrgRateInc = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(ChargeRateIncrement))
         End Set
     End Property
 
@@ -161,7 +161,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _lowEngCap = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(LowEnergyCapacity))
         End Set
     End Property
 
@@ -174,7 +174,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _highEngCap = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(HighEnergyCapacity))
         End Set
     End Property
 
@@ -187,7 +187,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _engCapInc = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyCapacityIncrement))
         End Set
     End Property
 
@@ -201,7 +201,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _costEngMult = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyCostMultiplier))
         End Set
     End Property
 
@@ -211,7 +211,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _opCostEngMult = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyOperationalCostMultiplier))
         End Set
     End Property
 
@@ -221,7 +221,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _weightEngMult = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyWeightMultiplier))
         End Set
     End Property
 
@@ -231,7 +231,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _volEngMult = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(EnergyVolumeMultiplier))
         End Set
     End Property
 
@@ -265,7 +265,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _dischrgEffs(index) = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(DischargeEfficiency))
         End Set
     End Property
 
@@ -343,7 +343,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Complex)
             _voltage = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(Voltage))
         End Set
     End Property
 
@@ -382,7 +382,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _minSOC = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(MinimumStateOfCharge))
         End Set
     End Property
 
@@ -395,7 +395,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _maxSOC = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(MaximumStateOfCharge))
         End Set
     End Property
 
@@ -408,7 +408,7 @@ Public Class BatterySpecGenerator
         End Get
         Set(ByVal value As Double)
             _desSOC = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(DesiredStateOfCharge))
         End Set
     End Property
 
@@ -585,7 +585,7 @@ Public Class BatterySpecGenerator
 
         ' Every spec generated below is installed into this one pack, which is labelled with
         ' the NamePattern.
-        Dim pack As New UndoPack("Generate Battery Specifications (" & NamePattern & ").", ICompoundUndoable.BehaviorType.Simple)
+        Dim pack As New UndoPack("Generate Battery Specifications (" & NamePattern & ").", ICompoundUndoable.BehaviorType.Sequential)
 
         ' The outer loop runs over charge rates and the inner loop over energy capacities, so
         ' one spec is made per pair. The defaults (rates 100 to 1000 step 100, energy 1 to 1)
@@ -664,7 +664,7 @@ Public MustInherit Class CapacitatedImpedingSpecGenerator
         End Get
         Set(ByVal value As Complex)
             _impedance = value
-            RaisePropertyChanged()
+            RaisePropertyChanged(NameOf(Impedance))
         End Set
     End Property
 

@@ -89,35 +89,35 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
   ''' find it.
   ''' </summary>
   Shared Sub New()
-    _NegativeCostPrototype = MakePrototypeWithBulk(LogCategories.SUSPICIOUS_VALUE,
+    _NegativeCostPrototype = MakePrototypeWithBulk(LogCategories.Warning,
       "{0} has a negative cost value.",
       "Asset cost values are typically greater than 0.  A negative value indicates that one gets paid to use this asset type. If that is the intent then this warning can be ignored.",
       "{0} entities have a negative cost value.",
       {"The type and name of this asset specification."})
     LOGENTMGR.Prototype(ERRS.NEGATIVE_COST) = NegativeCostPrototype
 
-    _NegativeOpCostPrototype = MakePrototypeWithBulk(LogCategories.SUSPICIOUS_VALUE,
+    _NegativeOpCostPrototype = MakePrototypeWithBulk(LogCategories.Warning,
       "{0} has a negative operational cost value.",
       "Asset operational cost values are typically greater than 0.  A negative value indicates that one gets paid to use this asset type. If that is the intent then this warning can be ignored.",
       "{0} entities have a negative operational cost value.",
       {"The type and name of this asset specification."})
     LOGENTMGR.Prototype(ERRS.NEGATIVE_OP_COST) = NegativeOpCostPrototype
 
-    _ZeroCostPrototype = MakePrototypeWithBulk(LogCategories.COMPLETENESS,
+    _ZeroCostPrototype = MakePrototypeWithBulk(LogCategories.Error,
       "{0} has a cost value of zero.",
       "Asset cost values should be greater than 0.  They can be equal to zero if you wish to discount the cost of this asset type in an analysis.  Be aware however that doing so may contribute to undesirable cost to performance trade-offs. If it is the case that you wish to keep the value of 0, you can ignore this message.",
       "{0} specifications have a cost value of zero.",
       {"The type and name of this asset specification."})
     LOGENTMGR.Prototype(ERRS.ZERO_COST) = ZeroCostPrototype
 
-    _NegativeVolumePrototype = MakePrototypeWithBulk(LogCategories.USABILITY,
+    _NegativeVolumePrototype = MakePrototypeWithBulk(LogCategories.Error,
       "{0} has a negative volume value.",
       "Asset volume values must be greater than or equal to 0.  A negative volume is a physically unrealizable state.",
       "{0} entities have a negative volume value.",
       {"The type and name of this asset specification."})
     LOGENTMGR.Prototype(ERRS.NEGATIVE_VOLUME) = NegativeVolumePrototype
 
-    _NegativeWeightPrototype = MakePrototypeWithBulk(LogCategories.USABILITY,
+    _NegativeWeightPrototype = MakePrototypeWithBulk(LogCategories.Error,
       "{0} has a negative weight value.",
       "Asset weight values must be greater than or equal to 0.  A negative weight is a physically unrealizable state.",
       "{0} entities have a negative weight value.",
@@ -125,7 +125,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
     LOGENTMGR.Prototype(ERRS.NEGATIVE_WEIGHT) = NegativeWeightPrototype
 
     ' {1} is filled with "MTTR" or "MTBF" by CheckHasNoCustomDistributions.
-    _InvalidCustomDistPrototype = MakePrototypeWithBulk(LogCategories.USABILITY,
+    _InvalidCustomDistPrototype = MakePrototypeWithBulk(LogCategories.Error,
       "{0} has a custom distribution assigned to the {1}.",
       "Specifications cannot use custom distributions because they cannot be persisted in the specification database and then extracted again later.",
       "{0} entities have a custom distribution assigned.",
@@ -283,23 +283,22 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
       Return _cost
     End Get
     Set(value As Decimal)
-      ' Me(...) resolves to the Default property Cost(undos), so this line depends on that
-      ' overload staying Default. A fresh pack per assignment means each plain set is its own
+      ' Goes through Cost(undos). A fresh pack per assignment means each plain set is its own
       ' undo step.
-      Me(New UndoPack("")) = value
+      Cost(New UndoPack("")) = value
     End Set
   End Property
 
   ''' <summary>
-  ''' This is the class's default property, so Me(pack) = value sets the cost. All four events and
-  ''' the undo entry come from this path, so field writes elsewhere bypass them.
+  ''' Cost(pack) = value sets the cost. All four events and the undo entry come from this path,
+  ''' so field writes elsewhere bypass them.
   ''' </summary>
-  Default Public WriteOnly Property Cost(undos As IUndoPack) As Decimal
+  Public WriteOnly Property Cost(undos As IUndoPack) As Decimal
     Set(value As Decimal)
       UndoManager.ExecuteUndoablePropertyChange(Me, COST_TAG,
          _cost, value, ChangingCostEvent, AfterChangingCostEvent, ChangedCostEvent, ChangeCostCanceledEvent,
          Sub(s) RaisePropertyChanged(s), COST_PROP, "cost change",
-         BuildChangeDescription(COST_TAG, Me, _cost, value), undos, Nothing, True)
+         Common.Entities.UtilFuncs.BuildChangeDescription(COST_TAG, Me, _cost, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -323,7 +322,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
          _opCost, value, ChangingOperationalCostEvent, AfterChangingOperationalCostEvent,
          ChangedOperationalCostEvent, ChangeOperationalCostCanceledEvent,
          Sub(s) RaisePropertyChanged(s), OP_COST_PROP, "operational cost change",
-         BuildChangeDescription("Operational Cost", Me, _opCost, value), undos, Nothing, True)
+         Common.Entities.UtilFuncs.BuildChangeDescription("Operational Cost", Me, _opCost, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -353,7 +352,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
       UndoManager.ExecuteUndoablePropertyChange(Me, VOL_TAG,
          _volume, value, ChangingVolumeEvent, AfterChangingVolumeEvent, ChangedVolumeEvent, ChangeVolumeCanceledEvent,
          Sub(s) RaisePropertyChanged(s), VOLUME_PROP, "volume change",
-         BuildChangeDescription(VOL_TAG, Me, _volume, value), undos, Nothing, True)
+         Common.Entities.UtilFuncs.BuildChangeDescription(VOL_TAG, Me, _volume, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -380,7 +379,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
       UndoManager.ExecuteUndoablePropertyChange(Me, WGHT_TAG,
          _weight, value, ChangingWeightEvent, AfterChangingWeightEvent, ChangedWeightEvent, ChangeWeightCanceledEvent,
          Sub(s) RaisePropertyChanged(s), WEIGHT_PROP, "weight change",
-         BuildChangeDescription(WGHT_TAG, Me, _weight, value), undos, Nothing, True)
+         Common.Entities.UtilFuncs.BuildChangeDescription(WGHT_TAG, Me, _weight, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -405,7 +404,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
       UndoManager.ExecuteUndoablePropertyChange(Me, UNIT_SYS_TAG, _unitSys, value,
          ChangingUnitSystemEvent, AfterChangingUnitSystemEvent, ChangedUnitSystemEvent, ChangeUnitSystemCanceledEvent,
          Sub(s) RaisePropertyChanged(s), UNIT_SYS_PROP, "unit system change",
-         BuildChangeDescription("Unit System", Me, _unitSys, value), undos, Nothing, True)
+         Common.Entities.UtilFuncs.BuildChangeDescription("Unit System", Me, _unitSys, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -809,7 +808,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
     If other Is Me Then Return
     ' Building the pack here means the base copy and the five specification values below land in
     ' one undo step instead of one per property.
-    If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+    If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
     MyBase.CopyFrom(other, copyUID, undos)
 
     ' Copy specification properties if the types are compatible.
@@ -888,7 +887,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
                           New Pair(Of Object, Object)(_unitSys, other._unitSys))
 
     ' Check failure modes...
-    If Not ItemListEquality(FailureModes, other.FailureModes, IUniquelyIdentified.NonGUIDComparer(Of FailureMode).INSTANCE) _
+    If Not Common.Collections.UtilFuncs.ItemListEquality(FailureModes, other.FailureModes, IUniquelyIdentified.NonGUIDComparer(Of FailureMode).INSTANCE) _
         Then intoDict.Add("Failure Modes",
           New Pair(Of Object, Object)("", ""))
 
@@ -1250,10 +1249,10 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
   Private Sub me_AddingFailureMode(sender As Object, args As ModifyingListEventArgs(Of FailureMode)) _
       Handles Me.AddingFailureMode
     If IsACustomDistribution(args.Item.MTTR) Then
-      args.CancelWithReason(MakeRejectAddingString(args, "MTTR"), LogCategories.USABILITY)
+      args.CancelWithReason(MakeRejectAddingString(args, "MTTR"), LogCategories.Error)
     End If
     If IsACustomDistribution(args.Item.MTBF) Then
-      args.CancelWithReason(MakeRejectAddingString(args, "MTBF"), LogCategories.USABILITY)
+      args.CancelWithReason(MakeRejectAddingString(args, "MTBF"), LogCategories.Error)
     End If
   End Sub
 
@@ -1263,7 +1262,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
   ''' </summary>
   Private Sub failMode_ChangingMTTR(sender As FailureMode, args As ModifyingValueEventArgs(Of IDistribution))
     If IsACustomDistribution(args.NewValue) Then
-      args.CancelWithReason(MakeRejectChangingString(sender, args, "MTTR"), LogCategories.USABILITY)
+      args.CancelWithReason(MakeRejectChangingString(sender, args, "MTTR"), LogCategories.Error)
     End If
   End Sub
 
@@ -1272,7 +1271,7 @@ Public MustInherit Class Specification : Inherits Unreliable(Of FailureMode)
   ''' </summary>
   Private Sub failMode_ChangingMTBF(sender As FailureMode, args As ModifyingValueEventArgs(Of IDistribution))
     If IsACustomDistribution(args.NewValue) Then
-      args.CancelWithReason(MakeRejectChangingString(sender, args, "MTBF"), LogCategories.USABILITY)
+      args.CancelWithReason(MakeRejectChangingString(sender, args, "MTBF"), LogCategories.Error)
     End If
   End Sub
 

@@ -63,6 +63,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnVoltageReactive = New Global.System.Data.DataColumn("VoltageReactive", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnVoltageReactive)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false

@@ -33,6 +33,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnReactance = New Global.System.Data.DataColumn("Reactance", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnReactance)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false

@@ -37,6 +37,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnReactance = New Global.System.Data.DataColumn("Reactance", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnReactance)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false
@@ -526,7 +527,7 @@ Partial Public Class SpecificationDBDataSet
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0")>  _
-        Public Sub AddUPSSpecsRow(ByVal row As UPSSpecsRow)
+        Public Overloads Sub AddUPSSpecsRow(ByVal row As UPSSpecsRow)
             Me.Rows.Add(row)
         End Sub
         

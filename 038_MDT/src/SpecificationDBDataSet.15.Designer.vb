@@ -154,6 +154,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnVoltageReactive = New Global.System.Data.DataColumn("VoltageReactive", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnVoltageReactive)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false
@@ -312,17 +313,11 @@ Partial Public Class SpecificationDBDataSet
     Partial Public Class VersionInfoDataTable
         Inherits Global.System.Data.TypedTableBase(Of VersionInfoRow)
         
-        Private columnId As Global.System.Data.DataColumn
         
-        Private columnTitle As Global.System.Data.DataColumn
         
-        Private columnMajor As Global.System.Data.DataColumn
         
-        Private columnMinor As Global.System.Data.DataColumn
         
-        Private columnBuild As Global.System.Data.DataColumn
         
-        Private columnRevision As Global.System.Data.DataColumn
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0")>  _

@@ -373,6 +373,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnPowerSetting = New Global.System.Data.DataColumn("PowerSetting", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnPowerSetting)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGuid.AllowDBNull = false

@@ -415,6 +415,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnShape = New Global.System.Data.DataColumn("Shape", GetType(Integer), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnShape)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGuid.AllowDBNull = false

@@ -412,6 +412,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnTCVLossCoefficient = New Global.System.Data.DataColumn("TCVLossCoefficient", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnTCVLossCoefficient)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGuid.AllowDBNull = false

@@ -318,6 +318,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnOpCost = New Global.System.Data.DataColumn("OpCost", GetType(Decimal), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnOpCost)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false

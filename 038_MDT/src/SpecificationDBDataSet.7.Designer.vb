@@ -209,6 +209,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnMTTRDistStr = New Global.System.Data.DataColumn("MTTRDistStr", GetType(String), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnMTTRDistStr)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGUID.AllowDBNull = false
@@ -350,13 +351,9 @@ Partial Public Class SpecificationDBDataSet
     Partial Public Class HeadLossValuesDataTable
         Inherits Global.System.Data.TypedTableBase(Of HeadLossValuesRow)
         
-        Private columnId As Global.System.Data.DataColumn
         
-        Private columnValveID As Global.System.Data.DataColumn
         
-        Private columnFlowrate As Global.System.Data.DataColumn
         
-        Private columnHeadLoss As Global.System.Data.DataColumn
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0")>  _

@@ -7,13 +7,9 @@ Partial Public Class SpecificationDBDataSet
     Partial Public Class HeadVsFlowValuesDataTable
         Inherits Global.System.Data.TypedTableBase(Of HeadVsFlowValuesRow)
         
-        Private columnId As Global.System.Data.DataColumn
         
-        Private columnPumpID As Global.System.Data.DataColumn
         
-        Private columnHead As Global.System.Data.DataColumn
         
-        Private columnFlowrate As Global.System.Data.DataColumn
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0")>  _
@@ -50,6 +46,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnFlowrate = New Global.System.Data.DataColumn("Flowrate", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnFlowrate)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnPumpID.AllowDBNull = false

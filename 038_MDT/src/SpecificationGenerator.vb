@@ -323,7 +323,7 @@ Public MustInherit Class SpecificationGenerator
 
     ' With no pattern the tag check is skipped, since it could only add a second entry.
     If String.IsNullOrEmpty(NamePattern) Then
-      errLog.AddEntry(LogCategories.SETTINGS, "A name pattern must be provided.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "A name pattern must be provided.", Nothing)
       Return errLog
     End If
 
@@ -341,7 +341,7 @@ Public MustInherit Class SpecificationGenerator
     If Not usesTags Then
       ' Only a sanity warning: the names can still be unique, differing only by the appended
       ' indices.
-      errLog.AddEntry(LogCategories.SANITY, "The name pattern contains no tags and " &
+      errLog.AddEntry(LogCategories.Error, "The name pattern contains no tags and " &
         "so will only differ amongst the generated specs by the appended indices " &
         "used for uniqueness.", Nothing)
     End If
@@ -359,7 +359,7 @@ Public MustInherit Class SpecificationGenerator
 
     ' Zero is accepted; only a negative base value is flagged.
     If (Me.BaseCost < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The base cost is less than 0.  Negative cost values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The base cost is less than 0.  Negative cost values may result.", Nothing)
     End If
 
     Return errLog
@@ -374,7 +374,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.BaseOperationalCost < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The base operational cost is less than 0.  Negative operational cost values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The base operational cost is less than 0.  Negative operational cost values may result.", Nothing)
     End If
 
     Return errLog
@@ -390,7 +390,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.BaseWeight < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The base weight is less than 0.  Negative weight values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The base weight is less than 0.  Negative weight values may result.", Nothing)
     End If
 
     Return errLog
@@ -405,7 +405,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.BaseVolume < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The base volume is less than 0.  Negative volume values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The base volume is less than 0.  Negative volume values may result.", Nothing)
     End If
 
     Return errLog
@@ -421,7 +421,7 @@ Public MustInherit Class SpecificationGenerator
 
     ' Only a negative multiplier is flagged; zero makes the generated cost equal to the base.
     If (Me.CostMultiplier < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The cost multiplier is less than 0.  Negative cost values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The cost multiplier is less than 0.  Negative cost values may result.", Nothing)
     End If
 
     Return errLog
@@ -436,7 +436,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.OperationalCostMultiplier < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The operational cost multiplier is less than 0.  Negative operational cost values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The operational cost multiplier is less than 0.  Negative operational cost values may result.", Nothing)
     End If
 
     Return errLog
@@ -452,7 +452,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.WeightMultiplier < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The weight multiplier is less than 0.  Negative weight values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The weight multiplier is less than 0.  Negative weight values may result.", Nothing)
     End If
 
     Return errLog
@@ -467,7 +467,7 @@ Public MustInherit Class SpecificationGenerator
     ValidateLog(errLog)
 
     If (Me.VolumeMultiplier < 0) Then
-      errLog.AddEntry(LogCategories.SANITY, "The volume multiplier is less than 0.  Negative volume values may result.", Nothing)
+      errLog.AddEntry(LogCategories.Error, "The volume multiplier is less than 0.  Negative volume values may result.", Nothing)
     End If
 
     Return errLog

@@ -35,18 +35,18 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
     Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(SpecifiedUnreliableBusEntity(Of SpecT)), False)
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_WRONG_BUS) = MakePrototype(LogCategories.SEMANTIC,
+        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_WRONG_BUS) = MakePrototype(LogCategories.Error,
                                                                                        "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
                                                                                        "It is possible to create connections that attach an item to a bus to which it is not assigned.  This will cause errors in the simulation.",
                                                                                        "The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.", "The type and name of the wrongly connected bus.")
-        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_NULL_BUS) = MakePrototype(LogCategories.SEMANTIC, "{0} of {2}/{1} is not connected to its bus by paths.",
+        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_NULL_BUS) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} is not connected to its bus by paths.",
                                                                                       "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.",
                                                                                       "The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_MULTIPLE_BUSSES) = MakePrototype(LogCategories.SEMANTIC,
+        LOGENTMGR.Prototype(ERRS.SINGLY_CONNECTED_VIOLATION_MULTIPLE_BUSSES) = MakePrototype(LogCategories.Error,
                                                                                              "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
                                                                                              "It is possible to create connections that attach a bus specific item to more than one bus.  This will cause errors in the simulation.",
                                                                                              "The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.SEMANTIC,
+        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.Error,
                                                          "Bus entity {0} is not connected/assigned to any bus.  ",
                                                          "All bus entities must be connected to 1 and only 1 bus.",
                                                          "The type and name of this asset.")
@@ -77,6 +77,23 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
         Me.New(b, String.Empty)
     End Sub
 
+    ''' <summary>
+    ''' The entity joins the bus's microgrid and takes the bus directly (no undo entry, no events);
+    ''' it is not added to any of the bus's collections.
+    ''' </summary>
+    Public Sub New(ByVal b As Bus, ByVal name As String)
+        MyBase.New(b?.Microgrid, name)
+        myBus = b
+    End Sub
+
+    ''' <summary>
+    ''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+    ''' </summary>
+    Public Sub New(ByVal copy As SpecifiedUnreliableBusEntity(Of SpecT), ByVal forBus As Bus, Optional ByVal copyUID As Boolean = False)
+        MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+        myBus = forBus
+    End Sub
+
     Public Sub New(ByVal copy As SpecifiedUnreliableBusEntity(Of SpecT), Optional ByVal copyUID As Boolean = False)
         ' The copy is placed on the same bus as the source.
         Me.New(copy, copy.Bus, copyUID)
@@ -86,9 +103,9 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
 
 #Region "Bus Handling"
 
-    Public MustOverride Overloads Sub Install(ByVal into As Bus, Optional ByVal undos As IUndoPack = Nothing)
+    Public MustOverride Overloads Sub Install(ByVal into As Bus, Optional ByVal undos As IUndoPack = Nothing) Implements IBusEntity.Install
 
-    Public MustOverride Overloads Function Clone(ByVal forMG As Bus, Optional ByVal copyUID As Boolean = False) As IBusEntity
+    Public MustOverride Overloads Function Clone(ByVal forMG As Bus, Optional ByVal copyUID As Boolean = False) As IBusEntity Implements IBusEntity.Clone
 
     ''' <summary>
     ''' Passing Type.EmptyTypes picks the parameterless Bus property; a plain GetProperty("Bus")
@@ -108,7 +125,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
         End Set
     End Property
 
-    Public Overloads WriteOnly Property Bus(ByVal undos As IUndoPack) As Bus
+    Public Overloads WriteOnly Property Bus(ByVal undos As IUndoPack) As Bus Implements IBusEntity.Bus
         Set(ByVal b As Bus)
             ' Assigning the bus the entity already has is a no-op, so it records no undo step
             ' and raises no events. Comparison is by reference.
@@ -118,7 +135,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
             ' recorded into the given undo pack.
             Me.UndoManager.ExecuteUndoablePropertyChange(Me, Me.StringID, "Bus", myBus, b,
                                                          ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent,
-                                                         Sub(s As String) RaisePropertyChanged(s), BUS_PROP, "Bus", BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b), undos)
+                                                         Sub(s As String) RaisePropertyChanged(s), BUS_PROP, "Bus", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b), undos)
         End Set
     End Property
 
@@ -174,7 +191,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
         into.AddRange(LOGENTMGR.AllPrototypes)
     End Sub
 
-    Public Overridable Function CheckIsSinglyConnected(Optional ByVal errLog As Log = Nothing) As Log
+    Public Overridable Function CheckIsSinglyConnected(Optional ByVal errLog As Log = Nothing) As Log Implements IBusEntity.CheckIsSinglyConnected
         ValidateLog(errLog)
 
         Dim connectedBusses As IReadOnlyCollection(Of Bus) = UtilFuncs.FindAllConnectedBusses(Me, True)

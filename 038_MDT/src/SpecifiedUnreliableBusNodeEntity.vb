@@ -22,12 +22,12 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
     Inherits SpecifiedUnreliableMicrogridNodeEntity(Of SpecT)
     Implements IBusEntity
 
-    Public MustOverride Sub Install(ByVal into As Bus, Optional ByVal undos As IUndoPack = Nothing)
+    Public MustOverride Overloads Sub Install(ByVal into As Bus, Optional ByVal undos As IUndoPack = Nothing) Implements IBusEntity.Install
     ''' <summary>
     ''' This is the only clone path that works for bus entities, because the Microgrid overload
     ''' below always throws.
     ''' </summary>
-    Public MustOverride Function Clone(ByVal forMG As Bus, Optional ByVal copyUID As Boolean = False) As IBusEntity
+    Public MustOverride Overloads Function Clone(ByVal forMG As Bus, Optional ByVal copyUID As Boolean = False) As IBusEntity Implements IBusEntity.Clone
 
 #Region " Properties "
     Public Event ChangingBus As EventHandler(Of IBusEntity, ModifyingValueEventArgs(Of Bus)) _
@@ -42,7 +42,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
     ''' Type.EmptyTypes selects the Bus property that takes no index, not the WriteOnly
     ''' Bus(undos) overload, so the undo manager reports changes against the plain property.
     ''' </summary>
-    Private Shared ReadOnly BUS_PROP As Reflection.PropertyInfo = GetType(SpecifiedUnreliableBusNodeEntity(Of SpecT)).GetProperty("Bus", Type.EmptyTypes)
+    Private Shared ReadOnly BUS_PROP As System.Reflection.PropertyInfo = GetType(SpecifiedUnreliableBusNodeEntity(Of SpecT)).GetProperty("Bus", Type.EmptyTypes)
     ''' <summary>Gets the bus to which this entity is attached.</summary>
     ''' <returns></returns>
     ''' <remarks>IMPORTANT!  If setting, this assumes that the underlying node-centric connections
@@ -78,7 +78,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
                 MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, StringID, "Bus", myBus, b, _
                                                       ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, _
                                                       AddressOf MyBase.RaisePropertyChanged, BUS_PROP, _
-                                                      "Bus", BuildChangeDescription(Of Bus)("bus", TypeName, Me.Bus, b), _
+                                                      "Bus", Common.Undoing.UtilFuncs.BuildChangeDescription(Of Bus)("bus", TypeName, Me.Bus, b), _
                                                       undos)
             End If
         End Set
@@ -153,7 +153,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
     Shared Sub New()
         ' Call sites pass the asset as {0}, the assigned bus as {1}, the microgrid as {2} and
         ' the connected bus as {3}. The message shows {2}/{1}.
-        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.RELIABILITY, _
+        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Error, _
                                   "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.", _
                                   "It is possible to create connections that attach an item to a bus to which it is not assigned.  " & _
                                     "This will cause errors in the simulation.", _
@@ -161,20 +161,20 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
                                   "The type and name of the owner of this asset.", _
                                   "The type and name of the microgrid owner of this asset.", _
                                   "The type and name of the wrongly connected bus.")
-        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.RELIABILITY, _
+        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Error, _
                                   "{0} of {2}/{1} is not connected to its bus by paths.", _
                                   "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.", _
                                   "The type and name of this asset.", _
                                   "The type and name of the owner of this asset.", _
                                   "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.RELIABILITY, _
+        LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.Error, _
                                   "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.", _
                                   "It is possible to create connections that attach a bus specific item to more than one bus.  " & _
                                     "This will cause errors in the simulation.", _
                                   "The type and name of this asset.", _
                                   "The type and name of the owner of this asset.", _
                                   "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.RELIABILITY, _
+        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.Error, _
                                   "Bus entity {0} is not connected/assigned to any bus.  ", _
                                   "All bus entities must be connected to 1 and only 1 bus.", _
                                   "The type and name of this asset.")
@@ -189,7 +189,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
         LOGENTMGR.RegisterAllEntries(reg)
     End Sub
 
-    Public Overridable Function CheckIsSinglyConnected(Optional ByVal errLog As Log = Nothing) As Log
+    Public Overridable Function CheckIsSinglyConnected(Optional ByVal errLog As Log = Nothing) As Log Implements IBusEntity.CheckIsSinglyConnected
         ValidateLog(errLog)
 
         ' No path and no assigned bus logs nothing here, because CheckHasBus reports that
@@ -326,6 +326,23 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
 
     Public Sub New(ByVal b As Bus)
         Me.New(b, String.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' The entity joins the bus's microgrid and takes the bus directly (no undo entry, no events);
+    ''' it is not added to any of the bus's collections.
+    ''' </summary>
+    Public Sub New(ByVal b As Bus, ByVal name As String)
+        MyBase.New(b?.Microgrid, name)
+        myBus = b
+    End Sub
+
+    ''' <summary>
+    ''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+    ''' </summary>
+    Public Sub New(ByVal copy As SpecifiedUnreliableBusNodeEntity(Of SpecT), ByVal forBus As Bus, Optional ByVal copyUID As Boolean = False)
+        MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+        myBus = forBus
     End Sub
 
     ''' <summary>Clone constructor</summary>

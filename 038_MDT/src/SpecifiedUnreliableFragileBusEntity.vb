@@ -50,7 +50,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 		End Set
 	End Property
 
-	Public WriteOnly Property Bus(ByVal undos As IUndoPack) As Bus 'NOTE: overload rather than override!
+	Public WriteOnly Property Bus(ByVal undos As IUndoPack) As Bus Implements IBusEntity.Bus 'NOTE: overload rather than override!
 		Set(b As Bus)
 			' Assigning the current bus returns here, so it raises no events and records no undo
 			' step.
@@ -60,7 +60,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 
 			UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me, StringID, BUS_PROP.Name, Me.myBus, b,
 																	 ChangingBusEvent, AfterChangingBusEvent, ChangedBusEvent, ChangeBusCanceledEvent, Sub(s) MyBase.RaisePropertyChanged(s), BUS_PROP, BUS_PROP.Name,
-																	 BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b), undos,
+																	 Common.Undoing.UtilFuncs.BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b), undos,
 																	 Nothing, True)
 		End Set
 	End Property
@@ -79,7 +79,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 		NO_BUS = 7
 	End Enum
 
-	Public Overrides Sub LoadPropertyEntries(ByVal pe As Reporting.PropertyEntry, Optional sr As SiteRealization = Nothing)
+	Public Overrides Sub LoadPropertyEntries(ByVal pe As PropertyEntry, Optional sr As SiteRealization = Nothing)
 		MyBase.LoadPropertyEntries(pe, sr)
 		' When there is no bus, the sub-property value is Nothing.
 		pe.AddSubProperty("Bus", Me.Bus?.StringID, "Location", "", Nothing, Nothing, Nothing)
@@ -141,7 +141,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 		' With no bus the base check is skipped and the log comes back unchanged. CheckHasBus
 		' reports the missing bus.
 		If Me.Bus Is Nothing Then
-			Return Common.Logging.ValidateLog(errLog)
+			Return Common.Logging.UtilFuncs.ValidateLog(errLog)
 		Else
 			Return MyBase.CheckRetrofitCost($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
 		End If
@@ -149,7 +149,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 
 	Public Overrides Function CheckHasSpecifications(Optional errLog As Log = Nothing) As Log
 		If Me.Bus Is Nothing Then
-			Return Common.Logging.ValidateLog(errLog)
+			Return Common.Logging.UtilFuncs.ValidateLog(errLog)
 		Else
 			Return MyBase.CheckHasSpecifications($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
 		End If
@@ -157,7 +157,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 
 	Public Overrides Function CheckHasBaselineSpecification(Optional errLog As Log = Nothing) As Log
 		If Me.Bus Is Nothing Then
-			Return Common.Logging.ValidateLog(errLog)
+			Return Common.Logging.UtilFuncs.ValidateLog(errLog)
 		Else
 			Return MyBase.CheckHasBaselineSpecification($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
 		End If
@@ -165,7 +165,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 
 	Public Overrides Function CheckHasFailureModes(Optional errLog As Log = Nothing) As Log
 		If Me.Bus Is Nothing Then
-			Return Common.Logging.ValidateLog(errLog)
+			Return Common.Logging.UtilFuncs.ValidateLog(errLog)
 		Else
 			Return MyBase.CheckHasFailureModes($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
 		End If
@@ -189,8 +189,8 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 	''' is reachable, 1 means the only reachable bus is not the assigned one, and 2 means more than
 	''' one bus is reachable. With no bus assigned and none reachable, nothing is logged here.
 	''' </summary>
-	Public Overridable Function CheckIsSinglyConnected(Optional errLog As Log = Nothing) As Log
-		errLog = Logging.ValidateLog(errLog)
+	Public Overridable Function CheckIsSinglyConnected(Optional errLog As Log = Nothing) As Log Implements IBusEntity.CheckIsSinglyConnected
+		errLog = Logging.UtilFuncs.ValidateLog(errLog)
 
 		Dim busses As Common.Collections.IReadOnlyCollection(Of Bus) = UtilFuncs.FindAllConnectedBusses(Me, True, True)
 
@@ -208,7 +208,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 	End Function
 
 	Public Overridable Function CheckHasBus(Optional errLog As Log = Nothing) As Log
-		errLog = Logging.ValidateLog(errLog)
+		errLog = Logging.UtilFuncs.ValidateLog(errLog)
 
 		If Me.myBus Is Nothing Then
 			LOGENTMGR.AddEntryIf(ERRS.NO_BUS, errLog, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString))
@@ -254,6 +254,23 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 
 	Public Sub New(ByVal b As Bus)
 		Me.New(b, String.Empty)
+	End Sub
+
+	''' <summary>
+	''' The entity joins the bus's microgrid and takes the bus directly (no undo entry, no events);
+	''' it is not added to any of the bus's collections.
+	''' </summary>
+	Public Sub New(ByVal b As Bus, ByVal name As String)
+		MyBase.New(b?.Microgrid, name)
+		myBus = b
+	End Sub
+
+	''' <summary>
+	''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+	''' </summary>
+	Public Sub New(ByVal copy As SpecifiedUnreliableFragileBusEntity(Of SpecT), ByVal forBus As Bus, Optional ByVal copyUID As Boolean = False)
+		MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+		myBus = forBus
 	End Sub
 
 	Public Sub New(ByVal copy As SpecifiedUnreliableFragileBusEntity(Of SpecT), Optional ByVal copyUID As Boolean = False)

@@ -88,7 +88,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
 
 #Region "Properties"
 
-    Protected Overridable Property myBus As Bus
+    Protected WithEvents myBus As Bus
 
     Public Property Bus As Bus Implements IBusEntity.Bus
         Get
@@ -107,7 +107,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
         If Me.Bus Is b Then Exit Sub
         ' ChangingBusEvent and the other event fields are the delegates VB keeps for each
         ' Event declaration. They are Nothing when no handler is attached.
-        UndoManager.ExecuteUndoablePropertyChange(Me,
+        UndoManager.ExecuteUndoablePropertyChange(Of IBusEntity, Bus)(Me,
                                                   StringID,
                                                   "Bus",
                                                   myBus,
@@ -118,15 +118,26 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
                                                   ChangeBusCanceledEvent,
                                                   Sub(s) Me.RaisePropertyChanged(s),
                                                   BUS_PROP,
-                                                  changeDescription:=BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b),
-                                                  undos:=undos)
+                                                  "Bus",
+                                                  Common.Undoing.UtilFuncs.BuildChangeDescription(Of Bus)("bus", Me.TypeName, Me.Bus, b),
+                                                  undos)
     End Sub
+
+    ''' <summary>
+    ''' The undo-aware bus setter of <see cref="IBusEntity"/>; it joins the change to
+    ''' <paramref name="undos"/> through SetBus.
+    ''' </summary>
+    Public WriteOnly Property Bus(undos As IUndoPack) As Bus Implements IBusEntity.Bus
+        Set(b As Bus)
+            SetBus(undos, b)
+        End Set
+    End Property
 
     Public Overrides Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing)
         MyBase.LoadPropertyEntries(pe, sr)
         ' Shows the bus by its StringID, or Nothing when no bus is assigned.
         pe.AddSubProperty("Bus", Me.Bus?.StringID,
-                          subCategory:="Location")
+                          category:="Location")
     End Sub
 
 #End Region ' Properties
@@ -170,7 +181,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
         into.AddRange(LOGENTMGR.AllPrototypes)
     End Sub
 
-    Public Overridable Function CheckIsSinglyConnected(Optional errLog As Log = Nothing) As Log
+    Public Overridable Function CheckIsSinglyConnected(Optional errLog As Log = Nothing) As Log Implements IBusEntity.CheckIsSinglyConnected
         ValidateLog(errLog)
 
         Dim b As IReadOnlyCollection(Of Bus) = FindAllConnectedBusses(Me, True, True)
@@ -224,13 +235,13 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
 
 #Region "Installation"
 
-    Public MustOverride Sub Install(into As Bus, Optional undos As IUndoPack = Nothing)
+    Public MustOverride Overloads Sub Install(into As Bus, Optional undos As IUndoPack = Nothing) Implements IBusEntity.Install
 
 #End Region ' Installation
 
 #Region "Cloning"
 
-    Public MustOverride Overloads Function Clone(forMG As Bus, Optional copyUID As Boolean = False) As IBusEntity
+    Public MustOverride Overloads Function Clone(forMG As Bus, Optional copyUID As Boolean = False) As IBusEntity Implements IBusEntity.Clone
 
     Public Overrides Function Clone(forMG As Microgrid, Optional copyUID As Boolean = False) As IMicrogridEntity
         ' Always throws. A copy must be made through the Bus overload so that it receives a
@@ -317,7 +328,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
     Private Sub me_ChangedBus(sender As IBusEntity, args As ModifiedValueWithUndoEventArgs(Of Bus)) Handles Me.ChangedBus
         ' The microgrid follows the new bus inside the same undo pack, so undoing the bus
         ' change also restores the microgrid. A Nothing bus sets the microgrid to Nothing.
-        Me.set_Microgrid(args.UndoPack, args.NewValue?.Microgrid)
+        Me.Microgrid(args.UndoPack) = args.NewValue?.Microgrid
     End Sub
 
 #End Region ' Event Relays
@@ -325,26 +336,26 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
 #Region "Constructors"
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.ATTACHED_TO_WRONG_BUS) = MakePrototype(LogCategories.Structure,
+        LOGENTMGR.Prototype(ERRS.ATTACHED_TO_WRONG_BUS) = MakePrototype(LogCategories.Error,
                                                                         "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
                                                                         "It is possible to create connections that attach an item to a bus to which it is not assigned.  This will cause errors in the simulation.",
                                                                         "The type and name of this asset.",
                                                                         "The type and name of the owner of this asset.",
                                                                         "The type and name of the microgrid owner of this asset.",
                                                                         "The type and name of the wrongly connected bus.")
-        LOGENTMGR.Prototype(ERRS.NOT_CONN_TO_BUS_SINGLE) = MakePrototype(LogCategories.Structure,
+        LOGENTMGR.Prototype(ERRS.NOT_CONN_TO_BUS_SINGLE) = MakePrototype(LogCategories.Error,
                                                                          "{0} of {2}/{1} is not connected to its bus by paths.",
                                                                          "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.",
                                                                          "The type and name of this asset.",
                                                                          "The type and name of the owner of this asset.",
                                                                          "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(ERRS.MULTI_BUS) = MakePrototype(LogCategories.Structure,
+        LOGENTMGR.Prototype(ERRS.MULTI_BUS) = MakePrototype(LogCategories.Error,
                                                             "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
                                                             "It is possible to create connections that attach a bus specific item to more than one bus.  This will cause errors in the simulation.",
                                                             "The type and name of this asset.",
                                                             "The type and name of the owner of this asset.",
                                                             "The type and name of the microgrid owner of this asset.")
-        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.Structure,
+        LOGENTMGR.Prototype(ERRS.NO_BUS) = MakePrototype(LogCategories.Error,
                                                          "Bus entity {0} is not connected/assigned to any bus.  ",
                                                          "All bus entities must be connected to 1 and only 1 bus.",
                                                          "The type and name of this asset.")
@@ -362,9 +373,28 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
         Me.New(b, String.Empty)
     End Sub
 
+    ''' <summary>
+    ''' The entity joins the bus's microgrid and takes the bus directly (no undo entry, no events);
+    ''' it is not added to any of the bus's collections.
+    ''' </summary>
+    Public Sub New(b As Bus, name As String)
+        MyBase.New(b?.Microgrid, name)
+        myBus = b
+        _resDat = Nothing
+    End Sub
+
     Public Sub New(copy As SpecifiedUnreliableFragileBusNodeEntity(Of SpecT), Optional copyUID As Boolean = False)
         ' The copy is placed on the same bus as the source.
         Me.New(copy, copy.Bus, copyUID)
+    End Sub
+
+    ''' <summary>
+    ''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+    ''' </summary>
+    Public Sub New(copy As SpecifiedUnreliableFragileBusNodeEntity(Of SpecT), forBus As Bus, Optional copyUID As Boolean = False)
+        MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+        myBus = forBus
+        _resDat = Nothing
     End Sub
 
 #End Region ' Constructors

@@ -63,7 +63,7 @@ Public MustInherit Class SpecifiedUnreliableFragileMicrogridEntity(Of SpecT As S
                     ChangedMicrogridEvent, ChangeMicrogridCanceledEvent,
                     Sub(s As String) MyBase.RaisePropertyChanged(s),
                     MG_PROP, NameOf(Microgrid),
-                    BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Microgrid, mg),
+                    Common.Undoing.UtilFuncs.BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Microgrid, mg),
                     undos, ReferenceEqualityComparer(Of Microgrid).INSTANCE, True)
             End If
         End Set

@@ -84,7 +84,7 @@ Public MustInherit Class SpecifiedUnreliableFragileMicrogridNodeEntity(Of SpecT 
             UndoManager.ExecuteUndoablePropertyChange(Of IMicrogridEntity, Microgrid)(Me, StringID, NameOf(Microgrid), _
                 myMicrogrid, mg, ChangingMicrogridEvent, AfterChangingMicrogridEvent, ChangedMicrogridEvent, _
                 ChangeMicrogridCanceledEvent, AddressOf MyBase.RaisePropertyChanged, MG_PROP, NameOf(Microgrid), _
-                BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Microgrid, mg), _
+                Common.Undoing.UtilFuncs.BuildChangeDescription(Of Microgrid)("microgrid", TypeName, Microgrid, mg), _
                 undos, ReferenceEqualityComparer(Of Microgrid).INSTANCE, True)
         End Set
     End Property
@@ -94,7 +94,7 @@ Public MustInherit Class SpecifiedUnreliableFragileMicrogridNodeEntity(Of SpecT 
     ''' </summary>
     ''' <param name="into">The microgrid to install into.</param>
     ''' <param name="undos">The undo pack that records the change.</param>
-    Public MustOverride Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) _
+    Public MustOverride Overloads Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) _
         Implements IMicrogridNode.Install
 
 #End Region

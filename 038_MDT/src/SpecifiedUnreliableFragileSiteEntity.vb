@@ -21,11 +21,10 @@ Imports Common.Undoing
 Imports Common.Databinding.UtilFuncs
 Imports System.Reflection
 Imports Common.Identified
-Imports Common.Util.Pair
 
 Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specification)
    Inherits UnreliableFragileSiteEntity
-   Implements ISpecified(Of SpecT), ISpecifiedEntity
+   Implements ISpecified(Of SpecT), ISpecifiedBase
 
 
 #Region "Events"
@@ -233,7 +232,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
 
 #Region "Abstract Members"
 
-   Public MustOverride Function GetChosenSpecification(ByVal fromSR As SiteRealization) As SpecT
+   Public MustOverride Function GetChosenSpecification(ByVal fromSR As SiteRealization) As SpecT Implements ISpecified(Of SpecT).GetChosenSpecification
 
    Public MustOverride ReadOnly Property NullSpecification As Specification _
       Implements ISpecifiedBase.NullSpecification
@@ -241,7 +240,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    Public MustOverride ReadOnly Property AllSpecifications As IEnumerable(Of Specification) _
       Implements ISpecifiedBase.AllSpecifications
 
-   Public MustOverride Function MakeTechnologyOption() As ModelTechnologyOption
+   Public MustOverride Function MakeTechnologyOption() As ModelTechnologyOption Implements IOptionalEntity.MakeTechnologyOption
 
 #End Region 'Abstract Members
 
@@ -260,7 +259,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    End Sub
 
    Public Overridable Sub LoadSpecificationPropertyEntries(ByVal pe As PropertyEntry,
-                                                           ByVal sr As SiteRealization)
+                                                           ByVal sr As SiteRealization) Implements ISpecifiedBase.LoadSpecificationPropertyEntries
       UtilFuncs.LoadSpecificationPropertyEntries(Of SpecT)(Me, pe, sr)
    End Sub
 
@@ -270,7 +269,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
 #Region "Load alternatives from Model"
 
    Public ReadOnly Property BaseSpecifications As IReadOnlyKeyedCollection(Of System.Guid, Specification) _
-      Implements ISpecifiedBase.Specifications
+  Implements ISpecifiedBase.BaseSpecifications
       Get
          ' Each call wraps the current mySpecs in a new KeyedCollectionBaseView typed as the base
          ' Specification.
@@ -279,7 +278,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    End Property
 
    Public ReadOnly Property BaseBaselineSpecification As Specification _
-      Implements ISpecifiedBase.BaselineSpecification
+  Implements ISpecifiedBase.BaseBaselineSpecification
       Get
          Return BaselineSpecification
       End Get
@@ -330,7 +329,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
       End Get
    End Property
 
-   Public ReadOnly Property IsFixed As Boolean Implements INullable.IsFixed
+   Public ReadOnly Property IsFixed As Boolean  Implements ISpecifiedBase.IsFixed
       Get
          Return Specifications.Count = 1
       End Get
@@ -406,7 +405,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
                AddressOf RaisePropertyChanged,
                RETROFIT_COST_PROP,
                "Retrofit Cost",
-               BuildChangeDescription("retrofit cost", TypeName, RetrofitCost, value),
+               Common.Undoing.UtilFuncs.BuildChangeDescription("retrofit cost", TypeName, RetrofitCost, value),
                undos, Nothing, True)
          End If
          Return
@@ -523,7 +522,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    ''' <item>Retrofit cost >= 0</item>
    ''' </list><br></br>
    ''' </remarks>
-   Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckRetrofitCost
       ' Site must be set, because the owner string is taken from it.
       Return CheckRetrofitCost(Site.GetTypeAndIDString.FirstCharUpper, errLog)
    End Function  'CheckRetrofitCost
@@ -548,7 +547,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    ''' <item>At least 1 design</item>
    ''' </list><br></br>
    ''' </remarks>
-   Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasSpecifications
       Return CheckHasSpecifications(Site.GetTypeAndIDString.FirstCharUpper, errLog)
    End Function  'CheckHasSpecifications
    Protected Function CheckHasSpecifications(ByVal ownerStr As String, Optional ByVal errLog As Log = Nothing) As Log
@@ -579,7 +578,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    ''' <item>Has a BaselineSpecification</item>
    ''' </list><br></br>
    ''' </remarks>
-   Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log
+   Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasBaselineSpecification
       Return CheckHasBaselineSpecification(Site.GetTypeAndIDString.FirstCharUpper, errLog)
    End Function  'CheckHasBaselineSpecification
 
@@ -752,8 +751,10 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    Private Shared Function TestSpecSerialize(ByVal spec As SpecT) As Boolean
       If spec Is Nothing Then Return False
 
-      Dim toRet As Boolean = STORE_SPEC_IDS.Add(spec.GUID)
-      Return toRet
+      ' True only the first time a spec is met, so each spec is stored once per save.
+      If STORE_SPEC_IDS.Contains(spec.GUID) Then Return False
+      STORE_SPEC_IDS.Add(spec.GUID)
+      Return True
    End Function
 
 #Region "Tag Names"
@@ -1109,7 +1110,7 @@ Public MustInherit Class SpecifiedUnreliableFragileSiteEntity(Of SpecT As Specif
    End Function
 
    Private Sub TieAllCollections()
-      TieObservableCollectionOfEntityWithUndo(Of Guid, SpecifiedUnreliableFragileSiteEntity(Of SpecT), SpecT)(Me, mySpecs,
+      Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, SpecifiedUnreliableFragileSiteEntity(Of SpecT), SpecT)(Me, mySpecs,
                                                                                                "Specifications",
                                                                                                "Specification",
                                                                                                Function() OnCreateNewSpec())

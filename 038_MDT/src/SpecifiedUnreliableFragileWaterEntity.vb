@@ -53,7 +53,7 @@ Public MustInherit Class SpecifiedUnreliableFragileWaterEntity(Of SpecT As Speci
     ''' <summary>
     ''' Sets the water network to which this entity is associated, recording the change in the given undo pack.
     ''' </summary>
-    Public WriteOnly Property WaterNetwork(undos As IUndoPack) As WaterNetwork
+    Public WriteOnly Property WaterNetwork(undos As IUndoPack) As WaterNetwork Implements IWaterEntity.WaterNetwork
         Set(wn As WaterNetwork)
             ' Same instance means no change, so no events fire and no undo step is recorded.
             If wn Is Me.WaterNetwork Then Exit Property
@@ -72,7 +72,7 @@ Public MustInherit Class SpecifiedUnreliableFragileWaterEntity(Of SpecT As Speci
                 Sub(s) MyBase.RaisePropertyChanged(s),
                 WN_PROP,
                 "WaterNetwork",
-                BuildChangeDescription("water network", TypeName, Me.WaterNetwork, wn),
+                Common.Undoing.UtilFuncs.BuildChangeDescription("water network", TypeName, Me.WaterNetwork, wn),
                 undos,
                 ReferenceEqualityComparer(Of WaterNetwork).INSTANCE,
                 True)
@@ -93,7 +93,7 @@ Public MustInherit Class SpecifiedUnreliableFragileWaterEntity(Of SpecT As Speci
     ''' Tells this water entity to modify the water network it is associated with
     ''' to conform to it.
     ''' </summary>
-    Public MustOverride Shadows Sub Install(into As WaterNetwork, Optional undos As IUndoPack = Nothing) Implements IWaterEntity.Install
+    Public MustOverride Overloads Sub Install(into As WaterNetwork, Optional undos As IUndoPack = Nothing) Implements IWaterEntity.Install
 
     Public Overrides Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing)
         MyBase.LoadPropertyEntries(pe, sr)
@@ -125,7 +125,7 @@ Public MustInherit Class SpecifiedUnreliableFragileWaterEntity(Of SpecT As Speci
 
     Public MustOverride Sub ConvertAllUnits(fromSys As Units.System, toSys As Units.System, Optional undos As IUndoPack = Nothing) Implements IWaterEntity.ConvertAllUnits
 
-    Public MustOverride Overloads Function Clone(forMG As WaterNetwork, Optional copyUID As Boolean = False) As IWaterEntity Implements ICloneable(Of IWaterEntity).Clone
+    Public MustOverride Overloads Function Clone(forMG As WaterNetwork, Optional copyUID As Boolean = False) As IWaterEntity Implements IWaterEntity.Clone
 
     ''' <summary>
     ''' Always throws. Water entities must be cloned through the WaterNetwork overload so they

@@ -57,14 +57,14 @@ Public MustInherit Class SpecifiedUnreliableMicrogridEntity(Of SpecT As Specific
   ''' </summary>
   ''' <param name="into">The microgrid into which this entity should be installed.</param>
   ''' <param name="undos">The undo pack to use for all changes imposed by this installation.</param>
-  Public MustOverride Sub Install(ByVal into As Microgrid, Optional ByVal undos As IUndoPack = Nothing)
+  Public MustOverride Overloads Sub Install(ByVal into As Microgrid, Optional ByVal undos As IUndoPack = Nothing) Implements IMicrogridEntity.Install
 
   ''' <summary>
   ''' Method to verify that this entity is owned by the current contract or design option, as appropriate.
   ''' </summary>
   ''' <param name="errLog">The log in which errors are logged.</param>
   ''' <returns>The log with the errors, if there were any.</returns>
-  Public MustOverride Function CheckIsOwned(Optional ByVal errLog As Log = Nothing) As Log
+  Public MustOverride Function CheckIsOwned(Optional ByVal errLog As Log = Nothing) As Log Implements IMicrogridEntity.CheckIsOwned
 
   ''' <summary>
   ''' In inheriting classes, this method should return a clone of the callee.
@@ -110,7 +110,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridEntity(Of SpecT As Specific
   ''' Set the microgrid of which the entity is a
   ''' part.
   ''' </summary>
-  Public WriteOnly Property Microgrid(ByVal undos As IUndoPack) As Microgrid
+  Public WriteOnly Property Microgrid(ByVal undos As IUndoPack) As Microgrid Implements IMicrogridEntity.Microgrid
     Set(ByVal mg As Microgrid)
       ' Compares by reference. Assigning the instance already held, including Nothing over
       ' Nothing, returns before any event is raised or anything is recorded for undo.
@@ -124,7 +124,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridEntity(Of SpecT As Specific
           Me, StringID, "Microgrid", myMicrogrid, mg, ChangingMicrogridEvent, AfterChangingMicrogridEvent,
           ChangedMicrogridEvent, ChangeMicrogridCanceledEvent, AddressOf MyBase.RaisePropertyChanged,
           MG_PROP, "Microgrid",
-          BuildChangeDescription("microgrid", TypeName, Microgrid, mg), undos, ReferenceEqualityComparer(Of Microgrid).INSTANCE,
+          Common.Undoing.UtilFuncs.BuildChangeDescription("microgrid", TypeName, Microgrid, mg), undos, ReferenceEqualityComparer(Of Microgrid).INSTANCE,
           True)
     End Set
   End Property
@@ -132,7 +132,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridEntity(Of SpecT As Specific
   ''' <summary>
   ''' Is this a part of a path?
   ''' </summary>
-  Public Overridable ReadOnly Property IsPartOfPath As Boolean
+  Public Overridable ReadOnly Property IsPartOfPath As Boolean Implements IMicrogridEntity.IsPartOfPath
     Get
       ' Only whether some path exists matters here; the path that is found is discarded.
       Return UtilFuncs.FindFirstPath(Microgrid, Me, True) IsNot Nothing

@@ -76,7 +76,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridNodeEntity(Of SpecT As Spec
   ''' <paramref name="undos"/>.
   ''' </summary>
   ''' <param name="undos"></param>
-  Public Shadows WriteOnly Property Microgrid(undos As IUndoPack) As Microgrid
+  Public Shadows WriteOnly Property Microgrid(undos As IUndoPack) As Microgrid Implements IMicrogridEntity.Microgrid
     Set(mg As Microgrid)
       ' This is a reference comparison, matching the ReferenceEqualityComparer passed below.
       ' Assigning the same instance raises no events and records no undo step.
@@ -97,7 +97,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridNodeEntity(Of SpecT As Spec
                                                   AddressOf MyBase.RaisePropertyChanged,
                                                   MG_PROP,
                                                   NameOf(Microgrid),
-                                                  BuildChangeDescription("microgrid", TypeName, Microgrid, mg),
+                                                  Common.Undoing.UtilFuncs.BuildChangeDescription("microgrid", TypeName, Microgrid, mg),
                                                   undos,
                                                   ReferenceEqualityComparer(Of Microgrid).INSTANCE,
                                                   True)
@@ -118,7 +118,7 @@ Public MustInherit Class SpecifiedUnreliableMicrogridNodeEntity(Of SpecT As Spec
   ''' <summary>
   ''' Subclasses may override this, but this base always reports a non-terminal node.
   ''' </summary>
-  Public Overridable ReadOnly Property IsTerminal As Boolean Implements INode.IsTerminal
+  Public Overridable ReadOnly Property IsTerminal As Boolean Implements IMicrogridNode.IsTerminal
     Get
       Return False
     End Get

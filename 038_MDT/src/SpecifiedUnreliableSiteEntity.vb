@@ -22,7 +22,7 @@ Imports Common.Util
 ''' <typeparam name="SpecT">The type of specification used this this asset, if any.</typeparam>
 Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification)
     Inherits UnreliableSiteEntity
-    Implements ISpecified(Of SpecT), ISpecifiedEntity
+    Implements ISpecified(Of SpecT), ISpecifiedBase
 
 #Region " Events "
 
@@ -327,17 +327,17 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     ''' present, the unresolved ID or the listing of IDs.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_SPECS) = MakePrototype(LogCategories.USAGE, _
+        LOGENTMGR.Prototype(ERRS.NO_SPECS) = MakePrototype(LogCategories.Error, _
                                                            "{0} of {1} does not have any allowable specifications.", _
                                                            "A specified asset must have at least 1 allowable specification assigned.  If the choice of asset is a decision variable, then there should be multiple specifications assigned." & _
                                                            Environment.NewLine & Environment.NewLine & _
                                                            "If it is your intention for this asset to be excluded from grid configurations, assign only the null specification to it.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.")
-        LOGENTMGR.Prototype(ERRS.NO_BASELINE_SPEC) = MakePrototype(LogCategories.USAGE, _
+        LOGENTMGR.Prototype(ERRS.NO_BASELINE_SPEC) = MakePrototype(LogCategories.Error, _
                                                            "{0} of {1} does not have an assigned baseline specification.", _
                                                            "A specified asset must have a baseline specification even if it is the null specification.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.")
-        LOGENTMGR.Prototype(ERRS.NULL_ONLY_SPEC) = MakePrototype(LogCategories.CONFIRMATION, _
+        LOGENTMGR.Prototype(ERRS.NULL_ONLY_SPEC) = MakePrototype(LogCategories.Information, _
                                            "{0} of {1} has only the null specification assigned.", _
                                            "This message is generated when the only specification allowed for a specified asset is the null specification.  It indicates that there is in fact no asset here at all.  This is only an informative message to make sure that this is intended.  This makes sense as a selection for cases where you wish to perform a one-off or what-if analysis that does not include a particular asset.", _
                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.")
@@ -347,17 +347,17 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
                                                            Environment.NewLine & Environment.NewLine & _
                                                            "If this is your intent for this asset, then you can safely ignore this message.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.")
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_BASE_SPEC) = MakePrototype(LogCategories.CONFIRMATION, _
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_BASE_SPEC) = MakePrototype(LogCategories.Information, _
                                                            "{0} of {1} was unable to resolve the baseline specification using the current specification database.  The ID not found is {2}.", _
                                                            "This issue occurs when changes are made to the specifications database such that a previously used specification is no longer found.  Unfortunately, beyond the unique identifier, no other information about the missing specification is available.  It is recommended that you re-assess the options for this asset and create any needed specifications anew.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.", _
                                                            "The unique identifier of the specification that cannot be found.")
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_SPECS) = MakePrototype(LogCategories.CONFIRMATION, _
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_SPECS) = MakePrototype(LogCategories.Information, _
                                                            "{0} of {1} was unable to resolve all design specifications using the current specification database.  The ID(s) not found are {2}.", _
                                                            "This issue occurs when changes are made to the specifications database such that a previously used specification is no longer found.  Unfortunately, beyond the unique identifier, no other information about the missing specification is available.  It is recommended that you re-assess the options for this asset and create any needed specifications anew.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.", _
                                                            "The unique identifier(s) of the specification(s) that cannot be found.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_RETROFIT_COST) = MakePrototype(LogCategories.CONFIRMATION, _
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_RETROFIT_COST) = MakePrototype(LogCategories.Information, _
                                                            "{0} of {1} has a negative retrofit cost.", _
                                                            "A negative retrofit cost will in effect result in a net payment for keeping the baseline technology.  If this is the intent, then you can safely ignore this message.", _
                                                            "The type and name of this asset.", "The type and name of the owner(s) of this asset.")
@@ -474,7 +474,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         ' are equal but are distinct objects are therefore unequal. The retrofit cost is
         ' compared exactly as a Decimal.
         If lhs._retrofitCost <> rhs._retrofitCost OrElse lhs._baselineSpec IsNot rhs._baselineSpec Then Return False
-        Return ItemListEquality(Of SpecT, SpecT)(lhs.mySpecs, rhs.mySpecs, ReferenceEqualityComparer(Of SpecT).INSTANCE)
+        Return Common.Collections.UtilFuncs.ItemListEquality(Of SpecT, SpecT)(lhs.mySpecs, rhs.mySpecs, ReferenceEqualityComparer(Of SpecT).INSTANCE)
     End Function
 
 #End Region
@@ -511,7 +511,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
                 ' of Nothing counts as empty.
                 Return BaseSpecID = Guid.Empty AndAlso _
                        IsNullOrEmpty(SpecIDs) AndAlso _
-                       IsNullOrEmpty(StoredSpecs, DifferentSpecs)
+                       AllNullOrEmpty(StoredSpecs, DifferentSpecs)
             End Get
         End Property
 
@@ -567,7 +567,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         ' it is also an allowed spec, SerializeEntities skips it and it is not written twice.
         ' The child is keyed by the GUID string.
         If TestSpecSerialize(BaselineSpecification) Then into.AddChild(BaselineSpecification, typeTag, BaselineSpecification.GUID.ToString, errLog)
-        SerializeEntities(Of SpecT)(into, Specifications, typeTag, errLog, Function(ByVal spec As SpecT) TestSpecSerialize(spec))
+        Common.Entities.UtilFuncs.SerializeEntities(Of SpecT)(into, Specifications, typeTag, errLog, Function(ByVal spec As SpecT) TestSpecSerialize(spec))
 
         ' The ID list is left out when there are no allowed specs. Deserialize then gets
         ' Nothing for SpecIDs, and every later reader checks for that.
@@ -589,7 +589,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         ' reporting. The asset is only ever linked to master list entries found by ID, never
         ' to these copies.
         Dim specs As List(Of SpecT) = New List(Of SpecT)(12)
-        DeserializeEntities(Of SpecT)(typeTag, from, errLog, specs, False)
+        Common.Entities.UtilFuncs.DeserializeEntities(Of SpecT)(typeTag, from, errLog, specs, False)
 
         ' References cannot be linked yet, because the master specification list may not be
         ' loaded. The IDs wait in _resDat until ResolveSpecificationReferences runs. SpecIDs
@@ -606,7 +606,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     ''' Must run after Deserialize, and after the master list holds every specification. Once
     ''' resolution is complete _resDat is Nothing, so further calls do nothing.
     ''' </summary>
-    Public Sub ResolveSpecificationReferences(ByVal masterList As IKeyedCollection(Of Guid, SpecT))
+    Public Sub ResolveSpecificationReferences(ByVal masterList As IKeyedCollection(Of Guid, SpecT)) Implements ISpecified(Of SpecT).ResolveSpecificationReferences
         If _resDat Is Nothing Then Return
 
         ' TryGetItem writes straight into the field, so neither the undo system nor the change
@@ -635,17 +635,17 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         End With
     End Sub
 
-    Public MustOverride ReadOnly Property AllSpecifications As IEnumerable(Of Specification)
+    Public MustOverride ReadOnly Property AllSpecifications As IEnumerable(Of Specification) Implements ISpecifiedBase.AllSpecifications
 
     Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
         Return VerifyAllReferencesResolved(MyBase.Site.GetTypeAndIDString.FirstCharUpper, errLog)
     End Function
 
-    Public Overridable Sub ClearStoreSpecificationCaches() Implements ISpecified.ClearStoreSpecificationCaches
+    Public Overridable Sub ClearStoreSpecificationCaches() Implements ISpecifiedBase.ClearStoreSpecificationCaches
         STORE_SPEC_IDS.Clear()
     End Sub
 
-    Public Overridable Function GatherUnresolvedSpecifications(Optional ByVal specList As IList(Of UnresolvedSpecInfo) = Nothing) As IReadOnlyList(Of UnresolvedSpecInfo) Implements ISpecified.GatherUnresolvedSpecifications
+    Public Overridable Function GatherUnresolvedSpecifications(Optional ByVal specList As IList(Of UnresolvedSpecInfo) = Nothing) As IReadOnlyList(Of UnresolvedSpecInfo) Implements ISpecifiedBase.GatherUnresolvedSpecifications
         ' Clearing the shared serialization marker set is a side effect of this call, so the
         ' next save writes every specification in full.
         STORE_SPEC_IDS.Clear()
@@ -734,11 +734,11 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     ''' <summary>
     ''' Sets the retrofit cost, recording the change in the specified undo pack.
     ''' </summary>
-    Public WriteOnly Property RetrofitCost(ByVal undos As IUndoPack) As Decimal
+    Public WriteOnly Property RetrofitCost(ByVal undos As IUndoPack) As Decimal Implements ISpecifiedBase.RetrofitCost
         Set(value As Decimal)
             ' Setting the current value raises no events and records no undo.
             If value <> RetrofitCost Then
-                MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ISpecifiedBase, Decimal)(Me, Me.StringID, RETROFIT_COST_TAG, _retrofitCost, value, AddressOf ResetRetrofitCost, ChangingRetrofitCostEvent, AfterChangingRetrofitCostEvent, ChangedRetrofitCostEvent, ChangeRetrofitCostCanceledEvent, AddressOf MyBase.RaisePropertyChanged, RETROFIT_COST_PROP, "Retrofit Cost", BuildChangeDescription("retrofit cost", MyBase.TypeName, RetrofitCost, value), undos, Nothing, True)
+                MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ISpecifiedBase, Decimal)(Me, Me.StringID, RETROFIT_COST_TAG, _retrofitCost, value, AddressOf ResetRetrofitCost, ChangingRetrofitCostEvent, AfterChangingRetrofitCostEvent, ChangedRetrofitCostEvent, ChangeRetrofitCostCanceledEvent, AddressOf MyBase.RaisePropertyChanged, RETROFIT_COST_PROP, "Retrofit Cost", Common.Undoing.UtilFuncs.BuildChangeDescription("retrofit cost", MyBase.TypeName, RetrofitCost, value), undos, Nothing, True)
             End If
         End Set
     End Property
@@ -772,9 +772,9 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     ''' <summary>
     ''' Sets the baseline specification, recording the change in the specified undo pack.
     ''' </summary>
-    Public WriteOnly Property BaselineSpecification(ByVal undos As IUndoPack) As SpecT
+    Public WriteOnly Property BaselineSpecification(ByVal undos As IUndoPack) As SpecT Implements ISpecified(Of SpecT).BaselineSpecification
         Set(value As SpecT)
-            MyBase.UndoManager.ExecuteUndoablePropertyChange(Of SpecifiedUnreliableSiteEntity(Of SpecT), ISpecified(Of SpecT), SpecT)(Me, Me, "BaselineSpecification", _baselineSpec, value, AddressOf ResetBaselineSpec, ChangingBaselineSpecificationEvent, AfterChangingBaselineSpecificationEvent, ChangedBaselineSpecificationEvent, ChangeBaselineSpecificationCanceledEvent, AddressOf MyBase.RaisePropertyChanged, BASELINE_SPEC_PROP, "baseline spec change", BuildChangeDescription("Baseline Specification", Me, _baselineSpec, value), undos, Nothing, True)
+            MyBase.UndoManager.ExecuteUndoablePropertyChange(Of SpecifiedUnreliableSiteEntity(Of SpecT), ISpecified(Of SpecT), SpecT)(Me, Me, "BaselineSpecification", _baselineSpec, value, AddressOf ResetBaselineSpec, ChangingBaselineSpecificationEvent, AfterChangingBaselineSpecificationEvent, ChangedBaselineSpecificationEvent, ChangeBaselineSpecificationCanceledEvent, AddressOf MyBase.RaisePropertyChanged, BASELINE_SPEC_PROP, "baseline spec change", Common.Entities.UtilFuncs.BuildChangeDescription("Baseline Specification", Me, _baselineSpec, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -803,19 +803,19 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
 
 #Region " ISpecified(Of Specification) Members "
 
-    Public ReadOnly Property BaseSpecifications As IReadOnlyKeyedCollection(Of Guid, Specification) Implements ISpecified.BaseSpecifications
+    Public ReadOnly Property BaseSpecifications As IReadOnlyKeyedCollection(Of Guid, Specification) Implements ISpecifiedBase.BaseSpecifications
         Get
-            Return Me.mySpecs.AsBase
+            Return New KeyedCollectionBaseView(Of Guid, SpecT, Specification)(mySpecs)
         End Get
     End Property
 
-    Public ReadOnly Property BaseBaselineSpecification As Specification Implements ISpecified.BaseBaselineSpecification
+    Public ReadOnly Property BaseBaselineSpecification As Specification Implements ISpecifiedBase.BaseBaselineSpecification
         Get
             Return Me.BaselineSpecification
         End Get
     End Property
 
-    Public MustOverride ReadOnly Property NullSpecification As Specification Implements ISpecified.NullSpecification
+    Public MustOverride ReadOnly Property NullSpecification As Specification Implements ISpecifiedBase.NullSpecification
 
 #Region " INullable Members "
 
@@ -832,7 +832,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     ''' Returns whether the asset has exactly one specification assigned to it (this includes the null specification).
     ''' </summary>
     Public ReadOnly Property IsFixed As Boolean _
-        Implements INullable.IsFixed
+  Implements ISpecifiedBase.IsFixed
         Get
             Return Specifications.Count = 1
         End Get
@@ -858,16 +858,16 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
 
 #End Region
 
-    Public MustOverride Function GetChosenSpecification(fromSR As SiteRealization) As SpecT
+    Public MustOverride Function GetChosenSpecification(fromSR As SiteRealization) As SpecT Implements ISpecified(Of SpecT).GetChosenSpecification
 
-    Public MustOverride Function MakeTechnologyOption() As ModelTechnologyOption
+    Public MustOverride Function MakeTechnologyOption() As ModelTechnologyOption Implements IOptionalEntity.MakeTechnologyOption
 
     ''' <summary>
     ''' Fills <paramref name="pe"/> with the entries for the all allowed specifications as children entries.
     ''' </summary>
     ''' <param name="pe">The entry in which to place the specification entries.</param>
     ''' <param name="sr">The site realization from which to collect the keyword data.</param>
-    Public Overridable Sub LoadSpecificationPropertyEntries(ByVal pe As PropertyEntry, ByVal sr As SiteRealization)
+    Public Overridable Sub LoadSpecificationPropertyEntries(ByVal pe As PropertyEntry, ByVal sr As SiteRealization) Implements ISpecifiedBase.LoadSpecificationPropertyEntries
         UtilFuncs.LoadSpecificationPropertyEntries(Of SpecT)(Me, pe, sr)
     End Sub
 
@@ -875,7 +875,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         ' The context is built only when there are subscribers. With no handlers, args.Context
         ' is left as received.
         If AddingSpecificationEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of SpecifiedUnreliableSiteEntity(Of SpecT), SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of SpecifiedUnreliableSiteEntity(Of SpecT), SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
             RaiseEvent AddingSpecification(Me, args)
         End If
     End Sub
@@ -891,7 +891,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         ' handler detaches the same delegate, so the two must stay paired. Otherwise removed
         ' specs keep notifying this asset.
         AddHandler args.Item.PropertyChanged, AddressOf MyBase.ForwardPropertyChangedEvent
-        Dim undo As IUndoPack = CreateUndoableListInsert(Of SpecT)(Me.mySpecs, AddedSpecificationEvent, args, Me, "")
+        Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableListInsert(Of SpecT)(Me.mySpecs, AddedSpecificationEvent, args, Me, "")
         ' When no undo pack is produced, AddedSpecification is not raised, although the
         ' property change above already was.
         If undo Is Nothing Then Return
@@ -904,7 +904,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
 
     Private Sub mySpecs_RemovingItem(ByVal sender As Object, ByVal args As ModifyingListEventArgs(Of SpecT)) Handles mySpecs.RemovingItem
         If RemovingSpecificationEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of SpecifiedUnreliableSiteEntity(Of SpecT), SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of SpecifiedUnreliableSiteEntity(Of SpecT), SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
             RaiseEvent RemovingSpecification(Me, args)
         End If
     End Sub
@@ -916,7 +916,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
     Private Sub mySpecs_RemovedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of SpecT)) Handles mySpecs.RemovedItem
         MyBase.RaisePropertyChanged(NameOf(Specifications))
         RemoveHandler args.Item.PropertyChanged, AddressOf MyBase.ForwardPropertyChangedEvent
-        Dim undo As IUndoPack = CreateCheckedUndoableListRemove(Of SpecT)(Me.mySpecs, RemovedSpecificationEvent, args, Me, "")
+        Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of SpecT)(Me.mySpecs, RemovedSpecificationEvent, args, Me, "")
         ' When no undo pack is produced, RemovedSpecification is not raised, although the
         ' property change above already was.
         If undo Is Nothing Then Return
@@ -929,7 +929,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
 
     Private Sub mySpecs_MovingItem(ByVal sender As Object, ByVal args As MovingListItemEventArgs(Of SpecT)) Handles mySpecs.MovingItem
         If MovingSpecificationEvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of SpecT)(Me, args) 'CENTRALIZED CONTEXT CREATION
             RaiseEvent MovingSpecification(Me, args)
         End If
     End Sub
@@ -942,7 +942,7 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         MyBase.RaisePropertyChanged(NameOf(Specifications))
         ' With no subscribers, no move undo is built at all.
         If MovedSpecificationEvent Is Nothing Then Return
-        Dim undo As IUndoPack = CreateComplementaryMethodUndoForMove(Of SpecT)(Me, Me.mySpecs, args)
+        Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of SpecT)(Me, Me.mySpecs, args)
         RaiseEvent MovedSpecification(Me, New MovedListItemWithUndoEventArgs(Of SpecT)(args, undo))
     End Sub
 
@@ -980,15 +980,15 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
         Return CheckHasSpecifications(errLog)
     End Function
 
-    Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log
+    Public Overridable Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckRetrofitCost
         Return CheckRetrofitCost(Site.GetTypeAndIDString.FirstCharUpper, errLog)
     End Function
 
-    Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log
+    Public Overridable Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasSpecifications
         Return CheckHasSpecifications(Site.GetTypeAndIDString.FirstCharUpper, errLog)
     End Function
 
-    Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log
+    Public Overridable Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log Implements ISpecifiedBase.CheckHasBaselineSpecification
         Return CheckHasBaselineSpecification(Site.GetTypeAndIDString.FirstCharUpper, errLog)
     End Function
 

@@ -69,7 +69,7 @@ Public MustInherit Class SpecifiedUnreliableSiteNodeEntity(Of SpecT As Specifica
                                                           Sub(ByVal v As PointF) ResetLocation(v),
                                                           ChangingLocationEvent, AfterChangingLocationEvent, ChangedLocationEvent, ChangeLocationCanceledEvent,
                                                           Sub(ByVal s As String) RaisePropertyChanged(s),
-                                                          LOC_PROP, "location change", BuildChangeDescription(Of PointF)(LOC_TAG, Me, Location, value), undos)
+                                                          LOC_PROP, "location change", Common.Entities.UtilFuncs.BuildChangeDescription(Of PointF)(LOC_TAG, Me, Location, value), undos)
             End If
         End Set
     End Property

@@ -176,7 +176,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   GEN_RESTART_PROP,
                   "Generator Restart Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
                       "generator restart delay", TypeName, _genRestartDelay, value),
                   undos, Nothing, True)
       End If
@@ -289,7 +289,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   GEN_SYNC_PROP,
                   "Generator Synchronization Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
                       "generator synchronization delay", TypeName, _genSyncDelay, value),
                   undos, Nothing, True)
       End If
@@ -374,7 +374,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   BUS_SYNC_PROP,
                   "Bus Synchronization Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
                       "bus synchronization delay", TypeName, _busSyncDelay, value),
                   undos, Nothing, True)
       End If
@@ -461,7 +461,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   GEN_FAIL_DELAY_PROP,
                   "Generator Failed Grid Formation Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
             "generator failed grid formation delay", TypeName,
             _genFailGridDelay, value),
                   undos, Nothing, True)
@@ -554,7 +554,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   NO_GEN_FAIL_DELAY_PROP,
                   "No Generator Failed Grid Formation Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
             "no generator failed grid formation delay", TypeName,
             _noGenFailGridDelay, value),
                   undos, Nothing, True)
@@ -645,7 +645,7 @@ Public Class StartupControllerSettings
                   Sub(s As String) RaisePropertyChanged(s),
                   RENEWABLE_START_PROP,
                   "Renewables Start Delay",
-                  Undoing.BuildChangeDescription(
+                  Undoing.UtilFuncs.BuildChangeDescription(
              "renewables start delay", TypeName,
              _renewableStartDelay, value),
                   undos, Nothing, True)
@@ -816,22 +816,22 @@ Public Class StartupControllerSettings
     ' fire, no undo is recorded, and a negative stored value is not rejected here;
     ' VerifyUsability reports it. The / operator does floating division, so 20 / 3600 gives
     ' about 0.005556 rather than the integer 0.
-    Me._busSyncDelay = Serialization.ExtractDouble(
+    Me._busSyncDelay = Serialization.UtilFuncs.ExtractDouble(
                          from, BUS_SYNC_DEL_TAG, 20 / 3600,
                          errLog, StringID, "")
-    Me._genSyncDelay = Serialization.ExtractDouble(
+    Me._genSyncDelay = Serialization.UtilFuncs.ExtractDouble(
                         from, GEN_SYNC_DEL_TAG, 15 / 3600,
                         errLog, StringID, "")
-    Me._genRestartDelay = Serialization.ExtractDouble(
+    Me._genRestartDelay = Serialization.UtilFuncs.ExtractDouble(
                            from, GEN_RSTRT_DEL_TAG, 60 / 3600,
                            errLog, StringID, "")
-    Me._genFailGridDelay = Serialization.ExtractDouble(
+    Me._genFailGridDelay = Serialization.UtilFuncs.ExtractDouble(
                             from, GEN_FAILED_GRID_FORM_DEL_TAG, 120 / 3600,
                             errLog, StringID, "")
-    Me._noGenFailGridDelay = Serialization.ExtractDouble(
+    Me._noGenFailGridDelay = Serialization.UtilFuncs.ExtractDouble(
                               from, NO_GEN_FAILED_GRID_FORM_DEL_TAG, 600 / 3600,
                               errLog, StringID, "")
-    Me._renewableStartDelay = Serialization.ExtractDouble(
+    Me._renewableStartDelay = Serialization.UtilFuncs.ExtractDouble(
                                from, RENEW_STRT_DEL_TAG, 300 / 3600,
                                errLog, StringID, "")
 

@@ -32,11 +32,11 @@ Public Class StoredResourceProfile : Inherits SiteEntity
     Private Shared Shadows ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(StoredResourceProfile), False)
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_ERR) = MakePrototype(LogCategories.OperatingStateError,
+        LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_ERR) = MakePrototype(LogCategories.Error,
                                                                      "File {0} for {1} cannot be found.",
                                                                      "The data file for a stored resource cannot be found.  If this profile was created on a different machine then the indicated data file must be retrieved and put into the proper location on this machine.  Otherwise, if the data file was moved or removed, it must be retrieved for this profile to be usable.",
                                                                      New String() {"The file in which this data resource is stored (which cannot be found).", "The type and name of this stored resource profile."})
-        LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_WARN) = MakePrototype(LogCategories.OperatingState,
+        LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_WARN) = MakePrototype(LogCategories.Error,
                                                                       "File {0} for {1} cannot be found.",
                                                                       "The data file for a stored resource cannot be found.  If this profile was created on a different machine then the indicated data file must be retrieved and put into the proper location on this machine.  Otherwise, if the data file was moved or removed, it must be retrieved for this profile to be usable.",
                                                                       New String() {"The file in which this data resource is stored (which cannot be found).", "The type and name of this stored resource profile."})
@@ -78,7 +78,7 @@ Public Class StoredResourceProfile : Inherits SiteEntity
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub New(fPath As String, forSite As Site)
-        MyBase.New(forSite, Path.GetFileNameWithoutExtension(fPath))
+        MyBase.New(forSite, IO.Path.GetFileNameWithoutExtension(fPath))
         _filePath = fPath
         DataResource = Nothing
     End Sub
@@ -140,7 +140,7 @@ Public Class StoredResourceProfile : Inherits SiteEntity
     End Property
     Public WriteOnly Property FilePath(undos As IUndoPack) As String
         Set(value As String)
-            Me.UndoManager.ExecuteUndoablePropertyChange(Of StoredResourceProfile, String)(Me, "File Path", _filePath, value, ChangingFilePathEvent, AfterChangingFilePathEvent, ChangedFilePathEvent, ChangeFilePathCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FILEPATH_PROP, "file path change", BuildChangeDescription(Of String)("File Path", Me, _filePath, value), undos)
+            Me.UndoManager.ExecuteUndoablePropertyChange(Of StoredResourceProfile, String)(Me, "File Path", _filePath, value, ChangingFilePathEvent, AfterChangingFilePathEvent, ChangedFilePathEvent, ChangeFilePathCanceledEvent, AddressOf MyBase.RaisePropertyChanged, FILEPATH_PROP, "file path change", Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("File Path", Me, _filePath, value), undos)
         End Set
     End Property
 
@@ -217,7 +217,7 @@ Public Class StoredResourceProfile : Inherits SiteEntity
         Return errLog
     End Function
 
-    Public Overrides Sub Install(into As Site)
+    Public Overrides Sub Install(into As Site, Optional undos As IUndoPack = Nothing)
         Throw New ApplicationError("Cannot install a stored resource profile into a site")
     End Sub
 

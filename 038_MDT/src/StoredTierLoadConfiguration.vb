@@ -27,15 +27,15 @@ Public Class StoredTierLoadConfiguration
     If ltMaker Is Nothing Then _
       ltMaker = Function(lc As ContainerT) New LoadDataWithTier(CType(lc, ILoadContainer))
     Dim l As LoadDataWithTier = ltMaker(forLC)
-    l.LoadDataList = LoadData.AsLockableUndoingBindingList(True)
+    l.LoadDataList = New ObservableBindingListWithUndo(Of Double)(LoadData)
     ' With an undo pack, the setters record the changes so they can be undone. Without one, the
     ' properties are set directly.
     If undos Is Nothing Then
       l.LoadTier = LoadTier
       l.StoredConfiguration = Me
     Else
-      l.SetLoadTier(undos, LoadTier)
-      l.SetStoredConfiguration(undos, Me)
+      l.LoadTier(undos) = LoadTier
+      l.StoredConfiguration(undos) = Me
     End If
     Return l
   End Function
@@ -110,7 +110,7 @@ Public Class StoredTierLoadConfiguration
     Else
       ' On a failed lookup the error is logged and Nothing is returned, so the configuration
       ' loads without a tier.
-      errLog.AddEntry(LogCategories.SimulationError, "Failed to resolve load tier with ID " & tierID.ToString, Nothing)
+      errLog.AddEntry(LogCategories.Error, "Failed to resolve load tier with ID " & tierID.ToString, Nothing)
       Return tl
     End If
   End Function

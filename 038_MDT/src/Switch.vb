@@ -135,14 +135,14 @@ doneStats:
 #End Region
 
 #Region "Implementation of TMO.IComplexOptionMember"
-  Public ReadOnly Property IsInComplexOption As Boolean
+  Public ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
     Get
       Return ComplexOption IsNot Nothing
     End Get
   End Property
 
 #Region "Implementation of TMO.IComplexOptionMember(Of in TOption As TMO.IComplexOption)"
-  Public ReadOnly Property ComplexOption As IComplexOption
+  Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
     Get
       Return FindMicrogridEntityComplexOption(Of Switch)(Me, Function(mdo As MicrogridDesignOption) mdo.Switches)
     End Get
@@ -180,7 +180,7 @@ doneStats:
       UndoManager.ExecuteUndoablePropertyChange(Of Switch, DefaultStateEnum)(Me, DEF_STATE_TAG, _defState, value,
           ChangingDefaultStateEvent, AfterChangingDefaultStateEvent, ChangedDefaultStateEvent, ChangeDefaultStateCanceledEvent,
           Sub(s As String) MyBase.RaisePropertyChanged(s), DEF_STATE_PROP, "default state change",
-          BuildChangeDescription("Default State", Me, _defState, value), undos, Nothing, True)
+          Common.Entities.UtilFuncs.BuildChangeDescription("Default State", Me, _defState, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -346,7 +346,7 @@ doneStats:
 
   Shared Sub New()
     ' The shared constructor registers the UNOWNED prototype once, before CheckIsOwned can log it.
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error Or LogCategories.Internal,
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error Or LogCategories.Error,
         "{0} is not part of a microgrid or a microgrid design option.",
         "This can happen when a switch is created but not explicitly added to a microgrid or microgrid design option.",
         New String() {"The type and name of the this generator."})

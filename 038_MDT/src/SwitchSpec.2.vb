@@ -13,11 +13,11 @@ Partial Public Class SwitchSpec
   Shared Sub New()
     ' Negative impedance is filed under ModelIntegrity, while zero goes under ModelUsability,
     ' because zero is allowed but discouraged.
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_IMPEDANCE) = MakePrototype(LogCategories.ModelIntegrity, "{0} has a negative impedance value.", _
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_IMPEDANCE) = MakePrototype(LogCategories.Error, "{0} has a negative impedance value.", _
                                       "Switch impedance values must be greater than or equal to 0 and should be strictly greater.", _
                       New String() {"The type and name of this switch specification."})
 
-    LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE) = MakePrototype(LogCategories.ModelUsability, "{0} has an impedance value of zero.", _
+    LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE) = MakePrototype(LogCategories.Error, "{0} has an impedance value of zero.", _
                                                              "Switch impedance values should be greater than 0.  They can be equal" & _
                                                                 " to zero if you wish to discount this effect on any analysis.  If " & _
                                                                 "that is the case, you can ignore this message.", _

@@ -42,7 +42,7 @@ Partial Public Class SwitchSpec
   ''' </summary>
   Public Overrides ReadOnly Property TypeName() As String
     Get
-      Return Util.GetTypeName(Of SwitchSpec)(Me, "Name")
+      Return Util.UtilFuncs.GetTypeName(Of SwitchSpec)(Me, "Name")
     End Get
   End Property
 
@@ -81,7 +81,7 @@ Partial Public Class SwitchSpec
                                                 AddressOf ResetImpedance, _
                                                 ChangingImpedanceEvent, AfterChangingImpedanceEvent, ChangedImpedanceEvent, ChangeImpedanceCanceledEvent, _
                                                 AddressOf RaisePropertyChanged, IMPEDANCE_PROP, "impedance change", _
-                                                Entities.BuildChangeDescription(IMP_TAG, Me, _impedance, value), _
+                                                Entities.UtilFuncs.BuildChangeDescription(IMP_TAG, Me, _impedance, value), _
                                                 undos, Nothing, True)
     End Set
   End Property
@@ -226,7 +226,7 @@ Partial Public Class SwitchSpec
     If other Is Me Then Exit Sub
 
     ' One pack is shared by the base copy and the impedance change, so they undo together.
-    If undos Is Nothing Then undos = Entities.BuildCopyFromUndoPack(other, Me)
+    If undos Is Nothing Then undos = Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
     MyBase.CopyFrom(other, copyUID, undos)
     ' Only another SwitchSpec supplies an impedance; other specification types copy just the
     ' base fields.
@@ -270,7 +270,7 @@ Partial Public Class SwitchSpec
     Return (other IsNot Nothing) AndAlso (Me = other)
   End Function
 
-  Public Overloads Overrides Function Equals(ByVal other As Entities.IEntity, Optional ByVal idMap As Entities.GUIDMapManager = Nothing) As Boolean
+  Public Overloads Overrides Function Equals(ByVal other As Entities.IEntity, ByVal idMap As Entities.GUIDMapManager) As Boolean
     If other Is Me Then Return True
     If Not MyBase.Equals(other, idMap) Then Return False
 
@@ -323,7 +323,7 @@ Partial Public Class SwitchSpec
 
     ' The field is set directly, so loading raises no events and records no undo. A missing
     ' value falls back to 0+0i, which CheckImpedance reports as zero.
-    _impedance = Serialization.ExtractComplex(from, IMP_TAG, Complex.Zero, errLog, Me.StringID, "")
+    _impedance = Serialization.UtilFuncs.ExtractComplex(from, IMP_TAG, Complex.Zero, errLog, Me.StringID, "")
 
     Return errLog
   End Function

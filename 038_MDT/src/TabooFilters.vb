@@ -8,7 +8,7 @@ Public MustInherit Class BasicTabooFilter : Implements IRealizationTabooFilter
    ''' <summary>
    ''' Declared Default so callers can write filter(real), as the compound filter does.
    ''' </summary>
-   Default Public MustOverride ReadOnly Property Test(real As IComplexOptionRealization) As Boolean
+   Default Public MustOverride ReadOnly Property Test(real As IComplexOptionRealization) As Boolean Implements IRealizationTabooFilter.Test
    Protected Sub New(Optional desc As String = "")
       Description = desc
    End Sub
@@ -68,7 +68,7 @@ Public Class CompoundTabooFilter : Inherits BasicTabooFilter
 
    Public Sub New(ParamArray subFilters As IRealizationTabooFilter())
       MyBase.New()
-      SubFilters = New List(Of IRealizationTabooFilter)(4)
+      Me.SubFilters = New List(Of IRealizationTabooFilter)(4)
       AddSubfilters(subFilters)
    End Sub
 

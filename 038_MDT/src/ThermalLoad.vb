@@ -162,9 +162,9 @@ Public Class ThermalLoad
 
 #Region "IMicrogridEntity Implementation"
 
-  Public Overrides ReadOnly Property TypeName As String Implements Common.DataManagement.IDataNode.TypeName
+  Public Overrides ReadOnly Property TypeName As String
     Get
-      Return GetTypeName(Of ThermalLoad)(Me, "Name")
+      Return Common.Util.UtilFuncs.GetTypeName(Of ThermalLoad)(Me, "Name")
     End Get
   End Property
 
@@ -188,7 +188,7 @@ Public Class ThermalLoad
                                                                           RaisePropertyChanged(s)
                                                                         End Sub, SITE_PROP,
                                                                         NameOf(Site),
-                                                                        BuildChangeDescription("site", Me.TypeName,
+                                                                        Common.Undoing.UtilFuncs.BuildChangeDescription("site", Me.TypeName,
                                                                                                Me.Site, ns), undos,
                                                                         ReferenceEqualityComparer(Of Site).INSTANCE, True)
       End If
@@ -218,7 +218,7 @@ Public Class ThermalLoad
                                                                                     RaisePropertyChanged(s)
                                                                                   End Sub,
                                                                                   MG_PROP, NameOf(Microgrid),
-                                                                                  BuildChangeDescription("microgrid",
+                                                                                  Common.Undoing.UtilFuncs.BuildChangeDescription("microgrid",
                                                                                                          Me.TypeName,
                                                                                                          Me.Microgrid,
                                                                                                          mg), undos)
@@ -227,7 +227,7 @@ Public Class ThermalLoad
   End Property
 
   Public Overridable Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) _
-    Implements IGridComponent.LoadPropertyEntries
+  Implements ISitePropertyProvider.LoadPropertyEntries
     GetEntityProperties(Me, pe)
 
     ' The null-conditional gives Nothing as the ID when no site or microgrid is set. These
@@ -259,8 +259,8 @@ Public Class ThermalLoad
     ' Service-level rows are added only when a site realization is passed in. The statistics are
     ' looked up for this load's microgrid.
     If sr IsNot Nothing Then
-      Dim loadStat As IDayBasedLoadStatistics = sr(Me.Microgrid)?.ThermalLoadStatistics(Me)
-      loadStat.LoadServicePropertyEntries(sr.PowerUtilityStatistics, pe, "Service Levels")
+      Dim loadStat As ThermalLoadStatistics = sr(Me.Microgrid)?.ThermalLoadStatistics(Me)
+      loadStat?.LoadServicePropertyEntries(sr.PowerUtilityStatistics, pe, "Service Levels")
     End If
   End Sub
 
@@ -268,14 +268,14 @@ Public Class ThermalLoad
 
 #Region "ISiteEntity and IGridComponent Implementation"
 
-  Public ReadOnly Property MinConnections As Integer Implements IGridComponent.MinConnections
+  Public ReadOnly Property MinConnections As Integer  Implements INode.MinConnections
     Get
       Return 1
     End Get
   End Property
 
   Public Overridable ReadOnly Property TestCanBeConnectedToByPath(other As IMicrogridNode) As Log _
-    Implements IGridComponent.TestCanBeConnectedToByPath
+  Implements IMicrogridNode.TestCanBeConnectedToByPath
     Get
       ' Self-connection is rejected before the type test, so a load is never judged against
       ' itself as a generator.
@@ -324,7 +324,7 @@ Public Class ThermalLoad
                                                                        RaisePropertyChanged(s)
                                                                      End Sub,
                                                                      LOC_PROP, NameOf(location) & " change",
-                                                                     BuildChangeDescription(LOC_TAG, Me, Me.Location,
+                                                                     Common.Entities.UtilFuncs.BuildChangeDescription(LOC_TAG, Me, Me.Location,
                                                                                             value), undos)
     End Set
   End Property
@@ -379,7 +379,7 @@ Public Class ThermalLoad
                                                                                   RaisePropertyChanged(s)
                                                                                 End Sub,
                                                                                 STARTDAY_PROP, "Start Day",
-                                                                                BuildChangeDescription("start day",
+                                                                                Common.Entities.UtilFuncs.BuildChangeDescription("start day",
                                                                                                        Me,
                                                                                                        GetEnumDisplayValue(Of DayTypeEnum)(StartDay, "Name"),
                                                                                                        GetEnumDisplayValue(Of DayTypeEnum)(value, "Name")),
@@ -435,7 +435,7 @@ Public Class ThermalLoad
   ''' </summary>
   Public ReadOnly Property LoadDataSets As IKeyedCollectionWithUndo(Of Guid, LoadDataWithTier) Implements ILoadContainer.LoadDataSets
     Get
-      Return New UIDKeyedCollectionWithUndo(Of LoadDataWithTier)(New LoadDataWithTier() {Me}, 0)
+      Return New UIDObservableKeyedBindingListWithUndo(Of LoadDataWithTier)(New LoadDataWithTier() {Me}, 0)
     End Get
   End Property
 
@@ -452,7 +452,7 @@ Public Class ThermalLoad
     End Get
   End Property
 
-  Public Overridable ReadOnly Property IsTerminal As Boolean Implements ILoadContainer.IsTerminal
+  Public Overridable ReadOnly Property IsTerminal As Boolean Implements IMicrogridNode.IsTerminal
     Get
       Return False
     End Get
@@ -464,26 +464,26 @@ Public Class ThermalLoad
 
 #Region "IMicrogridComponent"
 
-  Public Overridable ReadOnly Property IsBlank As Boolean
+  Public Overridable ReadOnly Property IsBlank As Boolean Implements IMicrogridNode.IsBlank
     Get
       Return False
     End Get
   End Property
 
-  Public Overridable Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) Implements IMicrogridComponent.Install
+  Public Overridable Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) Implements IMicrogridEntity.Install
     ' The StringID is made unique against the target's ThermalLoads before the add, so the
     ' collection never receives a duplicate name.
     Me.StringID = GenerateTempName(Of ThermalLoad)(Me.StringID, 1, into.ThermalLoads, True, False)
     into.ThermalLoads.Add(Me, undos)
   End Sub
 
-  Public Overridable ReadOnly Property IsPartOfPath As Boolean Implements IMicrogridComponent.IsPartOfPath
+  Public Overridable ReadOnly Property IsPartOfPath As Boolean Implements IMicrogridEntity.IsPartOfPath
     Get
       Return False
     End Get
   End Property
 
-  Public Overridable Sub Install(into As Site, Optional undos As IUndoPack = Nothing) Implements IGridComponent.Install
+  Public Overridable Sub Install(into As Site, Optional undos As IUndoPack = Nothing)  Implements ISiteEntity.Install
     ' The "Thermal Load" text is passed along with the site and undo pack to the shared install
     ' routine.
     InstallMicrogridEntity(CType(Me, ThermalLoad), into, "Thermal Load", undos)
@@ -493,13 +493,13 @@ Public Class ThermalLoad
 
 #Region "IComplexOptionHolder"
 
-  Public ReadOnly Property IsInComplexOption As Boolean Implements IComplexOptionHolder.IsInComplexOption
+  Public ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
     Get
       Return Me.ComplexOption IsNot Nothing
     End Get
   End Property
 
-  Public ReadOnly Property ComplexOption As IComplexOption Implements IComplexOptionHolder.ComplexOption
+  Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
     Get
       Return FindMicrogridEntityComplexOption(Of ThermalLoad)(Me, Function(mdo As MicrogridDesignOption) mdo.ThermalLoads)
     End Get
@@ -511,14 +511,14 @@ Public Class ThermalLoad
 
 #Region "Members"
 
-  Public Sub SuspendDataResizing() Implements ILoadDataContainer.SuspendDataResizing
+  Public Sub SuspendDataResizing() Implements ILoadContainer.SuspendDataResizing
     _resizeSuspended = True
   End Sub
   ''' <summary>
   ''' The suspension is a single flag, not a counter. One resume ends any number of earlier
   ''' suspends.
   ''' </summary>
-  Public Sub ResumeDataResizing(Optional ByVal executeResize As Boolean = False) Implements ILoadDataContainer.ResumeDataResizing
+  Public Sub ResumeDataResizing(Optional ByVal executeResize As Boolean = False) Implements ILoadContainer.ResumeDataResizing
     _resizeSuspended = False
     ' Runs the same handler the change events use, so a deferred resize behaves like one raised
     ' by a property change.
@@ -527,7 +527,7 @@ Public Class ThermalLoad
 
   'Setting data period and intervals.
 
-  Public ReadOnly Property DataResizingSuspended As Boolean Implements ILoadDataContainer.DataResizingSuspended
+  Public ReadOnly Property DataResizingSuspended As Boolean Implements ILoadContainer.DataResizingSuspended
     Get
       Return _resizeSuspended
     End Get
@@ -537,7 +537,7 @@ Public Class ThermalLoad
 
 #Region "Interval"
 
-  Public Property Interval As Integer Implements ILoadDataContainer.Interval
+  Public Property Interval As Integer Implements ILoadContainer.Interval
     Get
       Interval = _interval
     End Get
@@ -545,7 +545,7 @@ Public Class ThermalLoad
       Me.Interval(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property Interval(undos As IUndoPack) As Integer Implements ILoadDataContainer.Interval
+  Public WriteOnly Property Interval(undos As IUndoPack) As Integer Implements ILoadContainer.Interval
     Set(ByVal value As Integer)
       ' The setter stores any integer, including zero or negative values. Such values are
       ' reported only by CheckInterval or VerifyUsability, not rejected here.
@@ -557,20 +557,20 @@ Public Class ThermalLoad
                                                                               RaisePropertyChanged(s)
                                                                             End Sub,
                                                                             INTERVAL_PROP, NameOf(interval) & " change",
-                                                                            BuildChangeDescription(INTERVAL_TAG, Me,
+                                                                            Common.Entities.UtilFuncs.BuildChangeDescription(INTERVAL_TAG, Me,
                                                                                                    _interval, value),
                                                                             undos)
     End Set
   End Property
 
-  Public Overridable Function CheckInterval(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckInterval
+  Public Overridable Function CheckInterval(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckInterval
     Return TestInterval(_interval, errLog)
   End Function
 
   ''' <summary>
   ''' The interval is converted to Double, paired with its units.
   ''' </summary>
-  Public ReadOnly Property IntervalAccumulation As Time.TimeAccumulation Implements ILoadDataContainer.IntervalAccumulation
+  Public ReadOnly Property IntervalAccumulation As Time.TimeAccumulation Implements ILoadContainer.IntervalAccumulation
     Get
       IntervalAccumulation = New Time.TimeAccumulation(CDbl(_interval), _intervalUnits)
     End Get
@@ -579,22 +579,22 @@ Public Class ThermalLoad
 #End Region
 
   Public Overridable Function CheckHasLoadConfigurations(Optional errLog As Log = Nothing) As Log _
-    Implements ILoadDataContainer.CheckHasLoadConfigurations
+    Implements ILoadContainer.CheckHasLoadConfigurations
     Return ValidateLog(errLog) 'Base declaration has no requirements.
   End Function
 
-  Public Overridable Function CheckLoadConfigurations(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckLoadConfigurations
+  Public Overridable Function CheckLoadConfigurations(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckLoadConfigurations
     Return ValidateLog(errLog) 'Base declaration has no requirements.
   End Function
 
   ''' <summary>
   ''' This override adds no tier requirement.
   ''' </summary>
-  Public Overrides Function CheckHasLoadTier(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckHasLoadTier
+  Public Overrides Function CheckHasLoadTier(Optional errLog As Log = Nothing) As Log
     Return ValidateLog(errLog)
   End Function
 
-  Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.TestInterval
+  Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestInterval
     ValidateLog(errLog)
     ' Zero is rejected along with negative values, since a zero interval covers no time.
     If potential <= 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_INTERVAL, errLog, Me, Driver.LogEntryRegistry,
@@ -603,7 +603,7 @@ Public Class ThermalLoad
     Return errLog
   End Function
 
-  Public Property IntervalUnits As Time.TimeAccumulation.Units Implements ILoadDataContainer.IntervalUnits
+  Public Property IntervalUnits As Time.TimeAccumulation.Units Implements ILoadContainer.IntervalUnits
     Get
       IntervalUnits = _intervalUnits
     End Get
@@ -611,7 +611,7 @@ Public Class ThermalLoad
       Me.IntervalUnits(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property IntervalUnits(undos As IUndoPack) As Time.TimeAccumulation.Units Implements ILoadDataContainer.IntervalUnits
+  Public WriteOnly Property IntervalUnits(undos As IUndoPack) As Time.TimeAccumulation.Units Implements ILoadContainer.IntervalUnits
     Set(ByVal value As Time.TimeAccumulation.Units)
       UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Units)(Me, StringID, INT_UNITS_TAG, _intervalUnits, value,
                                                                           ChangingIntervalUnitsEvent,
@@ -623,13 +623,13 @@ Public Class ThermalLoad
                                                                           End Sub,
                                                                           INTERVAL_UNITS_PROP,
                                                                           "interval units change",
-                                                                          BuildChangeDescription("Interval Units", Me,
+                                                                          Common.Entities.UtilFuncs.BuildChangeDescription("Interval Units", Me,
                                                                                                  _intervalUnits, value),
                                                                           undos)
     End Set
   End Property
 
-  Public Overridable Function CheckIntervalUnits(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckIntervalUnits
+  Public Overridable Function CheckIntervalUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckIntervalUnits
     ValidateLog(errLog)
     ' The IntervalUnits setter accepts any unit. A unit outside ALLOWED_INTERVAL_UNITS is caught
     ' only here.
@@ -641,7 +641,7 @@ Public Class ThermalLoad
   End Function
 
   Public ReadOnly Property IntervalInUnits(units As Time.TimeAccumulation.Units) As Double _
-    Implements ILoadDataContainer.IntervalInUnits
+    Implements ILoadContainer.IntervalInUnits
     Get
       ' Converts the stored interval from its own units into the requested units. The stored
       ' fields are not changed.
@@ -655,7 +655,7 @@ Public Class ThermalLoad
 
 #Region "Period"
 
-  Public Property Period As Integer Implements ILoadDataContainer.Period
+  Public Property Period As Integer Implements ILoadContainer.Period
     Get
       Period = _period
     End Get
@@ -663,7 +663,7 @@ Public Class ThermalLoad
       Me.Period(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property Period(undos As IUndoPack) As Integer Implements ILoadDataContainer.Period
+  Public WriteOnly Property Period(undos As IUndoPack) As Integer Implements ILoadContainer.Period
     Set(ByVal value As Integer)
       UndoManager.ExecuteUndoablePropertyChange _
         (Of ILoadContainer, Integer)(Me, StringID, PERIOD_TAG, _period, value, ChangingPeriodEvent,
@@ -672,15 +672,15 @@ Public Class ThermalLoad
                                        RaisePropertyChanged(s)
                                      End Sub, PERIOD_PROP,
                                      NameOf(period) & " change",
-                                     BuildChangeDescription(PERIOD_TAG, Me, _period, value), undos)
+                                     Common.Entities.UtilFuncs.BuildChangeDescription(PERIOD_TAG, Me, _period, value), undos)
     End Set
   End Property
 
-  Public Overridable Function CheckPeriod(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckPeriod
+  Public Overridable Function CheckPeriod(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckPeriod
     Return TestPeriod(_period, errLog)
   End Function
 
-  Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.TestPeriod
+  Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestPeriod
     ValidateLog(errLog)
     ' Zero is rejected as well as negative values, as with the interval.
     If potential <= 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_PERIOD, errLog, Me, Driver.LogEntryRegistry,
@@ -691,7 +691,7 @@ Public Class ThermalLoad
 
 #End Region
 
-  Public Property PeriodUnits As Time.TimeAccumulation.Units Implements ILoadDataContainer.PeriodUnits
+  Public Property PeriodUnits As Time.TimeAccumulation.Units Implements ILoadContainer.PeriodUnits
     Get
       PeriodUnits = _periodUnits
     End Get
@@ -699,7 +699,7 @@ Public Class ThermalLoad
       Me.PeriodUnits(New UndoPack("")) = value
     End Set
   End Property
-  Public WriteOnly Property PeriodUnits(undos As IUndoPack) As Time.TimeAccumulation.Units Implements ILoadDataContainer.PeriodUnits
+  Public WriteOnly Property PeriodUnits(undos As IUndoPack) As Time.TimeAccumulation.Units Implements ILoadContainer.PeriodUnits
     Set(ByVal value As Time.TimeAccumulation.Units)
       UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Units)(Me, StringID, PER_UNITS_TAG, _periodUnits,
                                                                           value, ChangingPeriodUnitsEvent,
@@ -711,13 +711,13 @@ Public Class ThermalLoad
                                                                           End Sub,
                                                                           PERIOD_UNITS_PROP,
                                                                           "period units change",
-                                                                          BuildChangeDescription("Period Units", Me,
+                                                                          Common.Entities.UtilFuncs.BuildChangeDescription("Period Units", Me,
                                                                                                  _periodUnits, value),
                                                                           undos)
     End Set
   End Property
 
-  Public Overridable Function CheckPeriodUnits(Optional errLog As Log = Nothing) As Log Implements ILoadDataContainer.CheckPeriodUnits
+  Public Overridable Function CheckPeriodUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckPeriodUnits
     ValidateLog(errLog)
     ' The PeriodUnits setter accepts any unit. Units outside ALLOWED_PERIOD_UNITS are reported
     ' only by this check.
@@ -729,7 +729,7 @@ Public Class ThermalLoad
   End Function
 
   Public ReadOnly Property PeriodInUnits(units As Time.TimeAccumulation.Units) As Double _
-    Implements ILoadDataContainer.PeriodInUnits
+    Implements ILoadContainer.PeriodInUnits
     Get
       ' Converts the stored period from its own units into the requested units. The stored
       ' fields are not changed.
@@ -737,7 +737,7 @@ Public Class ThermalLoad
     End Get
   End Property
 
-  Public ReadOnly Property PeriodAccumulation As Time.TimeAccumulation Implements ILoadDataContainer.PeriodAccumulation
+  Public ReadOnly Property PeriodAccumulation As Time.TimeAccumulation Implements ILoadContainer.PeriodAccumulation
     Get
       PeriodAccumulation = New Time.TimeAccumulation(CDbl(_period), _periodUnits)
     End Get
@@ -746,7 +746,7 @@ Public Class ThermalLoad
 #End Region 'Period Management
 
   Public ReadOnly Property NumTimePeriods(Optional inUnits As Time.TimeAccumulation.Units = Units.HOURS) As Integer _
-    Implements ILoadDataContainer.NumTimePeriods
+    Implements ILoadContainer.NumTimePeriods
     Get
       Dim i As Double = Time.TimeAccumulation.Convert(_intervalUnits, inUnits, CDbl(_interval))
       Dim p As Double = Time.TimeAccumulation.Convert(_periodUnits, inUnits, CDbl(_period))
@@ -756,7 +756,7 @@ Public Class ThermalLoad
 
 #Region "Validation"
 
-  Public Overridable Function CheckIsOwned(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckIsOwned(Optional errLog As Log = Nothing) As Log Implements IMicrogridEntity.CheckIsOwned
     ValidateLog(errLog)
     ' Membership in a complex option counts as owned and is checked first. Otherwise, having a
     ' microgrid reference is not enough: that microgrid's ThermalLoads must also contain this
@@ -835,7 +835,7 @@ Public Class ThermalLoad
   ''' trigger a resize of the data list. Without this, intermediate mixes of old and new settings
   ''' would be resized one after another.
   ''' </summary>
-  Public Sub SetPeriodAndInterval(period As Integer, periodUnits As Time.TimeAccumulation.Units, interval As Integer, intervalUnits As Time.TimeAccumulation.Units, Optional undos As IUndoPack = Nothing, Optional fireResizeAtEnd As Boolean = True) Implements ILoadDataContainer.SetPeriodAndInterval
+  Public Sub SetPeriodAndInterval(period As Integer, periodUnits As Time.TimeAccumulation.Units, interval As Integer, intervalUnits As Time.TimeAccumulation.Units, Optional undos As IUndoPack = Nothing, Optional fireResizeAtEnd As Boolean = True) Implements ILoadContainer.SetPeriodAndInterval
     ' When no pack is given, the four changes are grouped under one pack with this description,
     ' so they undo together.
     If undos Is Nothing Then undos = New UndoPack("Change the interval and period settings of " & Me.GetTypeAndIDString)
@@ -866,14 +866,14 @@ Public Class ThermalLoad
   End Function
 
   Public ReadOnly Property AllowedPeriodUnits As System.Collections.Generic.IEnumerable(Of Time.TimeAccumulation.Units) _
-    Implements ILoadDataContainer.AllowedPeriodUnits
+    Implements ILoadContainer.AllowedPeriodUnits
     Get
       Return ALLOWED_PERIOD_UNITS
     End Get
   End Property
 
   Public ReadOnly Property AllowedIntervalUnits As System.Collections.Generic.IEnumerable(Of Time.TimeAccumulation.Units) _
-    Implements ILoadDataContainer.AllowedIntervalUnits
+    Implements ILoadContainer.AllowedIntervalUnits
     Get
       Return ALLOWED_INTERVAL_UNITS
     End Get
@@ -922,7 +922,7 @@ Public Class ThermalLoad
     ' attempt to add another data set is therefore canceled with this reason.
     If LoadDataSets.Count >= MaxDataSets Then _
       args.CancelWithReason(FirstCharUpper(GetTypeAndIDString()) & " already has the maximum allowable number of data sets (" &
-                            MaxDataSets.ToString & ").", LogCategories.SIM_VAL)
+                            MaxDataSets.ToString & ").", LogCategories.Error)
   End Sub
 
 #End Region 'Listener Functions
@@ -937,12 +937,12 @@ Public Class ThermalLoad
   ''' directly.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = MakePrototype(LogCategories.SIM_VAL,
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = MakePrototype(LogCategories.Error,
                                                                  "{0} of {1} cannot have a zero or negative data interval.",
                                                                  "The data interval must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
                                                                  {"The type and name of this thermal load.",
                                                                   "The type and name of the owner of this thermal load."})
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = MakePrototype(LogCategories.SIM_VAL,
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = MakePrototype(LogCategories.Error,
                                                                "{0} of {1} cannot have a zero or negative data period.",
                                                                "The data period must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
                                                                {"The type and name of this thermal load.",
@@ -955,7 +955,7 @@ Public Class ThermalLoad
     For i As Integer = 1 To ALLOWED_INTERVAL_UNITS.Count - 1
       intervalUnitList = intervalUnitList & ", " & ALLOWED_INTERVAL_UNITS(i).ToString
     Next
-    LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = MakePrototype(LogCategories.SIM_VAL,
+    LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = MakePrototype(LogCategories.Error,
                                                                       "{0} of {1} has invalid interval units assigned {2}.",
                                                                       "The data interval time units must be chosen from the list of allowable units.  They are: " & intervalUnitList & ".",
                                                                       {"The type and name of this thermal load.",
@@ -966,7 +966,7 @@ Public Class ThermalLoad
     For i As Integer = 1 To ALLOWED_PERIOD_UNITS.Count - 1
       periodUnitList = periodUnitList & ", " & ALLOWED_PERIOD_UNITS(i).ToString
     Next
-    LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = MakePrototype(LogCategories.SIM_VAL,
+    LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = MakePrototype(LogCategories.Error,
                                                                     "{0} of {1} has invalid period units assigned {2}.",
                                                                     "The data period time units must be chosen from the list of allowable units.  They are: " & periodUnitList & ".",
                                                                     {"The type and name of this thermal load.",
@@ -974,7 +974,7 @@ Public Class ThermalLoad
 
     ' This message has a single placeholder, the load's own type and name, because an unowned
     ' load has no owner to name.
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.SIM_VAL,
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error,
                                                        "{0} is not part of a microgrid or a microgrid design option.",
                                                        "This can happen when a thermal load is created but not explicitly added to a microgrid or microgrid design option.",
                                                        {"The type and name of the this thermal load."})

@@ -84,9 +84,9 @@ Public Class TierLoadConfiguration
   Shared Sub New()
     ' The {0}, {1} and {2} placeholders are filled by the arguments passed to AddEntryIf in the
     ' checks below, in the same order.
-    LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.SEVERE, "{0} of {1} does not have an assigned tier.", "A load configuration must have a tier assigned for the purposes of accounting power reliability.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs."})
-    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.ALERT, "{0} of {1} was unable to resolve its load tier. The ID not found is {2}", "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved load tier is available.  Please contact the developers with this issue.  In the meantime, you will have to reassign the resource to this generator.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs.", "The unique identifier of the load tier that cannot be found."})
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_LOAD_VALUES) = MakePrototype(LogCategories.SEVERE, "{0} of {1} has negative load values in it.", "Negative load is not permitted in the simulation. If other load sections exist and the result is an overall negative load at any given time, the simulation would crash.  To avoid this, negative loads are not allowed at any level.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs."})
+    LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.Critical, "{0} of {1} does not have an assigned tier.", "A load configuration must have a tier assigned for the purposes of accounting power reliability.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs."})
+    LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.Warning, "{0} of {1} was unable to resolve its load tier. The ID not found is {2}", "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved load tier is available.  Please contact the developers with this issue.  In the meantime, you will have to reassign the resource to this generator.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs.", "The unique identifier of the load tier that cannot be found."})
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_LOAD_VALUES) = MakePrototype(LogCategories.Critical, "{0} of {1} has negative load values in it.", "Negative load is not permitted in the simulation. If other load sections exist and the result is an overall negative load at any given time, the simulation would crash.  To avoid this, negative loads are not allowed at any level.", New String() {"The type and name of this load configuration.", "The load section to which this load configuration belongs."})
   End Sub
 
   Public Sub New(forLS As LoadSection)
@@ -153,16 +153,16 @@ Public Class TierLoadConfiguration
     End Get
     Set(value As LoadTier)
       Dim undos As New UndoPack("")
-      Me(undos) = value
+      TierType(undos) = value
     End Set
   End Property
   ''' <summary>
-  ''' Default property: Me(undos) = tier sets the tier inside the given undo pack. The parameterless
+  ''' TierType(undos) = tier sets the tier inside the given undo pack. The parameterless
   ''' setter uses a new empty pack.
   ''' </summary>
-  Default Public WriteOnly Property TierType(undos As IUndoPack) As LoadTier
+  Public WriteOnly Property TierType(undos As IUndoPack) As LoadTier
     Set(value As LoadTier)
-      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "TierType", _tierType, value, ChangingLoadTierEvent, AfterChangingLoadTierEvent, ChangedLoadTierEvent, ChangeLoadTierCanceledEvent, AddressOf MyBase.RaisePropertyChanged, TIER_TYPE_PROP, "tier type change", BuildChangeDescription("Tier Type", Me, _tierType, value), undos, Nothing)
+      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "TierType", _tierType, value, ChangingLoadTierEvent, AfterChangingLoadTierEvent, ChangedLoadTierEvent, ChangeLoadTierCanceledEvent, AddressOf MyBase.RaisePropertyChanged, TIER_TYPE_PROP, "tier type change", Common.Entities.UtilFuncs.BuildChangeDescription("Tier Type", Me, _tierType, value), undos, Nothing)
     End Set
   End Property
 
@@ -197,7 +197,7 @@ Public Class TierLoadConfiguration
   End Property
   Public WriteOnly Property LoadData(undos As IUndoPack) As ObservableBindingListWithUndo(Of Double)
     Set(value As ObservableBindingListWithUndo(Of Double))
-      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "LoadData", myLoadData, value, ChangingLoadDataListEvent, AfterChangingLoadDataListEvent, ChangedLoadDataListEvent, ChangeLoadDataListCanceledEvent, AddressOf MyBase.RaisePropertyChanged, LOADDATA_PROP, "load data change", BuildChangeDescription("Load data", Me, myLoadData, value), undos, Nothing)
+      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "LoadData", myLoadData, value, ChangingLoadDataListEvent, AfterChangingLoadDataListEvent, ChangedLoadDataListEvent, ChangeLoadDataListCanceledEvent, AddressOf MyBase.RaisePropertyChanged, LOADDATA_PROP, "load data change", Common.Entities.UtilFuncs.BuildChangeDescription("Load data", Me, myLoadData, value), undos, Nothing)
     End Set
   End Property
 
@@ -225,7 +225,7 @@ Public Class TierLoadConfiguration
   End Property
   Public WriteOnly Property StoredConfiguration(undos As IUndoPack) As StoredTierLoadConfiguration
     Set(value As StoredTierLoadConfiguration)
-      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "StoredConfiguration", _storedProfile, value, ChangingStoredConfigurationEvent, AfterChangingStoredConfigurationEvent, ChangedStoredConfigurationEvent, ChangeStoredConfigurationCanceledEvent, AddressOf MyBase.RaisePropertyChanged, STORED_CONFIG_PROP, "stored configuration change", BuildChangeDescription("Stored configuration", Me, _storedProfile, value), undos, Nothing)
+      MyBase.UndoManager.ExecuteUndoablePropertyChange(Me, "StoredConfiguration", _storedProfile, value, ChangingStoredConfigurationEvent, AfterChangingStoredConfigurationEvent, ChangedStoredConfigurationEvent, ChangeStoredConfigurationCanceledEvent, AddressOf MyBase.RaisePropertyChanged, STORED_CONFIG_PROP, "stored configuration change", Common.Entities.UtilFuncs.BuildChangeDescription("Stored configuration", Me, _storedProfile, value), undos, Nothing)
     End Set
   End Property
 
@@ -339,13 +339,13 @@ Public Class TierLoadConfiguration
   Public Overrides Function Deserialize(typeTag As Object, from As IInputArchiveNode, forAppVersion As Version, Optional errLog As Log = Nothing) As Log
     errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
     Dim storedTLCs As New List(Of StoredTierLoadConfiguration)(1)
-    DeserializeEntities(Of StoredTierLoadConfiguration)(typeTag, from, errLog, storedTLCs, False)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of StoredTierLoadConfiguration)(typeTag, from, errLog, storedTLCs, False)
     If storedTLCs.Count > 0 Then
       Dim vLog As Log = storedTLCs(0).LoadConfigurationData(Nothing, False)
       errLog.Merge(vLog)
       ' A profile whose data loads with ALERT or worse is not assigned. It returns without the
       ' tier or data of the other branch.
-      If vLog.MostSeriousEntryCategory >= LogCategories.ALERT Then Return errLog
+      If vLog.MostSeriousEntryCategory >= LogCategories.Warning Then Return errLog
       ' Goes through the undoable setter, so me_ChangedStoredConfiguration copies the tier, notes,
       ' ID and data from the profile.
       StoredConfiguration = storedTLCs(0)
@@ -431,14 +431,14 @@ Public Class TierLoadConfiguration
     If Not args.Item.GUIDEquals(_tierType) Then Return
     ' Uses the removal's undo pack, so undoing the tier removal also restores this assignment. The
     ' change also clears the stored profile through me_ChangedLoadTier.
-    Me(args.UndoPack) = Nothing
+    TierType(args.UndoPack) = Nothing
   End Sub
 
 
   Private Sub me_ChangingLoadTier(sender As TierLoadConfiguration, args As ModifyingValueEventArgs(Of LoadTier)) Handles Me.ChangingLoadTier
     If _storedProfile Is Nothing Then Return
     ' Adds an ALERT to the change's log when a profile is attached. It does not cancel the change.
-    args.Log.AddEntry(LogCategories.ALERT, "Modifying this load tier will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
+    args.Log.AddEntry(LogCategories.Warning, "Modifying this load tier will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
   End Sub
 
   Private Sub me_ChangedLoadTier(sender As TierLoadConfiguration, args As ModifiedValueWithUndoEventArgs(Of LoadTier)) Handles Me.ChangedLoadTier
@@ -454,7 +454,7 @@ Public Class TierLoadConfiguration
     ' The first configuration of the section may take a profile with a different interval or
     ' period. Any other one is cancelled with a SEVERE reason.
     If myLoadSection.LoadConfigurations(0) Is Me Then Return
-    args.CancelWithReason("Failed to match stored load data in " & nStP.StringID & " to the interval and period of " & myLoadSection.GetTypeAndIDString() & " which has other load tiers defined.", LogCategories.SEVERE)
+    args.CancelWithReason("Failed to match stored load data in " & nStP.StringID & " to the interval and period of " & myLoadSection.GetTypeAndIDString() & " which has other load tiers defined.", LogCategories.Critical)
   End Sub
 
   Private Sub me_ChangedStoredConfiguration(sender As TierLoadConfiguration, args As ModifiedValueWithUndoEventArgs(Of StoredTierLoadConfiguration)) Handles Me.ChangedStoredConfiguration
@@ -486,7 +486,7 @@ Public Class TierLoadConfiguration
       ' applied.
       RemoveHandler ChangingLoadTier, AddressOf me_ChangingLoadTier
       RemoveHandler ChangedLoadTier, AddressOf me_ChangedLoadTier
-      Me(undo) = tlc.TierType
+      TierType(undo) = tlc.TierType
       AddHandler ChangingLoadTier, AddressOf me_ChangingLoadTier
       AddHandler ChangedLoadTier, AddressOf me_ChangedLoadTier
       Notes(undo) = tlc.Notes
@@ -509,12 +509,12 @@ Public Class TierLoadConfiguration
 
   Private Sub me_ChangingLoadDataList(sender As TierLoadConfiguration, args As ModifyingValueEventArgs(Of ObservableBindingListWithUndo(Of Double))) Handles Me.ChangingLoadDataList
     If _storedProfile Is Nothing Then Return
-    args.Log.AddEntry(LogCategories.ALERT, "Modifying this data set will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
+    args.Log.AddEntry(LogCategories.Warning, "Modifying this data set will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
   End Sub
 
   Private Sub me_ChangingLoadDataListItem(sender As TierLoadConfiguration, args As ModifyingListValueEventArgs(Of Double)) Handles Me.ChangingLoadDataListItem
     If _storedProfile Is Nothing Then Return
-    args.Log.AddEntry(LogCategories.ALERT, "Modifying this data set will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
+    args.Log.AddEntry(LogCategories.Warning, "Modifying this data set will remove the stored profile setting.  You do have the option of saving over the current profile if you wish.  Do you wish to continue?", Nothing)
   End Sub
 
   Private Sub me_ChangedLoadDataList(sender As TierLoadConfiguration, args As ModifiedValueWithUndoEventArgs(Of ObservableBindingListWithUndo(Of Double))) Handles Me.ChangedLoadDataList

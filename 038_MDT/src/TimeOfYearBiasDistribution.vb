@@ -283,12 +283,12 @@ Public Class TimeOfYearBiasDistribution
         Set(value As Common.Distributions.IDistribution)
             ' This goes through the default indexed property, with a fresh unnamed undo pack
             ' for each assignment.
-            Me(New UndoPack("")) = value
+            BasisDistribution(New UndoPack("")) = value
         End Set
     End Property
 
     <EventAffiliatedIndexerAttribute()>
-    Default Public WriteOnly Property BasisDistribution(undos As IUndoPack) As Common.Distributions.IDistribution
+    Public WriteOnly Property BasisDistribution(undos As IUndoPack) As Common.Distributions.IDistribution
         Set(value As Common.Distributions.IDistribution)
             'This makes sure that if the basis distribution is toy, we only make a copy
             value = UtilFuncs.WrapCustomDistributionIfNeeded(value)
@@ -422,7 +422,7 @@ Public Class TimeOfYearBiasDistribution
         Get
             ' Errors always throw for this distribution, and the setter ignores whatever is
             ' assigned.
-            Return Common.Distributions.IDistribution.ErrorBehavior.throws_exception
+            Return Common.Distributions.IDistribution.ErrorBehavior.Throw
         End Get
         Set(value As Common.Distributions.IDistribution.ErrorBehavior)
             'Do nothing
@@ -525,22 +525,22 @@ Public Class TimeOfYearBiasDistribution
             ' sub-distribution is logged as well, so the returned log can hold entries for
             ' both parts.
             If Not ALLOWED_SUB_DISTS.Contains(myBasisDist.TypeName) Then
-                errLog.AddEntry(LogCategories.DistributionConstruction, "A time of year biased distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(myBasisDist.TypeName, False) & " distribution as a number of years sub-distribution.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "A time of year biased distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(myBasisDist.TypeName, False) & " distribution as a number of years sub-distribution.", Nothing)
             Else
                 myBasisDist.CheckDistribution(errLog)
             End If
         Else
-            errLog.AddEntry(LogCategories.DistributionConstruction, "A basis distribution has not yet been defined.", Nothing)
+            errLog.AddEntry(LogCategories.Error, "A basis distribution has not yet been defined.", Nothing)
         End If
 
         If myToyDist IsNot Nothing Then
             If Not ALLOWED_SUB_DISTS.Contains(myToyDist.TypeName) Then
-                errLog.AddEntry(LogCategories.DistributionConstruction, "A time of year biased distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(myToyDist.TypeName, False) & " distribution as a time of year sub-distribution.", Nothing)
+                errLog.AddEntry(LogCategories.Error, "A time of year biased distribution cannot have " & Common.Util.UtilFuncs.MakeAorAnPhrase(myToyDist.TypeName, False) & " distribution as a time of year sub-distribution.", Nothing)
             Else
                 myToyDist.CheckDistribution(errLog)
             End If
         Else
-            errLog.AddEntry(LogCategories.DistributionConstruction, "A time of year distribution has not yet been defined.", Nothing)
+            errLog.AddEntry(LogCategories.Error, "A time of year distribution has not yet been defined.", Nothing)
         End If
 
 

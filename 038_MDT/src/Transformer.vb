@@ -36,7 +36,7 @@ Public Class Transformer
     Shared Sub New()
         LOGENTMGR.Prototype(ERRS.UNOWNED) =
             MakePrototype(
-                LogCategories.RESULT,
+                LogCategories.Information,
                 "{0} is not part of a microgrid or a microgrid design option.",
                 "This can happen when a transformer is created but not explicitly added to a microgrid or microgrid design option.",
                 {"The type and name of the this generator."}

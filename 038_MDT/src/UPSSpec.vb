@@ -24,7 +24,7 @@ Public Class UPSSpec
 
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return UtilFuncs.GetTypeName(Me, "Name")
+            Return Common.Util.UtilFuncs.GetTypeName(Me, "Name")
         End Get
     End Property
 

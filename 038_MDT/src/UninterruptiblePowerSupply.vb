@@ -78,7 +78,7 @@ Public Class UninterruptiblePowerSupply : Inherits SpecifiedUnreliableFragileBus
 
     Shared Sub New()
         LOGENTMGR.Prototype(ERRS.NO_LOAD_SECTION) =
-            MakePrototype(LogCategories.Usability Or LogCategories.Error,
+            MakePrototype(LogCategories.Error Or LogCategories.Error,
                           "{0} of {1} does not have an assigned load section.",
                           "UPSs must be targeted at specific sections of load and a section has not been assigned to this one.",
                           New String() {"The type and name of this UPS.",
@@ -96,7 +96,7 @@ Public Class UninterruptiblePowerSupply : Inherits SpecifiedUnreliableFragileBus
                                         "The unique identifier of the load section that cannot be found."})
 
         LOGENTMGR.Prototype(ERRS.LOAD_SECT_NOT_CONNECTED) =
-            MakePrototype(LogCategories.Usability Or LogCategories.Error,
+            MakePrototype(LogCategories.Error Or LogCategories.Error,
                           "{0} of {1} is not connected to its load section ({2}) by a path.",
                           "The UPSs is targeted at a load but not connected to it.  This can happen when a UPS's load section is reassigned without updating or recreating the line connections etc. to form new paths.",
                           New String() {"The type and name of this UPS.",
@@ -104,7 +104,7 @@ Public Class UninterruptiblePowerSupply : Inherits SpecifiedUnreliableFragileBus
                                         "The name of the assigned load section for this UPS."})
 
         LOGENTMGR.Prototype(ERRS.UNOWNED) =
-            MakePrototype(LogCategories.Usability Or LogCategories.Error,
+            MakePrototype(LogCategories.Error Or LogCategories.Error,
                           "{0} is not part of a bus or a bus design option.",
                           "This can happen when a UPS is created but not explicitly added to a bus or bus design option.",
                           New String() {"The type and name of the this UPS."})
@@ -321,11 +321,11 @@ pe.AddSubProperty("Complex Option", co.StringID, "Basic Properties")
         Set
             ' Plain assignment goes through the indexed setter with a fresh undo pack, so it
             ' is still recorded for undo and raises the change events.
-            Me(New UndoPack("")) = value
+            LoadSection(New UndoPack("")) = value
         End Set
     End Property
 
-    Default Public WriteOnly Property [LoadSection](ByVal undos As IUndoPack) As ILoadSection
+    Public WriteOnly Property [LoadSection](ByVal undos As IUndoPack) As ILoadSection
         Set(ByVal value As ILoadSection)
             ' The comparison is by reference. Assigning the current object records no undo
             ' step and raises no events.
@@ -557,7 +557,7 @@ Return errLog
         If (Not MyBase.Equals(other, idMap)) Then Return False
 
         ' Unlike the = operator, the load sections are compared through the GUID map.
-        Return EqualsMaybeNull(myLoadSect,
+        Return Common.Entities.UtilFuncs.EqualsMaybeNull(myLoadSect,
                                uo.myLoadSect,
                                idMap)
     End Function
@@ -655,7 +655,7 @@ Return
             ' looked up.
             Dim resolvedSectId As Guid = If(mopt Is Nothing,
                                             myBus.ResolveID(_resDat.LoadSectID),
-                                            mopt.BusDesignOptions(myBus).ResolveID(_resDat.LoadSectID))
+                                            mopt.BusOptions(myBus).ResolveID(_resDat.LoadSectID))
 
             ' On success the field is set directly, raising no change event and recording no
             ' undo step. The pending ID is cleared so the later check stays quiet.
@@ -734,7 +734,7 @@ BaselineSpecification(args.UndoPack) = Driver.INSTANCE.NullUPSSpec
             (Not args.Item.GUIDEquals(myLoadSect))) Then _
 Return
 
-        Me(args.UndoPack) = Nothing
+        LoadSection(args.UndoPack) = Nothing
     End Sub
 
 #End Region

@@ -57,7 +57,7 @@ Partial Public MustInherit Class UnreliableBusEntity
         ' CheckIsSinglyConnected. The description arrays list the format arguments in the
         ' order they are supplied there.
         LOGENTMGR.Prototype(1) = MakePrototype(
-            LogCategories.STRUCTURE,
+            LogCategories.Error,
             "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
             "It is possible to create connections that attach an item to a bus to which it is not assigned.  " +
             "This will cause errors in the simulation.",
@@ -66,14 +66,14 @@ Partial Public MustInherit Class UnreliableBusEntity
                           "The type and name of the microgrid owner of this asset.",
                           "The type and name of the wrongly connected bus."})
         LOGENTMGR.Prototype(0) = MakePrototype(
-            LogCategories.STRUCTURE,
+            LogCategories.Error,
             "{0} of {2}/{1} is not connected to its bus by paths.",
             "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.",
             New String() {"The type and name of this asset.",
                           "The type and name of the owner of this asset.",
                           "The type and name of the microgrid owner of this asset."})
         LOGENTMGR.Prototype(2) = MakePrototype(
-            LogCategories.STRUCTURE,
+            LogCategories.Error,
             "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
             "It is possible to create connections that attach a bus specific item to " +
             "more than one bus.  This will cause errors in the simulation.",
@@ -100,6 +100,22 @@ Partial Public MustInherit Class UnreliableBusEntity
     ''' <param name="b">The bus to use.</param>
     Public Sub New(ByVal b As Bus)
         Me.New(b, String.Empty)
+    End Sub
+
+    ''' <summary>
+    ''' The entity joins the bus's microgrid and takes the bus directly (no undo entry, no events).
+    ''' </summary>
+    Public Sub New(ByVal b As Bus, ByVal name As String)
+        MyBase.New(b?.Microgrid, name)
+        myBus = b
+    End Sub
+
+    ''' <summary>
+    ''' Copies <paramref name="copy"/> onto <paramref name="forBus"/> and that bus's microgrid.
+    ''' </summary>
+    Public Sub New(copy As UnreliableBusEntity, forBus As Bus, Optional copyUID As Boolean = False)
+        MyBase.New(copy, If(forBus?.Microgrid, copy.Microgrid), copyUID)
+        myBus = forBus
     End Sub
 
     ''' <summary>

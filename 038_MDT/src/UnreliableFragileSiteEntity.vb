@@ -157,7 +157,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
     Default Public WriteOnly Property FragilityCurve(haz As Hazard, undos As IUndoPack) As FragilityCurve _
         Implements IFragile.FragilityCurve
         Set
-            myFragCurves(haz, undos) = Value
+            myFragCurves.Item(haz, undos) = Value
         End Set
     End Property
 
@@ -270,7 +270,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
         Dim p As UnreliableFragileSiteEntity = TryCast(other, UnreliableFragileSiteEntity)
         If (p Is Nothing) Then Return False
 
-        Return ItemDictionaryEquality(myFragCurves, p.myFragCurves, Nothing)
+        Return Common.Collections.UtilFuncs.ItemDictionaryEquality(myFragCurves, p.myFragCurves, Nothing)
     End Function
     ''' <inheritdoc/>
     Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
@@ -288,7 +288,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
 
         ' Curves are compared with their GUIDs ignored, so clones with new GUIDs still count
         ' as equal.
-        Return ItemDictionaryEquality(myFragCurves, p.myFragCurves, IUniquelyIdentified.NonGUIDComparer(Of FragilityCurve).INSTANCE)
+        Return Common.Collections.UtilFuncs.ItemDictionaryEquality(myFragCurves, p.myFragCurves, IUniquelyIdentified.NonGUIDComparer(Of FragilityCurve).INSTANCE)
     End Function
     Public Shared Operator =(o1 As UnreliableFragileSiteEntity, o2 As UnreliableFragileSiteEntity) As Boolean
         ' Also covers both sides being Nothing.
@@ -296,7 +296,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
 
         If (Not CType(o1, Unreliable(Of FailureMode)) = CType(o2, Unreliable(Of FailureMode))) Then Return False
 
-        Return ItemDictionaryEquality(o1.myFragCurves, o2.myFragCurves, Nothing)
+        Return Common.Collections.UtilFuncs.ItemDictionaryEquality(o1.myFragCurves, o2.myFragCurves, Nothing)
     End Operator
     Public Shared Operator <>(o1 As UnreliableFragileSiteEntity, o2 As UnreliableFragileSiteEntity) As Boolean
         Return Not o1 = o2
@@ -395,7 +395,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
         ' one-curve-per-hazard check.
         If (AddingFragilityCurveEvent Is Nothing) Then Exit Sub
 
-        args.Context = MakeAdditionContext(Of UnreliableFragileSiteEntity, Hazard, FragilityCurve)(Me, args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of UnreliableFragileSiteEntity, Hazard, FragilityCurve)(Me, args)
         RaiseEvent AddingFragilityCurve(Me, args)
     End Sub
     Private Sub myFragCurves_AfterAddingItem(sender As Object, args As ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.AfterAddingItem
@@ -408,7 +408,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
 
         ' The added event and the hazard unit handler it wires up both depend on an undo pack
         ' being returned here.
-        Dim upack As IUndoPack = CreateUndoableDictionaryAdd(myFragCurves, AddedFragilityCurveEvent, args, GetTypeAndIDString(), "")
+        Dim upack As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableDictionaryAdd(myFragCurves, AddedFragilityCurveEvent, args, GetTypeAndIDString(), "")
         If (upack IsNot Nothing) Then RaiseEvent AddedFragilityCurve(Me, New ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve)(args, upack))
     End Sub
     Private Sub myFragCurves_AddItemCanceled(sender As Object, args As ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.AddItemCanceled
@@ -418,7 +418,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
     Private Sub myFragCurves_RemovingItem(sender As Object, args As ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.RemovingItem
         If (RemovingFragilityCurveEvent Is Nothing) Then Exit Sub
 
-        args.Context = MakeRemovalContext(Of UnreliableFragileSiteEntity, Hazard, FragilityCurve)(Me, args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of UnreliableFragileSiteEntity, Hazard, FragilityCurve)(Me, args)
         RaiseEvent RemovingFragilityCurve(Me, args)
     End Sub
     Private Sub myFragCurves_AfterRemovingItem(sender As Object, args As ModifyingDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.AfterRemovingItem
@@ -427,7 +427,7 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
     Private Sub myFragCurves_RemovedItem(sender As Object, args As ModifiedDependentValueEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.RemovedItem
         RaisePropertyChanged(FRAG_CURVES_TAG)
 
-        Dim upack As IUndoPack = CreateUndoableDictionaryRemove(myFragCurves, RemovedFragilityCurveEvent, args, GetTypeAndIDString(), "")
+        Dim upack As IUndoPack = Common.Entities.UtilFuncs.CreateUndoableDictionaryRemove(myFragCurves, RemovedFragilityCurveEvent, args, GetTypeAndIDString(), "")
         If (upack IsNot Nothing) Then RaiseEvent RemovedFragilityCurve(Me, New ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve)(args, upack))
     End Sub
     Private Sub myFragCurves_RemoveItemCanceled(sender As Object, args As ModifyDependentValueCanceledEventArgs(Of Hazard, FragilityCurve)) Handles myFragCurves.RemoveItemCanceled

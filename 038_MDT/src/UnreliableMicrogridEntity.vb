@@ -41,7 +41,7 @@ Public MustInherit Class UnreliableMicrogridEntity
     ''' </summary>
     Protected WithEvents myMicrogrid As Microgrid
 
-    Public MustOverride Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) Implements IMicrogridEntity.Install
+    Public MustOverride Overloads Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) Implements IMicrogridEntity.Install
 
     Public MustOverride Function CheckIsOwned(Optional errLog As Log = Nothing) As Log Implements IMicrogridEntity.CheckIsOwned
 

@@ -131,7 +131,7 @@ Public Class UnreliableStatistics
         End Get
     End Property
 
-    Public ReadOnly Property FailureModeStatistics As IReadOnlyDictionary(Of Guid, FailureModeStatistics)
+    Public ReadOnly Property FailureModeStatistics As IReadOnlyDictionary(Of Guid, FailureModeStatistics) Implements IUnreliableStatistics.FailureModeStatistics
         Get
             ' Returns the live dictionary, not a copy, so later Set calls are visible through this
             ' reference.
@@ -154,7 +154,7 @@ Public Class UnreliableStatistics
         End Get
     End Property
 
-    Public ReadOnly Property OutageAttribution(forMode As FailureMode) As MinMaxMeanStat
+    Public ReadOnly Property OutageAttribution(forMode As FailureMode) As MinMaxMeanStat Implements IUnreliableStatistics.OutageAttribution
         Get
             Dim mmms As MinMaxMeanStat = Nothing
             ' Yields the default when the mode was never reported. Only failure-mode keys are

@@ -18,7 +18,7 @@ Imports tmo.Modifiers
 Imports tmo.Outcomes
 Imports tmo.TechSpecification
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 #Region "Private Functionality"
 
 #Region "Private Section Class"
@@ -29,7 +29,7 @@ Partial Public Class UtilFuncs
         ''' tabooRecurse must not be Nothing. forNode is added to it before each recursion, so no
         ''' node is walked twice and a loop in the network ends the walk.
         ''' </summary>
-        Private Shared Sub ManageFlowDirectionFixedPipe(fixedPipe As WaterPipe, forNode As IWaterNode, tabooRecurse As Common.Collections.ICollection(Of IWaterNode), Optional undos As IUndoPack = Nothing)
+        Private Sub ManageFlowDirectionFixedPipe(fixedPipe As WaterPipe, forNode As IWaterNode, tabooRecurse As Common.Collections.ICollection(Of IWaterNode), Optional undos As IUndoPack = Nothing)
             'This is called to recurse from a pump or valve along a line to be set to flow away from that pump/valve.
 
             If Not fixedPipe.ConnectsTo(forNode) Then Exit Sub
@@ -93,7 +93,7 @@ Partial Public Class UtilFuncs
         ''' This uses the same through-path rule as ManageFlowDirectionFixedPipe. When the new pipe
         ''' reaches a pump or valve, the walk hands over to ManageFlowDirectionFixedPipe.
         ''' </summary>
-        Private Shared Sub ManageFlowDirection(ofPipe As WaterPipe, forNode As IWaterNode, tabooRecurse As Common.Collections.ICollection(Of IWaterNode), Optional undos As IUndoPack = Nothing)
+        Private Sub ManageFlowDirection(ofPipe As WaterPipe, forNode As IWaterNode, tabooRecurse As Common.Collections.ICollection(Of IWaterNode), Optional undos As IUndoPack = Nothing)
             'This is called when a pipe is added.
 
             If Not ofPipe.ConnectsTo(forNode) Then Exit Sub
@@ -167,7 +167,7 @@ Partial Public Class UtilFuncs
         ''' Returns fromNode itself when it has one neighbour, and Nothing when the search finds no
         ''' leaf or terminal node.
         ''' </summary>
-        Private Shared Function FindConnectedLeafNode(fromNode As GNode) As GNode
+        Private Function FindConnectedLeafNode(fromNode As Microgrid.GNode) As Microgrid.GNode
             'Really slow alg, but hey, there aren't many nodes.  Really, if the network is ok, you'd usually find something right away
 
             'This finds the leaf node that's connected to this node.
@@ -185,7 +185,7 @@ Partial Public Class UtilFuncs
         ''' and F-&gt;B give False. If focusNode is not pipe1's FirstNode, it is taken to be its
         ''' SecondNode.
         ''' </summary>
-        Private Shared Function AreOpposed(pipe1 As WaterPipe, pipe2 As WaterPipe, focusNode As IWaterNode) As Boolean
+        Private Function AreOpposed(pipe1 As WaterPipe, pipe2 As WaterPipe, focusNode As IWaterNode) As Boolean
             If pipe1.FirstNode Is focusNode Then
                 Return pipe2.FirstNode Is focusNode
             End If
@@ -195,7 +195,7 @@ Partial Public Class UtilFuncs
         ''' Depth-first search. Out edges are tried before in edges, edge direction is otherwise
         ''' ignored, and the first leaf found wins.
         ''' </summary>
-        Private Shared Function TraceNodeDFSForTerminal(mgNode As GNode, accounted As Common.Collections.ICollection(Of IMicrogridNode)) As GNode
+        Private Function TraceNodeDFSForTerminal(mgNode As Microgrid.GNode, accounted As Common.Collections.ICollection(Of IMicrogridNode)) As Microgrid.GNode
 
             For Each edge In mgNode.OutEdges
                 Dim n = AccountAndTraceNode(mgNode, accounted, edge)
@@ -209,7 +209,7 @@ Partial Public Class UtilFuncs
 
             Return Nothing
         End Function
-        Private Shared Function AccountAndTraceNode(fromNode As GNode, accounted As Common.Collections.ICollection(Of IMicrogridNode), edge As GEdge) As GNode
+        Private Function AccountAndTraceNode(fromNode As Microgrid.GNode, accounted As Common.Collections.ICollection(Of IMicrogridNode), edge As Microgrid.GEdge) As Microgrid.GNode
             Dim o = If(edge.Node1 Is fromNode, edge.Node2, edge.Node1)
             ' Nodes without an MGNode are neither returned nor searched through.
             If o.MGNode Is Nothing OrElse accounted.Contains(o.MGNode) Then Return Nothing
@@ -226,8 +226,8 @@ Partial Public Class UtilFuncs
         ''' runs backward so RemoveAt does not shift indices still to be visited; the result comes
         ''' out in reverse input order.
         ''' </summary>
-        Private Shared Function FilterPathsStrictOrder(Of Node1T As Class, Node2T As Class)(fromPths As IList(Of Path), Optional removeFiltered As Boolean = True) As IList(Of Path)
-            Dim toRet As New List(Of Path)(fromPths.Count)
+        Private Function FilterPathsStrictOrder(Of Node1T As Class, Node2T As Class)(fromPths As IList(Of Path), Optional removeFiltered As Boolean = True) As Common.Collections.IList(Of Path)
+            Dim toRet As New Common.Collections.List(Of Path)(fromPths.Count)
             For i = fromPths.Count - 1 To 0 Step -1
                 Dim p = fromPths(i)
                 If TypeOf p.Node1 Is Node1T AndAlso TypeOf p.Node2 Is Node2T Then
@@ -242,8 +242,8 @@ Partial Public Class UtilFuncs
         ''' <summary>
         ''' Leaves the input unchanged. Matching and reverse order are as in the list overload.
         ''' </summary>
-        Private Shared Function FilterPathsStrictOrder(Of Node1T As Class, Node2T As Class)(fromPths As IEnumerable(Of Path)) As IList(Of Path)
-            Dim toRet As New List(Of Path)(fromPths.Count)
+        Private Function FilterPathsStrictOrder(Of Node1T As Class, Node2T As Class)(fromPths As IEnumerable(Of Path)) As Common.Collections.IList(Of Path)
+            Dim toRet As New Common.Collections.List(Of Path)(fromPths.Count)
             For i = fromPths.Count - 1 To 0 Step -1
                 Dim p = fromPths(i)
                 If TypeOf p.Node1 Is Node1T AndAlso TypeOf p.Node2 Is Node2T Then
@@ -256,8 +256,8 @@ Partial Public Class UtilFuncs
         ''' Accepts either pairing. The swapped pairing is tried only when Node1 is not a Node1T, so
         ''' a Node1 that matches both types is checked only in the given order.
         ''' </summary>
-        Private Shared Function FilterPathsIgnoreOrder(Of Node1T As Class, Node2T As Class)(fromPths As IList(Of Path), Optional removeFiltered As Boolean = True) As IList(Of Path)
-            Dim toRet As New List(Of Path)(fromPths.Count)
+        Private Function FilterPathsIgnoreOrder(Of Node1T As Class, Node2T As Class)(fromPths As IList(Of Path), Optional removeFiltered As Boolean = True) As Common.Collections.IList(Of Path)
+            Dim toRet As New Common.Collections.List(Of Path)(fromPths.Count)
             For i = fromPths.Count - 1 To 0 Step -1
                 Dim p = fromPths(i)
                 If TypeOf p.Node1 Is Node1T Then
@@ -278,8 +278,8 @@ Partial Public Class UtilFuncs
             Next
             Return toRet
         End Function
-        Private Shared Function FilterPathsIgnoreOrder(Of Node1T As Class, Node2T As Class)(fromPths As IEnumerable(Of Path)) As IList(Of Path)
-            Dim toRet As New List(Of Path)(fromPths.Count)
+        Private Function FilterPathsIgnoreOrder(Of Node1T As Class, Node2T As Class)(fromPths As IEnumerable(Of Path)) As Common.Collections.IList(Of Path)
+            Dim toRet As New Common.Collections.List(Of Path)(fromPths.Count)
             For i = fromPths.Count - 1 To 0 Step -1
                 Dim p = fromPths(i)
                 If TypeOf p.Node1 Is Node1T Then
@@ -299,7 +299,7 @@ Partial Public Class UtilFuncs
         ''' Second is the load's time span; divided by td it gives the number of data points per
         ''' cycle, e.g. 24 h at td = 1 h gives 24 points. Third is not read.
         ''' </summary>
-        Private Shared Function ComputeCLV(lps As Common.Collections.List(Of Common.Tuples.Tuple(Of WaterJunction, Double, Double)), td As Double, currTime As Double) As Double
+        Private Function ComputeCLV(lps As Common.Collections.List(Of Common.Tuples.Tuple(Of WaterJunction, Double, Double)), td As Double, currTime As Double) As Double
             Dim toRet As Double = 0
 
             'Sum the weighted loads:
@@ -327,13 +327,13 @@ Partial Public Class UtilFuncs
                 If timeStep >= loadSets.First.LoadDataList.Count Then Continue For
 
                 For Each ld As WaterDemand In loadSets
-                    toRet += ld.BaseDemand * ld.LoadDataList(timeStep)
+                    toRet += ld.BaseDemand * ld.LoadDataList()(timeStep)
                 Next
             Next
 
             Return toRet
         End Function
-        Private Shared Function ComputeCLV(lps As Common.Collections.List(Of Common.Tuples.Tuple(Of ILoadContainer, Double, Double)), td As Double, currTime As Double) As Double
+        Private Function ComputeCLV(lps As Common.Collections.List(Of Common.Tuples.Tuple(Of ILoadContainer, Double, Double)), td As Double, currTime As Double) As Double
             Dim toRet As Double = 0
 
             'Sum the weighted loads:
@@ -354,7 +354,7 @@ Partial Public Class UtilFuncs
                 timeStep = GetIndex(currTime, td, loadTime / td)
                 If timeStep >= loadSets.First.LoadDataList.Count Then Continue For
 
-                toRet += (From ld In loadSets Select relVal * ld.LoadDataList(timeStep)).Sum
+                toRet += (From ld In loadSets Select ld.LoadDataList()(timeStep)).Sum
             Next
 
             Return toRet
@@ -366,7 +366,7 @@ Partial Public Class UtilFuncs
         ''' weighted repair 0.02 + 0.02 = 0.04, so totMTTRSum = 0.015 / 0.04 = 0.375. Inverted, that
         ''' is MTBF about 66.7 and MTTR about 2.67.
         ''' </summary>
-        Private Shared Sub AppendReliabilityValues(fmList As IEnumerable(Of FailureMode), ByRef totMTBFSum As Double, ByRef totMTTRSum As Double)
+        Private Sub AppendReliabilityValues(fmList As IEnumerable(Of FailureMode), ByRef totMTBFSum As Double, ByRef totMTTRSum As Double)
             'This is used to cascade reliability parameters
             'Note the use of sums of lambda and (1 / MTTR) below.
 
@@ -397,17 +397,17 @@ Partial Public Class UtilFuncs
             ' into a further call as a running total.
             totMTTRSum = If(totMTTRSum = 0, 0, totMTBFSum / totMTTRSum)
         End Sub
-        Private Shared Function InvertReliabilitySums(totMTBFSum As Double, totMTTRSum As Double) As Pair(Of Double, Double)
+        Private Function InvertReliabilitySums(totMTBFSum As Double, totMTTRSum As Double) As Pair(Of Double, Double)
             'Here, when you're done accumulating lambda and (1 / MTTR) sums, this will invert them back into MTBF and MTTR.
 
             Dim newMTBF = If(totMTBFSum = 0, 0, 1 / totMTBFSum)
             ' Zero sums map to 0 rather than to infinity.
             Dim newMTTR = If(totMTTRSum = 0, 0, 1 / totMTTRSum)
 
-            Return Util.MakePair(newMTBF, newMTTR)
+            Return Util.UtilFuncs.MakePair(newMTBF, newMTTR)
         End Function
 
-        Private Shared Function ParseTimeOfYearInnerString(paramValStr As String) As IDistribution
+        Private Function ParseTimeOfYearInnerString(paramValStr As String) As IDistribution
             'Try the modern case:
             Dim toRet = ParseTimeOfYearInnerString(paramValStr, "# of Years", ", Time of Year")
             If toRet IsNot Nothing Then Return toRet
@@ -421,7 +421,7 @@ Partial Public Class UtilFuncs
         ''' would throw. Returns Nothing when either tag is missing, which lets the caller try the
         ''' other tag pair.
         ''' </summary>
-        Private Shared Function ParseTimeOfYearInnerString(paramValStr As String, noyTag As String, toyTag As String) As IDistribution
+        Private Function ParseTimeOfYearInnerString(paramValStr As String, noyTag As String, toyTag As String) As IDistribution
             Dim noyIID = noyTag & ":"
             Dim toyIID = toyTag & ":"
 
@@ -448,7 +448,7 @@ Partial Public Class UtilFuncs
         ''' Expects "Initial: &lt;dist&gt;, Subsequent: &lt;dist&gt;" in that order. Example:
         ''' "Initial: A, Subsequent: B" gives iIDX 9 and sIDX 10, so initial is "A" and subs is "B".
         ''' </summary>
-        Private Shared Function ParsePlacementInnerString(paramValStr As String, valDelim As Char) As IDistribution
+        Private Function ParsePlacementInnerString(paramValStr As String, valDelim As Char) As IDistribution
             Dim iIDX = paramValStr.IndexOf("Initial: ") + "Initial: ".Length
             Dim sIDX = paramValStr.IndexOf(", Subsequent: ")
             Dim initial = paramValStr.Substring(iIDX, sIDX - iIDX)
@@ -463,14 +463,14 @@ Partial Public Class UtilFuncs
         ''' <summary>
         ''' An empty sequence sums to 0.
         ''' </summary>
-        Private Shared Function ComputeFixedProperty(items As IEnumerable(Of ISpecifiedBase), ByVal propGet As Func(Of Specification, Double)) As Double
-            Return (From line In items Select propGet(line.Spec)).Sum()
+        Private Function ComputeFixedProperty(items As IEnumerable(Of ISpecifiedBase), ByVal propGet As Func(Of Specification, Double)) As Double
+            Return (From line In items Select propGet(line.BaseBaselineSpecification)).Sum()
         End Function
-        Private Shared Function ComputeFixedLineProperty(items As IEnumerable(Of Line), ByVal propGet As Func(Of Specification, Double)) As Double
-            Return (From line In items Select propGet(line.Spec)).Sum()
+        Private Function ComputeFixedLineProperty(items As IEnumerable(Of Line), ByVal propGet As Func(Of Specification, Double)) As Double
+            Return (From line In items Select propGet(line.BaselineSpecification)).Sum()
         End Function
-        Private Shared Function ComputeFixedPipeProperty(items As IEnumerable(Of WaterPipe), ByVal propGet As Func(Of Specification, Double)) As Double
-            Return (From line In items Select propGet(line.Spec)).Sum()
+        Private Function ComputeFixedPipeProperty(items As IEnumerable(Of WaterPipe), ByVal propGet As Func(Of Specification, Double)) As Double
+            Return (From line In items Select propGet(line.BaselineSpecification)).Sum()
         End Function
 
         ''' <summary>
@@ -478,7 +478,7 @@ Partial Public Class UtilFuncs
         ''' already present; e.g. 24 and 6 add 0, 6, 12 and 18. periodHrs must be positive, or the
         ''' loop never ends when totalIntervalHrs is positive. Always returns True.
         ''' </summary>
-        Private Shared Function LoadCriticalDates(tlc As IRegularPeriodData, critDates As Common.Collections.ICollection(Of Double), totalIntervalHrs As Double, periodHrs As Double, intervalHrs As Double) As Boolean
+        Private Function LoadCriticalDates(tlc As IRegularPeriodData, critDates As Common.Collections.ICollection(Of Double), totalIntervalHrs As Double, periodHrs As Double, intervalHrs As Double) As Boolean
             Dim intervalValue As Double = 0
             'go through the number of intervals
             While intervalValue < totalIntervalHrs
@@ -496,7 +496,7 @@ Partial Public Class UtilFuncs
         ''' reference, searching microgrids in order. Unselected options are never returned. Unlike
         ''' the Model overload, water design options are not matched here.
         ''' </summary>
-        Private Shared Function FindTechOption(s As Site, forEnt As Common.Entities.IEntity) As TechnologyOption
+        Private Function FindTechOption(s As Site, forEnt As Common.Entities.IEntity) As TechnologyOption
             For Each mg As Microgrid In s.Microgrids
                 For Each tech As ModelTechnologyOption In mg.LocalTechnologyOptions
                     If Not tech.IsSelected Then Continue For
@@ -512,7 +512,7 @@ Partial Public Class UtilFuncs
             Next
             Return Nothing
         End Function
-        Private Shared Function FindTechOption(m As Model, forEnt As Common.Entities.IEntity) As TechnologyOption
+        Private Function FindTechOption(m As Model, forEnt As Common.Entities.IEntity) As TechnologyOption
             For Each tech As ModelTechnologyOption In m.LocalTechnologyOptions
                 If Not tech.IsSelected Then Continue For
                 Dim mto = TryCast(tech, ModelEntityOptionBase)
@@ -534,7 +534,7 @@ Partial Public Class UtilFuncs
         ''' A Guid matches a specification suboption's GUID, and a String matches a realization's
         ''' StringID. Any other forEnt type never matches. Selection is not checked here.
         ''' </summary>
-        Private Shared Function FindTechSuboption(m As TechnologyOption, forEnt As Object) As TechnologySuboption
+        Private Function FindTechSuboption(m As TechnologyOption, forEnt As Object) As TechnologySuboption
             For Each tech As TechnologySuboption In m.Suboptions
                 Dim specSubOpt = TryCast(tech, SpecificationSuboptionBase)
                 If specSubOpt IsNot Nothing AndAlso TypeOf forEnt Is Guid AndAlso specSubOpt.Specification.GUID = CType(forEnt, Guid) Then
@@ -551,7 +551,7 @@ Partial Public Class UtilFuncs
             Next
             Return Nothing
         End Function
-        Private Shared Sub AddOption(m As Model, forEnt As IOptionalEntity)
+        Private Sub AddOption(m As Model, forEnt As IOptionalEntity)
             ' An entity that gives no option leaves the list unchanged.
             Dim toAdd = forEnt.MakeTechnologyOption()
             If toAdd IsNot Nothing Then
@@ -564,7 +564,7 @@ Partial Public Class UtilFuncs
         ''' wraps to 0. numDPs of 0 makes Mod throw DivideByZeroException, and a quotient that
         ''' rounds below zero makes CULng throw OverflowException.
         ''' </summary>
-        Private Shared Function GetIndex(ofTime As Double, withPeriod As Double, numDPs As Integer) As Integer
+        Private Function GetIndex(ofTime As Double, withPeriod As Double, numDPs As Integer) As Integer
             Dim period = CULng(ofTime / withPeriod)
             Dim periodSubIdx = CInt(period Mod numDPs)
             Dim interval = (withPeriod * numDPs)
@@ -576,7 +576,7 @@ Partial Public Class UtilFuncs
         'Gets the index within the array of data points (loadDataList) of the datum, 
         'at the prescribed precision, that nearest succeeds the current time, ofTime.
 
-        Private Shared Function TraceAll(fromNode As GNode, ancestry As Path, into As Common.Collections.List(Of Path), hashCache As Common.Collections.HashSet(Of Integer)) As Pair(Of TraceResult, Integer)
+        Private Function TraceAll(fromNode As Microgrid.GNode, ancestry As Path, into As Common.Collections.List(Of Path), hashCache As Common.Collections.HashSet(Of Integer)) As Pair(Of TraceResult, Integer)
             ' startCount lets the result report how many paths this call and its recursion added.
             Dim startCount = into.Count
 
@@ -613,4 +613,4 @@ Partial Public Class UtilFuncs
 
 #End Region
 
-    End Class
+    End Module

@@ -7,13 +7,13 @@ Imports Common.Identified
 
 Imports Common
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
 	''' <summary>
 	''' Follows one edge away from fromNode and returns the trace outcome plus how many paths were
 	''' appended to into by this call and all nested calls.
 	''' </summary>
-	Private Shared Function Trace(ByVal edge As Microgrid.GEdge, ByVal fromNode As Microgrid.GNode, ByVal ancestry As Path, ByVal into As List(Of Path), ByVal hashCache As HashSet(Of Integer)) As Pair(Of UtilFuncs.TraceResult, Integer)
+	Private Function Trace(ByVal edge As Microgrid.GEdge, ByVal fromNode As Microgrid.GNode, ByVal ancestry As Path, ByVal into As List(Of Path), ByVal hashCache As HashSet(Of Integer)) As Pair(Of UtilFuncs.TraceResult, Integer)
 		Dim pcOrig As Integer = into.Count
 		Dim lineConnectsToAncestry As Boolean = EdgeConnectsToPriorAssets(edge, ancestry, fromNode)
 
@@ -96,7 +96,7 @@ Partial Public Class UtilFuncs
 		Return MakePair(lTraceResult, into.Count - pcOrig)
 	End Function
 
-	Private Shared Function AllEdgesConnectToPriorAssets(ByVal node As Microgrid.GNode, ByVal ancestry As Path) As Boolean
+	Private Function AllEdgesConnectToPriorAssets(ByVal node As Microgrid.GNode, ByVal ancestry As Path) As Boolean
 		For Each edge As Microgrid.GEdge In node.OutEdges
 			If Not (EdgeConnectsToPriorAssets(edge, ancestry, node)) Then
 				Return False
@@ -105,7 +105,7 @@ Partial Public Class UtilFuncs
 		Return True
 	End Function
 
-	Private Shared Function EdgeConnectsToPriorAssets(ByVal edge As Microgrid.GEdge, ByVal ancestry As Path, ByVal ignore As Microgrid.GNode) As Boolean
+	Private Function EdgeConnectsToPriorAssets(ByVal edge As Microgrid.GEdge, ByVal ancestry As Path, ByVal ignore As Microgrid.GNode) As Boolean
 		' The far node counts as prior when it is either end of the path, or when its asset is
 		' already in the path. A null MGNode counts only as an end node.
 		Dim connectsToNode As Microgrid.GNode = If(edge.Node1 Is ignore, edge.Node2, edge.Node1)
@@ -126,7 +126,7 @@ Partial Public Class UtilFuncs
 		Accounted = 3
 	End Enum
 
-	Private Shared Function HashPathAssets(ByVal pth As Path) As Integer
+	Private Function HashPathAssets(ByVal pth As Path) As Integer
 		Dim unique_guids As New List(Of IUniquelyIdentified)(pth.AllAssets)
 		If pth.HasNode1 Then
 			unique_guids.Add(pth.Node1)
@@ -139,12 +139,12 @@ Partial Public Class UtilFuncs
 
 		Dim hash As Integer = 0
 		For Each unique_asset As IUniquelyIdentified In unique_guids
-			hash = hash.HashCombine(unique_asset)
+			hash = Common.Util.UtilFuncs.HashCombine(hash, unique_asset.GUID.GetHashCode())
 		Next unique_asset
 		Return hash
 	End Function
 
-	Private Shared Function AddTerminalNode(ByVal node As IMicrogridNode, ByVal pth As Path) As Pair(Of Boolean, Boolean)
+	Private Function AddTerminalNode(ByVal node As IMicrogridNode, ByVal pth As Path) As Pair(Of Boolean, Boolean)
 		' A graph node with no microgrid node ends the path without setting Node2.
 		If node Is Nothing Then
 			Return MakePair(True, True) ' Create Path
@@ -156,7 +156,7 @@ Partial Public Class UtilFuncs
 		End If
 	End Function
 
-	Private Shared Function AddPathItem(ByVal n As IMicrogridNode, ByVal toPth As Path) As Pair(Of Boolean, AddIntermediateResult)
+	Private Function AddPathItem(ByVal n As IMicrogridNode, ByVal toPth As Path) As Pair(Of Boolean, AddIntermediateResult)
 		' The types are tried in a fixed order, and the first type that matches decides the
 		' result.
 		Dim res As Pair(Of Boolean, AddIntermediateResult) = TryAddIntermediate(Of Switch)(n, toPth.Switches, Sub(v) toPth.AddSwitch(v))
@@ -206,7 +206,7 @@ Partial Public Class UtilFuncs
 		Undefined = 9
 	End Enum
 
-	Private Shared Function TryAddIntermediate(Of IntT As Class)(ByVal n As IMicrogridNode, ByVal addCol As IReadOnlyKeyedCollection(Of Guid, IntT), ByVal addFunc As Action(Of IntT)) As Pair(Of Boolean, AddIntermediateResult)
+	Private Function TryAddIntermediate(Of IntT As Class)(ByVal n As IMicrogridNode, ByVal addCol As IReadOnlyKeyedCollection(Of Guid, IntT), ByVal addFunc As Action(Of IntT)) As Pair(Of Boolean, AddIntermediateResult)
 		Dim ret_val As Pair(Of Boolean, AddIntermediateResult) = MakePair(False, AddIntermediateResult.NotIntermediate)
 
 		' A null node or one of another type gives (False, NotIntermediate).
@@ -225,7 +225,7 @@ Partial Public Class UtilFuncs
 	End Function
 
 	' only return a GEdge when there is only one GEdge of connection
-	Private Shared Function FindOnlyConnection(ByVal fromNode As Microgrid.GNode) As Microgrid.GEdge
+	Private Function FindOnlyConnection(ByVal fromNode As Microgrid.GNode) As Microgrid.GEdge
 		Dim value As Microgrid.GEdge = Nothing
 		' In and out edges are counted together, so a node with no edges or with two or more edges
 		' yields Nothing.
@@ -292,7 +292,7 @@ Partial Public Class UtilFuncs
 			Dim m2 = TryCast(y, MissionFunction)
 
 			' _checkGUID picks EqualsMaybeNull or NonGUIDEqualsMaybeNull. The hash ignores it.
-			Dim retval = If(_checkGUID, m1.EqualsMaybeNull(m2), m1.NonGUIDEqualsMaybeNull(m2))
+			Dim retval = If(_checkGUID, Common.Util.UtilFuncs.EqualsMaybeNull(m1, m2), Common.Identified.UtilFuncs.NonGUIDEqualsMaybeNull(m1, m2))
 
 			Return retval
 		End Function
@@ -317,10 +317,10 @@ Partial Public Class UtilFuncs
 			Dim m1 = TryCast(x, Common.Entities.IEntity)
 			Dim m2 = TryCast(y, Common.Entities.IEntity)
 
-			Return If(Not _checkGUID, m1.NonGUIDEqualsMaybeNull(m2), m1.EqualsMaybeNull(m2))
+			Return If(Not _checkGUID, Common.Identified.UtilFuncs.NonGUIDEqualsMaybeNull(m1, m2), Common.Util.UtilFuncs.EqualsMaybeNull(m1, m2))
 		End Function
 	End Class
-End Class
+End Module
 
 <Serializable()> Public Class MissionNodeData
 	Public Property NodeType As String

@@ -5,13 +5,13 @@ Imports Common.Entities
 Imports Common.Tuples
 Imports Common.Util
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
    ''' <summary>
    ''' Gets the property entries of the given load section
    ''' </summary>
    ''' <param name="ls">Load sections</param>
    ''' <param name="pe">The property entry to which properties will be added.</param>
-   Public Shared Sub LoadLoadSectionPropertyEntries(ls As ILoadSection, pe As PropertyEntry)
+   Public Sub LoadLoadSectionPropertyEntries(ls As ILoadSection, pe As PropertyEntry)
       'add property for "all loads"
       Dim agLs = ls.LoadValues
       Dim pdoc As String = "Statistics for loads of all tiers aggregated into a single profile."
@@ -76,7 +76,7 @@ Partial Public Class UtilFuncs
    ''' <summary>
    ''' Gets the property entries of the given load data
    ''' </summary>
-   Public Shared Sub LoadLoadConfigurationsPropertyEntries(lt As LoadDataWithTier, pe As PropertyEntry, Optional style As PropertyStyle = Nothing)
+   Public Sub LoadLoadConfigurationsPropertyEntries(lt As LoadDataWithTier, pe As PropertyEntry, Optional style As PropertyStyle = Nothing)
       ' When no style is given, values are shown in the power style.
       If style Is Nothing Then style = PropertyEntry.POWER_STYLE
 
@@ -99,7 +99,7 @@ Partial Public Class UtilFuncs
    ''' <param name="specced">The ISpecified to get parameter entries for</param>
    ''' <param name="pe">The property entry to add</param>
    ''' <param name="sr">the site realization to which we should restrict our view (leave null to show everything)</param>
-   Public Shared Sub LoadSpecificationPropertyEntries(Of SpecT As Specification)(specced As ISpecified(Of SpecT), pe As PropertyEntry, sr As SiteRealization)
+   Public Sub LoadSpecificationPropertyEntries(Of SpecT As Specification)(specced As ISpecified(Of SpecT), pe As PropertyEntry, sr As SiteRealization)
       With specced
          Dim allSpecs = .Specifications
          Dim specs As IEnumerable(Of SpecT) = allSpecs
@@ -149,7 +149,7 @@ Partial Public Class UtilFuncs
    ''' <summary>
    ''' Get the voltage statistic properties of the given entity.
    ''' </summary>
-   Public Shared Sub GetVoltageStatisticProperties(entity As IVoltageStatistics, pe As PropertyEntry)
+   Public Sub GetVoltageStatisticProperties(entity As IVoltageStatistics, pe As PropertyEntry)
       ' Assets without voltage results get no voltage entries at all.
       If Not entity.HasVoltageResults Then Return
 
@@ -175,13 +175,13 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="lst">The list to be formatted</param>
    ''' <param name="valFmt">The format to use for each list entry</param>
-   Public Shared Function FormatListToReadonlyStringList(lst As IEnumerable(Of Double), Optional valFmt As String = "0.00") As String
+   Public Function FormatListToReadonlyStringList(lst As IEnumerable(Of Double), Optional valFmt As String = "0.00") As String
       ' An empty sequence yields "[]". For example, {1, 2.5} with the default format gives
       ' "[1.00, 2.50]". Digits follow the current culture, so the decimal separator may be a
       ' comma.
       Dim lstString As String = "["
       Dim firstAdded As Boolean = True
-      For Each d In lst
+      For Each d As Double In lst
          ' The first item gets no leading separator, and every later item is prefixed with ",
          ' ".
          lstString &= If(firstAdded, "", ", ") & d.ToString(valFmt)
@@ -196,12 +196,12 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="lst">The list to be formatted</param>
    ''' <param name="valFmt">The format to use for the value within the parens.</param>
-   Public Shared Function FormatPairListToReadonlyStringList(lst As IEnumerable(Of Pair(Of Double, Double)), Optional valFmt As String = "0.00") As String
+   Public Function FormatPairListToReadonlyStringList(lst As IEnumerable(Of Pair(Of Double, Double)), Optional valFmt As String = "0.00") As String
       ' An empty sequence yields "[]". For example, {(1, 2)} with the default format gives
       ' "[(1.00, 2.00)]".
       Dim lstString As String = "["
       Dim firstAdded As Boolean = True
-      For Each d In lst
+      For Each d As Pair(Of Double, Double) In lst
          lstString &= If(firstAdded, "", ", ") & "(" & d.First.ToString(valFmt)
          lstString &= ", "
          lstString &= d.Second.ToString(valFmt) & ")"
@@ -215,7 +215,7 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="forEnt">Entity to get properties for</param>
    ''' <param name="pe">Propertyt entry to supply the properties.</param>
-   Public Shared Sub GetEntityProperties(forEnt As IEntity, pe As PropertyEntry)
+   Public Sub GetEntityProperties(forEnt As IEntity, pe As PropertyEntry)
       pe.AddSubProperty("Name", forEnt.StringID, "Basic Properties")
       ' A notes row is added only when the notes are non-empty. The name row is always added.
       If Not String.IsNullOrEmpty(forEnt.Notes) Then pe.AddSubProperty("Notes", forEnt.Notes, "Basic Properties")
@@ -226,7 +226,7 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="linkStats">Link statistics object. If this object is nothing/null, it is silently ignored.</param>
    ''' <param name="pe">Property entry recieving properties</param>
-   Public Shared Sub GetWaterLinkStatProperties(linkStats As IWaterLinkStatistics, pe As PropertyEntry)
+   Public Sub GetWaterLinkStatProperties(linkStats As IWaterLinkStatistics, pe As PropertyEntry)
       ' A null statistics object adds nothing and raises no error.
       If linkStats IsNot Nothing Then 'in the case of a SPECIFIC NODE, flowrates will not be set; hence the check here...
          pe.AddSubProperty("Min", linkStats.Flowrate.Min, "Flow Rate", "The minimum flow rate recorded through this link at any time.", PropertyEntry.LENGTH_STYLE)
@@ -247,7 +247,7 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="pe">Property entry recieving properties</param>
    ''' <param name="vn">Voltage node</param>
-   Public Shared Sub GetNominalVoltageProperties(pe As PropertyEntry, vn As IVoltageNode)
+   Public Sub GetNominalVoltageProperties(pe As PropertyEntry, vn As IVoltageNode)
       ' Only the real component of the voltage is shown.
       pe.AddSubProperty("Real", vn.Voltage.Real, "Nominal Voltage", "The real component of the voltage at this bus",
                         PropertyEntry.VOLTAGE_STYLE)
@@ -258,7 +258,7 @@ Partial Public Class UtilFuncs
    ''' </summary>
    ''' <param name="pe">Property entry recieving properties</param>
    ''' <param name="ii">Asset implementing Impedes interface</param>
-   Public Shared Sub GetNominalImpedanceProperties(pe As PropertyEntry, ii As IImpedes)
+   Public Sub GetNominalImpedanceProperties(pe As PropertyEntry, ii As IImpedes)
       ' Only the real component of the impedance is shown.
       pe.AddSubProperty("Real", ii.Impedance.Real, "Impedance", "The real component of the impedance of this line spec (per unit length)",
                         PropertyEntry.IMPEDANCE_PER_LEN_STYLE)
@@ -267,7 +267,7 @@ Partial Public Class UtilFuncs
    ''' <summary>
    ''' Gets properties of load (produced/consumed), aggregating stats from all load tiers and then breaking down values by tier if multiple tiers exist
    ''' </summary>
-   Public Shared Sub GetLoadProperties(pe As PropertyEntry, fli As Tuple(Of Double, Double, Double), lts As IEnumerable(Of LoadTier), fltGet As Func(Of LoadTier, Tuple(Of Double, Double, Double)), Optional style As PropertyStyle = Nothing, Optional category As String = "Load")
+   Public Sub GetLoadProperties(pe As PropertyEntry, fli As Tuple(Of Double, Double, Double), lts As IEnumerable(Of LoadTier), fltGet As Func(Of LoadTier, Tuple(Of Double, Double, Double)), Optional style As PropertyStyle = Nothing, Optional category As String = "Load")
       If style Is Nothing Then style = PropertyEntry.POWER_STYLE
 
       ' The category is lowercased so it reads naturally inside the description sentence.
@@ -301,7 +301,7 @@ Partial Public Class UtilFuncs
    ''' Loads the property entries for the load service stats of a given entity
    ''' </summary>
    ''' <param name="pe">The property entry to put it all in.</param>
-   Public Shared Sub LoadLoadServicePropertyEntries(lStats As ILoadedStatistics, puStats As UnreliableStatistics, pe As PropertyEntry)
+   Public Sub LoadLoadServicePropertyEntries(lStats As ILoadedStatistics, puStats As UnreliableStatistics, pe As PropertyEntry)
       ' A negative minimum tier means no tier has data, so no load service entries are added.
       Dim minTier = lStats.MinNonZeroTier
       If minTier < 0 Then Exit Sub
@@ -310,7 +310,7 @@ Partial Public Class UtilFuncs
       ' The range is inclusive of both ends. Tiers with neither served nor unserved samples are
       ' skipped, so gaps between priorities produce no entries.
       For t = minTier To lStats.MaxLoadTier
-         If lStats(t).Count = 0 AndAlso lStats.TotalLoadNotServed(t).Count = 0 Then
+         If lStats.TotalLoadServed(t).Count = 0 AndAlso lStats.TotalLoadNotServed(t).Count = 0 Then
             Continue For
          End If
 
@@ -337,12 +337,12 @@ Partial Public Class UtilFuncs
          pppe3.AddSubProperty(DBTOrDeployment(True) & " Occurrences with Post-Startup Load Loss", dbtSU, "", "", PropertyEntry.PCT2_STYLE)
 
          Dim pppppe = pppe2.AddSubProperty("Load Served")
-         pppppe.AddSubProperty("Total", lStats(t).Sum, "", "", PropertyEntry.ENERGY_STYLE)
-         pppppe.AddSubProperty("Min", lStats(t).Min, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
-         pppppe.AddSubProperty("Max", lStats(t).Max, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
-         pppppe.AddSubProperty("Average", lStats(t).Mean, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
-         pppppe.AddSubProperty("Standard Deviation", lStats(t).StandardDeviation, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
-         pppppe.AddSubProperty("Variance", lStats(t).Variance, "", "", PropertyEntry.ENERGY_VAR_PER_OUTAGE_STYLE)
+         pppppe.AddSubProperty("Total", lStats.TotalLoadServed(t).Sum, "", "", PropertyEntry.ENERGY_STYLE)
+         pppppe.AddSubProperty("Min", lStats.TotalLoadServed(t).Min, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
+         pppppe.AddSubProperty("Max", lStats.TotalLoadServed(t).Max, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
+         pppppe.AddSubProperty("Average", lStats.TotalLoadServed(t).Mean, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
+         pppppe.AddSubProperty("Standard Deviation", lStats.TotalLoadServed(t).StandardDeviation, "", "", PropertyEntry.ENERGY_PER_OUTAGE_STYLE)
+         pppppe.AddSubProperty("Variance", lStats.TotalLoadServed(t).Variance, "", "", PropertyEntry.ENERGY_VAR_PER_OUTAGE_STYLE)
 
          pppppe = pppe2.AddSubProperty("Load Not Served")
          pppppe.AddSubProperty("Total", lStats.TotalLoadNotServed(t).Sum, "", "", PropertyEntry.ENERGY_STYLE)
@@ -399,7 +399,7 @@ Partial Public Class UtilFuncs
    ''' Loads overload statistic property entries for a given entity.
    ''' </summary>
    ''' <param name="pe">The property entry to put it all in.</param>
-   Public Shared Sub LoadCapacityLimitedPropertyEntries(stats As ICapacityLimitedStatistics, puStats As PowerUtilityStatistics, pe As PropertyEntry)
+   Public Sub LoadCapacityLimitedPropertyEntries(stats As ICapacityLimitedStatistics, puStats As PowerUtilityStatistics, pe As PropertyEntry)
       ' Overload counts and magnitudes go under "Overloads". Their durations go separately
       ' under "Overload Periods" below.
       With stats.Overload
@@ -436,4 +436,4 @@ Partial Public Class UtilFuncs
                      "A histogram of the percentage of " & OutageOrDeployment(False) &
                      " time during which this asset was overloaded.  This does not indicate degree of overload.")
    End Sub
-End Class
+End Module

@@ -16,7 +16,7 @@ Imports Common.Events
 Imports Common.Exceptions
 Imports Common.Units.Managed
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
 #Region "Property grid utilities"
 
@@ -29,7 +29,7 @@ Partial Public Class UtilFuncs
     ''' <param name="pe">The property entry to load into.</param>
     ''' <param name="dtCat">Optional defaulted category for the failure stats (since this
     ''' has changed over time).</param>
-    Public Shared Sub LoadUnreliableStatPropertyEntries(Of FMT As FailureMode)(unrel As IUnreliable(Of FMT), unrelStats As IUnreliableStatistics,
+    Public Sub LoadUnreliableStatPropertyEntries(Of FMT As FailureMode)(unrel As IUnreliable(Of FMT), unrelStats As IUnreliableStatistics,
                                                                                              spec As IUnreliable(Of FailureMode), pe As PropertyEntry, 
                                                                                              Optional dtCat As String = "Failure Statistics")
         ' Nothing is added when no statistics are given, not even the category.
@@ -43,18 +43,18 @@ Partial Public Class UtilFuncs
             ' shown.
             If numOccs > 0 Then
                 Dim outages = downtime.AddSubProperty("Downtime")
-                outages.AddSubProperty("Min", unrelStats.OutageDuration.Min, , "The minimum amount of downtime recorded for any failure.", HOURS_STYLE)
-                outages.AddSubProperty("Max", unrelStats.OutageDuration.Max, , "The maximum amount of downtime recorded for any failure.", HOURS_STYLE)
-                outages.AddSubProperty("Average", unrelStats.OutageDuration.Mean, , "The average amount of downtime recorded for all failures.", HOURS_STYLE)
-                outages.AddSubProperty("Total", unrelStats.OutageDuration.Sum, , "The sum of all downtime time recorded for all failures.", HOURS_STYLE)
+                outages.AddSubProperty("Min", unrelStats.OutageDuration.Min, , "The minimum amount of downtime recorded for any failure.", PropertyEntry.HOURS_STYLE)
+                outages.AddSubProperty("Max", unrelStats.OutageDuration.Max, , "The maximum amount of downtime recorded for any failure.", PropertyEntry.HOURS_STYLE)
+                outages.AddSubProperty("Average", unrelStats.OutageDuration.Mean, , "The average amount of downtime recorded for all failures.", PropertyEntry.HOURS_STYLE)
+                outages.AddSubProperty("Total", unrelStats.OutageDuration.Sum, , "The sum of all downtime time recorded for all failures.", PropertyEntry.HOURS_STYLE)
 
                 Dim opTime = unrelStats.OperationalDuration
                 Dim onTime = downtime.AddSubProperty("Operational Time")
-                onTime.AddSubProperty("Min", opTime.Min, , "The minimum amount of operational time between any two failures.", HOURS_STYLE)
-                onTime.AddSubProperty("Max", opTime.Max, , "The maximum amount of operational time between any two failures.", HOURS_STYLE)
-                onTime.AddSubProperty("Average", opTime.Mean, , "The average amount of operational time between any two failures.", HOURS_STYLE)
+                onTime.AddSubProperty("Min", opTime.Min, , "The minimum amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
+                onTime.AddSubProperty("Max", opTime.Max, , "The maximum amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
+                onTime.AddSubProperty("Average", opTime.Mean, , "The average amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
                 ' DBTOrDeployment always yields "DBT", so this text ends in "between all DBTs."
-                onTime.AddSubProperty("Total", opTime.Sum, , $"The sum of all operational time recorded between all {DBTOrDeployment}s.", HOURS_STYLE)
+                onTime.AddSubProperty("Total", opTime.Sum, , $"The sum of all operational time recorded between all {DBTOrDeployment}s.", PropertyEntry.HOURS_STYLE)
 
                 '   Gather the attributions
                 '   -----------------------
@@ -91,9 +91,9 @@ Partial Public Class UtilFuncs
                                 Dim ftme = downtime.AddSubProperty(fm.StringID)
                                 Dim entry = ftme.AddSubProperty("Downtime")
                                 entry.AddSubProperty("Occurrences", curOccs, , "The number of failures that are attributed to this failure mode.")
-                                entry.AddSubProperty("Min", attr.Min, , $"The minimum amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", HOURS_STYLE)
-                                entry.AddSubProperty("Max", attr.Max, , $"The maximum amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", HOURS_STYLE)
-                                entry.AddSubProperty("Average", attr.Mean, , $"The average amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", HOURS_STYLE)
+                                entry.AddSubProperty("Min", attr.Min, , $"The minimum amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
+                                entry.AddSubProperty("Max", attr.Max, , $"The maximum amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
+                                entry.AddSubProperty("Average", attr.Mean, , $"The average amount of downtime attributed to the failure mode for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
 
                                 Dim modeStat As FailureModeStatistics = Nothing
                                 ' Per-mode operational time is shown only when mode statistics
@@ -101,10 +101,10 @@ Partial Public Class UtilFuncs
                                 If modeStats.TryGetValue(fm.GUID, modeStat) Then
                                     Dim opT = modeStat.OperationalDuration
                                     Dim onEntry = ftme.AddSubProperty("Operational Time")
-                                    onEntry.AddSubProperty("Min", opT.Min, , "The minimum amount of operational time between any two failures.", HOURS_STYLE)
-                                    onEntry.AddSubProperty("Max", opT.Max, , "The maximum amount of operational time between any two failures.", HOURS_STYLE)
-                                    onEntry.AddSubProperty("Average", opT.Mean, , "The average amount of operational time between any two failures.", HOURS_STYLE)
-                                    onEntry.AddSubProperty("Total", opT.Sum, , $"The sum of all operational time recorded between all {DBTOrDeployment}s.", HOURS_STYLE)
+                                    onEntry.AddSubProperty("Min", opT.Min, , "The minimum amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
+                                    onEntry.AddSubProperty("Max", opT.Max, , "The maximum amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
+                                    onEntry.AddSubProperty("Average", opT.Mean, , "The average amount of operational time between any two failures.", PropertyEntry.HOURS_STYLE)
+                                    onEntry.AddSubProperty("Total", opT.Sum, , $"The sum of all operational time recorded between all {DBTOrDeployment}s.", PropertyEntry.HOURS_STYLE)
                                 End If
                             End If
                         End If
@@ -132,9 +132,9 @@ Partial Public Class UtilFuncs
                                 Else
                                     Dim entry = downtime.AddSubProperty(fcrv.StringID)
                                     entry.AddSubProperty("Occurrences", curOccs, , $"The number of failures that are attributed to this fragility.")
-                                    entry.AddSubProperty("Min", attr.Min, , $"The minimum amount of downtime attributed to the fragility for any {DBTOrDeployment}.", HOURS_STYLE)
-                                    entry.AddSubProperty("Max", attr.Max, , $"The maximum amount of downtime attributed to the fragility for any {DBTOrDeployment}.", HOURS_STYLE)
-                                    entry.AddSubProperty("Average", attr.Mean, , $"The average amount of downtime attributed to the fragility for any {DBTOrDeployment}.", HOURS_STYLE)
+                                    entry.AddSubProperty("Min", attr.Min, , $"The minimum amount of downtime attributed to the fragility for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
+                                    entry.AddSubProperty("Max", attr.Max, , $"The maximum amount of downtime attributed to the fragility for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
+                                    entry.AddSubProperty("Average", attr.Mean, , $"The average amount of downtime attributed to the fragility for any {DBTOrDeployment}.", PropertyEntry.HOURS_STYLE)
                                 End If
                             End If
                         Next
@@ -144,7 +144,7 @@ Partial Public Class UtilFuncs
         End If
     End Sub
 
-    Public Shared Sub LoadUnreliablePropertyEntries(Of FMT As FailureMode)(u As IUnreliable(Of FMT), pe As PropertyEntry)
+    Public Sub LoadUnreliablePropertyEntries(Of FMT As FailureMode)(u As IUnreliable(Of FMT), pe As PropertyEntry)
         '   Deal with failure modes. If there are any, just split them into a sub-pe so there's
         '   a clear demarcation on the screen
         '   ------------------------------------------------------------------------------------
@@ -165,7 +165,7 @@ Partial Public Class UtilFuncs
     ''' For helping load the fragility curves into the Property Grid. ONLY USE FOR
     ''' EDITABLE FRAGILITY CURVES.
     ''' </summary>
-    Public Shared Sub LoadFragilePropertyEntries(f As IFragile, pe As PropertyEntry)
+    Public Sub LoadFragilePropertyEntries(f As IFragile, pe As PropertyEntry)
         '   Deal with fragility curves. If there are any, just split them into a sub-pe so there's
         '   a clear demarcation on the screen
         '   ------------------------------------------------------------------------------------
@@ -178,7 +178,7 @@ Partial Public Class UtilFuncs
 
                 ' Without a probability generator, the style carries no units and the value is an
                 ' empty string.
-                Dim unitsStyle = New PropertyStyle(, , If(pg IsNot Nothing, pg.Units, Nothing))
+                Dim unitsStyle = New PropertyStyle("", "", If(pg IsNot Nothing, pg.Units, Nothing))
                 entry.AddSubProperty("Probability Generator", If(pg Is Nothing, "", pg.ToString()),
                                      , , unitsStyle)
 
@@ -188,7 +188,7 @@ Partial Public Class UtilFuncs
         End If
     End Sub
 
-    Public Shared Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, ByVal binFormat As UnaryFunction(Of String, Double), Optional ByVal valueFormat As PropertyStyle = Nothing,
+    Public Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, ByVal binFormat As UnaryFunction(Of String, Double), Optional ByVal valueFormat As PropertyStyle = Nothing,
                                      Optional entryName As String = "Histogram")
         ' A divisor of 1 leaves the bin values unscaled.
         WriteHistogram(hist, into, category, 1, binFormat, valueFormat, entryName)
@@ -199,7 +199,7 @@ Partial Public Class UtilFuncs
     ''' Helper method for writing out a set of histogram values to
     ''' a property entry.
     ''' </summary>
-    Public Shared Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, divisor As Double, ByVal binFormat As UnaryFunction(Of String, Double), Optional ByVal valueFormat As PropertyStyle = Nothing,
+    Public Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, divisor As Double, ByVal binFormat As UnaryFunction(Of String, Double), Optional ByVal valueFormat As PropertyStyle = Nothing,
                                      Optional entryName As String = "Histogram", Optional comparator As String = "<= ")
         Dim entry = into.AddSubProperty(entryName, , category)
         ' A divisor of -1 means normalize by the histogram's total, so the bins become fractions
@@ -223,7 +223,7 @@ Partial Public Class UtilFuncs
     ''' <param name="into">PropertyEntry to load Histogram in to</param>
     ''' <param name="category">String to categorize the PropertyEntry</param>
     ''' <param name="format">Formatting string for PropertyEntry Value</param>
-    Public Shared Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, Optional ByVal format As String = "", Optional entryName As String = "Histogram")
+    Public Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, Optional ByVal format As String = "", Optional entryName As String = "Histogram")
         '   <= ##.## hrs: ###.###
         '   -------------------------
         Dim entry = into.AddSubProperty(entryName, , category)
@@ -236,7 +236,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Public Shared Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, ByVal formatter As UnaryFunction(Of String, Double), Optional entryName As String = "Histogram")
+    Public Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, ByVal formatter As UnaryFunction(Of String, Double), Optional entryName As String = "Histogram")
         Dim entry = into.AddSubProperty(entryName, , category)
         For Each pr In hist.Data
             Dim binVal = pr.Second
@@ -247,13 +247,13 @@ Partial Public Class UtilFuncs
 
     ''' <param name="into">PropertyEntry to add historgram to</param>
     ''' <param name="valueFormat">PropertyStyle of the value type</param>
-    Public Shared Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, Optional binFormat As String = "", Optional ByVal valueFormat As PropertyStyle = Nothing, Optional entryName As String = "Histogram")
+    Public Sub WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, Optional binFormat As String = "", Optional ByVal valueFormat As PropertyStyle = Nothing, Optional entryName As String = "Histogram")
         ' The named arguments select the overload that takes a string bin format, with a divisor
         ' of 1 so the values stay unscaled.
         WriteHistogram(hist, into, category, 1, binFormat:=binFormat, valueFormat:=valueFormat, entryName:=entryName)
     End Sub
 
-    Public Shared Function WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, divisor As Double, Optional ByVal binFormat As String = "",
+    Public Function WriteHistogram(hist As HistogramStat, into As PropertyEntry, category As String, divisor As Double, Optional ByVal binFormat As String = "",
                                           Optional valueFormat As PropertyStyle = Nothing, Optional ByVal entryName As String = "Histogram",
                                           Optional ByVal desc As String = "") As PropertyEntry
         Dim entry = into.AddSubProperty(entryName,,category, desc)
@@ -275,7 +275,7 @@ Partial Public Class UtilFuncs
     ''' <param name="stats">GeneratorStatistics</param>
     ''' <param name="into">PropertyEntry to add historgram to</param>
     ''' <param name="valueFormat">PropertyStyle of the value type</param>
-    Public Shared Sub WriteGeneratorUtilHistogram(stats As GeneratorStatistics, into As PropertyEntry, Optional ByVal valueFormat As PropertyStyle = Nothing)
+    Public Sub WriteGeneratorUtilHistogram(stats As GeneratorStatistics, into As PropertyEntry, Optional ByVal valueFormat As PropertyStyle = Nothing)
         '   Sum of histogram is 100%.
         '   -------------------------
         Dim utilHist = stats.UtilizationHistogram
@@ -300,7 +300,7 @@ Partial Public Class UtilFuncs
     ''' <param name="stats">GeneratorStatistics</param>
     ''' <param name="into">PropertyEntry to add historgram to</param>
     ''' <param name="valueFormat">PropertyStyle of the value type</param>
-    Public Shared Sub WriteGeneratorHeatUtilHistogram(stats As GeneratorStatistics, into As PropertyEntry, Optional ByVal valueFormat As PropertyStyle = Nothing)
+    Public Sub WriteGeneratorHeatUtilHistogram(stats As GeneratorStatistics, into As PropertyEntry, Optional ByVal valueFormat As PropertyStyle = Nothing)
         '   Sum of histogram is 100%.
         '   -------------------------
         Dim utilHist = stats.HeatUtilizationHistogram
@@ -318,7 +318,7 @@ Partial Public Class UtilFuncs
 
 #End Region
 
-    Public Shared Function HrsToMilitaryTime(toFmt As Double) As String
+    Public Function HrsToMilitaryTime(toFmt As Double) As String
         '   Add the leading 0 (if required) followed by the hours part, then minutes followed by 'hrs'.
         '   --------------------------------------------------------------------------------------------
         Dim sAns = (If(toFmt < 10.0, "0", String.Empty))
@@ -338,7 +338,7 @@ Partial Public Class UtilFuncs
         Return sAns & " hrs"
     End Function
 
-    Public Shared Function AreOnSeparateAssetPaths(node1 As IMicrogridEntity, node2 As IMicrogridEntity) As Boolean
+    Public Function AreOnSeparateAssetPaths(node1 As IMicrogridEntity, node2 As IMicrogridEntity) As Boolean
         ' A node is never on a separate path from itself.
         If node1 Is node2 Then Return False
 
@@ -349,14 +349,14 @@ Partial Public Class UtilFuncs
         Return trms1.Intersect(trms2).Count = 0
     End Function
 
-    Public Shared ReadOnly Property HasPowerflowResults(stats As IVoltageStatistics) As Boolean
+    Public ReadOnly Property HasPowerflowResults(stats As IVoltageStatistics) As Boolean
         Get
             ' Nothing statistics mean no results rather than an error.
             Return stats IsNot Nothing AndAlso stats.HasVoltageResults
         End Get
     End Property
 
-    Public Shared ReadOnly Property IsDirectionalNode(node As IWaterNode) As Boolean
+    Public ReadOnly Property IsDirectionalNode(node As IWaterNode) As Boolean
         Get
             ' Only pumps are treated as directional; every other water node type gives False.
             Return TypeOf node Is WaterPump
@@ -366,7 +366,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Deprecated. WaterJunction no longer uses FlowTypeEnum.
     ''' </summary>
-    Public Shared Sub UninstallAllTemporaryJunctions(allSols As DRANONO.IterationDataSet)
+    Public Sub UninstallAllTemporaryJunctions(allSols As DRANONO.IterationDataSet)
     End Sub
 
     ''' <summary>
@@ -394,7 +394,7 @@ Partial Public Class UtilFuncs
     ''' <param name="addPropChangeUndo">Toggles whether a property change undo is added by the property change
     ''' handoff method that deals with propagating voltage change information to other components
     ''' and the UI.</param>
-    Public Shared Sub SetVoltage(Of SenderT As {IVoltageNode, IEntity})(mgr As UndoManager, sender As SenderT, newVoltage As Numerics.Complex,
+    Public Sub SetVoltage(Of SenderT As {IVoltageNode, IEntity})(mgr As UndoManager, sender As SenderT, newVoltage As Numerics.Complex,
                                                          changingEvt As EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Numerics.Complex)),
                                                          afterChangingEvt As EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Numerics.Complex)),
                                                          changedEvt As EventHandler(Of IVoltageNode, ModifiedValueWithUndoEventArgs(Of Numerics.Complex)),
@@ -420,7 +420,7 @@ Partial Public Class UtilFuncs
                                               changedEvt,
                                               changeCanceledEvt,
                                               propChngRaiser, voltPrpt, "voltage change",
-                                              BuildChangeDescription("Voltage", sender,
+                                              Common.Entities.UtilFuncs.BuildChangeDescription("Voltage", sender,
                                                                      oldVolt, newVoltage),
                                               undos,
                                               Nothing,
@@ -438,7 +438,7 @@ Partial Public Class UtilFuncs
     ''' <param name="errLog">The error logger</param>
     ''' <param name="withTag">The tag of the prototype error message to look for.</param>
     ''' <param name="tmplArgs">The template arguments use to create the bulk log entry.</param>
-    Public Shared Sub CompressMessagesInLog([errLog] As Log, [withTag] As String, ParamArray tmplArgs() As Object)
+    Public Sub CompressMessagesInLog([errLog] As Log, [withTag] As String, ParamArray tmplArgs() As Object)
         ' Five or more entries with the tag are merged into one bulk entry.
         CompressMessagesInLogThreshold([errLog], [withTag], 5, tmplArgs)
     End Sub
@@ -456,7 +456,8 @@ Partial Public Class UtilFuncs
     ''' identified by the prototype message with <paramref name="withTag"/> for this method
     ''' to take action.</param>
     ''' <param name="tmplArgs">The template arguments use to create the bulk log entry.</param>
-    Public Shared Sub CompressMessagesInLogThreshold([errLog] As Log, [withTag] As String, threshold As Integer, ParamArray tmplArgs() As Object)
+    <System.Runtime.CompilerServices.Extension()>
+    Public Sub CompressMessagesInLogThreshold([errLog] As Log, [withTag] As String, threshold As Integer, ParamArray tmplArgs() As Object)
         ' The prototype registered under the tag fixes the category, so only entries in that
         ' category are examined.
         Dim proto = Driver.LogEntryRegistry.Prototype(withTag)
@@ -491,7 +492,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Converts all units for all the given entities storing the change.
     ''' </summary>
-    Public Shared Sub ConvertAllUnits(entities As IEnumerable(Of IWaterEntity), fromSys As Units.Managed.System, toSys As Units.Managed.System,
+    Public Sub ConvertAllUnits(entities As IEnumerable(Of IWaterEntity), fromSys As Units.Managed.System, toSys As Units.Managed.System,
                                              Optional undos As IUndoPack = Nothing)
         For Each ent In entities
             ' Each entity converts itself. undos may be Nothing, as the default allows.
@@ -502,7 +503,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Converts all units for all the given collections of entities storing the change.
     ''' </summary>
-    Public Shared Sub ConvertAllUnits(fromSys As Units.Managed.System, toSys As Units.Managed.System, undos As IUndoPack,
+    Public Sub ConvertAllUnits(fromSys As Units.Managed.System, toSys As Units.Managed.System, undos As IUndoPack,
                                              ParamArray entLists() As IEnumerable(Of IWaterEntity))
         For Each entList In entLists
             ' The lists are converted in the order given, all into the same undo pack.
@@ -514,7 +515,7 @@ Partial Public Class UtilFuncs
     ''' This function helps to convert units within the same system, that is, convert a quantity from one unit of the same system to another unit in the same system. 
     ''' The system will be checked before we call this function to ensure that they will be the same.
     ''' </summary>
-    Public Shared Function ConvertValue(value As Double, fromSys As Units.Managed.System, toSys As Units.Managed.System, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
+    Public Function ConvertValue(value As Double, fromSys As Units.Managed.System, toSys As Units.Managed.System, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
         ' Identity is tested before the null checks, so two Nothing systems return the value
         ' unchanged without throwing.
         If fromSys Is toSys Then
@@ -529,7 +530,7 @@ Partial Public Class UtilFuncs
     End Function
 
 
-    Public Shared Function ConvertValue(value As Double, fromSys As Units.Managed.System, toUnit As Units.Managed.Unit, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
+    Public Function ConvertValue(value As Double, fromSys As Units.Managed.System, toUnit As Units.Managed.Unit, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
         ' There is no same-system shortcut here. The unit overload still returns the value
         ' unchanged when both extracted units are the same instance.
         If fromSys Is Nothing Then Throw New ApplicationError("Cannot converter value given a null system to convert from.")
@@ -538,13 +539,13 @@ Partial Public Class UtilFuncs
     End Function
 
 
-    Public Shared Function ConvertValue(value As Double, fromUnit As Units.Managed.Unit, toSys As Units.Managed.System, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
+    Public Function ConvertValue(value As Double, fromUnit As Units.Managed.Unit, toSys As Units.Managed.System, unitExtractor As Func(Of Units.Managed.System, Units.Managed.Unit), Optional decPrec As Integer = -1) As Double
         If toSys Is Nothing Then Throw New ApplicationError("Cannot converter value given a null system to convert to.")
         Dim toUnit = unitExtractor(toSys)
         Return ConvertValue(value, fromUnit, toUnit, decPrec)
     End Function
 
-    Public Shared Function ConvertValue(value As Double, fromUnit As Units.Managed.Unit, toUnit As Units.Managed.Unit, Optional decPrec As Integer = -1) As Double
+    Public Function ConvertValue(value As Double, fromUnit As Units.Managed.Unit, toUnit As Units.Managed.Unit, Optional decPrec As Integer = -1) As Double
         ' Only the same instance short-circuits. Distinct Unit instances always go through the
         ' converter search, and two Nothing units return the value without throwing.
         If fromUnit Is toUnit Then
@@ -570,7 +571,7 @@ Partial Public Class UtilFuncs
     ''' code meaniness and potential problems in the future. If we change words or
     ''' want to localize this text somehow, this is a handy function to start with.
     ''' </remarks>
-    Public Shared ReadOnly Property OutageOrDeployment(Optional flCap As Boolean = Nothing) As String
+    Public ReadOnly Property OutageOrDeployment(Optional flCap As Boolean = Nothing) As String
         Get
             ' An Optional Boolean defaulted to Nothing is False, so omitting the flag gives the
             ' lowercase form.
@@ -578,7 +579,7 @@ Partial Public Class UtilFuncs
         End Get
     End Property
 
-    Public Shared ReadOnly Property AorAnOutageOrDeployment(Optional flCap As Boolean = Nothing) As String
+    Public ReadOnly Property AorAnOutageOrDeployment(Optional flCap As Boolean = Nothing) As String
         Get
             Return If(flCap, MakeAorAnPhrase("Outage", False), MakeAorAnPhrase("outage", False))
         End Get
@@ -593,20 +594,20 @@ Partial Public Class UtilFuncs
     ''' code meaniness and potential problems in the future. If we change words or
     ''' want to localize this text somehow, this is a handy function to start with.
     ''' </remarks>
-    Public Shared ReadOnly Property DBTOrDeployment(Optional flCap As Boolean = Nothing) As String
+    Public ReadOnly Property DBTOrDeployment(Optional flCap As Boolean = Nothing) As String
         Get
             ' Both branches return "DBT", so the flag has no effect.
             Return If(flCap, "DBT", "DBT")
         End Get
     End Property
 
-    Public Shared ReadOnly Property AorAnDBTOrDeployment(Optional flCap As Boolean = Nothing) As String
+    Public ReadOnly Property AorAnDBTOrDeployment(Optional flCap As Boolean = Nothing) As String
         Get
             Return If(flCap, MakeAorAnPhrase("DBT", False), MakeAorAnPhrase("DBT", False))
         End Get
     End Property
 
-    Public Shared Function HrsToMonthOfYear(toFmt As Double) As String
+    Public Function HrsToMonthOfYear(toFmt As Double) As String
         ' The year only anchors the DateTime; the month name does not depend on it.
         Dim curYr = 2023
         Dim midx = Common.Time.UtilFuncs.HrsToMonthOfYear(toFmt, curYr)
@@ -624,7 +625,7 @@ Partial Public Class UtilFuncs
     ''' a splice as a result. This method was abstracted here to cut down on the code and
     ''' provide consistency in performing this operation irrespective of where it comes from.
     ''' </summary>
-    Public Shared Sub DropAssetOnLine(asset As IMicrogridNode, onLine As Line, undos As IUndoPack)
+    Public Sub DropAssetOnLine(asset As IMicrogridNode, onLine As Line, undos As IUndoPack)
         Dim mg = onLine.Microgrid
         ' Captured up front so both halves follow the same naming rule. The first half is renamed
         ' before the second half is named.
@@ -655,11 +656,11 @@ Partial Public Class UtilFuncs
         ' These initial values are set without undo entries. The new line is registered with undo
         ' only when it is added to the microgrid at the end.
         Dim newLine = New Line(mg) With {.Length = len, .BaselineSpecification = onLine.BaselineSpecification}
-        newLine(undos) = asset
+        newLine.FirstNode(undos) = asset
         newLine.SecondNode(undos) = lineEndNode
         ' The new half also carries the original's specifications, in addition to the baseline
         ' specification set above.
-        CopyTo(onLine.Specifications, newLine.Specifications)
+        Common.Collections.UtilFuncs.CopyTo(onLine.Specifications, newLine.Specifications)
         If defName Then
             newLine.ResetToDefaultName(undos)
         Else
@@ -672,4 +673,4 @@ Partial Public Class UtilFuncs
 
 #End Region
 
-End Class
+End Module

@@ -20,7 +20,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports Common.Distributions
 Imports DRANONO
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
 #Region "Fields"
 
@@ -35,7 +35,7 @@ Partial Public Class UtilFuncs
     ''' runs from asset on. Each half gets half the length, e.g. 120 gives 60 and 60. The new
     ''' pipe copies the baseline and specifications.
     ''' </summary>
-    Public Shared Sub DropAssetOnPipe(ByVal asset As IWaterNode, ByVal onPipe As WaterPipe, ByVal undos As IUndoPack)
+    Public Sub DropAssetOnPipe(ByVal asset As IWaterNode, ByVal onPipe As WaterPipe, ByVal undos As IUndoPack)
         Dim network As WaterNetwork = onPipe.WaterNetwork
         ' Taken once, before onPipe is renamed, so both halves follow the same naming rule.
         Dim rename As Boolean = onPipe.HasDefaultName
@@ -69,7 +69,7 @@ Partial Public Class UtilFuncs
 
 #Region "Bounds Functions"
 
-    Public Shared Function ComputeBounds(ByVal ofNodes As IEnumerable(Of ILocated)) As RectangleF
+    Public Function ComputeBounds(ByVal ofNodes As IEnumerable(Of ILocated)) As RectangleF
         If (ofNodes.Count() = 0) Then Return EMPTY_RECT
         Dim minX As Single = Single.MaxValue
         Dim maxX As Single = Single.MinValue
@@ -93,7 +93,7 @@ Partial Public Class UtilFuncs
     ''' Union of two rectangles, skipping one equal to EMPTY_RECT. Example: (1,1,2,2) and
     ''' (2,3,3,1) give (1,1,4,3).
     ''' </summary>
-    Public Shared Function ComputeBounds(ByVal rect1 As RectangleF, ByVal rect2 As RectangleF) As RectangleF
+    Public Function ComputeBounds(ByVal rect1 As RectangleF, ByVal rect2 As RectangleF) As RectangleF
         If (rect1 = EMPTY_RECT) Then
             Return rect2
         ElseIf (rect2 = EMPTY_RECT) Then
@@ -111,7 +111,7 @@ Partial Public Class UtilFuncs
         End If
     End Function
 
-    Public Shared Function ComputeBounds(ByVal ofNodes As IEnumerable(Of ILocated), ByVal rect2 As RectangleF) As RectangleF
+    Public Function ComputeBounds(ByVal ofNodes As IEnumerable(Of ILocated), ByVal rect2 As RectangleF) As RectangleF
         Dim rect1 As RectangleF = ComputeBounds(ofNodes)
         Return If(rect2 = EMPTY_RECT, rect1, ComputeBounds(rect1, rect2))
     End Function
@@ -120,7 +120,7 @@ Partial Public Class UtilFuncs
     ''' initRect is merged in only when at least one node set is given; with none, the empty
     ''' rectangle is returned.
     ''' </summary>
-    Public Shared Function ComputeBounds(ByVal initRect As RectangleF, ByVal ParamArray ofNodes() As IEnumerable(Of ILocated)) As RectangleF
+    Public Function ComputeBounds(ByVal initRect As RectangleF, ByVal ParamArray ofNodes() As IEnumerable(Of ILocated)) As RectangleF
         If (ofNodes.Count() = 0) Then Return RectangleF.Empty
         Dim bounds As RectangleF = ComputeBounds(ofNodes(0), initRect)
         ' Set 0 is already merged above, so the loop starts at 1.
@@ -130,7 +130,7 @@ Partial Public Class UtilFuncs
         Return bounds
     End Function
 
-    Public Shared Function ComputeBounds(ByVal ParamArray ofNodes() As IEnumerable(Of ILocated)) As RectangleF
+    Public Function ComputeBounds(ByVal ParamArray ofNodes() As IEnumerable(Of ILocated)) As RectangleF
         If (ofNodes.Count() = 0) Then Return RectangleF.Empty
         Dim bounds As RectangleF = ComputeBounds(ofNodes(0))
         For index As Integer = 1 To ofNodes.Count() - 1
@@ -147,7 +147,7 @@ Partial Public Class UtilFuncs
     ''' True at the first element with a fragility curve. No sets, or only empty sets, give
     ''' False.
     ''' </summary>
-    Public Shared Function HasAnyFragility(ByVal ParamArray fragSets() As IEnumerable(Of IFragile)) As Boolean
+    Public Function HasAnyFragility(ByVal ParamArray fragSets() As IEnumerable(Of IFragile)) As Boolean
         For Each fragSet As IEnumerable(Of IFragile) In fragSets
             For Each frag As IFragile In fragSet
                 If (frag.FragilityCurves.Count > 0) Then
@@ -158,7 +158,7 @@ Partial Public Class UtilFuncs
         Return False
     End Function
 
-    Public Shared Function GatherAllFragileElements(ByVal into As ICollection(Of IFragile), ByVal ParamArray fragSets() As IEnumerable(Of IFragile)) As Integer
+    Public Function GatherAllFragileElements(ByVal into As ICollection(Of IFragile), ByVal ParamArray fragSets() As IEnumerable(Of IFragile)) As Integer
         If (Collections.UtilFuncs.IsNullOrEmpty(into)) Then Return 0
         Dim inputCount As Integer = into.Count
         For Each fragSet As IEnumerable(Of IFragile) In fragSets
@@ -180,7 +180,7 @@ Partial Public Class UtilFuncs
     ''' True as soon as an asset or one of its base specifications has a failure mode. Empty
     ''' input gives False.
     ''' </summary>
-    Public Shared Function HasAnyFailureModes(Of AssetT As {IUnreliable(Of FailureMode), ISpecifiedBase})(ByVal assets As IEnumerable(Of AssetT)) As Boolean
+    Public Function HasAnyFailureModes(Of AssetT As {IUnreliable(Of FailureMode), ISpecifiedBase})(ByVal assets As IEnumerable(Of AssetT)) As Boolean
         For Each asset As AssetT In assets
             If (asset.FailureModes.Count > 0) Then Return True
 
@@ -191,7 +191,7 @@ Partial Public Class UtilFuncs
         Return False
     End Function
 
-    Public Shared Function GatherAllFailureElements(Of AssetT As {IUnreliable(Of FailureMode), ISpecifiedBase})(ByVal into As ICollection(Of IUnreliable(Of FailureMode)), ByVal assets As IEnumerable(Of AssetT)) As Integer
+    Public Function GatherAllFailureElements(Of AssetT As {IUnreliable(Of FailureMode), ISpecifiedBase})(ByVal into As ICollection(Of IUnreliable(Of FailureMode)), ByVal assets As IEnumerable(Of AssetT)) As Integer
         If (Collections.UtilFuncs.IsNullOrEmpty(into)) Then Return 0
 
         Dim inputCount As Integer = into.Count
@@ -215,19 +215,19 @@ Partial Public Class UtilFuncs
 
 #Region "Other Functions"
 
-    Public Shared Function CreateCustomDistributionWarning(ByVal ent As IEntity, ByVal owner As String, ByVal context As String) As Log
+    Public Function CreateCustomDistributionWarning(ByVal ent As IEntity, ByVal owner As String, ByVal context As String) As Log
         Dim inLog As Log = New Log(LogCategories.Error, "The distribution is a custom type and this is not an invocation of MDT's Python interface.  Therefore, the distribution will not function.  Therefore, only viewing of inputs and outputs for this model is supported.")
         ProcessDistributionMessages(ent, owner, context, inLog)
         Return inLog
     End Function
 
-    Public Shared Function CreateCustomTimeGeneratorWarning(ByVal ent As IEntity, ByVal owner As String, ByVal context As String) As Log
+    Public Function CreateCustomTimeGeneratorWarning(ByVal ent As IEntity, ByVal owner As String, ByVal context As String) As Log
         Dim inLog As Log = New Log(LogCategories.Error, "The time generator is a custom type and this is not an invocation of MDT's Python interface.  Therefore, the distribution will not function.  Therefore, only viewing of inputs and outputs for this model is supported.")
         ProcessDistributionMessages(ent, owner, context, inLog)
         Return inLog
     End Function
 
-    Public Shared Sub ProcessDistributionMessages(ByVal ent As IEntity, ByVal owner As String, ByVal context As String, ByVal inLog As Log)
+    Public Sub ProcessDistributionMessages(ByVal ent As IEntity, ByVal owner As String, ByVal context As String, ByVal inLog As Log)
         If (inLog.Count = 0) Then Return
         ' Example: owner "Site" and context "Load" give the type and ID, then " of Site, Load
         ' check: ". An empty owner drops the " of" part. Each call prefixes again, so a log
@@ -238,7 +238,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Public Shared Function CastToModelOption(ByVal techOpt As TechnologyOption, Optional ByVal throwIfFail As Boolean = True) As ModelTechnologyOption
+    Public Function CastToModelOption(ByVal techOpt As TechnologyOption, Optional ByVal throwIfFail As Boolean = True) As ModelTechnologyOption
         Dim modelOpt As ModelTechnologyOption = TryCast(techOpt, ModelTechnologyOption)
         ' When throwIfFail is False, a non-matching option returns Nothing, so callers must
         ' check the result.
@@ -256,11 +256,11 @@ Partial Public Class UtilFuncs
 
 #Region "Pipe Normalization"
 
-    Public Shared Sub NormalizePipes(ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
+    Public Sub NormalizePipes(ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
         NormalizePipes(forNode, Nothing, undos)
     End Sub
 
-    Public Shared Sub NormalizePipes(ByVal forNode As IWaterNode, ByVal newPipeHint As WaterPipe, Optional ByVal undos As IUndoPack = Nothing)
+    Public Sub NormalizePipes(ByVal forNode As IWaterNode, ByVal newPipeHint As WaterPipe, Optional ByVal undos As IUndoPack = Nothing)
         Dim allPipes As IList(Of WaterPipe) = FindAllPipes(forNode, False)
         If (allPipes.Count >= 2) Then
             ' Without a hint, the first pipe found is the one that may be reversed.
@@ -292,7 +292,7 @@ Partial Public Class UtilFuncs
         End If
     End Sub
 
-    Public Shared Sub AlignFlowDirection(ByVal node1 As IWaterNode, ByVal node2 As IWaterNode, Optional ByVal aligner As WaterPipe = Nothing,
+    Public Sub AlignFlowDirection(ByVal node1 As IWaterNode, ByVal node2 As IWaterNode, Optional ByVal aligner As WaterPipe = Nothing,
                                          Optional ByVal undos As IUndoPack = Nothing)
         ' An aligner that does not join node1 and node2 is rejected. With no aligner, the
         ' first pipe found sets the direction; with no pipes, nothing changes.
@@ -311,12 +311,12 @@ Partial Public Class UtilFuncs
 
 #Region "Flow Direction Manipulation"
 
-    Public Shared Sub ManageFlowDirection(ByVal ofPipe As WaterPipe, ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
+    Public Sub ManageFlowDirection(ByVal ofPipe As WaterPipe, ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
         ' Starts the other overload with a new empty node set of capacity 4.
         ManageFlowDirection(ofPipe, forNode, New UIDHashSet(Of IWaterNode)(4), undos)
     End Sub
 
-    Public Shared Sub SwitchFlowDirection(ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
+    Public Sub SwitchFlowDirection(ByVal forNode As IWaterNode, Optional ByVal undos As IUndoPack = Nothing)
         Dim allPipes As IList(Of WaterPipe) = FindAllPipes(forNode, False)
         If (allPipes.Count = 0) Then Return
         If (undos Is Nothing) Then undos = New UndoPack("Switch the direction of flow through " & Entities.UtilFuncs.GetTypeAndIDString(forNode))
@@ -338,7 +338,7 @@ Partial Public Class UtilFuncs
     ''' must agree, then the node must have flow both in and out. Entries go into errLog, which
     ''' is returned.
     ''' </summary>
-    Public Shared Function TestValidFlowDirection(ByVal forNode As IWaterNode, ByVal errLog As Log, ByVal engMgr As LogEntryManager(Of Integer), _
+    Public Function TestValidFlowDirection(ByVal forNode As IWaterNode, ByVal errLog As Log, ByVal engMgr As LogEntryManager(Of Integer), _
       ByVal counterflowID As Integer, ByVal oppositeFlowID As Integer) As Log
         'Each WaterPipe is directed, telling which node is at the incoming side and which at the outgoing.  A Spring always flows
         'at the outlet pipes and always flows differently than its inlet pipe (or at least it should.)  All other nodes must be either
@@ -406,7 +406,7 @@ Partial Public Class UtilFuncs
     ''' design options. Returns at the first item whose Specifications contain spec. The getters
     ''' choose which item list is read from a bus and from a bus option.
     ''' </summary>
-    Public Shared Function IsBusItemSpecificationUsed(Of SpecT As Specification, GenT As ISpecified(Of SpecT))(ByVal spec As SpecT, _
+    Public Function IsBusItemSpecificationUsed(Of SpecT As Specification, GenT As ISpecified(Of SpecT))(ByVal spec As SpecT, _
       ByVal busListGetter As Func(Of Bus, IEnumerable(Of GenT)), ByVal busOptionListGetter As Func(Of BusDesignOption, IEnumerable(Of GenT))) As Boolean
 
         For Each mg As Microgrid In Driver.INSTANCE.Site.Microgrids
@@ -425,7 +425,7 @@ Partial Public Class UtilFuncs
         Next
         Return False
     End Function
-    Public Shared Function FindAllUsedBusItemSpecifications(Of SpecT As Specification, GenT As {ISpecified(Of SpecT)})(
+    Public Function FindAllUsedBusItemSpecifications(Of SpecT As Specification, GenT As {ISpecified(Of SpecT)})(
       ByVal busListGetter As Func(Of Bus, IEnumerable(Of GenT)), ByVal busOptionListGetter As Func(Of BusDesignOption, IEnumerable(Of GenT))
     ) As IReadOnlyCollection(Of SpecT)
 
@@ -456,7 +456,7 @@ Partial Public Class UtilFuncs
     ''' Same search as IsBusItemSpecificationUsed, but items are read directly from each
     ''' microgrid and its design options, not from busses.
     ''' </summary>
-    Public Shared Function IsMicrogridItemSpecificationUsed(Of SpecT As Specification, GenT As ISpecified(Of SpecT))(ByVal spec As SpecT, _
+    Public Function IsMicrogridItemSpecificationUsed(Of SpecT As Specification, GenT As ISpecified(Of SpecT))(ByVal spec As SpecT, _
       ByVal mgListGetter As Func(Of Microgrid, IEnumerable(Of GenT)), ByVal mgOptionListGetter As Func(Of MicrogridDesignOption, IEnumerable(Of GenT))
     ) As Boolean
 
@@ -479,4 +479,4 @@ Partial Public Class UtilFuncs
 #End Region
 
 
-End Class
+End Module

@@ -12,7 +12,7 @@ Imports Common.Util
 Imports DRANONO
 
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
 #Region "Item searching"
 
@@ -23,7 +23,7 @@ Partial Public Class UtilFuncs
     ''' of interest for the given Microgrid</param>
     ''' <param name="mgOptionListGetter">Function that retrieves the list of assets
     ''' of interest for the given MicrogridDesignOption</param>
-    Public Shared Function FindAllUsedMicrogridItemSpecifications(Of SpecT As Specification,
+    Public Function FindAllUsedMicrogridItemSpecifications(Of SpecT As Specification,
                                                                      GenT As ISpecified(Of SpecT))(
                                                                      mgListGetter As Func(Of Microgrid, IEnumerable(Of GenT)),
                                                                      mgOptionListGetter As Func(Of MicrogridDesignOption, IEnumerable(Of GenT))
@@ -63,7 +63,7 @@ Partial Public Class UtilFuncs
     ''' <param name="wnOptionListGetter">Function that retrieves the list of assets
     ''' of interest for the given WaterNetworkDesignOption</param>
     ''' <remarks>In this case, this returns false because there are no possible orphaned water network</remarks>
-    Public Shared Function IsWaterNetworkItemSpecificationUsed(Of SpecT As {Specification},
+    Public Function IsWaterNetworkItemSpecificationUsed(Of SpecT As {Specification},
                                                                       GenT As ISpecified(Of SpecT))(spec As SpecT,
                                                                       wnListGetter As Func(Of WaterNetwork, IEnumerable(Of GenT)),
                                                                       wnOptionListGetter As Func(Of WaterNetworkDesignOption, IEnumerable(Of GenT))
@@ -79,7 +79,7 @@ Partial Public Class UtilFuncs
     ''' <param name="wnOptionListGetter">Function that retrieves the list of assets
     ''' of interest for the given WaterNetworkDesignOption</param>
     ''' <remarks>In this case, this will always return an empty set because there are no possible orphaned water networks</remarks>
-    Public Shared Function FindAllUsedWaterNetItemSpecifications(Of SpecT As Specification,
+    Public Function FindAllUsedWaterNetItemSpecifications(Of SpecT As Specification,
                                                                     GenT As ISpecified(Of SpecT))(
                                                                     wnListGetter As Func(Of WaterNetwork, IEnumerable(Of GenT)),
                                                                     wnOptionListGetter As Func(Of WaterNetworkDesignOption, IEnumerable(Of GenT))
@@ -99,7 +99,7 @@ Partial Public Class UtilFuncs
     ''' the returned set. But if <paramref name="ignoreOrder"></paramref> is <c>False</c>, then that same path would be included 
     ''' because it ends with the target branch type.</param>
     ''' <returns>Set containing only paths that have the given types of nodes (if any)</returns>
-    Public Shared Function FilterPaths(Of Node1T As {Class}, Node2T As {Class})(
+    Public Function FilterPaths(Of Node1T As {Class}, Node2T As {Class})(
                                  fromPths As IList(Of Path),
                                  Optional removeFiltered As Boolean = True,
                                  Optional ignoreOrder As Boolean = True
@@ -122,7 +122,7 @@ Partial Public Class UtilFuncs
     ''' <param name="fromPths">Collection of paths</param>
     ''' <param name="ignoreOrder">When <c>True</c>, does not check the direction of the branch.</param>
     ''' <returns>Set containing only paths that have the given types of nodes (if any)</returns>
-    Public Shared Function FilterPaths(Of Node1T As {Class}, Node2T As {Class})(
+    Public Function FilterPaths(Of Node1T As {Class}, Node2T As {Class})(
                                 fromPths As IEnumerable(Of Path),
                                 Optional ignoreOrder As Boolean = True
                             ) As IList(Of Path)
@@ -145,7 +145,7 @@ Partial Public Class UtilFuncs
     ''' <returns>List of paths that connect <paramref name="fromNode"></paramref> to <paramref name="toNode"></paramref></returns>
     ''' <remarks>Compensates for <paramref name="fromNode"></paramref> being the same as <paramref name="toNode"></paramref>
     ''' and checks both <paramref name="fromNode"></paramref> and <paramref name="toNode"></paramref> directions in a path</remarks>
-    Public Shared Function FindPaths(fromNode As IMicrogridNode, toNode As IMicrogridNode, inPaths As IEnumerable(Of Path), Optional into As List(Of Path) = Nothing) As List(Of Path)
+    Public Function FindPaths(fromNode As IMicrogridNode, toNode As IMicrogridNode, inPaths As IEnumerable(Of Path), Optional into As List(Of Path) = Nothing) As List(Of Path)
         If into Is Nothing Then
             into = New List(Of Path)(4)
         End If
@@ -168,7 +168,7 @@ Partial Public Class UtilFuncs
     ''' <param name="withAsset">Asset to filter on</param>
     ''' <param name="inPaths">Paths collection to filter</param>
     ''' <returns>List containing only paths that include the given node</returns>
-    Public Shared Function FindPaths(withAsset As Identified.IUniquelyIdentified, inPaths As IEnumerable(Of Path)) As List(Of Path)
+    Public Function FindPaths(withAsset As Identified.IUniquelyIdentified, inPaths As IEnumerable(Of Path)) As List(Of Path)
         ' The capacity is only a guess at half the input. CInt rounds half to even, so 3 paths
         ' give 2 and 5 paths give 2. Count on a plain IEnumerable may enumerate it an extra
         ' time.
@@ -189,7 +189,7 @@ Partial Public Class UtilFuncs
     ''' <param name="toNode">Must be the last node of the returned path</param>
     ''' <param name="inPaths">Paths to search through</param>
     ''' <returns>The path between the given nodes if it exists. Otherwise, returns <c>Nothing</c></returns>
-    Public Shared Function FindPath(fromNode As IMicrogridNode, toNode As IMicrogridNode, inPaths As IEnumerable(Of Path)) As Path
+    Public Function FindPath(fromNode As IMicrogridNode, toNode As IMicrogridNode, inPaths As IEnumerable(Of Path)) As Path
         For Each pth In inPaths
             ' Direction is enforced by object identity. A path stored from toNode to fromNode
             ' is not returned, and the first match in enumeration order wins.
@@ -211,7 +211,7 @@ Partial Public Class UtilFuncs
     ''' <param name="unique">If <c>True</c>, only unique voltage levels in the set are returned. For example, if this parameter
     ''' is <c>True</c> and the path set has nodes with 5, 10, and 15V, then only 5/10/15V are returned. If this parameter is set to
     ''' <c>False</c>, the same paths set could result in a collection like: {5V, 5V, 10V,  10V, 15V}</param>
-    Public Shared Function FindAllVoltages(ofPths As IEnumerable(Of Path), Optional unique As Boolean = True) As Collections.IReadOnlyCollection(Of Complex)
+    Public Function FindAllVoltages(ofPths As IEnumerable(Of Path), Optional unique As Boolean = True) As Collections.IReadOnlyCollection(Of Complex)
         Dim ret As Collections.ICollection(Of Complex)
         If unique Then
             ' A set built with VoltageComparer holds each level once, so the Contains check in
@@ -234,7 +234,7 @@ Partial Public Class UtilFuncs
     ''' <param name="unique">If <c>True</c>, only unique voltage levels in the set are returned. For example, if this parameter
     ''' is <c>True</c> and the path has nodes with 5 and 15V, then only 5/15V are returned. If this parameter is set to
     ''' <c>False</c>, the same paths set could result in a collection like: {5V, 15V}</param>
-    Public Shared Sub FindAllVoltageLevels(ofPth As Path, intoCol As Collections.ICollection(Of Complex), Optional unique As Boolean = True)
+    Public Sub FindAllVoltageLevels(ofPth As Path, intoCol As Collections.ICollection(Of Complex), Optional unique As Boolean = True)
         Dim node1 As IVoltageNode = TryCast(ofPth.Node1, IVoltageNode)
         Dim node2 As IVoltageNode = TryCast(ofPth.Node2, IVoltageNode)
         If node1 IsNot Nothing Then
@@ -257,7 +257,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="ofPths">Collection of paths to check</param>
     ''' <returns>The voltage used in the given nodes of all the paths or <see cref="MIXED_VOLTAGE"/> if they differ according to <see cref="VoltageCompare(Complex, Complex)"></see></returns>
-    Public Shared Function DetermineVoltageLevel(ofPths As IEnumerable(Of Path)) As Complex
+    Public Function DetermineVoltageLevel(ofPths As IEnumerable(Of Path)) As Complex
         ' An empty set gives NO_VOLTAGE. A single path gives its own level, since nothing is
         ' left to compare it with.
         If IsNullOrEmpty(ofPths) Then
@@ -286,7 +286,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Checks whether the given voltage indicates that multiple voltages are set
     ''' </summary>
-    Public Shared Function IsMixedVoltage(v As Complex) As Boolean
+    Public Function IsMixedVoltage(v As Complex) As Boolean
         ' Whether a value counts as mixed depends on VoltageCompare, so only the real part is
         ' tested.
         Return VoltageCompare(v, MIXED_VOLTAGE)
@@ -295,14 +295,14 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Checks whether the given voltage indicates that no voltage have been set
     ''' </summary>
-    Public Shared Function IsNoVoltage(v As Complex) As Boolean
+    Public Function IsNoVoltage(v As Complex) As Boolean
         Return VoltageCompare(v, NO_VOLTAGE)
     End Function
 
     ''' <summary>
     ''' Returns a voltage string that will properly display complex values
     ''' </summary>
-    Public Shared Function VoltageString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
+    Public Function VoltageString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
         ' The no-voltage test runs before the mixed test, so a value that matches both gets
         ' the no-voltage text. The default "No" and Nothing both fall back to the built-in
         ' words, so a caller can never get the literal text "No".
@@ -324,7 +324,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="v">Complex Number to be converted</param>
     ''' <returns>String with Real-Value and Units</returns>
-    Public Shared Function VoltageRealString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
+    Public Function VoltageRealString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
         If IsNoVoltage(v) Then
             If customNoVoltStr IsNot Nothing AndAlso customNoVoltStr <> "No" Then Return customNoVoltStr
             Return "Unspecified"
@@ -343,7 +343,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="v">Complex Number to be converted</param>
     ''' <returns>String with Reactive-Value and Units</returns>
-    Public Shared Function VoltageReactiveString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
+    Public Function VoltageReactiveString(v As Complex, Optional customMixedStr As String = "No", Optional customNoVoltStr As String = "No", Optional units As String = Nothing) As String
         If IsNoVoltage(v) Then
             If customNoVoltStr IsNot Nothing AndAlso customNoVoltStr <> "No" Then Return customNoVoltStr
             Return "Unspecified"
@@ -364,7 +364,7 @@ Partial Public Class UtilFuncs
     ''' <param name="vn1">First node</param>
     ''' <param name="vn2">Second node</param>
     ''' <returns><c>True</c> if both nodes have the same voltage</returns>
-    Public Shared Function VoltageCompare(vn1 As IVoltageNode, vn2 As IVoltageNode) As Boolean
+    Public Function VoltageCompare(vn1 As IVoltageNode, vn2 As IVoltageNode) As Boolean
         ' Both nodes must be non-Nothing, because their Voltage is read directly.
         Return VoltageCompare(vn1.Voltage, vn2.Voltage)
     End Function
@@ -375,7 +375,7 @@ Partial Public Class UtilFuncs
     ''' not. Every voltage check in this class, including the mixed and no-voltage tests, goes
     ''' through this rule.
     ''' </summary>
-    Public Shared Function VoltageCompare(v1 As Complex, v2 As Complex) As Boolean
+    Public Function VoltageCompare(v1 As Complex, v2 As Complex) As Boolean
         Return v1.Real = v2.Real
     End Function
 
@@ -388,7 +388,7 @@ Partial Public Class UtilFuncs
     ''' all item in <paramref name="overSet"></paramref> are used</param>
     ''' <returns>The voltage used by all nodes, MIXED_VOLTAGE if the considered nodes differ, or NO_VOLTAGE if no asset in <paramref name="overSet"></paramref> has a voltage or
     ''' no items pass the <paramref name="includeTest"></paramref></returns>
-    Public Shared Function DetermineVoltageLevel(Of AssetT As IVoltageNode)(overSet As Collections.IReadOnlyList(Of AssetT), Optional includeTest As Func(Of AssetT, Boolean) = Nothing) As Complex
+    Public Function DetermineVoltageLevel(Of AssetT As IVoltageNode)(overSet As Collections.IReadOnlyList(Of AssetT), Optional includeTest As Func(Of AssetT, Boolean) = Nothing) As Complex
         ' An empty set and a set where no asset passes includeTest both return NO_VOLTAGE.
         If IsNullOrEmpty(overSet) Then
             Return NO_VOLTAGE
@@ -433,7 +433,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Finds the interval times for the given list of LoadSpecificationHolder. or -1 if no consensus
     ''' </summary>
-    Public Shared Function DetermineLoadInterval(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As Integer
+    Public Function DetermineLoadInterval(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As Integer
         ' An empty set returns -1, the same value as disagreement, so callers cannot tell the
         ' two cases apart. The first item is compared with itself, which is harmless.
         If IsNullOrEmpty(overSet) Then Return -1
@@ -448,7 +448,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Finds the period times for the given list of LoadSpecificationHolder, or -1 if no consensus
     ''' </summary>
-    Public Shared Function DetermineLoadPeriod(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As Integer
+    Public Function DetermineLoadPeriod(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As Integer
         If IsNullOrEmpty(overSet) Then Return -1
         ' Empty input and disagreement both give -1, and a single item gives its own period.
         Dim ret As Integer = overSet.First().Period
@@ -464,12 +464,12 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="AssetT"></typeparam>
     ''' <param name="overSet"></param>
     ''' <returns></returns>
-    Public Shared Function DetermineLoadIntervalUnits(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As TimeAccumulation.Units
-        ' Empty input and mixed units both give Unspecified.
-        If IsNullOrEmpty(overSet) Then Return TimeAccumulation.Units.Unspecified
+    Public Function DetermineLoadIntervalUnits(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As TimeAccumulation.Units
+        ' Empty input and mixed units both give Undefined.
+        If IsNullOrEmpty(overSet) Then Return TimeAccumulation.Units.Undefined
         Dim ret As Time.TimeAccumulation.Units = overSet.First().IntervalUnits
         For Each item In overSet
-            If item.IntervalUnits <> ret Then Return TimeAccumulation.Units.Unspecified
+            If item.IntervalUnits <> ret Then Return TimeAccumulation.Units.Undefined
         Next
         Return ret
     End Function
@@ -477,17 +477,18 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Finds the period unit for the given list of LoadSpecificationHolder, or Time.Units.UNSPECIFIED if no consensus
     ''' </summary>
-    Public Shared Function DetermineLoadPeriodUnits(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As TimeAccumulation.Units
-        ' Empty input and mixed units both give Unspecified.
-        If IsNullOrEmpty(overSet) Then Return TimeAccumulation.Units.Unspecified
+    Public Function DetermineLoadPeriodUnits(Of AssetT As ILoadContainer)(overSet As IEnumerable(Of AssetT)) As TimeAccumulation.Units
+        ' Empty input and mixed units both give Undefined.
+        If IsNullOrEmpty(overSet) Then Return TimeAccumulation.Units.Undefined
         Dim ret As Time.TimeAccumulation.Units = overSet.First().PeriodUnits
         For Each item In overSet
-            If item.PeriodUnits <> ret Then Return TimeAccumulation.Units.Unspecified
+            If item.PeriodUnits <> ret Then Return TimeAccumulation.Units.Undefined
         Next
         Return ret
     End Function
 
-    Public Shared Function HasAnyZeroMagImpedances(Of SpecT As IImpedes)(specs As IEnumerable(Of SpecT)) As Boolean
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function HasAnyZeroMagImpedances(Of SpecT As IImpedes)(specs As IEnumerable(Of SpecT)) As Boolean
         For Each spec In specs
             ' Only an exact magnitude of 0 counts, so a tiny nonzero impedance does not. An
             ' empty specs set returns False.
@@ -506,7 +507,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="forNode"></param>
     ''' <returns></returns>
-    Public Shared Function FindAttachedLines(forNode As IMicrogridNode) As List(Of Pair(Of Line, Boolean))
+    Public Function FindAttachedLines(forNode As IMicrogridNode) As List(Of Pair(Of Line, Boolean))
         Dim ret As New List(Of Pair(Of Line, Boolean))(5)
         ' Lines in the base microgrid and in every one of its design options are searched. A
         ' node therefore gets back the lines from all options, not just the active set.
@@ -527,7 +528,7 @@ Partial Public Class UtilFuncs
     ''' will be placed. For each <see cref="Pair(Of Line, Boolean)"></see> 
     ''' added, the boolean indicates whether the given line
     ''' has <paramref name="attachedTo"></paramref> as <see cref="Line.FirstNode"></see> (True) or <see cref="Line.SecondNode"></see> (False);</param>
-    Public Shared Sub LoadAttachedLines(fromLines As IEnumerable(Of Line), attachedTo As IMicrogridNode, ret As List(Of Pair(Of Line, Boolean)))
+    Public Sub LoadAttachedLines(fromLines As IEnumerable(Of Line), attachedTo As IMicrogridNode, ret As List(Of Pair(Of Line, Boolean)))
         For Each l In fromLines
             ' A line whose two ends are both attachedTo is recorded only once, flagged True,
             ' because of the ElseIf. Re-attaching from this list then moves only its first
@@ -549,7 +550,7 @@ Partial Public Class UtilFuncs
     ''' fromNode of the line and if it is false, the <paramref name="forNode"></paramref> should be the toNode</param>
     ''' <param name="undos">Pack to contain undos. If this parameter is <c>Nothing</c> then a 
     ''' new undo pack with the name "Re-attach all lines to ${NodeID}" is created</param>
-    Public Shared Sub ReAttachLines(forNode As IMicrogridNode, attLines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub ReAttachLines(forNode As IMicrogridNode, attLines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
         ' A fresh pack named after the node is made, so the setters always receive a pack.
         ' This pack belongs to this call only.
         If undos Is Nothing Then
@@ -564,7 +565,7 @@ Partial Public Class UtilFuncs
     ''' <param name="lines"></param>
     ''' <param name="undos"></param>
     ''' <remarks></remarks>
-    Public Shared Sub DisconnectAllLines(lines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub DisconnectAllLines(lines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
         ' Keep this same pair list after detaching. Passing it to ReconnectAllLines restores
         ' each end, because the flags still say which end each line had.
         AssignAllLineNodes(Nothing, lines, undos)
@@ -577,7 +578,7 @@ Partial Public Class UtilFuncs
     ''' <param name="lines"></param>
     ''' <param name="undos"></param>
     ''' <remarks></remarks>
-    Public Shared Sub ReconnectAllLines(toNode As IMicrogridNode, lines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub ReconnectAllLines(toNode As IMicrogridNode, lines As List(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
         AssignAllLineNodes(toNode, lines, undos)
     End Sub
 
@@ -588,29 +589,29 @@ Partial Public Class UtilFuncs
     ''' <param name="lineInfo"></param>
     ''' <param name="undos"></param>
     ''' <remarks></remarks>
-    Public Shared Sub AssignAllLineNodes(newNode As IMicrogridNode, lineInfo As IEnumerable(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub AssignAllLineNodes(newNode As IMicrogridNode, lineInfo As IEnumerable(Of Pair(Of Line, Boolean)), undos As Undoing.IUndoPack)
         For Each info In lineInfo
-            ' True writes through the line's default indexed setter, and False writes
+            ' True writes FirstNode(undos), and False writes
             ' SecondNode, matching the flags set in LoadAttachedLines. Each write is recorded
             ' in undos, and a newNode of Nothing detaches that end.
             If info.Second Then
-                info.First(undos) = newNode
+                info.First.FirstNode(undos) = newNode
             Else
                 info.First.SecondNode(undos) = newNode
             End If
         Next
     End Sub
 
-    Public Shared Sub DisconnectAllPipes(pipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub DisconnectAllPipes(pipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
         ' Keep the pair list so that ReconnectAllPipes can restore the same ends later.
         AssignAllPipeNodes(Nothing, pipes, undos)
     End Sub
 
-    Public Shared Sub ReconnectAllPipes(toNode As IWaterNode, pipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub ReconnectAllPipes(toNode As IWaterNode, pipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
         AssignAllPipeNodes(toNode, pipes, undos)
     End Sub
 
-    Public Shared Sub ReAttachPipes(forNode As IWaterNode, attPipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
+    Public Sub ReAttachPipes(forNode As IWaterNode, attPipes As List(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
         ' A pack named after the node is created when none is given, so every pipe setter call
         ' receives one.
         If undos Is Nothing Then
@@ -625,7 +626,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="forNode"></param>
     ''' <returns></returns>
-    Public Shared Function FindAttachedPipes(forNode As IWaterNode) As List(Of Pair(Of WaterPipe, Boolean))
+    Public Function FindAttachedPipes(forNode As IWaterNode) As List(Of Pair(Of WaterPipe, Boolean))
         Dim ret As New List(Of Pair(Of WaterPipe, Boolean))(5)
         ' Searches the base network and then every design option, using the same True/False
         ' flag rule as the line helpers.
@@ -646,7 +647,7 @@ Partial Public Class UtilFuncs
     ''' will be placed. For each <see cref="Pair(Of WaterPipe, Boolean)"></see> 
     ''' added, the boolean indicates whether the given line
     ''' has <paramref name="attachedTo"></paramref> as <see cref="WaterPipe.FirstNode"></see> (True) or <see cref="WaterPipe.SecondNode"></see> (False);</param>
-    Public Shared Sub LoadAttachedPipes(fromPipes As IEnumerable(Of WaterPipe), attachedTo As IWaterNode, ret As List(Of Pair(Of WaterPipe, Boolean)))
+    Public Sub LoadAttachedPipes(fromPipes As IEnumerable(Of WaterPipe), attachedTo As IWaterNode, ret As List(Of Pair(Of WaterPipe, Boolean)))
         ' A pipe with both ends on attachedTo is added once, flagged True.
         For Each l In fromPipes
             If l.FirstNode Is attachedTo Then
@@ -663,12 +664,12 @@ Partial Public Class UtilFuncs
     ''' <param name="newNode">Node to connect selected lines to</param>
     ''' <param name="pipeInfo">pairs of pipes with their state (connected as first node or second node)</param>
     ''' <param name="undos">undo pack to hold actions taken</param>
-    Public Shared Sub AssignAllPipeNodes(newNode As IWaterNode, pipeInfo As IEnumerable(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
-        ' True sets the pipe end through its default indexed setter, and False sets
+    Public Sub AssignAllPipeNodes(newNode As IWaterNode, pipeInfo As IEnumerable(Of Pair(Of WaterPipe, Boolean)), undos As Undoing.IUndoPack)
+        ' True sets the pipe's FirstNode(undos), and False sets
         ' SecondNode, each recorded in undos. Nothing detaches.
         For Each info In pipeInfo
             If info.Second Then
-                info.First(undos) = newNode
+                info.First.FirstNode(undos) = newNode
             Else
                 info.First.SecondNode(undos) = newNode
             End If
@@ -680,7 +681,7 @@ Partial Public Class UtilFuncs
     ''' option lines are not included. The Boolean has the same meaning: True when forEnt is
     ''' FirstNode.
     ''' </summary>
-    Public Shared Function GetLineList(forEnt As IMicrogridNode) As Collections.IReadOnlyList(Of Pair(Of Line, Boolean))
+    Public Function GetLineList(forEnt As IMicrogridNode) As Collections.IReadOnlyList(Of Pair(Of Line, Boolean))
         Dim ret As New List(Of Pair(Of Line, Boolean))(4)
         For Each l In forEnt.Microgrid.Lines
             If l.FirstNode Is forEnt Then
@@ -695,7 +696,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Only the base network's Pipes are searched here, not design option pipes.
     ''' </summary>
-    Public Shared Function GetPipeList(forEnt As IWaterNode) As Collections.IReadOnlyList(Of Pair(Of WaterPipe, Boolean))
+    Public Function GetPipeList(forEnt As IWaterNode) As Collections.IReadOnlyList(Of Pair(Of WaterPipe, Boolean))
         Dim ret As New List(Of Pair(Of WaterPipe, Boolean))(4)
         For Each p In forEnt.WaterNetwork.Pipes
             If p.FirstNode Is forEnt Then
@@ -710,7 +711,7 @@ Partial Public Class UtilFuncs
     ''' <summary>
     ''' Installs the given Line into the model
     ''' </summary>
-    Public Shared Function InstallLine(fromNode As IMicrogridNode, toNode As IMicrogridNode, undos As Undoing.IUndoPack) As Line
+    Public Function InstallLine(fromNode As IMicrogridNode, toNode As IMicrogridNode, undos As Undoing.IUndoPack) As Line
         ' fromNode.Microgrid is read before the Nothing check, so fromNode must not be
         ' Nothing. The "<unspecified>" text can only ever stand in for toNode.
         Dim mg As Microgrid = fromNode.Microgrid
@@ -725,7 +726,7 @@ Partial Public Class UtilFuncs
         Dim ret As New Line(mg, newName)
         ' Both ends are set through undos before the line is added to the model. Undoing the
         ' pack therefore reverses the add and the node assignments together.
-        ret(undos) = fromNode
+        ret.FirstNode(undos) = fromNode
         ret.SecondNode(undos) = toNode
         mg.Lines.Add(ret, undos)
         Return ret
@@ -739,7 +740,7 @@ Partial Public Class UtilFuncs
     ''' <param name="undos"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function InstallPipe(fromNode As IWaterNode, toNode As IWaterNode, undos As Undoing.IUndoPack) As WaterPipe
+    Public Function InstallPipe(fromNode As IWaterNode, toNode As IWaterNode, undos As Undoing.IUndoPack) As WaterPipe
         ' fromNode.WaterNetwork is read before the Nothing check, so fromNode must not be
         ' Nothing here either.
         Dim wn As WaterNetwork = fromNode.WaterNetwork
@@ -751,7 +752,7 @@ Partial Public Class UtilFuncs
 
         Dim ret As New WaterPipe(wn, newName)
         ' As with lines, both ends are recorded in undos before the pipe joins wn.Pipes.
-        ret(undos) = fromNode
+        ret.FirstNode(undos) = fromNode
         ret.SecondNode(undos) = toNode
 
         wn.Pipes.Add(ret, undos)
@@ -770,7 +771,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAsset">Asset to find</param>
     ''' <returns>The path object that contains the given asset or
     ''' Nothing if not found.</returns>
-    Public Shared Function FindFirstPath(onMG As Microgrid, containingAsset As Identified.IUniquelyIdentified, Optional includeMDOs As Boolean = False) As Path
+    Public Function FindFirstPath(onMG As Microgrid, containingAsset As Identified.IUniquelyIdentified, Optional includeMDOs As Boolean = False) As Path
         Dim paths As IEnumerable(Of Path)
         If includeMDOs Then
             ' The cache with options is used when present, and all paths including design
@@ -790,7 +791,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAsset">Asset to find</param>
     ''' <returns>The path object that contains the given asset or
     ''' Nothing if not found.</returns>
-    Public Shared Function FindFirstPath(containingAsset As Identified.IUniquelyIdentified, pthSet As IEnumerable(Of Path)) As Path
+    Public Function FindFirstPath(containingAsset As Identified.IUniquelyIdentified, pthSet As IEnumerable(Of Path)) As Path
         For Each p In pthSet
             ' Returns the first match in enumeration order. Later paths that also hold the
             ' asset are never examined.
@@ -801,4 +802,4 @@ Partial Public Class UtilFuncs
 
 #End Region 'Misc Functions
 
-End Class
+End Module

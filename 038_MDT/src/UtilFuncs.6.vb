@@ -15,7 +15,7 @@ Imports Common.Util
 Imports Common.Util.UtilFuncs
 Imports System.Numerics
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
     ''' <summary>
     ''' Locates the set of all Paths that contain a particular asset.
@@ -24,7 +24,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAsset">The asset to match.</param>
     ''' <param name="includeMDOs">Whether to include Paths defined in any Design Options.</param>
     ''' <returns>FindAllPaths</returns>
-    Public Shared Function FindAllPaths(ByVal onMG As Microgrid,
+    Public Function FindAllPaths(ByVal onMG As Microgrid,
                                         ByVal containingAsset As IUniquelyIdentified,
                                         Optional ByVal includeMDOs As Boolean = False) _
                                         As IReadOnlyList(Of Path)
@@ -49,7 +49,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAsset2">The second asset to match.</param>
     ''' <param name="pthSet">The Paths to check.</param>
     ''' <returns></returns>
-    Public Shared Function FindAllPaths(Of Asset1T As IUniquelyIdentified, Asset2T As IUniquelyIdentified) _
+    Public Function FindAllPaths(Of Asset1T As IUniquelyIdentified, Asset2T As IUniquelyIdentified) _
                                        (ByVal containingAsset1 As Asset1T,
                                         ByVal containingAsset2 As Asset2T,
                                         ByVal pthSet As IEnumerable(Of Path)) As IEnumerable(Of Path)
@@ -70,7 +70,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAssets">The assets to match.</param>
     ''' <param name="pthSet">The Paths to check.</param>
     ''' <returns></returns>
-    Public Shared Function FindAllPaths(Of assetT As IUniquelyIdentified) _
+    Public Function FindAllPaths(Of assetT As IUniquelyIdentified) _
                                        (ByVal containingAssets As IEnumerable(Of assetT),
                                         ByVal pthSet As IEnumerable(Of Path)) As IEnumerable(Of Path)
         ' Capacity assumes about 8 paths per asset. Count enumerates containingAssets before the
@@ -92,7 +92,7 @@ Partial Public Class UtilFuncs
     ''' <param name="containingAsset">The asset to match.</param>
     ''' <param name="pthSet">The Paths to check.</param>
     ''' <returns></returns>
-    Public Shared Function FindAllPaths(ByVal containingAsset As IUniquelyIdentified,
+    Public Function FindAllPaths(ByVal containingAsset As IUniquelyIdentified,
                                         ByVal pthSet As IEnumerable(Of Path)) _
                                         As IReadOnlyList(Of Path)
         Const ReserveDim As Integer = 8
@@ -113,7 +113,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset"></param>
     ''' <param name="includeMDOs"></param>
     ''' <returns></returns>
-    Public Shared Function FindAnyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindAnyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                               Optional ByVal includeMDOs As Boolean = False) As Bus
         If forAsset Is Nothing Then Return Nothing
         ' Returns the first Bus met in path order, even when the asset reaches more than one Bus.
@@ -127,7 +127,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset"></param>
     ''' <param name="includeMDOs"></param>
     ''' <returns></returns>
-    Public Shared Function FindSinglyConnectedBus(ByVal forAsset As Bus,
+    Public Function FindSinglyConnectedBus(ByVal forAsset As Bus,
                                                   Optional ByVal includeMDOs As Boolean = False) As Bus
         ' Overload resolution picks this when the argument is typed as Bus; a Bus is its own
         ' connected bus.
@@ -142,7 +142,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset"></param>
     ''' <param name="includeMDOs"></param>
     ''' <returns></returns>
-    Public Shared Function FindSinglyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindSinglyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                                  Optional ByVal includeMDOs As Boolean = False) As Bus
         If forAsset Is Nothing Then Return Nothing
         ' The same short-circuit applies to a Bus passed through the generic type, so its paths
@@ -160,7 +160,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset"></param>
     ''' <param name="mgPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindSinglyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindSinglyConnectedBus(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                                  ByVal mgPths As IEnumerable(Of Path)) As Bus
         If forAsset Is Nothing Then Return Nothing
         Dim asBus = TryCast(forAsset, Bus)
@@ -178,7 +178,7 @@ Partial Public Class UtilFuncs
     ''' <param name="includeMDOs"></param>
     ''' <param name="strict"></param>
     ''' <returns></returns>
-    Public Shared Function FindAllConnectedBusses(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindAllConnectedBusses(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                                  Optional ByVal includeMDOs As Boolean = False,
                                                                                  Optional ByVal strict As Boolean = False) As IReadOnlyCollection(Of Bus)
         ' A null asset gives Nothing, while an asset with no Microgrid gives an empty list;
@@ -208,7 +208,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset"></param>
     ''' <param name="mgPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindAllConnectedBusses(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
+    Public Function FindAllConnectedBusses(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
                                                                                     ByVal mgPths As IEnumerable(Of Path)) As IReadOnlyCollection(Of Bus)
         If forAsset Is Nothing Then Return Nothing
         Return FindAllConnectedBusses(FindAllPaths(forAsset, mgPths))
@@ -219,7 +219,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="byPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindSinglyConnectedBus(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindSinglyConnectedBus(ByVal byPths As IEnumerable(Of Path),
                                                   Optional ByVal ignore As Object = Nothing) As Bus
         Return FindSinglyConnectedTerminal(Of Bus)(byPths, ignore)
     End Function
@@ -229,7 +229,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="byPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindSinglyConnectedNode(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindSinglyConnectedNode(ByVal byPths As IEnumerable(Of Path),
                                                    Optional ByVal ignore As Object = Nothing) As Node
         Return FindSinglyConnectedTerminal(Of Node)(byPths, ignore)
     End Function
@@ -240,7 +240,7 @@ Partial Public Class UtilFuncs
     ''' <param name="byPths"></param>
     ''' <param name="ignore"></param>
     ''' <returns></returns>
-    Public Shared Function FindAnyConnectedBus(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindAnyConnectedBus(ByVal byPths As IEnumerable(Of Path),
                                                Optional ByVal ignore As Object = Nothing) As Bus
         Dim rtn As Bus = Nothing
         For Each pth In byPths
@@ -265,7 +265,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="byPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindAllConnectedBusses(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindAllConnectedBusses(ByVal byPths As IEnumerable(Of Path),
                                                   Optional ByVal strict As Boolean = False,
                                                   Optional ByVal ignore As Object = Nothing) As ICollection(Of Bus)
         ' Capacity assumes about two busses per path. byPths.Count enumerates the sequence once
@@ -309,7 +309,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="forAsset"></param>
     ''' <returns></returns>
-    Public Shared Function FindConnectedTerminalAssets(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindConnectedTerminalAssets(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                                       Optional ByVal includeMDOs As Boolean = False,
                                                                                       Optional ByVal ignore As Object = Nothing) _
                                                         As IEnumerable(Of IMicrogridNode)
@@ -325,7 +325,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="forAsset"></param>
     ''' <returns></returns>
-    Public Shared Function FindConnectedTerminalAssets(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
+    Public Function FindConnectedTerminalAssets(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
                                                                                          ByVal mgPths As IEnumerable(Of Path),
                                                                                          Optional ByVal ignore As Object = Nothing) _
                                                         As IEnumerable(Of IMicrogridNode)
@@ -341,7 +341,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="byPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindConnectedTerminalAssets(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindConnectedTerminalAssets(ByVal byPths As IEnumerable(Of Path),
                                                        Optional ByVal ignore As Object = Nothing) _
                                                        As IEnumerable(Of IMicrogridNode)
         Dim rtnSet As New UIDHashSet(Of IMicrogridNode)(byPths.Count)
@@ -356,7 +356,7 @@ Partial Public Class UtilFuncs
     End Function
 
 
-    Public Shared Function FindConnectedTerminalBusAssets(ByVal byPths As IEnumerable(Of Path),
+    Public Function FindConnectedTerminalBusAssets(ByVal byPths As IEnumerable(Of Path),
                                                           Optional ByVal ignore As Object = Nothing) _
                                                           As IEnumerable(Of IMicrogridNode)
         Dim rtnSet As New UIDHashSet(Of IMicrogridNode)(byPths.Count)
@@ -387,7 +387,7 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="AssetT"></typeparam>
     ''' <param name="forAsset"></param>
     ''' <returns></returns>
-    Public Shared Function FindConnectedOrRelatedTerminalAssets(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
+    Public Function FindConnectedOrRelatedTerminalAssets(Of AssetT As IMicrogridEntity)(ByVal forAsset As AssetT,
                                                                                                Optional ByVal includeMDOs As Boolean = False) _
                                                                As IEnumerable(Of IMicrogridNode)
 
@@ -406,7 +406,7 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="AssetT"></typeparam>
     ''' <param name="forAsset"></param>
     ''' <returns></returns>
-    Public Shared Function FindConnectedOrRelatedTerminalAssets(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
+    Public Function FindConnectedOrRelatedTerminalAssets(Of AssetT As IUniquelyIdentified)(ByVal forAsset As AssetT,
                                                                                                   ByVal mgPths As IEnumerable(Of Path)) _
                                                                As IEnumerable(Of IMicrogridNode)
         If forAsset Is Nothing Then Return Nothing
@@ -427,7 +427,7 @@ Partial Public Class UtilFuncs
     ''' <param name="onMG">The Microgrid on which to search.</param>
     ''' <param name="forAsset">The asset seed.</param>
     ''' <returns></returns>
-    Public Shared Function FindAllRelatedPaths(Of AssetT As IUniquelyIdentified) _
+    Public Function FindAllRelatedPaths(Of AssetT As IUniquelyIdentified) _
                                               (ByVal onMG As Microgrid,
                                                ByVal forAsset As AssetT) _
                                                As IEnumerable(Of Path)
@@ -443,7 +443,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forAsset">The asset seed.</param>
     ''' <param name="mgPths">The collection of paths on which to search.</param>
     ''' <returns></returns>
-    Public Shared Function FindAllRelatedPaths(Of AssetT As IUniquelyIdentified) _
+    Public Function FindAllRelatedPaths(Of AssetT As IUniquelyIdentified) _
                                               (ByVal forAsset As AssetT,
                                                ByVal mgPths As IEnumerable(Of Path)) _
                                                As IEnumerable(Of Path)
@@ -459,7 +459,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assetPths">The collection of paths of the seed asset.</param>
     ''' <param name="mgPths">The collection of all paths to consider (should not change throughout the iterations).</param>
     ''' <returns></returns>
-    Public Shared Function FindAllRelatedPaths(ByVal assetPths As IEnumerable(Of Path),
+    Public Function FindAllRelatedPaths(ByVal assetPths As IEnumerable(Of Path),
                                                ByVal mgPths As IEnumerable(Of Path)) _
                                                As IEnumerable(Of Path)
         'The initial set of paths
@@ -515,7 +515,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assetPths">The collection of paths of the seed asset.</param>
     ''' <param name="mgPths">The collection of all paths to consider (should not change throughout the iterations).</param>
     ''' <returns></returns>
-    Public Shared Function FindAllPriorRelatedPaths(Of AssetT As IUniquelyIdentified) _
+    Public Function FindAllPriorRelatedPaths(Of AssetT As IUniquelyIdentified) _
                                                    (ByVal beforeAsset As AssetT, ByVal n As IMicrogridNode,
                                                     ByVal notContaining As IEntity,
                                                     ByVal assetPths As IEnumerable(Of Path),
@@ -549,7 +549,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="assetPths">The set of paths to be checked.</param>
     ''' <returns></returns>
-    Public Shared Function IsOnLoadSectionPath(ByVal assetPths As IEnumerable(Of Path)) As Boolean
+    Public Function IsOnLoadSectionPath(ByVal assetPths As IEnumerable(Of Path)) As Boolean
         For Each lOrS In FindConnectedTerminalAssets(assetPths)
             If TypeOf lOrS Is LoadSection Then Return True
         Next
@@ -565,7 +565,7 @@ Partial Public Class UtilFuncs
     ''' <param name="n2"></param>
     ''' <param name="onPths"></param>
     ''' <returns></returns>
-    Public Shared Function FindAllAssetsBetween(ByVal n1 As IUniquelyIdentified,
+    Public Function FindAllAssetsBetween(ByVal n1 As IUniquelyIdentified,
                                                 ByVal n2 As IUniquelyIdentified,
                                                 ByVal onPths As IEnumerable(Of Path)) _
                                                 As ICollection(Of IUniquelyIdentified)
@@ -633,7 +633,7 @@ END_ITERATION:
     ''' </summary>
     ''' <param name="sets">A collection of collections of Specifications relating to ISpecifiedBase object.</param>
     ''' <returns>The size of the state space.</returns>
-    Public Shared Function AccountSolutionSpaceSize(ParamArray ByVal sets() As IEnumerable(Of ISpecifiedBase)) As BigInteger
+    Public Function AccountSolutionSpaceSize(ParamArray ByVal sets() As IEnumerable(Of ISpecifiedBase)) As BigInteger
         ' Starts at 1, so passing no sets, or only empty ones, yields 1.
         Dim rtnSize As New BigInteger(1)
         AccountSolutionSpaceSize(rtnSize, sets)
@@ -646,7 +646,7 @@ END_ITERATION:
     ''' </summary>
     ''' <param name="sSize">The solution space size to update.</param>
     ''' <param name="sets">A collection of collections of Specifications relating to ISpecifiedBase object.</param>
-    Public Shared Sub AccountSolutionSpaceSize(ByRef sSize As BigInteger, ParamArray ByVal sets() As IEnumerable(Of ISpecifiedBase))
+    Public Sub AccountSolutionSpaceSize(ByRef sSize As BigInteger, ParamArray ByVal sets() As IEnumerable(Of ISpecifiedBase))
         ' sSize is ByRef, so successive calls multiply onto the same running size.
         For Each specList In sets
             For Each sb In specList
@@ -663,7 +663,7 @@ END_ITERATION:
     ''' Returns the least common multiple of the load intervals in seconds, the shortest span on
     ''' which all selected intervals line up. For example, 600 s and 900 s give 1800 s.
     ''' </summary>
-    Public Shared Function FindLeastCommonDuration(ByVal fromLoads As IEnumerable(Of ILoadContainer),
+    Public Function FindLeastCommonDuration(ByVal fromLoads As IEnumerable(Of ILoadContainer),
                                                    Optional ByVal forTier As LoadTier = Nothing) As Long
         ' No loads gives 0. Loads that exist but none of which match forTier give 1, from the seed
         ' below.
@@ -674,7 +674,7 @@ END_ITERATION:
             If forTier Is Nothing OrElse load.HasLoadOfType(forTier) Then
                 ' CLng rounds a fractional interval to the nearest whole second before the LCM is
                 ' taken.
-                Dim curr As Long = CLng(load.IntervalInUnits(Time.TimeAccumulation.Units.Second))
+                Dim curr As Long = CLng(load.IntervalInUnits(Time.TimeAccumulation.Units.Seconds))
                 rtn = LCM(rtn, curr)
             End If
         Next
@@ -688,7 +688,7 @@ END_ITERATION:
     ''' <param name="fromPaths">Contains all elements the identified set can connect to via toNodes.</param>
     ''' <param name="toNode">Is the node that assets cannot connect to in the identified set.</param>
     ''' <returns></returns>
-    Public Shared Function GetUniqueAssets(ByVal fromPaths As IEnumerable(Of Path),
+    Public Function GetUniqueAssets(ByVal fromPaths As IEnumerable(Of Path),
                                            ByVal toNode As IMicrogridNode) _
                                            As HashSet(Of IEntity)
         ' An asset counts as unique when no other path in fromPaths carries it. Paths that end at
@@ -719,7 +719,7 @@ END_ITERATION:
         Return rtnSet
     End Function
 
-    Public Shared Function ComputeSpecifiedReliability(Of EntT As Unreliable(Of FailureMode), SpecT As Unreliable(Of FailureMode)) _
+    Public Function ComputeSpecifiedReliability(Of EntT As Unreliable(Of FailureMode), SpecT As Unreliable(Of FailureMode)) _
                                                       (ByVal ent As EntT,
                                                        ByVal specList As IEnumerable(Of SpecT)) As Pair(Of Double, Double)
         ' More than one specification gives NaN for both figures. No specification falls back to
@@ -733,7 +733,7 @@ END_ITERATION:
         End If
     End Function
 
-    Public Shared Function ComputeReliability(ByVal fmList As IEnumerable(Of FailureMode)) As Pair(Of Double, Double)
+    Public Function ComputeReliability(ByVal fmList As IEnumerable(Of FailureMode)) As Pair(Of Double, Double)
         ' With no failure modes the pair is infinite MTBF and zero MTTR. The pair is ordered
         ' (MTBF, MTTR).
         If IsNullOrEmpty(fmList) Then Return MakePair(Double.PositiveInfinity, 0.0#)
@@ -753,4 +753,4 @@ END_ITERATION:
         Return InvertReliabilitySums(totalNumerator, totalDenominator)
     End Function
 
-End Class
+End Module

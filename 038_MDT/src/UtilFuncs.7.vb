@@ -11,11 +11,11 @@ Imports Common.Events
 Imports Common.Distributions
 Imports Common.Exceptions
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
 #Region "Static Functions"
 
-    Public Shared Function ComputeReliability(fmList1 As IEnumerable(Of FailureMode), fmList2 As IEnumerable(Of FailureMode)) As Util.Pair(Of Double, Double)
+    Public Function ComputeReliability(fmList1 As IEnumerable(Of FailureMode), fmList2 As IEnumerable(Of FailureMode)) As Util.Pair(Of Double, Double)
         If (Common.Collections.UtilFuncs.IsNullOrEmpty(fmList1) _
             AndAlso Common.Collections.UtilFuncs.IsNullOrEmpty(fmList2)) Then
             ' Nothing can fail, so the MTBF is infinite and there is no repair time.
@@ -50,7 +50,7 @@ Partial Public Class UtilFuncs
     ''' <returns>A pair of MTBF and MTTR values that are estimated to result from the given processes.</returns>
     ''' <remarks>Pertinent failure mode information may be obtained from a Terminal instance using 
     ''' GetFailureModeInformation.</remarks>
-    Public Shared Function EstimateReliability(fmList1 As IEnumerable(Of FailureMode),
+    Public Function EstimateReliability(fmList1 As IEnumerable(Of FailureMode),
                                         fmList2 As IEnumerable(Of FailureMode),
                                         Optional replicates As Integer = 1000) As Util.Pair(Of Double, Double)
         ' With one side empty, the problem reduces to a single process. If both are empty, the
@@ -82,7 +82,7 @@ Partial Public Class UtilFuncs
     ''' <param name="value"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function MakeVoltageChangeUndoDesc(Of EntT As {IEntity, IVoltageNode})(ByVal forEnt As EntT, ByVal value As Complex) As String
+    Public Function MakeVoltageChangeUndoDesc(Of EntT As {IEntity, IVoltageNode})(ByVal forEnt As EntT, ByVal value As Complex) As String
         ' This reads forEnt.Voltage as the "from" value, so it must be called before the new
         ' voltage is assigned, or both sides would show the same value.
         Return "Change the voltage of " & forEnt.GetTypeAndIDString() & " from " & VoltageString(forEnt.Voltage, "No", "No", Nothing) & " to " & VoltageString(value, "No", "No", Nothing)
@@ -95,7 +95,7 @@ Partial Public Class UtilFuncs
     ''' <param name="replicates">An estimate of the number of system-level breakdowns that will be computed in the 
     ''' estimation process.</param>
     ''' <returns>A pair of MTBF and MTTR values that are estimated to result from the given process.</returns>
-    Public Shared Function EstimateReliability(fmList As IEnumerable(Of FailureMode),
+    Public Function EstimateReliability(fmList As IEnumerable(Of FailureMode),
                                         Optional replicates As Integer = 1000) As Util.Pair(Of Double, Double)
         If (Common.Collections.UtilFuncs.IsNullOrEmpty(fmList)) Then
             Return Common.Util.UtilFuncs.MakePair(Double.PositiveInfinity, 0.0)
@@ -201,7 +201,7 @@ Partial Public Class UtilFuncs
 
 #End Region
 
-    Public Shared Sub entity_ChangingStringID(Of KeyT, T As IStringIdentified)(ByVal who As T,
+    Public Sub entity_ChangingStringID(Of KeyT, T As IStringIdentified)(ByVal who As T,
                                                                                ByVal owner As IEntity,
                                                                                ByVal inCol As IReadOnlyKeyedCollection(Of KeyT, T),
                                                                                ByVal tag As String,
@@ -212,7 +212,7 @@ Partial Public Class UtilFuncs
 
     End Sub
 
-    Public Shared Sub VerifyChangingStringID(Of KeyT, T As IStringIdentified)(ByVal who As T,
+    Public Sub VerifyChangingStringID(Of KeyT, T As IStringIdentified)(ByVal who As T,
                                                                               ByVal owner As IEntity,
                                                                               ByVal inCol As IReadOnlyKeyedCollection(Of KeyT, T),
                                                                               ByVal tag As String,
@@ -227,7 +227,7 @@ Partial Public Class UtilFuncs
         If (Not Common.Identified.UtilFuncs.CheckIDUniqueness(args.NewValue, who, inCol)) Then
             ' A duplicate name cancels the pending change and records the reason under
             ' DataIntegrity.
-            args.CancelWithReason(tag & " names must be unique and one with the name """ & args.NewValue & """ already exists in " & owner.GetTypeAndIDString() & ".", LogCategories.DataIntegrity)
+            args.CancelWithReason(tag & " names must be unique and one with the name """ & args.NewValue & """ already exists in " & owner.GetTypeAndIDString() & ".", LogCategories.Error)
         End If
 
 
@@ -244,7 +244,8 @@ Partial Public Class UtilFuncs
     ''' <param name="nTabs"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function MakeListing(Of T)(ByVal items As IEnumerable(Of T),
+    <System.Runtime.CompilerServices.Extension()>
+    Public Function MakeListing(Of T)(ByVal items As IEnumerable(Of T),
                                              Optional ByVal eachOnOwnLine As Boolean = True,
                                              Optional ByVal nTabs As Integer = 1) As String
 
@@ -278,7 +279,7 @@ Partial Public Class UtilFuncs
     ''' <param name="fileName">Name of the file that holds the CSV data.</param>
     ''' <param name="csvData">List of column data lists read from the file.</param>
     ''' <param name="errLog">Log to which error messages are added as problems are encountered.</param>
-    Public Shared Sub ReadCSVDataFromFile(ByVal fileName As String,
+    Public Sub ReadCSVDataFromFile(ByVal fileName As String,
                                           ByVal csvData As IList(Of IList(Of Double)),
                                           ByVal errLog As Log)
 
@@ -321,7 +322,7 @@ Partial Public Class UtilFuncs
                     Next
 
                 Catch ex As Microsoft.VisualBasic.FileIO.MalformedLineException
-                    errLog.AddEntry(LogCategories.DataIntegrity, "An attempt was made to import " & fileName _
+                    errLog.AddEntry(LogCategories.Error, "An attempt was made to import " & fileName _
                                     & " but a formatting error occurred: " & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) + Environment.NewLine +
                                     Environment.NewLine + "The import has been canceled.", Nothing)
                     ' Clearing the list also discards anything the caller put into csvData
@@ -338,7 +339,7 @@ Partial Public Class UtilFuncs
 
         'log the number of times that invalid doubles appeared in the csv data
         If parseErrorEncountered Then
-            errLog.AddEntry(LogCategories.DataValidation, "An attempt was made to import " & fileName _
+            errLog.AddEntry(LogCategories.Error, "An attempt was made to import " & fileName _
                             & " but some values could not be parsed as double. In those cases, '0' was used instead.", Nothing)
         End If
 
@@ -349,7 +350,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="fileName">Name of the file to be written.</param>
     ''' <param name="csvData">List of list of data entries that will be written.</param>
-    Public Shared Sub WriteCSVDataToFile(ByVal fileName As String,
+    Public Sub WriteCSVDataToFile(ByVal fileName As String,
                                          ByVal csvData As IEnumerable(Of IList(Of Double)))
 
         'exit if there is no info to save
@@ -405,7 +406,7 @@ Partial Public Class UtilFuncs
     ''' Expects the form Name[p1,p2,...]. The text before the first '[' must match a
     ''' distribution type's display name.
     ''' </summary>
-    Public Shared Function ParseDistributionString(distStr As String,
+    Public Function ParseDistributionString(distStr As String,
                                  Optional shortName As Boolean = False) As Distributions.IDistribution
 
         'Get the variable name and value
@@ -445,7 +446,7 @@ Partial Public Class UtilFuncs
     ''' Expects the numeric enum value as leading digits, followed by bracketed parameters
     ''' separated by ';'.
     ''' </summary>
-    Public Shared Function ParseDistributionDBString(dbString As String,
+    Public Function ParseDistributionDBString(dbString As String,
                                Optional shortName As Boolean = False) As Distributions.IDistribution
 
         'find the distribution type
@@ -492,7 +493,7 @@ Partial Public Class UtilFuncs
     ''' <param name="valDelim">The character used to separate entries in <paramref name="paramValStr"/>.</param>
     ''' <returns>Nothing if unknow parameters are encountered; 
     ''' otherwise a distribution based on the given info.</returns>
-    Public Shared Function CreateParsedDistribution(ByVal distType As DistributionTypeEnum,
+    Public Function CreateParsedDistribution(ByVal distType As DistributionTypeEnum,
                                                     ByVal paramValStr As String,
                                                     Optional ByVal valDelim As Char = ";"c) _
                         As Distributions.IDistribution
@@ -584,7 +585,7 @@ Partial Public Class UtilFuncs
 
     End Function
 
-    Public Shared Function CreateDistributionDBString(dist As Distributions.IDistribution) As String
+    Public Function CreateDistributionDBString(dist As Distributions.IDistribution) As String
 
         If (dist Is Nothing) Then
             ' A missing distribution is stored as an empty string.
@@ -605,7 +606,7 @@ Partial Public Class UtilFuncs
 
     End Function
 
-    Public Shared Function GetDistributionType(dist As Distributions.IDistribution) As DistributionTypeEnum
+    Public Function GetDistributionType(dist As Distributions.IDistribution) As DistributionTypeEnum
 
         ' The type is identified by matching TypeName against each class's "Name" display.
         ' Anything unrecognised maps to Undefined.
@@ -642,7 +643,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="str"></param>
     ''' <returns></returns>
-    Public Shared Function ParseDoubleList(str As String) As Double()
+    Public Function ParseDoubleList(str As String) As Double()
         ' This overload only supplies ';' as the delimiter.
         Return ParseDoubleList(str, New Char() {";"c})
     End Function
@@ -652,7 +653,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="str"></param>
     ''' <returns></returns>
-    Public Shared Function ParseDoubleList(str As String, ParamArray delim() As Char) As Double()
+    Public Function ParseDoubleList(str As String, ParamArray delim() As Char) As Double()
 
         ' Unlike CreateParsedDistribution, unparseable entries are skipped silently. For
         ' example, "1;x;3" gives {1, 3}.
@@ -681,7 +682,7 @@ Partial Public Class UtilFuncs
     ''' <param name="ent"></param>
     ''' <returns>True if the entity is in a bus option that is a component of a microgrid option. False, otherwise.</returns>
     ''' <remarks></remarks>
-    Public Shared Function TestBusEntityInComplexOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT) As Boolean
+    Public Function TestBusEntityInComplexOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT) As Boolean
 
         'It is possible for the ent to have no microgrid
         ' even if it is already attached to a bus.
@@ -713,7 +714,7 @@ Partial Public Class UtilFuncs
     ''' <returns>The master upgrade that ``includes&apos;&apos; a region upgrade that has the asset list
     ''' that includes the asset of interest.</returns>
     ''' <remarks></remarks>
-    Public Shared Function FindBusEntityComplexOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT,
+    Public Function FindBusEntityComplexOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT,
                                                                                   ByVal masterListExtract As Func(Of BusDesignOption,
                                                                                                                        IReadOnlyKeyedCollection(Of Guid, EntityT))) _
                                     As MicrogridDesignOption
@@ -741,7 +742,7 @@ Partial Public Class UtilFuncs
     ''' <param name="ent">The asset of interest.</param>
     ''' <returns>The bus option that contains the asset of interest.</returns>
     ''' <remarks></remarks>
-    Public Shared Function FindBusEntityComplexBusOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT,
+    Public Function FindBusEntityComplexBusOption(Of EntityT As {IBusEntity})(ByVal ent As EntityT,
                                                                                      ByVal masterListExtract As Func(Of BusDesignOption,
                                                                                                                           IReadOnlyKeyedCollection(Of Guid, EntityT))) _
                                     As BusDesignOption
@@ -770,7 +771,7 @@ Partial Public Class UtilFuncs
     ''' <param name="ent">The object of interest.</param>
     ''' <returns>The  that contains the object of interest.</returns>
     ''' <remarks></remarks>
-    Public Shared Function FindMicrogridEntityComplexOption(Of EntityT As {IMicrogridEntity})(ByVal ent As EntityT,
+    Public Function FindMicrogridEntityComplexOption(Of EntityT As {IMicrogridEntity})(ByVal ent As EntityT,
                                                                                               ByVal masterListExtract As Func(Of MicrogridDesignOption,
                                                                                                                                    IReadOnlyKeyedCollection(Of Guid, EntityT))) _
                                     As MicrogridDesignOption
@@ -796,7 +797,7 @@ Partial Public Class UtilFuncs
     ''' <param name="ent">The object of interest.</param>
     ''' <returns>The composite upgrade that contains the object of interest.</returns>
     ''' <remarks></remarks>
-    Public Shared Function FindWaterEntityComplexOption(Of EntityT As {IWaterEntity})(ByVal ent As EntityT,
+    Public Function FindWaterEntityComplexOption(Of EntityT As {IWaterEntity})(ByVal ent As EntityT,
                                                                                       ByVal masterListExtract As Func(Of WaterNetworkDesignOption,
                                                                                                                            IReadOnlyKeyedCollection(Of Guid, EntityT))) _
                                     As WaterNetworkDesignOption
@@ -814,7 +815,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="upgConfig">Upgrade specifying the upgrades that have been selected.</param>
     ''' <param name="toSite">Site to which the upgrades are to be applied.</param>
-    Public Shared Function ApplyUpgrades(upgConfig As DRANONO.SOSUpgradeConfiguration,
+    Public Function ApplyUpgrades(upgConfig As DRANONO.SOSUpgradeConfiguration,
                           toSite As Site) As SiteRealization
 
         ' The realization is built around the given site and returned once every microgrid's
@@ -833,7 +834,7 @@ Partial Public Class UtilFuncs
     ''' <param name="upgConfig">Upgrade specifying the upgrades that have been selected.</param>
     ''' <param name="toRealization">Realization model (whose model is to be used) to which the upgrades 
     ''' are to be applied.</param>
-    Public Shared Sub ApplyUpgrades(upgConfig As DRANONO.SOSUpgradeConfiguration,
+    Public Sub ApplyUpgrades(upgConfig As DRANONO.SOSUpgradeConfiguration,
                           toRealization As SiteRealization)
 
         'go through the microgrids of interest
@@ -870,7 +871,7 @@ Partial Public Class UtilFuncs
 
     End Sub
 
-    Public Shared Function ComputeFixedVolume(Of SpecT As Specification)(ByVal vals As IEnumerable(Of ISpecified(Of SpecT))) As Double
+    Public Function ComputeFixedVolume(Of SpecT As Specification)(ByVal vals As IEnumerable(Of ISpecified(Of SpecT))) As Double
         Dim d As Double = 0
         ' The result starts from zero before the overload fills it in.
         ComputeFixedVolume(vals, d)
@@ -879,4 +880,4 @@ Partial Public Class UtilFuncs
 
 #End Region
 
-End Class
+End Module

@@ -7,13 +7,13 @@ Imports Common.Time
 Imports Common.Tuples
 Imports Common.Util
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
-    Public Shared Function ComputeLoadStats(ByVal ld As IEnumerable(Of Double)) As Tuple(Of Double, Double, Double)
+    Public Function ComputeLoadStats(ByVal ld As IEnumerable(Of Double)) As Tuple(Of Double, Double, Double)
         ' Empty input returns zeros, so the MaxValue and MinValue seeds never reach the result. ld
         ' is enumerated up to three times: Count, the loop, and Count again. For example, {2, 4,
         ' 9} gives (2, 5, 9).
-        If ld.Count = 0 Then Return MakeTuple(0.0, 0.0, 0.0)
+        If ld.Count = 0 Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
 
         Dim min As Double = Double.MaxValue
         Dim max As Double = Double.MinValue
@@ -25,7 +25,7 @@ Partial Public Class UtilFuncs
         Next
 
         ' Count is nonzero here because of the check above.
-        Return MakeTuple(min, total / ld.Count, max)
+        Return Common.Tuples.UtilFuncs.MakeTuple(min, total / ld.Count, max)
 
     End Function
 
@@ -35,9 +35,9 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="fromLoads">A list of loads from which to find the min, mean and max</param>
     ''' <returns>A tuple (min, mean, max)</returns>
-    Public Shared Function ComputeLoadStats(ByVal fromLoads As IEnumerable(Of WaterJunction)) As Tuple(Of Double, Double, Double)
+    Public Function ComputeLoadStats(ByVal fromLoads As IEnumerable(Of WaterJunction)) As Tuple(Of Double, Double, Double)
         ' Empty input returns (0, 0, 0) before either branch is chosen.
-        If fromLoads.Count = 0 Then Return MakeTuple(0.0, 0.0, 0.0)
+        If fromLoads.Count = 0 Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
 
         ' A shared period selects fixed-step sampling; otherwise the change-point profile is
         ' walked.
@@ -48,7 +48,7 @@ Partial Public Class UtilFuncs
         ' period from Third.
         For Each j As WaterJunction In fromLoads
             'cache the interval amount and period
-            intervals.Add(MakeTuple(j, j.IntervalInUnits(TimeAccumulation.Units.Hours), j.PeriodInUnits(TimeAccumulation.Units.Hours)))
+            intervals.Add(Common.Tuples.UtilFuncs.MakeTuple(j, j.IntervalInUnits(TimeAccumulation.Units.Hours), j.PeriodInUnits(TimeAccumulation.Units.Hours)))
         Next
 
         Dim aggSum As Double = 0.0
@@ -87,7 +87,7 @@ Partial Public Class UtilFuncs
             Dim loadStart As New KeyValuePair(Of Double, Double)(0, 0)
             Dim loadProfile As Dictionary(Of Double, Double) = ComputeAggregatedLoadProfile(fromLoads)
             ' Bail if it's empty
-            If loadProfile.Count = 0 Then Return MakeTuple(0.0, 0.0, 0.0)
+            If loadProfile.Count = 0 Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
 
             For Each kvp As KeyValuePair(Of Double, Double) In loadProfile
                 ' The weighting assumes the profile enumerates its keys in increasing time. Each
@@ -106,13 +106,13 @@ Partial Public Class UtilFuncs
             Next
 
             ' Now, account for the end change value to the end
-            Dim lastPeriod As Double = intervals.Min(Function(v1, v2) v1.Third.CompareTo(v2.Third)).Third
+            Dim lastPeriod As Double = Common.Numeric.MathExt.Min(intervals, Function(v1, v2) v1.Third.CompareTo(v2.Third)).Third
             aggSum += loadStart.Value * lastPeriod
             aggDur += lastPeriod
         End If
 
         ' The mean is time-weighted: the sum of value × duration divided by the total duration.
-        Return MakeTuple(min, aggSum / aggDur, max)
+        Return Common.Tuples.UtilFuncs.MakeTuple(min, aggSum / aggDur, max)
 
     End Function
 
@@ -122,12 +122,12 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="fromLoads">A list of loads from which to find the min, mean and max</param>
     ''' <returns>A tuple (min, mean, max)</returns>
-    Public Shared Function ComputeLoadStats(ByVal fromLoads As IEnumerable(Of WaterJunction), ByVal forTier As LoadTier) As Tuple(Of Double, Double, Double)
+    Public Function ComputeLoadStats(ByVal fromLoads As IEnumerable(Of WaterJunction), ByVal forTier As LoadTier) As Tuple(Of Double, Double, Double)
         ' Returns (0, 0, 0) when the tier has no change points.
         Dim loadProfile As Dictionary(Of Double, Double) = ComputeAggregatedLoadProfile(fromLoads, forTier)
 
         ' Bail if it's empty
-        If loadProfile.Count = 0 Then Return MakeTuple(0.0, 0.0, 0.0)
+        If loadProfile.Count = 0 Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
 
         Dim startDur As Double = 0.0
         ' loadStart is declared without a value; this flag makes sure it is assigned before it is
@@ -165,7 +165,7 @@ Partial Public Class UtilFuncs
         ' their periods.
         For Each j As WaterJunction In fromLoads
             ' Catch the intersection with the correct times
-            If Not j.HasDemandOfType(forTier) Then Continue For
+            If Not j.HasLoadOfType(forTier) Then Continue For
 
             Dim junctionTimeStep As Double = j.PeriodInUnits(TimeAccumulation.Units.Hours)
             endDur = Math.Min(endDur, junctionTimeStep)
@@ -176,7 +176,7 @@ Partial Public Class UtilFuncs
 
         ' The divisor is startDur, the span from the first change point through the held final
         ' period.
-        Return MakeTuple(min, aggSum / startDur, max)
+        Return Common.Tuples.UtilFuncs.MakeTuple(min, aggSum / startDur, max)
     End Function
 
     ''' <summary>
@@ -184,7 +184,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="fromLoads">A list of loads from which to find the aggregated load profile</param>
     ''' <returns>A dictionary mapping x values (time in hrs) to load magnitudes (in appropriate units)</returns>
-    Public Shared Function ComputeAggregatedLoadProfile(ByVal fromLoads As IEnumerable(Of WaterJunction), ByVal forTier As LoadTier) As Dictionary(Of Double, Double)
+    Public Function ComputeAggregatedLoadProfile(ByVal fromLoads As IEnumerable(Of WaterJunction), ByVal forTier As LoadTier) As Dictionary(Of Double, Double)
         ' Profile keys follow the order in which FindAllLoadChangeTimes returns them.
         Dim xValsSet As IReadOnlyList(Of Double) = FindAllLoadChangeTimes(fromLoads, forTier)
         Dim loadProfile As New Dictionary(Of Double, Double)(xValsSet.Count)
@@ -193,7 +193,7 @@ Partial Public Class UtilFuncs
         ' once instead of once per slice.
         Dim crossProductData As New List(Of (Junction As WaterJunction, period As Double, timeStep As Double))(fromLoads.Count)
         For Each j As WaterJunction In fromLoads
-            If Not j.HasDemandOfType(forTier) Then Continue For
+            If Not j.HasLoadOfType(forTier) Then Continue For
 
             Dim jPeriod As Double = j.PeriodInUnits(TimeAccumulation.Units.Hours)
             Dim junctionTimeStep As Double = j.IntervalInUnits(TimeAccumulation.Units.Hours)
@@ -214,7 +214,7 @@ Partial Public Class UtilFuncs
 
                     ' Each slice sums BaseDemand times the indexed factor over every matching data
                     ' set of every junction. For example, 10 × 0.5 plus 4 × 1.0 gives 9.
-                    val += data.BaseDemand * data.LoadDataList(dataPointIndex)
+                    val += data.BaseDemand * data.LoadDataList()(dataPointIndex)
                 Next
             Next
 
@@ -236,8 +236,8 @@ Partial Public Class UtilFuncs
     ''' <param name="intoList">The destination collection for entities that are resolved (IDs found in <paramref name="fromList"/>)</param>
     ''' <param name="resolveFunc">An optional conversion function to convert the old ID to the new ID. If specified, each entry in the collection is passed through this function to get the resolved ID. The resolved ID could be the original ID. If not specified (<c>Nothing</c>), the resolution is not performed.</param>
     ''' <remarks>The collection of IDs may contain more IDs than were in the original collection only when the result of <paramref name="resolveFunc"/> returns IDs that are not found in the collection, but found instead in the list. Otherwise, no new IDs can come into existence within this collection.</remarks>
-    Public Shared Sub ResolveEntities(Of SpecT As IUniquelyIdentified,
-                                         IDColT As ICollection(Of Guid))(
+    Public Sub ResolveEntities(Of SpecT As IUniquelyIdentified,
+                                         IDColT As System.Collections.Generic.ICollection(Of Guid))(
         ByRef ids As IDColT, ByVal fromList As IReadOnlyKeyedCollection(Of Guid, SpecT), ByVal intoList As ICollection(Of SpecT), Optional ByVal resolveFunc As Converter(Of Guid, Guid) = Nothing)
         ' ids is ByRef. The caller's variable becomes Nothing here when it is empty, and again at
         ' the end when every id was resolved, so callers get Nothing instead of an empty
@@ -272,7 +272,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="fromLSs">The list of entities from which to get the load tiers</param>
     ''' <returns>A list of the load tiers used in the load data sets and not referred to by automatic identifiers</returns>
-    Public Shared Function GetUsedLoadTiers(ByVal fromLSs As IEnumerable(Of ILoadContainer)) As IReadOnlyCollection(Of LoadTier)
+    Public Function GetUsedLoadTiers(ByVal fromLSs As IEnumerable(Of ILoadContainer)) As IReadOnlyCollection(Of LoadTier)
         ' The default set is sized to the driver's tier count, which is the most tiers it can
         ' receive.
         Return GetUsedLoadTiers(fromLSs, New Common.Databinding.UIDHashSet(Of LoadTier)(Driver.INSTANCE.LoadTiers.Count))
@@ -283,7 +283,7 @@ Partial Public Class UtilFuncs
     ''' <param name="fromLSs">The list of entities from which to get the load tiers</param>
     ''' <param name="intoCol">The collection into which to place the found load tiers (it must be a set)</param>
     ''' <returns>The collection used to store these tiers (same as <paramref name="intoCol"/>)</returns>
-    Public Shared Function GetUsedLoadTiers(ByVal fromLSs As IEnumerable(Of ILoadContainer), ByVal intoCol As ICollection(Of LoadTier)) As IReadOnlyCollection(Of LoadTier)
+    Public Function GetUsedLoadTiers(ByVal fromLSs As IEnumerable(Of ILoadContainer), ByVal intoCol As ICollection(Of LoadTier)) As IReadOnlyCollection(Of LoadTier)
         'first get the load tiers
         For Each ls As ILoadContainer In fromLSs
             For Each ld As LoadDataWithTier In ls.LoadDataSets
@@ -303,7 +303,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forProp">The string name of the property for which to fetch the attribute</param>
     ''' <param name="attrType">The type of attribute to find</param>
     ''' <returns>The attribute on the specified property, or <c>Nothing</c> if it cannot be found</returns>
-    Public Shared Function GetAttribute(Of T)(ByVal forProp As String, ByVal attrType As Type) As Attribute
+    Public Function GetAttribute(Of T)(ByVal forProp As String, ByVal attrType As Type) As Attribute
         Return GetAttribute(GetType(T), forProp, attrType)
     End Function
     ''' <summary>
@@ -314,7 +314,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forProp">The string name of the property for which to fetch the attribute</param>
     ''' <param name="attrType">The type of attribute to find</param>
     ''' <returns>The attribute on the specified property, or <c>Nothing</c> if it cannot be found</returns>
-    Public Shared Function GetAttribute(Of T)(ByVal forInst As T, ByVal forProp As String, ByVal attrType As Type) As Attribute
+    Public Function GetAttribute(Of T)(ByVal forInst As T, ByVal forProp As String, ByVal attrType As Type) As Attribute
         ' The lookup uses the static type T, not the runtime type of forInst. A derived instance
         ' typed as its base is therefore looked up on the base.
         Return GetAttribute(GetType(T), forProp, attrType)
@@ -326,7 +326,7 @@ Partial Public Class UtilFuncs
     ''' <param name="forProp">The string name of the property for which to fetch the attribute</param>
     ''' <param name="attrType">The type of attribute to find</param>
     ''' <returns>The attribute on the specified property, or <c>Nothing</c> if it cannot be found</returns>
-    Public Shared Function GetAttribute(ByVal forType As Type, ByVal forProp As String, ByVal attrType As Type) As Attribute
+    Public Function GetAttribute(ByVal forType As Type, ByVal forProp As String, ByVal attrType As Type) As Attribute
         ' TypeDescriptor.GetProperties sees properties only, not fields, and looking a name up in
         ' the returned collection is case-sensitive.
         Dim pdc As PropertyDescriptorCollection = TypeDescriptor.GetProperties(forType)
@@ -350,7 +350,7 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="T">The type from which to extract the field</typeparam>
     ''' <param name="forProp">The string name of the field for which to extract the display name</param>
     ''' <returns>The display name for the given field or String.Empty if no display name is found</returns>
-    Public Shared Function GetDisplayValue(Of T)(ByVal forProp As String) As String
+    Public Function GetDisplayValue(Of T)(ByVal forProp As String) As String
         Return GetDisplayValue(GetType(T), forProp)
     End Function
     ''' <summary>
@@ -360,7 +360,7 @@ Partial Public Class UtilFuncs
     ''' <param name="inst">The instance from which to extract the field (unused)</param>
     ''' <param name="forProp">The string name of the field for which to extract the display name</param>
     ''' <returns>The display name for the given field or String.Empty if no display name is found</returns>
-    Public Shared Function GetDisplayValue(Of T)(ByVal inst As T, ByVal forProp As String) As String
+    Public Function GetDisplayValue(Of T)(ByVal inst As T, ByVal forProp As String) As String
         ' As with GetAttribute, GetType(T) is used, so the runtime type of inst plays no part.
         Return GetDisplayValue(GetType(T), forProp)
     End Function
@@ -370,7 +370,7 @@ Partial Public Class UtilFuncs
     ''' <param name="ofType">The type from which to extract the field</param>
     ''' <param name="forProp">The string name of the field for which to extract the display name</param>
     ''' <returns>The display name for the given field or String.Empty if no display name is found</returns>
-    Public Shared Function GetDisplayValue(ByVal ofType As Type, ByVal forProp As String) As String
+    Public Function GetDisplayValue(ByVal ofType As Type, ByVal forProp As String) As String
         ' The value comes from DescriptionAttribute. A missing property, or a property without the
         ' attribute, ends in String.Empty.
         Dim capDesc As System.ComponentModel.DescriptionAttribute = TryCast(GetAttribute(ofType, forProp, GetType(System.ComponentModel.DescriptionAttribute)), System.ComponentModel.DescriptionAttribute)
@@ -385,7 +385,7 @@ Partial Public Class UtilFuncs
     ''' <returns>The total capital cost to be incurred by retrofitting this year</returns>
     ''' <typeparam name="SpecT">The type of specifications used to compute the cost</typeparam>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalCost(Of SpecT As Specification)(ByVal assets As IEnumerable(Of ISpecified(Of SpecT))) As Decimal
+    Public Function ComputeTotalCapitalCost(Of SpecT As Specification)(ByVal assets As IEnumerable(Of ISpecified(Of SpecT))) As Decimal
         If assets Is Nothing Then Return 0D
 
         ' Only assets with IsFixed count, each priced by its first specification. Every fixed
@@ -399,7 +399,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The list of assets to check</param>
     ''' <returns>The total capital cost to be incurred by retrofitting this year</returns>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalLineCost(ByVal assets As IEnumerable(Of Line)) As Decimal
+    Public Function ComputeTotalCapitalLineCost(ByVal assets As IEnumerable(Of Line)) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) If(t.IsFixed, ComputeCapitalLineCost(t, t.Specifications(0)), 0D))
@@ -411,7 +411,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The list of assets to check</param>
     ''' <returns>The total capital cost to be incurred by retrofitting this year</returns>
     ''' <remarks>This only includes pipes that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalPipeCost(ByVal assets As IEnumerable(Of WaterPipe)) As Decimal
+    Public Function ComputeTotalCapitalPipeCost(ByVal assets As IEnumerable(Of WaterPipe)) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) If(t.IsFixed, ComputeCapitalPipeCost(t, t.Specifications(0)), 0D))
@@ -425,7 +425,7 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="SpecT">The type of specifications used to compute the cost</typeparam>
     ''' <typeparam name="AssetT">The type of assets to check</typeparam>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalCost(Of AssetT As ISpecified(Of SpecT), SpecT As Specification)(ByVal assets As IReadOnlyDictionary(Of AssetT, SpecT)) As Decimal
+    Public Function ComputeTotalCapitalCost(Of AssetT As ISpecified(Of SpecT), SpecT As Specification)(ByVal assets As IReadOnlyDictionary(Of AssetT, SpecT)) As Decimal
         If assets Is Nothing Then Return 0D
 
         ' Unlike the sequence overloads, every pair counts here and IsFixed is not checked.
@@ -440,7 +440,7 @@ Partial Public Class UtilFuncs
     ''' <typeparam name="SpecT">The type of specifications used to compute the cost</typeparam>
     ''' <typeparam name="AssetT">The type of assets to check</typeparam>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalCost(Of AssetT As ISpecified(Of SpecT), SpecT As Specification, StatT)(ByVal assets As IReadOnlyDictionary(Of AssetT, Tuple(Of SpecT, StatT))) As Decimal
+    Public Function ComputeTotalCapitalCost(Of AssetT As ISpecified(Of SpecT), SpecT As Specification, StatT)(ByVal assets As IReadOnlyDictionary(Of AssetT, Tuple(Of SpecT, StatT))) As Decimal
         If assets Is Nothing Then Return 0D
 
         ' Only the specification in the tuple's first item affects the cost; the statistics are
@@ -454,7 +454,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The dictionary mapping <see cref="Line"/>s to specifications incurring a cost in the <paramref name="assets"/></param>
     ''' <returns>The total capital cost to be incurred by retrofitting this time step</returns>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalLineCost(ByVal assets As IReadOnlyDictionary(Of Line, LineSpec)) As Decimal
+    Public Function ComputeTotalCapitalLineCost(ByVal assets As IReadOnlyDictionary(Of Line, LineSpec)) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) ComputeCapitalLineCost(t.Key, t.Value))
@@ -466,7 +466,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The dictionary mapping <see cref="Line"/>s to specifications incurring a cost in the <paramref name="assets"/></param>
     ''' <returns>The total capital cost to be incurred by retrofitting this time step</returns>
     ''' <remarks>This only includes lines that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalLineCost(ByVal assets As IReadOnlyDictionary(Of Line, Tuple(Of LineSpec, CapacityLimitedUnreliableOperablePowerflowStatistics))) As Decimal
+    Public Function ComputeTotalCapitalLineCost(ByVal assets As IReadOnlyDictionary(Of Line, Tuple(Of LineSpec, CapacityLimitedUnreliableOperablePowerflowStatistics))) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) ComputeCapitalLineCost(t.Key, t.Value.First))
@@ -478,7 +478,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The dictionary mapping <see cref="WaterPipe"/>s to specifications incurring a cost in the <paramref name="assets"/></param>
     ''' <returns>The total capital cost to be incurred by retrofitting this time step</returns>
     ''' <remarks>This only includes pipes that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalPipeCost(ByVal assets As IReadOnlyDictionary(Of WaterPipe, WaterPipeSpec)) As Decimal
+    Public Function ComputeTotalCapitalPipeCost(ByVal assets As IReadOnlyDictionary(Of WaterPipe, WaterPipeSpec)) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) ComputeCapitalPipeCost(t.Key, t.Value))
@@ -490,7 +490,7 @@ Partial Public Class UtilFuncs
     ''' <param name="assets">The dictionary mapping <see cref="WaterPipe"/>s to specifications incurring a cost in the <paramref name="assets"/></param>
     ''' <returns>The total capital cost to be incurred by retrofitting this time step</returns>
     ''' <remarks>This only includes pipes that have been retrofitted and not those being built</remarks>
-    Public Shared Function ComputeTotalCapitalPipeCost(ByVal assets As IReadOnlyDictionary(Of WaterPipe, Tuple(Of WaterPipeSpec, WaterPipeStatistics))) As Decimal
+    Public Function ComputeTotalCapitalPipeCost(ByVal assets As IReadOnlyDictionary(Of WaterPipe, Tuple(Of WaterPipeSpec, WaterPipeStatistics))) As Decimal
         If assets Is Nothing Then Return 0D
 
         Return assets.Sum(Function(t) ComputeCapitalPipeCost(t.Key, t.Value.First))
@@ -503,7 +503,7 @@ Partial Public Class UtilFuncs
     ''' <param name="asset">The asset for which to compute the capital cost</param>
     ''' <param name="forSpec">The specification associated with the retrofit (used to decide which cost to use)</param>
     ''' <returns>The capital cost amount used for retrofitting the asset this time step</returns>
-    Public Shared Function ComputeCapitalCost(Of SpecT As Specification)(ByVal asset As ISpecified(Of SpecT), ByVal forSpec As SpecT) As Decimal
+    Public Function ComputeCapitalCost(Of SpecT As Specification)(ByVal asset As ISpecified(Of SpecT), ByVal forSpec As SpecT) As Decimal
         If asset Is Nothing OrElse forSpec Is Nothing Then Return 0D
         ' Is compares references, so only the asset's own baseline instance selects RetrofitCost.
         ' Any other spec, even an equal copy, uses its own Cost.
@@ -516,7 +516,7 @@ Partial Public Class UtilFuncs
     ''' <param name="asset">The line for which to compute the capital cost</param>
     ''' <param name="forSpec">The specification associated with the retrofit (used to decide which cost to use)</param>
     ''' <returns>The capital cost amount used for retrofitting the asset this time step</returns>
-    Public Shared Function ComputeCapitalLineCost(ByVal asset As Line, ByVal forSpec As LineSpec) As Decimal
+    Public Function ComputeCapitalLineCost(ByVal asset As Line, ByVal forSpec As LineSpec) As Decimal
         If asset Is Nothing OrElse forSpec Is Nothing Then Return 0D
         ' The per-length cost is multiplied by Length in Double and then converted, so the Decimal
         ' cost passes through Double precision. CDec throws OverflowException if the product is
@@ -530,7 +530,7 @@ Partial Public Class UtilFuncs
     ''' <param name="asset">The pipe for which to compute the capital cost</param>
     ''' <param name="forSpec">The specification associated with the retrofit (used to decide which cost to use)</param>
     ''' <returns>The capital cost amount used for retrofitting the asset this time step</returns>
-    Public Shared Function ComputeCapitalPipeCost(ByVal asset As WaterPipe, ByVal forSpec As WaterPipeSpec) As Decimal
+    Public Function ComputeCapitalPipeCost(ByVal asset As WaterPipe, ByVal forSpec As WaterPipeSpec) As Decimal
         If asset Is Nothing OrElse forSpec Is Nothing Then Return 0D
         ' Same rule as for lines: baseline spec by reference selects RetrofitCost, the product is
         ' computed in Double, and CDec can overflow.
@@ -541,7 +541,7 @@ Partial Public Class UtilFuncs
     ''' Loads all technology options for the given site and the associated required microgrid(s)
     ''' </summary>
     ''' <param name="s">The site to have all associated options loaded in</param>
-    Public Shared Sub LoadAllTechnologyOptions(ByVal s As Site)
+    Public Sub LoadAllTechnologyOptions(ByVal s As Site)
         ' Load the microgrids
         For Each mg As Microgrid In s.Microgrids : LoadAllTechnologyOptions(mg)
     Next
@@ -551,7 +551,7 @@ Partial Public Class UtilFuncs
     ''' Conditions a technology option for ensuring its correctness in creating dependencies in the dependency subsystem
     ''' </summary>
     ''' <param name="opt">The option to be conditioned</param>
-    Public Shared Sub ConditionTechnologyOption(ByVal opt As ModelTechnologyOption)
+    Public Sub ConditionTechnologyOption(ByVal opt As ModelTechnologyOption)
         ' An option without a baseline suboption is left unchanged.
         If opt.BaselineSuboption Is Nothing Then Return
         Dim bsub = opt.BaselineSuboption
@@ -566,7 +566,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="dp">The specification from which to create the dependency</param>
     ''' <returns>The <see cref="NecessitationSOSSuboptionDependency"/> that derives from <paramref name="dp"/>, the conversion from is lossless</returns>
-    Public Shared Function MakeTMONecessitationDependency(ByVal dp As SiteNecessitationDependency) As NecessitationSOSSuboptionDependency
+    Public Function MakeTMONecessitationDependency(ByVal dp As SiteNecessitationDependency) As NecessitationSOSSuboptionDependency
         ' Create the dependency
         Dim sos As Site = dp.Site
         Dim targOpt As TechnologyOption = FindTechOption(sos, dp.TargetOption)
@@ -603,4 +603,4 @@ Partial Public Class UtilFuncs
         Return depRval
     End Function
 
-End Class
+End Module

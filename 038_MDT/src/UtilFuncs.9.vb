@@ -24,9 +24,9 @@ Imports Common.Util
 Imports Common.ValueTypes
 Imports Common.Structures
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
-    Shared Function MakeTMONecessitationDependency(dp As MicrogridNecessitationDependency) As DRANONO.NecessitationModelSuboptionDependency
+    Function MakeTMONecessitationDependency(dp As MicrogridNecessitationDependency) As DRANONO.NecessitationModelSuboptionDependency
         Dim mdl = dp.Microgrid
 
         ' Returns Nothing when the target option or suboption cannot be found in the
@@ -56,7 +56,7 @@ Partial Public Class UtilFuncs
         Return newDP
     End Function
 
-    Shared Sub LoadAllDependencies(s As Site)
+    Sub LoadAllDependencies(s As Site)
         ' Unlike the microgrid overload, this list is not cleared, so each call appends the
         ' site-level dependencies again. Each microgrid's list is then rebuilt separately.
         Dim newDPs = s.NecessitationSuboptionDependencies
@@ -71,7 +71,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Shared Sub LoadAllDependencies(mg As Microgrid)
+    Sub LoadAllDependencies(mg As Microgrid)
         Dim newDPs = mg.NecessitationSuboptionDependencies
         ' Cleared first, so rebuilding does not duplicate entries.
         newDPs.Clear()
@@ -82,7 +82,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Public Shared Function CreateStoredLoadConfiguration(fromCSVFile As String, storedFileName As String, tierType As LoadTier, period As Integer,
+    Public Function CreateStoredLoadConfiguration(fromCSVFile As String, storedFileName As String, tierType As LoadTier, period As Integer,
                                                          periodUnits As TimeAccumulation.Units, int As Integer, intUnits As TimeAccumulation.Units,
                                                          Optional notes As String = "", Optional errLog As Log = Nothing) As StoredTierLoadConfiguration
         ValidateLog(errLog)
@@ -112,27 +112,27 @@ Partial Public Class UtilFuncs
         Return stld
     End Function
 
-    Public Shared Function ComputeFixedWeight(items As IEnumerable(Of ISpecifiedBase)) As Double
+    Public Function ComputeFixedWeight(items As IEnumerable(Of ISpecifiedBase)) As Double
         Return ComputeFixedProperty(items, Function(spec) spec.Weight)
     End Function
-    Public Shared Function ComputeFixedLineWeight(items As IEnumerable(Of Line)) As Double
+    Public Function ComputeFixedLineWeight(items As IEnumerable(Of Line)) As Double
         Return ComputeFixedLineProperty(items, Function(spec) spec.Weight)
     End Function
-    Public Shared Function ComputeFixedPipeWeight(items As IEnumerable(Of WaterPipe)) As Double
+    Public Function ComputeFixedPipeWeight(items As IEnumerable(Of WaterPipe)) As Double
         Return ComputeFixedPipeProperty(items, Function(spec) spec.Weight)
     End Function
 
-    Public Shared Function ComputeFixedVolume(items As IEnumerable(Of ISpecifiedBase)) As Double
+    Public Function ComputeFixedVolume(items As IEnumerable(Of ISpecifiedBase)) As Double
         Return ComputeFixedProperty(items, Function(spec) spec.Volume)
     End Function
-    Public Shared Function ComputeFixedLineVolume(items As IEnumerable(Of Line)) As Double
+    Public Function ComputeFixedLineVolume(items As IEnumerable(Of Line)) As Double
         Return ComputeFixedLineProperty(items, Function(spec) spec.Volume)
     End Function
-    Public Shared Function ComputeFixedPipeVolume(items As IEnumerable(Of WaterPipe)) As Double
+    Public Function ComputeFixedPipeVolume(items As IEnumerable(Of WaterPipe)) As Double
         Return ComputeFixedPipeProperty(items, Function(spec) spec.Volume)
     End Function
 
-    Public Shared Sub InstallMicrogridEntity(item As IMicrogridEntity, into As Site,
+    Public Sub InstallMicrogridEntity(item As IMicrogridEntity, into As Site,
                                              itemType As String, Optional undos As IUndoPack = Nothing)
         ' A site with exactly one microgrid always wins, even over the item's own microgrid.
         ' Otherwise the item must already name a microgrid.
@@ -140,7 +140,7 @@ Partial Public Class UtilFuncs
         If item.Microgrid IsNot Nothing Then item.Install(item.Microgrid, undos) : Exit Sub
         Throw New ApplicationError("Cannot install " & MakeAorAnPhrase(itemType, False) & " into a site for which a singular microgrid cannot be identified.")
     End Sub
-    Public Shared Sub InstallBusEntity(item As IBusEntity, into As Microgrid,
+    Public Sub InstallBusEntity(item As IBusEntity, into As Microgrid,
                                        itemType As String, Optional undos As IUndoPack = Nothing)
         ' This is the reverse order from the site case: the item's own bus comes first, and
         ' the microgrid's only bus is the fallback.
@@ -148,32 +148,90 @@ Partial Public Class UtilFuncs
         If into.Busses.Count = 1 Then item.Install(into.Busses.First, undos) : Exit Sub
         Throw New ApplicationError("Cannot install " & MakeAorAnPhrase(itemType, False) & " into a microgrid for which a singular bus cannot be identified.")
     End Sub
-    Public Shared Sub InstallWaterNetEntity(item As IWaterEntity, into As Site,
+    ''' <summary>
+    ''' Adds <paramref name="item"/> to the collection <paramref name="colOf"/> picks from
+    ''' <paramref name="into"/>, first renaming it if its name is already taken there.
+    ''' </summary>
+    Public Sub InstallBusEntity(Of EntT As IBusEntity)(item As EntT, into As Bus,
+                                                       colOf As Func(Of Bus, IKeyedCollectionWithUndo(Of Guid, EntT)),
+                                                       Optional undos As IUndoPack = Nothing)
+        Dim col As IKeyedCollectionWithUndo(Of Guid, EntT) = colOf(into)
+        item.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of EntT)(item.StringID, 1, col, True, False)
+        col.Add(item, undos)
+    End Sub
+    ''' <summary>
+    ''' Moves every item of a microgrid design option's collection <paramref name="from"/> back into the
+    ''' model's collection <paramref name="into"/>: each is added there, then removed from the option,
+    ''' both recorded in <paramref name="undos"/> so one undo puts them all back.
+    ''' </summary>
+    Public Sub UnloadItemsFromMicrogridOption(Of T As IUniquelyIdentified)(into As IKeyedCollectionWithUndo(Of Guid, T),
+                                                                          from As IKeyedCollectionWithUndo(Of Guid, T),
+                                                                          undos As IUndoPack)
+        ' A copy is walked because the option's collection shrinks as items leave it.
+        For Each item As T In New List(Of T)(from)
+            into.Add(item, undos)
+            from.Remove(item, undos)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The water network counterpart of <see cref="UnloadItemsFromMicrogridOption"/>.
+    ''' </summary>
+    Public Sub UnloadItemsFromWaterNetworkOption(Of T As IUniquelyIdentified)(into As IKeyedCollectionWithUndo(Of Guid, T),
+                                                                             from As IKeyedCollectionWithUndo(Of Guid, T),
+                                                                             undos As IUndoPack)
+        UnloadItemsFromMicrogridOption(into, from, undos)
+    End Sub
+
+    ''' <summary>
+    ''' Detaches every entity of <paramref name="list"/> (see <see cref="IEntity.Detach"/>) and then
+    ''' empties the list. Nothing is recorded for undo; this is for clearing a whole model.
+    ''' </summary>
+    Public Sub ClearListWithDetach(Of KeyT, T As IEntity)(list As IKeyedCollectionWithUndo(Of KeyT, T))
+        If list Is Nothing Then Return
+        For Each item As T In New List(Of T)(list)
+            item.Detach()
+        Next
+        list.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' True when every one of <paramref name="cols"/> is Nothing or holds no item.
+    ''' </summary>
+    Public Function AllNullOrEmpty(ParamArray cols As IEnumerable()) As Boolean
+        For Each col In cols
+            If col Is Nothing Then Continue For
+            If col.GetEnumerator().MoveNext() Then Return False
+        Next
+        Return True
+    End Function
+
+    Public Sub InstallWaterNetEntity(item As IWaterEntity, into As Site,
                                             itemType As String, Optional undos As IUndoPack = Nothing)
     End Sub
 
-    Public Shared Sub ClearStoreSpecificationCaches(ParamArray entSets As IEnumerable(Of ISpecifiedBase)())
+    Public Sub ClearStoreSpecificationCaches(ParamArray entSets As IEnumerable(Of ISpecifiedBase)())
         For Each es In entSets : ClearStoreSpecificationCaches(es) : Next
     End Sub
-    Public Shared Sub ClearStoreSpecificationCaches(from As IEnumerable(Of ISpecifiedBase))
+    Public Sub ClearStoreSpecificationCaches(from As IEnumerable(Of ISpecifiedBase))
         For Each spec In from
             spec.ClearStoreSpecificationCaches()
         Next
     End Sub
-    Public Shared Sub GatherUnresolvedSpecifications(specList As IList(Of UnresolvedSpecInfo), ParamArray entSets As IEnumerable(Of ISpecifiedBase)())
+    Public Sub GatherUnresolvedSpecifications(specList As IList(Of UnresolvedSpecInfo), ParamArray entSets As IEnumerable(Of ISpecifiedBase)())
         For Each es In entSets : GatherUnresolvedSpecifications(es, specList) : Next
     End Sub
-    Public Shared Sub GatherUnresolvedSpecifications(from As IEnumerable(Of ISpecifiedBase), specList As IList(Of UnresolvedSpecInfo))
+    Public Sub GatherUnresolvedSpecifications(from As IEnumerable(Of ISpecifiedBase), specList As IList(Of UnresolvedSpecInfo))
         For Each spec In from
             spec.GatherUnresolvedSpecifications(specList)
         Next
     End Sub
 
-    Public Shared Function StringIDExtractor(Of T As IStringIdentified)(arg As T) As String
+    Public Function StringIDExtractor(Of T As IStringIdentified)(arg As T) As String
         Return arg.StringID
     End Function
 
-    Public Shared Sub InitializeDB(Optional pth As String = Nothing)
+    Public Sub InitializeDB(Optional pth As String = Nothing)
         Try
             ' The default folder sits under Common Documents and includes the full application
             ' version, so each version uses its own folder.
@@ -185,7 +243,7 @@ Partial Public Class UtilFuncs
         Catch ex As Exception
             Throw New ApplicationException(
                 New Log(LogCategories.Error, "Unable to find or create the Specification Database path """ & pth & """.  The reported error is " & Environment.NewLine & Environment.NewLine &
-                ExtractFullMessage(ex, True, False) & Environment.NewLine & Environment.NewLine &
+                Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & Environment.NewLine & Environment.NewLine &
                 "The application cannot proceed and will now exit.").ToString())
         End Try
 
@@ -198,7 +256,7 @@ Partial Public Class UtilFuncs
         End If
     End Sub
 
-    Protected Shared Function GetSpecsLabel(Of SpecT, T As Entity)(allSpecs As IEnumerable(Of SpecT), dispSpecs As IEnumerable(Of T)) As (String, String)
+    Friend Function GetSpecsLabel(Of SpecT, T As Entity)(allSpecs As IEnumerable(Of SpecT), dispSpecs As IEnumerable(Of T)) As (String, String)
         ' Both sets must be non-empty to get a label. One allowed spec with one displayed spec
         ' gives "Allowable Specification". One displayed spec out of several gives "Chosen
         ' Specification". Otherwise the value is the displayed count, e.g. ("Allowable
@@ -218,7 +276,7 @@ Partial Public Class UtilFuncs
     ''' Lines and plain nodes always count, a bus counts only when empty, and nothing else
     ''' counts.
     ''' </summary>
-    Private Shared Function IsEmptyRouteRelevantItem(item As IMicrogridEntity) As Boolean
+    Private Function IsEmptyRouteRelevantItem(item As IMicrogridEntity) As Boolean
         If TypeOf item Is Line Then Return True
         If TypeOf item Is Node Then Return True
         Dim busItem = TryCast(item, Bus)
@@ -231,7 +289,7 @@ Partial Public Class UtilFuncs
     ''' touched by fewer than two of the route's lines. The first one found goes to the front
     ''' and the second to the back. Routes of fewer than three items are left as they are.
     ''' </summary>
-    Private Shared Sub ArrangeRouteNodes(rte As Route, Optional graph As Microgrid.Graph = Nothing)
+    Private Sub ArrangeRouteNodes(rte As Route, Optional graph As Microgrid.Graph = Nothing)
         If rte.Items.Count >= 3 Then
             Dim firstNdx As Integer = -1, lastNdx As Integer = -1
             Dim findingFirst = True
@@ -273,14 +331,14 @@ Partial Public Class UtilFuncs
     ''' A node is a pass-through point only if it has at most two edges and is either a plain
     ''' Node or an empty Bus.
     ''' </summary>
-    Private Shared Function IsRemovable(n As Microgrid.GNode) As Boolean
+    Private Function IsRemovable(n As Microgrid.GNode) As Boolean
         If n.AllEdges.Count() > 2 Then Return False
         Dim busNode = TryCast(n.MGNode, Bus)
         If busNode IsNot Nothing Then Return busNode.IsEmpty
         Return TypeOf n.MGNode Is Node
     End Function
 
-    Private Shared Sub TraceToNextSelNodes(from As Microgrid.GNode, stopAt As Microgrid.GNode, g As Microgrid.Graph,
+    Private Sub TraceToNextSelNodes(from As Microgrid.GNode, stopAt As Microgrid.GNode, g As Microgrid.Graph,
                                            taboo As UIDHashSet(Of IMicrogridNode), r As Route)
         Dim removable = IsRemovable(from)
         For Each edge In from.AllEdges
@@ -312,7 +370,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Private Shared Sub LoadAllTechnologyOptions(mg As Microgrid)
+    Private Sub LoadAllTechnologyOptions(mg As Microgrid)
         ' Cleared first, so each call rebuilds the options from the current components.
         ' Generators, batteries, inverters and UPS units are collected per bus.
         mg.LocalTechnologyOptions.Clear()
@@ -365,7 +423,7 @@ Partial Public Class UtilFuncs
         Next
     End Sub
 
-    Private Shared Sub LoadAllTechnologyOptions(wn As WaterNetwork)
+    Private Sub LoadAllTechnologyOptions(wn As WaterNetwork)
         ' Cleared first, so the options are rebuilt rather than added to.
         wn.LocalTechnologyOptions.Clear()
         For Each pipe In wn.Pipes
@@ -390,7 +448,7 @@ Partial Public Class UtilFuncs
     ''' Returns Nothing when there are no paths or no such terminal, when a single path has one
     ''' at both ends, or when two different terminals appear.
     ''' </summary>
-    Private Shared Function FindSinglyConnectedTerminal(Of TermT As Node)(byPths As IEnumerable(Of Path), ignore As Object) As TermT
+    Private Function FindSinglyConnectedTerminal(Of TermT As Node)(byPths As IEnumerable(Of Path), ignore As Object) As TermT
         Dim found As TermT = Nothing
         For Each pth In byPths
             Dim term1 = TryCast(pth.Node1, TermT)
@@ -408,7 +466,7 @@ Partial Public Class UtilFuncs
         Return found
     End Function
 
-    Private Shared Function ExtractDBName() As String
+    Private Function ExtractDBName() As String
         Dim conStr = My.Settings.SpecificationDBConnectionString
         ' The connection string must contain "AttachDbFilename" with a semicolon somewhere
         ' after it. If either IndexOf returns -1, the later calls throw.
@@ -425,4 +483,4 @@ Partial Public Class UtilFuncs
         Return conStr.Substring(ndx + 1, semi - ndx - 1)
     End Function
 
-End Class
+End Module

@@ -10,13 +10,13 @@ Imports Common.Databinding
 Imports Microgrid
 
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
   ''' <summary>
   ''' Adds to the caller's value and never resets it, so several collections can be totalled into
   ''' one variable. Only fixed, non-null entries count, and only the volume of their first
   ''' specification.
   ''' </summary>
-  Public Shared Sub ComputeFixedVolume(Of SpecT As Specification)(vals As IEnumerable(Of ISpecified(Of SpecT)), ByRef vol As Double)
+  Public Sub ComputeFixedVolume(Of SpecT As Specification)(vals As IEnumerable(Of ISpecified(Of SpecT)), ByRef vol As Double)
     For Each valToSpec As ISpecified(Of SpecT) In vals
       If valToSpec.IsFixed AndAlso Not valToSpec.IsNull Then vol += valToSpec.Specifications(0).Volume
     Next
@@ -36,7 +36,7 @@ Partial Public Class UtilFuncs
   ''' <param name="pthCache">Used to track the unique ID values of paths (a path is unique if the two nodes or their reverses
   ''' have never been come across on this traversal). If a path has already been computed, it will not be added again to
   ''' the path list.</param>
-  Public Shared Function FindPathsFromIntermediate(fromInt As Microgrid.GNode, Optional into As List(Of Path) = Nothing,
+  Public Function FindPathsFromIntermediate(fromInt As Microgrid.GNode, Optional into As List(Of Path) = Nothing,
                                                    Optional pthCache As HashSet(Of Integer) = Nothing) As List(Of Path)
     ' Terminal starts are handed straight to FindPaths, so either entry point accepts a terminal
     ' node.
@@ -44,7 +44,7 @@ Partial Public Class UtilFuncs
 
     ' The search prefers a leaf connected to the intermediate node and falls back to the node
     ' itself when no leaf is found.
-    Dim searchNd As GNode = FindConnectedLeafNode(fromInt)
+    Dim searchNd As Microgrid.GNode = FindConnectedLeafNode(fromInt)
     If searchNd Is Nothing Then searchNd = fromInt
     ' A terminal leaf is traced the same way as a direct terminal start.
     If searchNd.MGNode.IsTerminal Then Return FindPaths(searchNd, into, pthCache)
@@ -72,7 +72,7 @@ Partial Public Class UtilFuncs
   ''' <param name="pthCache">Used to track the unique ID values of paths (a path is unique if the two nodes or their reverses
   ''' have never been come across on this traversal). If a path has already been computed, it will not be added again to
   ''' the path list.</param>
-  Public Shared Function FindPaths(fromNode As Microgrid.GNode, Optional into As List(Of Path) = Nothing,
+  Public Function FindPaths(fromNode As Microgrid.GNode, Optional into As List(Of Path) = Nothing,
                                    Optional pthCache As HashSet(Of Integer) = Nothing) As List(Of Path)
     ' The terminal becomes the first end of the path, and the second end starts as Nothing.
     Dim newPth As New Path(fromNode.MGNode, Nothing)
@@ -92,7 +92,7 @@ Partial Public Class UtilFuncs
   ''' If searchPipes is set, the value of this parameter is irrelevant</param>
   ''' <returns>A list of nodes attached to 'connectedTo' via pipes in the searchPipes list. If no pipes are found to
   ''' any nodes, returns an empty list</returns>
-  Public Shared Function FindAllConnectedNodes(connectedTo As IWaterNode,
+  Public Function FindAllConnectedNodes(connectedTo As IWaterNode,
                                                Optional searchPipes As IEnumerable(Of WaterPipe) = Nothing,
                                                Optional includeDesignOptions As Boolean = False) As ICollection(Of IWaterNode)
     ' Without searchPipes, every pipe of the network is scanned, plus the design option pipes if
@@ -115,7 +115,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="connectedTo">The node that the pipe is connected to</param>
   ''' <returns>A list of all pipes connected to the nodes</returns>
-  Public Shared Function FindAllPipes(connectedTo As IWaterNode, Optional searchDesignOptions As Boolean = False) As IList(Of WaterPipe)
+  Public Function FindAllPipes(connectedTo As IWaterNode, Optional searchDesignOptions As Boolean = False) As IList(Of WaterPipe)
     ' The base list is freshly built by the overload, so the AddRange calls below leave the
     ' network's collections untouched.
     Dim baseList As List(Of WaterPipe) = FindAllPipes(connectedTo, connectedTo.WaterNetwork.Pipes)
@@ -137,7 +137,7 @@ Partial Public Class UtilFuncs
   ''' <param name="pipeList">The pipe list to search over. It is unknown whether the pipes are order sorted or not,
   ''' but the pipes should be unique and otherwise validated</param>
   ''' <returns>A list of all pipes connected to the node</returns>
-  Public Shared Function FindAllPipes(connectedTo As IWaterNode, pipeList As IEnumerable(Of WaterPipe)) As List(Of WaterPipe)
+  Public Function FindAllPipes(connectedTo As IWaterNode, pipeList As IEnumerable(Of WaterPipe)) As List(Of WaterPipe)
     Dim foundPipes As New List(Of WaterPipe)(4)
     For Each pip As WaterPipe In pipeList
       If pip.ConnectsTo(connectedTo) Then foundPipes.Add(pip)
@@ -153,7 +153,7 @@ Partial Public Class UtilFuncs
   ''' <param name="connectedTo1">One of the nodes pipes can connect to</param>
   ''' <param name="connectedTo2">Another of the nodes pipes can connect to</param>
   ''' <returns>A list of all pipes connecting both nodes</returns>
-  Public Shared Function FindAllPipes(connectedTo1 As IWaterNode, connectedTo2 As IWaterNode) As IList(Of WaterPipe)
+  Public Function FindAllPipes(connectedTo1 As IWaterNode, connectedTo2 As IWaterNode) As IList(Of WaterPipe)
     ' Searches only the network's own pipe collection. Design option pipes are not included.
     Return FindAllPipes(connectedTo1, connectedTo2, connectedTo1.WaterNetwork.Pipes)
   End Function
@@ -166,7 +166,7 @@ Partial Public Class UtilFuncs
   ''' <param name="pipeList">The pipe list to search over. It is unknown whether the pipes are order sorted or not,
   ''' but the pipes should be unique and otherwise validated</param>
   ''' <returns>A list of all pipes connecting both nodes</returns>
-  Public Shared Function FindAllPipes(connectedTo1 As IWaterNode, connectedTo2 As IWaterNode,
+  Public Function FindAllPipes(connectedTo1 As IWaterNode, connectedTo2 As IWaterNode,
                                       pipeList As IEnumerable(Of WaterPipe)) As IList(Of WaterPipe)
     Dim foundPipes As New List(Of WaterPipe)(4)
     For Each pip As WaterPipe In pipeList
@@ -182,7 +182,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="connectedTo">The node that the line is connected to</param>
   ''' <returns>A list of all lines connected to the nodes</returns>
-  Public Shared Function FindAllLines(connectedTo As IMicrogridNode) As IList(Of Line)
+  Public Function FindAllLines(connectedTo As IMicrogridNode) As IList(Of Line)
     ' Searches only the microgrid's own line collection.
     Return FindAllLines(connectedTo, connectedTo.Microgrid.Lines)
   End Function
@@ -194,7 +194,7 @@ Partial Public Class UtilFuncs
   ''' <param name="lineList">The line list to search over. It is unknown whether the lines are order sorted or not,
   ''' but the lines should be unique and otherwise validated</param>
   ''' <returns>A list of all lines connected to the node</returns>
-  Public Shared Function FindAllLines(connectedTo As IMicrogridNode, lineList As IEnumerable(Of Line)) As IList(Of Line)
+  Public Function FindAllLines(connectedTo As IMicrogridNode, lineList As IEnumerable(Of Line)) As IList(Of Line)
     Dim foundLines As New List(Of Line)(4)
     For Each ln As Line In lineList
       If ln.ConnectsTo(connectedTo) Then foundLines.Add(ln)
@@ -210,7 +210,7 @@ Partial Public Class UtilFuncs
   ''' <param name="connectedTo1">One of the nodes lines can connect to</param>
   ''' <param name="connectedTo2">Another of the nodes lines can connect to</param>
   ''' <returns>A list of all lines connecting both nodes</returns>
-  Public Shared Function FindAllLines(connectedTo1 As IMicrogridNode, connectedTo2 As IMicrogridNode) As IList(Of Line)
+  Public Function FindAllLines(connectedTo1 As IMicrogridNode, connectedTo2 As IMicrogridNode) As IList(Of Line)
     ' Searches only the microgrid's own line collection.
     Return FindAllLines(connectedTo1, connectedTo2, connectedTo1.Microgrid.Lines)
   End Function
@@ -223,7 +223,7 @@ Partial Public Class UtilFuncs
   ''' <param name="lineList">The line list to search over. It is unknown whether the lines are order sorted or not,
   ''' but the lines should be unique and otherwise validated</param>
   ''' <returns>A list of all lines connecting both nodes</returns>
-  Public Shared Function FindAllLines(connectedTo1 As IMicrogridNode, connectedTo2 As IMicrogridNode,
+  Public Function FindAllLines(connectedTo1 As IMicrogridNode, connectedTo2 As IMicrogridNode,
                                       lineList As IEnumerable(Of Line)) As IList(Of Line)
     Dim foundLines As New List(Of Line)(4)
     For Each ln As Line In lineList
@@ -238,7 +238,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="fromLoads">The loads for which to find the time points from</param>
   ''' <param name="forTier">The tier to find the time points for</param>
-  Public Shared Function FindAllLoadChangeTimes(fromLoads As IEnumerable(Of ILoadContainer),
+  Public Function FindAllLoadChangeTimes(fromLoads As IEnumerable(Of ILoadContainer),
                                                 forTier As LoadTier) As IReadOnlyList(Of Double)
     ' Count enumerates fromLoads once more. A lazily evaluated sequence is therefore evaluated
     ' several times in this method.
@@ -284,7 +284,7 @@ Partial Public Class UtilFuncs
   ''' Finds the time points at which any one of the load profiles changes from a given set of loads.
   ''' </summary>
   ''' <param name="fromLoads">The loads for which to find the time points from</param>
-  Public Shared Function FindAllLoadChangeTimes(fromLoads As IEnumerable(Of ILoadContainer)) As IReadOnlyList(Of Double)
+  Public Function FindAllLoadChangeTimes(fromLoads As IEnumerable(Of ILoadContainer)) As IReadOnlyList(Of Double)
     Dim leastComHr As Double = FindLeastCommonDuration(fromLoads, Nothing) / 3600.0
     Dim maxDataPoints As Integer = 0
     For Each ldo As ILoadContainer In fromLoads
@@ -317,7 +317,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="fromLoads">The loads to search over</param>
   ''' <returns>As described</returns>
-  Public Shared ReadOnly Property AllLoadsHaveSamePeriod(fromLoads As IEnumerable(Of ILoadContainer)) As Boolean
+  Public ReadOnly Property AllLoadsHaveSamePeriod(fromLoads As IEnumerable(Of ILoadContainer)) As Boolean
     Get
       ' Zero or one load always counts as having the same period.
       If fromLoads.Count < 2 Then Return True
@@ -343,7 +343,7 @@ Partial Public Class UtilFuncs
   ''' <param name="fromLoads">The load objects to compile the data over. May not be empty</param>
   ''' <param name="forTier">The load tier for which to perform the compilation</param>
   ''' <returns>A dictionary as mentioned in the summary</returns>
-  Public Shared Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of ILoadContainer),
+  Public Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of ILoadContainer),
                                                       forTier As LoadTier) As Dictionary(Of Double, Double)
     ' The keys of the returned dictionary follow the order of these sorted times.
     Dim applicLoadChangeTimes As IReadOnlyList(Of Double) = FindAllLoadChangeTimes(fromLoads, forTier)
@@ -370,7 +370,7 @@ Partial Public Class UtilFuncs
           ' Data sets shorter than the index add nothing instead of throwing, so profiles of
           ' unequal length can be combined.
           If ldData.HasLoadOfType(forTier) AndAlso lIndx < ldData.LoadDataList.Count Then
-            aggLdVal += ldData.LoadDataList(lIndx)
+            aggLdVal += ldData.LoadDataList()(lIndx)
           End If
         Next
       Next
@@ -385,7 +385,7 @@ Partial Public Class UtilFuncs
   ''' <summary>
   ''' Computes the aggregated load profile of all loads for just the design load (base demand * load multiplier)
   ''' </summary>
-  Public Shared Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of WaterJunction)) _
+  Public Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of WaterJunction)) _
       As Dictionary(Of Double, Double)
     Dim applicLoadChangeTimes As IReadOnlyList(Of Double) = FindAllLoadChangeTimes(fromLoads)
 
@@ -404,7 +404,7 @@ Partial Public Class UtilFuncs
         For Each ldData As WaterDemand In ldCont.ldCont.LoadDataSets
           ' Each demand adds its base demand times its multiplier at this index. All data sets of
           ' the junction count, with no tier filter.
-          aggLdVal += ldData.BaseDemand * ldData.LoadDataList(lIndx)
+          aggLdVal += ldData.BaseDemand * ldData.LoadDataList()(lIndx)
         Next
       Next
       retProfile.Add(strtTName, aggLdVal)
@@ -422,7 +422,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="fromLoads">The load objects to compile the data over. May not be empty</param>
   ''' <returns>A dictionary as mentioned in the summary</returns>
-  Public Shared Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of ILoadContainer)) _
+  Public Function ComputeAggregatedLoadProfile(fromLoads As IEnumerable(Of ILoadContainer)) _
       As Dictionary(Of Double, Double)
     Dim applicLoadChangeTimes As IReadOnlyList(Of Double) = FindAllLoadChangeTimes(fromLoads)
 
@@ -439,7 +439,7 @@ Partial Public Class UtilFuncs
       For Each ldCont In useLoads
         Dim indx As Integer = GetIndex(strtTName, ldCont.period, CInt(ldCont.interval / ldCont.period))
         ' Sums every data set of the container regardless of tier.
-        compValue += ldCont.ldCont.LoadDataSets.Sum(Function(ln) ln.LoadDataList(indx))
+        compValue += ldCont.ldCont.LoadDataSets.Sum(Function(ln) ln.LoadDataList()(indx))
       Next
       retProfile.Add(strtTName, compValue)
     Next
@@ -455,7 +455,7 @@ Partial Public Class UtilFuncs
   ''' <remarks><paramref name="fromVals"/> must be ordered. Even if not constrained to one year, the implication is that
   ''' <paramref name="fromVals"/> describes a full year, so the period with which it is accumulated (ie time units) is
   ''' irrelevant for this function</remarks>
-  Public Shared Function ComputePatternStats(fromVals As IEnumerable(Of Double)) As Tuple(Of Double, Double, Double)
+  Public Function ComputePatternStats(fromVals As IEnumerable(Of Double)) As Tuple(Of Double, Double, Double)
     ' The seeds make any real value replace them. On empty input, min stays Double.MaxValue, max
     ' stays Double.MinValue, and the mean is 0 / 0, which gives NaN rather than an exception.
     Dim cMin As Double = Double.MaxValue : Dim cMax As Double = Double.MinValue
@@ -476,7 +476,7 @@ Partial Public Class UtilFuncs
   ''' <param name="fromLoads">The loads to consider the load of</param>
   ''' <param name="forTier">The load tier for which to compute the data</param>
   ''' <returns>A tuple consisting of (min, mean, max)</returns>
-  Public Shared Function ComputeLoadStats(fromLoads As IEnumerable(Of ILoadContainer),
+  Public Function ComputeLoadStats(fromLoads As IEnumerable(Of ILoadContainer),
                                           forTier As LoadTier) As Tuple(Of Double, Double, Double)
     Dim aggProfile As Dictionary(Of Double, Double) = ComputeAggregatedLoadProfile(fromLoads, forTier)
     ' No load has this tier, so all three statistics are reported as zero.
@@ -526,7 +526,7 @@ Partial Public Class UtilFuncs
   ''' </summary>
   ''' <param name="fromLoads">The loads to consider the load of</param>
   ''' <returns>A tuple consisting of (min, mean, max)</returns>
-  Public Shared Function ComputeLoadStats(fromLoads As IEnumerable(Of ILoadContainer)) As Tuple(Of Double, Double, Double)
+  Public Function ComputeLoadStats(fromLoads As IEnumerable(Of ILoadContainer)) As Tuple(Of Double, Double, Double)
     ' An empty input returns zeros before the period check or any division.
     If fromLoads.Count = 0 Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
     Dim allHaveSamePeriod As Boolean = AllLoadsHaveSamePeriod(fromLoads)
@@ -597,7 +597,7 @@ Partial Public Class UtilFuncs
   ''' <param name="forTier">The load tier for which to compute the data</param>
   ''' <returns>A tuple consisting of (min, mean, max)</returns>
   ''' <remarks>O(n) time</remarks>
-  Public Shared Function ComputeLoadStats(fromLoads As LoadDataWithTier, forTier As LoadTier) _
+  Public Function ComputeLoadStats(fromLoads As LoadDataWithTier, forTier As LoadTier) _
       As Tuple(Of Double, Double, Double)
     ' A load without this tier reports zeros instead of statistics over data of another tier.
     If Not fromLoads.HasLoadOfType(forTier) Then Return Common.Tuples.UtilFuncs.MakeTuple(0.0, 0.0, 0.0)
@@ -610,7 +610,7 @@ Partial Public Class UtilFuncs
   ''' <param name="fromLoads">The load to find the CL data for</param>
   ''' <returns>A tuple consisting of (min, mean, max)</returns>
   ''' <remarks>O(1) time</remarks>
-  Public Shared Function ComputeLoadStats(fromLoads As IRegularPeriodData) As Tuple(Of Double, Double, Double)
+  Public Function ComputeLoadStats(fromLoads As IRegularPeriodData) As Tuple(Of Double, Double, Double)
     Return ComputeLoadStats(fromLoads.LoadDataList)
   End Function
-End Class
+End Module

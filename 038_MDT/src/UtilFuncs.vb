@@ -37,23 +37,23 @@ Imports MDT.MDTUtil.ShapeFiles.LoadMap
 Imports Common.Math.Algebra
 Imports JSON = System.Text.Json
 
-Partial Public Class UtilFuncs
+Partial Public Module UtilFuncs
 
-    Public Shared ReadOnly MIXED_VOLTAGE As New System.Numerics.Complex(-1, 0)
-    Public Shared ReadOnly NO_VOLTAGE As New System.Numerics.Complex(-2, 0)
+    Public ReadOnly MIXED_VOLTAGE As New System.Numerics.Complex(-1, 0)
+    Public ReadOnly NO_VOLTAGE As New System.Numerics.Complex(-2, 0)
 
-    Private Shared ReadOnly EMPTY_RECT As New RectangleF(New PointF(Single.MinValue, Single.MinValue), New SizeF(0, 0))
+    Private ReadOnly EMPTY_RECT As New RectangleF(New PointF(Single.MinValue, Single.MinValue), New SizeF(0, 0))
 
     ''' <summary>
     ''' Sorts ascending by LoadTier.Priority. Equal priorities compare as 0, so their relative order
     ''' depends on the sort that uses this.
     ''' </summary>
-    Public Shared ReadOnly LTP_COMP_FUNC As Func(Of LoadDataWithTier, LoadDataWithTier, Integer) =
+    Public ReadOnly LTP_COMP_FUNC As Func(Of LoadDataWithTier, LoadDataWithTier, Integer) =
         Function(v1 As LoadDataWithTier, v2 As LoadDataWithTier) As Integer
             Return v1.LoadTier.Priority.CompareTo(v2.LoadTier.Priority)
         End Function
 
-    Public Shared ReadOnly EMPTY_LOG As New Log
+    Public ReadOnly EMPTY_LOG As New Log
 
 
     ''' <summary>
@@ -65,7 +65,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="value"></param>
     ''' <returns></returns>
-    Public Shared Function NaNValueStr(value As Double, Optional trans As Func(Of Double, String) = Nothing, Optional alt As String = "----") As String
+    Public Function NaNValueStr(value As Double, Optional trans As Func(Of Double, String) = Nothing, Optional alt As String = "----") As String
         ' NaN is tested first, so trans is never called with NaN.
         If Double.IsNaN(value) Then
             Return alt
@@ -86,7 +86,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="entity"></param>
     ''' <returns></returns>
-    Public Shared Function IsDisconnectable(entity As IBusEntity) As Boolean
+    Public Function IsDisconnectable(entity As IBusEntity) As Boolean
 
         ' A missing entity, microgrid or bus gives False rather than an exception.
         If entity Is Nothing Then Return False
@@ -118,7 +118,7 @@ Partial Public Class UtilFuncs
     ''' <param name="entity"></param>
     ''' <param name="undos"></param>
     ''' <returns></returns>
-    Public Shared Function MakeDisconnectable(entity As IBusEntity,
+    Public Function MakeDisconnectable(entity As IBusEntity,
                                               Optional undos As IUndoPack = Nothing) As IReadOnlyList(Of Switch)
 
         Dim res As New List(Of Switch)
@@ -171,7 +171,7 @@ Partial Public Class UtilFuncs
     ''' <param name="nearestTo"></param>
     ''' <param name="undos"></param>
     ''' <returns></returns>
-    Public Shared Function InstallNearestSwitch(onPth As Path,
+    Public Function InstallNearestSwitch(onPth As Path,
                                                 nearestTo As IMicrogridNode,
                                                 Optional undos As IUndoPack = Nothing) As Switch
 
@@ -214,7 +214,7 @@ Partial Public Class UtilFuncs
     ''' <param name="toDrop"></param>
     ''' <param name="droppedOn"></param>
     ''' <returns></returns>
-    Public Shared Function ComputeDropLocation(toDrop As INode,
+    Public Function ComputeDropLocation(toDrop As INode,
                                                droppedOn As INode,
                                                collisionTest As Func(Of PointF, Boolean)) As PointF
 
@@ -276,7 +276,7 @@ Partial Public Class UtilFuncs
     ''' <param name="numItemsPerRing">Nodes arranged in a star will consist of rings,
     ''' each of which have <paramref name="numItemsPerRing"/> nodes arranged in a regular 
     ''' polygon with <paramref name="numItemsPerRing"/> sides.</param>
-    Public Shared Sub ArrangeInStar(aboutNode As INode,
+    Public Sub ArrangeInStar(aboutNode As INode,
                                     toArrange As IEnumerable(Of INode),
                                     Optional undos As IUndoPack = Nothing,
                                     Optional radiusInc As Double = 90,
@@ -332,7 +332,7 @@ Partial Public Class UtilFuncs
     ''' <param name="fromNode">The node from which to begin tracing.</param>
     ''' <param name="graph">If Nothing, then a graph on <paramref name="fromNode"/>'s
     ''' <see cref="Microgrid"/> is generated and stored in <paramref name="graph"/>.</param>
-    Public Shared Function TraceSingleEmptyRoute(fromNode As IMicrogridNode,
+    Public Function TraceSingleEmptyRoute(fromNode As IMicrogridNode,
                                                  Optional ByRef graph As Microgrid.Graph = Nothing) As Route
         ' Passing Nothing for toNode means the trace has no fixed end node.
         Return TraceSingleEmptyRoute(fromNode, Nothing, graph)
@@ -348,7 +348,7 @@ Partial Public Class UtilFuncs
     ''' <param name="toNode">The node at which the trace ends.</param>
     ''' <param name="graph">If Nothing, then a graph on <paramref name="fromNode"/>'s
     ''' <see cref="Microgrid"/> is generated and stored in <paramref name="graph"/>.</param>
-    Public Shared Function TraceSingleEmptyRoute(fromNode As IMicrogridNode,
+    Public Function TraceSingleEmptyRoute(fromNode As IMicrogridNode,
                                                  toNode As IMicrogridNode,
                                                  Optional ByRef graph As Microgrid.Graph = Nothing) As Route
 
@@ -390,7 +390,7 @@ Partial Public Class UtilFuncs
     ''' <param name="toNode"></param>
     ''' <param name="graph"></param>
     ''' <returns></returns>
-    Public Shared Function TraceBetweenNodes(fromNode As IMicrogridNode,
+    Public Function TraceBetweenNodes(fromNode As IMicrogridNode,
                                              toNode As IMicrogridNode,
                                              graph As Microgrid.Graph) As Route
 
@@ -420,7 +420,7 @@ Partial Public Class UtilFuncs
     ''' <param name="fromNode"></param>
     ''' <param name="allLines"></param>
     ''' <returns></returns>
-    Public Shared Function TraceFrom(fromNode As Microgrid.GNode,
+    Public Function TraceFrom(fromNode As Microgrid.GNode,
                                      alongEdge As Microgrid.GEdge,
                                      g As Microgrid.Graph,
                                      allNodes As ICollection(Of IMicrogridNode),
@@ -454,14 +454,14 @@ Partial Public Class UtilFuncs
         Return curNode
     End Function
 
-    Public Shared ReadOnly Property IsACustomDistribution(dist As IDistribution) As Boolean
+    Public ReadOnly Property IsACustomDistribution(dist As IDistribution) As Boolean
         Get
             ' Returns True both for a raw custom distribution and for one that is already wrapped.
             Return dist IsNot Nothing AndAlso (TypeOf dist Is CustomDistributionBase OrElse TypeOf dist Is CustomDistributionWrapper)
         End Get
     End Property
 
-    Public Shared Function WrapCustomDistributionIfNeeded(dist As IDistribution) As IDistribution
+    Public Function WrapCustomDistributionIfNeeded(dist As IDistribution) As IDistribution
         Dim cDist = TryCast(dist, CustomDistributionBase)
         ' Only a CustomDistributionBase is wrapped. Any other value, including Nothing, comes back
         ' unchanged.
@@ -471,13 +471,13 @@ Partial Public Class UtilFuncs
     End Function
 
 
-    Public Shared ReadOnly Property IsACustomTimeGenerator(dist As FragilityCurve.ITimeGenerator) As Boolean
+    Public ReadOnly Property IsACustomTimeGenerator(dist As FragilityCurve.ITimeGenerator) As Boolean
         Get
             Return dist IsNot Nothing AndAlso (TypeOf dist Is CustomTimeGeneratorBase OrElse TypeOf dist Is CustomTimeGeneratorWrapper)
         End Get
     End Property
 
-    Public Shared Function WrapCustomTimeGeneratorIfNeeded(dist As FragilityCurve.ITimeGenerator) As FragilityCurve.ITimeGenerator
+    Public Function WrapCustomTimeGeneratorIfNeeded(dist As FragilityCurve.ITimeGenerator) As FragilityCurve.ITimeGenerator
         Dim cDist = TryCast(dist, CustomTimeGeneratorBase)
         ' Only a CustomTimeGeneratorBase is wrapped. Any other value, including Nothing, comes
         ' back unchanged.
@@ -487,16 +487,16 @@ Partial Public Class UtilFuncs
     End Function
 
 
-    Public Shared Function MakeErrorLog(msg As String) As Log
+    Public Function MakeErrorLog(msg As String) As Log
         Return New Log(CType(9, LogCategories), msg)
     End Function
 
-    Public Shared Function GetRejectSelfConnectLog(node As IEntity) As Log
+    Public Function GetRejectSelfConnectLog(node As IEntity) As Log
         Return MakeErrorLog(node.TypeName.MakeAorAnPhrase(node.TypeNameIsAcronym()).FirstCharUpper() &
                             " cannot be connected directly to itself.")
     End Function
 
-    Public Shared Function GetRejectSameTypeConnectLog(Of NodeT As IEntity)(node As NodeT) As Log
+    Public Function GetRejectSameTypeConnectLog(Of NodeT As IEntity)(node As NodeT) As Log
         Return MakeErrorLog(node.TypeName.MakeAorAnPhrase(node.TypeNameIsAcronym()).FirstCharUpper() &
                                    " cannot be connected directly to another of its kind.")
     End Function
@@ -509,7 +509,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="n"></param>
     ''' <returns></returns>
-    Public Shared Function IsMissionLevelOperatorNode(n As ITreeNode(Of Object)) As Boolean
+    Public Function IsMissionLevelOperatorNode(n As ITreeNode(Of Object)) As Boolean
         If n Is Nothing Then Return False
         ' When walking upward, reaching a mission function top first means the node belongs to a
         ' mission function, so it is not mission level.
@@ -528,7 +528,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function FindMissionOfTopNode(node As ITreeNode(Of Object)) As Mission
+    Public Function FindMissionOfTopNode(node As ITreeNode(Of Object)) As Mission
         Dim m = TryCast(node, DRANONO.AndNode)
         If m Is Nothing Then Return Nothing
 
@@ -546,7 +546,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function IsMissionTopNode(node As ITreeNode(Of Object)) As Boolean
+    Public Function IsMissionTopNode(node As ITreeNode(Of Object)) As Boolean
         Return FindMissionOfTopNode(node) IsNot Nothing
     End Function
 
@@ -557,7 +557,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="n"></param>
     ''' <returns></returns>
-    Public Shared Function IsMissionFunctionLevelOperatorNode(n As ITreeNode(Of Object)) As Boolean
+    Public Function IsMissionFunctionLevelOperatorNode(n As ITreeNode(Of Object)) As Boolean
         If n Is Nothing Then Return False
         If IsMissionFunctionTopNode(n) Then Return True
         Return IsMissionFunctionLevelOperatorNode(n.ParentNode)
@@ -570,7 +570,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function FindMissionFunctionOfTopNode(node As ITreeNode(Of Object)) As MissionFunction
+    Public Function FindMissionFunctionOfTopNode(node As ITreeNode(Of Object)) As MissionFunction
         ' node must not be Nothing. Any node whose Value is not a MissionFunction yields Nothing.
         Return TryCast(node.Value, MissionFunction)
     End Function
@@ -581,7 +581,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function IsMissionFunctionTopNode(node As ITreeNode(Of Object)) As Boolean
+    Public Function IsMissionFunctionTopNode(node As ITreeNode(Of Object)) As Boolean
         ' An AndNode with no Value counts only when it is the TopNode of one of the site's mission
         ' functions. This check scans every mission function by reference.
         If TypeOf node Is DRANONO.AndNode AndAlso node.Value Is Nothing Then
@@ -608,7 +608,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function IsOperatorNodeContainingOnlyMissionFunctions(node As ITreeNode(Of Object)) As Boolean
+    Public Function IsOperatorNodeContainingOnlyMissionFunctions(node As ITreeNode(Of Object)) As Boolean
         Dim n = TryCast(node, DRANONO.OperatorNode)
         If n Is Nothing Then Return False
 
@@ -630,7 +630,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="node"></param>
     ''' <returns></returns>
-    Public Shared Function FindTopLevelMissionNode(node As ITreeNode(Of Object)) As ITreeNode(Of Object)
+    Public Function FindTopLevelMissionNode(node As ITreeNode(Of Object)) As ITreeNode(Of Object)
         ' Mission function tops are tested before mission tops, and the first match on the way up
         ' is returned.
         If IsMissionFunctionTopNode(node) Then Return node
@@ -640,7 +640,7 @@ Partial Public Class UtilFuncs
 
     End Function
 
-    Public Shared Function TryGetJSONProperty(fromElem As JSON.JsonElement,
+    Public Function TryGetJSONProperty(fromElem As JSON.JsonElement,
                                               propName As String,
                                               Optional throwIfNotFound As Boolean = False) As (Boolean, JSON.JsonElement)
         ' elem is left at its default JsonElement when the property is absent.
@@ -656,7 +656,7 @@ Partial Public Class UtilFuncs
     ''' <param name="propName"></param>
     ''' <param name="throwIfNotFound"></param>
     ''' <returns></returns>
-    Public Shared Function TryGetJSONProperty(fromElem As JSON.JsonElement,
+    Public Function TryGetJSONProperty(fromElem As JSON.JsonElement,
                                               propName As String,
                                               ByRef elem As JSON.JsonElement,
                                               Optional throwIfNotFound As Boolean = False) As Boolean
@@ -682,7 +682,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="powerInKW"></param>
     ''' <returns></returns>
-    Public Shared Function ScalePowerValue(powerInKW As Double) As DoubleQuantity
+    Public Function ScalePowerValue(powerInKW As Double) As DoubleQuantity
 
         ' Any value below 1 kW, including zero and negatives, is shown in watts: 0.25 kW gives 250
         ' W, and -5000 kW gives -5,000,000 W. NaN fails every test and ends in the terawatt
@@ -719,7 +719,7 @@ Partial Public Class UtilFuncs
     ''' </summary>
     ''' <param name="powerInKWh"></param>
     ''' <returns></returns>
-    Public Shared Function ScaleEnergyValue(powerInKWh As Double) As DoubleQuantity
+    Public Function ScaleEnergyValue(powerInKWh As Double) As DoubleQuantity
 
         ' This uses the same thresholds as ScalePowerValue, in watt-hours: 0.5 kWh gives 500 Wh,
         ' and 2500 kWh gives 2.5 MWh. Negatives stay in Wh and NaN lands in TWh.
@@ -746,7 +746,7 @@ Partial Public Class UtilFuncs
         End If
 
     End Function
-    Public Shared Sub LoadMicrogridUpgradeConfigurationPropertyEntries(modConfig As ModelUpgradeConfiguration,
+    Public Sub LoadMicrogridUpgradeConfigurationPropertyEntries(modConfig As ModelUpgradeConfiguration,
                                                                        pe As PropertyEntry,
                                                                        siteConfig As SiteUpgradeConfiguration)
         Dim mg = TryCast(modConfig.Model, Microgrid)
@@ -799,10 +799,10 @@ Partial Public Class UtilFuncs
 
     End Sub
 
-    Public Shared Sub LoadWaterNetworkUpgradeConfigurationPropertyEntries(modConfig As ModelUpgradeConfiguration,
+    Public Sub LoadWaterNetworkUpgradeConfigurationPropertyEntries(modConfig As ModelUpgradeConfiguration,
                                                                           pe As PropertyEntry,
                                                                           siteConfig As SiteUpgradeConfiguration)
     End Sub
 
 
-End Class
+End Module

@@ -26,11 +26,11 @@ Public Class VoltageArea
     Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(VoltageArea), False)
 
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.MULTIPLE_VOLTAGES) = MakePrototype(LogCategories.DATA,
+        LOGENTMGR.Prototype(ERRS.MULTIPLE_VOLTAGES) = MakePrototype(LogCategories.Error,
                                                                             "Voltage area contains more than one voltage level {0}.",
                                                                             "Voltage areas are meant to represent sections of the grid that operate at a single voltage level.  Multiple values may result in incorrect powerflows.",
                                                                             "The voltage levels found in the voltage areas.")
-        LOGENTMGR.Prototype(ERRS.UNDETERMINABLE_VOLTAGES) = MakePrototype(LogCategories.DATA,
+        LOGENTMGR.Prototype(ERRS.UNDETERMINABLE_VOLTAGES) = MakePrototype(LogCategories.Error,
                                                                             "Unable to determine the voltage level of a voltage area.",
                                                                             "This can happen for example when a voltage area path is found between two transformers.  To avoid this put nodes with voltage stipulations on these types of paths.",
                                                                             "The voltage levels found in the voltage areas.")
@@ -47,7 +47,7 @@ Public Class VoltageArea
         MyBase.New(mg, name, True, True)
 
         _Paths = New UIDObservableKeyedBindingListWithUndo(Of Path)(8, SortType.Sorted)
-        CopyTo(pthList, Me.Paths)
+        Common.Collections.UtilFuncs.CopyTo(pthList, Me.Paths)
     End Sub
 
     Public Sub New(ByVal copy As VoltageArea, Optional ByVal copyUID As Boolean = False)
@@ -165,7 +165,7 @@ Public Class VoltageArea
         End Set
     End Property
 
-    Public Property RealVoltage() As Double
+    Public Property RealVoltage() As Double Implements IVoltageNode.RealVoltage
         Get
             Return Me.Voltage.Real
         End Get
@@ -176,13 +176,31 @@ Public Class VoltageArea
         End Set
     End Property
 
-    Public Property ReactiveVoltage() As Double
+    Public Property ReactiveVoltage() As Double Implements IVoltageNode.ReactiveVoltage
         Get
             Return Me.Voltage.Imaginary
         End Get
         Set(ByVal value As Double)
             ' The current real part is kept. This needs its own undo pack, as in RealVoltage.
             Me.Voltage(New UndoPack("")) = New Complex(Me.RealVoltage, value)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Sets the real part within the given undo pack, keeping the reactive part.
+    ''' </summary>
+    Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
+        Set(ByVal value As Double)
+            Me.Voltage(undos) = New Complex(value, Me.ReactiveVoltage)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Sets the reactive part within the given undo pack, keeping the real part.
+    ''' </summary>
+    Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
+        Set(ByVal value As Double)
+            Me.Voltage(undos) = New Complex(Me.RealVoltage, value)
         End Set
     End Property
 

@@ -13,7 +13,7 @@ Public Class VolumeConstraint
 #Region "Overrides" 'Properties, functions, types, and values that override base class
   Public Overrides ReadOnly Property TypeName As String
     Get
-      Return Util.GetTypeName(Of VolumeConstraint)(Me, NameOf(Name))
+      Return Util.UtilFuncs.GetTypeName(Of VolumeConstraint)(Me, "Name")
     End Get
   End Property
 
@@ -37,7 +37,7 @@ Public Class VolumeConstraint
     errLog = MyBase.CheckImprovementType(errLog)
     If ImprovementType = DRANONO.ImprovementType.Maximize Then
       LOGENTMGR.AddEntryIf(ERRS.UNUSUAL_IMP_TYPE, errLog, Me, Driver.LogEntryRegistry,
-                           Util.FirstCharUpper(GetTypeAndIDString), Util.FirstCharUpper(myModel.GetTypeAndIDString))
+                           Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString), Util.UtilFuncs.FirstCharUpper(myModel.GetTypeAndIDString))
     End If
     Return errLog
   End Function
@@ -51,7 +51,7 @@ Public Class VolumeConstraint
   ''' the two arguments passed in CheckImprovementType and by the two descriptions given here.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.UNUSUAL_IMP_TYPE) = Logging.MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.UNUSUAL_IMP_TYPE) = Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
       "{0} of {1} has an unusual improvement type for a volume metric.",
       "This metric has an expected improvement type.  Maximizing volume is usually undesirable. If you indeed do want to use the unexpected improvement type, then this warning can be safely ignored.",
       {"The type and name of this metric.", "The type and name of the owner of this metric."})
@@ -108,15 +108,15 @@ Public Class VolumeConstraint
     Return resp
   End Function
   ''' <summary>
-  ''' Only the OPERATING component counts toward volume, so a request without it returns a zero
+  ''' Only the IMPLEMENTATION component counts toward volume, so a request without it returns a zero
   ''' response. Unlike the overload above, this one never stores its result.
   ''' </summary>
   Public Overrides Function Evaluate(Of TechOptT As DRANONO.TechnologyOption, SuboptT As DRANONO.TechnologySuboption)(
                      roadmaps As Common.Collections.IReadOnlyDictionary(Of TechOptT, DRANONO.IReadOnlyDateRangeMap(Of SuboptT)),
-                     Optional calcs As DRANONO.Constraint.CALCULATION_COMPONENTS = DRANONO.Constraint.CALCULATION_COMPONENTS.OPERATING Or DRANONO.Constraint.CALCULATION_COMPONENTS.NON_OPERATING Or DRANONO.Constraint.CALCULATION_COMPONENTS.INHERENT
+                     Optional calcs As DRANONO.Constraint.CALCULATION_COMPONENTS = DRANONO.Constraint.CALCULATION_COMPONENTS.ALL
                    ) As DRANONO.Response
     Dim c As Double = 0
-    If CBool(calcs And DRANONO.Constraint.CALCULATION_COMPONENTS.OPERATING) Then
+    If CBool(calcs And DRANONO.Constraint.CALCULATION_COMPONENTS.IMPLEMENTATION) Then
       For Each optSubMap In roadmaps
         Dim opt As ModelTechnologyOption = TryCast(optSubMap.Key, ModelTechnologyOption)
         If opt Is Nothing Then Throw New Exceptions.ApplicationError("Technology option of other than MDT.ModelTechnologyOption was encountered by the MDT Solver.")
@@ -136,12 +136,12 @@ Public Class VolumeConstraint
   ''' </summary>
   Public Overrides Function GetRelevantEffects(Of SuboptT As DRANONO.TechnologySuboption)(soSels As DRANONO.IReadOnlyDateRangeMap(Of SuboptT),
                                                                                       so As SuboptT,
-                                                                                      Optional calcs As DRANONO.Constraint.CALCULATION_COMPONENTS = DRANONO.Constraint.CALCULATION_COMPONENTS.OPERATING Or DRANONO.Constraint.CALCULATION_COMPONENTS.NON_OPERATING Or DRANONO.Constraint.CALCULATION_COMPONENTS.INHERENT) _
+                                                                                      Optional calcs As DRANONO.Constraint.CALCULATION_COMPONENTS = DRANONO.Constraint.CALCULATION_COMPONENTS.ALL) _
                                                         As DRANONO.IReadOnlyDateRangeMap(Of Double)
-    Dim operating As Boolean = CBool(calcs And DRANONO.Constraint.CALCULATION_COMPONENTS.OPERATING)
+    Dim operating As Boolean = CBool(calcs And DRANONO.Constraint.CALCULATION_COMPONENTS.IMPLEMENTATION)
     Dim ft As DRANONO.DateRange = Site.DateRange
     Dim result As New DRANONO.DateRangeMap(Of Double)(1, True)
-    ' Without OPERATING the range is still filled, with zero, so callers always get a value for
+    ' Without IMPLEMENTATION the range is still filled, with zero, so callers always get a value for
     ' the whole span.
     If Not operating Then
       result.AddLastNoConflict(ft, 0.0, False)
@@ -170,7 +170,7 @@ Public Class VolumeConstraint
   ''' </summary>
   Public Sub New(forMG As Microgrid, name As String, Optional units As String = "")
     MyBase.New(forMG, name, units)
-    EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+    EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal
     ImprovementType = DRANONO.ImprovementType.Minimize
     UseCumulativeResponses = False
     UsePeriodResponses = False
@@ -182,7 +182,7 @@ Public Class VolumeConstraint
   ''' </summary>
   Public Sub New(forProto As Prototype, forMG As Microgrid)
     MyBase.New(forProto, forMG)
-    EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.SINGLE_VALUE
+    EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal
     ImprovementType = DRANONO.ImprovementType.Minimize
     UseCumulativeResponses = False
     UsePeriodResponses = False

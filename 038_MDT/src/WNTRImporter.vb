@@ -30,7 +30,7 @@ Public MustInherit Class WNTRImporter
    Public Overrides Function Import(fromFile As String) As Log
       ' Everything this import changes is collected in one atomic pack, so a single undo
       ' restores the removed pumps and networks and drops the new network together.
-      Dim pk As IUndoPack = New UndoPack("Install imported water network from """ & fromFile & """.", ICompoundUndoable.BehaviorType.Atomic)
+      Dim pk As IUndoPack = New UndoPack("Install imported water network from """ & fromFile & """.", ICompoundUndoable.BehaviorType.Sequential)
       Dim dsld As Pair(Of WaterNetwork, Log) = Deserialize(fromFile, pk)
       Dim log As Log = dsld.Second
       ' A log with errors returns here, before any pump or network is removed, so a failed read
@@ -77,7 +77,7 @@ Public MustInherit Class WNTRImporter
    ''' four groups are processed and their new specs are recorded in undos.
    ''' </summary>
    Protected Function AskToCreateMissingSpecs(specLog As Log, pipeInfo As Common.Collections.IDictionary(Of WaterPipe, PipeSpecInfo), pumpInfo As Common.Collections.IDictionary(Of WaterPump, PumpSpecInfo), valveInfo As Common.Collections.IDictionary(Of WaterValve, ValveSpecInfo), tankInfo As Common.Collections.IDictionary(Of WaterStorageTank, TankSpecInfo), undos As IUndoPack, errLog As Log) As Boolean
-      Dim s As Common.GUI.Util.GraphicalMessageManager.OperationResult = RaiseNeedUserInput(specLog, GraphicalMessageManager.Style.QuestionYesNo, INSTALL_MISSING_SPECS_MSG, errLog)
+      Dim s As Common.GUI.Util.GraphicalMessageManager.OperationResult = RaiseNeedUserInput(specLog, GraphicalMessageManager.Style.YES_NO, INSTALL_MISSING_SPECS_MSG, errLog)
       If s <> GraphicalMessageManager.OperationResult.Yes Then Return False
       MakeAllNewPipeSpecs(pipeInfo, undos)
       MakeAllNewPumpSpecs(pumpInfo, undos)
@@ -103,7 +103,7 @@ Public MustInherit Class WNTRImporter
             If type = WaterPumpSpec.Types.Power Then
                If ps.PowerSetting <> powSet Then Continue For
             Else
-               If Not Common.Collections.UtilFuncs.ItemListEquality(headVsFlowVals, ps.FlowrateVsHeadValues, Nothing) Then Continue For
+               If Not headVsFlowVals.SequenceEqual(ps.FlowrateVsHeadValues) Then Continue For
             End If
             Return ps
          End If
@@ -147,7 +147,7 @@ Public MustInherit Class WNTRImporter
             Case WaterValveSpec.Types.TCV
                If ps.TCVLossCoefficient <> iSetting Then Continue For
             Case WaterValveSpec.Types.GPV
-               If Not Common.Collections.UtilFuncs.ItemListEquality(ps.HeadLossValues, hlCurve, Nothing) Then Continue For
+               If Not ps.HeadLossValues.SequenceEqual(hlCurve) Then Continue For
          End Select
          Return ps
       Next ps

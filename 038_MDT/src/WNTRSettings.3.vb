@@ -30,25 +30,8 @@ Partial Public Class WNTRSettings
 
 #Region "EmitterExponent Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="EmitterExponent"/>
-    ''' </summary>
-    Public Const EMIT_EXPONENT_TAG As String = "exp"
 
-    ''' <summary>
-    ''' XML name for property <see cref="EmitterExponent"/>
-    ''' </summary>
-    Public Const EMIT_EXPONENT_PROP As String = "EmitExponent"
 
-    ''' <summary>
-    ''' cancelMe is ByRef so a handler's assignment is visible to the code raising the event.
-    ''' The Changing and Canceled events are both handed to the undo manager, which raises them
-    ''' around the change.
-    ''' </summary>
-    Public Event ChangingEmitterExponent(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingEmitterExponent(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedEmitterExponent(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeEmitterExponentCanceled(entity As WNTRSettings, attemptedValue As Double)
     ''' <summary>
     ''' Resetting events pass oldValue before newValue, while Changed events pass newValue
     ''' first. A handler wired to both must mind the order. The same holds for every property in
@@ -109,20 +92,8 @@ Partial Public Class WNTRSettings
 
 #Region "HeadlossModel Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="HeadlossModel"/>
-    ''' </summary>
-    Public Const HEADLOSS_MODEL_TAG As String = "hltype"
 
-    ''' <summary>
-    ''' XML name for property <see cref="HeadlossModel"/>
-    ''' </summary>
-    Public Const HEADLOSS_MODEL_PROP As String = "HeadlossModel"
 
-    Public Event ChangingHeadlossModel(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As HeadlossModelEnum)
-    Public Event AfterChangingHeadlossModel(entity As WNTRSettings, proposedValue As HeadlossModelEnum)
-    Public Event ChangedHeadlossModel(entity As WNTRSettings, newValue As HeadlossModelEnum, oldValue As HeadlossModelEnum)
-    Public Event ChangeHeadlossModelCanceled(entity As WNTRSettings, attemptedValue As HeadlossModelEnum)
     Public Event ResettingHeadlossModel(entity As WNTRSettings, oldValue As HeadlossModelEnum, newValue As HeadlossModelEnum)
 
     ''' <summary>
@@ -179,20 +150,8 @@ Partial Public Class WNTRSettings
 
 #Region "DemandModel Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="DemandModel"/>
-    ''' </summary>
-    Public Const DEMAND_MODEL_TAG As String = "demand"
 
-    ''' <summary>
-    ''' XML name for property <see cref="DemandModel"/>
-    ''' </summary>
-    Public Const DEMAND_MODEL_PROP As String = "DemandModel"
 
-    Public Event ChangingDemandModel(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As DemandModelEnum)
-    Public Event AfterChangingDemandModel(entity As WNTRSettings, proposedValue As DemandModelEnum)
-    Public Event ChangedDemandModel(entity As WNTRSettings, newValue As DemandModelEnum, oldValue As DemandModelEnum)
-    Public Event ChangeDemandModelCanceled(entity As WNTRSettings, attemptedValue As DemandModelEnum)
     Public Event ResettingDemandModel(entity As WNTRSettings, oldValue As DemandModelEnum, newValue As DemandModelEnum)
 
     <EventAffiliatedValue>
@@ -238,20 +197,8 @@ Partial Public Class WNTRSettings
 
 #Region "DemandMultiplier Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="DemandMultiplier"/>
-    ''' </summary>
-    Public Const DEMAND_MULT_TAG As String = "demmult"
 
-    ''' <summary>
-    ''' XML name for property <see cref="DemandMultiplier"/>
-    ''' </summary>
-    Public Const DEMAND_MULT_PROP As String = "DemandMultiplier"
 
-    Public Event ChangingDemandMultiplier(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingDemandMultiplier(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedDemandMultiplier(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeDemandMultiplierCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingDemandMultiplier(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -301,20 +248,8 @@ Partial Public Class WNTRSettings
 
 #Region "PressureExponent Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="PressureExponent"/>
-    ''' </summary>
-    Public Const PRESSURE_EXP_TAG As String = "pexp"
 
-    ''' <summary>
-    ''' XML name for property <see cref="PressureExponent"/>
-    ''' </summary>
-    Public Const PRESSURE_EXP_PROP As String = "PressureExponent"
 
-    Public Event ChangingPressureExponent(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingPressureExponent(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedPressureExponent(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangePressureExponentCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingPressureExponent(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -362,20 +297,8 @@ Partial Public Class WNTRSettings
 
 #Region "FlowChange Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="FlowChange"/>
-    ''' </summary>
-    Public Const FLOW_CHANGE_TAG As String = "Q"
 
-    ''' <summary>
-    ''' XML name for property <see cref="FlowChange"/>
-    ''' </summary>
-    Public Const FLOW_CHANGE_PROP As String = "FlowChange"
 
-    Public Event ChangingFlowChange(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingFlowChange(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedFlowChange(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeFlowChangeCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingFlowChange(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -423,20 +346,8 @@ Partial Public Class WNTRSettings
 
 #Region "HeadError Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="HeadError"/>
-    ''' </summary>
-    Public Const HEAD_ERROR_TAG As String = "H"
 
-    ''' <summary>
-    ''' XML name for property <see cref="HeadError"/>
-    ''' </summary>
-    Public Const HEAD_ERROR_PROP As String = "HeadError"
 
-    Public Event ChangingHeadError(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingHeadError(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedHeadError(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeHeadErrorCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingHeadError(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -484,20 +395,8 @@ Partial Public Class WNTRSettings
 
 #Region "EmitterBackflow Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="EmitterBackflow"/>
-    ''' </summary>
-    Public Const EMIT_BACKFLOW_TAG As String = "backflow"
 
-    ''' <summary>
-    ''' XML name for property <see cref="EmitterBackflow"/>
-    ''' </summary>
-    Public Const EMIT_BACKFLOW_PROP As String = "EmitterBackflow"
 
-    Public Event ChangingEmitterBackflow(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Boolean)
-    Public Event AfterChangingEmitterBackflow(entity As WNTRSettings, proposedValue As Boolean)
-    Public Event ChangedEmitterBackflow(entity As WNTRSettings, newValue As Boolean, oldValue As Boolean)
-    Public Event ChangeEmitterBackflowCanceled(entity As WNTRSettings, attemptedValue As Boolean)
     Public Event ResettingEmitterBackflow(entity As WNTRSettings, oldValue As Boolean, newValue As Boolean)
 
     <EventAffiliatedValue>
@@ -542,20 +441,8 @@ Partial Public Class WNTRSettings
 
 #Region "RequiredPressure Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="RequiredPressure"/>
-    ''' </summary>
-    Public Const REQ_PRESS_TAG As String = "PDA"
 
-    ''' <summary>
-    ''' XML name for property <see cref="RequiredPressure"/>
-    ''' </summary>
-    Public Const REQ_PRESS_PROP As String = "RequiredPressure"
 
-    Public Event ChangingRequiredPressure(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingRequiredPressure(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedRequiredPressure(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeRequiredPressureCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingRequiredPressure(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -606,20 +493,8 @@ Partial Public Class WNTRSettings
 
 #Region "MinimumPressure Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="MinimumPressure"/>
-    ''' </summary>
-    Public Const MIN_PRESS_TAG As String = "PMIN"
 
-    ''' <summary>
-    ''' XML name for property <see cref="MinimumPressure"/>
-    ''' </summary>
-    Public Const MIN_PRESS_PROP As String = "MinimumPressure"
 
-    Public Event ChangingMinimumPressure(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingMinimumPressure(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedMinimumPressure(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeMinimumPressureCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingMinimumPressure(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -667,20 +542,8 @@ Partial Public Class WNTRSettings
 
 #Region "DampingLimit Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="DampingLimit"/>
-    ''' </summary>
-    Public Const DAMP_LIMIT_TAG As String = "damplimit"
 
-    ''' <summary>
-    ''' XML name for property <see cref="DampingLimit"/>
-    ''' </summary>
-    Public Const DAMP_LIMIT_PROP As String = "DampingLimit"
 
-    Public Event ChangingDampingLimit(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Double)
-    Public Event AfterChangingDampingLimit(entity As WNTRSettings, proposedValue As Double)
-    Public Event ChangedDampingLimit(entity As WNTRSettings, newValue As Double, oldValue As Double)
-    Public Event ChangeDampingLimitCanceled(entity As WNTRSettings, attemptedValue As Double)
     Public Event ResettingDampingLimit(entity As WNTRSettings, oldValue As Double, newValue As Double)
 
     <EventAffiliatedValue>
@@ -728,20 +591,8 @@ Partial Public Class WNTRSettings
 
 #Region "MaximumChecks Property"
 
-    ''' <summary>
-    ''' JSON tagname for property <see cref="MaximumChecks"/>
-    ''' </summary>
-    Public Const MAX_CHECKS_TAG As String = "checkfreq"
 
-    ''' <summary>
-    ''' XML name for property <see cref="MaximumChecks"/>
-    ''' </summary>
-    Public Const MAX_CHECKS_PROP As String = "MaximumChecks"
 
-    Public Event ChangingMaximumChecks(entity As WNTRSettings, ByRef cancelMe As Boolean, ByVal proposedValue As Integer)
-    Public Event AfterChangingMaximumChecks(entity As WNTRSettings, proposedValue As Integer)
-    Public Event ChangedMaximumChecks(entity As WNTRSettings, newValue As Integer, oldValue As Integer)
-    Public Event ChangeMaximumChecksCanceled(entity As WNTRSettings, attemptedValue As Integer)
     Public Event ResettingMaximumChecks(entity As WNTRSettings, oldValue As Integer, newValue As Integer)
 
     <EventAffiliatedValue>

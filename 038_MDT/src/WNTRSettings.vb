@@ -17,15 +17,15 @@ Partial Public Class WNTRSettings
 
     ''' <summary>Indicates a value is about to be changed</summary>
     ''' <remarks>May by cancelled.</remarks>
-    Public Event AddingRule As UtilFuncs.EventHandler(Of WNTRSettings, ModifyingListEventArgs(Of WaterRule))
+    Public Event AddingRule As Common.Events.UtilFuncs.EventHandler(Of WNTRSettings, ModifyingListEventArgs(Of WaterRule))
     ''' <summary>Indicates a value is about to be changed after all the canceling code has run</summary>
     ''' <remarks>May by cancelled indirectly, but not by the handler.<para>
     '''          Useful if the handler should run after other handlers that change but may cancel the event.</para></remarks>
-    Public Event AfterAddingRule As UtilFuncs.EventHandler(Of WNTRSettings, ModifyingListEventArgs(Of WaterRule))
+    Public Event AfterAddingRule As Common.Events.UtilFuncs.EventHandler(Of WNTRSettings, ModifyingListEventArgs(Of WaterRule))
     ''' <summary>Indicates a value has changed</summary>
-    Public Event AddedRule As UtilFuncs.EventHandler(Of WNTRSettings, ModifiedListWithUndoEventArgs(Of WaterRule))
+    Public Event AddedRule As Common.Events.UtilFuncs.EventHandler(Of WNTRSettings, ModifiedListWithUndoEventArgs(Of WaterRule))
     ''' <summary>Indicates a value has changed but the change was cancelled after the fact</summary>
-    Public Event AddRuleCanceled As UtilFuncs.EventHandler(Of WNTRSettings, ModifyListCanceledEventArgs(Of WaterRule))
+    Public Event AddRuleCanceled As Common.Events.UtilFuncs.EventHandler(Of WNTRSettings, ModifyListCanceledEventArgs(Of WaterRule))
 
 #End Region
 
@@ -66,8 +66,5 @@ Partial Public Class WNTRSettings
     ' the rules
     Friend WithEvents myRules As UIDObservableKeyedBindingListWithUndo(Of WaterRule)
 
-    ' the variables
-    Private _specGrav, _viscosity, _checkFreq, _emitExponent, _demandMult, _pressureExponent, _flowChange, _headError,
-        _requiredPressure, _minimumPressure, _dampingLimit As Double
 
 End Class 'WNTRSettings

@@ -86,9 +86,8 @@ Public Class WaterCondition
                 Target = Nothing
                 Return
             End If
-            ' Me(undos) is the default property Target(undos), so the clearing joins the
-            ' caller's undo pack. Without a pack, the plain setter makes a fresh one.
-            Me(undos) = Nothing
+            ' Target(undos) makes the clearing join the caller's undo pack. Without a pack, the plain setter makes a fresh one.
+            Target(undos) = Nothing
         End If
     End Sub
 
@@ -161,28 +160,28 @@ Public Class WaterCondition
     ''' NO_TARGET has one entry for {0}, and TARGET_IN_CO has two, for {0} and {1}.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_TARGET) = MakePrototype(LogCategories.SPECIFICATION_INCOMPLETE,
+        LOGENTMGR.Prototype(ERRS.NO_TARGET) = MakePrototype(LogCategories.Error,
                               "{0} has no target assigned.",
                               "Water conditions and actions must have targets assigned.",
                               New String() {"The type and name of this water condition or action."})
-        LOGENTMGR.Prototype(ERRS.NO_ATTRIBUTE) = MakePrototype(LogCategories.SPECIFICATION_INCOMPLETE,
+        LOGENTMGR.Prototype(ERRS.NO_ATTRIBUTE) = MakePrototype(LogCategories.Error,
                               "{0} has no attribute assigned.",
                               "Water conditions and actions must have attributes assigned.",
                               New String() {"The type and name of this water condition or action."})
-        LOGENTMGR.Prototype(ERRS.NO_RELATION) = MakePrototype(LogCategories.SPECIFICATION_INCOMPLETE,
+        LOGENTMGR.Prototype(ERRS.NO_RELATION) = MakePrototype(LogCategories.Error,
                               "{0} has no relation assigned.",
                               "Water conditions and actions must have relations assigned.",
                               New String() {"The type and name of this water condition or action."})
-        LOGENTMGR.Prototype(ERRS.NO_VALUE) = MakePrototype(LogCategories.SPECIFICATION_INCOMPLETE,
+        LOGENTMGR.Prototype(ERRS.NO_VALUE) = MakePrototype(LogCategories.Error,
                               "{0} has no value assigned.",
                               "Water conditions and actions must have values assigned.",
                               New String() {"The type and name of this water condition or action."})
-        LOGENTMGR.Prototype(ERRS.TARGET_IN_CO) = MakePrototype(LogCategories.PORTABILITY_FLAG,
+        LOGENTMGR.Prototype(ERRS.TARGET_IN_CO) = MakePrototype(LogCategories.Information,
                               "{0} has {1} as it's target which is an element of a complex option.",
                               "A water condition with a target that exists in a complex option is at risk of becoming a condition referring to a water system element that may not be included in the evaluation of a realization.",
                               New String() {"The type and name of this water condition or action.",
                               "The type and name of the target of this water condition or action."})
-        LOGENTMGR.Prototype(ERRS.TARGET_CAN_BE_NULL) = MakePrototype(LogCategories.PORTABILITY_FLAG,
+        LOGENTMGR.Prototype(ERRS.TARGET_CAN_BE_NULL) = MakePrototype(LogCategories.Information,
                               "{0} has {1} as it's target which is a type that has specifications and for which the null specification is an option.",
                               "A water condition with a target that can be null (non-existent) is at risk of becoming a condition referring to a water system element that may not be included in the evaluation of a realization.",
                               New String() {"The type and name of this water condition or action.",
@@ -263,7 +262,7 @@ Public Class WaterCondition
         Set(value As IWaterEntity)
             ' Each plain assignment gets its own new undo pack. Use the indexed overload to
             ' group several edits into one undo.
-            Me(New UndoPack("")) = value
+            Target(New UndoPack("")) = value
         End Set
     End Property
 
@@ -273,7 +272,7 @@ Public Class WaterCondition
         End Get
     End Property
 
-    Default Public WriteOnly Property Target(undos As IUndoPack) As IWaterEntity
+    Public WriteOnly Property Target(undos As IUndoPack) As IWaterEntity
         Set(value As IWaterEntity)
             ' Assigning the same instance returns before any event fires or any undo step is
             ' recorded.
@@ -284,7 +283,7 @@ Public Class WaterCondition
             UndoManager.ExecuteUndoablePropertyChange(Me, StringID, TARGET_TAG,
                                      _target, value, Sub(v) ResetTarget(v), ChangingTargetEvent, AfterChangingTargetEvent,
                                      ChangedTargetEvent, ChangeTargetCanceledEvent, Sub(s) RaisePropertyChanged(s),
-                                     TARGET_PROP, TARGET_TAG, BuildChangeDescription(NameOf(target), TypeName, Target, value), undos, Nothing, True)
+                                     TARGET_PROP, TARGET_TAG, Common.Undoing.UtilFuncs.BuildChangeDescription(NameOf(target), TypeName, Target, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -354,7 +353,7 @@ Public Class WaterCondition
             UndoManager.ExecuteUndoablePropertyChange(Me, StringID, ATTR_TAG,
                                      _attribute, value, Sub(v) ResetAttribute(v), ChangingAttributeEvent, AfterChangingAttributeEvent,
                                      ChangedAttributeEvent, ChangeAttributeCanceledEvent, Sub(s) RaisePropertyChanged(s),
-                                     ATTR_PROP, ATTR_TAG, BuildChangeDescription(NameOf(attribute), TypeName, Attribute, value), undos, Nothing, True)
+                                     ATTR_PROP, ATTR_TAG, Common.Undoing.UtilFuncs.BuildChangeDescription(NameOf(attribute), TypeName, Attribute, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -403,7 +402,7 @@ Public Class WaterCondition
             UndoManager.ExecuteUndoablePropertyChange(Me, StringID, VALUE_TAG,
                                      _value, value, Sub(v) ResetValue(v), ChangingValueEvent, AfterChangingValueEvent,
                                      ChangedValueEvent, ChangeValueCanceledEvent, Sub(s) RaisePropertyChanged(s),
-                                     VALUE_PROP, VALUE_TAG, BuildChangeDescription(NameOf(value), TypeName, Me.Value, value), undos, Nothing, True)
+                                     VALUE_PROP, VALUE_TAG, Common.Undoing.UtilFuncs.BuildChangeDescription(NameOf(value), TypeName, Me.Value, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -451,7 +450,7 @@ Public Class WaterCondition
             UndoManager.ExecuteUndoablePropertyChange(Me, StringID, REL_TAG,
                                      _relation, value, Sub(v) ResetRelation(v), ChangingRelationEvent, AfterChangingRelationEvent,
                                      ChangedRelationEvent, ChangeRelationCanceledEvent, Sub(s) RaisePropertyChanged(s),
-                                     REL_PROP, REL_TAG, BuildChangeDescription(NameOf(relation), TypeName, Relation, value), undos, Nothing, True)
+                                     REL_PROP, REL_TAG, Common.Undoing.UtilFuncs.BuildChangeDescription(NameOf(relation), TypeName, Relation, value), undos, Nothing, True)
         End Set
     End Property
 

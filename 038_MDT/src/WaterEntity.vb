@@ -168,7 +168,7 @@ Public MustInherit Class WaterEntity
                     Me, StringID, NameOf(WaterNetwork), myWaterNet, wn,
                      ChangingWaterNetworkEvent, AfterChangingWaterNetworkEvent, ChangedWaterNetworkEvent, ChangeWaterNetworkCanceledEvent,
                      Sub(s) MyBase.RaisePropertyChanged(s), WN_PROP,
-                     "WaterNetwork", BuildChangeDescription("water network", TypeName, Me.WaterNetwork, wn), undos,
+                     "WaterNetwork", Common.Undoing.UtilFuncs.BuildChangeDescription("water network", TypeName, Me.WaterNetwork, wn), undos,
                      Nothing, True)
                 ' set equality-of-next-field comparer to nothing because "wn is WaterNetwork" check above '
                 '                           catches it anyway! (We're changing references) '

@@ -45,19 +45,18 @@ Partial Public Class WaterJunction
   ''' List of allowable interval and period units
   '''
   Public Shared ReadOnly ALLOWED_INTERVAL_UNITS As IReadOnlyList(Of TimeAccumulation.Units) = New List(Of TimeAccumulation.Units)(2) From {
-    TimeAccumulation.Units.HOUR,
-    TimeAccumulation.Units.DAY,
-    TimeAccumulation.Units.WEEK,
-    TimeAccumulation.Units.LTM,
-    TimeAccumulation.Units.MONTH
+    TimeAccumulation.Units.Hours,
+    TimeAccumulation.Units.Days,
+    TimeAccumulation.Units.Weeks,
+    TimeAccumulation.Units.Months
     }
   ''' <summary>
   ''' The initial capacity of 2 only presizes the list. It grows to hold every listed unit.
   ''' </summary>
   Public Shared ReadOnly ALLOWED_PERIOD_UNITS As IReadOnlyList(Of TimeAccumulation.Units) = New List(Of TimeAccumulation.Units)(2) From {
-    TimeAccumulation.Units.MINUTE,
-    TimeAccumulation.Units.HOUR,
-    TimeAccumulation.Units.DAY
+    TimeAccumulation.Units.Minutes,
+    TimeAccumulation.Units.Hours,
+    TimeAccumulation.Units.Days
     }
 
   ''' <summary>
@@ -96,10 +95,15 @@ Partial Public Class WaterJunction
   ''' Defaults are a 1 WEEK interval and a 1 DAY period. Both are positive and in their allowed
   ''' lists, so a new junction passes the interval and period checks.
   ''' </summary>
+  ''' <summary>Defaults of the data timing, also used when a saved file lacks them.</summary>
+  Private Const DEF_INTERVAL As Integer = 1
+  Private Const DEF_INT_UNITS As TimeAccumulation.Units = TimeAccumulation.Units.Weeks
+  Private Const DEF_PERIOD As Integer = 1
+  Private Const DEF_PER_UNITS As TimeAccumulation.Units = TimeAccumulation.Units.Days
   Private _interval As Integer = 1
-  Private _intervalUnits As TimeAccumulation.Units = TimeAccumulation.Units.WEEK
+  Private _intervalUnits As TimeAccumulation.Units = TimeAccumulation.Units.Weeks
   Private _period As Integer = 1
-  Private _periodUnits As TimeAccumulation.Units = TimeAccumulation.Units.DAY
+  Private _periodUnits As TimeAccumulation.Units = TimeAccumulation.Units.Days
   Private _startDay As DayTypeEnum = DayTypeEnum.Monday
   Private _resizeSuspended As Boolean = False
   Private _lStatCache As Tuple(Of Double, Double, Double) = Nothing
@@ -120,17 +124,17 @@ Partial Public Class WaterJunction
   Shared Sub New()
 
     ' Each prototype's string array describes the {n} placeholders in its message, in order.
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_ERROR,
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_INTERVAL) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} cannot have a zero or negative data interval.",
       "The data interval must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})
 
-    LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_ERROR,
+    LOGENTMGR.Prototype(ERRS.NEGATIVE_PERIOD) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} cannot have a zero or negative data period.",
       "The data period must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})
 
-    LOGENTMGR.Prototype(ERRS.EFFECTIVELY_ZERO_DEMAND) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_WARNING,
+    LOGENTMGR.Prototype(ERRS.EFFECTIVELY_ZERO_DEMAND) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
       "{0} of {1} has effectively zero demand (check base demand values).",
       "This indicates that demand profiles have been entered for this junction but that the demand value is zero at all times.  This happens when the base demand is zero or all values in the demand are zero.",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})
@@ -144,7 +148,7 @@ Partial Public Class WaterJunction
       allowedIntervals = allowedIntervals & ", " & ALLOWED_INTERVAL_UNITS(idx).ToString()
     Next
 
-    LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_ERROR,
+    LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} has invalid interval units assigned {2}.",
       "The data interval time units must be chosen from the list of allowable units.  They are: " & allowedIntervals & ".",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})
@@ -154,12 +158,12 @@ Partial Public Class WaterJunction
       allowedPeriods = allowedPeriods & ", " & ALLOWED_PERIOD_UNITS(idx).ToString()
     Next
 
-    LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_ERROR,
+    LOGENTMGR.Prototype(ERRS.INVALID_PERIOD_UNITS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} has invalid period units assigned {2}.",
       "The data period time units must be chosen from the list of allowable units.  They are: " & allowedPeriods & ".",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction.", "The invalid units that are currently assigned."})
 
-    LOGENTMGR.Prototype(ERRS.NO_DEMANDS_MISSION) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.VALIDATION_WARNING,
+    LOGENTMGR.Prototype(ERRS.NO_DEMANDS_MISSION) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
       "{0} of {1} has no water demands defined and is used in a mission or mission function.",
       "The junction has no demand data associated with it and is used in a mission or mission function.  In order to have an effect on a mission (or mission function), a water junction must have water demands that may or may not be served.",
       New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})

@@ -24,7 +24,7 @@ Partial Public Class WaterJunction
     ''' found in the data file.  The first dimenstion corresponds to 
     ''' specific `WaterDemand`s; the second dimension gives the value for 
     ''' each demand for a specific timestep.</param> 
-    Public Sub PopulateDataFromList(ByVal csvData As IList(Of IList(Of Double))) Implements IDataFileReadable.PopulateDataFromList
+    Public Sub PopulateDataFromList(ByVal csvData As IList(Of IList(Of Double)))  Implements ILoadContainer.PopulateDataFromList
 
         ' Only pairs present on both sides are filled. Extra CSV columns are ignored, and demands
         ' beyond the CSV keep their current series.
@@ -45,7 +45,7 @@ Partial Public Class WaterJunction
             ol.RemoveRange(0, oneCsvCol.Count) ' remove the default data
             ol.InsertRange(0, oneCsvCol)
 
-            myDemands(im).LoadDataList = New Common.Databinding.ObservableBindingListWithUndo(Of Double)(ol, 0, SORTTYPE_NOTSORTED)
+            myDemands(im).LoadDataList = New Common.Databinding.ObservableBindingListWithUndo(Of Double)(ol)
             ' The series is sized to numTimePeriods in days, the same sizing
             ' me_CausesDataListResize applies when interval or period settings change.
             myDemands(im).LoadDataList = myDemands(im).ResizeDataList(numTimePeriods(TimeAccumulation.Units.DAYS))
@@ -104,7 +104,7 @@ Partial Public Class WaterJunction
     ''' This only validates the log and never adds an entry, so having no load configurations is not
     ''' reported here.
     ''' </summary>
-    Public Overridable Function CheckHasLoadConfigurations(ByVal Optional errLog As Log = Nothing) As Log
+    Public Overridable Function CheckHasLoadConfigurations(ByVal Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckHasLoadConfigurations
         ValidateLog(errLog)
 
         'junctions technically don't need to have them anymore, but it's required for an MT system to be usable
@@ -117,15 +117,15 @@ Partial Public Class WaterJunction
 
         ' The entry names both this junction and its water network, so myWaterNet must be set
         ' before this check runs.
-        If Me.myDemands.Count = 0 Then LOGENTMGR.AddEntryIf(LOGCAT_NO_DEM, errLog, Me, LogEntryRegistry,
+        If Me.myDemands.Count = 0 Then LOGENTMGR.AddEntryIf(ERRS.NO_DEMANDS_MISSION, errLog, Me, Driver.LogEntryRegistry,
                                                             FirstCharUpper(Me.GetTypeAndIDString),
                                                             Me.myWaterNet.GetTypeAndIDString)
 
         Return errLog
     End Function
 
-    Public Overridable Function CheckLoadConfigurations(ByVal Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myDemands, ValidateLog(errLog))
+    Public Overridable Function CheckLoadConfigurations(ByVal Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckLoadConfigurations
+        Return Common.Entities.UtilFuncs.VerifyEntities(myDemands, ValidateLog(errLog))
     End Function
 
     ''' <summary>
@@ -149,7 +149,7 @@ Partial Public Class WaterJunction
         If Me.myDemands.Count = 0 Then ' must have no demands...
             Return errLog
         ElseIf Me.HasEffectivelyZeroDemand Then
-            LOGENTMGR.AddEntryIf(LOGCAT_DEM_ZERO, errLog, Me, LogEntryRegistry,
+            LOGENTMGR.AddEntryIf(ERRS.EFFECTIVELY_ZERO_DEMAND, errLog, Me, Driver.LogEntryRegistry,
                                         FirstCharUpper(Me.GetTypeAndIDString),
                                         FirstCharUpper(Me.Site.GetTypeAndIDString))
         End If
@@ -214,7 +214,7 @@ Partial Public Class WaterJunction
     ''' Start day is not part of the comparison, so data sets with different start days still count
     ''' as in sync.
     ''' </summary>
-    Public Function TestSynchronicity(ByVal stlc As StoredTimePeriodDataSet) As Boolean
+    Public Function TestSynchronicity(ByVal stlc As StoredTimePeriodDataSet) As Boolean Implements ILoadContainer.TestSynchronicity
 
         Return stlc.Interval = Me.Interval AndAlso stlc.IntervalUnits = Me.IntervalUnits AndAlso
             stlc.Period = Me.Period AndAlso stlc.PeriodUnits = Me.PeriodUnits
@@ -227,7 +227,7 @@ Partial Public Class WaterJunction
     ''' <summary>
     ''' All valid options for period units of an IRegularPeriodData. (See Common.IRegularPeriodData)
     ''' </summary>
-    Public ReadOnly Property AllowedPeriodUnits As IEnumerable(Of TimeAccumulation.Units) Implements IRegularPeriodData.AllowedPeriodUnits
+    Public ReadOnly Property AllowedPeriodUnits As IEnumerable(Of TimeAccumulation.Units) Implements ILoadContainer.AllowedPeriodUnits
         Get
             Return ALLOWED_PERIOD_UNITS
         End Get
@@ -236,7 +236,7 @@ Partial Public Class WaterJunction
     ''' <summary>
     ''' All valid options for interval units of an IRegularPeriodData. (See Common.IRegularPeriodData)
     ''' </summary>
-    Public ReadOnly Property AllowedIntervalUnits As IEnumerable(Of TimeAccumulation.Units) Implements IRegularPeriodData.AllowedIntervalUnits
+    Public ReadOnly Property AllowedIntervalUnits As IEnumerable(Of TimeAccumulation.Units) Implements ILoadContainer.AllowedIntervalUnits
         Get
             Return ALLOWED_INTERVAL_UNITS
         End Get
@@ -246,7 +246,7 @@ Partial Public Class WaterJunction
     ''' <summary>
     ''' '(See Components.Containment.IJunction.GatherAllStoredLoadPaths)
     ''' </summary>
-    Public Function GatherAllStoredLoadPaths(ByVal Optional into As Common.Collections.HashSet(Of String) = Nothing) As Common.Collections.HashSet(Of String)
+    Public Function GatherAllStoredLoadPaths(ByVal Optional into As Common.Collections.HashSet(Of String) = Nothing) As Common.Collections.HashSet(Of String) Implements ILoadContainer.GatherAllStoredLoadPaths
         ' A caller-supplied set is extended rather than replaced. Being a set, it holds a path
         ' only once even when several data sets share one file.
         If into Is Nothing Then into = New HashSet(Of String)(3)
@@ -280,7 +280,7 @@ Partial Public Class WaterJunction
 
         ' These seven fields plus the demand list are also compared in NonGUIDEquals and operator
         ' =. A new field must be added to all three.
-        Return wj IsNot Nothing AndAlso ItemListEquality(wj.myDemands, Me.myDemands) AndAlso
+        Return wj IsNot Nothing AndAlso Common.Collections.UtilFuncs.ItemListEquality(wj.myDemands, Me.myDemands) AndAlso
             wj._interval = Me._interval AndAlso
             wj._intervalUnits = Me._intervalUnits AndAlso
             wj._period = Me._period AndAlso
@@ -297,7 +297,7 @@ Partial Public Class WaterJunction
 
         Dim wj = TryCast(other, WaterJunction)
 
-        Return wj IsNot Nothing AndAlso ItemListEquality(wj.myDemands, Me.myDemands) AndAlso
+        Return wj IsNot Nothing AndAlso Common.Collections.UtilFuncs.ItemListEquality(wj.myDemands, Me.myDemands) AndAlso
             wj._interval = Me._interval AndAlso
             wj._intervalUnits = Me._intervalUnits AndAlso
             wj._period = Me._period AndAlso
@@ -313,9 +313,9 @@ Partial Public Class WaterJunction
         ' This also covers both operands being Nothing.
         If o1 Is o2 Then Return True
         ' The Site-level comparison runs before the junction fields.
-        If o1 <> CType(o2, Site) Then Return False
+        If CType(o1, SiteNodeEntity) <> CType(o2, SiteNodeEntity) Then Return False
 
-        Return ItemListEquality(o1.myDemands, o2.myDemands) AndAlso
+        Return Common.Collections.UtilFuncs.ItemListEquality(o1.myDemands, o2.myDemands) AndAlso
             o1._interval = o2._interval AndAlso
             o1._intervalUnits = o2._intervalUnits AndAlso
             o1._period = o2._period AndAlso
@@ -350,7 +350,7 @@ Partial Public Class WaterJunction
         into.AddByte(START_DAY_TAG, CByte(_startDay))
         into.AddDouble(EMIT_COEFF_TAG, _emitterCoeff)
 
-        SerializeEntities(into, myDemands, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myDemands, typeTag, errLog)
 
         Return errLog
     End Function
@@ -366,8 +366,8 @@ Partial Public Class WaterJunction
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
         _interval = ExtractInt32(from, INTERVAL_TAG, DEF_INTERVAL, errLog, stringID)
-        ' A missing start day falls back to Weekday.
-        _startDay = CType(ExtractByte(from, START_DAY_TAG, CByte(DayTypeEnum.Weekday), errLog, stringID, GetEnumDisplayValue(DayTypeEnum.Anyday)), DayTypeEnum)
+        ' A missing start day falls back to Monday, the field's default.
+        _startDay = CType(ExtractByte(from, START_DAY_TAG, CByte(DayTypeEnum.Monday), errLog, stringID, GetEnumDisplayValue(DayTypeEnum.Monday)), DayTypeEnum)
         _intervalUnits = CType(ExtractByte(from, INT_UNITS_TAG, CByte(DEF_INT_UNITS), errLog, stringID), TimeAccumulation.Units)
         _period = ExtractInt32(from, PERIOD_TAG, DEF_PERIOD, errLog, stringID)
         _periodUnits = CType(ExtractByte(from, PER_UNITS_TAG, CByte(DEF_PER_UNITS), errLog, stringID), TimeAccumulation.Units)
@@ -377,7 +377,7 @@ Partial Public Class WaterJunction
 
         ' Demands must be loaded before the legacy block below, because that block looks up one
         ' series per loaded demand.
-        DeserializeEntities(typeTag, from, errLog, myDemands, False, Me)
+        Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, myDemands, False, Me)
 
         If forAppVersion <= New Version(1, 1, 968, 0) Then
             Dim initData As New List(Of IList(Of Double))(myDemands.Count)
@@ -414,7 +414,7 @@ Partial Public Class WaterJunction
     ''' '(See Containment.IJunction.ResetEmitterCoefficient)
     ''' </summary>
     ''' <param name="emitCoeff"></param>
-    Protected Sub ResetEmitterCoefficient(ByVal emitCoeff As Double) Implements IJunction.ResetEmitterCoefficient
+    Protected Sub ResetEmitterCoefficient(ByVal emitCoeff As Double)
         ' This assigns the field directly and raises no change event or undo entry of its own.
         _emitterCoeff = emitCoeff
     End Sub
@@ -423,7 +423,7 @@ Partial Public Class WaterJunction
     ''' '(See Common.IElevated.ResetElevation)
     ''' </summary>
     ''' <param name="newElev"></param>
-    Protected Sub ResetElevation(newElev As Double) Implements IElevated.ResetElevation
+    Protected Sub ResetElevation(newElev As Double)
         _elevation = newElev
     End Sub
 

@@ -14,7 +14,6 @@ Imports Common.Util
 Imports MDT.UtilFuncs
 Imports Common.Time
 Imports Common.Serialization
-Imports MDT.ILoadContainer
 
 #End Region
 
@@ -36,14 +35,14 @@ Partial Public Class WaterJunction
         If Not CheckIDUniqueness(args.Item.StringID, myDemands) Then
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ &
                 args.Item.StringID & """ already exists in the junction.",
-                                  LOGCAT_CONLOOK_OR_SYNTAX)
+                                  LogCategories.Error)
         End If
 
         ' We only get one event - see where to pass it along to for return event info.
         If AddingLoadDataSetEvent IsNot Nothing Then
             ' me_AddingLoadDataSet handles this event, so it always has at least that subscriber.
             ' The type check and the size-limit check therefore always run.
-            args.Context = MakeAdditionContext(Of WaterJunction, LoadDataWithTier)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of WaterJunction, LoadDataWithTier)(Me, args)
             RaiseEvent AddingLoadDataSet(Me, args)
         End If
 
@@ -68,7 +67,7 @@ Partial Public Class WaterJunction
         ' AddedLoadDataSet is raised only when an undo is created. Without one,
         ' me_AddedLoadDataSet does not run: the stat cache is not cleared and the cache handlers
         ' are not attached.
-        Dim undos = CreateUndoableListInsert(myDemands, AddedLoadDataSetEvent, args, Me)
+        Dim undos = Common.Entities.UtilFuncs.CreateUndoableListInsert(myDemands, AddedLoadDataSetEvent, args, Me)
 
         ' No undo pack means no one wants the add to stick, so it's like it never happened..
         If undos Is Nothing Then Return
@@ -87,7 +86,7 @@ Partial Public Class WaterJunction
 
         ' We only get one event - see where to pass it along to for return event info.
         If RemovingLoadDataSetEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of WaterJunction, LoadDataWithTier)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of WaterJunction, LoadDataWithTier)(Me, args)
             RaiseEvent RemovingLoadDataSet(Me, args)
         End If
 
@@ -110,7 +109,7 @@ Partial Public Class WaterJunction
 
         ' RemovedLoadDataSet is raised only when an undo is created. Only then does
         ' me_RemovedLoadDataSet detach the cache handlers and clear the stat cache.
-        Dim undos = CreateCheckedUndoableListRemove(myDemands, RemovedLoadDataSetEvent, args, Me)
+        Dim undos = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(myDemands, RemovedLoadDataSetEvent, args, Me)
 
         ' No undo pack means no one wants the add to stick, so it's like it never happened.
         If undos Is Nothing Then Return
@@ -130,7 +129,7 @@ Partial Public Class WaterJunction
 
         ' We only get one event - see where to pass it along to for return event info.
         If MovingLoadDataSetEvent IsNot Nothing Then
-            args.Context = MakeMovingItemContext(Of LoadDataWithTier)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of LoadDataWithTier)(Me, args)
             RaiseEvent MovingLoadDataSet(Me, args)
         End If
 
@@ -150,7 +149,7 @@ Partial Public Class WaterJunction
 
         ' The move undo is built only when someone listens for MovedLoadDataSet.
         If MovedLoadDataSetEvent IsNot Nothing Then
-            Dim undos = CreateComplementaryMethodUndoForMove(Me, myDemands, args)
+            Dim undos = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myDemands, args)
             RaiseEvent MovedLoadDataSet(Me, New MovedListItemWithUndoEventArgs(Of LoadDataWithTier)(args, undos))
         End If
 
@@ -349,7 +348,7 @@ Partial Public Class WaterJunction
                 args.Item.GetType.Name & ".")
 
         ' The count is taken before the add, so at most MaxDataSets data sets are ever accepted.
-        If LoadDataSets.Count >= MaxDataSets Then args.CancelWithReason(FirstCharUpper(GetTypeAndIDString) & " already has the maximum allowable number of data sets (" & MaxDataSets.ToString & ").", LOGCAT_CONLOOK_OR_SYNTAX)
+        If LoadDataSets.Count >= MaxDataSets Then args.CancelWithReason(FirstCharUpper(GetTypeAndIDString) & " already has the maximum allowable number of data sets (" & MaxDataSets.ToString & ").", LogCategories.Error)
 
     End Sub
 #End Region

@@ -14,7 +14,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AddingWaterPump events. </summary>
 
-    Public Event AddingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+    Public Event AddingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
 
 #End Region
 
@@ -22,7 +22,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AfterAddingWaterPump events. </summary>
 
-    Public Event AfterAddingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+    Public Event AfterAddingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
 
 #End Region
 
@@ -30,7 +30,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AddedWaterPump events. </summary>
 
-    Public Event AddedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
+    Public Event AddedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
 
 #End Region
 
@@ -38,7 +38,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AddWaterPumpCanceled events. </summary>
 
-    Public Event AddWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
+    Public Event AddWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
 
 #End Region
 
@@ -46,7 +46,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in RemovingWaterPump events. </summary>
 
-    Public Event RemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+    Public Event RemovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
 
 #End Region
 
@@ -54,7 +54,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AfterRemovingWaterPump events. </summary>
 
-    Public Event AfterRemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
+    Public Event AfterRemovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterPump))
 
 #End Region
 
@@ -62,7 +62,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in RemovedWaterPump events. </summary>
 
-    Public Event RemovedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
+    Public Event RemovedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterPump))
 
 #End Region
 
@@ -70,7 +70,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in RemoveWaterPumpCanceled events. </summary>
 
-    Public Event RemoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
+    Public Event RemoveWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterPump))
 
 #End Region
 
@@ -78,7 +78,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in MovingWaterPump events. </summary>
 
-    Public Event MovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
+    Public Event MovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
 
 #End Region
 
@@ -86,7 +86,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AfterMovingWaterPump events. </summary>
 
-    Public Event AfterMovingWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
+    Public Event AfterMovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterPump))
 
 #End Region
 
@@ -94,7 +94,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in MovedWaterPump events. </summary>
 
-    Public Event MovedWaterPump As UtilFuncs.EventHandler(Of WaterNetwork, MovedListItemWithUndoEventArgs(Of WaterPump))
+    Public Event MovedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovedListItemWithUndoEventArgs(Of WaterPump))
 
 #End Region
 
@@ -102,7 +102,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in MoveWaterPumpCanceled events. </summary>
 
-    Public Event MoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetwork, MoveListItemCanceledEventArgs(Of WaterPump))
+    Public Event MoveWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MoveListItemCanceledEventArgs(Of WaterPump))
 
 #End Region
 
@@ -110,7 +110,7 @@ Partial Public Class WaterNetwork
 
     ''' <summary> Event queue for all listeners interested in AddingWaterStorageTank events. </summary>
 
-    Public Event AddingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event AddingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
 
 #End Region
 

@@ -182,7 +182,7 @@ Partial Public Class WaterNetwork
                                                       End Sub,
                                                       ChangingUnitSystemEvent, AfterChangingUnitSystemEvent, ChangedUnitSystemEvent, ChangeUnitSystemCanceledEvent,
                                                       Sub(s As String) RaisePropertyChanged(s), UNIT_SYS_PROP, "Unit System",
-                                                      BuildChangeDescription(Of Common.Units.Managed.System)("unit system", TypeName, UnitSystem, value),
+                                                      Common.Undoing.UtilFuncs.BuildChangeDescription(Of Common.Units.Managed.System)("unit system", TypeName, UnitSystem, value),
                                                       undos)
         End Set
     End Property
@@ -561,31 +561,31 @@ Partial Public Class WaterNetwork
 #Region " ToDo Checker(s) and Local ToDo Checkers "
 
     Public Overridable Function CheckDesignOptionNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myDesOpts, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myDesOpts, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckPipeNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myPipes, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myPipes, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckPumpNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myPumps, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myPumps, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckTankNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myTanks, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myTanks, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckValveNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myValves, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myValves, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckReservoirNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myReservoirs, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myReservoirs, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckJunctionNotesForToDos(Optional toDoLog As Log = Nothing, Optional ignoreCase As Boolean = True) As Log
-        Return CheckNotesForToDos(myJunctions, toDoLog, ignoreCase)
+        Return Common.Entities.UtilFuncs.CheckNotesForToDos(myJunctions, toDoLog, ignoreCase)
     End Function
 
     Public Overridable Function CheckHasUsableTimePatterns(Optional errLog As Log = Nothing) As Log
@@ -691,8 +691,8 @@ Partial Public Class WaterNetwork
     ''' <returns></returns>
     Public Function FindLeastPeriodUnitDataContainer() As ILoadContainer
         ' This keeps the container whose PeriodUnits has the lowest enum value. Starting at
-        ' Centuries means that if every unit is Centuries or higher, the result is Nothing.
-        Dim dUnit As TimeAccumulation.Units = TimeAccumulation.Units.Centuries
+        ' Undefined (the highest value) means that if every unit is Undefined, the result is Nothing.
+        Dim dUnit As TimeAccumulation.Units = TimeAccumulation.Units.Undefined
         Dim dUV As TimeAccumulation.Units
         Dim dmdCont As ILoadContainer = Nothing
 
@@ -743,14 +743,14 @@ Partial Public Class WaterNetwork
         ' with different GUIDs can still count as equal when they are mapped. The cost constraint
         ' is compared last.
         Return [oN].UnitSystem Is Me.UnitSystem AndAlso
-               ItemListEquality(Of WaterPipe, WaterPipe)([oN].myPipes, myPipes, idMap) AndAlso
-               ItemListEquality(Of WaterPump, WaterPump)([oN].myPumps, myPumps, idMap) AndAlso
-               ItemListEquality(Of WaterStorageTank, WaterStorageTank)([oN].myTanks, myTanks, idMap) AndAlso
-               ItemListEquality(Of WaterValve, WaterValve)([oN].myValves, myValves, idMap) AndAlso
-               ItemListEquality(Of WaterReservoir, WaterReservoir)([oN].myReservoirs, myReservoirs, idMap) AndAlso
-               ItemListEquality(Of WaterJunction, WaterJunction)([oN].myJunctions, myJunctions, idMap) AndAlso
-               ItemListEquality(Of TemporaryWaterJunction, TemporaryWaterJunction)([oN].TemporaryJunctions, TemporaryJunctions, idMap) AndAlso
-               ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)([oN].myDesOpts, myDesOpts, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterPipe, WaterPipe)([oN].myPipes, myPipes, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterPump, WaterPump)([oN].myPumps, myPumps, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterStorageTank, WaterStorageTank)([oN].myTanks, myTanks, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterValve, WaterValve)([oN].myValves, myValves, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterReservoir, WaterReservoir)([oN].myReservoirs, myReservoirs, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterJunction, WaterJunction)([oN].myJunctions, myJunctions, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of TemporaryWaterJunction, TemporaryWaterJunction)([oN].TemporaryJunctions, TemporaryJunctions, idMap) AndAlso
+               Common.Entities.UtilFuncs.ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)([oN].myDesOpts, myDesOpts, idMap) AndAlso
                myCostConstraint.Equals([oN].myCostConstraint, idMap)
     End Function
 

@@ -17,7 +17,7 @@ Partial Public Class WaterNetwork
   ''' <summary>Method for checking logical equality between this water network and another object</summary>
   ''' <param name="other">The object to compare against this water network.</param>
   ''' <returns>True if <paramref name="other"/> is logically equal to this water network. False if neither they are equal.</returns>
-  Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
+  Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean Implements IUniquelyIdentified.NonGUIDEquals
     ' The same instance is equal without comparing any content.
     If other Is Me Then
       Return True
@@ -37,14 +37,14 @@ Partial Public Class WaterNetwork
     ' dereferences this network's myCostConstraint, so it must be non-Nothing and castable to
     ' WaterNetworkCostConstraint, or the comparison throws instead of returning False.
     Return o1.UnitSystem Is Me.UnitSystem AndAlso
-      ItemListEquality(Of WaterPipe, WaterPipe)(o1.myPipes, Me.myPipes, NGC(Of WaterPipe)()) AndAlso
-      ItemListEquality(Of WaterPump, WaterPump)(o1.myPumps, Me.myPumps, NGC(Of WaterPump)()) AndAlso
-      ItemListEquality(Of WaterStorageTank, WaterStorageTank)(o1.myTanks, Me.myTanks, NGC(Of WaterStorageTank)()) AndAlso
-      ItemListEquality(Of WaterValve, WaterValve)(o1.myValves, Me.myValves, NGC(Of WaterValve)()) AndAlso
-      ItemListEquality(Of WaterReservoir, WaterReservoir)(o1.myReservoirs, Me.myReservoirs, NGC(Of WaterReservoir)()) AndAlso
-      ItemListEquality(Of WaterJunction, WaterJunction)(o1.myJunctions, Me.myJunctions, NGC(Of WaterJunction)()) AndAlso
-      ItemListEquality(Of WaterJunction, TemporaryWaterJunction)(o1.TemporaryJunctions, Me.TemporaryJunctions, NGC(Of WaterJunction)()) AndAlso
-      ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)(o1.myDesOpts, Me.myDesOpts, NGC(Of WaterNetworkDesignOption)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterPipe, WaterPipe)(o1.myPipes, Me.myPipes, NGC(Of WaterPipe)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterPump, WaterPump)(o1.myPumps, Me.myPumps, NGC(Of WaterPump)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterStorageTank, WaterStorageTank)(o1.myTanks, Me.myTanks, NGC(Of WaterStorageTank)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterValve, WaterValve)(o1.myValves, Me.myValves, NGC(Of WaterValve)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterReservoir, WaterReservoir)(o1.myReservoirs, Me.myReservoirs, NGC(Of WaterReservoir)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterJunction, WaterJunction)(o1.myJunctions, Me.myJunctions, NGC(Of WaterJunction)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of TemporaryWaterJunction, TemporaryWaterJunction)(o1.TemporaryJunctions, Me.TemporaryJunctions, NGC(Of TemporaryWaterJunction)()) AndAlso
+      Common.Collections.UtilFuncs.ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)(o1.myDesOpts, Me.myDesOpts, NGC(Of WaterNetworkDesignOption)()) AndAlso
       DirectCast(Me.myCostConstraint, WaterNetworkCostConstraint).Equals(o1.myCostConstraint)
   End Function
 
@@ -63,14 +63,14 @@ Partial Public Class WaterNetwork
     ' Unlike NonGUIDEquals, the base check here is the Model = operator and the lists are compared
     ' with no comparer argument, so the two equality paths can disagree.
     Return (o1.UnitSystem Is o2.UnitSystem) AndAlso
-           ItemListEquality(Of WaterPipe, WaterPipe)(o1.myPipes, o2.myPipes, Nothing) AndAlso
-           ItemListEquality(Of WaterPump, WaterPump)(o1.myPumps, o2.myPumps, Nothing) AndAlso
-           ItemListEquality(Of WaterStorageTank, WaterStorageTank)(o1.myTanks, o2.myTanks, Nothing) AndAlso
-           ItemListEquality(Of WaterValve, WaterValve)(o1.myValves, o2.myValves, Nothing) AndAlso
-           ItemListEquality(Of WaterReservoir, WaterReservoir)(o1.myReservoirs, o2.myReservoirs, Nothing) AndAlso
-           ItemListEquality(Of WaterJunction, WaterJunction)(o1.myJunctions, o2.myJunctions, Nothing) AndAlso
-           ItemListEquality(Of TemporaryWaterJunction, TemporaryWaterJunction)(o1.TemporaryJunctions, o2.TemporaryJunctions, Nothing) AndAlso
-           ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)(o1.myDesOpts, o2.myDesOpts, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterPipe, WaterPipe)(o1.myPipes, o2.myPipes, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterPump, WaterPump)(o1.myPumps, o2.myPumps, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterStorageTank, WaterStorageTank)(o1.myTanks, o2.myTanks, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterValve, WaterValve)(o1.myValves, o2.myValves, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterReservoir, WaterReservoir)(o1.myReservoirs, o2.myReservoirs, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterJunction, WaterJunction)(o1.myJunctions, o2.myJunctions, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of TemporaryWaterJunction, TemporaryWaterJunction)(o1.TemporaryJunctions, o2.TemporaryJunctions, Nothing) AndAlso
+           Common.Collections.UtilFuncs.ItemListEquality(Of WaterNetworkDesignOption, WaterNetworkDesignOption)(o1.myDesOpts, o2.myDesOpts, Nothing) AndAlso
            DirectCast(o1.myCostConstraint, WaterNetworkCostConstraint).Equals(o2.myCostConstraint)
   End Operator
 
@@ -121,28 +121,28 @@ Partial Public Class WaterNetwork
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckPipes(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myPipes, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myPipes, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Water Network doesn't have errors in its pump entities.</summary>
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckPumps(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myPumps, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myPumps, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Water Network doesn't have errors in any of its storage tank entities.</summary>
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckTanks(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myTanks, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myTanks, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Water Network doesn't have errors in its pipe valve entities.</summary>
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckValves(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myValves, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myValves, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Map doesn't have errors in its 
@@ -150,14 +150,14 @@ Partial Public Class WaterNetwork
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckReservoirs(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myReservoirs, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myReservoirs, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Water Network doesn't have errors in its fire hydrant or actual junction entities.</summary>
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckJunctions(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myJunctions, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myJunctions, errLog, Nothing)
   End Function
 
   ''' <summary>Confirms that the Map has at least one demand OR has a scenario with at least one design demand set.</summary>
@@ -188,7 +188,7 @@ Partial Public Class WaterNetwork
   ''' <param name="errLog">Optional External log</param>
   ''' <returns></returns>
   Public Overridable Function CheckDesignOptions(Optional ByVal errLog As Log = Nothing) As Log
-    Return VerifyEntities(myDesOpts, errLog, Nothing)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myDesOpts, errLog, Nothing)
   End Function
 
   ''' <summary>Performs validation checks on whether the water network
@@ -329,7 +329,7 @@ Partial Public Class WaterNetwork
 
   Public Sub UninstallAllTemporaryJunctions()
     For Each tempJunct As TemporaryWaterJunction In TemporaryJunctions
-      tempJunct.UninstallSelf(Nothing)
+      tempJunct.UninstallSelf(CType(Nothing, IUndoPack))
     Next
     ' The list is cleared after the loop, not inside it, because changing a collection while For
     ' Each enumerates it is not allowed for the standard collections.
@@ -420,15 +420,15 @@ Partial Public Class WaterNetwork
     errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 
     'Serialize water system components
-    SerializeEntities(into, myPipes, typeTag, errLog)
-    SerializeEntities(into, myPumps, typeTag, errLog)
-    SerializeEntities(into, myTanks, typeTag, errLog)
-    SerializeEntities(into, myValves, typeTag, errLog)
-    SerializeEntities(into, myReservoirs, typeTag, errLog)
-    SerializeEntities(into, myJunctions, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myPipes, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myPumps, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myTanks, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myValves, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myReservoirs, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myJunctions, typeTag, errLog)
 
     'Serialize design options
-    SerializeEntities(into, myDesOpts, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(into, myDesOpts, typeTag, errLog)
 
     ' The system entity is optional and is written keyed by its GUID string.
     If _systemEnt IsNot Nothing Then
@@ -446,18 +446,18 @@ Partial Public Class WaterNetwork
     errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
     'Deserialize water system components
-    DeserializeEntities(Of WaterPipe)(typeTag, from, errLog, myPipes, False, Me)
-    DeserializeEntities(Of WaterPump)(typeTag, from, errLog, myPumps, False, Me)
-    DeserializeEntities(Of WaterStorageTank)(typeTag, from, errLog, myTanks, False, Me)
-    DeserializeEntities(Of WaterValve)(typeTag, from, errLog, myValves, False, Me)
-    DeserializeEntities(Of WaterReservoir)(typeTag, from, errLog, myReservoirs, False, Me)
-    DeserializeEntities(Of WaterJunction)(typeTag, from, errLog, myJunctions, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterPipe)(typeTag, from, errLog, myPipes, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterPump)(typeTag, from, errLog, myPumps, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterStorageTank)(typeTag, from, errLog, myTanks, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterValve)(typeTag, from, errLog, myValves, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterReservoir)(typeTag, from, errLog, myReservoirs, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterJunction)(typeTag, from, errLog, myJunctions, False, Me)
 
     'Deserialize design options
-    DeserializeEntities(Of WaterNetworkDesignOption)(typeTag, from, errLog, myDesOpts, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterNetworkDesignOption)(typeTag, from, errLog, myDesOpts, False, Me)
 
     Dim tmp As New Common.Collections.List(Of WaterSystemEntity)(1)
-    DeserializeEntities(Of WaterSystemEntity)(typeTag, from, errLog, tmp, False, Me)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of WaterSystemEntity)(typeTag, from, errLog, tmp, False, Me)
     ' Only the first deserialized system entity is kept; any further ones are read and ignored.
     If tmp.Count > 0 Then
       _systemEnt = tmp(0)
@@ -544,7 +544,7 @@ Partial Public Class WaterNetwork
     ' this is an addable here, resolvables are done in resolve pipes
     If Not CheckIDUniqueness(args.Item.StringID, myPipes) Then
       ' Uniqueness is only enforced on add; a cancelled add leaves myPipes unchanged.
-      args.CancelWithReason(args.Item.TypeName + " names must be unique And one with the name """ + args.Item.StringID + """ already exists in the water network.", LogCategories.Modeling)
+      args.CancelWithReason(args.Item.TypeName + " names must be unique And one with the name """ + args.Item.StringID + """ already exists in the water network.", LogCategories.Error)
       Return
     End If
   End Sub

@@ -49,7 +49,7 @@ Partial Public Class WaterNetwork
         If Not CheckIDUniqueness(args.Item.StringID, myPumps) Then
             ' A duplicate name cancels the add with an error-category reason, so no two pumps in
             ' the network share a name.
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
 
@@ -74,7 +74,7 @@ Partial Public Class WaterNetwork
 
         ' Confirm that the given tankname doesn't already exist in the list.
         If Not CheckIDUniqueness(args.Item.StringID, myTanks) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
 
@@ -93,7 +93,7 @@ Partial Public Class WaterNetwork
     Private Sub me_AddingWaterValve(sender As WaterNetwork, args As ModifyingListEventArgs(Of WaterValve)) Handles Me.AddingWaterValve
         ' Confirm that the given valvename doesn't already exist in the list.
         If Not CheckIDUniqueness(args.Item.StringID, myValves) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
     End Sub
@@ -111,7 +111,7 @@ Partial Public Class WaterNetwork
     Private Sub me_AddingWaterReservoir(sender As WaterNetwork, args As ModifyingListEventArgs(Of WaterReservoir)) Handles Me.AddingWaterReservoir
         ' Confirm that the given reservoirname doesn't already exist in the list.
         If Not CheckIDUniqueness(args.Item.StringID, myReservoirs) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
     End Sub
@@ -129,7 +129,7 @@ Partial Public Class WaterNetwork
     Private Sub me_AddingWaterJunction(sender As WaterNetwork, args As ModifyingListEventArgs(Of WaterJunction)) Handles Me.AddingWaterJunction
         ' Confirm that the given junctionname doesn't already exist in the list.
         If Not CheckIDUniqueness(args.Item.StringID, myJunctions) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
     End Sub
@@ -157,7 +157,7 @@ Partial Public Class WaterNetwork
     Private Sub me_AddingDesignOption(sender As WaterNetwork, args As ModifyingListEventArgs(Of WaterNetworkDesignOption)) Handles Me.AddingDesignOption
         ' Design option names follow the same uniqueness rule as the node kinds.
         If Not CheckIDUniqueness(args.Item.StringID, myDesOpts) Then
-            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Errors)
+            args.CancelWithReason($"{args.Item.TypeName} names must be unique And one with the name ""{args.Item.StringID}"" already exists in the water network.", LogCategories.Error)
             Return
         End If
     End Sub
@@ -184,37 +184,37 @@ Partial Public Class WaterNetwork
     Private Sub TieAllCollections()
 
         ' Tie to WaterPipes
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterPipe)(Me, myPipes, "Pipes",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterPipe)(Me, myPipes, "Pipes",
                                                                                       "WaterPipe",
                                                                                       Function() New WaterPipe(Me, GenerateTempName(Of WaterPipe)("Pipe", 1, myPipes, False, False)))
 
         ' Tie to WaterValves
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterValve)(Me, myValves, "Valves",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterValve)(Me, myValves, "Valves",
                                                                                       "WaterValve",
                                                                                       Function() New WaterValve(Me, GenerateTempName(Of WaterValve)("Valve", 1, myValves, False, False)))
 
         ' Tie to WaterStorageTanks
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterStorageTank)(Me, myTanks, "Tanks",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterStorageTank)(Me, myTanks, "Tanks",
                                                                                       "WaterStorageTank",
                                                                                       Function() New WaterStorageTank(Me, GenerateTempName(Of WaterStorageTank)("Tank", 1, myTanks, False, False)))
 
         ' Tie to WaterJunctions
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterJunction)(Me, myJunctions, "Junctions",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterJunction)(Me, myJunctions, "Junctions",
                                                                                       "WaterJunction",
                                                                                       Function() New WaterJunction(Me, GenerateTempName(Of WaterJunction)("Junction", 1, myJunctions, False, False)))
 
         ' Tie to design options
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterNetworkDesignOption)(Me, myDesOpts, "WaterNetworkDesignOptions",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterNetworkDesignOption)(Me, myDesOpts, "WaterNetworkDesignOptions",
                                                                                                  "DesignOption",
                                                                                                  Function() New WaterNetworkDesignOption(Me, GenerateTempName(Of WaterNetworkDesignOption)("Design Option", 1, myDesOpts, False, False)))
 
         ' Tie to WaterReservoirs
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterReservoir)(Me, myReservoirs, "Reservoirs",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterReservoir)(Me, myReservoirs, "Reservoirs",
                                                                                       "WaterReservoir",
                                                                                       Function() New WaterReservoir(Me, GenerateTempName(Of WaterReservoir)("Reservoir", 1, myReservoirs, False, False)))
 
         ' Tie to WaterPumps
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterPump)(Me, myPumps, "Pumps",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetwork, WaterPump)(Me, myPumps, "Pumps",
                                                                                       "WaterPump",
                                                                                       Function() New WaterPump(Me, GenerateTempName(Of WaterPump)("Pump", 1, myPumps, False, False)))
     End Sub
@@ -337,7 +337,7 @@ Partial Public Class WaterNetwork
         ' Prototype 1 enforces the rule that every period must divide evenly into every larger
         ' one. For example, periods of 15 and 60 minutes are compatible because 60 / 15 = 4.
         ' Periods of 15 and 40 minutes are not, because 40 / 15 is not whole.
-        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Errors,
+        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Error,
                           "{0} has incompatible junction demands And/Or reservoir head patterns (ex. {1} And {2}).",
                           "WNTR requires that the period Of all time series data be the same.  " +
                           "This can be achieved only If all periods are the same Or evenly divisible by one another " +
@@ -347,7 +347,7 @@ Partial Public Class WaterNetwork
                           "The type And name Of another entity With incompatible period data.")
 
         ' Prototype 0 reports a network whose demands are missing or all effectively zero.
-        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Errors,
+        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Error,
                           "{0} has no water demands defined.",
                           "There are no water demands defined within the water network or any complex design options for the water network.  " +
                           "If there are any demands defined, they are all effectively zero.  " +
@@ -529,7 +529,7 @@ Partial Public Class WaterNetwork
 
         ' The clone is created for this network. When copyUID is False it gets its own GUID
         ' instead of the source's.
-        Dim [to] As ET = ent.Clone(Me, copyUID)
+        Dim [to] As ET = DirectCast(CType(ent, IWaterEntity).Clone(Me, copyUID), ET)
         into.Add([to])
         ' Runs after the clone is in the collection, so the map manager learns the clone's
         ' identifiers.
@@ -603,9 +603,20 @@ Partial Public Class WaterNetwork
 
             ' Passes only the pipes from the list that run between this node and fn. Parallel
             ' pipes to the same neighbour are therefore handled together.
-            MakeTemporaryJunction(node, FindAllPipes(node, fn, aList))
+            MakeTemporaryJunction(Of NodeT)(node, FindAllPipes(node, fn, aList))
 
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Puts a temporary junction between node and the given pipes (all running to one neighbour),
+    ''' at the node's elevation, and records it in TemporaryJunctions.
+    ''' </summary>
+    Private Sub MakeTemporaryJunction(Of NodeT As {Class, IWaterNode, IElevated})(node As NodeT, pipes As IEnumerable(Of WaterPipe))
+        If Common.Collections.UtilFuncs.IsNullOrEmpty(pipes) Then Exit Sub
+        Dim tj As New TemporaryWaterJunction(node, pipes)
+        tj.Elevation = node.Elevation
+        TemporaryJunctions.Add(tj)
     End Sub
 #End Region
 

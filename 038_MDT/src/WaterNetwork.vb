@@ -16,13 +16,22 @@ Partial Public Class WaterNetwork
     Implements ISiteEntity
 
 #Region " Events "
-    Public Event ChangingUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
-    Public Event AfterChangingUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
+    Public Event ChangingUnitSystem As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
+    Public Event AfterChangingUnitSystem As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingValueEventArgs(Of Common.Units.Managed.System))
     ''' <summary>
     ''' Unlike the two events above, this one's arguments are of an undo-aware type,
     ''' ModifiedValueWithUndoEventArgs rather than ModifyingValueEventArgs.
     ''' </summary>
-    Public Event ChangedUnitSystem As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
+    Public Event ChangedUnitSystem As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifiedValueWithUndoEventArgs(Of Common.Units.Managed.System))
+
+    ''' <summary>
+    ''' The site change events of <see cref="ISiteEntity"/>. A water network's site is fixed by its
+    ''' owner, so these are declared for the interface and raised by no setter of this class.
+    ''' </summary>
+    Public Event ChangingSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site)) Implements ISiteEntity.ChangingSite
+    Public Event AfterChangingSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyingValueEventArgs(Of Site)) Implements ISiteEntity.AfterChangingSite
+    Public Event ChangedSite As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifiedValueWithUndoEventArgs(Of Site)) Implements ISiteEntity.ChangedSite
+    Public Event ChangeSiteCanceled As Common.Events.UtilFuncs.EventHandler(Of ISiteEntity, ModifyValueCanceledEventArgs(Of Site)) Implements ISiteEntity.ChangeSiteCanceled
 #End Region ' Events
 
 #Region "Logging"

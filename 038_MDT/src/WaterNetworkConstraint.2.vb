@@ -245,7 +245,7 @@ Public MustInherit Class WaterNetworkDemandConstraint
     End Sub,
     ChangingLoadTierEvent, AfterChangingLoadTierEvent, ChangedLoadTierEvent, ChangeLoadTierCanceledEvent,
     Sub(s As String) RaisePropertyChanged(s), TIER_PROP, "Load Tier",
-    BuildChangeDescription(Of LoadTier)("load tier", Me, Me.LoadTier, value), undos, Nothing, True)
+    Common.Entities.UtilFuncs.BuildChangeDescription(Of LoadTier)("load tier", Me, Me.LoadTier, value), undos, Nothing, True)
     End Set
   End Property
   ''' <summary>
@@ -327,15 +327,15 @@ Public MustInherit Class WaterNetworkDemandConstraint
   Shared Sub New()
     ' Placeholders must match the arguments given at AddEntryIf. NO_TIER takes two;
     ' TIER_NOT_USED_IN_WN and URESOLVED_LOAD_TIER take three.
-    LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.UsabilityError,
+    LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.Error,
       "{0} of {1} does not have an assigned load tier.",
       "Load related metrics must be targeted at specific tiers of load and a tier has not been assigned to this one.",
       New String() {"The type and name of this metric.", "The type and name of the owner of this metric."})
-    LOGENTMGR.Prototype(ERRS.TIER_NOT_USED_IN_WN) = MakePrototype(LogCategories.UsabilityError,
+    LOGENTMGR.Prototype(ERRS.TIER_NOT_USED_IN_WN) = MakePrototype(LogCategories.Error,
       "{0} of {1} has {2} assigned as the load tier which is not used in the water network.",
       "Inspection of all loads in the indicated water network has shown that the currently assigned tier is not present.  Because of this, it is an error to assign a metric to control it.",
       New String() {"The type and name of this metric.", "The type and name of the owner of this metric.", "The type and name of the assigned load tier."})
-    LOGENTMGR.Prototype(ERRS.URESOLVED_LOAD_TIER) = MakePrototype(LogCategories.ReferenceError,
+    LOGENTMGR.Prototype(ERRS.URESOLVED_LOAD_TIER) = MakePrototype(LogCategories.Error,
       "{0} of {1} was unable to resolve the load tier using the current load tier list.  The ID not found is {2}.",
       "This issue occurs when changes are made to the load tier list such that a previously used tier is no longer found.  Unfortunately, beyond the unique identifier, no other information about the missing tier is available.  It is recommended that you re-assess the tier for this constraint and create any needed tiers anew.",
       New String() {"The type and name of this load constraint.", "The type and name of the microgrid owner of this load constraint.", "The unique identifier of the tier that cannot be found."})

@@ -193,9 +193,9 @@ Imports Common.Util
   End Sub
 
   Public Sub New(forWN As WaterNetwork, name As String, Optional units As String = "")
-    ' Named constraints start with ImprovementType.None, unlike the Minimize default on
-    ' Prototype.
-    MyBase.New(forWN, name, units, ImprovementType.None)
+    ' Named constraints take the base class's default improvement type (ImprovementType has no
+    ' None member).
+    MyBase.New(forWN, name, units)
   End Sub
 
   Public Sub New(forProto As Prototype, forWN As WaterNetwork)
@@ -228,7 +228,7 @@ Imports Common.Util
 
     Public Sub New(implType As Type, implName As String, Optional units As String = "",
                    Optional impType As ImprovementType = ImprovementType.Minimize,
-                   Optional evalMode As EvaluationModeEnum = EvaluationModeEnum.Auto)
+                   Optional evalMode As EvaluationModeEnum = EvaluationModeEnum.Internal)
       MyBase.New(implType, implName, units, impType, evalMode)
     End Sub
 

@@ -23,8 +23,6 @@ Partial Public Class WaterNetworkDesignOption
 
 #Region "Events"
 
-    Public Event PreviousRealizationsInvalidated As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, InvalidateRealizationsEventArgs) _
-    Implements IComplexOption.PreviousRealizationsInvalidated
 
 
 #End Region
@@ -176,7 +174,7 @@ Partial Public Class WaterNetworkDesignOption
         ' All changes go into this one pack, so the whole filter undoes as a single step.
         Dim totPack As New TabooFilterUndoPack(Me, _
             "Apply """ & tester.Description & """ filter to all realizations of " & GetTypeAndIDString(), _
-            ICompoundUndoable.BehaviorType.BulkEntered)
+            ICompoundUndoable.BehaviorType.Sequential)
         ' ToList takes a snapshot, because setting IsTaboo changes the taboo list during the loop.
         ' With keepCurrentTaboo, realizations already taboo are not enumerated and so stay taboo.
         ' Without it, every realization is re-tested.
@@ -186,22 +184,22 @@ Partial Public Class WaterNetworkDesignOption
     End Sub
 
     Public Overridable Function CheckPipes(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myPipes, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myPipes, errLog)
     End Function
     Public Overridable Function CheckPumps(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myPumps, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myPumps, errLog)
     End Function
     Public Overridable Function CheckReservoirs(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myReservoirs, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myReservoirs, errLog)
     End Function
     Public Overridable Function CheckTanks(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myTanks, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myTanks, errLog)
     End Function
     Public Overridable Function CheckValves(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myValves, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myValves, errLog)
     End Function
     Public Overridable Function CheckJunctions(Optional errLog As Log = Nothing) As Log
-        Return VerifyEntities(myJunctions, errLog)
+        Return Common.Entities.UtilFuncs.VerifyEntities(myJunctions, errLog)
     End Function
 
     Public Overridable Function CheckForEmptyOption(Optional errLog As Log = Nothing) As Log _
@@ -339,18 +337,18 @@ Partial Public Class WaterNetworkDesignOption
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 
         ' The lists are written in the same order Deserialize reads them; change both together.
-        SerializeEntities(into, myPipes, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myPipes, typeTag, errLog)
 
         'serialize the pumps
-        SerializeEntities(into, myPumps, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myPumps, typeTag, errLog)
 
-        SerializeEntities(into, myValves, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myValves, typeTag, errLog)
 
-        SerializeEntities(into, myJunctions, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myJunctions, typeTag, errLog)
 
-        SerializeEntities(into, [myReservoirs], typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, [myReservoirs], typeTag, errLog)
 
-        SerializeEntities(into, myTanks, typeTag, errLog)
+        Common.Entities.UtilFuncs.SerializeEntities(into, myTanks, typeTag, errLog)
 
         ' Without a taboo list no tag is written, and Deserialize then reads Nothing and adds no
         ' entries.
@@ -369,29 +367,29 @@ Partial Public Class WaterNetworkDesignOption
 
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
-        DeserializeEntities(typeTag, from, errLog, DirectCast(myPipes, ICollection(Of WaterPipe)), False, myWaterNet)
+        Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, DirectCast(myPipes, ICollection(Of WaterPipe)), False, myWaterNet)
 
         'deserialize the pumps
-        DeserializeEntities(typeTag, from, errLog, DirectCast(myPumps, ICollection(Of WaterPump)), False, myWaterNet)
+        Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, DirectCast(myPumps, ICollection(Of WaterPump)), False, myWaterNet)
 
-        DeserializeEntities(typeTag, from, errLog, DirectCast(myValves, ICollection(Of WaterValve)), True, myWaterNet)
+        Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, DirectCast(myValves, ICollection(Of WaterValve)), True, myWaterNet)
 
-        DeserializeEntities(Of WaterJunction)(typeTag, from, errLog, _
+        Common.Entities.UtilFuncs.DeserializeEntities(Of WaterJunction)(typeTag, from, errLog, _
                             DirectCast(myJunctions, ICollection(Of WaterJunction)), _
                             False, myWaterNet)
 
-        DeserializeEntities(Of WaterReservoir)(typeTag, from, errLog, _
+        Common.Entities.UtilFuncs.DeserializeEntities(Of WaterReservoir)(typeTag, from, errLog, _
                             DirectCast([myReservoirs], ICollection(Of WaterReservoir)), _
                             False, myWaterNet)
 
-        DeserializeEntities(Of WaterStorageTank)(typeTag, from, errLog, _
+        Common.Entities.UtilFuncs.DeserializeEntities(Of WaterStorageTank)(typeTag, from, errLog, _
                             DirectCast(myTanks, ICollection(Of WaterStorageTank)), _
                             False, myWaterNet)
 
         ' A missing tag yields Nothing, and the taboo list is left as it is.
-        Dim tabooReals As IEnumerable(Of String) = ExtractObject(Of IEnumerable(Of String))(from, TABOO_TAGS_TAG, Nothing, , Me.StringID, "No Unselected Realizations")
+        Dim tabooReals As IEnumerable(Of String) = ExtractObject(Of IEnumerable(Of String))(from, TABOO_TAGS_TAG, Nothing, errLog, Me.StringID, "No Unselected Realizations")
 
-        Dim colorInt As Integer = ExtractInt32(from, COLOR_TAG, 0, , Me.StringID)
+        Dim colorInt As Integer = ExtractInt32(from, COLOR_TAG, 0, errLog, Me.StringID)
         ' Color.Empty saves as ToArgb() = 0, so 0 loads back as Empty. A fully transparent black,
         ' which is also ARGB 0, loads as Empty too.
         _color = If(colorInt = 0, Color.Empty, Color.FromArgb(colorInt))

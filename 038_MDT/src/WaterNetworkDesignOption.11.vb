@@ -179,19 +179,19 @@ Partial Public Class WaterNetworkDesignOption
 #Region "Graph"
 
   Private Shared Sub AddGraphNodes(Of T As IWaterNode) _
-                                  (ByVal fromList As IEnumerable(Of T), ByVal intoGraph As Graph,
+                                  (ByVal fromList As IEnumerable(Of T), ByVal intoGraph As WaterNetwork.Graph,
                                    ByVal nullStatus As INullable.NullStatusEnum)
     For Each asst As T In fromList
-      intoGraph.Add(New GNode(asst, nullStatus, Nothing))
+      intoGraph.Add(New WaterNetwork.GNode(asst, nullStatus, Nothing))
     Next asst
   End Sub
 
   Private Shared Sub AddSpecifiedGraphNodes(Of T As {ISpecifiedBase, IWaterNode}) _
-                                           (ByVal fromList As IEnumerable(Of T), ByVal intoGraph As Graph)
+                                           (ByVal fromList As IEnumerable(Of T), ByVal intoGraph As WaterNetwork.Graph)
     For Each asst As T In fromList
       ' A fixed asset carries its only base specification. A varying asset carries Nothing so
       ' that a realization can decide.
-      intoGraph.Add(New GNode(asst, asst.NullStatus, If(asst.IsFixed, asst.BaseSpecifications(0), Nothing)))
+      intoGraph.Add(New WaterNetwork.GNode(asst, asst.NullStatus, If(asst.IsFixed, asst.BaseSpecifications(0), Nothing)))
     Next asst
   End Sub
 
@@ -202,7 +202,7 @@ Partial Public Class WaterNetworkDesignOption
   Private Sub TransferAllPipes(undos As IUndoPack)
 
     Dim cnt As Integer = 0
-    Dim undopack As New UndoPack("Transfer all Pipes", ICompoundUndoable.BehaviorType.JoinAll) With {.IsStacked = True}
+    Dim undopack As New UndoPack("Transfer all Pipes", ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
 
     ' The pipes are copied first because removing from Me.Pipes while iterating it would
     ' invalidate the enumerator.
@@ -235,7 +235,7 @@ Partial Public Class WaterNetworkDesignOption
     For Each pump As WaterPump In Pumps
       Dim asIs As List(Of Pair(Of Line, Boolean)) = FindAttachedLines(pump)
       For Each pir As Pair(Of Line, Boolean) In asIs
-        lineMap.Add(MakeTuple(pir.First, pump, pir.Second))
+        lineMap.Add(Common.Tuples.UtilFuncs.MakeTuple(pir.First, pump, pir.Second))
       Next pir
     Next pump
 
@@ -247,7 +247,7 @@ Partial Public Class WaterNetworkDesignOption
 
     '>>> We assume the lineMap is still correct...
     Dim cnt As Integer = 0
-    Dim undopack As New UndoPack("Transfer all Lines", ICompoundUndoable.BehaviorType.JoinAll) With {.IsStacked = True}
+    Dim undopack As New UndoPack("Transfer all Lines", ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
 
     For Each item As Tuple(Of Line, WaterPump, Boolean) In lineMap
       If item.Third Then
@@ -421,16 +421,16 @@ Partial Public Class WaterNetworkDesignOption
     Dim ret As New WaterNetworkDesignOptionRealization(Me, Me.FixedParts, name)
     AddRealizationParts(Of WaterPipe, WaterPipeSpec)(Me.myPipes, indices, i,
                                                      Sub(ByVal p As WaterPipe, ByVal s As WaterPipeSpec) _
-                                                         ret.Pipes.Add(p, s))
+                                                         ret.AddPipe(p, s))
     AddRealizationParts(Of WaterValve, WaterValveSpec)(Me.myValves, indices, i,
                                                        Sub(ByVal v As WaterValve, ByVal s As WaterValveSpec) _
-                                                           ret.Valves.Add(v, s))
+                                                           ret.AddValve(v, s))
     AddRealizationParts(Of WaterPump, WaterPumpSpec)(Me.myPumps, indices, i,
                                                      Sub(ByVal p As WaterPump, ByVal s As WaterPumpSpec) _
-                                                         ret.Pumps.Add(p, s))
+                                                         ret.AddPump(p, s))
     AddRealizationParts(Of WaterStorageTank, WaterStorageTankSpec)(Me.myTanks, indices, i,
                                                                   Sub(ByVal t As WaterStorageTank, ByVal s As WaterStorageTankSpec) _
-                                                                      ret.Tanks.Add(t, s))
+                                                                      ret.AddStorageTank(t, s))
 
     Return ret
   End Function
@@ -523,7 +523,7 @@ Partial Public Class WaterNetworkDesignOption
     _cachedNonTabooReals = Nothing
   End Sub
 
-  Private Shared Sub Install(Of ItemT As ISpecified(Of SpecT), SpecT As Specification) _
+  Private Shared Overloads Sub Install(Of ItemT As ISpecified(Of SpecT), SpecT As Specification) _
                             (ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                              ByVal intoCol As ICollection(Of ItemT))
     If fullCol IsNot Nothing Then
@@ -543,7 +543,7 @@ Partial Public Class WaterNetworkDesignOption
     End If
   End Sub
 
-  Private Shared Sub Install(Of ItemT, SpecT As Specification) _
+  Private Shared Overloads Sub Install(Of ItemT, SpecT As Specification) _
                             (ByVal fullCol As IReadOnlyDictionary(Of ItemT, SpecT),
                              ByVal addMeth As Action(Of ItemT, SpecT),
                              ByVal removeMeth As Action(Of ItemT))

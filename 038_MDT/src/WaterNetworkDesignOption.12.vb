@@ -91,6 +91,7 @@ Partial Public Class WaterNetworkDesignOption
             EMPTY.Junctions = New UIDKeyedCollection(Of WaterJunction)
         End Sub
 
+        Private _Pumps As UIDDictionary(Of WaterPump, WaterPumpSpec)
         Private _Pipes As UIDDictionary(Of WaterPipe, WaterPipeSpec)
         Private _Valves As UIDDictionary(Of WaterValve, WaterValveSpec)
         Private _Tanks As UIDDictionary(Of WaterStorageTank, WaterStorageTankSpec)
@@ -290,7 +291,7 @@ Partial Public Class WaterNetworkDesignOption
 
                 ' The null-conditional ?.Keys passes Nothing for a missing dictionary instead
                 ' of throwing.
-                Return Common.Collections.UtilFuncs.IsNullOrEmpty(Me.Junctions, Me.Pipes?.Keys, Me.Pumps?.Keys, Me.Tanks?.Keys, Me.Valves?.Keys, Me.Reservoirs)
+                Return AllNullOrEmpty(Me.Junctions, Me.Pipes?.Keys, Me.Pumps?.Keys, Me.Tanks?.Keys, Me.Valves?.Keys, Me.Reservoirs)
             End Get
         End Property
 
@@ -310,10 +311,10 @@ Partial Public Class WaterNetworkDesignOption
 
             ' Appends to the caller's builder when one is given, and returns it so calls can
             ' be chained.
-            If outTxt Is Nothing Then outTxt = New Text.StringBuilder(1024)
+            If outTxt Is Nothing Then outTxt = New System.Text.StringBuilder(1024)
 
-            Dim tabsLead As String = Util.HTML.Tab(inHTML, leadTabs)
-            Dim tabsPlus As String = tabsLead & Util.HTML.Tab(inHTML)
+            Dim tabsLead As String = Util.UtilFuncs.HTML.Tab(inHTML, leadTabs)
+            Dim tabsPlus As String = tabsLead & Util.UtilFuncs.HTML.Tab(inHTML)
 
             ' Sections are written in this order: junctions, pipes, pumps, tanks, reservoirs,
             ' valves. Each non-empty section ends with a blank line.
@@ -322,7 +323,7 @@ Partial Public Class WaterNetworkDesignOption
                 ' A header is written only for more than one item, or when
                 ' writeSingularHeaders is set. Items under a header are indented one more tab.
                 If (Me.Junctions.Count > 1) OrElse writeSingularHeaders Then
-                    outTxt.Append(tabsLead).Append("Junctions:").Append(Util.HTML.Newline(inHTML))
+                    outTxt.Append(tabsLead).Append("Junctions:").Append(Util.UtilFuncs.HTML.Newline(inHTML))
                     tabs = tabsPlus
                 End If
                 Dim multi As Boolean = Me.Junctions.Count > 1
@@ -330,10 +331,10 @@ Partial Public Class WaterNetworkDesignOption
                     ' With several items, each line shows only the StringID because the header
                     ' names the kind. A single item shows its type and ID, since it may have
                     ' no header.
-                    Dim s As String = Util.EachWordUpper(If(multi, junc.StringID, junc.GetTypeAndIDString()))
-                    outTxt.Append(tabs).Append(s).Append(Util.HTML.Newline(inHTML))
+                    Dim s As String = Util.UtilFuncs.EachWordUpper(If(multi, junc.StringID, junc.GetTypeAndIDString()))
+                    outTxt.Append(tabs).Append(s).Append(Util.UtilFuncs.HTML.Newline(inHTML))
                 Next
-                outTxt.Append(Util.HTML.Newline(inHTML))
+                outTxt.Append(Util.UtilFuncs.HTML.Newline(inHTML))
             End If
 
             If (Me.Pipes.Count > 0) Then
@@ -351,16 +352,16 @@ Partial Public Class WaterNetworkDesignOption
             If (Me.Reservoirs.Count > 0) Then
                 Dim tabs = tabsLead
                 If (Me.Reservoirs.Count > 1) OrElse writeSingularHeaders Then
-                    outTxt.Append(tabsLead).Append("Reservoirs:").Append(Util.HTML.Newline(inHTML))
+                    outTxt.Append(tabsLead).Append("Reservoirs:").Append(Util.UtilFuncs.HTML.Newline(inHTML))
                     tabs = tabsPlus
                 End If
                 Dim multi As Boolean = Me.Reservoirs.Count > 1
                 ' Reservoirs, like junctions, are listed without a specification.
                 For Each junc As WaterReservoir In Me.Reservoirs
-                    Dim s As String = Util.EachWordUpper(If(multi, junc.StringID, junc.GetTypeAndIDString()))
-                    outTxt.Append(tabs).Append(s).Append(Util.HTML.Newline(inHTML))
+                    Dim s As String = Util.UtilFuncs.EachWordUpper(If(multi, junc.StringID, junc.GetTypeAndIDString()))
+                    outTxt.Append(tabs).Append(s).Append(Util.UtilFuncs.HTML.Newline(inHTML))
                 Next
-                outTxt.Append(Util.HTML.Newline(inHTML))
+                outTxt.Append(Util.UtilFuncs.HTML.Newline(inHTML))
             End If
 
             If (Me.Valves.Count > 0) Then
@@ -414,22 +415,22 @@ Partial Public Class WaterNetworkDesignOption
         ''' without singular headers gives one line with its type and ID, then " -&gt; ", then
         ''' the spec text, and no header.
         ''' </summary>
-        Private Shared Sub AppendTextItems(Of SpecT As Specification, EntT As IEntity)(ents As Common.Collections.IReadOnlyDictionary(Of EntT, SpecT), outTxt As Text.StringBuilder, tabs As String, itemType As String, Optional writeSingularHeaders As Boolean = False, Optional inHTML As Boolean = True)
+        Private Shared Sub AppendTextItems(Of SpecT As Specification, EntT As IEntity)(ents As Common.Collections.IReadOnlyDictionary(Of EntT, SpecT), outTxt As System.Text.StringBuilder, tabs As String, itemType As String, Optional writeSingularHeaders As Boolean = False, Optional inHTML As Boolean = True)
 
             ' An empty or Nothing dictionary writes nothing, not even the trailing blank line.
             If Common.Collections.UtilFuncs.IsNullOrEmpty(ents) Then Exit Sub
 
             If (ents.Count > 1) OrElse writeSingularHeaders Then
-                outTxt.Append(tabs).Append(itemType).Append(Util.HTML.Newline(inHTML))
+                outTxt.Append(tabs).Append(itemType).Append(Util.UtilFuncs.HTML.Newline(inHTML))
                 ' tabs is passed ByVal, so the extra indent applies only inside this call.
-                tabs &= Util.HTML.Tab(inHTML)
+                tabs &= Util.UtilFuncs.HTML.Tab(inHTML)
             End If
             Dim multi As Boolean = ents.Count > 1
             For Each kvp In ents
-                Dim s As String = Util.EachWordUpper(If(multi, kvp.Key.StringID, kvp.Key.GetTypeAndIDString()))
-                outTxt.Append(tabs).Append(s).Append(" -> ").Append(kvp.Value.ToString).Append(Util.HTML.Newline(inHTML))
+                Dim s As String = Util.UtilFuncs.EachWordUpper(If(multi, kvp.Key.StringID, kvp.Key.GetTypeAndIDString()))
+                outTxt.Append(tabs).Append(s).Append(" -> ").Append(kvp.Value.ToString).Append(Util.UtilFuncs.HTML.Newline(inHTML))
             Next
-            outTxt.Append(Util.HTML.Newline(inHTML))
+            outTxt.Append(Util.UtilFuncs.HTML.Newline(inHTML))
         End Sub
 
         ''' <summary>

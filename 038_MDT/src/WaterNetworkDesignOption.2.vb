@@ -8,61 +8,61 @@ Partial Public Class WaterNetworkDesignOption
     ''' <summary>
     ''' Event raised when adding a water pipe is canceled.
     ''' </summary>
-    Public Event AddWaterPipeCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPipe))
+    Public Event AddWaterPipeCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when a water pipe is being removed.
     ''' </summary>
-    Public Event RemovingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
+    Public Event RemovingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised after the water pipe is removed.
     ''' </summary>
-    Public Event AfterRemovingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
+    Public Event AfterRemovingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when a water pipe is removed.
     ''' </summary>
-    Public Event RemovedWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))
+    Public Event RemovedWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when removing a water pipe is canceled.
     ''' </summary>
-    Public Event RemoveWaterPipeCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPipe))
+    Public Event RemoveWaterPipeCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when a water pipe is being moved.
     ''' </summary>
-    Public Event MovingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPipe))
+    Public Event MovingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised after the water pipe has been moved.
     ''' </summary>
-    Public Event AfterMovingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPipe))
+    Public Event AfterMovingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when a pipe is moved.
     ''' </summary>
-    Public Event MovedWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterPipe))
+    Public Event MovedWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when moving a water pipe is canceled.
     ''' </summary>
-    Public Event MoveWaterPipeCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterPipe))
+    Public Event MoveWaterPipeCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterPipe))
 
     ''' <summary>
     ''' Event raised when a water pump is being added.
     ''' </summary>
-    Public Event AddingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
+    Public Event AddingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
 
     ''' <summary>
     ''' Event raised after the water pump is added.
     ''' </summary>
-    Public Event AfterAddingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
+    Public Event AfterAddingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
 
     ''' <summary>
     ''' Event raised when a water pump is added.
     ''' </summary>
-    Public Event AddedWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))
+    Public Event AddedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))
 
 End Class

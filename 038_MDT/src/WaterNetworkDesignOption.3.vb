@@ -26,25 +26,25 @@ Partial Public Class WaterNetworkDesignOption
     ''' Every handler here gets the raising WaterNetworkDesignOption as a typed sender, so it needs
     ''' no cast to reach the option.
     ''' </summary>
-    Public Event AddWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPump))
+    Public Event AddWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPump))
 
     ''' <summary>
     ''' Removing and AfterRemoving share one argument type, so one handler signature fits both; only
     ''' RemovedWaterPump carries the undo-aware arguments.
     ''' </summary>
-    Public Event RemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
-    Public Event AfterRemovingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
-    Public Event RemovedWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))
-    Public Event RemoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPump))
+    Public Event RemovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
+    Public Event AfterRemovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPump))
+    Public Event RemovedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))
+    Public Event RemoveWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterPump))
 
     ''' <summary>
     ''' Moving and AfterMoving share MovingListItemEventArgs; MovedWaterPump alone carries the
     ''' undo-aware arguments.
     ''' </summary>
-    Public Event MovingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPump))
-    Public Event AfterMovingWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPump))
-    Public Event MovedWaterPump As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterPump))
-    Public Event MoveWaterPumpCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterPump))
+    Public Event MovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPump))
+    Public Event AfterMovingWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterPump))
+    Public Event MovedWaterPump As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterPump))
+    Public Event MoveWaterPumpCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterPump))
 
 #End Region
 
@@ -53,10 +53,10 @@ Partial Public Class WaterNetworkDesignOption
     ''' Adding and AfterAdding share one argument type; only AddedWaterStorageTank carries the
     ''' undo-aware arguments.
     ''' </summary>
-    Public Event AddingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
-    Public Event AfterAddingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event AddingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event AfterAddingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
 
-    Public Event AddedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
+    Public Event AddedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
 
 #End Region
 

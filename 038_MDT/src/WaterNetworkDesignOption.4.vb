@@ -12,44 +12,44 @@ Partial Public Class WaterNetworkDesignOption
 
 #Region "DRIVEN EVENTS"
 
-   Public Event AddWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterStorageTank))
+   Public Event AddWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterStorageTank))
 
-   Public Event RemovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
+   Public Event RemovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
 
    ''' <summary>
    ''' Shares ModifyingListEventArgs with RemovingWaterStorageTank rather than taking the
    ''' with-undo arguments of RemovedWaterStorageTank.
    ''' </summary>
-   Public Event AfterRemovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
+   Public Event AfterRemovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterStorageTank))
 
    ''' <summary>
    ''' Only this removal event carries ModifiedListWithUndoEventArgs, so listeners that undo a
    ''' tank removal subscribe here.
    ''' </summary>
-   Public Event RemovedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
+   Public Event RemovedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
 
-   Public Event RemoveWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterStorageTank))
+   Public Event RemoveWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterStorageTank))
 
    ''' <summary>
    ''' Moves use list-item argument types, separate from the add and remove arguments.
    ''' </summary>
-   Public Event MovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterStorageTank))
+   Public Event MovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterStorageTank))
 
-   Public Event AfterMovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterStorageTank))
+   Public Event AfterMovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterStorageTank))
 
-   Public Event MovedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterStorageTank))
+   Public Event MovedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterStorageTank))
 
-   Public Event MoveWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterStorageTank))
+   Public Event MoveWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterStorageTank))
 
    ''' <summary>
    ''' Valves follow the same three-stage pattern as tank removal, with undo arguments only on
    ''' AddedWaterValve.
    ''' </summary>
-   Public Event AddingWaterValve As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterValve))
+   Public Event AddingWaterValve As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterValve))
 
-   Public Event AfterAddingWaterValve As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterValve))
+   Public Event AfterAddingWaterValve As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterValve))
 
-   Public Event AddedWaterValve As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))
+   Public Event AddedWaterValve As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))
 
 #End Region  ' DRIVEN EVENTS
 

@@ -21,25 +21,25 @@ Partial Public Class WaterNetworkDesignOption
 
 #Region "Waterjunction events"
 
-    Public Event AddWaterJunctionCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterJunction))
+    Public Event AddWaterJunctionCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterJunction))
 
-    Public Event RemovingWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterJunction))
-    Public Event AfterRemovingWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterJunction))
+    Public Event RemovingWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterJunction))
+    Public Event AfterRemovingWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterJunction))
     ''' <summary>
     ''' Of the removal events, only this one carries ModifiedListWithUndoEventArgs. Handlers on
     ''' RemovingWaterJunction or AfterRemovingWaterJunction get no undo-carrying arguments.
     ''' </summary>
-    Public Event RemovedWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))
-    Public Event RemoveWaterJunctionCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterJunction))
+    Public Event RemovedWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))
+    Public Event RemoveWaterJunctionCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyListCanceledEventArgs(Of WaterJunction))
 
-    Public Event MovingWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterJunction))
-    Public Event AfterMovingWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterJunction))
+    Public Event MovingWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterJunction))
+    Public Event AfterMovingWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovingListItemEventArgs(Of WaterJunction))
     ''' <summary>
     ''' As with removal, only the Moved event carries undo-carrying arguments. The other move
     ''' events use MovingListItemEventArgs.
     ''' </summary>
-    Public Event MovedWaterJunction As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterJunction))
-    Public Event MoveWaterJunctionCanceled As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterJunction))
+    Public Event MovedWaterJunction As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MovedListItemWithUndoEventArgs(Of WaterJunction))
+    Public Event MoveWaterJunctionCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, MoveListItemCanceledEventArgs(Of WaterJunction))
 
 
 #End Region
@@ -51,10 +51,10 @@ Partial Public Class WaterNetworkDesignOption
     ''' an IComplexOption event and must match its delegate type. Changing the sender type
     ''' breaks the Implements clauses.
     ''' </summary>
-    Public Event AddingTabooRealization As UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) Implements IComplexOption.AddingTabooRealization
-    Public Event AfterAddingTabooRealization As UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) Implements IComplexOption.AfterAddingTabooRealization
-    Public Event AddedTabooRealization As UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String)) Implements IComplexOption.AddedTabooRealization
-    Public Event AddTabooRealizationCanceled As UtilFuncs.EventHandler(Of IComplexOption, ModifyListCanceledEventArgs(Of String)) Implements IComplexOption.AddTabooRealizationCanceled
+    Public Event AddingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) Implements IComplexOption.AddingTabooRealization
+    Public Event AfterAddingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) Implements IComplexOption.AfterAddingTabooRealization
+    Public Event AddedTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String)) Implements IComplexOption.AddedTabooRealization
+    Public Event AddTabooRealizationCanceled As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyListCanceledEventArgs(Of String)) Implements IComplexOption.AddTabooRealizationCanceled
 
 #End Region
 

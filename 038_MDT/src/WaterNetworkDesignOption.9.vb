@@ -70,7 +70,7 @@ Partial Public Class WaterNetworkDesignOption
         For Each aRule In ruleMap
             ' Each stored entity is assigned back to its condition through the undoable
             ' indexer, so the restoration can be undone with the rest.
-            aRule.First(undos) = aRule.Second
+            aRule.First.Target(undos) = aRule.Second
         Next
     End Sub
 
@@ -222,7 +222,7 @@ Partial Public Class WaterNetworkDesignOption
         ' The default pack is created with Reversed behavior. A pack passed in by the caller
         ' keeps its own behavior.
         If (undos Is Nothing) Then _
-            undos = New UndoPack("Unmake " + GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Reversed)
+            undos = New UndoPack("Unmake " + GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
 
         ' The taboo undoer is added before anything is moved, so it is the first entry in the
         ' pack.
@@ -296,7 +296,7 @@ Partial Public Class WaterNetworkDesignOption
         For Each p In myPipes
             If p.HasFirstNode Then
                 If (node.GUIDEquals(p.FirstNode)) Then
-                    p(undos) = Nothing
+                    p.FirstNode(undos) = Nothing
                 End If
             End If
             If p.HasSecondNode Then

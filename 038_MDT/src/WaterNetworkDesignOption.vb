@@ -16,17 +16,17 @@ Partial Public Class WaterNetworkDesignOption
     ''' The event implements the IComplexOption member, so its handler signature is fixed by
     ''' that interface.
     ''' </summary>
-    Public Event PreviousRealizationsInvalidated As UtilFuncs.EventHandler(Of IComplexOption, InvalidateRealizationsEventArgs) Implements IComplexOption.PreviousRealizationsInvalidated
+    Public Event PreviousRealizationsInvalidated As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, InvalidateRealizationsEventArgs) Implements IComplexOption.PreviousRealizationsInvalidated
 
 #End Region
 
 #Region "WaterPipe"
 
-    Public Event AddingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
+    Public Event AddingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
 
-    Public Event AfterAddingWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
+    Public Event AfterAddingWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifyingListEventArgs(Of WaterPipe))
 
-    Public Event AddedWaterPipe As UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))
+    Public Event AddedWaterPipe As Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))
 
 #End Region
 

@@ -317,7 +317,7 @@ Public Class WaterNetworkDesignOptionRealization
 
  Public ReadOnly Property HasVariableFeatures As Boolean
    Get
-     Return Not IsNullOrEmpty({_valves?.Keys, _tanks?.Keys, _pipes?.Keys, _pumps?.Keys})
+     Return Not AllNullOrEmpty(_valves?.Keys, _tanks?.Keys, _pipes?.Keys, _pumps?.Keys)
    End Get
  End Property
 
@@ -404,10 +404,10 @@ Public Class WaterNetworkDesignOptionRealization
    Dim uidSet As New Databinding.UIDDictionary(Of WaterPipe, WaterPipeSpec)(50)
    Dim wls As New List(Of WaterPipe)(10)
    If _pipes IsNot Nothing Then
-     CopyTo(_pipes, uidSet)
+     Common.Collections.UtilFuncs.CopyTo(_pipes, uidSet)
    End If
    If FixedItems.Pipes IsNot Nothing Then
-     CopyTo(FixedItems.Pipes, uidSet)
+     Common.Collections.UtilFuncs.CopyTo(FixedItems.Pipes, uidSet)
    End If
 
    For Each kvp In uidSet
@@ -720,7 +720,7 @@ Public Class WaterNetworkDesignOptionRealization
    If _resDat.IsFullyResolved Then _resDat = Nothing
  End Sub
 
- Public Overridable Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log Implements IEntity.VerifyAllReferencesResolved
+ Public Overridable Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
    ValidateLog(errLog)
 
    If _resDat Is Nothing Then Return errLog
@@ -958,7 +958,7 @@ Public Class WaterNetworkDesignOptionRealization
    If IsNullOrEmpty(dict) Then Return fixedSet
    If IsNullOrEmpty(fixedSet) Then Return dict
 
-   Return CopyTo(fixedSet, New Dictionary(Of ItemT, SpecT)(dict))
+   Return Common.Collections.UtilFuncs.CopyTo(fixedSet, New Dictionary(Of ItemT, SpecT)(dict))
 
  End Function
 
@@ -982,7 +982,7 @@ Public Class WaterNetworkDesignOptionRealization
                                                                  Optional copyUID As Boolean = True) As T
    If forWN Is item.WaterNetwork Then Return item
 
-   Dim cln As T = DirectCast(item.Clone(forWN, copyUID), T)
+   Dim cln As T = DirectCast(CType(item, IWaterEntity).Clone(forWN, copyUID), T)
    cln.ResolveAllReferences()
 
    Return cln

@@ -17,26 +17,6 @@ Partial Public Class WaterNetworkDesignOption
 #Region "IComplexOption Implementations"
 
 #Region "Taboo Realizations"
-    ''' <summary>
-    ''' These events are private and shadowed, so outside code reaches them only through the
-    ''' IComplexOption interface.
-    ''' </summary>
-    Private Shadows Event AddingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) _
-        Implements IComplexOption.AddingTabooRealization
-    Private Shadows Event AfterAddingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) _
-        Implements IComplexOption.AfterAddingTabooRealization
-    Private Shadows Event AddedTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String)) _
-        Implements IComplexOption.AddedTabooRealization
-    Private Shadows Event AddTabooRealizationCanceled As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyListCanceledEventArgs(Of String)) _
-        Implements IComplexOption.AddTabooRealizationCanceled
-    Private Shadows Event RemovingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) _
-        Implements IComplexOption.RemovingTabooRealization
-    Private Shadows Event AfterRemovingTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyingListEventArgs(Of String)) _
-        Implements IComplexOption.AfterRemovingTabooRealization
-    Private Shadows Event RemovedTabooRealization As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String)) _
-        Implements IComplexOption.RemovedTabooRealization
-    Private Shadows Event RemoveTabooRealizationCanceled As Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifyListCanceledEventArgs(Of String)) _
-        Implements IComplexOption.RemoveTabooRealizationCanceled
 #End Region 'Taboo Realizations
 
 #End Region 'IComplexOption Implementations
@@ -284,7 +264,7 @@ Partial Public Class WaterNetworkDesignOption
         ' The context describing the addition is built only when someone is subscribed, because
         ' only subscribers read it or cancel through it.
         If AddingTabooRealizationEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext(Of WaterNetworkDesignOption)(Me, "disallowed realization " + args.Item)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of WaterNetworkDesignOption)(Me, "disallowed realization " + args.Item)
             RaiseEvent AddingTabooRealization(Me, args)
         End If
     End Sub
@@ -314,7 +294,7 @@ Partial Public Class WaterNetworkDesignOption
         ' As with additions, the removal context is built only when there are subscribers to
         ' receive it.
         If RemovingTabooRealizationEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of WaterNetworkDesignOption)(Me, "disallowed realization " + args.Item)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of WaterNetworkDesignOption)(Me, "disallowed realization " + args.Item)
             RaiseEvent RemovingTabooRealization(Me, args)
         End If
     End Sub
@@ -383,7 +363,7 @@ Partial Public Class WaterNetworkDesignOption
     ''' </summary>
     Private Sub TieAllCollections()
         'Sets up the collection packagings for myPipes.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterPipe)(Me, Me.myPipes, NameOf(Pipes), "WaterPipe",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterPipe)(Me, Me.myPipes, NameOf(Pipes), "WaterPipe",
                                                                              Function()
 
                                                                                  Return New WaterPipe(Me.WaterNetwork,
@@ -392,7 +372,7 @@ Partial Public Class WaterNetworkDesignOption
                                                                              End Function)
 
         'Sets up the collection packagings for myReservoirs.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterReservoir)(Me, Me.myReservoirs, NameOf(Reservoirs), "WaterReservoir",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterReservoir)(Me, Me.myReservoirs, NameOf(Reservoirs), "WaterReservoir",
                                                                                       Function()
 
                                                                                           Return New WaterReservoir(Me.WaterNetwork,
@@ -401,7 +381,7 @@ Partial Public Class WaterNetworkDesignOption
                                                                                       End Function)
 
         'Sets up the collection packagings for myValves.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterValve)(Me, Me.myValves, NameOf(Valves), "WaterValve",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterValve)(Me, Me.myValves, NameOf(Valves), "WaterValve",
                                                                            Function()
 
                                                                                Return New WaterValve(Me.WaterNetwork,
@@ -410,7 +390,7 @@ Partial Public Class WaterNetworkDesignOption
                                                                            End Function)
 
         'Sets up the collection packagings for myTanks.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterStorageTank)(Me, Me.myTanks, NameOf(Tanks), "WaterStorageTank",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterStorageTank)(Me, Me.myTanks, NameOf(Tanks), "WaterStorageTank",
                                                                            Function()
 
                                                                                Return New WaterStorageTank(Me.WaterNetwork,
@@ -419,7 +399,7 @@ Partial Public Class WaterNetworkDesignOption
                                                                            End Function)
 
         'Sets up the collection packagings for myJunctions.
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterJunction)(Me, Me.myJunctions, NameOf(Junctions), "WaterJunction",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterJunction)(Me, Me.myJunctions, NameOf(Junctions), "WaterJunction",
                                                                                       Function()
 
                                                                                           Return New WaterJunction(Me.WaterNetwork,
@@ -427,7 +407,7 @@ Partial Public Class WaterNetworkDesignOption
 
                                                                                       End Function)
 
-        TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterPump)(Me, Me.myPumps, NameOf(Pumps), "WaterPump",
+        Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, WaterNetworkDesignOption, WaterPump)(Me, Me.myPumps, NameOf(Pumps), "WaterPump",
                                                                             Function()
 
                                                                                 Return New WaterPump(Me.WaterNetwork,

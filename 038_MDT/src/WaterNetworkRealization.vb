@@ -54,6 +54,8 @@ Partial Public Class WaterNetworkRealization
 
     ''' <summary>Internal storage of Pipes and their specifications</summary>
     Private ReadOnly _pipes As Dictionary(Of WaterPipe, Tuple(Of WaterPipeSpec, WaterPipeStatistics))
+    ''' <summary>Internal storage of pumps and their specifications</summary>
+    Private ReadOnly _pumps As Dictionary(Of WaterPump, Tuple(Of WaterPumpSpec, WaterPumpStatistics))
     ''' <summary>Internal storage of valves and their specifications</summary>
     Private ReadOnly _valves As Dictionary(Of WaterValve, Tuple(Of WaterValveSpec, WaterValveStatistics))
     ''' <summary>Internal storage of Tanks and their specifications</summary>
@@ -716,31 +718,31 @@ Partial Public Class WaterNetworkRealization
         ' The value is in seconds despite the variable name. The empty check above guarantees
         ' at least one container, so First cannot fail. CLng rounds fractional seconds to the
         ' nearest whole, with ties going to the even value.
-        Dim minutes As Long = CLng(locs.First.PeriodInUnits(TimeAccumulation.Units.SECOND))
+        Dim minutes As Long = CLng(locs.First.PeriodInUnits(TimeAccumulation.Units.Seconds))
         ' The first container is visited again, which is harmless because GCF(x, x) is x.
         For Each jRes As ILoadContainer In locs
-            minutes = MathExt.GCF(minutes, CLng(jRes.PeriodInUnits(TimeAccumulation.Units.SECOND)))
+            minutes = MathExt.GCF(minutes, CLng(jRes.PeriodInUnits(TimeAccumulation.Units.Seconds)))
         Next
 
-        Dim ta As New TimeAccumulation(minutes, TimeAccumulation.Units.SECOND)
+        Dim ta As New TimeAccumulation(minutes, TimeAccumulation.Units.Seconds)
 
         ' The period is expressed in the largest unit in which it is whole and below the next
         ' unit. Periods of 900 s and 3600 s give 900 s, which is 15 whole minutes, so 15
         ' MINUTE is returned. A GCF of 90 s is 1.5 minutes, so it stays in seconds.
         Dim asMinutes As Double = ta.InMinutes
         If Not asMinutes.IsWhole Then Return ta
-        If asMinutes < 60.0 Then Return New TimeAccumulation(asMinutes, TimeAccumulation.Units.MINUTE)
+        If asMinutes < 60.0 Then Return New TimeAccumulation(asMinutes, TimeAccumulation.Units.Minutes)
 
         Dim asHours As Double = ta.InHours
         ' A period of 60 minutes or more that is not whole hours, such as 90 minutes, stays in
         ' minutes.
-        If Not asHours.IsWhole Then Return New TimeAccumulation(asMinutes, TimeAccumulation.Units.MINUTE)
-        If asHours < 24.0 Then Return New TimeAccumulation(asHours, TimeAccumulation.Units.HOUR)
+        If Not asHours.IsWhole Then Return New TimeAccumulation(asMinutes, TimeAccumulation.Units.Minutes)
+        If asHours < 24.0 Then Return New TimeAccumulation(asHours, TimeAccumulation.Units.Hours)
 
         Dim asDays As Double = ta.InDays
         ' For example, 36 hours is 1.5 days, so 36 HOUR is returned.
-        If Not asDays.IsWhole Then Return New TimeAccumulation(asHours, TimeAccumulation.Units.HOUR)
-        If asDays < 7.0 Then Return New TimeAccumulation(asDays, TimeAccumulation.Units.DAY)
+        If Not asDays.IsWhole Then Return New TimeAccumulation(asHours, TimeAccumulation.Units.Hours)
+        If asDays < 7.0 Then Return New TimeAccumulation(asDays, TimeAccumulation.Units.Days)
 
         ' Seven or more whole days falls back to the default accumulation, the same as the
         ' empty case.
@@ -760,7 +762,7 @@ Partial Public Class WaterNetworkRealization
         For Each sw As WaterJunction In Junctions
             ' CInt rounds fractional seconds and throws OverflowException for a period beyond
             ' Integer.MaxValue seconds.
-            Dim swPer As Integer = CInt(sw.PeriodInUnits(TimeAccumulation.Units.SECOND))
+            Dim swPer As Integer = CInt(sw.PeriodInUnits(TimeAccumulation.Units.Seconds))
             If swPer < leastPeriod Then
                 leastPeriod = swPer
                 retVal = sw
@@ -768,7 +770,7 @@ Partial Public Class WaterNetworkRealization
         Next
 
         For Each res As WaterReservoir In Reservoirs
-            Dim resPer As Integer = CInt(res.PeriodInUnits(TimeAccumulation.Units.SECOND))
+            Dim resPer As Integer = CInt(res.PeriodInUnits(TimeAccumulation.Units.Seconds))
             If resPer < leastPeriod Then
                 leastPeriod = resPer
                 retVal = res
@@ -1069,7 +1071,7 @@ Partial Public Class WaterNetworkRealization
     ''' </summary>
     Private Shared Function GetNullStatus(Of SpecT As {Specification})(spec As SpecT) As INullable.NullStatusEnum
         If spec Is Nothing Then Return INullable.NullStatusEnum.IsNull
-        Return If(spec.IsNull, INullable.NullStatusEnum.IsNull, INullable.NullStatusEnum.IsNotNull)
+        Return If(spec.IsNull, INullable.NullStatusEnum.IsNull, INullable.NullStatusEnum.CannotBeNull)
     End Function
 
     Private Shared Function MakeDictionary(Of T As IUniquelyIdentified, StatT)(fromList As IEnumerable(Of T), Optional skipNulls As Boolean = True) As Dictionary(Of T, StatT)
@@ -1115,7 +1117,7 @@ Partial Public Class WaterNetworkRealization
         Dim connectedNodes As ICollection(Of IWaterNode) = FindAllConnectedNodes(node, connectedPipes, False)
 
         ' Zero or one neighbour passes this check; only more than two throws.
-        If connectedNodes.Count > 2 Then Throw New ApplicationError(FirstCharUpper(GetTypeAndIDString(node)) & " has too many (>2) other nodes attached to it.  It should have exactly 2.")
+        If connectedNodes.Count > 2 Then Throw New ApplicationError(FirstCharUpper(Common.Entities.UtilFuncs.GetTypeAndIDString(node)) & " has too many (>2) other nodes attached to it.  It should have exactly 2.")
 
         ' MakeTemporaryJunction is called once per neighbouring node, with all pipes between
         ' this node and that neighbour passed together.
@@ -1124,6 +1126,26 @@ Partial Public Class WaterNetworkRealization
             MakeTemporaryJunction(Of NodeT)(node, branPipes)
         Next
 
+    End Sub
+
+    ''' <summary>
+    ''' Puts a temporary junction between node and the given pipes in this realization only: the
+    ''' base network's junction list is left alone (UninstallSelf(Me) undoes exactly this).
+    ''' </summary>
+    Private Sub MakeTemporaryJunction(Of NodeT As {Class, IWaterNode, IElevated})(node As NodeT, pipes As IEnumerable(Of WaterPipe))
+        If IsNullOrEmpty(pipes) Then Exit Sub
+        Dim pipeList As New List(Of WaterPipe)(pipes)
+        Dim tj As New TemporaryWaterJunction(node.WaterNetwork) With {.OriginalNode = node, .RelinkPipes = pipeList}
+        tj.Elevation = node.Elevation
+        For Each p As WaterPipe In pipeList
+            If p.FirstNode Is node Then
+                p.FirstNode = tj
+            Else
+                p.SecondNode = tj
+            End If
+        Next
+        AddJunction(tj)
+        TemporaryJunctions.Add(tj)
     End Sub
 
 #End Region 'Temporary Junction Tools

@@ -170,8 +170,8 @@ Public Class WaterPipe
         MyBase.LoadPropertyEntries(pe, sr)
 
         pe.AddSubProperty(LENGTH_TAG, Length, "Basic Properties", "", PropertyEntry.LENGTH_STYLE, vbNullString, vbNullString)
-        pe.addSubProperty("From Node", CType(FirstNode, IStringIdentified)?.StringID, "Connectivity", "", , EachWordUpper(GetTypeAndIDString(FirstNode)))
-        pe.addSubProperty("To Node", CType(SecondNode, IStringIdentified)?.StringID, "Connectivity", "", , EachWordUpper(GetTypeAndIDString(SecondNode)))
+        pe.addSubProperty("From Node", CType(FirstNode, IStringIdentified)?.StringID, "Connectivity", "", , EachWordUpper(Common.Entities.UtilFuncs.GetTypeAndIDString(FirstNode)))
+        pe.addSubProperty("To Node", CType(SecondNode, IStringIdentified)?.StringID, "Connectivity", "", , EachWordUpper(Common.Entities.UtilFuncs.GetTypeAndIDString(SecondNode)))
     End Sub
 
     Public Overrides Function GetChosenSpecification(fromSR As SiteRealization) As WaterPipeSpec
@@ -203,7 +203,7 @@ Public Class WaterPipe
             Return Me.myFirstNode
         End Get
         Set(value As IWaterNode)
-            Me(New UndoPack("")) = value
+            FirstNode(New UndoPack("")) = value
         End Set
     End Property
 
@@ -211,13 +211,13 @@ Public Class WaterPipe
     ''' This is the default property, so Me(undos) = value sets the first node, as the FirstNode
     ''' setter and SwitchNodes do.
     ''' </summary>
-    Default Public WriteOnly Property FirstNode(undos As IUndoPack) As IWaterNode
+    Public WriteOnly Property FirstNode(undos As IUndoPack) As IWaterNode
         Set(value As IWaterNode)
             Me.UndoManager.ExecuteUndoablePropertyChange(Me, "FirstNode", Me.myFirstNode, value,
                                                          Sub(v) Me.ResetFirstNode(v),
                                                          Me.ChangingFirstNodeEvent, Me.AfterChangingFirstNodeEvent, Me.ChangedFirstNodeEvent, Me.ChangeFirstNodeCanceledEvent,
                                                          AddressOf Me.RaisePropertyChanged, FIRSTNODE_PROP,
-                                                         "first node change", BuildChangeDescription("First Node", Me, myFirstNode, value), undos, Nothing, True)
+                                                         "first node change", Common.Entities.UtilFuncs.BuildChangeDescription("First Node", Me, myFirstNode, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -251,7 +251,7 @@ Public Class WaterPipe
                                                          Sub(v) Me.ResetSecondNode(v),
                                                          Me.ChangingSecondNodeEvent, Me.AfterChangingSecondNodeEvent, Me.ChangedSecondNodeEvent, Me.ChangeSecondNodeCanceledEvent,
                                                          AddressOf Me.RaisePropertyChanged, SECONDNODE_PROP,
-                                                         "second node change", BuildChangeDescription("Second Node", Me, mySecondNode, value), undos, Nothing, True)
+                                                         "second node change", Common.Entities.UtilFuncs.BuildChangeDescription("Second Node", Me, mySecondNode, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -312,7 +312,7 @@ Public Class WaterPipe
         ' a single undo reverts the swap. Between the two steps both ends hold the same node.
         Dim tmp = Me.SecondNode
         Me.SecondNode(undos) = Me.FirstNode
-        Me(undos) = tmp
+        FirstNode(undos) = tmp
     End Sub
 
 #Region "Length"
@@ -336,7 +336,7 @@ Public Class WaterPipe
             Me.UndoManager.ExecuteUndoablePropertyChange(Me, LENGTH_TAG, Me._length, value,
                                                          Me.ChangingLengthEvent, Me.AfterChangingLengthEvent, Me.ChangedLengthEvent, Me.ChangeLengthCanceledEvent,
                                                          AddressOf Me.RaisePropertyChanged, LENGTH_PROP,
-                                                         "length change", BuildChangeDescription(LENGTH_TAG, Me, Me._length, value), undos, Nothing, True)
+                                                         "length change", Common.Entities.UtilFuncs.BuildChangeDescription(LENGTH_TAG, Me, Me._length, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -437,7 +437,7 @@ Public Class WaterPipe
             Me.UndoManager.ExecuteUndoablePropertyChange(Me, INITIAL_STATUS_TAG, Me._initStatus, value,
                                                          Me.ChangingInitialStatusEvent, Me.AfterChangingInitialStatusEvent, Me.ChangedInitialStatusEvent, Me.ChangeInitialStatusCanceledEvent,
                                                          AddressOf Me.RaisePropertyChanged, INITIAL_STATUS_PROP,
-                                                         "initial status change", BuildChangeDescription("Initial Status", Me, Me._initStatus, value), undos, Nothing, True)
+                                                         "initial status change", Common.Entities.UtilFuncs.BuildChangeDescription("Initial Status", Me, Me._initStatus, value), undos, Nothing, True)
         End Set
     End Property
 
@@ -477,7 +477,7 @@ Public Class WaterPipe
     ''' Checks if this pipe is currently listed as an element in a complex water network design option.
     ''' </summary>
     ''' <returns><c>True</c> if this is part of a complex option; <c>False</c> otherwise.</returns>
-    Public ReadOnly Property IsInComplexOption As Boolean
+    Public ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
         Get
             Return Me.ComplexOption IsNot Nothing
         End Get
@@ -490,7 +490,7 @@ Public Class WaterPipe
     ''' <returns>The associated complex option or null if none such exists.</returns>
     Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
         Get
-            Return Me.FindWaterEntityComplexOption(Function(wndo) wndo.Pipes)
+            Return FindWaterEntityComplexOption(Me, Function(wndo) wndo.Pipes)
         End Get
     End Property
 
@@ -903,7 +903,7 @@ Public Class WaterPipe
         If id = Guid.Empty Then Return Nothing
 
         ' The first design option that yields a node wins, and later options are not searched.
-        For Each d In inSet
+        For Each d As WaterNetworkDesignOption In inSet
             Dim _n As IWaterNode = Me.FindNodeInMDO(id, d)
             If _n IsNot Nothing Then Return _n
         Next

@@ -145,7 +145,7 @@ Public Class WaterPipeSpec
   Private _diameter As Double
 
   ''' <inheritdoc cref="Diameter"/>
-  Default Public WriteOnly Property Diameter(ByVal undos As IUndoPack) As Double
+  Public WriteOnly Property Diameter(ByVal undos As IUndoPack) As Double
     Set(value As Double)
       ' The event arguments are the backing fields VB generates for each event. They are Nothing
       ' while an event has no handlers. The description is built from the old field value before
@@ -154,7 +154,7 @@ Public Class WaterPipeSpec
                                                                              ChangingDiameterEvent, AfterChangingDiameterEvent,
                                                                              ChangedDiameterEvent, ChangeDiameterCanceledEvent,
                                                                              Sub(s As String) Me.RaisePropertyChanged(s),
-                                                                             DIAMETER_PROP, "diameter change", BuildChangeDescription(Of Double)(DIAMETER_TAG, Me, Me._diameter, value),
+                                                                             DIAMETER_PROP, "diameter change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(DIAMETER_TAG, Me, Me._diameter, value),
                                                                              undos)
     End Set
   End Property
@@ -208,7 +208,7 @@ Public Class WaterPipeSpec
                                                                              ChangingMinorLossCoefficientEvent, AfterChangingMinorLossCoefficientEvent,
                                                                              ChangedMinorLossCoefficientEvent, ChangeMinorLossCoefficientCanceledEvent,
                                                                              Sub(s As String) Me.RaisePropertyChanged(s),
-                                                                             MINOR_LOSS_COEFF_PROP, "minor loss coefficient change", BuildChangeDescription(Of Double)("Minor Loss Coefficient", Me, Me._minorLossCoeff, value),
+                                                                             MINOR_LOSS_COEFF_PROP, "minor loss coefficient change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Minor Loss Coefficient", Me, Me._minorLossCoeff, value),
                                                                              undos)
     End Set
   End Property
@@ -256,7 +256,7 @@ Public Class WaterPipeSpec
                                                                              ChangingRoughnessCoefficientEvent, AfterChangingRoughnessCoefficientEvent,
                                                                              ChangedRoughnessCoefficientEvent, ChangeRoughnessCoefficientCanceledEvent,
                                                                              Sub(s As String) Me.RaisePropertyChanged(s),
-                                                                             ROUGH_COEFF_PROP, "roughness coefficient change", BuildChangeDescription(Of Double)("Roughness Coefficient", Me, Me._roughCoeff, value),
+                                                                             ROUGH_COEFF_PROP, "roughness coefficient change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Roughness Coefficient", Me, Me._roughCoeff, value),
                                                                              undos)
     End Set
   End Property
@@ -419,7 +419,7 @@ Public Class WaterPipeSpec
     If other IsNot Me Then
       ' When the caller passes no pack, one is built here so the base copy and the three values
       ' below undo as one unit.
-      If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+      If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
       MyBase.CopyFrom(other, copyUID, undos)
       Dim oP As WaterPipeSpec = TryCast(other, WaterPipeSpec)
       ' For a source that is not a WaterPipeSpec, only the base specification values are copied.

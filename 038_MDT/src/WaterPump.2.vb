@@ -5,8 +5,7 @@ Imports Common.Databinding
 Imports MDT.WaterModel
 Imports Common.Math
 
-<TypeNameAttribute("water pump")>
-Public Class WaterPump
+Partial Public Class WaterPump
     Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
     Implements ILoadSection, IElevated
 
@@ -16,28 +15,28 @@ Public Class WaterPump
     ''' Each change has four events: two share one argument type (Moving/After), the done
     ''' event's arguments carry undo data, and a separate event reports cancellation.
     ''' </summary>
-    Public Event MovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
-    Public Event AfterMovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier))
+    Public Event MovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier)) Implements ILoadContainer.MovingLoadDataSet
+    Public Event AfterMovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovingListItemEventArgs(Of LoadDataWithTier)) Implements ILoadContainer.AfterMovingLoadDataSet
     ''' <summary>
     ''' Listeners that record undo steps take them from this event's arguments, not from the
     ''' Moving events.
     ''' </summary>
-    Public Event MovedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, MovedListItemWithUndoEventArgs(Of LoadDataWithTier))
-    Public Event MoveLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, MoveListItemCanceledEventArgs(Of LoadDataWithTier))
+    Public Event MovedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MovedListItemWithUndoEventArgs(Of LoadDataWithTier)) Implements ILoadContainer.MovedLoadDataSet
+    Public Event MoveLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, MoveListItemCanceledEventArgs(Of LoadDataWithTier)) Implements ILoadContainer.MoveLoadDataSetCanceled
 
     ''' <summary>
     ''' Priority events pass the sender as ILoadSection, unlike the load data set and start day
     ''' events, which pass ILoadContainer.
     ''' </summary>
-    Public Event ChangingPriority As UtilFuncs.EventHandler(Of ILoadSection, ModifyingValueEventArgs(Of Integer))
-    Public Event AfterChangingPriority As UtilFuncs.EventHandler(Of ILoadSection, ModifyingValueEventArgs(Of Integer))
-    Public Event ChangedPriority As UtilFuncs.EventHandler(Of ILoadSection, ModifiedValueWithUndoEventArgs(Of Integer))
-    Public Event ChangePriorityCanceled As UtilFuncs.EventHandler(Of ILoadSection, ModifyValueCanceledEventArgs(Of Integer))
+    Public Event ChangingPriority As Common.Events.UtilFuncs.EventHandler(Of ILoadSection, ModifyingValueEventArgs(Of Integer)) Implements ILoadSection.ChangingPriority
+    Public Event AfterChangingPriority As Common.Events.UtilFuncs.EventHandler(Of ILoadSection, ModifyingValueEventArgs(Of Integer)) Implements ILoadSection.AfterChangingPriority
+    Public Event ChangedPriority As Common.Events.UtilFuncs.EventHandler(Of ILoadSection, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ILoadSection.ChangedPriority
+    Public Event ChangePriorityCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadSection, ModifyValueCanceledEventArgs(Of Integer)) Implements ILoadSection.ChangePriorityCanceled
 
-    Public Event ChangingStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
-    Public Event AfterChangingStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum))
-    Public Event ChangedStartDay As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of DayTypeEnum))
-    Public Event ChangeStartDayCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of DayTypeEnum))
+    Public Event ChangingStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum)) Implements ILoadContainer.ChangingStartDay
+    Public Event AfterChangingStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of DayTypeEnum)) Implements ILoadContainer.AfterChangingStartDay
+    Public Event ChangedStartDay As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of DayTypeEnum)) Implements ILoadContainer.ChangedStartDay
+    Public Event ChangeStartDayCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of DayTypeEnum)) Implements ILoadContainer.ChangeStartDayCanceled
 
 #End Region
 

@@ -5,39 +5,33 @@ Imports Common
 Imports Common.Events
 Imports Common.Numerics
 Imports Common.Reflection
-<Util.TypeName("water pump")>
 Partial Public Class WaterPump
     Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
     Implements ILoadSection, IElevated
 
-    ''' <summary>
-    ''' Sent with the Integer period value when a period change is cancelled. Handlers receive the
-    ''' pump typed as ILoadContainer.
-    ''' </summary>
-    Public Event ChangePeriodCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
 
     ''' <summary>
     ''' Changing and AfterChanging share one argument type, so one handler can serve both. Changed
     ''' carries undo data for the completed edit.
     ''' </summary>
-    Public Event ChangingPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units))
-    Public Event AfterChangingPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units))
-    Public Event ChangedPeriodUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Time.TimeAccumulation.Units))
-    Public Event ChangePeriodUnitsCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Time.TimeAccumulation.Units))
+    Public Event ChangingPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) Implements ILoadContainer.ChangingPeriodUnits
+    Public Event AfterChangingPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) Implements ILoadContainer.AfterChangingPeriodUnits
+    Public Event ChangedPeriodUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Time.TimeAccumulation.Units)) Implements ILoadContainer.ChangedPeriodUnits
+    Public Event ChangePeriodUnitsCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Time.TimeAccumulation.Units)) Implements ILoadContainer.ChangePeriodUnitsCanceled
 
     ''' <summary>
     ''' Voltage events carry a System.Numerics.Complex value and pass the pump as IVoltageNode.
     ''' </summary>
-    Public Event ChangingVoltage As UtilFuncs.EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Complex))
-    Public Event AfterChangingVoltage As UtilFuncs.EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Complex))
-    Public Event ChangedVoltage As UtilFuncs.EventHandler(Of IVoltageNode, ModifiedValueWithUndoEventArgs(Of Complex))
-    Public Event ChangeVoltageCanceled As UtilFuncs.EventHandler(Of IVoltageNode, ModifyValueCanceledEventArgs(Of Complex))
+    Public Event ChangingVoltage As Common.Events.UtilFuncs.EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Complex)) Implements IVoltageNode.ChangingVoltage
+    Public Event AfterChangingVoltage As Common.Events.UtilFuncs.EventHandler(Of IVoltageNode, ModifyingValueEventArgs(Of Complex)) Implements IVoltageNode.AfterChangingVoltage
+    Public Event ChangedVoltage As Common.Events.UtilFuncs.EventHandler(Of IVoltageNode, ModifiedValueWithUndoEventArgs(Of Complex)) Implements IVoltageNode.ChangedVoltage
+    Public Event ChangeVoltageCanceled As Common.Events.UtilFuncs.EventHandler(Of IVoltageNode, ModifyValueCanceledEventArgs(Of Complex)) Implements IVoltageNode.ChangeVoltageCanceled
 
     ''' <summary>
     ''' Bus events pass the pump as IBusEntity, so bus handlers need no reference to WaterPump.
     ''' </summary>
-    Public Event ChangingBus As UtilFuncs.EventHandler(Of IBusEntity, ModifyingValueEventArgs(Of Bus))
-    Public Event AfterChangingBus As UtilFuncs.EventHandler(Of IBusEntity, ModifyingValueEventArgs(Of Bus))
-    Public Event ChangedBus As UtilFuncs.EventHandler(Of IBusEntity, ModifiedValueWithUndoEventArgs(Of Bus))
+    Public Event ChangingBus As Common.Events.UtilFuncs.EventHandler(Of IBusEntity, ModifyingValueEventArgs(Of Bus)) Implements IBusEntity.ChangingBus
+    Public Event AfterChangingBus As Common.Events.UtilFuncs.EventHandler(Of IBusEntity, ModifyingValueEventArgs(Of Bus)) Implements IBusEntity.AfterChangingBus
+    Public Event ChangedBus As Common.Events.UtilFuncs.EventHandler(Of IBusEntity, ModifiedValueWithUndoEventArgs(Of Bus)) Implements IBusEntity.ChangedBus
 
 End Class

@@ -1,24 +1,23 @@
 Imports Common.Events
 Imports Common.Events.UtilFuncs
 
-<Common.Util.TypeName("water pump")>
 Public Partial Class WaterPump
     Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
     Implements ILoadSection, IElevated
 
 #Region "Events"
 
-    Public Event ChangeBusCanceled As EventHandler(Of IBusEntity, ModifyValueCanceledEventArgs(Of Bus))
+    Public Event ChangeBusCanceled As EventHandler(Of IBusEntity, ModifyValueCanceledEventArgs(Of Bus)) Implements IBusEntity.ChangeBusCanceled
 
     ''' <summary>
     ''' Sender is IMicrogridEntity rather than WaterPump, so handlers written for any microgrid
     ''' entity can attach. Only ChangedMicrogrid carries undo arguments, letting listeners reverse
     ''' the edit.
     ''' </summary>
-    Public Event ChangingMicrogrid As EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
-    Public Event AfterChangingMicrogrid As EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid))
-    Public Event ChangedMicrogrid As EventHandler(Of IMicrogridEntity, ModifiedValueWithUndoEventArgs(Of Microgrid))
-    Public Event ChangeMicrogridCanceled As EventHandler(Of IMicrogridEntity, ModifyValueCanceledEventArgs(Of Microgrid))
+    Public Event ChangingMicrogrid As EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid)) Implements IMicrogridEntity.ChangingMicrogrid
+    Public Event AfterChangingMicrogrid As EventHandler(Of IMicrogridEntity, ModifyingValueEventArgs(Of Microgrid)) Implements IMicrogridEntity.AfterChangingMicrogrid
+    Public Event ChangedMicrogrid As EventHandler(Of IMicrogridEntity, ModifiedValueWithUndoEventArgs(Of Microgrid)) Implements IMicrogridEntity.ChangedMicrogrid
+    Public Event ChangeMicrogridCanceled As EventHandler(Of IMicrogridEntity, ModifyValueCanceledEventArgs(Of Microgrid)) Implements IMicrogridEntity.ChangeMicrogridCanceled
 
     ''' <summary>
     ''' Unlike the bus and microgrid events, these pass the concrete WaterPump as sender.

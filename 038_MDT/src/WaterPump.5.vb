@@ -14,7 +14,6 @@ Imports Common.Entities
 ''' <summary>
 ''' A class that represents a water pump
 ''' </summary>
-<TypeName("water pump")>
 Partial Public Class WaterPump
   Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
   Implements ILoadSection, IElevated
@@ -42,7 +41,7 @@ Partial Public Class WaterPump
   ''' <summary>
   ''' Indicates that this node is a water pump.
   ''' </summary>
-  Public ReadOnly Property IsWaterPump As Boolean
+  Public ReadOnly Property IsWaterPump As Boolean Implements ILoadSection.IsWaterPump
     Get
       Return True
     End Get
@@ -141,7 +140,7 @@ Partial Public Class WaterPump
   ''' <summary>
   ''' Return a log if the other node cannot connect to this node.
   ''' </summary>
-  Public Overridable ReadOnly Property TestCanBeConnectedToByPath(other As IMicrogridNode) As Log
+  Public Overridable ReadOnly Property TestCanBeConnectedToByPath(other As IMicrogridNode) As Log Implements IMicrogridNode.TestCanBeConnectedToByPath
     Get
       If other IsNot Me Then
         ' Any node other than this one passes this property; only a self-connection is rejected.
@@ -178,7 +177,7 @@ Partial Public Class WaterPump
 
 #Region "Elevation"
 
-  Public Property Elevation As Double
+  Public Property Elevation As Double Implements IElevated.Elevation
     Get
       Return _elevation
     End Get
@@ -189,13 +188,13 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property Elevation(undos As IUndoPack) As Double
+  Public WriteOnly Property Elevation(undos As IUndoPack) As Double Implements IElevated.Elevation
     Set(value As Double)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of WaterPump, IElevated, Double)(Me, Me, ELEV_TAG, _elevation, value,
         Sub(v As Double) ResetElevation(v),
         ChangingElevationEvent, AfterChangingElevationEvent, ChangedElevationEvent, ChangeElevationCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        ELEVATION_PROP, "elevation change", BuildChangeDescription(Of Double)(ELEV_TAG, Me, _elevation, value), undos, Nothing, True)
+        ELEVATION_PROP, "elevation change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(ELEV_TAG, Me, _elevation, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -209,11 +208,11 @@ Partial Public Class WaterPump
   ''' No range check. Any elevation, including negative values, passes; this only makes sure a log
   ''' exists.
   ''' </summary>
-  Public Overridable Function CheckElevation(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckElevation(Optional errLog As Log = Nothing) As Log Implements IElevated.CheckElevation
     Return ValidateLog(errLog)
   End Function
 
-  Public ReadOnly Property ElevationUnits As Unit
+  Public ReadOnly Property ElevationUnits As Unit Implements IElevated.ElevationUnits
     Get
       ' The units follow the owning network's unit system, so they change when that system
       ' changes.
@@ -234,13 +233,13 @@ Partial Public Class WaterPump
     Elevation(undos) = ConvertElevation(fromSys, toSys)
   End Sub
 
-  Public Function ConvertElevation(toSys As Common.Units.Managed.System) As Double
+  Public Function ConvertElevation(toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
     ' The source system is the network's current one. This is only correct while the stored
     ' elevation has not yet been converted.
     Return ConvertElevation(myWaterNet.UnitSystem, toSys)
   End Function
 
-  Public Function ConvertElevation(fromSys As Common.Units.Managed.System, toSys As Common.Units.Managed.System) As Double
+  Public Function ConvertElevation(fromSys As Common.Units.Managed.System, toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
     Return ConvertElevationValue(Elevation, fromSys, toSys)
   End Function
 
@@ -252,7 +251,7 @@ Partial Public Class WaterPump
 
 #Region "Load"
 
-  Public Property Interval As Integer
+  Public Property Interval As Integer Implements ILoadContainer.Interval
     Get
       Return _interval
     End Get
@@ -262,20 +261,20 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property Interval(undos As IUndoPack) As Integer
+  Public WriteOnly Property Interval(undos As IUndoPack) As Integer Implements ILoadContainer.Interval
     Set(value As Integer)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, "Water Pump Specification", INTERVAL_TAG, _interval, value,
         ChangingIntervalEvent, AfterChangingIntervalEvent, ChangedIntervalEvent, ChangeIntervalCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        INTERVAL_PROP, "interval change", BuildChangeDescription(Of Integer)(INTERVAL_TAG, Me, _interval, value), undos, Nothing, True)
+        INTERVAL_PROP, "interval change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Integer)(INTERVAL_TAG, Me, _interval, value), undos, Nothing, True)
     End Set
   End Property
 
-  Public Overridable Function CheckInterval(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckInterval(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckInterval
     Return TestInterval(_interval, errLog)
   End Function
 
-  Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log
+  Public Overridable Function TestInterval(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestInterval
     ValidateLog(errLog)
     ' Zero is rejected along with negatives, so an interval must be at least 1.
     If potential <= 0 Then
@@ -284,7 +283,7 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public Property IntervalUnits As TimeAccumulation.Units
+  Public Property IntervalUnits As TimeAccumulation.Units Implements ILoadContainer.IntervalUnits
     Get
       Return _intervalUnits
     End Get
@@ -293,16 +292,16 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property IntervalUnits(undos As IUndoPack) As TimeAccumulation.Units
+  Public WriteOnly Property IntervalUnits(undos As IUndoPack) As TimeAccumulation.Units Implements ILoadContainer.IntervalUnits
     Set(value As TimeAccumulation.Units)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, "Water Pump Specification", INT_UNITS_TAG, _intervalUnits, value,
         ChangingIntervalUnitsEvent, AfterChangingIntervalUnitsEvent, ChangedIntervalUnitsEvent, ChangeIntervalUnitsCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        INTERVAL_UNITS_PROP, "interval units change", BuildChangeDescription(Of TimeAccumulation.Units)("Interval Units", Me, _intervalUnits, value), undos, Nothing, True)
+        INTERVAL_UNITS_PROP, "interval units change", Common.Entities.UtilFuncs.BuildChangeDescription(Of TimeAccumulation.Units)("Interval Units", Me, _intervalUnits, value), undos, Nothing, True)
     End Set
   End Property
 
-  Public Overridable Function CheckIntervalUnits(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckIntervalUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckIntervalUnits
     ValidateLog(errLog)
     ' Any unit outside ALLOWED_INTERVAL_UNITS is logged with its name. The value itself is left
     ' unchanged.
@@ -312,21 +311,21 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public ReadOnly Property IntervalInUnits(units As TimeAccumulation.Units) As Double
+  Public ReadOnly Property IntervalInUnits(units As TimeAccumulation.Units) As Double Implements ILoadContainer.IntervalInUnits
     Get
       ' Converts the stored count from the interval's own units into the requested units.
       Return TimeAccumulation.Convert(_intervalUnits, units, _interval)
     End Get
   End Property
 
-  Public ReadOnly Property IntervalAccumulation As TimeAccumulation
+  Public ReadOnly Property IntervalAccumulation As TimeAccumulation Implements ILoadContainer.IntervalAccumulation
     Get
       ' A new snapshot is built on each call, so it does not track later edits.
       Return New TimeAccumulation(_interval, _intervalUnits)
     End Get
   End Property
 
-  Public Property Period As Integer
+  Public Property Period As Integer Implements ILoadContainer.Period
     Get
       Return _period
     End Get
@@ -335,20 +334,20 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property Period(undos As IUndoPack) As Integer
+  Public WriteOnly Property Period(undos As IUndoPack) As Integer Implements ILoadContainer.Period
     Set(value As Integer)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, Integer)(Me, "Water Pump Specification", PERIOD_TAG, _period, value,
         ChangingPeriodEvent, AfterChangingPeriodEvent, ChangedPeriodEvent, ChangePeriodCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        PERIOD_PROP, "period change", BuildChangeDescription(Of Integer)(PERIOD_TAG, Me, _period, value), undos, Nothing, True)
+        PERIOD_PROP, "period change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Integer)(PERIOD_TAG, Me, _period, value), undos, Nothing, True)
     End Set
   End Property
 
-  Public Overridable Function CheckPeriod(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckPeriod(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckPeriod
     Return TestPeriod(_period, errLog)
   End Function
 
-  Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log
+  Public Overridable Function TestPeriod(potential As Integer, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestPeriod
     ValidateLog(errLog)
     ' Zero is rejected along with negatives. This is what keeps NumTimePeriods from dividing by
     ' zero.
@@ -358,7 +357,7 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public Property PeriodUnits As TimeAccumulation.Units
+  Public Property PeriodUnits As TimeAccumulation.Units Implements ILoadContainer.PeriodUnits
     Get
       Return _periodUnits
     End Get
@@ -367,16 +366,16 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property PeriodUnits(undos As IUndoPack) As TimeAccumulation.Units
+  Public WriteOnly Property PeriodUnits(undos As IUndoPack) As TimeAccumulation.Units Implements ILoadContainer.PeriodUnits
     Set(value As TimeAccumulation.Units)
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, TimeAccumulation.Units)(Me, "Water Pump Specification", PER_UNITS_TAG, _periodUnits, value,
         ChangingPeriodUnitsEvent, AfterChangingPeriodUnitsEvent, ChangedPeriodUnitsEvent, ChangePeriodUnitsCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        PERIOD_UNITS_PROP, "period units change", BuildChangeDescription(Of TimeAccumulation.Units)("Period Units", Me, _periodUnits, value), undos, Nothing, True)
+        PERIOD_UNITS_PROP, "period units change", Common.Entities.UtilFuncs.BuildChangeDescription(Of TimeAccumulation.Units)("Period Units", Me, _periodUnits, value), undos, Nothing, True)
     End Set
   End Property
 
-  Public Overridable Function CheckPeriodUnits(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckPeriodUnits(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckPeriodUnits
     ValidateLog(errLog)
     ' Same rule as interval units, checked against ALLOWED_PERIOD_UNITS.
     If Not CType(ALLOWED_PERIOD_UNITS, Common.Collections.IReadOnlyCollection(Of TimeAccumulation.Units)).Contains(_periodUnits) Then
@@ -385,20 +384,20 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public ReadOnly Property PeriodInUnits(units As TimeAccumulation.Units) As Double
+  Public ReadOnly Property PeriodInUnits(units As TimeAccumulation.Units) As Double Implements ILoadContainer.PeriodInUnits
     Get
       Return TimeAccumulation.Convert(_periodUnits, units, _period)
     End Get
   End Property
 
-  Public ReadOnly Property PeriodAccumulation As TimeAccumulation
+  Public ReadOnly Property PeriodAccumulation As TimeAccumulation Implements ILoadContainer.PeriodAccumulation
     Get
       ' A snapshot as well; later changes to the period or its units are not reflected.
       Return New TimeAccumulation(_period, _periodUnits)
     End Get
   End Property
 
-  Public ReadOnly Property NumTimePeriods(Optional inUnits As TimeAccumulation.Units = TimeAccumulation.Units.Hours) As Integer
+  Public ReadOnly Property NumTimePeriods(Optional inUnits As TimeAccumulation.Units = TimeAccumulation.Units.Hours) As Integer Implements ILoadContainer.NumTimePeriods
     Get
       ' Interval divided by period, both converted to the same units, then rounded by CInt to
       ' the nearest integer with halves going to the even number. For example, 24 over 1 gives
@@ -408,7 +407,7 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public ReadOnly Property LoadDataSets As IKeyedCollectionWithUndo(Of Guid, LoadDataWithTier)
+  Public ReadOnly Property LoadDataSets As IKeyedCollectionWithUndo(Of Guid, LoadDataWithTier) Implements ILoadContainer.LoadDataSets
     Get
       ' Returns the pump's own collection, so edits made by callers change this pump's load
       ' data.
@@ -416,7 +415,7 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public Property StartDay As DayTypeEnum
+  Public Property StartDay As DayTypeEnum Implements ILoadContainer.StartDay
     Get
       Return _startDay
     End Get
@@ -425,7 +424,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Property StartDay(undos As IUndoPack) As DayTypeEnum
+  Public WriteOnly Property StartDay(undos As IUndoPack) As DayTypeEnum Implements ILoadContainer.StartDay
     Set(value As DayTypeEnum)
       ' Unlike the other load setters, an unchanged value is skipped here, so no undo entry or
       ' change events are produced for it.
@@ -434,19 +433,19 @@ Partial Public Class WaterPump
         MyBase.UndoManager.ExecuteUndoablePropertyChange(Of ILoadContainer, DayTypeEnum)(Me, "Water Pump", START_DAY_TAG, _startDay, value,
           ChangingStartDayEvent, AfterChangingStartDayEvent, ChangedStartDayEvent, ChangeStartDayCanceledEvent,
           Sub(s As String) MyBase.RaisePropertyChanged(s),
-          STARTDAY_PROP, "Start Day", BuildChangeDescription(Of String)("start day", Me, GetEnumDisplayValue(Of DayTypeEnum)(StartDay, "Name"), GetEnumDisplayValue(Of DayTypeEnum)(value, "Name")), undos, Nothing, True)
+          STARTDAY_PROP, "Start Day", Common.Entities.UtilFuncs.BuildChangeDescription(Of String)("start day", Me, GetEnumDisplayValue(Of DayTypeEnum)(StartDay, "Name"), GetEnumDisplayValue(Of DayTypeEnum)(value, "Name")), undos, Nothing, True)
       End If
     End Set
   End Property
 
-  Public Overridable Function CheckStartDay(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckStartDay(Optional errLog As Log = Nothing) As Log Implements ILoadContainer.CheckStartDay
     Return TestStartDay(_startDay, errLog)
   End Function
 
   ''' <summary>
   ''' Every start day value is accepted; only the log is ensured.
   ''' </summary>
-  Public Overridable Function TestStartDay(potential As DayTypeEnum, Optional errLog As Log = Nothing) As Log
+  Public Overridable Function TestStartDay(potential As DayTypeEnum, Optional errLog As Log = Nothing) As Log Implements ILoadContainer.TestStartDay
     ValidateLog(errLog)
     Return errLog
   End Function
@@ -471,7 +470,7 @@ Partial Public Class WaterPump
         Sub(v As IWaterNode) ResetWaterSourceNode(v),
         ChangingWaterSourceNodeEvent, AfterChangingWaterSourceNodeEvent, ChangedWaterSourceNodeEvent, ChangeWaterSourceNodeCanceledEvent,
         Sub(s As String) MyBase.RaisePropertyChanged(s),
-        WTR_SRC_NODE_PROP, "water source node", BuildChangeDescription(Of IWaterNode)("Water Source Node", Me, _wtrSrcNode, value), undos, Nothing, True)
+        WTR_SRC_NODE_PROP, "water source node", Common.Entities.UtilFuncs.BuildChangeDescription(Of IWaterNode)("Water Source Node", Me, _wtrSrcNode, value), undos, Nothing, True)
     End Set
   End Property
 
@@ -487,7 +486,7 @@ Partial Public Class WaterPump
 #Region "InitialStatus"
 
   <EventAffiliatedValue>
-  Public Property InitialStatus As WNTRSettings.LinkStatusEnum
+  Public Overloads Property InitialStatus As WNTRSettings.LinkStatusEnum
     Get
       Return _initStatus
     End Get

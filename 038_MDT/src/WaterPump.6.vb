@@ -20,7 +20,6 @@ Imports System.Numerics
 ''' <summary>
 ''' A model of a water pump.
 ''' </summary>
-<TypeNameAttribute("water pump")>
 Partial Public Class WaterPump
   Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
   Implements ILoadSection, IElevated
@@ -39,7 +38,7 @@ Partial Public Class WaterPump
   ''' Change command for <see cref="ILoadSection.InitialStatus"></see>.
   ''' </summary>
   ''' <param name="undos">Where to register undos</param>
-  Public WriteOnly Overloads Property InitialStatus(undos As IUndoPack) As WNTRSettings.LinkStatusEnum Implements ILoadSection.InitialStatus
+  Public WriteOnly Overloads Property InitialStatus(undos As IUndoPack) As WNTRSettings.LinkStatusEnum
     Set(value As WNTRSettings.LinkStatusEnum)
       ' _initStatus is passed as the old value and ResetInitialStatus as the way to apply a
       ' value, so the undo manager owns the change and its events.
@@ -60,7 +59,7 @@ Partial Public Class WaterPump
   ''' </param>
   ''' <returns>
   ''' <paramref name="errLog"/> or a new Log, appended with any discovered issues</returns>
-  Public Overridable Function CheckInitialStatus(Optional errLog As Log = Nothing) As Log Implements ILoadSection.CheckInitialStatus
+  Public Overridable Function CheckInitialStatus(Optional errLog As Log = Nothing) As Log
     ' This always returns the log with no added entries.
     Return ValidateLog(errLog)
   End Function
@@ -97,7 +96,7 @@ Partial Public Class WaterPump
   Public Overridable Function CheckLoadConfigurations(Optional errLog As Log = Nothing) As Log _
     Implements ILoadSection.CheckLoadConfigurations
     ValidateLog(errLog)
-    Return VerifyEntities(myLoadConfigs, errLog)
+    Return Common.Entities.UtilFuncs.VerifyEntities(myLoadConfigs, errLog)
   End Function
 
   ''' <summary>
@@ -146,15 +145,14 @@ Partial Public Class WaterPump
   ''' Always False, whatever the tier.
   ''' </summary>
   Public ReadOnly Property HasLoadOfType(tier As LoadTier) As Boolean _
-    Implements ILoadSection.HasLoadOfType, ILoadContainer.HasLoadOfType
+    Implements ILoadSection.HasLoadOfType
 
     Get
       Return False
     End Get
   End Property
 
-  Public ReadOnly Property LoadData(forConfig As LoadDataWithTier) As IListWithUndo(Of Double) _
-    Implements ILoadSection.LoadData, ILoadContainer.LoadData
+  Public ReadOnly Property LoadData(forConfig As LoadDataWithTier) As IListWithUndo(Of Double)
 
     Get
       Return forConfig.LoadDataList
@@ -168,7 +166,7 @@ Partial Public Class WaterPump
   End Property
 
   Public ReadOnly Property MaxLoadTierPriority As Integer _
-    Implements ILoadSection.MaxLoadTierPriority, ILoadContainer.MaxLoadTierPriority
+    Implements ILoadSection.MaxLoadTierPriority
 
     Get
       ' The configuration ranked highest by LTP_COMP_FUNC supplies the priority.
@@ -177,7 +175,7 @@ Partial Public Class WaterPump
   End Property
 
   Public ReadOnly Property MinNonZeroTierPriority As Integer _
-    Implements ILoadSection.MinNonZeroTierPriority, ILoadContainer.MinNonZeroTierPriority
+    Implements ILoadSection.MinNonZeroTierPriority
 
     Get
       ' Uses the same comparer as MaxLoadTierPriority, taking the lowest-ranked configuration.
@@ -190,8 +188,7 @@ Partial Public Class WaterPump
   ''' value is loading in kW.
   ''' </summary>
   ''' <returns></returns>
-  Public Overloads ReadOnly Property AggregatedLoadProfile As Dictionary(Of Double, Double) _
-    Implements ILoadContainer.AggregatedLoadProfile
+  Public Overloads ReadOnly Property AggregatedLoadProfile As Dictionary(Of Double, Double)
 
     Get
       ' A one-element array lets the shared multi-container routine aggregate this pump alone.
@@ -206,7 +203,7 @@ Partial Public Class WaterPump
   ''' </summary>
   ''' <returns></returns>
   Public Overloads ReadOnly Property AggregatedLoadProfile(ofTier As LoadTier) _
-    As Dictionary(Of Double, Double) Implements ILoadContainer.AggregatedLoadProfile
+    As Dictionary(Of Double, Double)
     Get
       Return ComputeAggregatedLoadProfile({Me}, ofTier)
     End Get
@@ -316,7 +313,7 @@ Partial Public Class WaterPump
   ''' </summary>
   ''' <returns><c>nothing</c> if no <see cref="LoadDataWithTier"/> are defined for this <see cref="ILoadContainer"/> or 
   ''' all values for <see cref="MaxDemand"/>, <see cref="FullLoadHours"/>, and <see cref="Volume"/>. Units are defined on the properties.</returns>
-  Public Overloads ReadOnly Property FixedLoadValues As Tuple(Of Double, Double, Double) Implements ILoadContainer.FixedLoadValues
+  Public Overloads ReadOnly Property FixedLoadValues As Tuple(Of Double, Double, Double)
     Get
       ' FixedLoadValues and LoadValues fill and read the same _lStatCache, so whichever is read
       ' first computes the aggregate for both. The per-tier overloads are never cached.
@@ -332,8 +329,7 @@ Partial Public Class WaterPump
   ''' </summary>
   ''' <returns><c>nothing</c> if no <see cref="LoadDataWithTier"/> with tier = <paramref name="ofTier"/> are defined for this <see cref="ILoadContainer"/>, or 
   ''' all values for <see cref="MaxDemand"/>, <see cref="FullLoadHours"/>, and <see cref="Volume"/> for the given tier. Units are defined on the properties.</returns>
-  Public Overloads ReadOnly Property FixedLoadValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double) _
-    Implements ILoadContainer.FixedLoadValues
+  Public Overloads ReadOnly Property FixedLoadValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double)
     Get
       ' Recomputed on every read.
       Return ComputeLoadStats({Me}, ofTier)
@@ -344,7 +340,7 @@ Partial Public Class WaterPump
   ''' The set of <see cref="LoadTier"/> for which this <see cref="WaterPump"/> has data.
   ''' </summary>
   ''' <returns><c>nothing</c> if there is no driver instance.</returns>
-  Public ReadOnly Property UsedLoadTiers As IReadOnlyCollection(Of LoadTier) Implements ILoadContainer.UsedLoadTiers
+  Public ReadOnly Property UsedLoadTiers As IReadOnlyCollection(Of LoadTier)
     Get
       ' When the the driver end this is called, it causes re-creation of the circular load tiers
       ' So return nothing
@@ -357,7 +353,7 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public Overloads ReadOnly Property LoadValues As Tuple(Of Double, Double, Double)
+  Public Overloads ReadOnly Property LoadValues As Tuple(Of Double, Double, Double) Implements ILoadContainer.LoadValues
     Get
       ' Same cache as FixedLoadValues; see the note there.
       If _lStatCache IsNot Nothing Then Return _lStatCache
@@ -366,7 +362,7 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public Overloads ReadOnly Property LoadValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double)
+  Public Overloads ReadOnly Property LoadValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double) Implements ILoadContainer.LoadValues
     Get
       Return ComputeLoadStats({Me}, ofTier)
     End Get
@@ -376,18 +372,18 @@ Partial Public Class WaterPump
 
 #Region "Installation and Logging"
 
-  Public Overridable ReadOnly Property IsPartOfPath As Boolean
+  Public Overridable ReadOnly Property IsPartOfPath As Boolean Implements IMicrogridEntity.IsPartOfPath
     Get
       ' The path search runs on every read.
       Return FindFirstPath(Me.Microgrid, Me, True) IsNot Nothing
     End Get
   End Property
 
-  Public Overloads Sub Install(into As Bus, Optional undos As IUndoPack = Nothing)
+  Public Overloads Sub Install(into As Bus, Optional undos As IUndoPack = Nothing) Implements IBusEntity.Install
     InstallBusEntity(Of ILoadSection)(Me, into, Function(b As Bus) b.LoadSections, undos)
   End Sub
 
-  Public Overloads Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing)
+  Public Overloads Sub Install(into As Microgrid, Optional undos As IUndoPack = Nothing) Implements IMicrogridEntity.Install
     InstallBusEntity(Me, into, "Load Section", undos)
   End Sub
 
@@ -495,7 +491,7 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public Overridable Function CheckIsOwned(Optional errLog As Log = Nothing) As Log
+  Public Overridable Function CheckIsOwned(Optional errLog As Log = Nothing) As Log Implements IMicrogridEntity.CheckIsOwned
     ValidateLog(errLog)
     ' A pump held by a complex option is not required to be listed in a network. Any other pump
     ' must appear in its WaterNetwork's Pumps under its GUID, or entry 14 is logged.
@@ -516,7 +512,7 @@ Partial Public Class WaterPump
   ''' </summary>
   ''' <returns>errLog possibly appended with empty line entry.</returns>
   Public Overridable Function CheckIsSinglyConnected(Optional errLog As Log = Nothing) As Log _
-    Implements IWaterEntity.CheckIsSinglyConnected
+  Implements IBusEntity.CheckIsSinglyConnected
     ValidateLog(errLog)
     ' The buses reachable from this pump are compared with its assigned bus to pick at most one
     ' of the three entries below. No entry is written when nothing is reachable and no bus is
@@ -555,7 +551,7 @@ Partial Public Class WaterPump
   ''' <returns>
   ''' <paramref name="errLog"/> or a new Log, appended with any discovered issues</returns>
   Public Overridable Function CheckPriority(Optional errLog As Log = Nothing) As Log _
-    Implements IWaterEntity.CheckPriority
+  Implements ILoadSection.CheckPriority
 
     ' This always returns the log with no added entries.
     Return ValidateLog(errLog)
@@ -565,7 +561,7 @@ Partial Public Class WaterPump
 
 #Region "Voltage and PF"
 
-  Public Overloads Property Voltage As Complex
+  Public Overloads Property Voltage As Complex Implements IVoltageNode.Voltage
     Get
       ' The value is determined on each read rather than stored on the pump.
       Return DetermineVoltageLevel()
@@ -576,7 +572,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Overloads Property Voltage(undos As IUndoPack) As Complex
+  Public WriteOnly Overloads Property Voltage(undos As IUndoPack) As Complex Implements IVoltageNode.Voltage
     Set(value As Complex)
       ' The empty lambda means no local field is reset by this setter.
       SetVoltage(Of WaterPump)(UndoManager, Me, value, ChangingVoltageEvent, AfterChangingVoltageEvent, ChangedVoltageEvent,
@@ -596,7 +592,7 @@ Partial Public Class WaterPump
     Return errLog
   End Function
 
-  Public Overloads Property RealVoltage As Double
+  Public Overloads Property RealVoltage As Double Implements IVoltageNode.RealVoltage
     Get
       Return Voltage.Real
     End Get
@@ -605,7 +601,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Overloads Property RealVoltage(undos As IUndoPack) As Double
+  Public WriteOnly Overloads Property RealVoltage(undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
     Set(value As Double)
       ' The current reactive part is kept. For example, with a voltage of (480, 10), setting
       ' RealVoltage to 240 gives (240, 10).
@@ -613,7 +609,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public Overloads Property ReactiveVoltage As Double
+  Public Overloads Property ReactiveVoltage As Double Implements IVoltageNode.ReactiveVoltage
     Get
       Return Voltage.Imaginary
     End Get
@@ -622,7 +618,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Overloads Property ReactiveVoltage(undos As IUndoPack) As Double
+  Public WriteOnly Overloads Property ReactiveVoltage(undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
     Set(value As Double)
       ' The current real part is kept. For example, with a voltage of (480, 10), setting
       ' ReactiveVoltage to 5 gives (480, 5).
@@ -665,13 +661,13 @@ Partial Public Class WaterPump
 
 #Region "Ownership"
 
-  Public ReadOnly Property ComplexOption As IComplexOption
+  Public ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
     Get
       Return FindWaterEntityComplexOption(Of WaterPump)(Me, Function(wndo As WaterNetworkDesignOption) wndo.Pumps)
     End Get
   End Property
 
-  Public Overloads Property Bus As Bus
+  Public Overloads Property Bus As Bus Implements IBusEntity.Bus
     Get
       Return myBus
     End Get
@@ -680,7 +676,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Overloads Property Bus(undos As IUndoPack) As Bus
+  Public WriteOnly Overloads Property Bus(undos As IUndoPack) As Bus Implements IBusEntity.Bus
     Set(b As Bus)
       ' Reference comparison: assigning the same bus does nothing.
       If b IsNot Me.Bus Then
@@ -692,7 +688,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public Overloads Property Microgrid As Microgrid
+  Public Overloads Property Microgrid As Microgrid Implements IMicrogridEntity.Microgrid
     Get
       Return myMicrogrid
     End Get
@@ -701,7 +697,7 @@ Partial Public Class WaterPump
     End Set
   End Property
 
-  Public WriteOnly Overloads Property Microgrid(undos As IUndoPack) As Microgrid
+  Public WriteOnly Overloads Property Microgrid(undos As IUndoPack) As Microgrid Implements IMicrogridEntity.Microgrid
     Set(mg As Microgrid)
       ' Reference comparison: assigning the same microgrid does nothing.
       If mg IsNot Me.Microgrid Then
@@ -724,19 +720,19 @@ Partial Public Class WaterPump
     Return opt
   End Function
 
-  Public Overrides ReadOnly Property IsTerminal As Boolean
+  Public Overrides ReadOnly Property IsTerminal As Boolean Implements IMicrogridNode.IsTerminal
     Get
       Return True
     End Get
   End Property
 
-  Public Overrides ReadOnly Property IsBlank As Boolean
+  Public Overrides ReadOnly Property IsBlank As Boolean Implements IMicrogridNode.IsBlank
     Get
       Return False
     End Get
   End Property
 
-  Public Sub PopulateDataFromList(csvData As IList(Of IList(Of Double)))
+  Public Sub PopulateDataFromList(csvData As IList(Of IList(Of Double))) Implements ILoadContainer.PopulateDataFromList
     ' Configurations and CSV rows are paired by index. Extra rows or extra configurations beyond
     ' the shorter count are ignored.
     For i As Integer = 0 To Math.Min(myLoadConfigs.Count, csvData.Count) - 1
@@ -757,7 +753,7 @@ Partial Public Class WaterPump
       myLoadConfigs(i).LoadDataList = New ObservableBindingListWithUndo(Of Double)(merged, 0, SortType.Unsorted)
       ' The merged list is then resized to one day's worth of time periods, padding with 0.0,
       ' and this replaces the list assigned just above.
-      myLoadConfigs(i).LoadDataList = myLoadConfigs(i).ResizeDataList(NumTimePeriods(TimeAccumulation.Units.Day), 0.0)
+      myLoadConfigs(i).LoadDataList = myLoadConfigs(i).ResizeDataList(NumTimePeriods(TimeAccumulation.Units.Days), 0.0)
     Next
   End Sub
 
@@ -767,12 +763,12 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public Overloads Function Clone(forMG As Microgrid, Optional copyUID As Boolean = False) As IMicrogridEntity
+  Public Overloads Function Clone(forMG As Microgrid, Optional copyUID As Boolean = False) As IMicrogridEntity Implements IMicrogridEntity.Clone
     ' This overload always throws; clone with a bus instead.
     Throw New ApplicationError("A water pump cannot be cloned without a bus.")
   End Function
 
-  Public Overloads Function Clone(forBus As Bus, Optional copyUID As Boolean = False) As IBusEntity
+  Public Overloads Function Clone(forBus As Bus, Optional copyUID As Boolean = False) As IBusEntity Implements IBusEntity.Clone
     ' The copy is made for the given bus and keeps the GUID only if copyUID is True.
     Return New WaterPump(Me, forBus, copyUID)
   End Function
@@ -794,7 +790,7 @@ Partial Public Class WaterPump
   ''' appealing and readable. Does nothing if this <see cref="BusEntity"/> is not part of a <see cref="Path"/>.
   ''' </summary>
   ''' <param name="undos">Listing of operations to undos for later re-do if not null.</param>
-  Public Overloads Sub NormalizePipes(Optional undos As IUndoPack = Nothing) Implements IBranchNode.NormalizePipes
+  Public Overloads Sub NormalizePipes(Optional undos As IUndoPack = Nothing)
     UtilFuncs.NormalizePipes(Me, undos)
   End Sub
 
@@ -806,8 +802,7 @@ Partial Public Class WaterPump
   ''' <see cref="Path"/> of which <paramref name="newPipeHint"/> is a member. This is used for optimization during loading
   ''' when the <see cref="Path"/> has not been fully built.</param>
   ''' <param name="undos">Listing of operations to undos for later re-do if not null.</param>
-  Public Overloads Sub NormalizePipes(newPipeHint As WaterPipe, Optional undos As IUndoPack = Nothing) _
-  Implements IBranchNode.NormalizePipes
+  Public Overloads Sub NormalizePipes(newPipeHint As WaterPipe, Optional undos As IUndoPack = Nothing)
     UtilFuncs.NormalizePipes(Me, newPipeHint, undos)
   End Sub
 
@@ -820,7 +815,7 @@ Partial Public Class WaterPump
   ''' <param name="otherThan">Another <see cref="WaterNodeEntity"/></param>
   ''' <returns>The other <see cref="WaterNodeEntity"/> or Nothing if his node has more than
   ''' one <see cref="WaterPipe"/>.</returns>
-  Public ReadOnly Property OtherNode(otherThan As IWaterNode) As IWaterNode Implements IWaterNode.OtherNode
+  Public ReadOnly Property OtherNode(otherThan As IWaterNode) As IWaterNode
     Get
       ' All pipes are searched on every read.
       Dim allPipes As IList(Of WaterPipe) = FindAllPipes(Me, True)
@@ -828,7 +823,7 @@ Partial Public Class WaterPump
     End Get
   End Property
 
-  Public Sub SwitchFlowDirection(Optional undos As IUndoPack = Nothing) Implements IWaterNode.SwitchFlowDirection
+  Public Sub SwitchFlowDirection(Optional undos As IUndoPack = Nothing)
     UtilFuncs.SwitchFlowDirection(Me, undos)
   End Sub
 
@@ -850,7 +845,7 @@ Partial Public Class WaterPump
   ''' <inheritdoc/>
   ''' Here, <see cref="ILoadSection.WNTRTypeName"/> is set to Pump.
   ''' </summary>
-  Public Overrides ReadOnly Property WNTRTypeName As String Implements ILoadSection.WNTRTypeName
+  Public Overrides ReadOnly Property WNTRTypeName As String
     Get
       Return "Pump"
     End Get

@@ -16,7 +16,6 @@ Imports System.Numerics
 ''' <summary>
 ''' A paritial class integrating the water pump.
 ''' </summary>
-<TypeName("water pump")> _
 Partial Public Class WaterPump
   Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
   Implements ILoadSection, IElevated
@@ -130,13 +129,13 @@ Partial Public Class WaterPump
     Me._priority = from.ExtractInt32(PRIORITY_TAG, 0, errLog, StringID, "")
     ' Each Extract call passes a default value and a display text used when logging against
     ' errLog.
-    Me._startDay = CType(from.ExtractByte(START_DAY_TAG, CByte(DayTypeEnum.Typical), errLog, StringID, Util.GetEnumDisplayValue(Of DayTypeEnum)(DayTypeEnum.Typical, "Name")), DayTypeEnum)
+    Me._startDay = CType(from.ExtractByte(START_DAY_TAG, CByte(DayTypeEnum.Monday), errLog, StringID, Util.UtilFuncs.GetEnumDisplayValue(Of DayTypeEnum)(DayTypeEnum.Monday, "Name")), DayTypeEnum)
     Me._interval = from.ExtractInt32(INTERVAL_TAG, 1, errLog, StringID, "")
     Me._intervalUnits = CType(from.ExtractByte(INT_UNITS_TAG, CByte(7), errLog, StringID, ""), TimeAccumulation.Units)
     Me._period = from.ExtractInt32(PERIOD_TAG, 15, errLog, StringID, "")
     Me._periodUnits = CType(from.ExtractByte(PER_UNITS_TAG, CByte(2), errLog, StringID, ""), TimeAccumulation.Units)
     Me._elevation = from.ExtractDouble(ELEV_TAG, 0.0, errLog, StringID, "")
-    Me._initStatus = CType(from.ExtractInt32(INIT_STAT_TAG, 0, errLog, StringID, Util.GetEnumDisplayValue(Of WNTRSettings.LinkStatusEnum)(WNTRSettings.LinkStatusEnum.Open, "Name")), WNTRSettings.LinkStatusEnum)
+    Me._initStatus = CType(from.ExtractInt32(INIT_STAT_TAG, 0, errLog, StringID, Util.UtilFuncs.GetEnumDisplayValue(Of WNTRSettings.LinkStatusEnum)(WNTRSettings.LinkStatusEnum.Open, "Name")), WNTRSettings.LinkStatusEnum)
     '-from child config sections
     Common.Entities.UtilFuncs.DeserializeEntities(Of LoadDataWithTier)(typeTag, from, errLog, myLoadConfigs, False, Me, 0.0)
     ' Only IDs are kept at this point. The microgrid and source node are looked up later in
@@ -189,7 +188,7 @@ Partial Public Class WaterPump
 
 #Region "Bubble up events"
 
-  Private Sub myLoadConfigs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AddingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AddingItem
     ' Both checks only set a cancel reason and do not return. A duplicate name on a full list
     ' therefore gets both reasons. Subscribers are still asked unless none are attached.
     If Not Common.Identified.UtilFuncs.CheckIDUniqueness(Of LoadDataWithTier)(args.Item.StringID, myLoadConfigs) Then
@@ -200,7 +199,7 @@ Partial Public Class WaterPump
     ' The count is checked before the insert. With MaxDataSets = 3 and three sets present, the
     ' fourth add is cancelled.
     If LoadDataSets.Count >= MaxDataSets Then
-      args.CancelWithReason(Util.FirstCharUpper(GetTypeAndIDString()) & "already has the maximum allowable number of data sets (" & MaxDataSets.ToString() & ").",
+      args.CancelWithReason(Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()) & "already has the maximum allowable number of data sets (" & MaxDataSets.ToString() & ").",
                             CType(9, LogCategories))
     End If
     If AddingLoadDataSetEvent Is Nothing Then Return
@@ -213,7 +212,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_AfterAddingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AfterAddingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AfterAddingItem
     If AfterAddingLoadDataSetEvent Is Nothing Then Return
     Dim em As ModifyingListEventArgs(Of LoadDataWithTier) =
       ModifyingListEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args)
@@ -221,7 +220,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_AddedItem(sender As Object, args As ModifiedListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AddedItem(sender As Object, args As ModifiedListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AddedItem
     ' Every added configuration is hooked for renames so name uniqueness can be checked.
     ' RemovedItem must unhook it, or removed items stay attached to this pump.
     AddHandler args.Item.ChangingStringID, AddressOf tlConfig_ChangingStringID
@@ -233,12 +232,12 @@ Partial Public Class WaterPump
     RaiseEvent AddedLoadDataSet(Me, ModifiedListWithUndoEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args, um))
   End Sub
 
-  Private Sub myLoadConfigs_AddItemCanceled(sender As Object, args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AddItemCanceled(sender As Object, args As ModifyListCanceledEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AddItemCanceled
     If AddLoadDataSetCanceledEvent Is Nothing Then Return
     RaiseEvent AddLoadDataSetCanceled(Me, ModifyListCanceledEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args))
   End Sub
 
-  Private Sub myLoadConfigs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.RemovingItem
     If RemovingLoadDataSetEvent Is Nothing Then Return
     args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of WaterPump, LoadDataWithTier)(Me, args)
     Dim em As ModifyingListEventArgs(Of LoadDataWithTier) =
@@ -247,7 +246,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_AfterRemovingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AfterRemovingItem(sender As Object, args As ModifyingListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AfterRemovingItem
     If AfterRemovingLoadDataSetEvent Is Nothing Then Return
     ' AfterRemovingItem sets the removal context again because it gets separate args from
     ' RemovingItem.
@@ -258,7 +257,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_RemovedItem(sender As Object, args As ModifiedListEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.RemovedItem
     RemoveHandler args.Item.ChangingStringID, AddressOf tlConfig_ChangingStringID
     MyBase.RaisePropertyChanged("LoadDataSets")
     ' Removal uses the checked variant of the undo builder. As with adds, a Nothing result means
@@ -268,12 +267,12 @@ Partial Public Class WaterPump
     RaiseEvent RemovedLoadDataSet(Me, ModifiedListWithUndoEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args, um))
   End Sub
 
-  Private Sub myLoadConfigs_RemoveItemCanceled(sender As Object, args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_RemoveItemCanceled(sender As Object, args As ModifyListCanceledEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.RemoveItemCanceled
     If RemoveLoadDataSetCanceledEvent Is Nothing Then Return
     RaiseEvent RemoveLoadDataSetCanceled(Me, ModifyListCanceledEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args))
   End Sub
 
-  Private Sub myLoadConfigs_MovingItem(sender As Object, args As MovingListItemEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_MovingItem(sender As Object, args As MovingListItemEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.MovingItem
     If MovingLoadDataSetEvent Is Nothing Then Return
     args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of LoadDataWithTier)(Me, args)
     Dim em As MovingListItemEventArgs(Of LoadDataWithTier) =
@@ -282,7 +281,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_AfterMovingItem(sender As Object, args As MovingListItemEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_AfterMovingItem(sender As Object, args As MovingListItemEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.AfterMovingItem
     If AfterMovingLoadDataSetEvent Is Nothing Then Return
     Dim em As MovingListItemEventArgs(Of LoadDataWithTier) =
       MovingListItemEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args)
@@ -290,7 +289,7 @@ Partial Public Class WaterPump
     args.Cancel = em.Cancel
   End Sub
 
-  Private Sub myLoadConfigs_MovedItem(sender As Object, args As MovedListItemEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_MovedItem(sender As Object, args As MovedListItemEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.MovedItem
     ' The property change is raised before the subscriber check so bindings update even when
     ' nobody handles MovedLoadDataSet.
     MyBase.RaisePropertyChanged("LoadDataSets")
@@ -299,13 +298,13 @@ Partial Public Class WaterPump
     RaiseEvent MovedLoadDataSet(Me, MovedListItemWithUndoEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args, um))
   End Sub
 
-  Private Sub myLoadConfigs_MoveItemCanceled(sender As Object, args As MoveListItemCanceledEventArgs(Of LoadDataWithTier))
+  Private Sub myLoadConfigs_MoveItemCanceled(sender As Object, args As MoveListItemCanceledEventArgs(Of LoadDataWithTier)) Handles myLoadConfigs.MoveItemCanceled
     If MoveLoadDataSetCanceledEvent Is Nothing Then Return
     RaiseEvent MoveLoadDataSetCanceled(Me, MoveListItemCanceledEventArgs(Of LoadDataWithTier).MakeCopy(Of LoadDataWithTier)(args))
   End Sub
 
   ''' <exclude></exclude>
-  Private Sub myLoadConfigs_CreateNewItem(forList As Object, ByRef item As LoadDataWithTier)
+  Private Sub myLoadConfigs_CreateNewItem(forList As Object, ByRef item As LoadDataWithTier) Handles myLoadConfigs.CreateNewItem
     ' New configurations get a temporary "Load Configuration" name made unique within
     ' myLoadConfigs, counting from 1.
     item = New LoadDataWithTier(Common.Identified.UtilFuncs.GenerateTempName(Of LoadDataWithTier)("Load Configuration", 1, myLoadConfigs, False, False), Me, 0.0)

@@ -16,7 +16,6 @@ Imports Common.Util
 ''' <summary>
 ''' Represents a pump within a water network.
 ''' </summary>
-<TypeNameAttribute("water pump")>
 Partial Public Class WaterPump
 	Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
 	Implements ILoadSection
@@ -45,6 +44,13 @@ Partial Public Class WaterPump
 	''' hours, minutes, etc.
 	''' </summary>
 	Public Const PER_UNITS_TAG As String = "Data Period Units"
+
+	''' <summary>Name of the elevation property; also its serialization tag.</summary>
+	Public Const ELEV_TAG As String = "Elevation"
+	''' <summary>Name of the initial status property; also its serialization tag.</summary>
+	Public Const INIT_STAT_TAG As String = "InitialStatus"
+	Private Const MG_ID_TAG As String = "MicrogridID"
+	Private Const WTR_DIR_SRC_TAG As String = "WaterSourceNodeID"
 
 	''' <summary>
 	''' These are set by name in the shared constructor. A tag that names no property leaves the
@@ -101,7 +107,7 @@ Partial Public Class WaterPump
 	''' Used to cache the load status of this pump based on its load data record.  Remove when ever a change
 	''' is made to the load data record.
 	''' </summary>
-	Private _lStatCache As ObservableKeyedBindingListWithUndo(Of LoadDataWithTier) = Nothing
+	Private _lStatCache As Common.Tuples.Tuple(Of Double, Double, Double) = Nothing
 	''' <summary>Define the elevation in [<see cref="PhysicalConverter.ElevationUnit"/>].</summary>
 	Private _elevation As Double = 0
 	''' <summary>Define the initial status for a water pump.  This is the WNTR definition.</summary>
@@ -110,6 +116,8 @@ Partial Public Class WaterPump
 	''' When true, removal handling and VerifySourceNode leave the source node untouched.
 	''' </summary>
 	Private _suspendSrcNodeMgmt As Boolean = False
+	''' <summary>The node water is drawn from, which sets the pump's flow direction.</summary>
+	Private _wtrSrcNode As IWaterNode
 	Private _resDat As ResolveData
 
 #End Region 'Attributes
@@ -130,43 +138,43 @@ Partial Public Class WaterPump
 		WTR_SRC_NODE_PROP = GetType(WaterPump).GetProperty("WaterSourceNode", Type.EmptyTypes)
 		' The 2 is only an initial capacity. The initializer adds all five units.
 		ALLOWED_INTERVAL_UNITS = New Common.Collections.List(Of TimeAccumulation.Units)(2) From {
-			TimeAccumulation.Units.seasons,
+			TimeAccumulation.Units.QuarterYears,
 			TimeAccumulation.Units.weeks,
 			TimeAccumulation.Units.days,
 			TimeAccumulation.Units.hours,
 			TimeAccumulation.Units.minutes}
 		ALLOWED_PERIOD_UNITS = New Common.Collections.List(Of TimeAccumulation.Units)(2) From {
 			TimeAccumulation.Units.years,
-			TimeAccumulation.Units.seasons,
+			TimeAccumulation.Units.QuarterYears,
 			TimeAccumulation.Units.weeks}
 
 		' Validation messages are keyed by integer ID. The {n} placeholders in each text match
 		' the positions in its parameter description array.
-		LOGENTMGR.Prototype(1) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(1) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} of {2}/{1} is connected by paths to {3} which is the wrong bus.",
 		 "It is possible to create connections that attach an item to a bus to which it is not assigned.  This will cause errors in the simulation.",
 		 New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset.", "The type and name of the wrongly connected bus."})
-		LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} of {2}/{1} is not connected to its bus by paths.",
 		 "Tracing the graph of the asset indicates that the asset cannot be reached from its assigned bus.",
 		 New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
-		LOGENTMGR.Prototype(2) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(2) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} of {2}/{1} is connected by paths to multiple busses.  Only 1 is allowed.",
 		 "It is possible to create connections that attach a bus specific item to more than one bus.  This will cause errors in the simulation.",
 		 New String() {"The type and name of this asset.", "The type and name of the owner of this asset.", "The type and name of the microgrid owner of this asset."})
-		LOGENTMGR.Prototype(5) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(5) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} of {1} cannot have a zero or negative data interval.",
 		 "The data interval must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
 		 New String() {"The type and name of this pump specification."})
-		LOGENTMGR.Prototype(6) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(6) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} of {1} cannot have a zero or negative data period.",
 		 "The data period must be a value greater than 0.  It represents a span of time which cannot be negative and would represent no time of data if zero.  The value must be strictly positive.",
 		 New String() {"The type and name of this pump specification."})
-		LOGENTMGR.Prototype(12) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(12) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} cannot be connected to more than two other water nodes.",
 		 "Pumps can only be directly connected to two other water nodes.  If you wish to connect to multiple others, then add a junction connected to the pipe and connect multiple nodes to it.",
 		 New String() {"The type and name of this pump specification."})
-		LOGENTMGR.Prototype(13) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(13) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} must be connected to two other water nodes.",
 		 "Pumps must be connected to two other water nodes in order to have both a source node and a sink node.",
 		 New String() {"The type and name of this pump specification."})
@@ -179,7 +187,7 @@ Partial Public Class WaterPump
 		For idx As Integer = 1 To ALLOWED_INTERVAL_UNITS.Count - 1
 			intUnitsList = intUnitsList & ", " & ALLOWED_INTERVAL_UNITS(idx).ToString()
 		Next idx
-		LOGENTMGR.Prototype(7) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(7) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} has invalid interval units assigned {2}.",
 		 "The data interval time units must be chosen from the list of allowable units.  They are: " & intUnitsList & ".",
 		 New String() {"The type and name of this pump specification."})
@@ -187,23 +195,23 @@ Partial Public Class WaterPump
 		For idx As Integer = 1 To ALLOWED_PERIOD_UNITS.Count - 1
 			perUnitsList = perUnitsList & ", " & ALLOWED_PERIOD_UNITS(idx).ToString()
 		Next idx
-		LOGENTMGR.Prototype(8) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(8) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} has invalid period units assigned {2}.",
 		 "The data period time units must be chosen from the list of allowable units.  They are: " & perUnitsList & ".",
 		 New String() {"The type and name of this pump specification.", "The invalid units that are currently assigned."})
-		LOGENTMGR.Prototype(9) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(9) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} has no load tiers defined.",
 		 "The pump specification has no load tier data associated with it.  In order for the pump specification to have any effect, it must be given some load data.",
 		 New String() {"The type and name of this pump specification."})
-		LOGENTMGR.Prototype(10) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(10) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "Bus entity {0} is not connected/assigned to any bus.  ",
 		 "All bus entities must be connected to 1 and only 1 bus.",
 		 New String() {"The type and name of this asset."})
-		LOGENTMGR.Prototype(11) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(11) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "A source node defining direction of water flow has not been assigned for {0}.",
 		 "Direction of flow for a water pump is defined by assigning a source node.  This must be in place in order to perform a hydraulics analysis.",
 		 New String() {})
-		LOGENTMGR.Prototype(14) = Logging.UtilFuncs.MakePrototype(LogCategories.Validation,
+		LOGENTMGR.Prototype(14) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
 		 "{0} is not part of a water network or a water network design option.",
 		 "This can happen when a water pump is created but not explicitly added to a water network or water network design option.",
 		 New String() {"The type and name of the this water pump."})
@@ -372,7 +380,7 @@ Partial Public Class WaterPump
 		End If
 	End Sub
 
-	Private Sub tlConfig_ChangingStringID(ByVal who As Identified.IStringIdentified, ByVal args As Events.ModifyingValueEventArgs(Of String)) Handles myLoadConfigs.ChangingStringID
+	Private Sub tlConfig_ChangingStringID(ByVal who As Identified.IStringIdentified, ByVal args As Events.ModifyingValueEventArgs(Of String))
 		UtilFuncs.entity_ChangingStringID(Of Guid, LoadDataWithTier)(who, Me, myLoadConfigs, "Load Configuration", args)
 	End Sub
 
@@ -395,7 +403,7 @@ Partial Public Class WaterPump
 	''' Only lines that touch this pump matter. All paths in the microgrid are rebuilt. If none
 	''' of them reaches a bus while the pump still has one, the pump is detached from that bus.
 	''' </summary>
-	Private Sub myMicrogrid_RemovedLine(ByVal sender As Microgrid, ByVal args As ModifiedListWithUndoEventArgs(Of Line))
+	Private Sub myMicrogrid_RemovedLine(ByVal sender As Microgrid, ByVal args As ModifiedListWithUndoEventArgs(Of Line)) Handles myMicrogrid.RemovedLine
 		If args.Item.ConnectsTo(Me) Then
 			Dim allPaths As System.Collections.Generic.IList(Of Path) = sender.BuildAllPaths(False)
 			If UtilFuncs.FindAnyConnectedBus(UtilFuncs.FindAllPaths(Me, allPaths), Nothing) Is Nothing AndAlso Me.Bus IsNot Nothing Then
@@ -450,7 +458,7 @@ Partial Public Class WaterPump
 	Private Sub me_AddingLoadDataSet(ByVal sender As ILoadContainer, ByVal args As ModifyingListEventArgs(Of LoadDataWithTier)) Handles Me.AddingLoadDataSet
 		If Me.LoadDataSets.Count >= Me.MaxDataSets() Then
 			args.CancelWithReason(FirstCharUpper(Me.GetTypeAndIDString()) & _
-			 "already has the maximum allowable number of data sets (" & Me.MaxDataSets().ToString & ").", LogCategories.Validation)
+			 "already has the maximum allowable number of data sets (" & Me.MaxDataSets().ToString & ").", LogCategories.Error)
 		End If
 	End Sub
 

@@ -16,7 +16,6 @@ Imports Common.Numeric
 ''' <summary>
 ''' A water pump.
 ''' </summary>
-<TypeNameAttribute("water pump")>
 Partial Public Class WaterPump
     Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
     Implements ILoadSection, IElevated

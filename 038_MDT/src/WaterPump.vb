@@ -12,7 +12,7 @@ Imports MDT.WaterPumpSpec
 ''' A water pump fitting connecting two piping runs to force water flow. 
 ''' </summary>
 <Common.Util.TypeName("water pump")>
-Public Class WaterPump : Inherits MDT.SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
+Partial Public Class WaterPump : Inherits MDT.SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
     Implements ILoadSection
     Implements IElevated
 
@@ -22,17 +22,17 @@ Public Class WaterPump : Inherits MDT.SpecifiedUnreliableFragileWaterNodeEntity(
     ''' Each handler type must match its IElevated member exactly, or the Implements clause fails to
     ''' compile. The sender is typed as IElevated, so one handler can serve any elevated entity.
     ''' </summary>
-    Public Event ChangingElevation As UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) _
+    Public Event ChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) _
         Implements IElevated.ChangingElevation
-    Public Event AfterChangingElevation As UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) _
+    Public Event AfterChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) _
         Implements IElevated.AfterChangingElevation
     ''' <summary>
     ''' Only this stage carries the undo-capable argument type. Changing and AfterChanging share
     ''' ModifyingValueEventArgs.
     ''' </summary>
-    Public Event ChangedElevation As UtilFuncs.EventHandler(Of IElevated, ModifiedValueWithUndoEventArgs(Of Double)) _
+    Public Event ChangedElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifiedValueWithUndoEventArgs(Of Double)) _
         Implements IElevated.ChangedElevation
-    Public Event ChangeElevationCanceled As UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double)) _
+    Public Event ChangeElevationCanceled As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double)) _
         Implements IElevated.ChangeElevationCanceled
 
 #End Region
@@ -43,21 +43,21 @@ Public Class WaterPump : Inherits MDT.SpecifiedUnreliableFragileWaterNodeEntity(
     ''' ILoadContainer is not listed on the class, so it must come in through ILoadSection or
     ''' IElevated. Removal below uses the same argument type at each stage as adding.
     ''' </summary>
-    Public Event AddingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
+    Public Event AddingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.AddingLoadDataSet
-    Public Event AfterAddingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
+    Public Event AfterAddingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.AfterAddingLoadDataSet
-    Public Event AddedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier)) _
+    Public Event AddedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.AddedLoadDataSet
-    Public Event AddLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier)) _
+    Public Event AddLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.AddLoadDataSetCanceled
-    Public Event RemovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
+    Public Event RemovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.RemovingLoadDataSet
-    Public Event AfterRemovingLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
+    Public Event AfterRemovingLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingListEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.AfterRemovingLoadDataSet
-    Public Event RemovedLoadDataSet As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier)) _
+    Public Event RemovedLoadDataSet As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedListWithUndoEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.RemovedLoadDataSet
-    Public Event RemoveLoadDataSetCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier)) _
+    Public Event RemoveLoadDataSetCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyListCanceledEventArgs(Of LoadDataWithTier)) _
         Implements ILoadContainer.RemoveLoadDataSetCanceled
 
 #End Region

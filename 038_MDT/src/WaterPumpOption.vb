@@ -1,10 +1,8 @@
-Imports MDT.Common
-Imports MDT.Common.Collections
-Imports MDT.Common.Entities
-Imports MDT.Common.Exceptions
-Imports MDT.Common.Extensions
-Imports MDT.Common.Utilities
-Imports MDT.TMO
+Imports Common
+Imports Common.Collections
+Imports Common.Entities
+Imports Common.Exceptions
+Imports DRANONO
 
 Public Class WaterPumpOption
     Inherits WaterNetworkEntityOption(Of WaterPump)

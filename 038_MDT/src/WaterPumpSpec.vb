@@ -351,7 +351,7 @@ Public Class WaterPumpSpec
         ' This orders the pairs ascending by First, which is the flow rate. Each head value moves
         ' with its flow rate.
         myFlowVsHeadVals.ApplySort(GetSortProp(), System.ComponentModel.ListSortDirection.Ascending)
-        myFlowVsHeadVals.ApplySort(CType(Nothing, System.Collections.Generic.IComparer(Of Pair(Of Double, Double))), SortType.Quick)
+        myFlowVsHeadVals.ApplySort(CType(Nothing, System.Collections.Generic.IComparer(Of Pair(Of Double, Double))), SortType.Quick, Nothing)
     End Sub
 
     ''' <summary>
@@ -465,7 +465,7 @@ Public Class WaterPumpSpec
     ''' <value>The real part of the nominal voltage.</value>
     ''' <returns>the real part of the nominal voltage.</returns>
     ''' <remarks></remarks>
-    Public Property RealVoltage() As Double
+    Public Property RealVoltage() As Double Implements IVoltageNode.RealVoltage
         Get
             Return _voltage.Real
         End Get
@@ -480,7 +480,7 @@ Public Class WaterPumpSpec
     ''' </summary> 
     ''' <param name="undos">An undo pack into which undoable changes may be entered.</param>
     ''' <remarks></remarks>
-    Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double
+    Public WriteOnly Property RealVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.RealVoltage
         Set(ByVal value As Double)
             Me.Voltage(undos) = New Numerics.Complex(value, _voltage.Imaginary)
         End Set
@@ -493,7 +493,7 @@ Public Class WaterPumpSpec
     ''' <value>The reactive part of the nominal voltage.</value>
     ''' <returns>the reactive part of the nominal voltage.</returns>
     ''' <remarks></remarks>
-    Public Property ReactiveVoltage() As Double
+    Public Property ReactiveVoltage() As Double Implements IVoltageNode.ReactiveVoltage
         Get
             Return _voltage.Imaginary
         End Get
@@ -509,7 +509,7 @@ Public Class WaterPumpSpec
     ''' </summary>
     ''' <param name="undos">An undo pack into which undoable changes may be entered.</param>
     ''' <remarks></remarks>
-    Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double
+    Public WriteOnly Property ReactiveVoltage(ByVal undos As IUndoPack) As Double Implements IVoltageNode.ReactiveVoltage
         Set(ByVal value As Double)
             Me.Voltage(undos) = New Numerics.Complex(_voltage.Real, value)
         End Set
@@ -558,7 +558,7 @@ Public Class WaterPumpSpec
                 value, ChangingPumpTypeEvent, AfterChangingPumpTypeEvent, _
                 ChangedPumpTypeEvent, ChangePumpTypeCanceledEvent, _
                 Sub(s As String) MyBase.RaisePropertyChanged(s), PUMP_TYPE_PROP, _
-                "pump type change", BuildChangeDescription(Of Types)("Pump Type", Me, _type, value), _
+                "pump type change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Types)("Pump Type", Me, _type, value), _
                 undos, Nothing, True)
         End Set
     End Property
@@ -604,7 +604,7 @@ Public Class WaterPumpSpec
                 value, ChangingPowerSettingEvent, AfterChangingPowerSettingEvent, _
                 ChangedPowerSettingEvent, ChangePowerSettingCanceledEvent, _
                 Sub(s As String) MyBase.RaisePropertyChanged(s), POW_SET_PROP, _
-                "pump power setting change", BuildChangeDescription(Of Double)("Pump Power Setting", Me, _powSet, value), _
+                "pump power setting change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Pump Power Setting", Me, _powSet, value), _
                 undos, Nothing, True)
         End Set
     End Property
@@ -1017,7 +1017,7 @@ Public Class WaterPumpSpec
                                                           New Pair(Of Object, Object)(Me.PowerSetting, wp.PowerSetting))
         ' Lists are compared with ItemListEquality and reported as strings built by
         ' MakeFlowValueList.
-        If Not ItemListEquality(Me.myFlowVsHeadVals, wp.myFlowVsHeadVals) Then intoDict.Add("Power Settings", _
+        If Not Common.Collections.UtilFuncs.ItemListEquality(Me.myFlowVsHeadVals, wp.myFlowVsHeadVals) Then intoDict.Add("Power Settings", _
                                                                                             New Pair(Of Object, Object)(MakeFlowValueList(Me.myFlowVsHeadVals),
                                                                                             MakeFlowValueList(wp.myFlowVsHeadVals)))
 
@@ -1061,7 +1061,7 @@ Public Class WaterPumpSpec
             OrElse Me._type <> item._type _
             OrElse Me._powSet <> item._powSet _
             Then Return False
-        Return ItemListEquality(Me.myFlowVsHeadVals, item.myFlowVsHeadVals)
+        Return Common.Collections.UtilFuncs.ItemListEquality(Me.myFlowVsHeadVals, item.myFlowVsHeadVals)
     End Function
     ''' <summary>
     ''' Determines if two water pump specifications are equal.
@@ -1079,7 +1079,7 @@ Public Class WaterPumpSpec
             OrElse Me._type <> item._type _
             OrElse Me._powSet <> item._powSet _
             Then Return False
-        Return ItemListEquality(Me.myFlowVsHeadVals, item.myFlowVsHeadVals)
+        Return Common.Collections.UtilFuncs.ItemListEquality(Me.myFlowVsHeadVals, item.myFlowVsHeadVals)
     End Function
     ''' <summary>
     ''' Compares the water pump specifications to see if they are equal.
@@ -1098,7 +1098,7 @@ Public Class WaterPumpSpec
             OrElse o1._type <> o2._type _
             OrElse o1._powSet <> o2._powSet _
             Then Return False
-        Return ItemListEquality(o1.myFlowVsHeadVals, o2.myFlowVsHeadVals)
+        Return Common.Collections.UtilFuncs.ItemListEquality(o1.myFlowVsHeadVals, o2.myFlowVsHeadVals)
     End Operator
     ''' <summary>
     ''' Compares the two water pump specifications to see if they are not equal.
@@ -1194,7 +1194,7 @@ Public Class WaterPumpSpec
         If AddingFlowrateVsHeadValueEvent Is Nothing Then Return
         ' The context is set before raising, so handlers can tell which pump the addition belongs
         ' to.
-        args.Context = MakeAdditionContext(Me, args)
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args)
         RaiseEvent AddingFlowrateVsHeadValue(Me, args)
     End Sub
 
@@ -1257,7 +1257,7 @@ Public Class WaterPumpSpec
                                               Handles myFlowVsHeadVals.RemovingItem
         ' With no subscribers, the removal context is not built.
         If RemovingFlowrateVsHeadValueEvent Is Nothing Then Return
-        args.Context = MakeRemovalContext(Me, args)
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, args)
         RaiseEvent RemovingFlowrateVsHeadValue(Me, args)
     End Sub
 
@@ -1285,7 +1285,7 @@ Public Class WaterPumpSpec
         MyBase.RaisePropertyChanged("HeadVsFlowrateValues")
         ' A Nothing result means nothing was recorded, and RemovedFlowrateVsHeadValue is then not
         ' raised.
-        Dim undos As IUndoPack = CreateCheckedUndoableListRemove(myFlowVsHeadVals, RemovedFlowrateVsHeadValueEvent, _
+        Dim undos As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(myFlowVsHeadVals, RemovedFlowrateVsHeadValueEvent, _
             args, PairToString(args.Item), Me, "")
         If undos Is Nothing Then Return
         RaiseEvent RemovedFlowrateVsHeadValue(Me, New ModifiedListWithUndoEventArgs(Of Pair(Of Double, Double))(args, undos))
@@ -1371,19 +1371,19 @@ Public Class WaterPumpSpec
     Shared Sub New()
         ' Each key added through AddEntryIf needs its prototype registered here. {0} is filled
         ' with GetTypeAndIDString.
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_FLOW_VALUE) = MakePrototype(LogCategories.DATA_ERROR, _
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_FLOW_VALUE) = MakePrototype(LogCategories.Error, _
             "{0} has one or more negative flow rate values.", _
             "The flow rate values specified for a Flow Rate vs. Head pump must be non-negative.", _
             New String() {"The type and name of this water pump specification."})
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_HEAD_VALUE) = MakePrototype(LogCategories.DATA_ERROR, _
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_HEAD_VALUE) = MakePrototype(LogCategories.Error, _
             "{0} has one or more negative head values.", _
             "The head values specified for a Flow Rate vs. Head pump must be non-negative.", _
             New String() {"The type and name of this water pump specification."})
-        LOGENTMGR.Prototype(ERRS.DUPLICATE_FLOW_VALUES) = MakePrototype(LogCategories.DATA_ERROR, _
+        LOGENTMGR.Prototype(ERRS.DUPLICATE_FLOW_VALUES) = MakePrototype(LogCategories.Error, _
             "{0} has one or more duplicate flow rate values.", _
             "The flow rate values specified for a Flow Rate vs. Head pump must be unique.", _
             New String() {"The type and name of this water pump specification."})
-        LOGENTMGR.Prototype(ERRS.NO_FLOWRATE_VS_HEAD_VALUES) = MakePrototype(LogCategories.DATA_ERROR, _
+        LOGENTMGR.Prototype(ERRS.NO_FLOWRATE_VS_HEAD_VALUES) = MakePrototype(LogCategories.Error, _
             "{0} is a head vs. flow rate pump but has no head vs. flow rate values.", _
             "The head vs. flow rate pump type must have at least 1 head vs. flow rate value.", _
             New String() {"The type and name of this water pump specification."})

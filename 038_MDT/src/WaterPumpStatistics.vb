@@ -153,7 +153,7 @@ Imports Common.Util.UtilFuncs
   '''       Gets the total cost of operation for this asset over the realization.
   ''' </summary>
   ''' <value> The operation cost. </value>
-  Public ReadOnly Property OperationalCost As Decimal Implements IOperableStatistics.OperationalCost
+  Public ReadOnly Property OperationalCost As Decimal
     Get
       ' Operating values all delegate to _opStats, which every constructor creates before
       ' anything reads it.
@@ -202,7 +202,7 @@ Imports Common.Util.UtilFuncs
 
 
   ''' <inheritdoc/>
-  Public Sub SetFailureModeStatistics(failMode As FailureMode, stats As FailureModeStatistics)
+  Public Sub SetFailureModeStatistics(failMode As FailureMode, stats As FailureModeStatistics) Implements IUnreliableStatistics.SetFailureModeStatistics
     _unrelStats.SetFailureModeStatistics(failMode, stats)
   End Sub
 
@@ -294,7 +294,7 @@ Imports Common.Util.UtilFuncs
   End Property
 
   ''' <inheritdoc cref="IUnreliableStatistics.UnreliableReport"/>
-  Public Overridable ReadOnly Property UnreliableReport(realSite As SiteRealization, Optional inHTML As Boolean = True) As String
+  Public Overridable ReadOnly Property UnreliableReport(realSite As SiteRealization, Optional inHTML As Boolean = True) As String Implements IUnreliableStatistics.UnreliableReport
     Get
       Return _unrelStats.UnreliableReport(realSite, inHTML)
     End Get
@@ -371,7 +371,7 @@ Imports Common.Util.UtilFuncs
     End With
   End Sub
 
-  Public Overridable Sub LoadOperatingPropertyEntries(pe As PropertyEntry, Optional otCat As String = "Operating Statistics")
+  Public Overridable Sub LoadOperatingPropertyEntries(pe As PropertyEntry, Optional otCat As String = "Operating Statistics") Implements IOperableStatistics.LoadOperatingPropertyEntries
     With Me.OperatingDuration
       Dim operations As ULong = .Count
       Dim cost As Decimal = Me.OperationalCost
@@ -411,7 +411,7 @@ Imports Common.Util.UtilFuncs
   End Sub
 
   Public Overridable Sub LoadUnreliableStatProperties(Of FMT As FailureMode)(unrel As IUnreliable(Of FMT), spec As IUnreliable(Of FailureMode),
-        pe As PropertyEntry, Optional dtCat As String = "Failure Statistics")
+        pe As PropertyEntry, Optional dtCat As String = "Failure Statistics") Implements IUnreliableStatistics.LoadUnreliableStatProperties
     ' Passes Me as the statistics source, so the entries read this pump's delegated failure
     ' statistics.
     LoadUnreliableStatPropertyEntries(unrel, Me, spec, pe, dtCat)

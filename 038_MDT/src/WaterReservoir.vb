@@ -125,7 +125,7 @@ Public Class WaterReservoir
 #Region " Properties "
 
     ''' <inheritdoc />
-    Public Overrides ReadOnly Property TypeName As String Implements ITypedEntity.TypeName
+    Public Overrides ReadOnly Property TypeName As String
         Get
             Return Common.Util.UtilFuncs.GetTypeName(Of WaterReservoir)(Me, "Name")
         End Get
@@ -134,7 +134,7 @@ Public Class WaterReservoir
     ''' <inheritdoc />
     Public Overridable Sub LoadPropertyEntries(pe As PropertyEntry,
                                                Optional sr As SiteRealization = Nothing) _
-        Implements ISiteResource.LoadPropertyEntries
+        Implements ISitePropertyProvider.LoadPropertyEntries
 
         ' The null-conditional passes Nothing when no site is set, instead of throwing.
         pe.AddSubProperty("Site", Site?.StringID, LOC_TAG)
@@ -154,7 +154,7 @@ Public Class WaterReservoir
     ''' <summary>
     ''' A reservoir node needs at least one connection.
     ''' </summary>
-    Public ReadOnly Property MinConnections As Integer Implements INodeComponent.MinConnections
+    Public ReadOnly Property MinConnections As Integer Implements INode.MinConnections
         Get
             Return 1
         End Get
@@ -239,7 +239,7 @@ Public Class WaterReservoir
 
 #Region " IPressureNode "
 
-    Public ReadOnly Property HeadUnits As Unit Implements IPressureNode.HeadUnits
+    Public ReadOnly Property HeadUnits As Unit
         Get
             ' This reads through myWaterNet, so it throws while the reservoir has no network.
             ' The same holds for BaseHeadUnits and ConvertBaseHead(toSys).
@@ -261,7 +261,7 @@ Public Class WaterReservoir
     Private Shared ReadOnly ATTRIBUTES As WaterControlAttribute()
 
     Public ReadOnly Property ControlAttributes As IEnumerable(Of WaterControlAttribute) _
-        Implements IControllable.ControlAttributes
+        Implements IWaterEntity.ControlAttributes
         Get
             ' Every reservoir returns the same shared array instance.
             Return ATTRIBUTES
@@ -276,10 +276,27 @@ Public Class WaterReservoir
 
 #End Region
 
+#Region " Installation "
+    ''' <summary>
+    ''' Adds the reservoir to the network's reservoirs, renamed if its name is taken there.
+    ''' </summary>
+    Public Overloads Sub Install(into As WaterNetwork, Optional undos As IUndoPack = Nothing) Implements IWaterEntity.Install
+        StringID = GenerateTempName(Of WaterReservoir)(StringID, 1, into.Reservoirs, True, False)
+        into.Reservoirs.Add(Me, undos)
+    End Sub
+
+    ''' <summary>
+    ''' A reservoir belongs to a water network, so it cannot be installed into a site directly.
+    ''' </summary>
+    Public Overloads Sub Install(into As Site, Optional undos As IUndoPack = Nothing) Implements ISiteEntity.Install
+        Throw New Common.Exceptions.ApplicationError("A water reservoir cannot be installed into a site without a water network.")
+    End Sub
+#End Region
+
 #Region " ITiedToWaterNetwork "
     ''' <inheritdoc />
     Public Overridable Overloads Function Clone(forWN As WaterNetwork, Optional copyUID As Boolean = False) _
-        As IWaterEntity Implements ITiedToWaterNetwork(Of IWaterEntity).Clone
+        As IWaterEntity Implements IWaterEntity.Clone
 
         Return New WaterReservoir(Me, forWN, copyUID)
 
@@ -289,14 +306,14 @@ Public Class WaterReservoir
 #Region " ITiedToSite "
     ''' <inheritdoc />
     Public Overridable Overloads Function Clone(forSite As Site, Optional copyUID As Boolean = False) As ISiteEntity _
-        Implements ITiedToSite(Of ISiteEntity).Clone
+        Implements ISiteEntity.Clone
 
         Return Nothing
 
     End Function
 
     ''' <inheritdoc />
-    Public Overridable ReadOnly Property IsTerminal As Boolean Implements IWaterEntity.IsTerminal
+    Public Overridable ReadOnly Property IsTerminal As Boolean Implements IWaterNode.IsTerminal
         Get
             Return False
         End Get
@@ -304,7 +321,7 @@ Public Class WaterReservoir
 #End Region
 
     ''' <inheritdoc />
-    Public Overridable ReadOnly Property IsBlank As Boolean Implements ITiedToSite(Of ISiteEntity).IsBlank
+    Public Overridable ReadOnly Property IsBlank As Boolean Implements IWaterNode.IsBlank
         Get
             Return False
         End Get
@@ -444,13 +461,13 @@ Public Class WaterReservoir
     ''' this block.
     ''' </summary>
     Shared Sub New()
-        ' This prototype alone carries LogCategories.AT_RUN in addition to WATER_MODEL. The
-        ' zero case below uses only WATER_MODEL.
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_BASE_HEAD) = MakePrototype(LogCategories.WATER_MODEL Or LogCategories.AT_RUN,
+        ' Both base-head prototypes are errors. (LogCategories are levels, not flags: Error Or
+        ' Information would make the undefined category 15.)
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_BASE_HEAD) = MakePrototype(LogCategories.Error,
             "{0} has a negative base head value assigned.",
             "The base head of a reservoir cannot be a negative number.  Generally, it should be greater than 0.",
             {"The type and name of this reservoir."})
-        LOGENTMGR.Prototype(ERRS.ZERO_BASE_HEAD) = MakePrototype(LogCategories.WATER_MODEL,
+        LOGENTMGR.Prototype(ERRS.ZERO_BASE_HEAD) = MakePrototype(LogCategories.Error,
             "{0} has a base head value of 0.",
             "The base head of a reservoir should be greater than 0.",
             {"The type and name of this reservoir."})
@@ -481,7 +498,7 @@ Public Class WaterReservoir
 #Region " Complex Options "
 
     ''' <seealso cref="IComplexOptionDatum.IsInComplexOption"/>
-    Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IComplexOptionDatum.IsInComplexOption
+    Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
         Get
             ' ComplexOption searches the network on every call, so repeated checks repeat the
             ' search.
@@ -490,7 +507,7 @@ Public Class WaterReservoir
     End Property
 
     ''' <seealso cref="IComplexOptionDatum.ComplexOption"/>
-    Public Overridable ReadOnly Property ComplexOption As IComplexOption Implements IComplexOptionDatum.ComplexOption
+    Public Overridable ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
         Get
             Return FindWaterEntityComplexOption(Of WaterReservoir)(Me, Function(wndo) wndo.Reservoirs)
         End Get
@@ -506,7 +523,7 @@ Public Class WaterReservoir
     ''' <param name="toSys">The system to which to convert the values.</param>
     Public Overloads Sub ConvertAllUnits(fromSys As Units.Managed.System, toSys As Units.Managed.System,
                                          Optional undos As IUndoPack = Nothing) _
-        Implements IHasUnits.ConvertAllUnits
+        Implements IWaterEntity.ConvertAllUnits
         ' Building a single pack means the whole conversion undoes as one step. A pack passed
         ' in by the caller is used as is, so the step joins the caller's own changes.
         If (undos Is Nothing) Then _
@@ -661,7 +678,7 @@ Public Class WaterReservoir
 #Region " IRegularPeriodData "
 
     ''' <inheritdoc cref="IRegularPeriodData.HeadPatternValues"/>
-    Public ReadOnly Property HeadPatternValues As Common.Tuples.Tuple(Of Double, Double, Double) Implements IRegularPeriodData.HeadPatternValues
+    Public ReadOnly Property HeadPatternValues As Common.Tuples.Tuple(Of Double, Double, Double)
         Get
             Return LoadValues
         End Get

@@ -26,10 +26,10 @@ Public Class WaterStorageTank
 
   #Region "Events"
 
-    Public Shadows Event ChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double))
-    Public Shadows Event AfterChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double))
-    Public Shadows Event ChangedElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifiedValueWithUndoEventArgs(Of Double))
-    Public Shadows Event ChangeElevationCanceled As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double))
+    Public Shadows Event ChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) Implements IElevated.ChangingElevation
+    Public Shadows Event AfterChangingElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyingValueEventArgs(Of Double)) Implements IElevated.AfterChangingElevation
+    Public Shadows Event ChangedElevation As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifiedValueWithUndoEventArgs(Of Double)) Implements IElevated.ChangedElevation
+    Public Shadows Event ChangeElevationCanceled As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double)) Implements IElevated.ChangeElevationCanceled
 
     Public Event ChangingInitialLevel As Common.Events.UtilFuncs.EventHandler(Of WaterStorageTank, ModifyingValueEventArgs(Of Double))
     Public Event AfterChangingInitialLevel As Common.Events.UtilFuncs.EventHandler(Of WaterStorageTank, ModifyingValueEventArgs(Of Double))
@@ -174,7 +174,7 @@ Public Class WaterStorageTank
                                                                                     ChangedElevationEvent, ChangeElevationCanceledEvent,
                                                                                     Sub(s) RaisePropertyChanged(s), ELEVATION_PROP,
                                                                                     "elevation change",
-                                                                                    BuildChangeDescription(Of Double)(ELEV_TAG, Me, _elevation, value),
+                                                                                    Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(ELEV_TAG, Me, _elevation, value),
                                                                                     undos, Nothing, True)
      End Set
   End Property
@@ -242,7 +242,7 @@ Public Class WaterStorageTank
                                                                        ChangedInitialLevelEvent, ChangeInitialLevelCanceledEvent,
                                                                        Sub(s) RaisePropertyChanged(s), INIT_LEV_PROP,
                                                                        "initial level change",
-                                                                       BuildChangeDescription(Of Double)(INIT_LEV_TAG, Me, _initLevel, value),
+                                                                       Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(INIT_LEV_TAG, Me, _initLevel, value),
                                                                        undos, Nothing, True)
         End Set
     End Property
@@ -342,12 +342,12 @@ Public Class WaterStorageTank
         End Get
     End Property
 
-    Public Overloads Function ConvertElevation(ByVal toSys As Common.Units.Managed.System) As Double
+    Public Overloads Function ConvertElevation(ByVal toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
         Return ConvertElevation(myWaterNet.UnitSystem, toSys)
     End Function
 
     Public Overloads Function ConvertElevation(ByVal fromSys As Common.Units.Managed.System,
-                                                 ByVal toSys As Common.Units.Managed.System) As Double
+                                                 ByVal toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
 
         Return ConvertElevationValue(Elevation, fromSys, toSys)
     End Function
@@ -379,7 +379,7 @@ Public Class WaterStorageTank
   ''' <summary>
   ''' Indicates whether the water tank is in a ComplexOption
   ''' </summary>
-  Public Overridable ReadOnly Property IsInComplexOption() As Boolean Implements IComplexOptionComponent.IsInComplexOption
+  Public Overridable ReadOnly Property IsInComplexOption() As Boolean Implements IGridComponent.IsInComplexOption
      Get
          Return (Me.ComplexOption IsNot Nothing)
      End Get
@@ -388,7 +388,7 @@ Public Class WaterStorageTank
   ''' <summary>
   ''' Gets the ComplexOption in which this component resides, if any
   ''' </summary>
-  Public Overridable ReadOnly Property ComplexOption() As IComplexOption Implements IComplexOptionComponent.ComplexOption
+  Public Overridable ReadOnly Property ComplexOption() As IComplexOption Implements IGridComponent.ComplexOption
      Get
          ' Searched on every call rather than cached, so the result reflects the current
          ' option contents.
@@ -452,6 +452,21 @@ Public Class WaterStorageTank
             Return ATTRIBUTES
         End Get
     End Property
+
+    ''' <summary>
+    ''' Adds the tank to the network's tanks, renamed if its name is taken there.
+    ''' </summary>
+    Public Overrides Sub Install(into As WaterNetwork, Optional undos As IUndoPack = Nothing)
+        StringID = GenerateTempName(Of WaterStorageTank)(StringID, 1, into.Tanks, True, False)
+        into.Tanks.Add(Me, undos)
+    End Sub
+
+    ''' <summary>
+    ''' A tank belongs to a water network, so it cannot be installed into a site directly.
+    ''' </summary>
+    Public Overrides Sub Install(into As Site, Optional undos As IUndoPack = Nothing)
+        Throw New Common.Exceptions.ApplicationError("A water storage tank cannot be installed into a site without a water network.")
+    End Sub
 
     Public Overloads Overrides Function Clone(ByVal forWn As WaterNetwork, Optional ByVal copyUID As Boolean = False) As IWaterEntity
         Return New WaterStorageTank(Me, forWn, copyUID)

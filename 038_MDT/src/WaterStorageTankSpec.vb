@@ -481,7 +481,7 @@ Public Class WaterStorageTankSpec
   ''' </summary>
   Public Sub SortLevelVsVolumeValues()
     myLevVsVolVals.ApplySort(GetSortProp, System.ComponentModel.ListSortDirection.Ascending)
-    myLevVsVolVals.ApplySort(Nothing, SortType.Automatic)
+    myLevVsVolVals.ApplySort(CType(Nothing, System.Collections.Generic.IComparer(Of Pair(Of Double, Double))), SortType.Automatic, Nothing)
   End Sub
 
   ''' <summary>
@@ -584,7 +584,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         DIAMETER_PROP, _
         "diameter change", _
-        BuildChangeDescription(DIAMETER_TAG, Me, _diameter, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription(DIAMETER_TAG, Me, _diameter, value), _
         undos _
         )
     End Set
@@ -640,7 +640,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         OVERFLOW_PROP, _
         "overflow change", _
-        BuildChangeDescription(OVERFLOW_TAG, Me, _overflow, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription(OVERFLOW_TAG, Me, _overflow, value), _
         undos _
         )
     End Set
@@ -684,7 +684,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         SHAPE_PROP, _
         "shape change", _
-        BuildChangeDescription(SHAPE_TAG, Me, _shape, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription(SHAPE_TAG, Me, _shape, value), _
         undos _
         )
     End Set
@@ -728,7 +728,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         MIN_LEV_PROP, _
         "minimum water level change", _
-        BuildChangeDescription("Minimum Water Level", Me, _minLevel, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription("Minimum Water Level", Me, _minLevel, value), _
         undos _
         )
     End Set
@@ -775,7 +775,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         MAX_LEV_PROP, _
         "maximum water level change", _
-        BuildChangeDescription("Maximum Water Level", Me, _maxLevel, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription("Maximum Water Level", Me, _maxLevel, value), _
         undos _
         )
     End Set
@@ -840,7 +840,7 @@ Public Class WaterStorageTankSpec
         Sub(s) RaisePropertyChanged(s), _
         MIN_VOL_PROP, _
         "minimum volume change", _
-        BuildChangeDescription("Minimum Volume", Me, _minVolume, value), _
+        Common.Entities.UtilFuncs.BuildChangeDescription("Minimum Volume", Me, _minVolume, value), _
         undos _
         )
     End Set
@@ -924,7 +924,7 @@ Public Class WaterStorageTankSpec
     ' vls holds the pairs copied before Clear, because Clear empties the list being read. The
     ' clear and the re-adds are recorded in one sub-pack nested in undos, so they undo as a
     ' single step. Each removal and addition still raises the list events handled below.
-    Dim rmvSubUndos As New UndoPack(Undoing.ICompoundUndoable.BehaviorType.Normal)
+    Dim rmvSubUndos As New UndoPack(Undoing.ICompoundUndoable.BehaviorType.Sequential)
     If undos IsNot Nothing Then undos.Add(rmvSubUndos)
     myLevVsVolVals.Clear(rmvSubUndos)
     For Each vvl As Pair(Of Double, Double) In vls
@@ -1078,7 +1078,7 @@ Public Class WaterStorageTankSpec
     ' Copying from itself does nothing. Without a caller's pack, a fresh copy pack is built so
     ' the whole copy can be undone together.
     If other Is Me Then Return
-    If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+    If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
     MyBase.CopyFrom(other, copyUID, undos)
     Dim twsSpec As WaterStorageTankSpec = TryCast(other, WaterStorageTankSpec)
     ' A non-tank specification contributes only the base properties copied above.
@@ -1136,7 +1136,7 @@ Public Class WaterStorageTankSpec
     End If
     ' The curves are reported as text built by MakeLevVsVolValList. Example: "[1, 10];[2, 25]"
     ' against "[1, 10]".
-    If Not ItemListEquality(myLevVsVolVals, twsSpec.myLevVsVolVals) Then
+    If Not Common.Collections.UtilFuncs.ItemListEquality(myLevVsVolVals, twsSpec.myLevVsVolVals) Then
       Dim thislvls As String = MakeLevVsVolValList(myLevVsVolVals)
       Dim otherlvls As String = MakeLevVsVolValList(twsSpec.myLevVsVolVals)
       intoDict.Add("Level vs. Volume Values", New Pair(Of Object, Object)(thislvls, otherlvls))
@@ -1222,7 +1222,7 @@ Public Class WaterStorageTankSpec
     If _overflow <> lwtsSpec._overflow Then Return False
     If _minVolume <> lwtsSpec._minVolume Then Return False
     If _shape <> lwtsSpec._shape Then Return False
-    Return ItemListEquality(myLevVsVolVals, lwtsSpec.myLevVsVolVals)
+    Return Common.Collections.UtilFuncs.ItemListEquality(myLevVsVolVals, lwtsSpec.myLevVsVolVals)
   End Function
 
   ''' <summary>
@@ -1242,7 +1242,7 @@ Public Class WaterStorageTankSpec
     If _overflow <> lwtsSpec._overflow Then Return False
     If _minVolume <> lwtsSpec._minVolume Then Return False
     If _shape <> lwtsSpec._shape Then Return False
-    Return ItemListEquality(myLevVsVolVals, lwtsSpec.myLevVsVolVals)
+    Return Common.Collections.UtilFuncs.ItemListEquality(myLevVsVolVals, lwtsSpec.myLevVsVolVals)
   End Function
 
   ''' <summary>
@@ -1259,7 +1259,7 @@ Public Class WaterStorageTankSpec
     If o1._overflow <> o2._overflow Then Return False
     If o1._minVolume <> o2._minVolume Then Return False
     If o1._shape <> o2._shape Then Return False
-    Return ItemListEquality(o1.myLevVsVolVals, o2.myLevVsVolVals)
+    Return Common.Collections.UtilFuncs.ItemListEquality(o1.myLevVsVolVals, o2.myLevVsVolVals)
   End Operator
 
   Public Overloads Shared Operator <>(ByVal o1 As WaterStorageTankSpec, ByVal o2 As WaterStorageTankSpec) As Boolean
@@ -1275,7 +1275,7 @@ Public Class WaterStorageTankSpec
     ' The addition context is built only when someone handles AddingLevelVsVolumeValue, so
     ' unobserved adds skip that work.
     If AddingLevelVsVolumeValueEvent IsNot Nothing Then
-      args.Context = MakeAdditionContext(Of WaterStorageTankSpec, Pair(Of Double, Double))(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Of WaterStorageTankSpec, Pair(Of Double, Double))(Me, args)
       RaiseEvent AddingLevelVsVolumeValue(Me, args)
     End If
   End Sub
@@ -1309,7 +1309,7 @@ Public Class WaterStorageTankSpec
     Handles myLevVsVolVals.RemovingItem
     ' The removal context is built only when RemovingLevelVsVolumeValue has handlers.
     If RemovingLevelVsVolumeValueEvent IsNot Nothing Then
-      args.Context = MakeRemovalContext(Of WaterStorageTankSpec, Pair(Of Double, Double))(Me, args)
+      args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of WaterStorageTankSpec, Pair(Of Double, Double))(Me, args)
       RaiseEvent RemovingLevelVsVolumeValue(Me, args)
     End If
   End Sub
@@ -1322,7 +1322,7 @@ Public Class WaterStorageTankSpec
   Private Sub myVolVsLevVals_RemovedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of Pair(Of Double, Double))) _
     Handles myLevVsVolVals.RemovedItem
     RaisePropertyChanged("VolumeVsLevelValues")
-    Dim rmvUndos As Undoing.IUndoPack = CreateCheckedUndoableListRemove(Of Pair(Of Double, Double))( _
+    Dim rmvUndos As Undoing.IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of Pair(Of Double, Double))( _
       myLevVsVolVals, RemovedLevelVsVolumeValueEvent, args, PairToString(args.Item), _
       Me)
     ' RemovedLevelVsVolumeValue is raised only when CreateCheckedUndoableListRemove returns a

@@ -169,7 +169,7 @@ Public Class WaterValve
                                                            AddressOf Me.RaisePropertyChanged, _
                                                            ELEVATION_PROP, _
                                                            "elevation change", _
-                                                           BuildChangeDescription(Of Double)(ELEV_TAG, Me, _
+                                                           Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)(ELEV_TAG, Me, _
                                                                                              Me._elevation, value), _
                                                            undos)
     End Set
@@ -181,7 +181,7 @@ Public Class WaterValve
     End Get
   End Property
 
-  Public Overridable Function CheckElevation(Optional ByVal errLog As Log = Nothing) As Log
+  Public Overridable Function CheckElevation(Optional ByVal errLog As Log = Nothing) As Log Implements IElevated.CheckElevation
     Return ValidateLog(errLog)
   End Function
 
@@ -214,10 +214,10 @@ Public Class WaterValve
 
 #Region "Unit System Converters"
 
-  Public Function ConvertElevation(ByVal toSys As Common.Units.Managed.System) As Double
+  Public Function ConvertElevation(ByVal toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
     Return ConvertElevation(Me.myWaterNet.UnitSystem, toSys)
   End Function
-  Public Function ConvertElevation(ByVal fromSys As Common.Units.Managed.System, ByVal toSys As Common.Units.Managed.System) As Double
+  Public Function ConvertElevation(ByVal fromSys As Common.Units.Managed.System, ByVal toSys As Common.Units.Managed.System) As Double Implements IElevated.ConvertElevation
     Return ConvertElevationValue(Me.Elevation, fromSys, toSys)
   End Function
   Public Shared Function ConvertElevationValue(ByVal value As Double, _
@@ -292,13 +292,13 @@ Public Class WaterValve
 
 #Region "Complex Options"
 
-  Public Overridable ReadOnly Property IsInComplexOption As Boolean
+  Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
     Get
       Return Me.ComplexOption IsNot Nothing
     End Get
   End Property
 
-  Public Overridable ReadOnly Property ComplexOption As IComplexOption
+  Public Overridable ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
     Get
       Return UtilFuncs.FindWaterEntityComplexOption(Of WaterValve)(Me, Function(wndo As WaterNetworkDesignOption) wndo.Valves)
     End Get
@@ -320,6 +320,21 @@ Public Class WaterValve
 
 #Region "Cloning Interfaces"
 
+  ''' <summary>
+  ''' Adds the valve to the network's valves, renamed if its name is taken there.
+  ''' </summary>
+  Public Overrides Sub Install(into As WaterNetwork, Optional undos As IUndoPack = Nothing)
+    StringID = GenerateTempName(Of WaterValve)(StringID, 1, into.Valves, True, False)
+    into.Valves.Add(Me, undos)
+  End Sub
+
+  ''' <summary>
+  ''' A valve belongs to a water network, so it cannot be installed into a site directly.
+  ''' </summary>
+  Public Overrides Sub Install(into As Site, Optional undos As IUndoPack = Nothing)
+    Throw New Common.Exceptions.ApplicationError("A water valve cannot be installed into a site without a water network.")
+  End Sub
+
   Public Overrides Function Clone(ByVal forWN As WaterNetwork, Optional ByVal copyUID As Boolean = False) As IWaterEntity
     Return New WaterValve(Me, forWN, copyUID)
   End Function
@@ -330,7 +345,7 @@ Public Class WaterValve
 
 #End Region ' Cloning Interfaces
 
-  Public Overrides Function MakeTechnologyOption() As DRANONO.ModelTechnologyOption
+  Public Overrides Function MakeTechnologyOption() As ModelTechnologyOption
     ' With fewer than two specifications there is nothing to choose between, so no option is
     ' built.
     If (Me.Specifications.Count < 2) Then Return Nothing
@@ -548,7 +563,7 @@ Public Class WaterValve
   ''' NO_SOURCE_NODE entry.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(ERRS.NO_SOURCE_NODE) = FLog.MakePrototype(LogCategories.UsabilityError, _
+    LOGENTMGR.Prototype(ERRS.NO_SOURCE_NODE) = FLog.MakePrototype(LogCategories.Error, _
                                                                    "A source node defining direction of operation has not been assigned for {0}.", _
                                                                    "Direction of operation for a water valve is defined by assigning a source node.  This must be in place in order to perform a hydraulics analysis.  Operation means different things for different valve types.  It could be flow direction, direction of pressure reduction, etc.", _
                                                                    New String() {})
@@ -710,7 +725,7 @@ Public Class WaterValve
                                                                AddressOf Me.RaisePropertyChanged, _
                                                                OP_SRC_NODE_PROP, _
                                                                "operation source node", _
-                                                               BuildChangeDescription(Of IWaterNode)("Operation Source Node", Me, _
+                                                               Common.Entities.UtilFuncs.BuildChangeDescription(Of IWaterNode)("Operation Source Node", Me, _
                                                                                                      Me._opDirSrcNode, value), _
                                                                undos)
     End Set

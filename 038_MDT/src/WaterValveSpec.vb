@@ -74,19 +74,19 @@ Public Class WaterValveSpec : Inherits Specification
         ' FEASIBILITY entries mark values that cannot be used, while WARNING entries mark
         ' values that are allowed but suspect. In every message, {0} receives the type-and-ID
         ' string.
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_DIAMETER) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative diameter.", "A valve cannot have a negative diameter.", "The type and name of this valve specification.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_DIAMETER) = MakePrototype(LogCategories.Error, "{0} has a negative diameter.", "A valve cannot have a negative diameter.", "The type and name of this valve specification.")
         LOGENTMGR.Prototype(ERRS.ZERO_DIAMETER) = MakePrototype(LogCategories.WARNING, "{0} has a diameter value of zero.", "Valve diameter values should be greater than 0.  They can be equal to zero if you wish to define a valve that costs money but can store no water. However, be aware that such a valve will not be useful in the analyses carried out by the MDT.", "The type and name of this valve specification.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_MINOR_LOSS) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative minor loss coefficient.", "The minor loss coefficient must be a non-negative number.", "The type and name of this valve specification.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_FLOW) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative flow value assigned.", "Flow through a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_PRESSURE) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative pressure value assigned.", "The pressure across a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_TCV_LOSS_COEFF) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative loss coefficient value assigned.", "The loss coefficient of a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_MINOR_LOSS) = MakePrototype(LogCategories.Error, "{0} has a negative minor loss coefficient.", "The minor loss coefficient must be a non-negative number.", "The type and name of this valve specification.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_FLOW) = MakePrototype(LogCategories.Error, "{0} has a negative flow value assigned.", "Flow through a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_PRESSURE) = MakePrototype(LogCategories.Error, "{0} has a negative pressure value assigned.", "The pressure across a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_TCV_LOSS_COEFF) = MakePrototype(LogCategories.Error, "{0} has a negative loss coefficient value assigned.", "The loss coefficient of a valve cannot be a negative number.  Generally, it should be greater than 0.", "The type and name of this valve.")
         LOGENTMGR.Prototype(ERRS.ZERO_FLOW) = MakePrototype(LogCategories.WARNING, "{0} has a flow value of 0.", "Flow through a valve should be greater than 0.", "The type and name of this valve.")
         LOGENTMGR.Prototype(ERRS.ZERO_PRESSURE) = MakePrototype(LogCategories.WARNING, "{0} has a pressure value of 0.", "The pressure across a valve should be greater than 0.", "The type and name of this valve.")
         ' The GPV curve prototypes take no third description argument. The two negative-value
         ' messages fill {1} with the offending value.
-        LOGENTMGR.Prototype(ERRS.NO_HEAD_LOSS_VALUES) = MakePrototype(LogCategories.FEASIBILITY, "{0} is a GPV and has no flow vs. head loss data.", "GPVs must have a flow vs. head loss curve.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_FLOWRATE_VALUE) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative flow rate value in the flow vs. head loss data ({1}).", "All flow rate values must be non-negative for GPVs.")
-        LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_HEADLOSS_VALUE) = MakePrototype(LogCategories.FEASIBILITY, "{0} has a negative head loss value in the flow vs. head loss data ({1}).", "All head loss values must be non-negative for GPVs.")
+        LOGENTMGR.Prototype(ERRS.NO_HEAD_LOSS_VALUES) = MakePrototype(LogCategories.Error, "{0} is a GPV and has no flow vs. head loss data.", "GPVs must have a flow vs. head loss curve.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_FLOWRATE_VALUE) = MakePrototype(LogCategories.Error, "{0} has a negative flow rate value in the flow vs. head loss data ({1}).", "All flow rate values must be non-negative for GPVs.")
+        LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_HEADLOSS_VALUE) = MakePrototype(LogCategories.Error, "{0} has a negative head loss value in the flow vs. head loss data ({1}).", "All head loss values must be non-negative for GPVs.")
         ' Runs after all prototypes are set.
         LOGENTMGR.AssertEntityType(GetType(WaterValveSpec))
     End Sub
@@ -161,7 +161,7 @@ Public Class WaterValveSpec : Inherits Specification
 
     Public Overrides ReadOnly Property TypeName As String
         Get
-            Return Util.GetTypeName(Of WaterValveSpec)(Me, "Name")
+            Return Util.UtilFuncs.GetTypeName(Of WaterValveSpec)(Me, "Name")
         End Get
     End Property
 
@@ -183,19 +183,17 @@ Public Class WaterValveSpec : Inherits Specification
             Return Me._diameter
         End Get
         Set(value As Double)
-            ' Me(...) here is the Default Diameter(undos) property, not an indexer on the
-            ' entity. The plain setter wraps each change in a new, unnamed undo pack. Use the
-            ' indexed form to put several changes into a caller's pack.
-            Me(New UndoPack("")) = value
+            ' The plain setter wraps each change in a new, unnamed undo pack. Use the
+            ' Diameter(undos) form to put several changes into a caller's pack.
+            Diameter(New UndoPack("")) = value
         End Set
     End Property
 
     ''' <summary>
-    ''' Declared Default, so anywhere in this class Me(undos) = x sets the diameter, as in
-    ''' ConvertAllUnits and CopyFrom. A class may have only one Default property, so no other
-    ''' property can take this indexed form through Me(...).
+    ''' Diameter(undos) = x sets the diameter within the given pack, as in ConvertAllUnits and
+    ''' CopyFrom.
     ''' </summary>
-    Default Public Overloads WriteOnly Property Diameter(ByVal undos As IUndoPack) As Double
+    Public Overloads WriteOnly Property Diameter(ByVal undos As IUndoPack) As Double
         Set(ByVal value As Double)
             Me.UndoManager.ExecuteUndoablePropertyChange(Of WaterValveSpec, Double)(Me, DIAMETER_TAG, Me._diameter, value, _
                                                   Me.ChangingDiameterEvent, Me.AfterChangingDiameterEvent, Me.ChangedDiameterEvent, _
@@ -212,8 +210,8 @@ Public Class WaterValveSpec : Inherits Specification
     Public Overridable Function CheckDiameter(Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog) 'Ensure log will be present.
         If Me.IsNull Then Return errLog
-        If Me._diameter < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_DIAMETER, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
-        If Me._diameter = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_DIAMETER, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
+        If Me._diameter < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_DIAMETER, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
+        If Me._diameter = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_DIAMETER, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
         Return errLog
     End Function
 #End Region
@@ -271,7 +269,7 @@ Public Class WaterValveSpec : Inherits Specification
     Public Overridable Function CheckMinorLossCoefficient(Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog) 'Ensure log will be present.
         If Me.IsNull Then Return errLog
-        If Me._minorLossCoeff < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_MINOR_LOSS, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
+        If Me._minorLossCoeff < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_MINOR_LOSS, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
         Return errLog
     End Function
 #End Region
@@ -311,7 +309,7 @@ Public Class WaterValveSpec : Inherits Specification
     Public Overridable Function TestTCVLossCoefficient(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog) 'Ensure log will be present.
         If Not Me.IsTCV Then Return errLog
-        If potential < 0.0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_TCV_LOSS_COEFF, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
+        If potential < 0.0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_TCV_LOSS_COEFF, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
         Return errLog
     End Function
 #End Region
@@ -411,8 +409,8 @@ Public Class WaterValveSpec : Inherits Specification
     Public Overridable Function TestPressure(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog) 'Ensure log will be present.
         If Not Me.IsPressureValve Then Return errLog
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_PRESSURE, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
-        If potential = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_PRESSURE, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_PRESSURE, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
+        If potential = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_PRESSURE, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
         Return errLog
     End Function
 
@@ -453,8 +451,8 @@ Public Class WaterValveSpec : Inherits Specification
     Public Overridable Function TestFlow(ByVal potential As Double, Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog) 'Ensure log will be present.
         If Not Me.IsFlowValve Then Return errLog
-        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_FLOW, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
-        If potential = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_FLOW, errLog, Me, Driver.LogEntryRegistry, Util.FirstCharUpper(Me.GetTypeAndIDString))
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_FLOW, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
+        If potential = 0 Then LOGENTMGR.AddEntryIf(ERRS.ZERO_FLOW, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString))
         Return errLog
     End Function
 
@@ -523,7 +521,7 @@ Public Class WaterValveSpec : Inherits Specification
             Dim ps As New PropertyStyle(PropertyEntry.LENGTH_STYLE, u)
             pe.AddSubProperty(DIAMETER_TAG, Me.Diameter, "", "", ps, Nothing, Nothing)
             pe.AddSubProperty("MinorLossCoefficient", Me.MinorLossCoefficient, "", "", Nothing, Nothing, Nothing)
-            pe.AddSubProperty(VALVE_TYPE_TAG, Util.GetEnumDisplayValue(Me.ValveType, "Name"), "", "", Nothing, Nothing, Nothing)
+            pe.AddSubProperty(VALVE_TYPE_TAG, Util.UtilFuncs.GetEnumDisplayValue(Me.ValveType, "Name"), "", "", Nothing, Nothing, Nothing)
             If Me.IsPressureValve Then
                 u = Me.PressureUnits.ToUnitString
                 ps = New PropertyStyle(PropertyEntry.LENGTH_STYLE, u)
@@ -544,7 +542,7 @@ Public Class WaterValveSpec : Inherits Specification
     Public Sub SortHeadLossValues()
         'Sort the head loss data so it is always perfectly ordered.  This will allow copies of data to be more easily compared from file state to file state.
         myHeadLoss.ApplySort(GetSortProp(), System.ComponentModel.ListSortDirection.Ascending)
-        myHeadLoss.ApplySort(Nothing, Common.Collections.SortType.MERGE_SORT)
+        myHeadLoss.ApplySort(CType(Nothing, System.Collections.Generic.IComparer(Of Pair(Of Double, Double))), Common.Collections.SortType.MERGE_SORT, Nothing)
     End Sub
 
     ''' <summary>
@@ -619,7 +617,7 @@ Public Class WaterValveSpec : Inherits Specification
     ''' </summary>
     Public Overrides Sub ConvertAllUnits(fromSys As Common.Units.Managed.System, toSys As Common.Units.Managed.System, Optional undos As IUndoPack = Nothing)
         MyBase.ConvertAllUnits(fromSys, toSys, undos)
-        Me(undos) = Me.ConvertDiameter(fromSys, toSys)
+        Diameter(undos) = Me.ConvertDiameter(fromSys, toSys)
         Me.Flow(undos) = Me.ConvertFlow(fromSys, toSys)
         Me.Pressure(undos) = Me.ConvertPressure(fromSys, toSys)
         ' Snapshot the curve before Clear. Otherwise the loop below would read from the list
@@ -627,7 +625,7 @@ Public Class WaterValveSpec : Inherits Specification
         Dim myUndoHLVals As New Common.Collections.List(Of Pair(Of Double, Double))(Me.myHeadLoss)
         ' The cleared and re-added pairs are recorded in their own pack, which is attached to
         ' the caller's pack only when one was given.
-        Dim myUndos As New UndoPack(ICompoundUndoable.BehaviorType.STANDARD)
+        Dim myUndos As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         If undos IsNot Nothing Then undos.Add(myUndos)
         Me.myHeadLoss.Clear(myUndos)
         For Each hlPairVal As Pair(Of Double, Double) In myUndoHLVals
@@ -713,7 +711,7 @@ Public Class WaterValveSpec : Inherits Specification
 
             ' Every value goes through its undoable setter, so each one raises its
             ' Changing/Changed events and is recorded in undos.
-            Me(undos) = otherWVS._diameter
+            Diameter(undos) = otherWVS._diameter
             Me.MinorLossCoefficient(undos) = otherWVS._minorLossCoeff
             Me.ValveType(undos) = otherWVS._type
             Me.Pressure(undos) = otherWVS._pressure
@@ -756,7 +754,7 @@ Public Class WaterValveSpec : Inherits Specification
         If Not Me.TCVLossCoefficient = otherWVS.TCVLossCoefficient Then
             intoDict.Add("TCV Loss Coefficient", New Pair(Of Object, Object)(Me.TCVLossCoefficient, otherWVS.TCVLossCoefficient))
         End If
-        If Not Common.Collections.ItemListEquality(Me.myHeadLoss, otherWVS.myHeadLoss, Nothing) Then
+        If Not Common.Collections.UtilFuncs.ItemListEquality(Me.myHeadLoss, otherWVS.myHeadLoss, Nothing) Then
             Dim s1 As String = MakeHeadLossValList(Me.myHeadLoss)
             Dim s2 As String = MakeHeadLossValList(otherWVS.myHeadLoss)
             intoDict.Add("Head Loss Values", New Pair(Of Object, Object)(s1, s2))
@@ -771,7 +769,7 @@ Public Class WaterValveSpec : Inherits Specification
         ' An empty or Nothing list gives "". Two pairs (0.5, 1.2) and (1, 3) give "[0.5,
         ' 1.2];[1, 3]", with no separator after the last pair.
         Dim retStr As String = ""
-        If Common.Collections.IsNullOrEmpty(fvl) Then Return retStr
+        If Common.Collections.UtilFuncs.IsNullOrEmpty(fvl) Then Return retStr
         For i As Integer = 0 To fvl.Count - 2
             retStr += PairToString(fvl(i)) & ";"
         Next
@@ -820,7 +818,7 @@ Public Class WaterValveSpec : Inherits Specification
             Return False
         End If
 
-        Return Common.Collections.ItemListEquality(Me.myHeadLoss, otherVS.myHeadLoss, Nothing)
+        Return Common.Collections.UtilFuncs.ItemListEquality(Me.myHeadLoss, otherVS.myHeadLoss, Nothing)
 
     End Function
 
@@ -850,7 +848,7 @@ Public Class WaterValveSpec : Inherits Specification
             Return False
         End If
 
-        Return Common.Collections.ItemListEquality(Me.myHeadLoss, otherVS.myHeadLoss, Nothing)
+        Return Common.Collections.UtilFuncs.ItemListEquality(Me.myHeadLoss, otherVS.myHeadLoss, Nothing)
 
     End Function
 
@@ -872,7 +870,7 @@ Public Class WaterValveSpec : Inherits Specification
             Not o1._tcvLossCoeff = o2._tcvLossCoeff Then
             Return False
         End If
-        Return Common.Collections.ItemListEquality(o1.myHeadLoss, o2.myHeadLoss, Nothing)
+        Return Common.Collections.UtilFuncs.ItemListEquality(o1.myHeadLoss, o2.myHeadLoss, Nothing)
     End Operator
 
     '_________________________________________________________
@@ -897,7 +895,7 @@ Public Class WaterValveSpec : Inherits Specification
         into.AddDouble(TCV_LOSS_COEFF_TAG, Me._tcvLossCoeff)
         ' An empty curve is not written at all. Deserialize then falls back to an empty list,
         ' so empty and missing round-trip the same way.
-        If Not Common.Collections.IsNullOrEmpty(Me.myHeadLoss) Then
+        If Not Common.Collections.UtilFuncs.IsNullOrEmpty(Me.myHeadLoss) Then
             into.AddObject(HEAD_LOSS_TAG, Me.myHeadLoss)
         End If
         Return errLog
@@ -907,19 +905,19 @@ Public Class WaterValveSpec : Inherits Specification
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
         ' Fields are written directly, so loading raises no change events and records no undo
         ' steps.
-        Me._diameter = Serialization.ExtractDouble(from, DIAMETER_TAG, 0.0, errLog, Me.StringID, "")
-        Me._minorLossCoeff = Serialization.ExtractDouble(from, MINOR_LOSS_COEFF_TAG, 0.0, errLog, Me.StringID, "")
-        Me._type = CType(Serialization.ExtractInt32(from, VALVE_TYPE_TAG, CInt(Types.FCV), errLog, Me.StringID, ""), Types)
-        Me._pressure = Serialization.ExtractDouble(from, PRESSURE_TAG, 0.0, errLog, Me.StringID, "")
+        Me._diameter = Serialization.UtilFuncs.ExtractDouble(from, DIAMETER_TAG, 0.0, errLog, Me.StringID, "")
+        Me._minorLossCoeff = Serialization.UtilFuncs.ExtractDouble(from, MINOR_LOSS_COEFF_TAG, 0.0, errLog, Me.StringID, "")
+        Me._type = CType(Serialization.UtilFuncs.ExtractInt32(from, VALVE_TYPE_TAG, CInt(Types.FCV), errLog, Me.StringID, ""), Types)
+        Me._pressure = Serialization.UtilFuncs.ExtractDouble(from, PRESSURE_TAG, 0.0, errLog, Me.StringID, "")
         ' When a field is missing from the archive, these defaults apply: valve type FCV, flow
         ' 1.0 and 0.0 for everything else. A loaded record without a flow therefore gets 1.0,
         ' while a newly constructed valve starts at 0.0.
-        Me._flow = Serialization.ExtractDouble(from, FLOW_TAG, 1.0, errLog, Me.StringID, "")
-        Me._tcvLossCoeff = Serialization.ExtractDouble(from, TCV_LOSS_COEFF_TAG, 0.0, errLog, Me.StringID, "")
+        Me._flow = Serialization.UtilFuncs.ExtractDouble(from, FLOW_TAG, 1.0, errLog, Me.StringID, "")
+        Me._tcvLossCoeff = Serialization.UtilFuncs.ExtractDouble(from, TCV_LOSS_COEFF_TAG, 0.0, errLog, Me.StringID, "")
         ' myHeadLoss is declared WithEvents, so assigning a new list here detaches the Handles
         ' methods from the old list and attaches them to this one. When the archive has no
         ' curve, an empty list is used.
-        Me.myHeadLoss = Serialization.ExtractObject(Of ObservableBindingListWithUndo(Of Pair(Of Double, Double)))(from, HEAD_LOSS_TAG, New ObservableBindingListWithUndo(Of Pair(Of Double, Double)), Nothing, Me.StringID, "No Values")
+        Me.myHeadLoss = Serialization.UtilFuncs.ExtractObject(Of ObservableBindingListWithUndo(Of Pair(Of Double, Double)))(from, HEAD_LOSS_TAG, New ObservableBindingListWithUndo(Of Pair(Of Double, Double)), Nothing, Me.StringID, "No Values")
         Return errLog
     End Function
 #End Region
@@ -990,7 +988,7 @@ Public Class WaterValveSpec : Inherits Specification
         ' The event's backing field is Nothing when there are no subscribers, so the addition
         ' context is built only when someone will read it.
         If Not Me.AddingHeadLossValueEvent Is Nothing Then
-            args.Context = MakeAdditionContext(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext(Me, args)
             RaiseEvent AddingHeadLossValue(Me, args)
         End If
     End Sub
@@ -1028,7 +1026,7 @@ Public Class WaterValveSpec : Inherits Specification
     Private Sub myHeadLoss_RemovingItem(ByVal sender As Object, ByVal args As ModifyingListEventArgs(Of Pair(Of Double, Double))) Handles myHeadLoss.RemovingItem
         ' Same pattern as adding: the removal context is built only for existing subscribers.
         If Not Me.RemovingHeadLossValueEvent Is Nothing Then
-            args.Context = MakeRemovalContext(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Me, args)
             RaiseEvent RemovingHeadLossValue(Me, args)
         End If
     End Sub
@@ -1043,7 +1041,7 @@ Public Class WaterValveSpec : Inherits Specification
     Private Sub myHeadLoss_RemovedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of Pair(Of Double, Double))) Handles myHeadLoss.RemovedItem
         Me.RaisePropertyChanged("HeadLossValues")
         ' RemovedHeadLossValue is raised only when a pack came back from the removal helper.
-        Dim undos As IUndoPack = CreateCheckedUndoableListRemove(Me.myHeadLoss, Me.RemovedHeadLossValueEvent, args, PairToString(args.Item), Me, "")
+        Dim undos As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Me.myHeadLoss, Me.RemovedHeadLossValueEvent, args, PairToString(args.Item), Me, "")
         If Not undos Is Nothing Then
             RaiseEvent RemovedHeadLossValue(Me, New ModifiedListWithUndoEventArgs(Of Pair(Of Double, Double))(args, undos))
         End If

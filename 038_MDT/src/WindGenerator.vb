@@ -135,7 +135,7 @@ Public Class WindGenerator
                                                                                  ChangedWindResourceEvent, ChangeWindResourceCanceledEvent,
                                                                                  Sub(s) MyBase.RaisePropertyChanged(s), WIND_RESOURCE_PROP,
                                                                                  "wind resource change",
-                                                                                 BuildChangeDescription(Of WindResource)("Wind Resource", CType(Me, IEntity), _windResource, value),
+                                                                                 Common.Entities.UtilFuncs.BuildChangeDescription(Of WindResource)("Wind Resource", CType(Me, IEntity), _windResource, value),
                                                                                  undos, Nothing, True)
     End Set
   End Property
@@ -296,7 +296,7 @@ Public Class WindGenerator
     If Not MyBase.Equals(other, idMap) Then Return False
     ' Resources are compared through idMap, so a copy whose GUIDs were remapped can still
     ' compare equal.
-    Return EqualsMaybeNull(Of WindResource, WindResource)(Me._windResource, copy._windResource, idMap)
+    Return Common.Entities.UtilFuncs.EqualsMaybeNull(Of WindResource, WindResource)(Me._windResource, copy._windResource, idMap)
   End Function
 
   Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
@@ -419,12 +419,12 @@ Public Class WindGenerator
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(WindGenerator), False)
     ' Placeholder order in the message is {0} generator, {2} microgrid, {1} bus, matching the
     ' argument order used in CheckHasWindResource.
-    LOGENTMGR.Prototype(ERRS.NO_WIND_RESOURCE) = MakePrototype(LogCategories.USABILITY, "{0} of {2}/{1} does not have an assigned wind resource.",
+    LOGENTMGR.Prototype(ERRS.NO_WIND_RESOURCE) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} does not have an assigned wind resource.",
                                                                "A wind generator must have 1 wind resource assigned.",
                                                                {"The type and name of this wind generator.",
                                                                 "The type and name of the owner of this wind generator.",
                                                                 "The type and name of the microgrid owner of this wind generator."})
-    LOGENTMGR.Prototype(ERRS.UNRESOLVED_RESOURCE) = MakePrototype(LogCategories.PROGRAM, "{0} of {2}/{1} was unable to resolve the wind resource references from the current site input.  The ID not found is {3}.",
+    LOGENTMGR.Prototype(ERRS.UNRESOLVED_RESOURCE) = MakePrototype(LogCategories.Error, "{0} of {2}/{1} was unable to resolve the wind resource references from the current site input.  The ID not found is {3}.",
                                                                   "This issue can only be the result of a bug in the application.  " &
                                                                   "Unfortunately, beyond the unique identifier, no other information about the unresolved wind resource is available.  Please contact the developers with this issue.  " &
                                                                   "In the meantime, you will have to reassign the resource to this generator.",
@@ -432,7 +432,7 @@ Public Class WindGenerator
                                                                    "The type and name of the owner of this wind generator.",
                                                                    "The type and name of the microgrid owner of this wind generator.",
                                                                    "The unique identifier of the wind resource that cannot be found."})
-    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.USABILITY, "{0} is not part of a bus or a bus design option.",
+    LOGENTMGR.Prototype(ERRS.UNOWNED) = MakePrototype(LogCategories.Error, "{0} is not part of a bus or a bus design option.",
                                                       "This can happen when a generator is created but not explicitly added to a bus or bus design option.",
                                                       {"The type and name of the this generator."})
 

@@ -7,6 +7,7 @@ Imports Common.Logging
 Imports Common.Serialization
 Imports Common.Tuples
 Imports Common.Util
+Imports Tuples = Common.Tuples.UtilFuncs
 
 Partial Public Class WindmillTextImporter
     Inherits Common.Serialization.BasicImporterImpl
@@ -192,7 +193,7 @@ Partial Public Class WindmillTextImporter
         ParseTxtFile(fromFile, undos, errLog)
 
         ' The first item is always Nothing; only the log carries results.
-        Return Util.MakePair(CType(Nothing, WaterNetwork), errLog)
+        Return Util.UtilFuncs.MakePair(CType(Nothing, WaterNetwork), errLog)
     End Function
 
     Private Sub ParseTxtFile(fromFile As String, undos As Undoing.IUndoPack, errLog As Log)
@@ -330,6 +331,17 @@ Partial Public Class WindmillTextImporter
             End If
 
             index = UpdateProgress(showProg, index, _parents.Count, 50)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Registers the microgrid entities of <paramref name="items"/> in the name map under their names,
+    ''' so that parents named in the file can be found among the entities the microgrid already holds.
+    ''' A name already in the map keeps its first entity.
+    ''' </summary>
+    Private Sub LoadAllNames(Of T As IMicrogridEntity)(items As IEnumerable(Of T))
+        For Each item In items
+            If Not _nameMap.ContainsKey(item.StringID) Then _nameMap.Add(item.StringID, item)
         Next
     End Sub
 
@@ -513,6 +525,27 @@ Partial Public Class WindmillTextImporter
 
             _parents.Add(sw, prntName)
             _nameMap.Add(name, sw)
+
+            index = UpdateProgress(showProg, index, lines.Count, 100)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Each consumer becomes a load section joined by a new line to the bus it names as parent. A
+    ''' parent that is a line stands for the bus at that line's far end. A consumer whose parent
+    ''' resolves to no bus is skipped.
+    ''' </summary>
+    Private Sub ParseConsumerLines(lines As List(Of String), undos As Undoing.IUndoPack, errLog As Log)
+        Dim showProg = lines.Count >= 500
+        Dim index = 0
+        For Each l In lines
+            Dim dict = ParseLineElements(l, CONSUMER_HEADERS)
+
+            Dim name = dict("Element Name")
+            Dim parent = FindParent(dict("Parent Name"))
+            Dim prntBus = TryCast(parent, Bus)
+            If prntBus Is Nothing AndAlso TypeOf parent Is Line Then prntBus = TryCast(DirectCast(parent, Line).SecondNode, Bus)
+            If prntBus IsNot Nothing Then ConnectLoadToBusUsingLine(name, prntBus)
 
             index = UpdateProgress(showProg, index, lines.Count, 100)
         Next

@@ -292,7 +292,9 @@ Public Class NaturalGasGeneratorSpec
     ' chain put there.
     Me.StartProbabilities.Clear()
 
-    Me.StartProbabilities.AddRange(oProbabilities)
+    For Each prob As Double In oProbabilities
+      Me.StartProbabilities.Add(prob)
+    Next
     Me.StartFailureMTTR = UtilFuncs.ParseDistributionDBString(specRow.StartFailMTTRDistStr, False)
 
     Me.OperationalCost = specRow.OpCost

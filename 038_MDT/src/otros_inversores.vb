@@ -24,7 +24,7 @@ Public Class TransformerOption
         ' and wind generators belong to a bus and use InstallBusEntitySpec. The two callbacks
         ' let the shared helper remove the entity from, or assign the chosen spec to, the
         ' realization without knowing its type.
-        InstallMicrogridEntitySpec(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveTransformer(ent), Sub(b, ent, spec) b.TransformerSpecification(ent) = spec)
+        InstallMicrogridEntitySpec(Of Transformer, TransformerOption, TransformerSpec)(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveTransformer(ent), Sub(b, ent, spec) b.TransformerSpecification(ent) = spec)
     End Sub
     Public Overrides Function ComputePurchaseCost(subOpt As ModelTechnologySuboption) As Decimal
         ' Any SpecificationSuboption(Of TransformerSpec) is accepted, not only
@@ -173,7 +173,7 @@ Public Class UPSOption
     Public Overrides Sub Install(subOpt As ModelTechnologySuboption, into As MicrogridRealization)
         ' A UPS belongs to a bus, so the bus-level helper is used here. ResolveAllReferences
         ' likewise searches each bus rather than a grid-wide list.
-        InstallBusEntitySpec(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveUPS(ent), Sub(b, ent, spec) b.UPSSpecification(ent) = spec)
+        InstallBusEntitySpec(Of UninterruptiblePowerSupply, UPSOption, UPSSpec)(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveUPS(ent), Sub(b, ent, spec) b.UPSSpecification(ent) = spec)
     End Sub
     Public Overrides Function ComputePurchaseCost(subOpt As ModelTechnologySuboption) As Decimal
         ' Any SpecificationSuboption(Of UPSSpec) is accepted. Any other suboption type raises
@@ -310,7 +310,7 @@ Public Class WindGeneratorOption
     Public Overrides Sub Install(subOpt As ModelTechnologySuboption, into As MicrogridRealization)
         ' A wind generator belongs to a bus, so the bus-level helper is used, matching the
         ' per-bus search in ResolveAllReferences.
-        InstallBusEntitySpec(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveWindGenerator(ent), Sub(b, ent, spec) b.WindGeneratorSpecification(ent) = spec)
+        InstallBusEntitySpec(Of WindGenerator, WindGeneratorOption, WindGeneratorSpec)(Entity, Me, subOpt, into, Sub(b, ent) b.RemoveWindGenerator(ent), Sub(b, ent, spec) b.WindGeneratorSpecification(ent) = spec)
     End Sub
     Public Overrides Function ComputePurchaseCost(subOpt As ModelTechnologySuboption) As Decimal
         ' Any SpecificationSuboption(Of WindGeneratorSpec) is accepted. Any other suboption

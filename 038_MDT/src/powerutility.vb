@@ -109,7 +109,7 @@ Public Class PowerUtility
     ''' The prototype must be registered before any NO_DBTS entry can be added to a log.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(ERRS.NO_DBTS) = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.WRONG_VALUE, "{0} does not have any assigned design basis threats.",
+        LOGENTMGR.Prototype(ERRS.NO_DBTS) = Common.Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.Error, "{0} does not have any assigned design basis threats.",
             "The power utility must have DBTs in order for the islanded simulator to do anything.",
             "The type and name of the power utility.")
     End Sub

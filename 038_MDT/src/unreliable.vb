@@ -52,7 +52,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
   Private Shared ReadOnly LOGENTMGR As LogEntryManager(Of Integer) = New LogEntryManager(Of Integer)(GetType(Unreliable(Of FMT)), False)
 
   Private Shared ReadOnly Property NoFailModesPrototype() As LogEntryPrototype = _
-    Logging.MakePrototypeWithBulk(LogCategories.CONFIG,
+    Logging.UtilFuncs.MakePrototypeWithBulk(LogCategories.Error,
                                   "{0} does not have any assigned failure modes.",
                                   "An unreliable entity that has no failure modes is effectively perfectly reliable.  If this is your intent for this entity, then you can safely ignore this message.",
                                   "{0} entities do not have any assigned failure modes.",
@@ -285,7 +285,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
     '------------
     ' Build the undo pack if we haven't been given one
     '------------
-    If undos Is Nothing Then undos = BuildCopyFromUndoPack(other, Me)
+    If undos Is Nothing Then undos = Common.Entities.UtilFuncs.BuildCopyFromUndoPack(other, Me)
 
     MyBase.CopyFrom(other, copyUID, undos)
 
@@ -425,7 +425,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
     '---------------
     ' Serialize Failure Modes
     '---------------
-    SerializeEntities(Of FMT)(into, myFailModes, typeTag, errLog)
+    Common.Entities.UtilFuncs.SerializeEntities(Of FMT)(into, myFailModes, typeTag, errLog)
 
     Return errLog
 
@@ -438,7 +438,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
     '--------------
     ' Deserialize Failure Modes
     '--------------
-    DeserializeEntities(Of FMT)(typeTag, from, errLog, myFailModes, False)
+    Common.Entities.UtilFuncs.DeserializeEntities(Of FMT)(typeTag, from, errLog, myFailModes, False)
 
     Return errLog
 
@@ -499,7 +499,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
     '---------------
     ' Make sure we have unique failure modes.
     '---------------
-    If Not CheckIDUniqueness(Of FMT)(args.Item.StringID, myFailModes) Then args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the " & TypeName & ".", LogCategories.NAMING)
+    If Not CheckIDUniqueness(Of FMT)(args.Item.StringID, myFailModes) Then args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the " & TypeName & ".", LogCategories.Error)
 
   End Sub
 
@@ -534,7 +534,7 @@ Public MustInherit Class Unreliable(Of FMT As {FailureMode, New})
     '----------------
     ' Keep all of our failure modes that we tied to keys and added as entities.
     '----------------
-    TieObservableCollectionOfEntityWithUndo(Of Guid, Unreliable(Of FMT), FMT)(Me,
+    Common.Entities.UtilFuncs.TieObservableCollectionOfEntityWithUndo(Of Guid, Unreliable(Of FMT), FMT)(Me,
                                                                              myFailModes,
                                                                              "FailureModes",
                                                                              "FailureMode",

@@ -3,7 +3,7 @@ Imports MELVARIA.Undoing
 Imports MELVARIA.Data
 Imports MELVARIA.DB
 Imports dbU = MELVARIA.DB.Extensions
-Namespace Global.MELVARIA
+Namespace Global.MDT
     ''' <summary>
     ''' Undo step that keeps the given listener detached from the period's load data while that data
     ''' is restored.

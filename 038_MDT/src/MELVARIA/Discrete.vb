@@ -19,7 +19,7 @@ Imports Common.Util
 
 #End Region
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
   ''' <summary>
   ''' Represents a discrete distribution
@@ -65,10 +65,10 @@ Namespace Global.MELVARIA
     <NonSerialized> Public Event AfterRemovingDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifyingListEventArgs(Of DiscreteEntry))
     <NonSerialized> Public Event RemovedDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifiedListWithUndoEventArgs(Of DiscreteEntry))
     <NonSerialized> Public Event RemoveDiscreteEntryCanceled As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifyListCanceledEventArgs(Of DiscreteEntry))
-    <NonSerialized> Public Event MovingDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifyingListEventArgs(Of DiscreteEntry))
-    <NonSerialized> Public Event AfterMovingDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifyingListEventArgs(Of DiscreteEntry))
-    <NonSerialized> Public Event MovedDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifiedListWithUndoEventArgs(Of DiscreteEntry))
-    <NonSerialized> Public Event MoveDiscreteEntryCanceled As Common.Events.UtilFuncs.EventHandler(Of Discrete, ModifyListCanceledEventArgs(Of DiscreteEntry))
+    <NonSerialized> Public Event MovingDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, MovingListItemEventArgs(Of DiscreteEntry))
+    <NonSerialized> Public Event AfterMovingDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, MovingListItemEventArgs(Of DiscreteEntry))
+    <NonSerialized> Public Event MovedDiscreteEntry As Common.Events.UtilFuncs.EventHandler(Of Discrete, MovedListItemWithUndoEventArgs(Of DiscreteEntry))
+    <NonSerialized> Public Event MoveDiscreteEntryCanceled As Common.Events.UtilFuncs.EventHandler(Of Discrete, MoveListItemCanceledEventArgs(Of DiscreteEntry))
     <NonSerialized> Public Event ChangeUnitsCanceled(sender As IDistribution, args As ModifyValueCanceledEventArgs(Of String)) _
       Implements IDistribution.ChangeUnitsCanceled
     <NonSerialized> Public Event ChangedUnits(sender As IDistribution, args As ModifiedValueWithUndoEventArgs(Of String)) _
@@ -112,8 +112,7 @@ Namespace Global.MELVARIA
 
 #Region "Public Methods"
 
-    Public Overrides Function ToString() As String _
-      Implements IDistribution.ToString
+    Public Overrides Function ToString() As String
       Return ToValueString(Common.Util.UtilFuncs.GetDisplayName(Me, "DisplayName"))
     End Function
 
@@ -178,7 +177,7 @@ Namespace Global.MELVARIA
     End Function
 
     Public Function CheckDistribution() As Log _
-      Implements IDistribution.Check
+      Implements IDistribution.CheckDistribution
       Return CheckDistribution(New Log())
     End Function
 
@@ -205,7 +204,7 @@ Namespace Global.MELVARIA
           ' Every duplicate pair is logged, so a value that occurs three times produces three
           ' messages.
           If v2.Value = v.Value Then _
-            errLog.AddEntry(LogCategories.ValueError,
+            errLog.AddEntry(LogCategories.Error,
                             "A discrete distribution must have unique values. " & v2.Value.ToString() &
                             " occurs more than once.", Nothing)
         Next
@@ -213,12 +212,12 @@ Namespace Global.MELVARIA
       Return errLog
     End Function
 
-    Public Function CheckDistribution(ByVal errLog As Log) As Log
+    Public Function CheckDistribution(ByVal errLog As Log) As Log Implements IDistribution.CheckDistribution
       ValidateLog(errLog)
       ' An empty distribution reports only this error; the uniqueness, entry and sum checks are
       ' skipped.
       If myValues.Count = 0 Then
-        errLog.AddEntry(LogCategories.ValueError,
+        errLog.AddEntry(LogCategories.Error,
                         "A discrete distribution must have at least 1 value defined.", Nothing)
       Else
         CheckUniqueValues(errLog)
@@ -227,7 +226,7 @@ Namespace Global.MELVARIA
         ' drift. A sum of 1.0000000000000002 still passes as 100.
         Dim dTotalProbability = myValues.Sum(Function(v) v.Probability) * 100
         If Math.Round(dTotalProbability, 10) <> 100.0 Then
-          errLog.AddEntry(LogCategories.ValueError,
+          errLog.AddEntry(LogCategories.Error,
                           "The sum of probabilities of a discrete distribution must be 100%.  The current sum is " _
                           & dTotalProbability & "%.", Nothing)
         End If
@@ -342,7 +341,7 @@ Namespace Global.MELVARIA
       Implements IDistribution.CurrentErrorBehavior
       Get
         ' The behaviour is fixed, and the setter below ignores what it is given.
-        Return IDistribution.ErrorBehavior.ReturnMaxError
+        Return IDistribution.ErrorBehavior.Ignore
       End Get
       Set(value As IDistribution.ErrorBehavior)
         'Do nothing
@@ -355,7 +354,9 @@ Namespace Global.MELVARIA
       Dim toReturn As New List(Of Pair(Of Double, Double))(myValues.Count)
 
       ' Pairs are (value, probability) in list order, not sorted.
-      myValues.Transform(toReturn, Function(v) MakePair(v.Value, v.Probability))
+      For Each v As DiscreteEntry In myValues
+        toReturn.Add(MakePair(v.Value, v.Probability))
+      Next
 
       Return toReturn
 
@@ -502,12 +503,11 @@ Namespace Global.MELVARIA
       Throw New Exception("VariateGenerator is currently not implemented for the discrete distribution")
     End Function
 
-    Public Function Range() As Pair(Of Double, Double)
+    Public Function Range() As Pair(Of Double, Double) Implements IDistribution.Range
       If myValues.IsNullOrEmpty() Then Throw New InvalidOperationException(
             "The range of this discrete distribution cannot be determined because there are no entries.")
       ' Unlike Support, this includes zero-probability entries and throws on an empty list.
-      Dim minMax = myValues.MinMax(Function(v1, v2) v1.Value.CompareTo(v2.Value))
-      Return MakePair(minMax.Item1.Value, minMax.Item2.Value)
+      Return MakePair(myValues.Min(Function(v As DiscreteEntry) v.Value), myValues.Max(Function(v As DiscreteEntry) v.Value))
     End Function
 
     Public Overrides Function Equals(obj As Object) As Boolean
@@ -637,7 +637,7 @@ Namespace Global.MELVARIA
       ' The context text and forwarded events are only built when there is a subscriber to them.
       If AddingDiscreteEntryEvent IsNot Nothing OrElse
          ChangingParameterEvent IsNot Nothing Then
-        args.Context = MakeAdditionContext("discrete distribution", "entry " & args.Item.ToString())
+        args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("discrete distribution", "entry " & args.Item.ToString())
         RaiseEvent AddingDiscreteEntry(Me, args)
         RaiseEvent ChangingParameter(Me,
                                      New ModifyingValueEventArgs(Of Double)(Double.NaN, args.Item.Value, "", False))
@@ -684,7 +684,7 @@ Namespace Global.MELVARIA
       Handles myValues.RemovingItem
       If RemovingDiscreteEntryEvent IsNot Nothing OrElse
          ChangingParameterEvent IsNot Nothing Then
-        args.Context = MakeRemovalContext("discrete distribution", "entry " & args.Item.ToString())
+        args.Context = Common.Entities.UtilFuncs.MakeRemovalContext("discrete distribution", "entry " & args.Item.ToString())
         RaiseEvent RemovingDiscreteEntry(Me, args)
         RaiseEvent ChangingParameter(Me,
                                      New ModifyingValueEventArgs(Of Double)(Double.NaN, args.Item.Value, "", False))

@@ -16,7 +16,7 @@ Imports Common.Serialization
 Imports Common.ManagedUnits
 Imports Common.Numeric
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public NotInheritable Class Driver
     Inherits Common.Entities.Entity
 

@@ -11,7 +11,7 @@ Imports Common.Logging
 Imports Common.DataManagement
 Imports Common.Progression
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     Partial Public NotInheritable Class Driver
         Inherits Entity

@@ -13,7 +13,7 @@ Imports Common.Undoing
 Imports Common.Util
 
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
     ''' <summary>
     ''' A distribution that holds one stored value. CDF returns that value whatever x is, and
     ''' equality compares only that value. Most statistics throw instead of returning a result.
@@ -24,7 +24,7 @@ Namespace Global.MELVARIA
     Public Class FixedCDFDist
         Inherits PropertyChangedBase
         Implements IDistribution
-        Implements ISerializable
+        Implements System.Runtime.Serialization.ISerializable
         Implements IDeserializationCallback
         Implements IEqualityComparer(Of FixedCDFDist)
 
@@ -179,22 +179,22 @@ Namespace Global.MELVARIA
             Return Me.ToValueString(Common.Util.UtilFuncs.GetDisplayName(Of FixedCDFDist)(Me, "DisplayName"))
         End Function
 
-        Public Function ToShortDetailString() As String Implements IExpressibleInShortDetail.ToShortDetailString
+        Public Function ToShortDetailString() As String Implements IDistribution.ToShortDetailString
             Return Me.ToShortDetailString(";")
         End Function
 
         ''' <summary>
         ''' Always produces "D[value]"; for example, 0.25 gives "D[0.25]".
         ''' </summary>
-        Public Function ToShortDetailString(delim As String) As String Implements IExpressibleInShortDetail.ToShortDetailString
+        Public Function ToShortDetailString(delim As String) As String Implements IDistribution.ToShortDetailString
             Return Me.ToValueString("D")
         End Function
 
-        Public Function ToDetailString() As String Implements IExpressible.ToDetailString
+        Public Function ToDetailString() As String Implements IDistribution.ToDetailString
             Return Me.ToDetailString(";")
         End Function
 
-        Public Function ToDetailString(delim As String) As String Implements IExpressible.ToDetailString
+        Public Function ToDetailString(delim As String) As String Implements IDistribution.ToDetailString
             ' Same bracketed form as ToString, built from the display name and the value.
             Return Common.Util.UtilFuncs.GetDisplayName(Of FixedCDFDist)(Me, "DisplayName") & "[" & Me._fixedValue & "]"
         End Function
@@ -355,7 +355,7 @@ Namespace Global.MELVARIA
         Public Property CurrentErrorBehavior() As IDistribution.ErrorBehavior _
                                                Implements IDistribution.CurrentErrorBehavior
             Get
-                Return IDistribution.ErrorBehavior.ErrorBehaviorThrowException
+                Return IDistribution.ErrorBehavior.Throw
             End Get
             Set(value As IDistribution.ErrorBehavior)
                 ' does not permit change
@@ -366,7 +366,7 @@ Namespace Global.MELVARIA
         ''' Exactly one point, with both halves equal to the fixed value; for example, 0.4 gives
         ''' (0.4, 0.4).
         ''' </summary>
-        Public Function CriticalPoints() As IReadOnlyList(Of Pair(Of Double, Double)) Implements IContinuousDistribution.CriticalPoints
+        Public Function CriticalPoints() As System.Collections.Generic.IReadOnlyList(Of Pair(Of Double, Double)) Implements IContinuousDistribution.CriticalPoints
             Dim critPoints As List(Of Pair(Of Double, Double)) = New List(Of Pair(Of Double, Double))()
             critPoints.Add(Common.Util.UtilFuncs.MakePair(Of Double, Double)(Me._fixedValue, Me._fixedValue))
             Return critPoints
@@ -476,7 +476,7 @@ Namespace Global.MELVARIA
         ''' The key "FixedValue" must match the one read by the deserialization constructor. Only
         ''' the fixed value is written.
         ''' </summary>
-        Public Sub GetObjectData(info As SerializationInfo, context As StreamingContext) Implements ISerializable.GetObjectData
+        Public Sub GetObjectData(info As SerializationInfo, context As StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
             info.AddValue("FixedValue", Me._fixedValue)
         End Sub
 

@@ -10,7 +10,7 @@ Imports Common.Util
 Imports Common.Undoing
 Imports System.Drawing
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
   ''' <summary>
   ''' Base for grouping items of a network site.
   ''' </summary>
@@ -194,16 +194,16 @@ Namespace Global.MELVARIA
       End Set
     End Property
     ''' <summary>
-    ''' Because this is the Default property, group(undos) = rect sets the bounds.
+    ''' group.Bounds(undos) = rect sets the bounds within the given pack.
     ''' </summary>
-    Default Public WriteOnly Property Bounds(ByVal undos As IUndoPack) As RectangleF
+    Public WriteOnly Property Bounds(ByVal undos As IUndoPack) As RectangleF
       Set(ByVal value As RectangleF)
         ' Assigning the current rectangle raises no events and records nothing to undo.
         If value <> _rect Then UndoManager.ExecuteUndoablePropertyChange(Me, BOUNDS_TAG,
                                                                          _rect, value,
                                                                          ChangingBoundsEvent, AfterChangingBoundsEvent, ChangedBoundsEvent, ChangeBoundsCanceledEvent,
                                                                          Sub(s) RaisePropertyChanged(s),
-                                                                         BOUNDS_PROP, "bounds change", BuildChangeDescription(BOUNDS_TAG, Me, _rect, value),
+                                                                         BOUNDS_PROP, "bounds change", Common.Entities.UtilFuncs.BuildChangeDescription(BOUNDS_TAG, Me, _rect, value),
                                                                          undos, Nothing, True)
       End Set
     End Property
@@ -223,7 +223,7 @@ Namespace Global.MELVARIA
                                                   _color, value,
                                                   ChangingColorEvent, AfterChangingColorEvent, ChangedColorEvent, ChangeColorCanceledEvent,
                                                   Sub(s) RaisePropertyChanged(s),
-                                                  COLOR_PROP, "color change", BuildChangeDescription(COLOR_TAG, Me, _color, value),
+                                                  COLOR_PROP, "color change", Common.Entities.UtilFuncs.BuildChangeDescription(COLOR_TAG, Me, _color, value),
                                                   undos, Nothing, True)
       End Set
     End Property
@@ -245,7 +245,7 @@ Namespace Global.MELVARIA
                                                                              ChangingTextAlignmentEvent, AfterChangingTextAlignmentEvent, ChangedTextAlignmentEvent, ChangeTextAlignmentCanceledEvent,
                                                                              Sub(s) RaisePropertyChanged(s),
                                                                              TXT_ALIGN_PROP, "text alignment change",
-                                                                             BuildChangeDescription("Text Alignment", Me, _txtAlign, value),
+                                                                             Common.Entities.UtilFuncs.BuildChangeDescription("Text Alignment", Me, _txtAlign, value),
                                                                              undos, Nothing, True)
       End Set
     End Property
@@ -267,7 +267,7 @@ Namespace Global.MELVARIA
                                                                                      _txtFont, value,
                                                                                      ChangingTextFontEvent, AfterChangingTextFontEvent, ChangedTextFontEvent, ChangeTextFontCanceledEvent,
                                                                                      Sub(s) RaisePropertyChanged(s),
-                                                                                     TXT_FONT_PROP, "text font change", BuildChangeDescription("Text Font", Me, _txtFont, value),
+                                                                                     TXT_FONT_PROP, "text font change", Common.Entities.UtilFuncs.BuildChangeDescription("Text Font", Me, _txtFont, value),
                                                                                      undos, Nothing, True)
       End Set
     End Property

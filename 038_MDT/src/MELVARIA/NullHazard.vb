@@ -1,5 +1,5 @@
 Imports MDT
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary>
 ''' Main class for defining a Null hazard. 
 ''' </summary>

@@ -16,7 +16,7 @@ Imports MELVARIA.Options.ParameterStudy
 Imports MELVARIA.UI.Interfaces
 Imports MELVARIA.UI.Validation
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class ParameterStudyConfig
 
 #Region "Events"
@@ -24,62 +24,62 @@ Partial Public Class ParameterStudyConfig
   ''' <summary>
   ''' Occurs when deleting <paramref name="item"/>.
   ''' </summary>
-  Public Event RemovingNaturalGasGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of NaturalGasGeneratorSpec))
+  Public Event RemovingNaturalGasGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of NaturalGasGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after removing <paramref name="item"/>.
   ''' </summary>
-  Public Event AfterRemovingNaturalGasGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of NaturalGasGeneratorSpec))
+  Public Event AfterRemovingNaturalGasGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of NaturalGasGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after deleting <paramref name="item"/>.
   ''' </summary>
-  Public Event RemovedNaturalGasGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of NaturalGasGeneratorSpec))
+  Public Event RemovedNaturalGasGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of NaturalGasGeneratorSpec))
 
   ''' <summary>
   ''' Occurs when in the process of deleting <paramref name="item"/> and it is canceled.
   ''' </summary>
-  Public Event RemoveNaturalGasGeneratorSpecCanceled As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of NaturalGasGeneratorSpec))
+  Public Event RemoveNaturalGasGeneratorSpecCanceled As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of NaturalGasGeneratorSpec))
 
   ''' <summary>
   ''' Occurs when adding <paramref name="item"/>.
   ''' </summary>
-  Public Event AddingWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
+  Public Event AddingWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after adding <paramref name="item"/>.
   ''' </summary>
-  Public Event AfterAddingWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
+  Public Event AfterAddingWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after adding <paramref name="item"/>.
   ''' </summary>
-  Public Event AddedWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of WindGeneratorSpec))
+  Public Event AddedWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs when in the process of adding <paramref name="item"/> and it is canceled.
   ''' </summary>
-  Public Event AddWindGeneratorSpecCanceled As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of WindGeneratorSpec))
+  Public Event AddWindGeneratorSpecCanceled As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs when deleting <paramref name="item"/>.
   ''' </summary>
-  Public Event RemovingWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
+  Public Event RemovingWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after removing <paramref name="item"/>.
   ''' </summary>
-  Public Event AfterRemovingWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
+  Public Event AfterRemovingWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyingListEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs after deleting <paramref name="item"/>.
   ''' </summary>
-  Public Event RemovedWindGeneratorSpec As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of WindGeneratorSpec))
+  Public Event RemovedWindGeneratorSpec As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifiedListWithUndoEventArgs(Of WindGeneratorSpec))
 
   ''' <summary>
   ''' Occurs when in the process of deleting <paramref name="item"/> and it is canceled.
   ''' </summary>
-  Public Event RemoveWindGeneratorSpecCanceled As UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of WindGeneratorSpec))
+  Public Event RemoveWindGeneratorSpecCanceled As Common.Events.UtilFuncs.EventHandler(Of ParameterStudyConfig, ModifyListCanceledEventArgs(Of WindGeneratorSpec))
 
 #End Region
 

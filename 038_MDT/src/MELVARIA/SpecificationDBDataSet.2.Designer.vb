@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports MDT
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class SpecificationDBDataSet
     Inherits Global.System.Data.DataSet
     
@@ -84,6 +84,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnRevision = New Global.System.Data.DataColumn("Revision", GetType(Integer), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnRevision)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnTitle.AllowDBNull = false
@@ -390,6 +391,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnLevel = New Global.System.Data.DataColumn("Level", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnLevel)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnTankID.AllowDBNull = false

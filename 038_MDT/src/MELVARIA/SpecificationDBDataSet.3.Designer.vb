@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports MDT
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class SpecificationDBDataSet
     Inherits Global.System.Data.DataSet
     
@@ -386,6 +386,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnMinorLossCoeff = New Global.System.Data.DataColumn("MinorLossCoeff", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnMinorLossCoeff)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnGuid.AllowDBNull = false

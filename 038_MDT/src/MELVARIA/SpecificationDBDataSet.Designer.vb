@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports MDT
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class SpecificationDBDataSet
     Inherits Global.System.Data.DataSet
     
@@ -83,6 +83,7 @@ Partial Public Class SpecificationDBDataSet
             Me.columnHeadLoss = New Global.System.Data.DataColumn("HeadLoss", GetType(Double), Nothing, Global.System.Data.MappingType.Element)
             MyBase.Columns.Add(Me.columnHeadLoss)
             Me.Constraints.Add(New Global.System.Data.UniqueConstraint("Constraint1", New Global.System.Data.DataColumn() {Me.columnId}, true))
+            Me.columnId.AutoIncrement = true
             Me.columnId.AllowDBNull = false
             Me.columnId.Unique = true
             Me.columnValveID.AllowDBNull = false

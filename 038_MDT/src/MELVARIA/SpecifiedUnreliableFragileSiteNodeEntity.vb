@@ -13,7 +13,7 @@ Imports Common.Serialization
 Imports Common.Tuples
 Imports Common.Undoing
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>An <see cref="IFlowNode">IFlowNode</see> that additionally has a location on a diagram; conceptually, the node represents
     ''' a distinct geographical location in the real world, in which an <see cref="IResource">IResource</see> passes into or out of from some <see cref="IFlowAgent"/></summary>
@@ -27,7 +27,7 @@ Namespace Global.MELVARIA
         ''' </summary>
         Private _loc As New PointF(-1, -1)
 
-        Public MustOverride ReadOnly Property MinConnections As Integer
+        Public MustOverride ReadOnly Property MinConnections As Integer Implements INode.MinConnections
 
         ''' <summary>
         ''' Type.EmptyTypes selects the parameterless Location. Without it, the lookup would also
@@ -70,7 +70,7 @@ Namespace Global.MELVARIA
                     Sub(s) RaisePropertyChanged(s),
                     LOC_PROP,
                     "location change",
-                    BuildChangeDescription(Of PointF)(LOC_TAG, Me, Location, value),
+                    Common.Entities.UtilFuncs.BuildChangeDescription(Of PointF)(LOC_TAG, Me, Location, value),
                     undos,
                     Nothing,
                     True)

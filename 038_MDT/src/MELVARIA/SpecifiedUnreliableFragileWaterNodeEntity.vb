@@ -16,7 +16,7 @@ Imports Common.Units.Managed
 Imports Common.Util
 Imports Common.Undoing
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>
     ''' Provides a base class for water entities that must be tied to a water node in order to serve as part of some
@@ -51,7 +51,7 @@ Namespace Global.MELVARIA
             End Set
         End Property
 
-        Public WriteOnly Property WaterNetwork(ByVal undos As IUndoPack) As WaterNetwork
+        Public WriteOnly Property WaterNetwork(ByVal undos As IUndoPack) As WaterNetwork Implements IWaterEntity.WaterNetwork
             Set(ByVal wn As WaterNetwork)
                 ' Assigning the same network instance does nothing: no events are raised and no
                 ' undo entry is made. This matches the reference-equality comparer passed below.
@@ -63,7 +63,7 @@ Namespace Global.MELVARIA
                 UndoManager.ExecuteUndoablePropertyChange(Of IWaterEntity, WaterNetwork)(Me, StringID, "WaterNetwork", myWaterNet, wn,
                     ChangingWaterNetworkEvent, AfterChangingWaterNetworkEvent, ChangedWaterNetworkEvent, ChangeWaterNetworkCanceledEvent,
                     Sub(s As String) MyBase.RaisePropertyChanged(s), WN_PROP, "WaterNetwork",
-                    BuildChangeDescription("water network", Me.TypeName, Me.WaterNetwork, wn),
+                    Common.Undoing.UtilFuncs.BuildChangeDescription("water network", Me.TypeName, Me.WaterNetwork, wn),
                     undos, ReferenceEqualityComparer(Of WaterNetwork).INSTANCE, True)
 
             End Set
@@ -88,7 +88,7 @@ Namespace Global.MELVARIA
         End Property
 
 
-        Public MustOverride Sub Install(ByVal into As WaterNetwork, Optional ByVal undos As IUndoPack = Nothing) _
+        Public MustOverride Overloads Sub Install(ByVal into As WaterNetwork, Optional ByVal undos As IUndoPack = Nothing) _
         Implements IWaterNode.Install
 
         Public MustOverride ReadOnly Property ControlAttributes As IEnumerable(Of WaterControlAttribute) _
@@ -240,6 +240,24 @@ Namespace Global.MELVARIA
 
         Public Sub New(ByVal wn As WaterNetwork)
             MyClass.New(wn, String.Empty)
+        End Sub
+
+        ''' <summary>
+        ''' The node joins the network's site and takes the network directly (no undo entry, no
+        ''' events); it is not added to any of the network's collections.
+        ''' </summary>
+        Public Sub New(ByVal wn As WaterNetwork, ByVal name As String)
+            MyBase.New(wn?.Site, name)
+            myWaterNet = wn
+        End Sub
+
+        ''' <summary>
+        ''' Copies <paramref name="copy"/> into <paramref name="forWN"/> and that network's site.
+        ''' </summary>
+        Public Sub New(ByVal copy As SpecifiedUnreliableFragileWaterNodeEntity(Of SpecT), ByVal forWN As WaterNetwork,
+                       Optional ByVal copyUID As Boolean = False)
+            MyBase.New(copy, If(forWN?.Site, copy.Site), copyUID)
+            myWaterNet = forWN
         End Sub
 
 

@@ -6,7 +6,7 @@ Imports Common.Logging
 Imports Common.Reflection
 Imports Common.Serialization
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
   ''' <summary>
   ''' Common base for both the stored load configurations
   ''' </summary>
@@ -65,7 +65,7 @@ Namespace Global.MELVARIA
       'This is separate so that if future prototypes are added for new versions, the ordering will
       'be preserved.
       LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_ERR) =
-        MakePrototype(LogCategories.ERR,
+        MakePrototype(LogCategories.Error,
               "File {0} for {1} cannot be found.",
               "The data file for a stored load configuration cannot be found.  If this profile was created on a different machine then the indicated data file must be retrieved and put into the proper location on this machine.  Otherwise, if the data file was moved or removed, it must be retrieved for this profile to be usable.",
               New String() {"The file in which this load configuration is stored (which cannot be found).",
@@ -75,7 +75,7 @@ Namespace Global.MELVARIA
       'This is separate so that if future prototypes are added for new versions, the ordering will
       'be preserved.
       LOGENTMGR.Prototype(ERRS.FILE_NOT_FOUND_WARN) =
-        MakePrototype(LogCategories.WARN,
+        MakePrototype(LogCategories.Warning,
               "File {0} for {1} cannot be found.",
               "The data file for a stored load configuration cannot be found.  If this profile was created on a different machine then the indicated data file must be retrieved and put into the proper location on this machine.  Otherwise, if the data file was moved or removed, it must be retrieved for this profile to be usable.",
               New String() {"The file in which this load configuration is stored (which cannot be found).",
@@ -214,7 +214,7 @@ Namespace Global.MELVARIA
            Me.RaisePropertyChanged(s)
          End Sub, FILEPATH_PROP,
          "file path change",
-         BuildChangeDescription("File Path", Me, Me._filePath, value),
+         Common.Entities.UtilFuncs.BuildChangeDescription("File Path", Me, Me._filePath, value),
          undos, Nothing, True)
       End Set
     End Property
@@ -427,7 +427,7 @@ Namespace Global.MELVARIA
         Return Me.LoadNotesOnly(profileROA, errLog)
 
       Catch ex As Exception
-        errLog.AddEntry(LogCategories.ERR, "An error occurred when opening " & Me.FilePath &
+        errLog.AddEntry(LogCategories.Error, "An error occurred when opening " & Me.FilePath &
                         " reading " & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False), Nothing)
 
       End Try

@@ -3,7 +3,7 @@ Imports Common.Collections
 Imports Common.Indexing
 Imports Common.Undoing
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>
     ''' A water node type that can only be created and used by traversal algorithms that need to temporarily

@@ -5,7 +5,7 @@ Imports System.Numerics
 Imports Compatibility.VersionSerialization
 Imports Common.Collections
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>
     ''' This class contains specific data that defines transformer behavior in the system model. 
@@ -48,26 +48,26 @@ Namespace Global.MELVARIA
         ''' add an entry.
         ''' </summary>
         Shared Sub New()
-            LOGENTMGR.Prototype(ERRS.NEGATIVE_IMPEDANCE) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.LOCALMODEL Or Common.Logging.LogCategories.ERROR,
+            LOGENTMGR.Prototype(ERRS.NEGATIVE_IMPEDANCE) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.ERROR,
                 "{0} has a negative {1} value.",
                 "Transformer impedance values must be greater than or equal to 0 and should be strictly greater.",
                 "The type and name of this transformer specification.",
                 "Either ""impedance"" or ""resistance"" depending on powerflow type.")
 
-            LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.LOCALMODEL Or Common.Logging.LogCategories.WARNING,
+            LOGENTMGR.Prototype(ERRS.ZERO_IMPEDANCE) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.WARNING,
                 "{0} has {1} value of zero.",
                 "Transformer impedance values should be greater than 0.  They can be equal to zero if you wish to discount this effect on any analysis.  " &
                 "If that is the case, you can ignore this message.",
                 "The type and name of this transformer specification.",
                 "Either ""impedance"" or ""resistance"" depending on powerflow type.")
 
-            LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.LOCALMODEL Or Common.Logging.LogCategories.ERROR,
+            LOGENTMGR.Prototype(ERRS.NEGATIVE_CAPACITY) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.ERROR,
                 "{0} has a negative power capacity.",
                 "The amount of power that can pass through a transformer must be a non-negative number.  The value can be 0 if you wish to define " &
                 "a transformer that costs money but has no power carrying capacity.",
                 "The type and name of this transformer specification.")
 
-            LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.LOCALMODEL Or Common.Logging.LogCategories.MINECON,
+            LOGENTMGR.Prototype(ERRS.ZERO_CAPACITY) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error Or Common.Logging.LogCategories.Error,
                 "{0} has a capacity value of zero.",
                 "Transformer capacity values should be greater than 0.  They can be equal to zero if you wish to define a transformer that costs money but has no power carrying capacity.",
                 "The type and name of this transformer specification.")
@@ -151,7 +151,7 @@ Namespace Global.MELVARIA
                 ' A plain assignment still goes through the undo manager, wrapped in a fresh
                 ' unnamed pack. To group several changes into one undo step, callers should use
                 ' the overload that takes a pack.
-                Me(New Common.Undoing.UndoPack("")) = value
+                Capacity(New Common.Undoing.UndoPack("")) = value
             End Set
         End Property
 
@@ -159,7 +159,7 @@ Namespace Global.MELVARIA
         ''' Because this is the default property, spec(pack) = value sets the capacity. CopyFrom
         ''' uses the same form through the named call.
         ''' </summary>
-        Default Public WriteOnly Property Capacity(undos As Common.Undoing.IUndoPack) As Double
+        Public WriteOnly Property Capacity(undos As Common.Undoing.IUndoPack) As Double
             Set(value As Double)
                 Me.UndoManager.ExecuteUndoablePropertyChange(Of TransformerSpec, Double)(Me,
                                                                    CAP_TAG,

@@ -1,7 +1,7 @@
 Imports MDT
 Imports Common.Util
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary>
 ''' Makes one UPSSpec for each battery through the base generator's MakeBatterySpecs.
 ''' </summary>

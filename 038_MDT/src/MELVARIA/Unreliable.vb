@@ -10,7 +10,7 @@ Imports Common.Undoing
 Imports Common.Util
 Imports DRANONO
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
    ''' <summary>An abstract class for entities that can experience outages.</summary>
    Public MustInherit Class Unreliable
@@ -312,7 +312,7 @@ Namespace Global.MELVARIA
 
          ' Failure modes are written after the base data. Deserialize reads them in the same
          ' order.
-         SerializeEntities(into, myFailModes, typeTag, errLog)
+         Common.Entities.UtilFuncs.SerializeEntities(into, myFailModes, typeTag, errLog)
 
          Return errLog
       End Function
@@ -323,7 +323,7 @@ Namespace Global.MELVARIA
          errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
          ' Keep this read order in step with Serialize: base data first, then failure modes.
-         DeserializeEntities(typeTag, from, errLog, myFailModes)
+         Common.Entities.UtilFuncs.DeserializeEntities(typeTag, from, errLog, myFailModes, False)
 
          Return errLog
       End Function
@@ -353,8 +353,8 @@ Namespace Global.MELVARIA
          'Else, false.
          For Each spec As SpecT In specs
             If Not spec.IsNull Then
-               ' DirectCast throws InvalidCastException if a non-null spec is not an Unreliable.
-               If DirectCast(spec, Unreliable).FailureModes.Count = 0 Then Return False
+               ' DirectCast throws InvalidCastException if a non-null spec is not an IUnreliable.
+               If DirectCast(CObj(spec), IUnreliable).FailureModes.Count = 0 Then Return False
             End If
          Next
 
@@ -365,7 +365,7 @@ Namespace Global.MELVARIA
          ' The context is built only when something subscribes to AddingFailureMode. With no
          ' subscribers the add goes ahead without a context.
          If AddingFailureModeEvent IsNot Nothing Then
-            args.Context = MakeAdditionContext("Parameter Study", args)
+            args.Context = Common.Entities.UtilFuncs.MakeAdditionContext("Parameter Study", args)
             RaiseEvent AddingFailureMode(Me, args)
          End If
       End Sub
@@ -397,7 +397,7 @@ Namespace Global.MELVARIA
       Private Sub myFailModes_RemovingItem(sender As Object, args As ModifyingListEventArgs(Of FailureMode)) Handles myFailModes.RemovingItem
          ' The removal context is built only when RemovingFailureMode has subscribers.
          If RemovingFailureModeEvent IsNot Nothing Then
-            args.Context = MakeRemovalContext(Of Unreliable, FailureMode)(Me, args)
+            args.Context = Common.Entities.UtilFuncs.MakeRemovalContext(Of Unreliable, FailureMode)(Me, args)
             RaiseEvent RemovingFailureMode(Me, args)
          End If
       End Sub
@@ -411,7 +411,7 @@ Namespace Global.MELVARIA
          RaisePropertyChanged("FailureModes")
 
          'At this point, we want to setup the undopackage for removing the player from myFailModes.
-         Dim undo As IUndoPack = CreateCheckedUndoableListRemove(Of FailureMode)(myFailModes, RemovedFailureModeEvent, args, GetTypeAndIDString)
+         Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of FailureMode)(myFailModes, RemovedFailureModeEvent, args, GetTypeAndIDString)
 
          ' As with adding, RemovedFailureMode is skipped when no undo pack is produced.
          If undo IsNot Nothing Then RaiseEvent RemovedFailureMode(Me, New ModifiedListWithUndoEventArgs(Of FailureMode)(args, undo))
@@ -423,7 +423,7 @@ Namespace Global.MELVARIA
       Private Sub myFailModes_MovingItem(ByVal sender As Object, ByVal args As MovingListItemEventArgs(Of FailureMode)) Handles myFailModes.MovingItem
          ' The move context is built only when MovingFailureMode has subscribers.
          If MovingFailureModeEvent IsNot Nothing Then
-            args.Context = CreateMovingItemContext(Of FailureMode)(GetTypeAndIDString, args)
+            args.Context = Common.Entities.UtilFuncs.MakeMovingItemContext(Of FailureMode)(GetTypeAndIDString, args)
             RaiseEvent MovingFailureMode(Me, args)
          End If
       End Sub
@@ -436,7 +436,7 @@ Namespace Global.MELVARIA
          ' The move undo is created only when MovedFailureMode has subscribers. FailureModes
          ' property-change listeners are notified on every move.
          If MovedFailureModeEvent IsNot Nothing Then
-            Dim undo As IUndoPack = CreateComplementaryMethodUndoForMove(Me, myFailModes, args)
+            Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Me, myFailModes, args)
             RaiseEvent MovedFailureMode(Me, New MovedListItemWithUndoEventArgs(Of FailureMode)(args, undo))
          End If
       End Sub

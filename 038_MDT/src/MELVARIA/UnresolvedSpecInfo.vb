@@ -1,7 +1,7 @@
 Imports MDT
 Imports Common.Util
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary>
 ''' Pairs an entity with a Specification that is missing or different on it. Equality and hashing
 ''' use only the Specification, not the entity or issue.
@@ -28,7 +28,7 @@ Public Class UnresolvedSpecInfo
     ''' <summary>
     ''' Gets the Specified Entity.
     ''' </summary>
-    Public ReadOnly Property SpecifiedEntity As ISpecifiedEntity
+    Public ReadOnly Property SpecifiedEntity As ISpecifiedBase
 
     ''' <summary>
     ''' Gets the Specification.
@@ -61,7 +61,7 @@ Public Class UnresolvedSpecInfo
         Get
             ' A Missing issue never reports differences, even if diffs were supplied. Nothing and
             ' an empty dictionary both give False.
-            Return Me.Issue = IssueEnum.Different AndAlso Not Common.Collections.IsNullOrEmpty(Me.Differences)
+            Return Me.Issue = IssueEnum.Different AndAlso Not Common.Collections.UtilFuncs.IsNullOrEmpty(Me.Differences)
         End Get
     End Property
 
@@ -88,7 +88,7 @@ Public Class UnresolvedSpecInfo
     ''' <param name="spec">Specification.</param>
     ''' <param name="issue">Issue with the Specification.</param>
     ''' <param name="diffs">Has differences in the case of Different.</param>
-    Public Sub New(ent As ISpecifiedEntity, spec As Specification, Optional issue As IssueEnum = IssueEnum.Missing, Optional diffs As Common.Collections.IReadOnlyDictionary(Of String, Pair(Of Object, Object)) = Nothing)
+    Public Sub New(ent As ISpecifiedBase, spec As Specification, Optional issue As IssueEnum = IssueEnum.Missing, Optional diffs As Common.Collections.IReadOnlyDictionary(Of String, Pair(Of Object, Object)) = Nothing)
         Me.SpecifiedEntity = ent
         Me.Specification = spec
         Me.Issue = issue

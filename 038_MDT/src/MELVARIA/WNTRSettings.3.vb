@@ -1,7 +1,7 @@
 Imports MDT
 Imports System.Numerics
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class WNTRSettings
     Inherits SiteEntity
 

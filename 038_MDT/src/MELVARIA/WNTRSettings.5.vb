@@ -9,7 +9,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports Common.Databinding
 Imports Common.Events.Extensions
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class WNTRSettings
     Inherits SiteEntity
 
@@ -37,10 +37,6 @@ Partial Public Class WNTRSettings
 
 #Region "Variables"
 
-    ''' <summary>
-    ''' WithEvents, so handler methods can subscribe to the rules list with a Handles clause.
-    ''' </summary>
-    Private WithEvents myRules As UIDObservableKeyedBindingListWithUndo(Of WaterRule)
 
 #End Region
 

@@ -10,7 +10,7 @@ Imports Common.Util
 Imports Common.Undoing
 Imports Common.Reflection
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>
     ''' A class representing a generic action that occurs in a water network, usually to avoid an undesirable
@@ -90,7 +90,7 @@ Namespace Global.MELVARIA
             ' Any change to a relation other than Is is canceled, with the reason logged under
             ' property validation, so an action always acts as an assignment.
             If args.NewValue <> WNTRSettings.ConditionRelationEnum.Is Then _
-                args.CancelWithReason("Water actions can only use the assignment relation (Is/=)", LogCategories.PROPERTY_VALIDATION)
+                args.CancelWithReason("Water actions can only use the assignment relation (Is/=)", LogCategories.Error)
         End Sub
 
 #End Region
@@ -104,7 +104,7 @@ Namespace Global.MELVARIA
             ' The argument descriptions must stay in the same order as the array passed in
             ' CheckRelation.
             LOGENTMGR.Prototype(ERRS.RELATION_NOT_IS) =
-                MakePrototype(LogCategories.SPECIFICATION_ERROR,
+                MakePrototype(LogCategories.Error,
                               "The relation operator for {0} is {1}.  Water actions can only use the ""Is/="" operator",
                               "Actions are not test expressions the way conditions are. they would have no effect unless the ""Is/="" relation is used and used as an assignment operator.",
                               New String() {"The type and name of this water rule action.",

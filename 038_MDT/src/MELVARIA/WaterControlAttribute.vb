@@ -5,7 +5,7 @@ Imports Common.Identified
 
 Imports Vec_I = System.Collections.IEnumerator
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary> An attribute by which one can control an element. </summary>
 <Serializable()> Public Class WaterControlAttribute : Inherits BasicStringIdentified
 
@@ -27,7 +27,7 @@ Namespace Global.MELVARIA
       Dim vals As Array = Me.EnumerationValues
       ' Enum members are tried in order: same reference, then Equals, then a case-insensitive
       ' match on the text. So the string "OPEN" matches a member whose ToString is "Open".
-      If Not Common.Collections.IsNullOrEmpty(vals) Then
+      If Not Common.Collections.UtilFuncs.IsNullOrEmpty(vals) Then
          Dim valEnum As Vec_I = vals.GetEnumerator
          Do While valEnum.MoveNext
             If valEnum.Current Is fromObj Then Return fromObj

@@ -12,7 +12,7 @@ Imports Common.Units.Managed
 Imports System.ComponentModel
 Imports UnitSystem = Common.Units.Managed.System
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary>
 ''' Represents a demand for water at some node, which can take the form of a time series.
 ''' </summary>
@@ -28,7 +28,7 @@ Namespace Global.MELVARIA
 #Region "Fields"
 
    Private Shared ReadOnly LOGENTMGR As LogEntryManager(Of Integer) = New LogEntryManager(Of Integer)(GetType(WaterDemand), False)
-   Private Shared ReadOnly BASE_DEM_PROP As Reflection.PropertyInfo = GetType(WaterDemand).GetProperty(BASE_DEM_TAG, Type.EmptyTypes)
+   Private Shared ReadOnly BASE_DEM_PROP As System.Reflection.PropertyInfo = GetType(WaterDemand).GetProperty(BASE_DEM_TAG, Type.EmptyTypes)
 
    ''' <summary>
    ''' This tag is both the archive key and the property name that BASE_DEM_PROP looks up, so
@@ -90,7 +90,7 @@ Namespace Global.MELVARIA
             Sub(v As Double) ResetBaseDemand(v),
             ChangingBaseDemandEvent, AfterChangingBaseDemandEvent, ChangedBaseDemandEvent, ChangeBaseDemandCanceledEvent,
             Sub(s As String) MyBase.RaisePropertyChanged(s),
-            BASE_DEM_PROP, "base demand change", BuildChangeDescription(Of Double)("Base Demand", Me, Me._baseDemand, value), undos, Nothing, True)
+            BASE_DEM_PROP, "base demand change", Common.Entities.UtilFuncs.BuildChangeDescription(Of Double)("Base Demand", Me, Me._baseDemand, value), undos, Nothing, True)
       End Set
    End Property
 

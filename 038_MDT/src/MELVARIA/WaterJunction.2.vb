@@ -3,7 +3,7 @@ Imports Common
 Imports Common.Events
 Imports System.ComponentModel.DataAnnotations
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 
     ''' <summary>
     ''' A hydraulic water junction
@@ -22,7 +22,7 @@ Namespace Global.MELVARIA
         ''' cross-sectional information. Canceling a change here will probably
         ''' need to be dealt with BEFORE this event is fired in order to maintain
         ''' an internally consistent state.</remarks>
-        Public Event ChangeElevationCanceled As UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double)) _
+        Public Event ChangeElevationCanceled As Common.Events.UtilFuncs.EventHandler(Of IElevated, ModifyValueCanceledEventArgs(Of Double)) _
         Implements IElevated.ChangeElevationCanceled
 
 #End Region
@@ -34,7 +34,7 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event ChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
+        Public Event ChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
         Implements ILoadContainer.ChangingInterval
 
         ''' <summary>
@@ -42,19 +42,19 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event AfterChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
+        Public Event AfterChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
         Implements ILoadContainer.AfterChangingInterval
 
         ''' <summary>
         ''' Fires after a change to the Interval
         ''' </summary>
-        Public Event ChangedInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) _
+        Public Event ChangedInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) _
         Implements ILoadContainer.ChangedInterval
 
         ''' <summary>
         ''' Fires just prior to a canceled change to the Interval
         ''' </summary>
-        Public Event ChangeIntervalCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer)) _
+        Public Event ChangeIntervalCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer)) _
         Implements ILoadContainer.ChangeIntervalCanceled
 
 #End Region
@@ -66,7 +66,7 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event ChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) _
+        Public Event ChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) _
         Implements ILoadContainer.ChangingIntervalUnits
 
         ''' <summary>
@@ -74,19 +74,19 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event AfterChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) _
+        Public Event AfterChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Time.TimeAccumulation.Units)) _
         Implements ILoadContainer.AfterChangingIntervalUnits
 
         ''' <summary>
         ''' Fires after a change to the IntervalUnits
         ''' </summary>
-        Public Event ChangedIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Time.TimeAccumulation.Units)) _
+        Public Event ChangedIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Time.TimeAccumulation.Units)) _
         Implements ILoadContainer.ChangedIntervalUnits
 
         ''' <summary>
         ''' Fires just prior to a canceled change to the IntervalUnits
         ''' </summary>
-        Public Event ChangeIntervalUnitsCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Time.TimeAccumulation.Units)) _
+        Public Event ChangeIntervalUnitsCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Time.TimeAccumulation.Units)) _
         Implements ILoadContainer.ChangeIntervalUnitsCanceled
 
 #End Region
@@ -98,7 +98,7 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event ChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
+        Public Event ChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
         Implements ILoadContainer.ChangingPeriod
 
         ''' <summary>
@@ -106,13 +106,13 @@ Namespace Global.MELVARIA
         ''' </summary>
         ''' <remarks>Choose "after" or "before" depending on need for application of all
         ''' related changes.</remarks>
-        Public Event AfterChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
+        Public Event AfterChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) _
         Implements ILoadContainer.AfterChangingPeriod
 
         ''' <summary>
         ''' Fires after a change to the Period
         ''' </summary>
-        Public Event ChangedPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) _
+        Public Event ChangedPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) _
         Implements ILoadContainer.ChangedPeriod
 
 #End Region

@@ -15,7 +15,7 @@ Imports Common.Tuples.RQL
 Imports System.Math
 Imports System.Text.Json.Serialization
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 ''' <summary>
 ''' A junction with water demands.
 ''' </summary>
@@ -25,11 +25,6 @@ Partial Public Class WaterJunction
     Implements IElevated
     Implements IGridComponent
 
-    ''' <summary>
-    ''' WithEvents lets Handles clauses bind to the demand list's events, and assigning a new list
-    ''' to this field moves those handlers from the old list to the new one.
-    ''' </summary>
-    Private WithEvents myDemands As UIDObservableKeyedBindingListWithUndo(Of LoadDataWithTier)
 
 #Region "Period Events"
 
@@ -38,13 +33,13 @@ Partial Public Class WaterJunction
     Public Event ChangePeriodCanceled As EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer)) Implements ILoadContainer.ChangePeriodCanceled
     ''' <summary> Occurs when about to change the value of Period and can be canceled by the Handler. </summary>''' 
     ''' <remarks> Also raises the Canceled event. </remarks>
-    Public Event ChangingPeriodUnits As EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Public Event ChangingPeriodUnits As EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangingPeriodUnits
     ''' <summary> Occurs just before the value of Period is about to change. </summary>''' 
-    Public Event AfterChangingPeriodUnits As EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
+    Public Event AfterChangingPeriodUnits As EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.AfterChangingPeriodUnits
     ''' <summary> Occurs after the value of Period has changed. </summary>
     Public Event ChangedPeriodUnits As EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangedPeriodUnits
     ''' <summary> Occurs when a call to ChangePeriod is canceled by a handler. </summary>
-    Public Event ChangePeriodUnitsCanceled As EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
+    Public Event ChangePeriodUnitsCanceled As EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangePeriodUnitsCanceled
 
 #End Region 'BeforeChangePeriod
 

@@ -16,7 +16,7 @@ Imports Common.Reflection
 Imports Common.Time
 Imports Common.Logging
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
   Partial Public Class WaterJunction
     Inherits WaterNodeEntity
     Implements IElevated
@@ -35,7 +35,7 @@ Namespace Global.MELVARIA
       ' Units follow the network's current unit system, so myWaterNet must be set before this
       ' runs.
       Dim lu As Unit = DemandUnits
-      Dim lStg As PropertyStyle = PropertyEntry.MakeStyle(, , lu)
+      Dim lStg As PropertyStyle = PropertyEntry.MakeStyle(lu)
 
       'Load Demand Data
       If LoadDataSets.Count > 1 Then
@@ -51,9 +51,9 @@ Namespace Global.MELVARIA
       End If
 
       If LoadDataSets.Count > 0 Then
-        Dim lTStg As PropertyStyle = PropertyEntry.MakeStyle(, , IntervalUnits.ToString)
+        Dim lTStg As PropertyStyle = PropertyEntry.MakeStyle(IntervalUnits.ToString)
         pe.AddSubProperty(INTERVAL_TAG, Interval, "Data Samples", , lTStg)
-        Dim pTStg As New PropertyStyle(, , PeriodUnits.ToString)
+        Dim pTStg As PropertyStyle = PropertyEntry.MakeStyle(PeriodUnits.ToString)
         pe.AddSubProperty(PERIOD_TAG, Period, "Data Samples", , pTStg)
       End If
 
@@ -90,7 +90,7 @@ Namespace Global.MELVARIA
           Dim demandPE = pe.AddSubProperty(tier.StringID, , "Demand")
           ' Uses the tier-filtered overload, which reflects only the demands assigned to that
           ' tier.
-          Dim dv = DemandValues(tier)
+          Dim dv = MultipliedDemandValues(tier)
           demandPE.AddSubProperty("Min", dv.First, , , lStg)
           demandPE.AddSubProperty("Average", dv.Second, , , lStg)
           demandPE.AddSubProperty("Max", dv.Third, , , lStg)
@@ -118,7 +118,7 @@ Namespace Global.MELVARIA
     ''' <summary>
     ''' A plain junction is never temporary. Subclasses may override this.
     ''' </summary>
-    Public Overridable ReadOnly Property IsTemporaryJunction As Boolean Implements IElevated.IsTemporaryJunction
+    Public Overridable ReadOnly Property IsTemporaryJunction As Boolean
       Get
         Return False
       End Get
@@ -187,14 +187,14 @@ Namespace Global.MELVARIA
 
 #Region "IComplexOptionEntity"
 
-    Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IHasComplexOption.IsInComplexOption
+    Public Overridable ReadOnly Property IsInComplexOption As Boolean Implements IGridComponent.IsInComplexOption
       Get
         ' True when some design option lists this junction among its Junctions.
         Return ComplexOption IsNot Nothing
       End Get
     End Property
 
-    Public Overridable ReadOnly Property ComplexOption As IComplexOption Implements IHasComplexOption.ComplexOption
+    Public Overridable ReadOnly Property ComplexOption As IComplexOption Implements IGridComponent.ComplexOption
       Get
         ' Searches the design options' junction lists on every read. The result is not stored.
         Return UtilFuncs.FindWaterEntityComplexOption(Of WaterJunction)(Me, Function(wndo As WaterNetworkDesignOption) wndo.Junctions)
@@ -216,7 +216,7 @@ Namespace Global.MELVARIA
     ''' Private, so it can be reached only through ILoadContainer. Returns True as soon as any
     ''' demand reports the tier, and False when there are no demands.
     ''' </summary>
-    Private ReadOnly Property HasLoadOfType(tier As LoadTier) As Boolean Implements ILoadContainer.HasLoadOfType
+    Public ReadOnly Property HasLoadOfType(tier As LoadTier) As Boolean Implements ILoadContainer.HasLoadOfType
       Get
         For Each demand As WaterDemand In myDemands
           If demand.HasLoadOfType(tier) Then Return True
@@ -243,7 +243,7 @@ Namespace Global.MELVARIA
     ''' <summary>
     ''' Not cached. The statistics for the tier are recomputed on every read.
     ''' </summary>
-    Public ReadOnly Property MultipliedDemandValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double) Implements ILoadContainer.MultipliedLoadValues
+    Public ReadOnly Property MultipliedDemandValues(ofTier As LoadTier) As Tuple(Of Double, Double, Double)
       Get
         Return ComputeLoadStats({Me}, ofTier)
       End Get
@@ -253,7 +253,7 @@ Namespace Global.MELVARIA
 
 #Region "Raw"
 
-    Public ReadOnly Property LoadValues As Tuple(Of Double, Double, Double)
+    Public ReadOnly Property LoadValues As Tuple(Of Double, Double, Double) Implements ILoadContainer.LoadValues
       Get
         If _lStatCache IsNot Nothing Then Return _lStatCache
         _lStatCache = ComputeLoadStats(New List(Of ILoadContainer)(1) From {Me})
@@ -358,11 +358,11 @@ Namespace Global.MELVARIA
 
 #Region "IHasLoadData"
 
-    Public Sub SuspendDataResizing()
+    Public Sub SuspendDataResizing() Implements ILoadContainer.SuspendDataResizing
       _resizeSuspended = True
     End Sub
 
-    Public Sub ResumeDataResizing(Optional executeResize As Boolean = False)
+    Public Sub ResumeDataResizing(Optional executeResize As Boolean = False) Implements ILoadContainer.ResumeDataResizing
       _resizeSuspended = False
       ' The flag is cleared before the resize runs, so the handler sees resizing as active. The
       ' resize receives its own empty undo pack, not one passed by a caller.
@@ -429,7 +429,7 @@ Namespace Global.MELVARIA
       ' This lets a candidate be tested before it is assigned. The same log is returned so checks
       ' can be chained.
       If potential <= 0 Then _
-        LOGENTMGR.AddEntryIf(WaterNetworkEntity.LogEntryNumber.IntervalOutOfRange,
+        LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_INTERVAL,
                              errLog, Me,
                              Driver.LogEntryRegistry,
                              FirstCharUpper(GetTypeAndIDString),
@@ -482,7 +482,7 @@ Namespace Global.MELVARIA
       ' Only the stored units are checked, against ALLOWED_INTERVAL_UNITS. There is no test for a
       ' candidate value.
       If Not ALLOWED_INTERVAL_UNITS.Contains(_intervalUnits) Then _
-        LOGENTMGR.AddEntryIf(WaterNetworkEntity.LogEntryNumber.IntervalUnitsOutOfRange,
+        LOGENTMGR.AddEntryIf(ERRS.INVALID_INTERVAL_UNITS,
                              errLog, Me,
                              Driver.LogEntryRegistry,
                              FirstCharUpper(GetTypeAndIDString),
@@ -565,7 +565,7 @@ Namespace Global.MELVARIA
       ' A zero or negative period is logged, not thrown. Period is used as the divisor in
       ' NumTimePeriods.
       If potential <= 0 Then _
-        LOGENTMGR.AddEntryIf(WaterNetworkEntity.LogEntryNumber.PeriodOutOfRange,
+        LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_PERIOD,
                              errLog, Me,
                              Driver.LogEntryRegistry,
                              FirstCharUpper(GetTypeAndIDString),
@@ -618,7 +618,7 @@ Namespace Global.MELVARIA
       errLog = ValidateLog(errLog)
       ' Only the stored units are checked, against ALLOWED_PERIOD_UNITS.
       If Not ALLOWED_PERIOD_UNITS.Contains(_periodUnits) Then _
-        LOGENTMGR.AddEntryIf(WaterNetworkEntity.LogEntryNumber.PeriodUnitsOutOfRange,
+        LOGENTMGR.AddEntryIf(ERRS.INVALID_PERIOD_UNITS,
                              errLog, Me,
                              Driver.LogEntryRegistry,
                              FirstCharUpper(GetTypeAndIDString),
@@ -799,7 +799,7 @@ Namespace Global.MELVARIA
     ''' </value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public ReadOnly Property NumTimePeriods(Optional inUnits As TimeAccumulation.Units = TimeAccumulation.Units.Seconds) _
+    Public ReadOnly Property NumTimePeriods(Optional inUnits As TimeAccumulation.Units = TimeAccumulation.Units.HOURS) _
       As Integer Implements ILoadContainer.NumTimePeriods
       Get
         ' Interval and period are both converted to the same units before dividing. For example, a
@@ -865,7 +865,7 @@ Namespace Global.MELVARIA
       End Get
     End Property
 
-    Public ReadOnly Property MaxLoadTierPriority As Integer Implements IHasMinMaxLTP.MaxLoadTierPriority
+    Public ReadOnly Property MaxLoadTierPriority As Integer Implements ILoadContainer.MaxLoadTierPriority
       Get
         ' Priority of the demand that LTP_COMP_FUNC ranks highest. Each read scans every demand
         ' again.
@@ -874,7 +874,7 @@ Namespace Global.MELVARIA
     End Property
 
     'Useful for assigning a valid LTP for container attachment
-    Public ReadOnly Property MinNonZeroTierPriority As Integer Implements IHasMinMaxLTP.MinNonZeroTierPriority
+    Public ReadOnly Property MinNonZeroTierPriority As Integer Implements ILoadContainer.MinNonZeroTierPriority
       Get
         ' Priority of the demand that LTP_COMP_FUNC ranks lowest, using the same comparison as
         ' MaxLoadTierPriority.
@@ -887,7 +887,7 @@ Namespace Global.MELVARIA
     ''' Computed again on every read. Keys and values come from ComputeLoadStats' sibling helper
     ''' over this junction alone.
     ''' </summary>
-    Public ReadOnly Property AggregatedDemandProfile As Dictionary(Of Double, Double) Implements ILoadContainer.AggregatedLoadProfile
+    Public ReadOnly Property AggregatedDemandProfile As Dictionary(Of Double, Double)
       Get
         Return UtilFuncs.ComputeAggregatedLoadProfile({Me})
       End Get
@@ -896,7 +896,7 @@ Namespace Global.MELVARIA
     ''' <summary>
     ''' Same as the unfiltered profile but limited to one tier. Also computed on every read.
     ''' </summary>
-    Public ReadOnly Property AggregatedDemandProfile(ofTier As LoadTier) As Dictionary(Of Double, Double) Implements ILoadContainer.AggregatedLoadProfile
+    Public ReadOnly Property AggregatedDemandProfile(ofTier As LoadTier) As Dictionary(Of Double, Double)
       Get
         Return UtilFuncs.ComputeAggregatedLoadProfile({Me}, ofTier)
       End Get

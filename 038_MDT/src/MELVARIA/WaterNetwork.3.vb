@@ -16,7 +16,7 @@ Imports Common.Progression
 Imports DataManagement
 #End Region
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 #Region "Water Network"
     ''' <summary>
     ''' Water Network
@@ -50,15 +50,7 @@ Namespace Global.MELVARIA
 
 #Region "Attributes"
 
-        ''' <summary>
-        ''' WithEvents lets Handles clauses follow these lists: assigning a new list to a field
-        ''' detaches handlers from the old list and attaches them to the new one.
-        ''' </summary>
-        Private WithEvents myPipes As UIDObservableKeyedBindingListWithUndo(Of WaterPipe)
         Private WithEvents myPumps As UIDObservableKeyedBindingListWithUndo(Of WaterPump)
-        Private WithEvents myTanks As UIDObservableKeyedBindingListWithUndo(Of WaterStorageTank)
-        Private WithEvents myValves As UIDObservableKeyedBindingListWithUndo(Of WaterValve)
-        Private WithEvents myReservoirs As UIDObservableKeyedBindingListWithUndo(Of WaterReservoir)
 
 #End Region ' Attributes
 

@@ -1,5 +1,5 @@
 Imports MDT
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class WaterNetwork
     Inherits DRANONO.Model
     Implements ISiteEntity

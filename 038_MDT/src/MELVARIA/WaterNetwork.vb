@@ -7,7 +7,7 @@ Imports Common.Entities
 Imports Common.Identified
 Imports Common.Undoing
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 Partial Public Class WaterNetwork
     Inherits Model
     Implements ISiteEntity
@@ -18,7 +18,7 @@ Partial Public Class WaterNetwork
     ''' After adding a water storage tank, but before change events are triggered. 
     ''' The guidelines of <see cref="AddedWaterStorageTank"/> also hold for this event.
     ''' </summary>
-    Public Event AfterAddingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event AfterAddingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
 
     '''<summary>
     ''' After adding a water storage tank, and after change events are triggered. 
@@ -44,7 +44,7 @@ Partial Public Class WaterNetwork
     ''' with respect to the state prior to the addition but before change events are triggered.</item>
     ''' </list></para>
     '''</summary>
-    Public Event AddedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
+    Public Event AddedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
 
     '''<summary>
     ''' Cancel adding a water storage tank, before all event handlers have run. If a handler cancels the operation,
@@ -52,41 +52,41 @@ Partial Public Class WaterNetwork
     ''' was canceled. 
     ''' The guidelines of <see cref="AddedWaterStorageTank"/> also hold for this event.
     ''' </summary>
-    Public Event AddWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterStorageTank))
+    Public Event AddWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterStorageTank))
 
     ''' <summary>
     ''' Shares its argument type with AfterRemovingWaterStorageTank, so one handler signature fits
     ''' both.
     ''' </summary>
-    Public Event RemovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
-    Public Event AfterRemovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event RemovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
+    Public Event AfterRemovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterStorageTank))
     ''' <summary>
     ''' Only this removal event carries undo information. RemovingWaterStorageTank and
     ''' AfterRemovingWaterStorageTank use ModifyingListEventArgs, like AfterAddingWaterStorageTank.
     ''' </summary>
-    Public Event RemovedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
+    Public Event RemovedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifiedListWithUndoEventArgs(Of WaterStorageTank))
     ''' <summary>
     ''' Uses the same argument type as AddWaterStorageTankCanceled, whose Cancel value tells whether
     ''' the change was canceled.
     ''' </summary>
-    Public Event RemoveWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterStorageTank))
+    Public Event RemoveWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyListCanceledEventArgs(Of WaterStorageTank))
 
 #End Region '"WaterStorageTank management events
 
 #Region "WaterStorageTank moving events"
 
-    Public Event MovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterStorageTank))
-    Public Event AfterMovingWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterStorageTank))
+    Public Event MovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterStorageTank))
+    Public Event AfterMovingWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovingListItemEventArgs(Of WaterStorageTank))
     ''' <summary>
     ''' Undo information for a reorder comes only with this event. MovingWaterStorageTank and
     ''' AfterMovingWaterStorageTank both use MovingListItemEventArgs.
     ''' </summary>
-    Public Event MovedWaterStorageTank As UtilFuncs.EventHandler(Of WaterNetwork, MovedListItemWithUndoEventArgs(Of WaterStorageTank))
+    Public Event MovedWaterStorageTank As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MovedListItemWithUndoEventArgs(Of WaterStorageTank))
     ''' <summary>
     ''' The cancel arguments for a move use their own type, MoveListItemCanceledEventArgs, not the
     ''' one used for adding and removing.
     ''' </summary>
-    Public Event MoveWaterStorageTankCanceled As UtilFuncs.EventHandler(Of WaterNetwork, MoveListItemCanceledEventArgs(Of WaterStorageTank))
+    Public Event MoveWaterStorageTankCanceled As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, MoveListItemCanceledEventArgs(Of WaterStorageTank))
 
 #End Region '"WaterStorageTank moving events"
 #Region "WaterValves management events"
@@ -95,8 +95,8 @@ Partial Public Class WaterNetwork
     ''' Both valve events use ModifyingListEventArgs, so neither carries undo information. No cancel
     ''' event is declared for valves.
     ''' </summary>
-    Public Event AddingWaterValve As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterValve))
-    Public Event AfterAddingWaterValve As UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterValve))
+    Public Event AddingWaterValve As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterValve))
+    Public Event AfterAddingWaterValve As Common.Events.UtilFuncs.EventHandler(Of WaterNetwork, ModifyingListEventArgs(Of WaterValve))
 
 #End Region ' "WaterValves management events"
 End Class

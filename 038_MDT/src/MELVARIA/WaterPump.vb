@@ -3,44 +3,20 @@ Imports Common.Events
 Imports Common.Time
 Imports Common.Util
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
     ''' <summary>
     ''' A water pump node in the water network.
     ''' </summary>
-    <TypeName("water pump")>
-    Public Class WaterPump
+    Partial Public Class WaterPump
         Inherits SpecifiedUnreliableFragileWaterNodeEntity(Of WaterPumpSpec)
         Implements ILoadSection
         Implements IElevated
-
-#Region "Fields & properties"
-
-        ''' <summary>
-        ''' Gets the elevation in [m+ref] (may be NaN).
-        ''' </summary>
-        Public Function GetElevation() As Single Implements IElevated.GetElevation
-            ' Elevation is taken from the lowest Z coordinate of the spec's figure, so a figure
-            ' that spans a height range reports its base.
-            Return Spec.Figure.GetCoordinates.ZMin
-        End Function
-
-#End Region
-
-#Region "Constructors"
-
-        ''' <inheritdoc/>
-        Public Sub New(ByVal id As String, ByVal name As String,
-                       ByVal spec As WaterPumpSpec)
-            MyBase.New(id, name, spec)
-        End Sub
-
-#End Region
 
 #Region "ILoadSection"
 
 #Disable Warning IDE0060 ' Remove unused parameter
         ''' <inheritdoc/>
-        Public Sub CreateLoads(out As List(Of ILoad)) Implements ILoadSection.CreateLoads
+        Public Sub CreateLoads(out As List(Of ILoadSection))
 
         End Sub
 #Enable Warning IDE0060 ' Remove unused parameter
@@ -55,22 +31,22 @@ Namespace Global.MELVARIA
         ''' AfterChangingInterval share one argument type, and ChangedInterval alone carries undo
         ''' arguments.
         ''' </summary>
-        Public Event ChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-        Public Event AfterChangingInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-        Public Event ChangedInterval As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
+        Public Event ChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) Implements ILoadContainer.ChangingInterval
+        Public Event AfterChangingInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) Implements ILoadContainer.AfterChangingInterval
+        Public Event ChangedInterval As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ILoadContainer.ChangedInterval
         ''' <summary>
         ''' Raised in place of ChangedInterval when an interval edit is abandoned.
         ''' </summary>
-        Public Event ChangeIntervalCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
+        Public Event ChangeIntervalCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer)) Implements ILoadContainer.ChangeIntervalCanceled
 
         ''' <summary>
         ''' Units events follow the same four-stage pattern as the interval events, carrying
         ''' TimeAccumulation.Units values.
         ''' </summary>
-        Public Event ChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-        Public Event AfterChangingIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units))
-        Public Event ChangedIntervalUnits As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units))
-        Public Event ChangeIntervalUnitsCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units))
+        Public Event ChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangingIntervalUnits
+        Public Event AfterChangingIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.AfterChangingIntervalUnits
+        Public Event ChangedIntervalUnits As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangedIntervalUnits
+        Public Event ChangeIntervalUnitsCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of TimeAccumulation.Units)) Implements ILoadContainer.ChangeIntervalUnitsCanceled
 #End Region
 
 #Region "IsPeriodAllowed"
@@ -78,10 +54,10 @@ Namespace Global.MELVARIA
         ''' <summary>
         ''' Period events repeat the interval pattern with Integer values and separate handlers.
         ''' </summary>
-        Public Event ChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-        Public Event AfterChangingPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer))
-        Public Event ChangedPeriod As UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer))
-        Public Event ChangePeriodCanceled As UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer))
+        Public Event ChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) Implements ILoadContainer.ChangingPeriod
+        Public Event AfterChangingPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyingValueEventArgs(Of Integer)) Implements ILoadContainer.AfterChangingPeriod
+        Public Event ChangedPeriod As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifiedValueWithUndoEventArgs(Of Integer)) Implements ILoadContainer.ChangedPeriod
+        Public Event ChangePeriodCanceled As Common.Events.UtilFuncs.EventHandler(Of ILoadContainer, ModifyValueCanceledEventArgs(Of Integer)) Implements ILoadContainer.ChangePeriodCanceled
 
 #End Region
 

@@ -2,7 +2,7 @@ Imports MDT
 Imports System.Runtime.Serialization
 Imports MELVARIA.Statistics
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
 <Serializable()>
 Public Class WaterValveStatistics
     Inherits WaterLinkStatistics

@@ -6,7 +6,7 @@ Imports Common.Logging
 Imports Common.Undoing
 Imports Common.Util
 
-Namespace Global.MELVARIA
+Namespace Global.MDT
     ''' <summary>Base class for a custom distribution.</summary>
     <TypeName("custom"), System.ComponentModel.DisplayName("Custom")>
     Public Class CustomDistributionBase
@@ -26,17 +26,17 @@ Namespace Global.MELVARIA
         Private _units As String
         Private _cachedName As String = ""
 
-        Public Overridable Function ToShortDetailString() As String Implements IStringConverter.ToShortDetailString
+        Public Overridable Function ToShortDetailString() As String Implements IDistribution.ToShortDetailString
             Return ToShortDetailString(";")
         End Function
-        Public Overridable Function ToShortDetailString(delim As String) As String Implements IStringConverter.ToShortDetailString
+        Public Overridable Function ToShortDetailString(delim As String) As String Implements IDistribution.ToShortDetailString
             ' The delimiter does not affect the result here.
             Return _cachedName
         End Function
-        Public Overridable Function ToDetailString() As String Implements IStringConverter.ToDetailString
+        Public Overridable Function ToDetailString() As String Implements IDistribution.ToDetailString
             Return _cachedName
         End Function
-        Public Overridable Function ToDetailString(delim As String) As String Implements IStringConverter.ToDetailString
+        Public Overridable Function ToDetailString(delim As String) As String Implements IDistribution.ToDetailString
             Return _cachedName
         End Function
 
@@ -147,7 +147,7 @@ Namespace Global.MELVARIA
         Public Overridable Property CurrentErrorBehavior As IDistribution.ErrorBehavior Implements IDistribution.CurrentErrorBehavior
             Get
                 ' The getter always returns report_nan, whatever value was assigned.
-                Return IDistribution.ErrorBehavior.report_nan
+                Return IDistribution.ErrorBehavior.Ignore
             End Get
             Set(value As IDistribution.ErrorBehavior)
             End Set
