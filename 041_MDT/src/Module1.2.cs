@@ -9,14 +9,14 @@ internal static partial class Module1
 {
     /// <summary>
     /// Shared check for a DieselFuelConstraint whose improvement type is the one passed as
-    /// badImpType. The sender's own CheckImprovementType runs first and its log is carried forward,
+    /// badImpType. The general improvement-type test (TestImprovementType) runs first and its log is carried forward,
     /// so both sets of entries land in the same log.
     /// </summary>
     internal static Log ValidateDieselFuelImprovement(Log errLog, DieselFuelConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        // Reassigning errLog keeps whatever log CheckImprovementType hands back, so later entries
+        // Reassigning errLog keeps whatever log TestImprovementType hands back, so later entries
         // are added to that instance and not to the one passed in.
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         // Only an exact match with badImpType is reported. Every other improvement type passes
         // this check.
@@ -105,7 +105,7 @@ internal static partial class Module1
     /// </summary>
     internal static Log ValidateDieselUtilizationImprovement(Log errLog, DieselUtilizationConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {
@@ -188,7 +188,7 @@ internal static partial class Module1
 
     internal static Log ValidateEnergyAvailabilityImprovement(Log errLog, EnergyAvailabilityConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {
@@ -255,7 +255,7 @@ internal static partial class Module1
 
     internal static Log ValidateFossilOffTimeImprovement(Log errLog, FossilOffTimePercentageConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {
@@ -336,7 +336,7 @@ internal static partial class Module1
 
     internal static Log ValidateFreqOfLNSImprovement(Log errLog, FreqOfLNSConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {
@@ -401,7 +401,7 @@ internal static partial class Module1
 
     internal static Log ValidateHeatRecoveryImprovement(Log errLog, HeatRecoveryConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {
@@ -480,7 +480,7 @@ internal static partial class Module1
 
     internal static Log ValidateMagOfLNSImprovement(Log errLog, MagOfLNSConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
 
         if (sender.ImprovementType == badImpType)
         {

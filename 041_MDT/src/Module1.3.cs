@@ -894,7 +894,7 @@ internal partial class Module1 {
     internal static Common.Logging.Log CheckSilentWatchImprovementType(Common.Logging.Log errLog, MDT.PRM.SilentWatchConstraint sender, int errTag, DRANONO.ImprovementType badImpType, Common.Logging.LogEntryManager<int> LOGENTMGR) {
         // The general improvement-type check runs first and may replace errLog. The specific
         // badImpType test then logs into that result.
-        errLog = ((DRANONO.ResponseFunction)sender).CheckImprovementType(errLog);
+        errLog = ((DRANONO.ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
         if (((DRANONO.ResponseFunction)sender).ImprovementType == badImpType) {
             object[] a = new object[3];
             a[0] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)sender).GetTypeAndIDString());

@@ -9,7 +9,7 @@ using Common.Exceptions;
 using Common.Util;
 
 using DRANONO;
-using TMO.Enums;
+using DRANONO;
 
 using MDT;
 using MDT.Enums;
@@ -715,14 +715,14 @@ internal partial class Module1
     }
 
     /// <summary>
-    /// Runs the constraint's own improvement-type check first and keeps the log it returns. An
+    /// Runs the general improvement-type test first and keeps the log it returns. An
     /// extra entry is added only when the type equals badImpType.
     /// </summary>
     internal static Log CheckSpinningReserveImprovementType(Log errLog, AverageSpinningReserveConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        // The reassignment matters, because CheckImprovementType may return a different log object
+        // The reassignment matters, because TestImprovementType may return a different log object
         // than the one passed in.
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         if (sender.ImprovementType == badImpType)
         {
             object[] args = new object[3];
@@ -788,7 +788,7 @@ internal partial class Module1
     /// </summary>
     internal static Log CheckDieselEfficiencyImprovementType(Log errLog, DieselEfficiencyConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR)
     {
-        errLog = sender.CheckImprovementType(errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         if (sender.ImprovementType == badImpType)
         {
             object[] args = new object[3];

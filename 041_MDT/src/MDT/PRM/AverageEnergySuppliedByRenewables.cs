@@ -80,7 +80,7 @@ namespace MDT.PRM
 
 			// Registered as an ERROR under sequence number 0. The static constructor runs before
 			// any instance exists, so the prototype is set before any verification can log it.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.",
 				"The average energy supplied by renewables metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupeArgs));
 		}
@@ -268,7 +268,7 @@ namespace MDT.PRM
 			: base(forProto, forMG)
 		{
 			// A single point value is scored. Cumulative and per-period responses are turned off.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
@@ -290,7 +290,7 @@ namespace MDT.PRM
 		{
 			// Same defaults as the prototype constructor: a single point value, limit 0 and
 			// objective 100.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;

@@ -75,7 +75,7 @@ namespace MDT.PRM
 				"The type and name of the duplicate of this metric." };
 
 			// Registered as an ERROR under sequence number 0, before any instance exists.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.",
 				"The average overload duration metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupeArgs));
 		}
@@ -192,7 +192,7 @@ namespace MDT.PRM
 		
 			// Reads the realization of this constraint's own microgrid, not site-wide statistics.
 			// The value is used as-is, in hours, with no scaling.
-			double	overloadDuration = siteUpgConfig.RealizedSite.get_MicrogridRealization(this.Microgrid).GridStatistics.AverageAssetOverloadDuration;
+			double	overloadDuration = siteUpgConfig.RealizedSite[this.Microgrid].GridStatistics.AverageAssetOverloadDuration;
 			
 			Response	result = Module1.CreateAndInstallResponse(upgConfig, overloadDuration, this, installResp);
 
@@ -240,7 +240,7 @@ namespace MDT.PRM
 			Microgrid						forMG )
 			: base(forProto, forMG)
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
@@ -263,7 +263,7 @@ namespace MDT.PRM
 		{
 			// Same defaults as the prototype constructor: a single point value, a 1 hour limit and
 			// a 0.5 hour objective.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;

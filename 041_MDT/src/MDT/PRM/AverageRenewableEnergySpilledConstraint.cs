@@ -78,7 +78,7 @@ namespace MDT.PRM
 				"The type and name of the duplicate of this metric." };
 
 			// Registered as an ERROR under sequence number 0, before any instance exists.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.",
 				"The average renewable energy spilled metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupeArgs));
 		}
@@ -252,7 +252,7 @@ namespace MDT.PRM
 			Microgrid						forMG )
 			: base(forProto, forMG)
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
@@ -275,7 +275,7 @@ namespace MDT.PRM
 		{
 			// Same defaults as the prototype constructor: a single point value, limit 1000 and
 			// objective 0.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;

@@ -5,21 +5,21 @@ using Common.Identified;
 using Common.Logging;
 using DRANONO;
 using DiatheticUtil = global::Common.Logging.UtilFuncs;
-using INumStat = global::TMO.INumericStatistic;
-using IStat = global::TMO.IStatistic;
+using INumStat = global::DRANONO.INumericStatistic;
+using IStat = global::DRANONO.IStatistic;
 using LogCats = global::Common.Logging.LogCategories;
 using LogEntryPrototype = global::Common.Logging.LogEntryPrototype;
 using LogEntryManager = global::Common.Logging.LogEntryManager<int>;
 using LogEntryRegistry = global::Common.Logging.LogEntryRegistry<int, string>;
 using LogMask = global::Common.Logging.LogMask;
 using MapManager = global::Common.Entities.GUIDMapManager;
-using MMSS = global::TMO.MinMaxSumStat;
-using ResponseEvaluationMode = global::TMO.ResponseFunction.EvaluationModeEnum;
-using SOSConfiguration = global::TMO.SOSUpgradeConfiguration;
-using SOSStatistics = global::TMO.SOSNodeStatistics;
+using MMSS = global::MDT.MinMaxSumStat;
+using ResponseEvaluationMode = global::DRANONO.ResponseFunction.EvaluationModeEnum;
+using SOSConfiguration = global::DRANONO.SOSUpgradeConfiguration;
+using SOSStatistics = global::DRANONO.SOSNodeStatistics;
 using SPrototype = global::Common.Logging.SelectiveLogPrototype;
-using SRSP = global::TMO.StandardResponseStatType;
-using StatAccessMask = global::TMO.StatisticAccessMask;
+using SRSP = global::DRANONO.StandardResponseStatType;
+using StatAccessMask = global::DRANONO.StatisticAccessMask;
 
 namespace MDT.PRM
 {
@@ -65,7 +65,7 @@ namespace MDT.PRM
 		/// <returns>A clone of this instance.</returns>
 		public override IModelEntity Clone(global::DRANONO.Model forModel, bool copyUID)
 		{
-			return CloneForModel(this, forModel, copyUID);
+			return MetricHelpers.CloneForModel(this, forModel, copyUID);
 		}
 
 		/// <summary>Clones this instance.</summary>
@@ -117,7 +117,7 @@ namespace MDT.PRM
 		{
 			// This code must match the index under which the static constructor stores the
 			// duplicate prototype; both use DUPLICATE_CONS (0).
-			return CheckForDuplicateType((int) ERRS.DUPLICATE_CONS, errLog, LOGENTMGR);
+			return MetricHelpers.CheckForDuplicates(errLog, this, (int) ERRS.DUPLICATE_CONS, LOGENTMGR);
 		}
 
 		/// <summary>Verify that an object may be used.</summary>
@@ -149,7 +149,7 @@ namespace MDT.PRM
 
 			// Every input below comes from the realized site's statistics, and only the Sum of
 			// each statistic is used.
-			SiteStatistics mainStats = upgConfig.RealizedSite.SiteStatistics;
+			SiteStatistics mainStats = Module1.AsSiteUpgradeConfiguration(upgConfig).RealizedSite.SiteStatistics;
 
 			#endregion Preparation
 
@@ -179,7 +179,7 @@ namespace MDT.PRM
 
 			// The raw percentage is handed on, and installResp decides whether the response is
 			// installed in upgConfig.
-			return TerminateFunctionEvaluation(upgConfig, ret, this, installResp);
+			return Module1.CreateAndInstallResponse(upgConfig, ret, this, installResp);
 		}
 
 		#endregion Manipulation & Inquiry
@@ -263,7 +263,7 @@ namespace MDT.PRM
 		{
 			// Only the representative design point is evaluated, as one single value, which is
 			// what Evaluate produces. Cumulative and period responses stay off.
-			EvaluationMode = ResponseEvaluationMode.RepresentativeDesignPointOnly;
+			EvaluationMode = ResponseEvaluationMode.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -280,7 +280,7 @@ namespace MDT.PRM
 			: base(forMG, name, "%")
 		{
 			// These defaults repeat those of the prototype constructor; keep the two in step.
-			EvaluationMode = ResponseEvaluationMode.RepresentativeDesignPointOnly;
+			EvaluationMode = ResponseEvaluationMode.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -305,7 +305,7 @@ namespace MDT.PRM
 
 			// The doubled braces in the interpolated string leave literal {0}, {1} and {2}
 			// placeholders. The three trailing descriptions name them in that order.
-			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Ambiguous,
+			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Error,
 				$"{{0}} of {{1}} duplicates {{2}}.", "The average renewable energy spilled metric can only be " +
 				"expressed once.  Putting another metric of the exact same type could create a conflict and would " +
 				"result in double counting the value.",

@@ -75,7 +75,7 @@ namespace MDT.PRM
 				"The type and name of the duplicate of this metric." };
 
 			// Registered as an ERROR under sequence number 0, before any instance exists.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.",
 				"The average renewable penetration metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupeArgs));
 		}
@@ -241,7 +241,7 @@ namespace MDT.PRM
 			Microgrid						forMG )
 			: base(forProto, forMG)
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
@@ -264,7 +264,7 @@ namespace MDT.PRM
 		{
 			// Same defaults as the prototype constructor: a single point value, limit 0 and
 			// objective 100.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;

@@ -57,7 +57,7 @@ namespace MDT.PRM
 				"The type and name of the duplicate of this metric." };
 
 			// A duplicate is logged as an ERROR.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.ERROR, "{0} of {1} duplicates {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} of {1} duplicates {2}.",
 				"The average spinning reserve metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupeArgs));
 
@@ -69,7 +69,7 @@ namespace MDT.PRM
 				"The specified, unusual improvement type for this metric." };
 
 			// This is only a WARNING, because minimizing spinning reserve is unusual but allowed.
-			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.WARNING, "{0} of {1} has the unusual improvement type of {2}.",
+			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning, "{0} of {1} has the unusual improvement type of {2}.",
 				"The average spinning reserve metric is expected to be a maximization or seek value metric.  A desire to minimize spinning reserve is unusual.  If this is the intent, then this warning can be safely ignored.",
 				impTypeArgs));
 		}
@@ -115,9 +115,9 @@ namespace MDT.PRM
 		public override Log CheckImprovementType ( 
 			Log		errLog )
 		{
-			// MAXIMIZE is passed as the expected improvement type. The warning carries
+			// MINIMIZE is passed as the unusual improvement type. The warning carries
 			// BAD_IMP_TYPE and this type's manager.
-			return Module1.CheckSpinningReserveImprovementType(errLog, this, (int)AverageSpinningReserveConstraint.ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR); 
+			return Module1.CheckSpinningReserveImprovementType(errLog, this, (int)AverageSpinningReserveConstraint.ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR); 
 		}
 
 		/// <summary>
@@ -222,7 +222,7 @@ namespace MDT.PRM
 			// SiteUpgradeConfiguration.
 			SiteUpgradeConfiguration	siteUpgConfig = (SiteUpgradeConfiguration)upgConfig;
 			// Reads the realization of this constraint's own microgrid, not site-wide statistics.
-			GridStatistics				gridStats = siteUpgConfig.RealizedSite.get_MicrogridRealization(this.Microgrid).GridStatistics;
+			GridStatistics				gridStats = siteUpgConfig.RealizedSite[this.Microgrid].GridStatistics;
 
 			// The mean is normalized from 0 to 1 and scaled to percent, so 0.25 becomes 25.
 			double	meanSpinningRes = gridStats.SpinningReserve.Mean * 100.0;
@@ -271,7 +271,7 @@ namespace MDT.PRM
 			Microgrid						forMG )
 			: base(forProto, forMG)
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
@@ -296,7 +296,7 @@ namespace MDT.PRM
 			string			name )
 			: base(forMG, name, "%")
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.POINT;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;

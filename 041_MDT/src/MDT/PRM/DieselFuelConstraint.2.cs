@@ -123,7 +123,7 @@ namespace MDT.PRM
 			// Prototypes are keyed by the ERRS values, so renumbering the enum changes which
 			// message each check reports. A duplicate is an error, while the improvement type is
 			// only a warning.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.ERROR
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.Error
 				, "{0} of {1} duplicates {2}."
 				, "The diesel fuel metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value."
 				, new string[]
@@ -132,7 +132,7 @@ namespace MDT.PRM
 					"The type and name of the owner of this metric.",
 					"The type and name of the duplicate of this metric.",
 				}));
-			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.WARNING
+			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.Warning
 				, "{0} of {1} has the unusual improvement type of {2}."
 				, "The diesel fuel consumption metric is expected to be a minimization or seek value metric.  A desire to maximize diesel fuel consumption is unusual.  If this is the intent, then this warning can be safely ignored."
 				, new string[]
@@ -189,12 +189,12 @@ namespace MDT.PRM
 		/// <returns>This is the errLog list.</returns>
 		public override Log CheckImprovementType(Log errLog)
 		{
-			// Unlike the efficiency metrics, this one expects MINIMIZE_VALUE. A maximizing
-			// improvement type gets the BAD_IMP_TYPE warning.
+			// Unlike the efficiency metrics, this one expects minimization, so MAXIMIZE is passed as
+			// the unusual direction and gets the BAD_IMP_TYPE warning.
 			return global::Module1.ValidateDieselFuelImprovement(errLog
 				, this
 				, (int)ERRS.BAD_IMP_TYPE
-				, DRANONO.ImprovementType.MINIMIZE_VALUE
+				, DRANONO.ImprovementType.MAXIMIZE
 				, LOGENTMGR
 				);
 		}
@@ -232,7 +232,7 @@ namespace MDT.PRM
 			Microgrid my = Microgrid;
 			SiteRealization site = siteConfig.RealizedSite;
 			PowerUtilityStatistics utStats = site.PowerUtilityStatistics;
-			GridStatistics stats = site.get_MicrogridRealization(my).GridStatistics;
+			GridStatistics stats = site[my].GridStatistics;
 			// The outage duration comes from the site's utility statistics, while diesel use comes
 			// from this microgrid's own grid statistics.
 			outageSec = utStats.OutageDuration.Sum;
@@ -248,7 +248,7 @@ namespace MDT.PRM
 				total = stats.DieselUse.Sum / outageSec;
 			}
 			// The ratio is returned unscaled, unlike the percent metrics that multiply by 100.
-			return siteConfig.GetResponse(total, this, installResp);
+			return Module1.CreateAndInstallResponse(siteConfig, total, this, installResp);
 		}
 
 		#endregion
@@ -290,7 +290,7 @@ namespace MDT.PRM
 		{
 			// Only one raw value is produced per evaluation, so cumulative and per-period
 			// responses are turned off.
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -304,7 +304,7 @@ namespace MDT.PRM
 		/// <param name="name">This is the name for this object.</param>
 		public DieselFuelConstraint(Microgrid forMG, string name) : base(forMG, name, "Gal/Hour of Outage")
 		{
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;

@@ -91,7 +91,7 @@ namespace MDT.PRM
             // The duplicate check is keyed on this exact type, and it reports through this class's
             // own entry manager. As a result, the DUPLICATE_CONS prototype registered in the
             // static constructor is the one that appears in the log.
-            return this.CheckForDuplicates<DiesFuelMetric, int>(errLog, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
+            return MetricHelpers.CheckForDuplicates(errLog, this, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
         }
 
         /// <summary>
@@ -101,7 +101,7 @@ namespace MDT.PRM
         /// <returns>The given error log.</returns>
         public override Log CheckImprovementType(Log errLog)
         {
-            // MINIMIZE is passed as the expected improvement type. A metric set to any other goal
+            // MINIMIZE is passed as the expected improvement type. A metric set to the opposite goal
             // gets the BAD_IMP_TYPE warning from this class's manager.
             return this.CheckImprovementType(errLog, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
@@ -132,7 +132,7 @@ namespace MDT.PRM
         {
             // Everything below reads site-level realization data, so the configuration has to be
             // viewed as a site configuration before any statistics can be reached.
-            SiteUpgradeConfiguration specificConfiguration = upgConfig.AsSite();
+            SiteUpgradeConfiguration specificConfiguration = Module1.AsSiteUpgradeConfiguration(upgConfig);
 
             // Gather the diesel delivery and fuel use statistics from the simulation
             SiteRealization site = specificConfiguration.RealizedSite;
@@ -147,8 +147,8 @@ namespace MDT.PRM
             double dieselDeliveryCost = site.Site.DieselDeliveryCharge * totalDieselDeliveries;
             // Realizations are looked up by microgrid. A metric moved to another microgrid reads
             // that grid's fuel use, not the old one's.
-            MicrogridRealization mgRealization = site.get_MicrogridRealization(microgridRef);
-            MicrogridSimStatistics mgStatistics = mgRealization.GridStatistics;
+            MicrogridRealization mgRealization = site[microgridRef];
+            GridStatistics mgStatistics = mgRealization.GridStatistics;
             double sumFuelUse = mgStatistics.DieselUse.Sum;
             // Fuel price times fuel burned, plus delivery charges. For example, a fuel cost of 4
             // times a use of 500 gives 2000, and 3 deliveries at 150 add 450, for 2450 in all.
@@ -176,7 +176,7 @@ namespace MDT.PRM
             GC.KeepAlive(this);
 
             // Install the response and return
-            return UtilFuncs.InstallResponse(upgConfig, hourlyFuelConsumption, this, installResp);
+            return Module1.CreateAndInstallResponse(upgConfig, hourlyFuelConsumption, this, installResp);
         }
 
         /// <summary>
@@ -268,7 +268,7 @@ namespace MDT.PRM
         {
             // Model-level cloning is delegated to the shared helper. The microgrid-level clone
             // below builds the actual copy.
-            return UtilFuncs.CloneMicrogridEntity(this, forModel, copyUID);
+            return MetricHelpers.CloneForModel(this, forModel, copyUID);
         }
 
         /// <summary>
@@ -294,7 +294,7 @@ namespace MDT.PRM
         static DieselFuelCostConstraint()
         {
             // Errors
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERROR,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The diesel fuel metric can only be expressed once.  Putting another " +
                 "metric of the exact same type could create a conflict and would result " +
@@ -304,7 +304,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."));
 
             // Warnings
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The diesel fuel consumption metric is expected to be a minimization " +
                 "or seek value metric.  A desire to maximize diesel fuel consumption is " +
@@ -343,7 +343,7 @@ namespace MDT.PRM
         {
             // The metric yields one scalar per evaluation. Cumulative and per-period series are
             // switched off to match the single value that Evaluate installs.
-            base.EvaluationMode = ResponseFunction.EvaluationModeEnum.EVAL_ALL;
+            base.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             base.UseCumulativeResponses = false;
             base.UsePeriodResponses = false;
             base.UseSingleValueResponse = true;
@@ -359,7 +359,7 @@ namespace MDT.PRM
         {
             // These are the same response settings as in the prototype constructor. Both paths
             // must agree, or metrics created in different ways would report differently.
-            base.EvaluationMode = ResponseFunction.EvaluationModeEnum.EVAL_ALL;
+            base.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             base.UseCumulativeResponses = false;
             base.UsePeriodResponses = false;
             base.UseSingleValueResponse = true;

@@ -123,7 +123,7 @@ namespace MDT.PRM
 			// Prototypes are keyed by the ERRS values, so renumbering the enum changes which
 			// message each check reports. A duplicate is an error, while an unusual improvement
 			// type is a warning.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.ERROR
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.Error
 				, "{0} of {1} duplicates {2}."
 				, "The diesel utilization metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value."
 				, new string[]
@@ -132,7 +132,7 @@ namespace MDT.PRM
 					"The type and name of the owner of this metric.",
 					"The type and name of the duplicate of this metric.",
 				}));
-			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.WARNING
+			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.Warning
 				, "{0} of {1} has the unusual improvement type of {2}."
 				, "The diesel utilization metric is expected to be a maximization or seek value metric.  A desire to minimize utilization is unusual.  If this is the intent, then this warning can be safely ignored."
 				, new string[]
@@ -189,12 +189,12 @@ namespace MDT.PRM
 		/// <returns>This is the errLog list.</returns>
 		public override Log CheckImprovementType(Log errLog)
 		{
-			// MAXIMIZE_VALUE is passed as the expected direction. Any other improvement type gets
-			// the BAD_IMP_TYPE warning.
+			// MINIMIZE is passed as the unusual direction: a desire to minimize utilization gets the
+			// BAD_IMP_TYPE warning.
 			return global::Module1.ValidateDieselUtilizationImprovement(errLog
 				, this
 				, (int)ERRS.BAD_IMP_TYPE
-				, DRANONO.ImprovementType.MAXIMIZE_VALUE
+				, DRANONO.ImprovementType.MINIMIZE
 				, LOGENTMGR
 				);
 		}
@@ -232,7 +232,7 @@ namespace MDT.PRM
 			double val;
 			Microgrid my = Microgrid;
 			SiteRealization site = siteConfig.RealizedSite;
-			GridStatistics stats = site.get_MicrogridRealization(my).GridStatistics;
+			GridStatistics stats = site[my].GridStatistics;
 			val = stats.AverageDieselGeneratorUtilization;
 			// We should check for a no outage condition.
 			if (val < 0.0)
@@ -243,7 +243,7 @@ namespace MDT.PRM
 				val = SingleValueObjective / 100.0;
 			}
 			// The fraction becomes a percent here, so 0.645 is reported as 64.5.
-			return siteConfig.GetResponse(val * 100.0, this, installResp);
+			return Module1.CreateAndInstallResponse(siteConfig, val * 100.0, this, installResp);
 		}
 
 		#endregion
@@ -286,7 +286,7 @@ namespace MDT.PRM
 		{
 			// Only one raw value is produced per evaluation, so cumulative and per-period
 			// responses are turned off.
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -302,7 +302,7 @@ namespace MDT.PRM
 		{
 			// The units are passed as "%" to match the value Evaluate returns after scaling by
 			// 100.
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;

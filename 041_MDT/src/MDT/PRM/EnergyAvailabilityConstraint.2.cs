@@ -121,7 +121,7 @@ namespace MDT.PRM
 		{
 			// Here a duplicate means another metric on the same load tier, not merely another
 			// metric of this type. Prototypes are keyed by the ERRS values.
-			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.ERROR
+			LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Util.MakePrototype(LogCategories.Error
 				, "{0} of {1} targets the same load tier as {2}."
 				, "The energy availability for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value."
 				, new string[]
@@ -130,7 +130,7 @@ namespace MDT.PRM
 					"The type and name of the owner of this metric.",
 					"The type and name of the duplicate of this metric.",
 				}));
-			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.WARNING
+			LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Util.MakePrototype(LogCategories.Warning
 				, "{0} of {1} has the unusual improvement type of {2}."
 				, "The energy availability metric is expected to be a maximization or seek value metric.  A desire to minimize energy availability is unusual.  If this is the intent, then this warning can be safely ignored."
 				, new string[]
@@ -189,12 +189,12 @@ namespace MDT.PRM
 		/// <returns>This is the errLog list.</returns>
 		public override Log CheckImprovementType(Log errLog)
 		{
-			// MAXIMIZE_VALUE is passed as the expected direction. Minimizing availability gets the
+			// MINIMIZE is passed as the unusual direction: minimizing availability gets the
 			// BAD_IMP_TYPE warning.
 			return global::Module1.ValidateEnergyAvailabilityImprovement(errLog
 				, this
 				, (int)ERRS.BAD_IMP_TYPE
-				, DRANONO.ImprovementType.MAXIMIZE_VALUE
+				, DRANONO.ImprovementType.MINIMIZE
 				, LOGENTMGR
 				);
 		}
@@ -239,7 +239,7 @@ namespace MDT.PRM
 			{
 				// The default must stay one of the entries in PHASES. The constructors set the
 				// same value explicitly.
-				return MicrogridLoadConstraint.PHASE_ENUM.PER_PHASE_PE;
+				return MicrogridLoadConstraint.PHASE_ENUM.OVERALL;
 			}
 		}
 
@@ -249,9 +249,9 @@ namespace MDT.PRM
 		static List<MicrogridLoadConstraint.PHASE_ENUM> PHASES
 			= new List<MicrogridLoadConstraint.PHASE_ENUM>
 						{
-							MicrogridLoadConstraint.PHASE_ENUM.PER_PHASE_PE,
-							MicrogridLoadConstraint.PHASE_ENUM.PER_PHASE_RE,
-							MicrogridLoadConstraint.PHASE_ENUM.PER_PHASE_BL,
+							MicrogridLoadConstraint.PHASE_ENUM.OVERALL,
+							MicrogridLoadConstraint.PHASE_ENUM.POST_STARTUP,
+							MicrogridLoadConstraint.PHASE_ENUM.STARTUP,
 						};
 
 		#endregion
@@ -293,12 +293,12 @@ namespace MDT.PRM
 		{
 			// Only one raw value is produced per evaluation, so cumulative and per-period
 			// responses are turned off.
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
 			// This value matches DefaultPhase, so both must be changed together.
-			Phase = PHASE_ENUM.PER_PHASE_PE;
+			Phase = PHASE_ENUM.OVERALL;
 		}
 
 		/// <summary>
@@ -309,13 +309,13 @@ namespace MDT.PRM
 		/// <param name="name">This is the name for this object.</param>
 		public EnergyAvailabilityConstraint(Microgrid forMG, string name) : base(forMG, name, "%")
 		{
-			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.RAW_SINGLE_VALUE;
+			EvaluationMode = DRANONO.ResponseFunction.EvaluationModeEnum.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
 			// This value matches DefaultPhase and the prototype constructor, so all three must be
 			// changed together.
-			Phase = PHASE_ENUM.PER_PHASE_PE;
+			Phase = PHASE_ENUM.OVERALL;
 		}
 
 		/// <summary>

@@ -6,19 +6,19 @@ using Common.Variant;
 using Common.Serialization;
 using Common.Logging;
 using Common.Collections;
-using TMO.Expire;
-using TMO.Random;
+using DRANONO;
+using DRANONO;
 using MDT.Entities;
-using TMO.Math;
+using DRANONO;
 using Common.Entities;
 using Common.Messaging;
 using MDT.PRM.Logging;
 using MDT.RP;
 using DRANONO;
-using TMO.Stats;
+using DRANONO;
 using Common.Exceptions;
-using TMO.Variant;
-using TMO.Stats.Conversion;
+using DRANONO;
+using DRANONO;
 using ADODB;
 #endregion
 
@@ -92,7 +92,7 @@ namespace MDT.PRM
         {
             // Minimization is the improvement type treated as unusual here. This matches the
             // BAD_IMP_TYPE message, which calls a wish to minimize fossil-off time unusual.
-            return Module1.ValidateFossilOffTimeImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Minimization, LOGENTMGR);
+            return Module1.ValidateFossilOffTimeImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -135,7 +135,7 @@ namespace MDT.PRM
             double outageTime = allOutages.Sum;
 
             // Statistics are taken for this constraint's own microgrid, not for the whole site.
-            var mRealization = realizedSite.get_MicrogridRealization(myGrid);
+            var mRealization = realizedSite[myGrid];
             var mGridStats = mRealization.GridStatistics;
 
             // Divide by 0 Produces infinity - avoid for sanity sake
@@ -155,7 +155,7 @@ namespace MDT.PRM
 
             // The value is wrapped in a Response, which is also recorded in upgConfig when
             // installResp is true.
-            return (AddToConfiguration(upgConfig, value, installResp));
+            return (Module1.CreateAndInstallResponse(upgConfig, value, this, installResp));
         }
         #endregion
 
@@ -247,7 +247,7 @@ namespace MDT.PRM
         {
             // Static field initializers run before this body, so LOGENTMGR already exists here.
             // Placeholders {0}, {1} and {2} line up in order with the three argument descriptions.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.Error,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The fossil-off time percentage metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                 new string[] {
@@ -256,7 +256,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."
                 }));
 
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.Warning,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The fossil-off time percentage metric is expected to be a maximization or seek value metric.  A desire to minimize fossil-off time is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -290,7 +290,7 @@ namespace MDT.PRM
         public FossilOffTimePercentageConstraint(Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Max;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // Each evaluation yields one value; cumulative and per-period responses are switched
             // off. Max mode means a higher fossil-off percentage counts as better.
             UseCumulativeResponses = false;
@@ -306,7 +306,7 @@ namespace MDT.PRM
         public FossilOffTimePercentageConstraint(Microgrid forMG, String name) : base(forMG, name, "%")
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Max;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // These defaults match the prototype constructor; here the "%" unit is passed to the
             // base constructor.
             UseCumulativeResponses = false;

@@ -6,19 +6,19 @@ using Common.Variant;
 using Common.Serialization;
 using Common.Logging;
 using Common.Collections;
-using TMO.Expire;
-using TMO.Random;
+using DRANONO;
+using DRANONO;
 using MDT.Entities;
-using TMO.Math;
+using DRANONO;
 using Common.Entities;
 using Common.Messaging;
 using MDT.PRM.Logging;
 using MDT.RP;
 using DRANONO;
-using TMO.Stats;
+using DRANONO;
 using Common.Exceptions;
-using TMO.Variant;
-using TMO.Stats.Conversion;
+using DRANONO;
+using DRANONO;
 using ADODB;
 #endregion
 
@@ -98,7 +98,7 @@ namespace MDT.PRM
         {
             // Maximization is the improvement type treated as unusual, matching the warning that
             // calls a wish to maximize load-not-served frequency unusual.
-            return Module1.ValidateFreqOfLNSImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Maximization, LOGENTMGR);
+            return Module1.ValidateFreqOfLNSImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -132,7 +132,7 @@ namespace MDT.PRM
        public override PHASE_ENUM DefaultPhase
         {
             // New metrics default to the average phase, which is one of the two entries in PHASES.
-            get { return PHASE_ENUM.ave_phase; }
+            get { return PHASE_ENUM.OVERALL; }
         }
 
         /// <summary>
@@ -253,7 +253,7 @@ namespace MDT.PRM
         {
             // Static field initializers run before this body, so LOGENTMGR and PHASES already
             // exist. The placeholders {0} to {2} match the three argument descriptions in order.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.Error,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} targets the same load tier as {2}.",
                 "The frequency of load not served for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                 new string[] {
@@ -262,7 +262,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."
                 }));
 
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.Warning,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The frequency of load not served metric is expected to be a minimization or seek value metric.  A desire to maximize frequency of load not served is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -272,9 +272,9 @@ namespace MDT.PRM
                 }));
 
             // The static constructor runs once per type, so each allowed phase is added only once.
-            // Only ave_phase and pos_seq are allowed.
-            PHASES.Add(PHASE_ENUM.ave_phase);
-            PHASES.Add(PHASE_ENUM.pos_seq);
+            // Only OVERALL and POST_STARTUP are allowed.
+            PHASES.Add(PHASE_ENUM.OVERALL);
+            PHASES.Add(PHASE_ENUM.POST_STARTUP);
         }
         
         /// <summary>
@@ -303,11 +303,11 @@ namespace MDT.PRM
         public FreqOfLNSConstraint(Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
-            Phase = PHASE_ENUM.ave_phase;
+            Phase = PHASE_ENUM.OVERALL;
             // This base constructor takes no unit, so the label is set here to match the one the
             // name constructor passes on.
             Units = "% utility outages with LNS";
@@ -321,13 +321,13 @@ namespace MDT.PRM
         public FreqOfLNSConstraint(Microgrid forMG, String name) : base(forMG, name, "% utility outages with LNS")
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
             // The unit arrives through the base constructor. The starting phase is the same
-            // ave_phase that DefaultPhase returns.
-            Phase = PHASE_ENUM.ave_phase;
+            // OVERALL that DefaultPhase returns.
+            Phase = PHASE_ENUM.OVERALL;
             
         }
 

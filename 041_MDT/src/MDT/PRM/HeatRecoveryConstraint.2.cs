@@ -6,19 +6,19 @@ using Common.Variant;
 using Common.Serialization;
 using Common.Logging;
 using Common.Collections;
-using TMO.Expire;
-using TMO.Random;
+using DRANONO;
+using DRANONO;
 using MDT.Entities;
-using TMO.Math;
+using DRANONO;
 using Common.Entities;
 using Common.Messaging;
 using MDT.PRM.Logging;
 using MDT.RP;
 using DRANONO;
-using TMO.Stats;
+using DRANONO;
 using Common.Exceptions;
-using TMO.Variant;
-using TMO.Stats.Conversion;
+using DRANONO;
+using DRANONO;
 using ADODB;
 #endregion
 
@@ -90,7 +90,7 @@ namespace MDT.PRM
         {
             // Minimization is passed to the validator as the improvement type, together with the
             // BAD_IMP_TYPE code and this class's manager.
-            return Module1.ValidateHeatRecoveryImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Minimization, LOGENTMGR);
+            return Module1.ValidateHeatRecoveryImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -213,7 +213,7 @@ namespace MDT.PRM
             // Static field initializers run before this body, so LOGENTMGR already exists when
             // prototypes are set. The placeholders {0} to {2} match the three argument
             // descriptions in order.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.Error,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The heating fuel deferred metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                 new string[] {
@@ -222,7 +222,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."
                 }));
 
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.Warning,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The heating fuel deferred metric is expected to be a minimization or seek value metric.  A desire to minimize deferred heating fuel is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -264,7 +264,7 @@ namespace MDT.PRM
         public HeatRecoveryConstraint(Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // Each evaluation yields one value; cumulative and per-period responses are switched
             // off. Min mode means a lower value counts as better.
             UseCumulativeResponses = false;
@@ -286,7 +286,7 @@ namespace MDT.PRM
         public HeatRecoveryConstraint(Microgrid forMG, String name) : base(forMG, name, "GHFE/Year")
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // These defaults match the prototype constructor; here the "GHFE/Year" unit is also
             // passed to the base constructor.
             UseCumulativeResponses = false;

@@ -6,19 +6,19 @@ using Common.Variant;
 using Common.Serialization;
 using Common.Logging;
 using Common.Collections;
-using TMO.Expire;
-using TMO.Random;
+using DRANONO;
+using DRANONO;
 using MDT.Entities;
-using TMO.Math;
+using DRANONO;
 using Common.Entities;
 using Common.Messaging;
 using MDT.PRM.Logging;
 using MDT.RP;
 using DRANONO;
-using TMO.Stats;
+using DRANONO;
 using Common.Exceptions;
-using TMO.Variant;
-using TMO.Stats.Conversion;
+using DRANONO;
+using DRANONO;
 using ADODB;
 #endregion
 
@@ -179,7 +179,7 @@ namespace MDT.PRM
         {
             // Maximization is the improvement type treated as unusual, matching the warning that
             // calls a wish to maximize load not served unusual.
-            return Module1.ValidateMagOfLNSImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Maximization, LOGENTMGR);
+            return Module1.ValidateMagOfLNSImprovement(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -257,7 +257,7 @@ namespace MDT.PRM
 
             // The value is wrapped in a Response, which is also recorded in upgConfig when
             // installResp is true.
-            return (AddToConfiguration(upgConfig, value, installResp));
+            return (Module1.CreateAndInstallResponse(upgConfig, value, this, installResp));
         }
         #endregion
 
@@ -278,7 +278,7 @@ namespace MDT.PRM
         /// ### r The default phase value.
         public override PHASE_ENUM DefaultPhase
         {
-            get { return PHASE_ENUM.neg_seq; }
+            get { return PHASE_ENUM.STARTUP; }
         }
 
         /// <summary>
@@ -328,7 +328,7 @@ namespace MDT.PRM
         {
             // Static field initializers run before this body, so LOGENTMGR and PHASES already
             // exist. The placeholders {0} to {2} match the three argument descriptions in order.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.Error,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} targets the same load tier as {2}.",
                 "The magnitude of load not served for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                 new string[] {
@@ -337,7 +337,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."
                 }));
 
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.Warning,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The magnitude of load not served metric is expected to be a minimization or seek value metric.  A desire to maximize load not served is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -346,9 +346,9 @@ namespace MDT.PRM
                     "The specified, unusual improvement type for this metric."
                 }));
 
-            // ave_phase is the only allowed phase for this metric. It is added once, since the
+            // OVERALL is the only allowed phase for this metric. It is added once, since the
             // static constructor runs once per type.
-            PHASES.Add(PHASE_ENUM.ave_phase);
+            PHASES.Add(PHASE_ENUM.OVERALL);
         }
 
         /// <summary>
@@ -375,13 +375,13 @@ namespace MDT.PRM
         public MagOfLNSConstraint(Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
-            // The phase starts at ave_phase, the only member of PHASES. Each evaluation yields one
+            // The phase starts at OVERALL, the only member of PHASES. Each evaluation yields one
             // value, and Min mode means a lower magnitude counts as better.
-            Phase = PHASE_ENUM.ave_phase;
+            Phase = PHASE_ENUM.OVERALL;
         }
 
         /// <summary>
@@ -392,13 +392,13 @@ namespace MDT.PRM
         public MagOfLNSConstraint(Microgrid forMG, String name) : base(forMG, name, "kWh/Hour of Outage")
         {
             // Set defaults
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Min;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
             // These defaults match the prototype constructor; here the "kWh/Hour of Outage" unit
             // is passed to the base constructor.
-            Phase = PHASE_ENUM.ave_phase;
+            Phase = PHASE_ENUM.OVERALL;
         }
 
         /// <summary>

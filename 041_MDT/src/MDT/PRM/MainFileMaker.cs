@@ -231,7 +231,7 @@ namespace MDT.PRM
     /// </summary>
     /// <param name="str">The string</param>
     /// <returns>The null-terminated version</returns>
-    private unsafe static global::std.hm* nstr(global::std.hm* str)
+    private unsafe static std.hm* nstr(std.hm* str)
     {
       // Hands back the same pointer. No terminator is added or checked here.
       return str;

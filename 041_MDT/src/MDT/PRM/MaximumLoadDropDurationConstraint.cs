@@ -89,7 +89,7 @@ namespace MDT.PRM
         /// <summary>
         /// The default phase setting when dealing with loads on new three-phase grids.
         /// </summary>
-        public override PHASE_ENUM DefaultPhase { get { return PHASE_ENUM.ANY; } }
+        public override PHASE_ENUM DefaultPhase { get { return PHASE_ENUM.OVERALL; } }
 
 
 
@@ -130,7 +130,7 @@ namespace MDT.PRM
         {
             // Model-level cloning is delegated to the shared helper. The copy itself is made by
             // the microgrid-level clone.
-            return UtilFuncs.CloneMicrogridEntity(this, forModel, copyUID);
+            return MetricHelpers.CloneForModel(this, forModel, copyUID);
         }
 
         /// <summary>
@@ -171,8 +171,8 @@ namespace MDT.PRM
         {
             // Duplicates are detected per type through the shared helper and reported with this
             // class's DUPLICATE_CONS prototype.
-            return this.CheckForDuplicates<MaximumLoadDropDurationConstraint, int>(
-                errLog, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
+            return MetricHelpers.CheckForDuplicates(
+                errLog, this, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
         }
 
         /// <summary>
@@ -182,7 +182,7 @@ namespace MDT.PRM
         /// <returns>The given error log.</returns>
         public override Log CheckImprovementType(Log errLog)
         {
-            // MINIMIZE is the expected goal. Other improvement types produce the BAD_IMP_TYPE
+            // MINIMIZE is the expected goal. The opposite improvement type produces the BAD_IMP_TYPE
             // warning.
             return this.CheckImprovementType(errLog, (int)ERRS.BAD_IMP_TYPE, 
                                              ImprovementType.MINIMIZE, LOGENTMGR);
@@ -341,7 +341,7 @@ namespace MDT.PRM
         static MaximumLoadDropDurationConstraint()
         {
             // Errors
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERROR,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} targets the same load tier as {2}.",
                 "The maximum load drop duration for a particular load tier can only be " +
                 "measured by 1 metric.  Putting another metric of the exact same type " +
@@ -351,7 +351,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."));
 
             // Warnings
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The maximum load drop duration metric is expected to be a minimization " +
                 "or seek value metric.  A desire to maximize load drop duration is " +
@@ -362,7 +362,7 @@ namespace MDT.PRM
             // Unlike the first two prototypes, this one puts the tier first as {0}. The metric and
             // the owner follow as {1} and {2}, and the AddEntryIf calls pass arguments in that
             // order.
-            LOGENTMGR.set_Prototype((int)ERRS.NO_DISCONNECTABLE_LOADS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.NO_DISCONNECTABLE_LOADS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "There are no disconnectable loads of tier \"{0}\" that can be dropped " +
                 "in order for {1} of {2} to register any values.  Consider adding " +
                 "switches to some or all loads with the specified tier.",
@@ -377,7 +377,7 @@ namespace MDT.PRM
                     "The type and name of the owner of this metric."));
             // This uses the same argument layout as the previous prototype, so both warnings can
             // be raised with an identical argument list.
-            LOGENTMGR.set_Prototype((int)ERRS.SOME_NON_DISCONNECTABLE_LOADS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.SOME_NON_DISCONNECTABLE_LOADS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "There are some loads of tier \"{0}\" that cannot be dropped in order to " +
                 "contribute to the value of {1} of {2}.  If this is your intent, then " +
                 "this warning can be ignored.  Otherwise, consider adding switches to " +
@@ -393,10 +393,10 @@ namespace MDT.PRM
                     "The type and name of the owner of this metric."));
 
             // Available phases
-            PHASES.Add(PHASE_ENUM.THREE);
+            PHASES.Add(PHASE_ENUM.POST_STARTUP);
             // The list is static and is filled once here. AllowedPhases hands this same list to
             // every instance.
-            PHASES.Add(PHASE_ENUM.ALL);
+            PHASES.Add(PHASE_ENUM.OVERALL);
         } // end of static MaximumLoadDropDurationConstraint()
 
         /// <summary>
@@ -427,7 +427,7 @@ namespace MDT.PRM
             Microgrid forMG) : base(forProto, forMG)
         {
             // metric-specific settings
-            this.EvaluationMode = ResponseFunction.EvaluationModeEnum.EVAL_ALL;
+            this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // Same single-value response settings as the name-based constructor.
             this.UseCumulativeResponses = false;
             this.UsePeriodResponses = false;
@@ -446,7 +446,7 @@ namespace MDT.PRM
             : base(forMG, name, "%")
         {
             // metric-specific settings
-            this.EvaluationMode = ResponseFunction.EvaluationModeEnum.EVAL_ALL;
+            this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             // Same single-value response settings as the prototype constructor.
             this.UseCumulativeResponses = false;
             this.UsePeriodResponses = false;

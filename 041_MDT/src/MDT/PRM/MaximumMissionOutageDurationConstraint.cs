@@ -7,13 +7,13 @@ using Common.Identified;
 using Common.Logging;
 using Common.Util;
 using DRANONO;
-using ManagedUnits;
-using ManagedUnits.LoadTiers;
-using RENDAVAN_Classes;
+using Common.Units.Managed;
+using Common.Units.Managed;
+using RENDAVAN;
 using Common.Entities;
-using ManagedUnits.Operations;
-using ManagedUnits.Constraints;
-using TMO.LoadTiers;
+using Common.Units.Managed;
+using Common.Units.Managed;
+using DRANONO;
 using MDT;
 using PRM;
 
@@ -72,7 +72,7 @@ namespace MDT.PRM
 
 		public override DRANONO.ISOSEntity Clone( DRANONO.SystemOfSystems forSOS, bool copyUID )
 		{
-			return CloneForSOS( this, forSOS, copyUID );
+			return MetricHelpers.CloneForSOS( this, forSOS, copyUID );
 		}
 
 		public override ISiteEntity Clone( Site forSite, bool copyUID )
@@ -105,14 +105,14 @@ namespace MDT.PRM
 		/// <returns>The given error log.</returns>
 		public virtual Log CheckForDuplicates( Log errLog )
 		{
-			return CheckForDuplicates( errLog, this, ( int )ERRS.DUPLICATE_CONS, LOGENTMGR );
+			return MetricHelpers.CheckForDuplicates( errLog, this, ( int )ERRS.DUPLICATE_CONS, LOGENTMGR );
 		}
 
 		public override Log CheckImprovementType( Log errLog )
 		{
-			// MINIMIZE is passed as the expected direction for an outage duration. Any other
+			// MINIMIZE is passed as the expected direction for an outage duration. The opposite
 			// direction is reported through the BAD_IMP_TYPE warning.
-			return CheckImprovementType( errLog, this, ( int )ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR );
+			return this.CheckImprovementType( errLog, ( int )ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR );
 		}
 
 		/// <summary>
@@ -132,7 +132,7 @@ namespace MDT.PRM
 
 		public override DRANONO.Response Evaluate( DRANONO.SOSUpgradeConfiguration upgConfig, bool installResp )
 		{
-			var realSite = upgConfig.ToSite().RealizedSite;
+			var realSite = Module1.AsSiteUpgradeConfiguration( upgConfig ).RealizedSite;
 			MissionStatistics ms = realSite.get_MissionStatistics( Mission );
 
 			// Starting from double.MinValue lets any real maximum replace it. If DropData is
@@ -220,7 +220,7 @@ namespace MDT.PRM
 			};
 			// The {0}, {1} and {2} placeholders match dupArgs in order. DUPLICATE_CONS is logged
 			// as an error, while BAD_IMP_TYPE below is only a warning.
-			LOGENTMGR.set_Prototype( ( int )ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype( LogCategories.ERROR,
+			LOGENTMGR.set_Prototype( ( int )ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype( LogCategories.Error,
 				"{0} of {1} targets the same load tier as {2}.",
 				"The energy availability for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupArgs ) );
@@ -231,7 +231,7 @@ namespace MDT.PRM
 				"The type and name of the owner of this metric.",
 				"The specified, unusual improvement type for this metric."
 			};
-			LOGENTMGR.set_Prototype( ( int )ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype( LogCategories.WARNING,
+			LOGENTMGR.set_Prototype( ( int )ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype( LogCategories.Warning,
 				"{0} of {1} has the unusual improvement type of {2}.",
 				"The energy availability metric is expected to be a maximization or seek value metric.  A desire to minimize energy availability is unusual.  If this is the intent, then this warning can be safely ignored.",
 				impArgs ) );
@@ -263,7 +263,7 @@ namespace MDT.PRM
 		{
 			// Set after the base constructor, so these override anything the prototype set: one
 			// binned value per evaluation, with no cumulative or period responses.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
 			this.UseSingleValueResponse = true;
@@ -277,7 +277,7 @@ namespace MDT.PRM
 		public MaximumMissionOutageDurationConstraint( Site forSite, string name )
 			: base( forSite, name, "%" )
 		{
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
 			this.UseSingleValueResponse = true;

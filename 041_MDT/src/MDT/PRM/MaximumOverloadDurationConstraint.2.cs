@@ -117,7 +117,7 @@ namespace MDT.PRM
             Microgrid microgrid = Microgrid;
             // The statistic is used as it is, in hours, with no scaling or substitution before it
             // becomes the response.
-            double overloadDuration = siteConfig.RealizedSite.get_MicrogridRealization(microgrid).GridStatistics.MaximumAssetOverloadDuration;
+            double overloadDuration = siteConfig.RealizedSite[microgrid].GridStatistics.MaximumAssetOverloadDuration;
             return Module1.CreateAndInstallResponse(upgConfig, overloadDuration, this, installResp);
         }
 
@@ -130,7 +130,7 @@ namespace MDT.PRM
             LOGENTMGR = new LogEntryManager<int>(typeof(MaximumOverloadDurationConstraint), false);
             // The three argument descriptions line up with {0}, {1} and {2} in the message text,
             // so keep them in that order.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The average overload duration metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
@@ -171,7 +171,7 @@ namespace MDT.PRM
         {
             // Only a single value response is produced, with a default limit of 2 hours and an
             // objective of 0. The named constructor sets the same values, so keep both in step.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
@@ -187,7 +187,7 @@ namespace MDT.PRM
         {
             // These are the same defaults as the prototype-based constructor. A change here must
             // be made there too.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;

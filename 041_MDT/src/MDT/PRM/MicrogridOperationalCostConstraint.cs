@@ -6,22 +6,22 @@ using Common.Identified;
 using Common.Logging;
 using DRANONO;
 using DiatheticUtil = global::Common.Logging.UtilFuncs;
-using INumStat = global::TMO.INumericStatistic;
+using INumStat = global::DRANONO.INumericStatistic;
 using ISerialGUIArchivable = Common.GUI.ISerialGUIArchivable;
-using IStat = global::TMO.IStatistic;
+using IStat = global::DRANONO.IStatistic;
 using LogCats = global::Common.Logging.LogCategories;
 using LogEntryPrototype = global::Common.Logging.LogEntryPrototype;
 using LogEntryManager = global::Common.Logging.LogEntryManager<int>;
 using LogEntryRegistry = global::Common.Logging.LogEntryRegistry<int, string>;
 using LogMask = global::Common.Logging.LogMask;
 using MapManager = global::Common.Entities.GUIDMapManager;
-using MMSS = global::TMO.MinMaxSumStat;
-using ResponseEvaluationMode = global::TMO.ResponseFunction.EvaluationModeEnum;
-using SOSConfiguration = global::TMO.SOSUpgradeConfiguration;
-using SOSStatistics = global::TMO.SOSNodeStatistics;
+using MMSS = global::MDT.MinMaxSumStat;
+using ResponseEvaluationMode = global::DRANONO.ResponseFunction.EvaluationModeEnum;
+using SOSConfiguration = global::DRANONO.SOSUpgradeConfiguration;
+using SOSStatistics = global::DRANONO.SOSNodeStatistics;
 using SPrototype = global::Common.Logging.SelectiveLogPrototype;
-using SRSP = global::TMO.StandardResponseStatType;
-using StatAccessMask = global::TMO.StatisticAccessMask;
+using SRSP = global::DRANONO.StandardResponseStatType;
+using StatAccessMask = global::DRANONO.StatisticAccessMask;
 
 namespace MDT.PRM
 {
@@ -68,7 +68,7 @@ namespace MDT.PRM
 		/// <returns>A clone of this instance.</returns>
 		public override IModelEntity Clone(global::DRANONO.Model forModel, bool copyUID)
 		{
-			return CloneForModel(this, forModel, copyUID);
+			return MetricHelpers.CloneForModel(this, forModel, copyUID);
 		}
 
 		/// <summary>Clones this instance.</summary>
@@ -118,7 +118,7 @@ namespace MDT.PRM
 		{
 			// This code must match the index under which the static constructor stores the
 			// duplicate prototype; both use DUPLICATE_CONS (0).
-			return CheckForDuplicateType((int) ERRS.DUPLICATE_CONS, errLog, LOGENTMGR);
+			return MetricHelpers.CheckForDuplicates(errLog, this, (int) ERRS.DUPLICATE_CONS, LOGENTMGR);
 		}
 
 		/// <summary>Verifies and possibly corrects the improvement object.</summary>
@@ -126,9 +126,9 @@ namespace MDT.PRM
 		/// <returns><paramref name="errLog" />.</returns>
 		public override Log CheckImprovementType(Log errLog)
 		{
-			// Minimize is the expected direction for this cost. Any other improvement type is
+			// Minimize is the expected direction for this cost. The opposite improvement type is
 			// reported under BAD_IMP_TYPE (1), using the warning prototype.
-			return CheckImprovementType(errLog, ImprovementType.Minimize, (int) ERRS.BAD_IMP_TYPE, LOGENTMGR);
+			return this.CheckImprovementType(errLog, (int) ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
 		}
 
 		/// <summary>Verify that an object may be used.</summary>
@@ -253,7 +253,7 @@ namespace MDT.PRM
 		{
 			// Only the representative design point is evaluated, as one single value. No default
 			// limit or objective is set here.
-			EvaluationMode = ResponseEvaluationMode.RepresentativeDesignPointOnly;
+			EvaluationMode = ResponseEvaluationMode.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -266,7 +266,7 @@ namespace MDT.PRM
 			: base(forMG, name, "Dollars/Year")
 		{
 			// These settings repeat those of the prototype constructor; keep the two in step.
-			EvaluationMode = ResponseEvaluationMode.RepresentativeDesignPointOnly;
+			EvaluationMode = ResponseEvaluationMode.Internal;
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
 			UseSingleValueResponse = true;
@@ -481,7 +481,7 @@ namespace MDT.PRM
 
 			// The doubled braces leave literal {0}, {1} and {2} placeholders, which the three
 			// trailing descriptions name in order.
-			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Ambiguous,
+			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Error,
 				$"{{0}} of {{1}} duplicates {{2}}.", "The heating fuel deferred metric can only be expressed " +
 				"once.  Putting another metric of the exact same type could create a conflict and would result in " +
 				"double counting the value.",

@@ -4,14 +4,14 @@ using System.ComponentModel;
 using System.Linq;
 using System.Numerics;
 using Common.Identified;
-using ManagedUnits;
+using Common.Units.Managed;
 using DRANONO;
 using Common;
 using PRM;
 using Common.Collections;
-using RENDAVAN_Classes;
+using RENDAVAN;
 using Common.Logging;
-using TMO.Constraints;
+using DRANONO;
 using Common.Util;
 using Common.Entities;
 
@@ -69,7 +69,7 @@ namespace MDT.PRM
 
 		public override DRANONO.ISOSEntity Clone( DRANONO.SystemOfSystems forSOS, bool copyUID )
 		{
-			return CloneForSOS( this, forSOS, copyUID );
+			return MetricHelpers.CloneForSOS( this, forSOS, copyUID );
 		}
 
 		public override ISiteEntity Clone( Site forSite, bool copyUID )
@@ -99,14 +99,14 @@ namespace MDT.PRM
 		/// <returns>The given error log.</returns>
 		public virtual Log CheckForDuplicates( Log errLog )
 		{
-			return CheckForDuplicates( errLog, this, ( int )ERRS.DUPLICATE_CONS, LOGENTMGR );
+			return MetricHelpers.CheckForDuplicates( errLog, this, ( int )ERRS.DUPLICATE_CONS, LOGENTMGR );
 		}
 
 		public override Log CheckImprovementType( Log errLog )
 		{
-			// MAXIMIZE is passed as the expected direction for this availability metric. Any other
+			// MAXIMIZE is passed as the expected direction for this availability metric. The opposite
 			// direction is reported through the BAD_IMP_TYPE warning.
-			return CheckImprovementType( errLog, this, ( int )ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR );
+			return this.CheckImprovementType( errLog, ( int )ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR );
 		}
 
 		/// <summary>
@@ -125,7 +125,7 @@ namespace MDT.PRM
 
 		public override DRANONO.Response Evaluate( DRANONO.SOSUpgradeConfiguration upgConfig, bool installResp )
 		{
-			var sysST = upgConfig.ToSite();
+			var sysST = Module1.AsSiteUpgradeConfiguration( upgConfig );
 			var realSite = sysST.RealizedSite;
 
 			System.GC.KeepAlive( this );
@@ -203,7 +203,7 @@ namespace MDT.PRM
 			};
 			// The placeholders {0} to {2} take dupArgs in order. DUPLICATE_CONS is an error, while
 			// BAD_IMP_TYPE below is only a warning.
-			LOGENTMGR.set_Prototype( ( int )ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype( LogCategories.ERROR,
+			LOGENTMGR.set_Prototype( ( int )ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype( LogCategories.Error,
 				"{0} of {1} targets the same load tier as {2}.",
 				"The energy availability for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
 				dupArgs ) );
@@ -214,7 +214,7 @@ namespace MDT.PRM
 				"The type and name of the owner of this metric.",
 				"The specified, unusual improvement type for this metric."
 			};
-			LOGENTMGR.set_Prototype( ( int )ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype( LogCategories.WARNING,
+			LOGENTMGR.set_Prototype( ( int )ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype( LogCategories.Warning,
 				"{0} of {1} has the unusual improvement type of {2}.",
 				"The energy availability metric is expected to be a maximization or seek value metric.  A desire to minimize energy availability is unusual.  If this is the intent, then this warning can be safely ignored.",
 				impArgs ) );
@@ -246,7 +246,7 @@ namespace MDT.PRM
 		{
 			// Set after the base constructor, so these override the prototype's settings: one
 			// binned value per evaluation, with no cumulative or period responses.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
 			this.UseSingleValueResponse = true;
@@ -262,7 +262,7 @@ namespace MDT.PRM
 		{
 			// Same response settings as the prototype constructor, so a metric built by name
 			// behaves like one built from a prototype.
-			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.BINNED;
+			this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 			this.UseCumulativeResponses = false;
 			this.UsePeriodResponses = false;
 			this.UseSingleValueResponse = true;

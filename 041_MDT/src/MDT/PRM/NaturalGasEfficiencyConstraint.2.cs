@@ -115,7 +115,7 @@ namespace MDT.PRM
         {
             // Minimize is the direction treated as unusual for efficiency. It is registered as a
             // warning, so the setting is flagged, not rejected.
-            return Module1.ReportBadNaturalGasEfficiencyImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Minimize, LOGENTMGR);
+            return Module1.ReportBadNaturalGasEfficiencyImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -134,7 +134,7 @@ namespace MDT.PRM
         {
             SiteUpgradeConfiguration siteConfig = Module1.AsSiteUpgradeConfiguration(upgConfig);
             Microgrid microgrid = Microgrid;
-            double efficiency = siteConfig.RealizedSite.get_MicrogridRealization(microgrid).GridStatistics.AverageNaturalGasGeneratorEfficiency;
+            double efficiency = siteConfig.RealizedSite[microgrid].GridStatistics.AverageNaturalGasGeneratorEfficiency;
             // A negative statistic is not reported as a value. SingleValueObjective divided by 100
             // takes its place, and the scaling below turns it back into a percent.
             if (efficiency < 0)
@@ -162,7 +162,7 @@ namespace MDT.PRM
             // Runs once per type before first use. Both prototypes must be set before
             // GetEntryPrototypes or RegisterAllLogEntries reads them.
             LOGENTMGR = new LogEntryManager<int>(typeof(NaturalGasEfficiencyConstraint), false);
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The natural gas efficiency metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
@@ -174,7 +174,7 @@ namespace MDT.PRM
                 }));
             // This is logged as a warning rather than an error, so minimizing efficiency stays
             // allowed but is flagged.
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The natural gas efficiency metric is expected to be a maximization or seek value metric.  A desire to minimize efficiency is unusual.  If this is the intent, then this warning can be safely ignored.",
@@ -215,7 +215,7 @@ namespace MDT.PRM
         {
             // Only a single value response is used. The limit and objective keep the values the
             // base gives them. The named constructor sets the same flags.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
@@ -228,7 +228,7 @@ namespace MDT.PRM
             : base(forMG, name, "%")
         {
             // These flags match the prototype-based constructor, so change both together.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;

@@ -113,7 +113,7 @@ namespace MDT.PRM
         {
             // Maximize is the unusual direction for gas consumption. The check is registered as a
             // warning, so it flags the setting without rejecting it.
-            return Module1.ReportBadNaturalGasFuelImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Maximize, LOGENTMGR);
+            return Module1.ReportBadNaturalGasFuelImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -136,7 +136,7 @@ namespace MDT.PRM
             // Outage hours are site-wide, from the utility statistics. Gas use comes from this
             // microgrid's own statistics.
             PowerUtilityStatistics utilityStats = site.PowerUtilityStatistics;
-            GridStatistics gridStats = site.get_MicrogridRealization(microgrid).GridStatistics;
+            GridStatistics gridStats = site[microgrid].GridStatistics;
             // Both terms are sums rather than averages, so the rate is total gas over total outage
             // time.
             double outageHours = utilityStats.OutageDuration.Sum;
@@ -174,7 +174,7 @@ namespace MDT.PRM
             // Runs once before the type is first used, so both prototypes exist before they are
             // listed or registered.
             LOGENTMGR = new LogEntryManager<int>(typeof(NaturalGasFuelConstraint), false);
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The natural gas fuel metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
@@ -185,7 +185,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric."
                 }));
             // A warning rather than an error, so a maximizing setting is still accepted.
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The natural gas fuel consumption metric is expected to be a minimization or seek value metric.  A desire to maximize natural gas consumption is unusual.  If this is the intent, then this warning can be safely ignored.",
@@ -226,7 +226,7 @@ namespace MDT.PRM
         {
             // Only a single value response is used. The limit and objective are left as the base
             // sets them. The named constructor sets the same flags.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
@@ -239,7 +239,7 @@ namespace MDT.PRM
             : base(forMG, name, "MBTU/Hour of Outage")
         {
             // These flags match the prototype-based constructor, so keep the two in step.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;

@@ -12,9 +12,9 @@ using Common.Units;
 using Common.Util;
 using Common.Distributions;
 using DRANONO;
-using TMO.Distributions;
-using TMO.Markets;
-using TMO.Time;
+using DRANONO;
+using DRANONO;
+using DRANONO;
 using UtilFuncs = Common.Util.UtilFuncs;
 
 namespace MDT.PRM
@@ -64,7 +64,7 @@ namespace MDT.PRM
 			Microgrid forMG) : base(forProto, forMG)
 		{
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       // Only a single value response is kept, with cumulative and per-period responses off,
       // because Evaluate yields one figure per realization.
       UseCumulativeResponses = false;
@@ -82,7 +82,7 @@ namespace MDT.PRM
       : base(forMG, name, "$/Hour of Outage")
     {
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       // Same response settings as the prototype constructor. A change to one should be made to
       // both.
       UseCumulativeResponses = false;
@@ -105,7 +105,7 @@ namespace MDT.PRM
     /// </summary>
     public override string TypeName
     {
-      get { return UtilFuncs.GetTypeName<NaturalGasFuelCostConstraint>(
+      get { return Common.Util.UtilFuncs.GetTypeName<NaturalGasFuelCostConstraint>(
         this, @"Name"); }
     }
     /// <summary>
@@ -180,17 +180,17 @@ namespace MDT.PRM
     public virtual Log CheckForDuplicates(Log errLog)
     {
       // Search the microgrid for a cost metric of this type.
-      NaturalGasFuelCostConstraint meth = Microgrid.Constraints.Find(
-        t => t.InnerBalked.Equals(this)) as NaturalGasFuelCostConstraint;
+      NaturalGasFuelCostConstraint meth = MetricHelpers.FindDuplicate(
+        Microgrid, this) as NaturalGasFuelCostConstraint;
 
       // If there is a method, then there is a problem.
       if (meth != null)
       {
         // The as cast turns a match of any other class into null, so only a same-type constraint
-        // is reported, and at most one entry is written. Arguments go in type and name pairs, one
-        // pair for each placeholder of the message.
-        LOGENTMGR.AppendEntry(errLog, ((int)ERRS.DUPLICATE_CONS), meth.TypeName, meth.Name,
-          Microgrid.TypeName, Microgrid.Name, TypeName, Name);
+        // is reported, and at most one entry is written. The entry names this metric, its
+        // microgrid and the duplicate, one for each placeholder of the message.
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.DUPLICATE_CONS), this,
+          Microgrid, meth);
       }
 
       return errLog;
@@ -199,12 +199,12 @@ namespace MDT.PRM
     public override Log CheckImprovementType(Log errLog)
     {
       // Check this.
-      if (ImprovementType == ImprovementType.MAXIMIZATION)
+      if (ImprovementType == ImprovementType.MAXIMIZE)
       {
         // Only maximization is flagged, and only as a warning. Minimization and seek value write
         // nothing.
-        LOGENTMGR.AppendEntry(errLog,     ((int)ERRS.BAD_IMP_TYPE), TypeName, Name,
-          Microgrid.TypeName, Microgrid.Name, ImprovementType);
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.BAD_IMP_TYPE), this,
+          Microgrid, ImprovementType);
       }
 
       return errLog;
@@ -239,7 +239,7 @@ namespace MDT.PRM
       PowerUtilityStatistics pus = realSite.PowerUtilityStatistics;
       // Gas use is taken from this metric's own microgrid, while the outage hours come from the
       // site's utility statistics as a whole.
-      GridStatistics gs = realSite.get_MicrogridRealization(mg).GridStatistics;
+      GridStatistics gs = realSite[mg].GridStatistics;
 
 			double cost;
       // Total hours of utility outage summed over the realization. This is the divisor of the
@@ -261,7 +261,7 @@ namespace MDT.PRM
 
       // One figure for the whole realization, matching the single value response mode set in the
       // constructors.
-      return CreateResponse(upgConfig, cost, this, installResp);
+      return Module1.CreateAndInstallResponse(upgConfig, cost, this, installResp);
 		}
     #endregion
     /// <inheritdoc />
@@ -357,7 +357,7 @@ namespace MDT.PRM
     {
       // The duplicate metric error.
       LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERROR,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
         "{0} of {1} duplicates {2}.",
         "The natural gas fuel cost metric can only be expressed once.  " +
         "Putting another metric of the exact same type could create a " +
@@ -369,7 +369,7 @@ namespace MDT.PRM
 
       // The unusual improvement type warning.
       LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
         "{0} of {1} has the unusual improvement type of {2}.",
         "The natural gas fuel cost metric is expected to be a minimization " +
         "or seek value metric.  A desire to maximize natural gas fuel cost " +
@@ -429,7 +429,7 @@ namespace MDT.PRM
       Microgrid forMG) : base(forProto, forMG)
     {
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       UseCumulativeResponses = false;
       UsePeriodResponses = false;
       // Same single value response settings as the prototype constructors of the other metrics
@@ -447,7 +447,7 @@ namespace MDT.PRM
       : base(forMG, name, "%")
     {
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       UseCumulativeResponses = false;
       UsePeriodResponses = false;
       // Kept in step with the prototype constructor above.
@@ -469,7 +469,7 @@ namespace MDT.PRM
     /// </summary>
     public override string TypeName
     {
-      get { return UtilFuncs.GetTypeName<PropaneEfficiencyConstraint>(
+      get { return Common.Util.UtilFuncs.GetTypeName<PropaneEfficiencyConstraint>(
         this, @"Name"); }
     }
     /// <summary>
@@ -543,16 +543,16 @@ namespace MDT.PRM
     public virtual Log CheckForDuplicates(Log errLog)
     {
       // Search the microgrid for a cost metric of this type.
-      PropaneEfficiencyConstraint meth = Microgrid.Constraints.Find(
-        t => t.InnerBalked.Equals(this)) as PropaneEfficiencyConstraint;
+      PropaneEfficiencyConstraint meth = MetricHelpers.FindDuplicate(
+        Microgrid, this) as PropaneEfficiencyConstraint;
 
       // If there is a method, then there is a problem.
       if (meth != null)
       {
         // Non-matching classes drop out through the as cast, so at most one same-type duplicate is
         // reported per call.
-        LOGENTMGR.AppendEntry(errLog, ((int)ERRS.DUPLICATE_CONS), meth.TypeName, meth.Name,
-          Microgrid.TypeName, Microgrid.Name, TypeName, Name);
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.DUPLICATE_CONS), this,
+          Microgrid, meth);
       }
 
       return errLog;
@@ -561,12 +561,12 @@ namespace MDT.PRM
     public override Log CheckImprovementType(Log errLog)
     {
       // Check this.
-      if (ImprovementType == ImprovementType.MINIMIZATION)
+      if (ImprovementType == ImprovementType.MINIMIZE)
       {
         // The reverse of the cost and fuel metrics: only minimization is flagged, since the
         // warning text treats maximization or seek value as expected.
-        LOGENTMGR.AppendEntry(errLog,     ((int)ERRS.BAD_IMP_TYPE), TypeName, Name,
-          Microgrid.TypeName, Microgrid.Name, ImprovementType);
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.BAD_IMP_TYPE), this,
+          Microgrid, ImprovementType);
       }
 
       return errLog;
@@ -595,7 +595,7 @@ namespace MDT.PRM
       // upgConfig must be a SiteUpgradeConfiguration, or conf is null and the next line throws.
       SiteUpgradeConfiguration conf = upgConfig as SiteUpgradeConfiguration;
       Microgrid mg = Microgrid;
-      GridStatistics gs = conf.RealizedSite.get_MicrogridRealization(mg).GridStatistics;
+      GridStatistics gs = conf.RealizedSite[mg].GridStatistics;
 
 			// Holds the average efficiency as a fraction, whatever the variable's name. For
 			// example, 0.35 becomes a response of 35.
@@ -608,7 +608,7 @@ namespace MDT.PRM
 
       // Scaled here because PreferredFormat escapes the percent sign, which prints it as a literal
       // and does not multiply the value.
-      return CreateResponse(upgConfig, cost * 100.0, this, installResp);
+      return Module1.CreateAndInstallResponse(upgConfig, cost * 100.0, this, installResp);
 		}
     #endregion
     /// <inheritdoc />
@@ -701,7 +701,7 @@ namespace MDT.PRM
     {
       // The duplicate metric error.
       LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERROR,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
         "{0} of {1} duplicates {2}.",
         "The propane efficiency metric can only be expressed once.  " +
         "Putting another metric of the exact same type could create a " +
@@ -713,7 +713,7 @@ namespace MDT.PRM
 
       // The unusual improvement type warning.
       LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
         "{0} of {1} has the unusual improvement type of {2}.",
         "The propane efficiency metric is expected to be a maximization " +
         "or seek value metric.  A desire to minimize efficiency is " +
@@ -772,7 +772,7 @@ namespace MDT.PRM
 			Microgrid forMG) : base(forProto, forMG)
 		{
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       UseCumulativeResponses = false;
       UsePeriodResponses = false;
       // Single value response only, matching Evaluate's one figure per realization.
@@ -789,7 +789,7 @@ namespace MDT.PRM
       base(forMG, name, "Gal/Hour of Outage")
     {
       // Set the values for the constraint model.
-      EvaluationMode = ResponseFunction.EvaluationModeEnum.PIECEWISE_LINEAR;
+      EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
       UseCumulativeResponses = false;
       UsePeriodResponses = false;
       // Kept in step with the prototype constructor above.
@@ -811,7 +811,7 @@ namespace MDT.PRM
     /// </summary>
     public override string TypeName
     {
-      get { return UtilFuncs.GetTypeName<PropaneFuelConstraint>(
+      get { return Common.Util.UtilFuncs.GetTypeName<PropaneFuelConstraint>(
         this, @"Name"); }
     }
     /// <summary>
@@ -884,15 +884,15 @@ namespace MDT.PRM
     public virtual Log CheckForDuplicates(Log errLog)
     {
       // Search the microgrid for a cost metric of this type.
-      PropaneFuelConstraint meth = Microgrid.Constraints.Find(
-        t => t.InnerBalked.Equals(this)) as PropaneFuelConstraint;
+      PropaneFuelConstraint meth = MetricHelpers.FindDuplicate(
+        Microgrid, this) as PropaneFuelConstraint;
 
       // If there is a method, then there is a problem.
       if (meth != null)
       {
         // Only a same-type match survives the as cast, and at most one entry is written per call.
-        LOGENTMGR.AppendEntry(errLog, ((int)ERRS.DUPLICATE_CONS), meth.TypeName, meth.Name,
-          Microgrid.TypeName, Microgrid.Name, TypeName, Name);
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.DUPLICATE_CONS), this,
+          Microgrid, meth);
       }
 
       return errLog;
@@ -901,11 +901,11 @@ namespace MDT.PRM
     public override Log CheckImprovementType(Log errLog)
     {
       // Check this.
-      if (ImprovementType == ImprovementType.MAXIMIZATION)
+      if (ImprovementType == ImprovementType.MAXIMIZE)
       {
         // Only maximization is flagged, as a warning. Minimization and seek value write nothing.
-        LOGENTMGR.AppendEntry(errLog,     ((int)ERRS.BAD_IMP_TYPE), TypeName, Name,
-          Microgrid.TypeName, Microgrid.Name, ImprovementType);
+        errLog = MetricHelpers.AppendEntry(errLog, LOGENTMGR, ((int)ERRS.BAD_IMP_TYPE), this,
+          Microgrid, ImprovementType);
       }
 
       return errLog;
@@ -937,7 +937,7 @@ namespace MDT.PRM
       Microgrid mg = Microgrid;
       SiteRealization realSite = conf.RealizedSite;
       PowerUtilityStatistics pus = realSite.PowerUtilityStatistics;
-      GridStatistics gs = realSite.get_MicrogridRealization(mg).GridStatistics;
+      GridStatistics gs = realSite[mg].GridStatistics;
 
 			double cost;
       // Site-wide outage hours, while the propane use below is this microgrid's only.
@@ -952,7 +952,7 @@ namespace MDT.PRM
 
       GC.KeepAlive(this);
 
-      return CreateResponse(upgConfig, cost, this, installResp);
+      return Module1.CreateAndInstallResponse(upgConfig, cost, this, installResp);
 		}
     #endregion
     /// <inheritdoc />
@@ -1043,7 +1043,7 @@ namespace MDT.PRM
     {
       // The duplicate metric error.
       LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.ERROR,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
         "{0} of {1} duplicates {2}.",
         "The propane fuel metric can only be expressed once.  Putting " +
         "another metric of the exact same type could create a conflict " +
@@ -1055,7 +1055,7 @@ namespace MDT.PRM
 
       // The unusual improvement type warning.
       LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE,
-        Common.Logging.UtilFuncs.MakePrototype(LogCategories.WARNING,
+        Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
         "{0} of {1} has the unusual improvement type of {2}.",
         "The propane fuel consumption metric is expected to be a " +
         "minimization or seek value metric.  A desire to maximize propane " +

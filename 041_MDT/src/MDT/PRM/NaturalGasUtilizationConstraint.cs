@@ -113,7 +113,7 @@ namespace MDT.PRM
         {
             // Minimize is the direction flagged for utilization. The entry is a warning, so the
             // setting is kept.
-            return Module1.ReportBadNaturalGasUtilizationImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Minimize, LOGENTMGR);
+            return Module1.ReportBadNaturalGasUtilizationImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>
@@ -132,7 +132,7 @@ namespace MDT.PRM
         {
             SiteUpgradeConfiguration siteConfig = Module1.AsSiteUpgradeConfiguration(upgConfig);
             Microgrid microgrid = Microgrid;
-            double utilization = siteConfig.RealizedSite.get_MicrogridRealization(microgrid).GridStatistics.AverageNaturalGasGeneratorUtilization;
+            double utilization = siteConfig.RealizedSite[microgrid].GridStatistics.AverageNaturalGasGeneratorUtilization;
             // A negative statistic is not reported. SingleValueObjective divided by 100 is used in
             // its place and is scaled back to percent below.
             if (utilization < 0)
@@ -160,7 +160,7 @@ namespace MDT.PRM
             // Runs once per type before first use, so both prototypes are in place before any
             // listing or registration.
             LOGENTMGR = new LogEntryManager<int>(typeof(NaturalGasUtilizationConstraint), false);
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The natural gas utilization metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
@@ -172,7 +172,7 @@ namespace MDT.PRM
                 }));
             // Registered as a warning, not an error, so minimizing utilization is allowed but
             // flagged.
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(
                 LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The natural gas utilization metric is expected to be a maximization or seek value metric.  A desire to minimize utilization is unusual.  If this is the intent, then this warning can be safely ignored.",
@@ -213,7 +213,7 @@ namespace MDT.PRM
         {
             // Only a single value response is used, with the base limit and objective. The named
             // constructor sets the same flags.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;
@@ -226,7 +226,7 @@ namespace MDT.PRM
             : base(forMG, name, "%")
         {
             // These match the prototype-based constructor's flags, so change them together.
-            EvaluationMode = ResponseFunction.EvaluationModeEnum.Never;
+            EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
             UseCumulativeResponses = false;
             UsePeriodResponses = false;
             UseSingleValueResponse = true;

@@ -54,7 +54,7 @@ namespace MDT.PRM
     /// </summary>
     static OperationalCostConstraint()
     {
-      LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.Error,
+      LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
         "{0} of {1} duplicates {2}.",
         "The heating fuel deferred metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
         new string[]
@@ -63,7 +63,7 @@ namespace MDT.PRM
           "The type and name of the owner of this metric.",
           "The type and name of the duplicate of this metric."
         }));
-      LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.Warning,
+      LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
         "{0} of {1} has the unusual improvement type of {2}.",
         "The heating fuel deferred metric is expected to be a minimization or seek value metric.  A desire to minimize deferred heating fuel is unusual.  If this is the intent, then this warning can be safely ignored.",
         new string[]
@@ -102,7 +102,7 @@ namespace MDT.PRM
 		{
 			// The metric yields one yearly figure, so only the single-value response is used and
 			// the cumulative and per-period responses are turned off.
-			EvaluationMode = ResponseFunction.EvaluationModeEnum.TreatAsReal;
+			EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
@@ -118,7 +118,7 @@ namespace MDT.PRM
 		 {
 			// Same response setup as the prototype constructor, so both kinds of new instance
 			// report one yearly figure.
-			EvaluationMode = ResponseFunction.EvaluationModeEnum.TreatAsReal;
+			EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
 			UseCumulativeResponses = false;
 			UsePeriodResponses = false;
@@ -180,10 +180,10 @@ namespace MDT.PRM
     public virtual Log CheckForDuplicates(Log errLog) => Module1.ReportDuplicateOperationalCostConstraints(errLog, this, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
 
     /// <summary>
-    /// Passes ImprovementType.Minimize along with the BAD_IMP_TYPE key to the report.
+    /// Passes ImprovementType.MINIMIZE along with the BAD_IMP_TYPE key to the report.
     /// </summary>
     public override Log CheckImprovementType(Log errLog) => Module1.ReportBadOperationalCostImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, 
-                                                                                      ImprovementType.Minimize, LOGENTMGR);
+                                                                                      ImprovementType.MINIMIZE, LOGENTMGR);
 
     /// <summary>
     /// Checks if this instance is usable within the model. Note that this checks for duplicate constraints within the model.

@@ -9,7 +9,7 @@ using Common.Util;
 
 using MDT.RAMM;
 
-using Driver = MDT.PRM.Driver;
+using Driver = MDT.Driver;
 
 namespace MDT.PRM
 {
@@ -251,7 +251,7 @@ namespace MDT.PRM
         /// native unreliable structure and random source. Each native mode is registered in sMap
         /// against its managed mode. Either source may be null and is then skipped.
         /// </summary>
-        private static unsafe void MakeAllNativeFailureModes(MDTPRMMap sMap, Unreliable mUnrel, Unreliable unrelSpec, NativeLayouts.NativeUnreliableStruct* nUnrel, NativeLayouts.NativeRngStruct* rng)
+        private static unsafe void MakeAllNativeFailureModes(MDTPRMMap sMap, Unreliable<FailureMode> mUnrel, Unreliable<FailureMode> unrelSpec, NativeLayouts.NativeUnreliableStruct* nUnrel, NativeLayouts.NativeRngStruct* rng)
         {
             if (!ReferenceEquals(mUnrel, null))
             {
@@ -314,21 +314,21 @@ namespace MDT.PRM
 
         private static unsafe void LoadCapacityLimitedStatistics(global::PRM.CapacityLimitedStatistics* nativeStat, ICapacityLimitedStatistics managedStat)
         {
-            managedStat.SetOverloadStatistics(Module1.get_total_overload(nativeStat), Module1.get_mean_overload(nativeStat), Module1.get_sd_overload(nativeStat), Module1.get_min_overload(nativeStat), Module1.get_q1_overload(nativeStat), Module1.get_q2_overload(nativeStat), Module1.get_q3_overload(nativeStat), Module1.get_max_overload(nativeStat));
-            managedStat.SetOverloadPeriodStatistics(Module1.get_mean_overload_period(nativeStat), Module1.get_sd_overload_period(nativeStat), Module1.get_mean_inter_overload_duration(nativeStat), Module1.get_sd_inter_overload_duration(nativeStat), Module1.get_max_overload(nativeStat));
+            managedStat.SetOverloadStatistics(Module1.get_min_overload(nativeStat), Module1.get_max_overload(nativeStat), Module1.get_total_overload(nativeStat), Module1.get_num_overload(nativeStat), Module1.get_sow_overload(nativeStat), Module1.get_wsum_overload(nativeStat), Module1.get_wmean_overload(nativeStat), Module1.get_wvar_overload(nativeStat));
+            managedStat.SetOverloadPeriodStatistics(Module1.get_min_overload_period(nativeStat), Module1.get_max_overload_period(nativeStat), Module1.get_total_overload_period(nativeStat), Module1.get_num_overload_period(nativeStat), Module1.get_var_overload_period(nativeStat));
 
             PRMEvaluator.LoadIntegerValueHistogram(Module1.get_overload_hist(nativeStat), managedStat.OverloadHistogram);
         }
 
         private static unsafe void LoadPowerflowStatistics(global::PRM.PowerflowStatistics* nativeStat, IPowerflowStatistics managedStat)
         {
-            managedStat.SetPowerStatistics(Module1.get_mean_power_off(nativeStat), Module1.get_sd_power_off(nativeStat), Module1.get_mean_inflow(nativeStat), Module1.get_mean_outflow(nativeStat), Module1.get_total_outflow(nativeStat), Module1.get_mean_excess_inflow(nativeStat), Module1.get_mean_excess_outflow(nativeStat), Module1.get_total_excess_outflow(nativeStat));
-            managedStat.SetLossStatistics(Module1.get_mean_deltav(nativeStat), Module1.get_sd_deltav(nativeStat), Module1.get_mean_losses(nativeStat), Module1.get_total_losses(nativeStat), Module1.get_mean_excess_deltav(nativeStat), Module1.get_sd_excess_deltav(nativeStat), Module1.get_mean_excess_losses(nativeStat), Module1.get_total_excess_losses(nativeStat));
+            managedStat.SetPowerStatistics(Module1.get_min_outflow(nativeStat), Module1.get_max_outflow(nativeStat), Module1.get_total_outflow(nativeStat), Module1.get_num_outflow(nativeStat), Module1.get_sow_outflow(nativeStat), Module1.get_wsum_outflow(nativeStat), Module1.get_wmean_outflow(nativeStat), Module1.get_wvar_outflow(nativeStat));
+            managedStat.SetLossStatistics(Module1.get_min_losses(nativeStat), Module1.get_max_losses(nativeStat), Module1.get_total_losses(nativeStat), Module1.get_num_losses(nativeStat), Module1.get_sow_losses(nativeStat), Module1.get_wsum_losses(nativeStat), Module1.get_wmean_losses(nativeStat), Module1.get_wvar_losses(nativeStat));
         }
 
         private static unsafe void LoadVoltageStatistics(global::PRM.VoltageNodeStatistics* nativeStat, IVoltageStatistics managedStat)
         {
-            managedStat.SetVoltageStatistics(Module1.get_mean_voltage(nativeStat), Module1.get_sd_voltage(nativeStat), Module1.get_mean_voltage_dev(nativeStat), Module1.get_sd_voltage_dev(nativeStat), Module1.get_min_voltage(nativeStat), Module1.get_max_voltage(nativeStat), Module1.get_min_dev(nativeStat), Module1.get_max_dev(nativeStat));
+            managedStat.SetVoltageStatistics(Module1.get_min_voltage(nativeStat), Module1.get_max_voltage(nativeStat), Module1.get_total_voltage(nativeStat), Module1.get_num_voltage(nativeStat), Module1.get_sow_voltage(nativeStat), Module1.get_wsum_voltage(nativeStat), Module1.get_wmean_voltage(nativeStat), Module1.get_wvar_voltage(nativeStat));
         }
 
         private static unsafe void LoadControllerStatistics(global::PRM.ControllerStatistics* nativeStat, ControllerStatistics managedStat)
@@ -350,9 +350,9 @@ namespace MDT.PRM
         {
             PRMEvaluator.LoadGeneratorStatistics(sMap, opex, totalSimTime, (global::PRM.GeneratorStatistics*)nativeStat, managedStat);
 
-            managedStat.SetFuelUsedStatistics(Module1.get_mean_used_fuel(nativeStat), Module1.get_sd_used_fuel(nativeStat), Module1.get_total_used_fuel(nativeStat), Module1.get_min_used_fuel(nativeStat), Module1.get_max_used_fuel(nativeStat), Module1.get_mean_fuel_use_rate(nativeStat));
-            managedStat.SetStartAttemptsStatistics(Module1.get_total_start_attempts(nativeStat), Module1.get_mean_start_attempts(nativeStat), Module1.get_sd_start_attempts(nativeStat), Module1.get_fail_attempt_prop(nativeStat));
-            managedStat.SetStartsStatistics(Module1.get_total_starts(nativeStat), Module1.get_mean_starts(nativeStat), Module1.get_sd_starts(nativeStat), Module1.get_fail_start_prop(nativeStat));
+            managedStat.SetFuelUsedStatistics(Module1.get_min_used_fuel(nativeStat), Module1.get_max_used_fuel(nativeStat), Module1.get_total_used_fuel(nativeStat), Module1.get_num_used_fuel(nativeStat), Module1.get_mean_used_fuel(nativeStat), Module1.get_var_used_fuel(nativeStat));
+            managedStat.SetStartAttemptsStatistics(Module1.get_min_start_attempts(nativeStat), Module1.get_max_start_attempts(nativeStat), Module1.get_total_start_attempts(nativeStat), Module1.get_num_start_attempts(nativeStat));
+            managedStat.SetStartsStatistics(Module1.get_min_starts(nativeStat), Module1.get_max_starts(nativeStat), Module1.get_total_starts(nativeStat), Module1.get_num_starts(nativeStat));
         }
 
         /// <summary>
@@ -364,16 +364,16 @@ namespace MDT.PRM
             global::PRM.ThermalLoadStatistics* nativeStat = Module1.get_thermal_load_statistics(Module1.get_tload_stats(nativeTLoad));
             ThermalLoadStatistics managedStat = new ThermalLoadStatistics();
 
-            managedStat.SetTotalLoadServedStatistics(Module1.get_total_load_served(nativeStat), Module1.get_min_non_zero_total_load_served(nativeStat), Module1.get_max_total_load_served(nativeStat), Module1.get_prop_served(nativeStat));
-            managedStat.SetTotalLoadNotServedStatistics(Module1.get_total_load_not_served(nativeStat), Module1.get_min_non_zero_total_load_not_served(nativeStat), Module1.get_max_total_load_not_served(nativeStat), Module1.get_prop_not_served(nativeStat));
-            // Each post-startup and outages-only setter receives both the full period count and
-            // the post-startup period count alongside its totals.
-            managedStat.SetTotalPostStartupLoadServedStatistics(Module1.get_sim_periods(nativeStat), Module1.get_post_startup_periods(nativeStat), Module1.get_post_startup_total_load_served(nativeStat), Module1.get_post_startup_prop_served(nativeStat));
-            managedStat.SetTotalPostStartupLoadNotServedStatistics(Module1.get_sim_periods(nativeStat), Module1.get_post_startup_periods(nativeStat), Module1.get_post_startup_total_load_not_served(nativeStat), Module1.get_post_startup_prop_not_served(nativeStat));
-            managedStat.SetOutagesOnlyLoadNotServedStatistics(Module1.get_sim_periods(nativeStat), Module1.get_post_startup_periods(nativeStat), Module1.get_outages_only_total_load_not_served(nativeStat), Module1.get_outages_only_prop_not_served(nativeStat));
-            managedStat.SetEnergySpilledStatistics(Module1.get_mean_spilled(nativeStat), Module1.get_sd_spilled(nativeStat), Module1.get_total_spilled(nativeStat), Module1.get_min_spilled(nativeStat), Module1.get_max_spilled(nativeStat), Module1.get_prop_spilled(nativeStat));
-            managedStat.SetEnergySpilledStatistics(Module1.get_mean_spilled(nativeStat), Module1.get_sd_spilled(nativeStat), Module1.get_total_spilled(nativeStat), Module1.get_min_spilled(nativeStat), Module1.get_max_spilled(nativeStat), Module1.get_prop_spilled(nativeStat));
-            managedStat.SetHeatRateStatistics(Module1.get_mean_heat_rate(nativeStat), Module1.get_sd_heat_rate(nativeStat), Module1.get_total_heat_served(nativeStat), Module1.get_prop_heat_served(nativeStat));
+            managedStat.SetTotalLoadServedStatistics(Module1.get_min_total_load_served(nativeStat), Module1.get_max_total_load_served(nativeStat), Module1.get_total_load_served(nativeStat), Module1.get_num_total_load_served(nativeStat));
+            managedStat.SetTotalLoadNotServedStatistics(Module1.get_min_total_load_not_served(nativeStat), Module1.get_max_total_load_not_served(nativeStat), Module1.get_total_load_not_served(nativeStat), Module1.get_num_total_load_not_served(nativeStat));
+            // Each post-startup and outages-only setter receives its minimum, maximum, total and
+            // number of periods.
+            managedStat.SetTotalPostStartupLoadServedStatistics(Module1.get_min_post_startup_total_load_served(nativeStat), Module1.get_max_post_startup_total_load_served(nativeStat), Module1.get_post_startup_total_load_served(nativeStat), Module1.get_num_post_startup_total_load_served(nativeStat));
+            managedStat.SetTotalPostStartupLoadNotServedStatistics(Module1.get_min_post_startup_total_load_not_served(nativeStat), Module1.get_max_post_startup_total_load_not_served(nativeStat), Module1.get_post_startup_total_load_not_served(nativeStat), Module1.get_num_post_startup_total_load_not_served(nativeStat));
+            managedStat.SetOutagesOnlyLoadNotServedStatistics(Module1.get_min_outages_only_total_load_not_served(nativeStat), Module1.get_max_outages_only_total_load_not_served(nativeStat), Module1.get_outages_only_total_load_not_served(nativeStat), Module1.get_num_outages_only_total_load_not_served(nativeStat));
+            managedStat.SetEnergySpilledStatistics(Module1.get_min_spilled(nativeStat), Module1.get_max_spilled(nativeStat), Module1.get_total_spilled(nativeStat), Module1.get_num_spilled(nativeStat), Module1.get_mean_spilled(nativeStat), Module1.get_var_spilled(nativeStat));
+            managedStat.SetEnergySpilledStatistics(Module1.get_min_spilled(nativeStat), Module1.get_max_spilled(nativeStat), Module1.get_total_spilled(nativeStat), Module1.get_num_spilled(nativeStat), Module1.get_mean_spilled(nativeStat), Module1.get_var_spilled(nativeStat));
+            managedStat.SetHeatRateStatistics(Module1.get_min_heat_rate(nativeStat), Module1.get_max_heat_rate(nativeStat), Module1.get_total_heat_rate(nativeStat), Module1.get_num_heat_rate(nativeStat));
 
             mgr.set_ThermalLoadStatistics(tl, managedStat);
         }
@@ -394,9 +394,9 @@ namespace MDT.PRM
 
         private static unsafe void LoadRefuelerStatistics(global::PRM.RefuelerStatistics* nativeStat, RefuelerStatistics managedStat)
         {
-            managedStat.SetPerDeliveryQuantityStatistics(Module1.get_mean_delivery(nativeStat), Module1.get_sd_delivery(nativeStat), Module1.get_total_delivered(nativeStat), Module1.get_min_delivery(nativeStat), Module1.get_max_delivery(nativeStat), Module1.get_mean_delivery_rate(nativeStat));
-            managedStat.SetPerOutageDeliveryQuantityStatistics(Module1.get_outage_mean_delivery(nativeStat), Module1.get_outage_sd_delivery(nativeStat), Module1.get_outage_total_delivered(nativeStat), Module1.get_outage_min_delivery(nativeStat), Module1.get_outage_max_delivery(nativeStat), Module1.get_outage_mean_delivery_rate(nativeStat));
-            managedStat.SetPerOutageDeliveriesStatistics(Module1.get_outage_total_deliveries(nativeStat), Module1.get_outage_mean_deliveries(nativeStat), Module1.get_outage_sd_deliveries(nativeStat), Module1.get_outage_fail_to_meet_demand_prop(nativeStat), Module1.get_outage_min_deliveries(nativeStat), Module1.get_outage_max_deliveries(nativeStat));
+            managedStat.SetPerDeliveryQuantityStatistics(Module1.get_min_delivery(nativeStat), Module1.get_max_delivery(nativeStat), Module1.get_total_delivered(nativeStat), Module1.get_num_delivery(nativeStat), Module1.get_mean_delivery(nativeStat), Module1.get_var_delivery(nativeStat));
+            managedStat.SetPerOutageDeliveryQuantityStatistics(Module1.get_outage_min_delivery(nativeStat), Module1.get_outage_max_delivery(nativeStat), Module1.get_outage_total_delivered(nativeStat), Module1.get_num_outage_delivery(nativeStat), Module1.get_outage_mean_delivery(nativeStat), Module1.get_var_outage_delivery(nativeStat));
+            managedStat.SetPerOutageDeliveriesStatistics(Module1.get_outage_min_deliveries(nativeStat), Module1.get_outage_max_deliveries(nativeStat), Module1.get_outage_total_deliveries(nativeStat), Module1.get_num_outage_deliveries(nativeStat), Module1.get_outage_mean_deliveries(nativeStat), Module1.get_var_outage_deliveries(nativeStat));
         }
 
         /// <summary>
@@ -407,7 +407,7 @@ namespace MDT.PRM
         {
             PRMEvaluator.LoadGeneratorStatistics(sMap, opex, totalSimTime, (global::PRM.GeneratorStatistics*)nativeStat, managedStat);
 
-            managedStat.SetEnergySpilledStatistics(Module1.get_mean_energy_spilled(nativeStat), Module1.get_sd_energy_spilled(nativeStat), Module1.get_total_energy_spilled(nativeStat), Module1.get_min_energy_spilled(nativeStat), Module1.get_max_energy_spilled(nativeStat), Module1.get_prop_energy_spilled(nativeStat));
+            managedStat.SetEnergySpilledStatistics(Module1.get_min_energy_spilled(nativeStat), Module1.get_max_energy_spilled(nativeStat), Module1.get_total_energy_spilled(nativeStat), Module1.get_num_energy_spilled(nativeStat), Module1.get_mean_energy_spilled(nativeStat), Module1.get_var_energy_spilled(nativeStat));
         }
 
         /// <summary>
@@ -419,20 +419,22 @@ namespace MDT.PRM
         {
             PRMEvaluator.LoadLoadedStatistics((global::PRM.LoadedStatistics*)nativeStat, managedStat, minNZTier, maxTier);
 
-            managedStat.SetDieselUsedStatistics(Module1.get_mean_diesel_fuel_used(nativeStat), Module1.get_sd_diesel_fuel_used(nativeStat), Module1.get_total_diesel_fuel_used(nativeStat), Module1.get_min_diesel_fuel_used(nativeStat), Module1.get_max_diesel_fuel_used(nativeStat), Module1.get_mean_diesel_fuel_use_rate(nativeStat));
-            managedStat.SetNaturalGasUsedStatistics(Module1.get_mean_ng_fuel_used(nativeStat), Module1.get_sd_ng_fuel_used(nativeStat), Module1.get_total_ng_fuel_used(nativeStat), Module1.get_min_ng_fuel_used(nativeStat), Module1.get_max_ng_fuel_used(nativeStat), Module1.get_mean_ng_fuel_use_rate(nativeStat));
-            managedStat.SetDieselEnergyGeneratedStatistics(Module1.get_mean_diesel_energy_generated(nativeStat), Module1.get_sd_diesel_energy_generated(nativeStat), Module1.get_total_diesel_energy_generated(nativeStat), Module1.get_min_diesel_energy_generated(nativeStat), Module1.get_max_diesel_energy_generated(nativeStat), Module1.get_mean_diesel_generation_rate(nativeStat));
-            managedStat.SetNaturalGasEnergyGeneratedStatistics(Module1.get_mean_ng_energy_generated(nativeStat), Module1.get_sd_ng_energy_generated(nativeStat), Module1.get_total_ng_energy_generated(nativeStat), Module1.get_min_ng_energy_generated(nativeStat), Module1.get_max_ng_energy_generated(nativeStat), Module1.get_mean_ng_generation_rate(nativeStat));
-            managedStat.SetSolarGeneratedStatistics(Module1.get_mean_solar_gen(nativeStat), Module1.get_sd_solar_gen(nativeStat), Module1.get_total_solar_gen(nativeStat), Module1.get_min_solar_gen(nativeStat), Module1.get_max_solar_gen(nativeStat), Module1.get_mean_solar_gen_rate(nativeStat));
-            managedStat.SetSolarEnergySpilledStatistics(Module1.get_mean_solar_spilled(nativeStat), Module1.get_sd_solar_spilled(nativeStat), Module1.get_total_solar_spilled(nativeStat), Module1.get_min_solar_spilled(nativeStat), Module1.get_max_solar_spilled(nativeStat), Module1.get_mean_solar_spilled_rate(nativeStat));
+            managedStat.SetDieselUsedStatistics(Module1.get_min_diesel_fuel_used(nativeStat), Module1.get_max_diesel_fuel_used(nativeStat), Module1.get_total_diesel_fuel_used(nativeStat), Module1.get_num_diesel_fuel_used(nativeStat), Module1.get_mean_diesel_fuel_used(nativeStat), Module1.get_var_diesel_fuel_used(nativeStat));
+            managedStat.SetNaturalGasUsedStatistics(Module1.get_min_ng_fuel_used(nativeStat), Module1.get_max_ng_fuel_used(nativeStat), Module1.get_total_ng_fuel_used(nativeStat), Module1.get_num_ng_fuel_used(nativeStat), Module1.get_mean_ng_fuel_used(nativeStat), Module1.get_var_ng_fuel_used(nativeStat));
+            managedStat.SetDieselEnergyGeneratedStatistics(Module1.get_min_diesel_energy_generated(nativeStat), Module1.get_max_diesel_energy_generated(nativeStat), Module1.get_total_diesel_energy_generated(nativeStat), Module1.get_num_diesel_energy_generated(nativeStat), Module1.get_mean_diesel_energy_generated(nativeStat), Module1.get_var_diesel_energy_generated(nativeStat));
+            managedStat.SetNaturalGasEnergyGeneratedStatistics(Module1.get_min_ng_energy_generated(nativeStat), Module1.get_max_ng_energy_generated(nativeStat), Module1.get_total_ng_energy_generated(nativeStat), Module1.get_num_ng_energy_generated(nativeStat), Module1.get_mean_ng_energy_generated(nativeStat), Module1.get_var_ng_energy_generated(nativeStat));
+            Put(managedStat.SetPropaneUsedStatistics, &nativeStat->propane_fuel_used.acc.full);
+            Put(managedStat.SetPropaneEnergyGeneratedStatistics, &nativeStat->propane_energy_generated.acc.full);
+            managedStat.SetSolarGeneratedStatistics(Module1.get_min_solar_gen(nativeStat), Module1.get_max_solar_gen(nativeStat), Module1.get_total_solar_gen(nativeStat), Module1.get_num_solar_gen(nativeStat), Module1.get_mean_solar_gen(nativeStat), Module1.get_var_solar_gen(nativeStat));
+            managedStat.SetSolarEnergySpilledStatistics(Module1.get_min_solar_spilled(nativeStat), Module1.get_max_solar_spilled(nativeStat), Module1.get_total_solar_spilled(nativeStat), Module1.get_num_solar_spilled(nativeStat), Module1.get_mean_solar_spilled(nativeStat), Module1.get_var_solar_spilled(nativeStat));
             managedStat.SetMaxSolarPowerSpilledStatistics(Module1.get_max_pow_spilled_base_solar(nativeStat));
-            managedStat.SetWindGeneratedStatistics(Module1.get_mean_wind_gen(nativeStat), Module1.get_sd_wind_gen(nativeStat), Module1.get_total_wind_gen(nativeStat), Module1.get_min_wind_gen(nativeStat), Module1.get_max_wind_gen(nativeStat), Module1.get_mean_wind_gen_rate(nativeStat));
-            managedStat.SetWindEnergySpilledStatistics(Module1.get_mean_wind_spilled(nativeStat), Module1.get_sd_wind_spilled(nativeStat), Module1.get_total_wind_spilled(nativeStat), Module1.get_min_wind_spilled(nativeStat), Module1.get_max_wind_spilled(nativeStat), Module1.get_mean_wind_spilled_rate(nativeStat));
+            managedStat.SetWindGeneratedStatistics(Module1.get_min_wind_gen(nativeStat), Module1.get_max_wind_gen(nativeStat), Module1.get_total_wind_gen(nativeStat), Module1.get_num_wind_gen(nativeStat), Module1.get_mean_wind_gen(nativeStat), Module1.get_var_wind_gen(nativeStat));
+            managedStat.SetWindEnergySpilledStatistics(Module1.get_min_wind_spilled(nativeStat), Module1.get_max_wind_spilled(nativeStat), Module1.get_total_wind_spilled(nativeStat), Module1.get_num_wind_spilled(nativeStat), Module1.get_mean_wind_spilled(nativeStat), Module1.get_var_wind_spilled(nativeStat));
             managedStat.SetMaxWindPowerSpilledStatistics(Module1.get_max_pow_spilled_base_wind(nativeStat));
-            managedStat.SetHydroGeneratedStatistics(Module1.get_mean_hydro_gen(nativeStat), Module1.get_sd_hydro_gen(nativeStat), Module1.get_total_hydro_gen(nativeStat), Module1.get_min_hydro_gen(nativeStat), Module1.get_max_hydro_gen(nativeStat), Module1.get_mean_hydro_gen_rate(nativeStat));
-            managedStat.SetHydroEnergySpilledStatistics(Module1.get_mean_hydro_spilled(nativeStat), Module1.get_sd_hydro_spilled(nativeStat), Module1.get_total_hydro_spilled(nativeStat), Module1.get_min_hydro_spilled(nativeStat), Module1.get_max_hydro_spilled(nativeStat), Module1.get_mean_hydro_spilled_rate(nativeStat));
+            managedStat.SetHydroGeneratedStatistics(Module1.get_min_hydro_gen(nativeStat), Module1.get_max_hydro_gen(nativeStat), Module1.get_total_hydro_gen(nativeStat), Module1.get_num_hydro_gen(nativeStat), Module1.get_mean_hydro_gen(nativeStat), Module1.get_var_hydro_gen(nativeStat));
+            managedStat.SetHydroEnergySpilledStatistics(Module1.get_min_hydro_spilled(nativeStat), Module1.get_max_hydro_spilled(nativeStat), Module1.get_total_hydro_spilled(nativeStat), Module1.get_num_hydro_spilled(nativeStat), Module1.get_mean_hydro_spilled(nativeStat), Module1.get_var_hydro_spilled(nativeStat));
             managedStat.SetMaxHydroPowerSpilledStatistics(Module1.get_max_pow_spilled_base_hydro(nativeStat));
-            managedStat.SetRenewablesPenetrationStatistics(Module1.get_mean_pen(nativeStat), Module1.get_sd_pen(nativeStat), Module1.get_mean_wind_pen(nativeStat), Module1.get_sd_wind_pen(nativeStat), Module1.get_tgt_wind_pen(nativeStat), Module1.get_mean_solar_pen(nativeStat), Module1.get_sd_solar_pen(nativeStat), Module1.get_tgt_solar_pen(nativeStat));
+            managedStat.SetRenewablesPenetrationStatistics(Module1.get_min_pen(nativeStat), Module1.get_max_pen(nativeStat), Module1.get_total_pen(nativeStat), Module1.get_num_pen(nativeStat), Module1.get_sow_pen(nativeStat), Module1.get_wsum_pen(nativeStat), Module1.get_wmean_pen(nativeStat), Module1.get_wvar_pen(nativeStat));
             PRMEvaluator.LoadRealValueHistogram(Module1.get_pen_hist(nativeStat), managedStat.RenewablesPenetrationHistogram);
             managedStat.OverallDieselEfficiency = Module1.get_diesel_eff(results);
             managedStat.OverallNaturalGasEfficiency = Module1.get_ng_eff(results);
@@ -475,8 +477,8 @@ namespace MDT.PRM
                     managedStat.SetOperationalCost(cost);
                 }
 
-                managedStat.SetOperatingDurationStatistics(Module1.get_sd_operating_duration(nativeStat), Module1.get_total_operating_duration(nativeStat), Module1.get_mean_operating_duration(nativeStat), Module1.get_num_operating(nativeStat), Module1.get_min_operating_duration(nativeStat), Module1.get_max_operating_duration(nativeStat));
-                managedStat.SetNonOperatingDurationStatistics(Module1.get_sd_non_operating_duration(nativeStat), Module1.get_total_non_operating_duration(nativeStat), Module1.get_mean_non_operating_duration(nativeStat), Module1.get_num_not_operating(nativeStat), Module1.get_min_non_operating_duration(nativeStat), Module1.get_max_non_operating_duration(nativeStat));
+                managedStat.SetOperatingDurationStatistics(Module1.get_min_operating_duration(nativeStat), Module1.get_max_operating_duration(nativeStat), Module1.get_total_operating_duration(nativeStat), Module1.get_num_operating(nativeStat), Module1.get_mean_operating_duration(nativeStat), Module1.get_var_operating_duration(nativeStat));
+                managedStat.SetNonOperatingDurationStatistics(Module1.get_min_non_operating_duration(nativeStat), Module1.get_max_non_operating_duration(nativeStat), Module1.get_total_non_operating_duration(nativeStat), Module1.get_num_not_operating(nativeStat), Module1.get_mean_non_operating_duration(nativeStat), Module1.get_var_non_operating_duration(nativeStat));
             }
         }
 
@@ -496,12 +498,12 @@ namespace MDT.PRM
         {
             // Path statistics carry only power-flow figures, so the path loader delegates entirely
             // to the power-flow loader.
-            PRMEvaluator.LoadPowerflowStatistics((global::PRM.PowerflowStatistics*)nativeStat, (PowerflowStatistics)managedStat);
+            PRMEvaluator.LoadPowerflowStatistics((global::PRM.PowerflowStatistics*)nativeStat, (PowerflowStatistics)(Statistics)managedStat);
         }
 
         private static unsafe void LoadDieselTankStatistics(global::PRM.DieselTankStatistics* nativeStat, DieselTankStatistics managedStat)
         {
-            managedStat.SetQuantityUsedStatistics(Module1.get_total_diesel_used(nativeStat), Module1.get_mean_diesel_used(nativeStat), Module1.get_sd_diesel_used(nativeStat), Module1.get_min_usage(nativeStat), Module1.get_max_usage(nativeStat), Module1.get_mean_usage_rate(nativeStat));
+            managedStat.SetQuantityUsedStatistics(Module1.get_min_usage(nativeStat), Module1.get_max_usage(nativeStat), Module1.get_total_diesel_used(nativeStat), Module1.get_num_diesel_used(nativeStat), Module1.get_mean_diesel_used(nativeStat), Module1.get_var_diesel_used(nativeStat));
 
             // Fuel level is copied as an integer-valued histogram into the managed object's
             // existing FuelLevel histogram.

@@ -100,7 +100,7 @@ namespace MDT.PRM
       : base(forProto, forMG)
     {
       // Set some flags appropriately for configuration objects
-      this.EvaluationMode = EvaluationModeEnum.NotUsed;
+      this.EvaluationMode = EvaluationModeEnum.Internal;
       // These four settings make the metric produce one single value per evaluation. Cumulative
       // and period responses are switched off, so only the single value from Evaluate is used.
       this.UseCumulativeResponses = false;
@@ -118,7 +118,7 @@ namespace MDT.PRM
         : base(forMG, name, "Gal/Hour of Outage")
     {
       // Set some flags appropriately for configuration objects
-      this.EvaluationMode = EvaluationModeEnum.NotUsed;
+      this.EvaluationMode = EvaluationModeEnum.Internal;
       // The flag set matches the prototype constructor, so both construction paths behave the same
       // in evaluation. The units passed to the base here are overwritten by Deserialize whenever
       // the metric is read from an archive.
@@ -204,7 +204,7 @@ namespace MDT.PRM
       double deliveryCost = siteRlzn.Site.PropaneDeliveryCharge * numRefuels;
       // Consumption is summed over this microgrid's realization only. It is priced per unit below,
       // and the result is added to the delivery total.
-      double totalPropaneConsumption = siteRlzn.get_MicrogridRealization(mg).GridStatistics.PropaneUse.Sum;
+      double totalPropaneConsumption = siteRlzn[mg].GridStatistics.PropaneUse.Sum;
 
       // Total Propane Fuel Cost: # of Deliveries * Delivery Cost + Total Propane Used
       double totalFuelCost = (siteRlzn.Site.PropaneFuelCost * totalPropaneConsumption) + deliveryCost;
@@ -232,7 +232,7 @@ namespace MDT.PRM
       GC.KeepAlive(this);
       // The value is wrapped as this metric's response. It is installed into the evaluated bundle
       // only when installResp is true.
-      return upgConfig.CreateResponse(averageFuelUse, this, installResp);
+      return Module1.CreateAndInstallResponse(upgConfig, averageFuelUse, this, installResp);
     }
 
     #endregion
@@ -316,7 +316,7 @@ namespace MDT.PRM
     public override Log CheckImprovementType(Log errLog)
     {
       // We want the propane fuel cost  to be minimized
-      return MetricHelpers.CheckImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Maximize, LOGENTMGR);
+      return MetricHelpers.CheckImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MAXIMIZE, LOGENTMGR);
     }
 
     #endregion // Validity Check Methods
@@ -543,7 +543,7 @@ namespace MDT.PRM
 
       // Duplicate Metric.
       LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
-                                                   LogCategories.Definition | LogCategories.Duplicate,
+                                                   LogCategories.Error | LogCategories.Error,
                                                    "{0} of {1} duplicates {2}.",
                                                    "The propane fuel metric can only be expressed once.  " +
                                                    "Putting another metric of the exact " +
@@ -557,7 +557,7 @@ namespace MDT.PRM
 
       // Bad Improvement Type
       LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(
-                                                   LogCategories.Value,
+                                                   LogCategories.Error,
                                                    "{0} of {1} has the unusual improvement type of {2}.",
                                                    "The propane fuel consumption metric is expected to be a minimization " +
                                                    "or seek value metric.  A desire to maximize propane fuel consumption " +

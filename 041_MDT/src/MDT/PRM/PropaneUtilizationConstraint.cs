@@ -100,7 +100,7 @@ namespace MDT.PRM
          : base(forProto, forMG)
     {
       // Set some flags appropriately for configuration objects
-      this.EvaluationMode = EvaluationModeEnum.NotUsed;
+      this.EvaluationMode = EvaluationModeEnum.Internal;
       // Only the single value response is produced. Cumulative and period responses are switched
       // off, matching the fuel cost metric.
       this.UseCumulativeResponses = false;
@@ -118,7 +118,7 @@ namespace MDT.PRM
         : base(forMG, name, "%")
     {
       // Set some flags appropriately for configuration objects
-      this.EvaluationMode = EvaluationModeEnum.NotUsed;
+      this.EvaluationMode = EvaluationModeEnum.Internal;
       // This flag set matches the prototype constructor. The "%" units passed to the base are also
       // what Deserialize assigns.
       this.UseCumulativeResponses = false;
@@ -196,14 +196,14 @@ namespace MDT.PRM
       // the mg had. If value is set to -1 by the simulation, then we set it
       // equal to the max so that we know the max targeted improvement.
       double averageUtilization =
-          siteConfig.RealizedSite.get_MicrogridRealization(mg).GridStatistics.AveragePropaneGeneratorUtilization;
+          siteConfig.RealizedSite[mg].GridStatistics.AveragePropaneGeneratorUtilization;
       // < 0 means we had no propane generator utilization which means we are just setting
       // this equal to the max improvement value.
       if (averageUtilization < 0)
         averageUtilization = SingleValueObjective / 100;
 
       // Indicate installing the response and return the evaluation
-      return upgConfig.CreateResponse(averageUtilization * 100, this, installResp);
+      return Module1.CreateAndInstallResponse(upgConfig, averageUtilization * 100, this, installResp);
     }
 
     #endregion
@@ -285,7 +285,7 @@ namespace MDT.PRM
     public override Log CheckImprovementType(Log errLog)
     {
       // We want the propane generator utilization to be maximized
-      return MetricHelpers.CheckImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.Minimize, LOGENTMGR);
+      return MetricHelpers.CheckImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
     }
 
     #endregion // Validity Check Methods
@@ -510,7 +510,7 @@ namespace MDT.PRM
 
       // Duplicate Metric.
       LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(
-                                                   LogCategories.Definition | LogCategories.Duplicate,
+                                                   LogCategories.Error | LogCategories.Error,
                                                    "{0} of {1} duplicates {2}.",
                                                    "The propane utilization metric can only be expressed once.  " +
                                                    "Putting another metric of the exact " +
@@ -524,7 +524,7 @@ namespace MDT.PRM
 
       // Bad Improvement Type
       LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(
-                                                   LogCategories.Value,
+                                                   LogCategories.Error,
                                                    "{0} of {1} has the unusual improvement type of {2}.",
                                                    "The propane utilization metric is expected to be a maximization " +
                                                    "or seek value metric.  A desire to minimize utilization " +

@@ -58,13 +58,13 @@ namespace MDT.PRM
             // The keys are the ERRS values cast to int: DUPLICATE_CONS is 0, and BAD_IMP_TYPE
             // takes 1 implicitly. A new ERRS member needs its own value and its own set_Prototype
             // call here.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.BUILDING_RULE,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The silent watch percentage metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.\r\n\r\n{0} = The type and name of this metric.\r\n{1} = The type and name of the owner of this metric.\r\n{2} = The type and name of the duplicate of this metric.",
                 new string[0]));
             // The three parameter descriptions line up with the {0}, {1} and {2} slots of the
             // message text, in that order.
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.INPUT_WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The silent watch percentage metric is expected to be a maximization or seek value metric.  A desire to minimize silent watch is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -131,7 +131,7 @@ namespace MDT.PRM
         public SilentWatchConstraint(MicrogridConstraint.Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // These values always have to be set; regardless of what the proper model file says.
-            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Total;
+            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Internal;
             // These lines run after the base constructor, so they override whatever the base
             // assigned. Only the single value response stays enabled, and cumulative and period
             // responses are switched off.
@@ -149,7 +149,7 @@ namespace MDT.PRM
         public SilentWatchConstraint(Microgrid forMG, string name) : base(forMG, name, "%")
         {
             // These values always have to be set; regardless of what the proper model file says.
-            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Total;
+            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Internal;
             // The same fixed settings as the prototype constructor. Here the base also receives
             // "%" as the units of this metric.
             UseCumulativeResponses  = false;
@@ -187,40 +187,9 @@ namespace MDT.PRM
         /// <returns>Informational and error messages as a logging object.</returns>
         public virtual Log CheckForDuplicates(Log errLog)
         {
-            // Only metrics owned by the same Microgrid are searched, and mg.Metrics includes this
-            // instance itself. That is why the last test in the condition excludes it.
-            Microgrid mg = ContainingMicrogrid;
-
-            // Search mg for other mode constraints with the same mode and other types.
-            foreach (Metric otherMetric in mg.Metrics)
-            {
-                // The tests are joined with && and evaluated left to right, so the cheap type test
-                // filters the list first, and the later property reads on otherMetric only run for
-                // metrics of this exact class. Resource names and short descriptions are compared
-                // ordinally and ignoring case, so "Fuel" and "FUEL" count as the same resource.
-                if (Type.Equals(otherMetric.GetType()) &&                                               // Same type means same metric..
-                    PRelation(otherMetric.Authority, otherMetric.LimitType).Equals(Authority) &&        // ..within the same domain..
-                    String.Equals(                                                                      // .. with the same resource..
-                        otherMetric.ControlParameter.Name, ControlParameter.Name,
-                        StringComparison.OrdinalIgnoreCase)  &&
-                    String.Equals(ShortDescription, otherMetric.ShortDescription,                       // .. bearing the same description
-                        StringComparison.OrdinalIgnoreCase) &&                                          // as disambiguation..
-                    !otherMetric.Equals(this))                                                          // .. and being a different instance.
-                {
-                    // Each matching metric adds its own entry, and each instance reports only from
-                    // its own side. Two identical metrics therefore give two entries when both are
-                    // verified, and three give six. errLog is passed by ref so that, when it
-                    // starts out null, the log the call creates reaches the caller through the
-                    // return value.
-                    LOGENTMGR.AddEntry(ref errLog, (int)ERRS.DUPLICATE_CONS, this, ContainingMicrogrid,
-                        otherMetric);
-                }
-            }
-            // This keeps the instance reachable until the search and any logging have finished.
-            GC.KeepAlive(this);
-
-            // If no log was passed in and no duplicate was found, this is still null.
-            return errLog;
+            // Other silent watch metrics of the same microgrid duplicate this one; each is
+            // reported under DUPLICATE_CONS.
+            return global::Module1.CheckDuplicateSilentWatchConstraints(errLog, this, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
         }
 
         /// <summary>Reports if an improvement type does not make sense with the constraint type.  Any causes of
@@ -231,20 +200,10 @@ namespace MDT.PRM
         /// fine.</returns>
         public override Log CheckImprovementType(Log errLog)
         {
-            // Only MINIMIZE is reported, so maximize and seek value pass without an entry. The
-            // entry is filed as an input warning rather than a building rule, because the setting
-            // can still be applied.
-            if (ImprovementType.MINIMIZE == Improvement)
-            {
-                // The improvement type is logged as text so that it fills the {2} slot of the
-                // message.
-                LOGENTMGR.AddEntry(ref errLog, (int)ERRS.BAD_IMP_TYPE, this, ContainingMicrogrid,
-                    ImprovementType.MINIMIZE.ToString());
-            }
-
-            GC.KeepAlive(this);
-
-            return errLog;
+            // This is unusual.  It probably means that the user has the constraint sidewise, but that's not a
+            // problem.  It's just not normal, which needs to be reported: only MINIMIZE is reported, as an
+            // input warning.
+            return global::Module1.CheckSilentWatchImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>See inherited summary.  Verifies if this constraint has all the proper inputs for use in
@@ -366,7 +325,7 @@ namespace MDT.PRM
         {
             // The keys are the ERRS values cast to int, with BAD_IMP_TYPE taking 1 implicitly. The
             // three descriptions fill {0}, {1} and {2} in order.
-            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, UtilFuncs.MakePrototype(LogCategories.BUILDING_RULE,
+            LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
                 "{0} of {1} duplicates {2}.",
                 "The silent watch mean duration metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                 new string[] {
@@ -375,7 +334,7 @@ namespace MDT.PRM
                     "The type and name of the duplicate of this metric." }));
             // Minimizing is filed as an input warning, not a building rule, because the setting
             // can still be applied.
-            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, UtilFuncs.MakePrototype(LogCategories.INPUT_WARNING,
+            LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                 "{0} of {1} has the unusual improvement type of {2}.",
                 "The silent watch mean duration metric is expected to be a maximization or seek value metric.  A desire to minimize silent watch is unusual.  If this is the intent, then this warning can be safely ignored.",
                 new string[] {
@@ -442,7 +401,7 @@ namespace MDT.PRM
         public SilentWatchMeanDurationConstraint(MicrogridConstraint.Prototype forProto, Microgrid forMG) : base(forProto, forMG)
         {
             // These values always have to be set; regardless of what the proper model file says.
-            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Total;
+            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Internal;
             // These lines run after the base constructor and override its values. Only the single
             // value response stays enabled.
             UseCumulativeResponses  = false;
@@ -459,7 +418,7 @@ namespace MDT.PRM
         public SilentWatchMeanDurationConstraint(Microgrid forMG, string name) : base(forMG, name, "hrs")
         {
             // These values always have to be set; regardless of what the proper model file says.
-            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Total;
+            EvaluationMode          = ResponseFunction.EvaluationModeEnum.Internal;
             // The same fixed settings as the prototype constructor. Here the base receives "hrs"
             // as the units, and PreferredFormat appends them to the formatted number.
             UseCumulativeResponses  = false;
@@ -503,37 +462,9 @@ namespace MDT.PRM
         /// <returns>Informational and error messages as a logging object.</returns>
         public virtual Log CheckForDuplicates(Log errLog)
         {
-            // The search covers only metrics owned by the same Microgrid, and that list includes
-            // this instance. The final test in the condition excludes it.
-            Microgrid mg = ContainingMicrogrid;
-
-            // Search mg for other mode constraints with the same mode and other types.
-            foreach (Metric otherMetric in mg.Metrics)
-            {
-                // The test is the same as in SilentWatchConstraint. Short-circuit evaluation
-                // limits the later property reads to metrics of this exact class, and the name
-                // checks ignore case.
-                if (Type.Equals(otherMetric.GetType()) &&                                               // Same type means same metric..
-                    PRelation(otherMetric.Authority, otherMetric.LimitType).Equals(Authority) &&        // ..within the same domain..
-                    String.Equals(                                                                      // .. with the same resource..
-                        otherMetric.ControlParameter.Name, ControlParameter.Name,
-                        StringComparison.OrdinalIgnoreCase)  &&
-                    String.Equals(ShortDescription, otherMetric.ShortDescription,                       // .. bearing the same description
-                        StringComparison.OrdinalIgnoreCase) &&                                          // as disambiguation..
-                    !otherMetric.Equals(this))                                                          // .. and being a different instance.
-                {
-                    // Each instance reports only its own duplicates, so two identical metrics give
-                    // two entries once both are verified. A null errLog may be replaced by a new
-                    // log through the ref argument.
-                    LOGENTMGR.AddEntry(ref errLog, (int)ERRS.DUPLICATE_CONS, this, ContainingMicrogrid,
-                        otherMetric);
-                }
-            }
-            // This keeps the instance reachable until the search and any logging have finished.
-            GC.KeepAlive(this);
-
-            // This is null when no log was passed in and no duplicate was found.
-            return errLog;
+            // Other metrics of this exact type in the same microgrid duplicate this one; each is
+            // reported under DUPLICATE_CONS.
+            return MetricHelpers.CheckForDuplicates(errLog, this, (int)ERRS.DUPLICATE_CONS, LOGENTMGR);
         }
 
         /// <summary>Reports if an improvement type does not make sense with the constraint type.  Any causes of
@@ -545,19 +476,9 @@ namespace MDT.PRM
         public override Log CheckImprovementType(Log errLog)
         {
             // This is unusual.  It probably means that the user has the constraint sidewise, but that's not a
-            // problem.  It's just not normal, which needs to be reported.
-
-            if (ImprovementType.MINIMIZE == Improvement)
-            {
-                // Only MINIMIZE is reported; maximize and seek value add nothing. The improvement
-                // type is logged as text for the {2} slot.
-                LOGENTMGR.AddEntry(ref errLog, (int)ERRS.BAD_IMP_TYPE, this, ContainingMicrogrid,
-                    ImprovementType.MINIMIZE.ToString());
-            }
-
-            GC.KeepAlive(this);
-
-            return errLog;
+            // problem.  It's just not normal, which needs to be reported: only MINIMIZE is reported, as an
+            // input warning.
+            return MetricHelpers.CheckImprovementType(errLog, this, (int)ERRS.BAD_IMP_TYPE, ImprovementType.MINIMIZE, LOGENTMGR);
         }
 
         /// <summary>See inherited summary.  Verifies if this constraint has all the proper inputs for use in

@@ -72,11 +72,11 @@ namespace MDT.PRM
         // A duplicate is logged as an error, while the improvement type and double-count entries
         // that follow are only warnings.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.ERROR, 
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, 
                                     "{0} of {1} duplicates {2}.",
                                     "The total fuel metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                                     sources);
-        LOGENTMGR[(int)ERRS.DUPLICATE_CONS] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, proto);
       }
       {
         String[] sources = new String[] {   "The type and name of this metric.",
@@ -85,11 +85,11 @@ namespace MDT.PRM
         // Only a warning: maximizing fuel cost is accepted, just flagged as unexpected, and the
         // expected direction is the one passed in CheckImprovementType.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.WARNING,
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                                     "{0} of {1} has the unusual improvement type of {2}.",
                                     "The total fuel cost metric is expected to be a minimization or seek value metric.  A desire to maximize total fuel consumption is unusual.  If this is the intent, then this warning can be safely ignored.",
                                     sources);
-        LOGENTMGR[(int)ERRS.BAD_IMP_TYPE] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, proto);
       }
       {
         String[] sources = new String[] {   "The type and name of this metric.",
@@ -98,11 +98,11 @@ namespace MDT.PRM
         // The third source is the individual fuel cost metric found next to this one, filled from
         // the arguments built in CheckForDoubleCounting.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.WARNING,
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                                     "{0} of {1} used along with {2} will double count aspects of the cost of fuel in your solution.",
                                     "The total fuel cost metric accounts the cost of all fuels (propane, diesel, and natural gas).  Including an individual fuel cost metric along with this one will result in the double-counting of the cost of that fuel type.",
                                     sources);
-        LOGENTMGR[(int)ERRS.DOUBLE_COUNT_COST] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.DOUBLE_COUNT_COST, proto);
       }
     } // end of static constructor
 
@@ -128,7 +128,7 @@ namespace MDT.PRM
     {
       // Make sure dynamic sub-eval is turned off
       //------------------------
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -149,7 +149,7 @@ namespace MDT.PRM
       // Make sure dynamic sub-eval is turned off
       //------------------------
 
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -176,7 +176,7 @@ namespace MDT.PRM
     {
       get
       {
-        return UtilFuncs.GetTypeName<TotalFuelCostConstraint>(this, "Name");
+        return Common.Util.UtilFuncs.GetTypeName<TotalFuelCostConstraint>(this, "Name");
       } // end of get
     } // end of TypeName
 
@@ -200,7 +200,7 @@ namespace MDT.PRM
     {
       // Virtual call thunk
       //-------------------------
-      return ManagerCloneHelper(forModel, copyUID);
+      return MetricHelpers.CloneForModel(this, forModel, copyUID);
     } // end of Clone()
 
     //
@@ -212,7 +212,7 @@ namespace MDT.PRM
     } // end of Clone()
 
     //
-    public override void GetEntryPrototypes(List<LogEntryPrototype> into)
+    public override void GetEntryPrototypes(Common.Collections.List<LogEntryPrototype> into)
     {
       // Get superclass prototypes
       //-------------------------
@@ -244,8 +244,8 @@ namespace MDT.PRM
     {
       // Check for duplicate of ourselves
       //-------------------------
-      return this.CheckForDuplicatesInOwner<TotalFuelCostConstraint>(
-					      errLog,
+      return MetricHelpers.CheckForDuplicates(
+					      errLog, this,
 					      (int)ERRS.DUPLICATE_CONS,
 					      LOGENTMGR);
     } // end of CheckForDuplicates()
@@ -258,7 +258,7 @@ namespace MDT.PRM
     {
       // Catch nulls
       //-------------------------
-      UtilFuncs.ValidateLog(ref errLog);
+      Common.Logging.UtilFuncs.ValidateLog(ref errLog);
 
       // First, check to see if an individual fuel cost constraint is being used with
       // the TotalFuelCostConstraint.  That would result in double counting the cost of
@@ -297,8 +297,8 @@ namespace MDT.PRM
         {
           // The arguments fill {0}, {1} and {2} of the double-count message in the same order as
           // the source descriptions set up in the static constructor.
-          Object[] args = new Object[] { UtilFuncs.FirstCharUpper(this.GetTypeAndIDString()),
-                                         UtilFuncs.FirstCharUpper(this.Microgrid.GetTypeAndIDString()),
+          Object[] args = new Object[] { Common.Util.UtilFuncs.FirstCharUpper(this.GetTypeAndIDString()),
+                                         Common.Util.UtilFuncs.FirstCharUpper(this.Microgrid.GetTypeAndIDString()),
                                          constraintToCheck.GetTypeAndIDString() };
 
 
@@ -350,7 +350,7 @@ namespace MDT.PRM
     {
       // Obtain site realization data
       //-------------------------
-      SiteUpgradeConfiguration siteUpg = upgConfig.As<SiteUpgradeConfiguration>();
+      SiteUpgradeConfiguration siteUpg = Module1.AsSiteUpgradeConfiguration(upgConfig);
       SiteRealization siteResl = siteUpg.RealizedSite;
       PowerUtilityStatistics powerStats = siteResl.PowerUtilityStatistics;
 
@@ -359,7 +359,7 @@ namespace MDT.PRM
       Microgrid mgrid = this.Microgrid;
       // Fuel use is read from this metric's own microgrid. Delivery counts and outage hours come
       // from site-level statistics.
-      MicrogridRealization mgResl = siteResl.get_MicrogridRealization(mgrid);
+      MicrogridRealization mgResl = siteResl[mgrid];
       GridStatistics gridStats = mgResl.GridStatistics;
 
       // Compute total propane deliveries
@@ -432,8 +432,8 @@ namespace MDT.PRM
 
       // Install response as appropriate and return it
       //-------------------------
-      return SOSUpgradeConstraint
-             .InstallOrDiscardResponse(upgConfig, meanFuelCostPerOutageHour, this,
+      return Module1
+             .CreateAndInstallResponse(upgConfig, meanFuelCostPerOutageHour, this,
                                        installResp);
     } // end of Evaluate()
 

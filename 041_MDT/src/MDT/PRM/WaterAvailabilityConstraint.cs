@@ -15,7 +15,7 @@ using Common.Units.Managed;
 using Common.Util;
 
 using DRANONO;
-using TMO.Misc;
+using DRANONO;
 
 //***************************************************************
 // WaterAvailabilityConstraint
@@ -74,11 +74,11 @@ namespace MDT.PRM
         // Logged as an error. The message frames a duplicate as a second water availability metric
         // aimed at the same load tier.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.ERROR, 
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, 
                                     "{0} of {1} targets the same load tier as {2}.",
                                     "The water availability for a particular load tier can only be measured by 1 metric.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                                     sources);
-        LOGENTMGR[(int)ERRS.DUPLICATE_CONS] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, proto);
       }
       {
         String[] sources = new String[] {   "The type and name of this metric.",
@@ -87,11 +87,11 @@ namespace MDT.PRM
         // Only a warning: minimizing availability is accepted, just flagged. The expected
         // direction is the MAXIMIZE passed in CheckImprovementType.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.WARNING,
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                                     "{0} of {1} has the unusual improvement type of {2}.",
                                     "The water availability metric is expected to be a maximization or seek value metric.  A desire to minimize water availability is unusual.  If this is the intent, then this warning can be safely ignored.",
                                     sources);
-        LOGENTMGR[(int)ERRS.BAD_IMP_TYPE] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, proto);
       }
     } // end of static constructor
 
@@ -118,7 +118,7 @@ namespace MDT.PRM
       // Make sure dynamic sub-eval is turned off
       //------------------------
 
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -139,7 +139,7 @@ namespace MDT.PRM
       // Make sure dynamic sub-eval is turned off
       //------------------------
 
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -166,7 +166,7 @@ namespace MDT.PRM
     {
       get
       {
-        return UtilFuncs.GetTypeName<WaterAvailabilityConstraint>(this, "Name");
+        return Common.Util.UtilFuncs.GetTypeName<WaterAvailabilityConstraint>(this, "Name");
       } // end of get
     } // end of TypeName
 
@@ -191,7 +191,7 @@ namespace MDT.PRM
     {
       // Virtual call thunk
       //-------------------------
-      return ManagerCloneHelper(forModel, copyUID);
+      return MetricHelpers.CloneForModel(this, forModel, copyUID);
     } // end of Clone()
 
     //
@@ -209,7 +209,7 @@ namespace MDT.PRM
     } // end of ConvertAllUnits()
 
     //
-    public override void GetEntryPrototypes(List<LogEntryPrototype> into)
+    public override void GetEntryPrototypes(Common.Collections.List<LogEntryPrototype> into)
     {
       // Get superclass prototypes
       //-------------------------
@@ -241,8 +241,8 @@ namespace MDT.PRM
     {
       // Check for duplicate of ourselves
       //-------------------------
-      return this.CheckForDuplicatesInOwner<WaterAvailabilityConstraint>(
-					      errLog,
+      return MetricHelpers.CheckForDuplicates(
+					      errLog, this,
 					      (int)ERRS.DUPLICATE_CONS,
 					      LOGENTMGR);
     } // end of CheckForDuplicates()
@@ -273,7 +273,7 @@ namespace MDT.PRM
 
       // Obtain site realization data
       //-------------------------
-      SiteUpgradeConfiguration siteUpg = upgConfig.As<SiteUpgradeConfiguration>();
+      SiteUpgradeConfiguration siteUpg = Module1.AsSiteUpgradeConfiguration(upgConfig);
 
       double meanWaterAvailability = 0.0;
 
@@ -283,7 +283,7 @@ namespace MDT.PRM
 
       // Install response as appropriate and return it
       //-------------------------
-      return SOSUpgradeConstraint.InstallOrDiscardResponse(
+      return Module1.CreateAndInstallResponse(
                                upgConfig, meanWaterAvailability, this, installResp);
     } // end of Evaluate()
 

@@ -14,7 +14,7 @@ using Common.Units.Managed;
 using Common.Util;
 
 using DRANONO;
-using TMO.Misc;
+using DRANONO;
 
 //***************************************************************
 // WaterNetworkOperationalCostConstraint
@@ -76,11 +76,11 @@ namespace MDT.PRM
         // Logged as an error. Each source description pairs by position with {0}, {1} and {2} in
         // the template.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.ERROR, 
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, 
                                     "{0} of {1} duplicates {2}.",
                                     "The heating fuel deferred metric can only be expressed once.  Putting another metric of the exact same type could create a conflict and would result in double counting the value.",
                                     sources);
-        LOGENTMGR[(int)ERRS.DUPLICATE_CONS] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.DUPLICATE_CONS, proto);
       }
       {
         String[] sources = new String[] {   "The type and name of this metric.",
@@ -89,11 +89,11 @@ namespace MDT.PRM
         // Only a warning. The direction this metric is checked against is the MINIMIZE passed in
         // CheckImprovementType.
         LogEntryPrototype proto =
-            UtilFuncs.MakePrototype(LogCategories.WARNING,
+            Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
                                     "{0} of {1} has the unusual improvement type of {2}.",
                                     "The heating fuel deferred metric is expected to be a minimization or seek value metric.  A desire to minimize deferred heating fuel is unusual.  If this is the intent, then this warning can be safely ignored.",
                                     sources);
-        LOGENTMGR[(int)ERRS.BAD_IMP_TYPE] = proto;
+        LOGENTMGR.set_Prototype((int)ERRS.BAD_IMP_TYPE, proto);
       }
     } // end of static constructor
 
@@ -122,7 +122,7 @@ namespace MDT.PRM
     {
       // Make sure dynamic sub-eval is turned off
       //------------------------
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -142,7 +142,7 @@ namespace MDT.PRM
     {
       // Make sure dynamic sub-eval is turned off
       //------------------------
-      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.None;
+      this.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal;
 
       // Just want this metric to be an overall scalar value measured
       // the same for all periods. If part of an experimental design,
@@ -169,7 +169,7 @@ namespace MDT.PRM
     {
       get
       {
-        return UtilFuncs.GetTypeName<WaterNetworkOperationalCostConstraint>(this, "Name");
+        return Common.Util.UtilFuncs.GetTypeName<WaterNetworkOperationalCostConstraint>(this, "Name");
       } // end of get
     } // end of TypeName
 
@@ -193,7 +193,7 @@ namespace MDT.PRM
     {
       // Virtual call thunk
       //-------------------------
-      return ManagerCloneHelper(forModel, copyUID);
+      return MetricHelpers.CloneForModel(this, forModel, copyUID);
     } // end of Clone()
 
     //
@@ -205,7 +205,7 @@ namespace MDT.PRM
     } // end of Clone()
 
     //
-    public override void GetEntryPrototypes(List<LogEntryPrototype> into)
+    public override void GetEntryPrototypes(Common.Collections.List<LogEntryPrototype> into)
     {
       // Get superclass prototypes
       //-------------------------
@@ -245,8 +245,8 @@ namespace MDT.PRM
     {
       // Check for duplicate of ourselves
       //-------------------------
-      return this.CheckForDuplicatesInOwner<WaterNetworkOperationalCostConstraint>(
-					      errLog,
+      return MetricHelpers.CheckForDuplicates(
+					      errLog, this,
 					      (int)ERRS.DUPLICATE_CONS,
 					      LOGENTMGR);
     } // end of CheckForDuplicates()
@@ -275,7 +275,7 @@ namespace MDT.PRM
       // Obtain site realization data
       //-------------------------
       PowerUtilityStatistics pwrUtilStats =
-                  upgConfig.As<SiteUpgradeConfiguration>()
+                  Module1.AsSiteUpgradeConfiguration(upgConfig)
                            .RealizedSite.PowerUtilityStatistics;
 
       // Compute scalar value of the response
@@ -295,8 +295,8 @@ namespace MDT.PRM
 
       // Install response as appropriate and return it
       //-------------------------
-      return SOSUpgradeConstraint
-             .InstallOrDiscardResponse(upgConfig, meanOpCostToOutageDur, this,
+      return Module1
+             .CreateAndInstallResponse(upgConfig, meanOpCostToOutageDur, this,
                                        installResp);
     } // end of Evaluate()
 

@@ -1,16 +1,16 @@
 #pragma warning disable 1591
-namespace MELVARIA.PRM {
+namespace MDT.PRM {
     public class CustomSerializationBinder : Driver.CustomSerializationBinder {
         public override System.Type BindToType(string assmName, string typeName) {
             // Retired type names in older saved files are matched exactly, ignoring the assembly
             // name, so files written before the rename still deserialize.
             if (typeName == "MELVARIA.MagOfLNSConstraint") {
-                var __typeHandle = typeof(global::MELVARIA.PRM.MagOfLNSConstraint);
+                var __typeHandle = typeof(global::MDT.PRM.MagOfLNSConstraint);
                 System.GC.KeepAlive(this);
                 return __typeHandle;
             }
             if (typeName == "MELVARIA.PRM.OperationalCostConstraint") {
-                var __typeHandle = typeof(global::MELVARIA.PRM.MicrogridOperationalCostConstraint);
+                var __typeHandle = typeof(global::MDT.PRM.MicrogridOperationalCostConstraint);
                 System.GC.KeepAlive(this);
                 return __typeHandle;
             }
