@@ -24,28 +24,28 @@ Partial Public Class ObservableBindingList(Of T) : Implements IBindingList(Of T)
     ''' same args object, then either the "-ed" or the "…Canceled" event. None of them is raised
     ''' while events are suspended.
     ''' </summary>
-    Public Event AddingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IModifiableList(Of T).AddingItem
-    Public Event AfterAddingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterAddingItem
-    Public Event AddedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).AddedItem
-    Public Event AddItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).AddItemCanceled
+    <NonSerialized()> Public Event AddingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IModifiableList(Of T).AddingItem
+    <NonSerialized()> Public Event AfterAddingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterAddingItem
+    <NonSerialized()> Public Event AddedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).AddedItem
+    <NonSerialized()> Public Event AddItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).AddItemCanceled
 
 
-    Public Event RemovingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IModifiableList(Of T).RemovingItem
-    Public Event AfterRemovingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterRemovingItem
-    Public Event RemovedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).RemovedItem
-    Public Event RemoveItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).RemoveItemCanceled
+    <NonSerialized()> Public Event RemovingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IModifiableList(Of T).RemovingItem
+    <NonSerialized()> Public Event AfterRemovingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterRemovingItem
+    <NonSerialized()> Public Event RemovedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).RemovedItem
+    <NonSerialized()> Public Event RemoveItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).RemoveItemCanceled
 
 
-    Public Event ChangingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangingItem
-    Public Event AfterChangingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).AfterChangingItem
-    Public Event ChangedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangedItem
-    Public Event ChangeItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IModifiableList(Of T).ChangeItemCanceled
+    <NonSerialized()> Public Event ChangingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangingItem
+    <NonSerialized()> Public Event AfterChangingItem As Events.UtilFuncs.EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).AfterChangingItem
+    <NonSerialized()> Public Event ChangedItem As Events.UtilFuncs.EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangedItem
+    <NonSerialized()> Public Event ChangeItemCanceled As Events.UtilFuncs.EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IModifiableList(Of T).ChangeItemCanceled
 
 
-    Public Event MovingItem As Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMoveableList(Of T).MovingItem
-    Public Event AfterMovingItem As Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).AfterMovingItem
-    Public Event MovedItem As Events.UtilFuncs.EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IBindingList(Of T).MovedItem
-    Public Event MoveItemCanceled As Events.UtilFuncs.EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IBindingList(Of T).MoveItemCanceled
+    <NonSerialized()> Public Event MovingItem As Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMoveableList(Of T).MovingItem
+    <NonSerialized()> Public Event AfterMovingItem As Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).AfterMovingItem
+    <NonSerialized()> Public Event MovedItem As Events.UtilFuncs.EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IBindingList(Of T).MovedItem
+    <NonSerialized()> Public Event MoveItemCanceled As Events.UtilFuncs.EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IBindingList(Of T).MoveItemCanceled
 
 
     Public Function Add(item As T) As Integer Implements IModifiableList(Of T).Add

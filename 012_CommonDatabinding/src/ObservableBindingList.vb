@@ -70,7 +70,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <summary>
     ''' Fired when the contents of the list change.
     ''' </summary>
-    Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
+    <NonSerialized()> Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
 
     ''' <summary>
     ''' Fired when a new instance of <typeparamref name="T" /> is to be
@@ -79,28 +79,28 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This event is only fired when a new item is needed to
     ''' be added to the list for the purposes of data-binding. It
     ''' is not fired on each and every add operation.</remarks>
-    Public Event CreateNewItem As CreateNewItemDelegate
+    <NonSerialized()> Public Event CreateNewItem As CreateNewItemDelegate
 
     ''' <summary>
     ''' Fired when a sort is applied to this list through <see cref="Sort" />.
     ''' </summary>
-    Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
+    <NonSerialized()> Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
 
 
     ''' <summary>Fired when an item is about to be added to this list through any means.</summary>
-    Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AddingItem
+    <NonSerialized()> Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AddingItem
 
     ''' <summary>Fired when an item is about to be added to this list through any means.
     ''' This event will only be raised if <see cref="AddingItem" /> is not canceled.</summary>
-    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterAddingItem
+    <NonSerialized()> Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterAddingItem
 
     ''' <summary>Fired when an item is added to this list through any means.
     ''' This event will only be raised if an item is added successfully.</summary>
-    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).AddedItem
+    <NonSerialized()> Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).AddedItem
 
     ''' <summary>Fired when an item is to be added to this list but was canceled
     ''' from vetoing either <see cref="AddingItem" /> or <see cref="AfterAddingItem" />.</summary>
-    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).AddItemCanceled
+    <NonSerialized()> Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).AddItemCanceled
 
 
     ''' <summary>
@@ -110,7 +110,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).RemovingItem
+    <NonSerialized()> Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).RemovingItem
 
     ''' <summary>
     ''' Fired when an item is about to be removed from this list through
@@ -120,7 +120,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterRemovingItem
+    <NonSerialized()> Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IMutableList(Of T).AfterRemovingItem
 
     ''' <summary>
     ''' Fired when an item is removed from this list through
@@ -130,7 +130,7 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).RemovedItem
+    <NonSerialized()> Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IMutableList(Of T).RemovedItem
 
     ''' <summary>
     ''' Fired when an item is to be removed from this list but was canceled
@@ -140,53 +140,53 @@ Partial Public Class ObservableBindingList(Of T)
     ''' <remarks>This applies to calls to <see cref="Remove" />
     ''' and its overloads, <see cref="Clear" />, and
     ''' <see cref="RemoveAt" />.</remarks>
-    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).RemoveItemCanceled
+    <NonSerialized()> Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IMutableList(Of T).RemoveItemCanceled
 
 
     ''' <summary>Fired when an item is about to be modified through
     ''' the indexer on this list.
     ''' </summary>
-    Public Event ChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangingItem
+    <NonSerialized()> Public Event ChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangingItem
 
 
     ''' <summary>Fired when an item is about to be modified through
     ''' the indexer on this list. This event will only be raised if
     ''' the update is not canceled.
     ''' </summary>
-    Public Event AfterChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).AfterChangingItem
+    <NonSerialized()> Public Event AfterChangingItem As EventHandler(Of Object, ModifyingListValueEventArgs(Of T)) Implements IModifiableList(Of T).AfterChangingItem
 
 
     ''' <summary>Fired after an item is successfully modified through
     ''' the indexer on this list.
     ''' </summary>
-    Public Event ChangedItem As EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangedItem
+    <NonSerialized()> Public Event ChangedItem As EventHandler(Of Object, ModifiedListValueEventArgs(Of T)) Implements IModifiableList(Of T).ChangedItem
 
 
     ''' <summary>Fired when an item is to be changed but was canceled
     ''' from vetoing either <see cref="ChangingItem" />
     ''' or <see cref="AfterChangingItem" />.
     ''' </summary>
-    Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IModifiableList(Of T).ChangeItemCanceled
+    <NonSerialized()> Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyListValueCanceledEventArgs(Of T)) Implements IModifiableList(Of T).ChangeItemCanceled
 
     ''' <summary>Fired when an item is about to be moved in the list using
     ''' methods of this class. Does not apply to sorting.</summary>
-    Public Event MovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMovableCollection(Of T).MovingItem
+    <NonSerialized()> Public Event MovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMovableCollection(Of T).MovingItem
 
 
     ''' <summary>Fired when an item is about to be moved in the list using
     ''' methods of this class. This event will only be raised if the move
     ''' is not cancelled.</summary>
-    Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMovableCollection(Of T).AfterMovingItem
+    <NonSerialized()> Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IMovableCollection(Of T).AfterMovingItem
 
 
     ''' <summary>Fired after an item is successfully moved in the list
     ''' using an method of this class.</summary>
-    Public Event MovedItem As EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IMovableCollection(Of T).MovedItem
+    <NonSerialized()> Public Event MovedItem As EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IMovableCollection(Of T).MovedItem
 
 
     ''' <summary>Fired when an item is about to be moved in the list using
     ''' methods of this class, but the move was canceled.</summary>
-    Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IMovableCollection(Of T).MoveItemCanceled
+    <NonSerialized()> Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IMovableCollection(Of T).MoveItemCanceled
 
 #End Region
 

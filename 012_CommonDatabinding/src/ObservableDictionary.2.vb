@@ -27,67 +27,67 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
     ''' DictionaryChanged indicates any sort of change, not just value changes.  Unlike ItemChanged, it appropriately
     ''' indicates Add and Remove events.
     ''' </summary>
-    Public Event DictionaryChanged(sender As ObservableDictionary(Of KeyT, T), e As DictionaryChangedEventArgs(Of KeyT))
+    <NonSerialized()> Public Event DictionaryChanged(sender As ObservableDictionary(Of KeyT, T), e As DictionaryChangedEventArgs(Of KeyT))
 
     ''' <summary>
     ''' Raised before a new item is added
     ''' </summary>
-    Public Event AddingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AddingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after a new item is added but before the add is committed
     ''' </summary>
-    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AfterAddingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after the add has been completed
     ''' </summary>
-    Public Event AddedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AddedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised if the add is canceled
     ''' </summary>
-    Public Event AddItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AddItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised before an item is removed
     ''' </summary>
-    Public Event RemovingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event RemovingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after an item is removed but before the remove is committed
     ''' </summary>
-    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after the remove has been completed
     ''' </summary>
-    Public Event RemovedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event RemovedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised if the remove is canceled
     ''' </summary>
-    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised before the item's value is changed
     ''' </summary>
-    Public Event ChangingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event ChangingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after the item's value is changed but before the change is committed
     ''' </summary>
-    Public Event AfterChangingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event AfterChangingItem As EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised after the item has been changed
     ''' </summary>
-    Public Event ChangedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event ChangedItem As EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
 
     ''' <summary>
     ''' Raised if the change is canceled.
     ''' </summary>
-    Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+    <NonSerialized()> Public Event ChangeItemCanceled As EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
 #End Region
 

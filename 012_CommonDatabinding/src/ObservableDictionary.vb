@@ -133,10 +133,10 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
       End If
    End Sub
 
-   Public Event AddingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event AfterAddingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event AddedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
-   Public Event AddItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AddingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AfterAddingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AddedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AddItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
    ''' <summary>
    ''' Get and set the value of a key/value pair in the list.
@@ -192,10 +192,10 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
       End Set
    End Property
 
-   Public Event ChangingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event AfterChangingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event ChangedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
-   Public Event ChangeItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event ChangingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AfterChangingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event ChangedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event ChangeItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
    ''' <summary>
    ''' Removes a key/value pair from the dictionary.
@@ -249,10 +249,10 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
       End If
    End Function
 
-   Public Event RemovingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event AfterRemovingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
-   Public Event RemovedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
-   Public Event RemoveItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event RemovingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event AfterRemovingItem As UtilFuncs.EventHandler(Of Object, ModifyingDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event RemovedItem As UtilFuncs.EventHandler(Of Object, ModifiedDependentValueEventArgs(Of KeyT, T))
+   <NonSerialized()> Public Event RemoveItemCanceled As UtilFuncs.EventHandler(Of Object, ModifyDependentValueCanceledEventArgs(Of KeyT, T))
 
 
    ''' <summary>
@@ -478,7 +478,7 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
       If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent DictionaryChanged(Me, New DictionaryChangedEventArgs(Of KeyT)(dcType, okey, nkey))
    End Sub
 
-   Public Event DictionaryChanged(sender As ObservableDictionary(Of KeyT, T), e As DictionaryChangedEventArgs(Of KeyT))
+   <NonSerialized()> Public Event DictionaryChanged(sender As ObservableDictionary(Of KeyT, T), e As DictionaryChangedEventArgs(Of KeyT))
 
 #End Region ' Notifications
 

@@ -126,79 +126,79 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     ''' </summary>
     Private Shared ReadOnly T_PROPS As PropertyDescriptorCollection = TypeDescriptor.GetProperties(GetType(T))
 
-    Public Event ListChanged As ListChangedEventHandler Implements IBindingList(Of T).ListChanged
+    <NonSerialized()> Public Event ListChanged As ListChangedEventHandler Implements IBindingList(Of T).ListChanged
 
-    Public Event CreateNewItem As CreateNewItemDelegate
+    <NonSerialized()> Public Event CreateNewItem As CreateNewItemDelegate
     Public Delegate Sub CreateNewItemDelegate(ByVal list As ObservableKeyedBindingList(Of KeyT, T), ByRef newItem As T)
 
-    Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
+    <NonSerialized()> Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
 
 
     ''' <summary>
     ''' Event that is raised before an item is added to the binding list by way of the <see cref="Insert(Integer, T)"/> 
     ''' or <see cref="Add">Add</see> methods.
     ''' </summary>
-    Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AddingItem
+    <NonSerialized()> Public Event AddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AddingItem
 
     ''' <summary>
     ''' Event that is raised after the <see cref="AddingItem"/> event but before the item has been added 
     ''' to the list.  If the event handler cancels the operation then the item will not be added to the list.
     ''' </summary>
-    Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterAddingItem
+    <NonSerialized()> Public Event AfterAddingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterAddingItem
 
     ''' <summary>
     ''' Event that is raised after an item has been added to the binding list by way of the <see cref="Insert(Integer, T)"/> 
     ''' or <see cref="Add">Add</see> methods and after the item has been added.
     ''' </summary>
-    Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).AddedItem
+    <NonSerialized()> Public Event AddedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).AddedItem
 
     ''' <summary>
     ''' Event that is raised when an item was <b>not</b> added due to the event handler(s) canceling the operation.
     ''' </summary>
-    Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).AddItemCanceled
+    <NonSerialized()> Public Event AddItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).AddItemCanceled
 
     ''' <summary>
     ''' Event that is raised before an item is removed from the binding list using <see cref="Remove(T)">Remove</see> or 
     ''' <see cref="RemoveAt">RemoveAt</see>.
     ''' </summary>
-    Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).RemovingItem
+    <NonSerialized()> Public Event RemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).RemovingItem
 
     ''' <summary>
     ''' Event that is raised after the <see cref="RemovingItem"/> event and before the actual removal of the item.
     ''' </summary>
-    Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterRemovingItem
+    <NonSerialized()> Public Event AfterRemovingItem As EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IBindingList(Of T).AfterRemovingItem
 
     ''' <summary>
     ''' Event that is raised after an item is removed from the binding list using <see cref="Remove(T)">Remove</see> or 
     ''' <see cref="RemoveAt">RemoveAt</see>.
     ''' </summary>
-    Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).RemovedItem
+    <NonSerialized()> Public Event RemovedItem As EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IBindingList(Of T).RemovedItem
 
     ''' <summary>
     ''' Event that is raised when an item was <b>not</b> removed due to the event handler(s) canceling the operation.
     ''' </summary>
-    Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).RemoveItemCanceled
+    <NonSerialized()> Public Event RemoveItemCanceled As EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IBindingList(Of T).RemoveItemCanceled
 
     ''' <summary>
     ''' Event that is raised before the item existing at a particular index is moved to a new index within the collection.
     ''' </summary>
-    Public Event MovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).MovingItem
+    <NonSerialized()> Public Event MovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).MovingItem
 
     ''' <summary>
     ''' Event that is raised after the <see cref="MovingItem"/> event and before the item is moved.
     ''' </summary>
-    Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).AfterMovingItem
+    <NonSerialized()> Public Event AfterMovingItem As EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IBindingList(Of T).AfterMovingItem
 
     ''' <summary>
     ''' Event that is raised after the item existing at a particular index has been moved to a new index within the collection.
     ''' </summary>
-    Public Event MovedItem As EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IBindingList(Of T).MovedItem
+    <NonSerialized()> Public Event MovedItem As EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IBindingList(Of T).MovedItem
 
     ''' <summary>
     ''' Event that is raised after the item existing at a particular index has <b>not</b> been moved to a new index within 
     ''' the collection due to the cancellation by one or more of the event handlers.
     ''' </summary>
-    Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IBindingList(Of T).MoveItemCanceled
+    <NonSerialized()> Public Event MoveItemCanceled As EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IBindingList(Of T).MoveItemCanceled
 
     ''' <summary>
     ''' Returns the key value for a given item in the list.

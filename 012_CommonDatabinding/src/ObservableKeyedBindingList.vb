@@ -51,35 +51,35 @@ Partial Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
 ''' <param name="item">The item to add. Set to null to add nothing.</param>
 Public Delegate Sub CreateNewItemDelegate(sender As ObservableKeyedBindingList(Of KeyT, T), ByRef item As T)
 
-Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
+<NonSerialized()> Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
 
-Public Event CreateNewItem As CreateNewItemDelegate
+<NonSerialized()> Public Event CreateNewItem As CreateNewItemDelegate
 
-Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
+<NonSerialized()> Public Event SortApplied As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs) Implements ISortable(Of T).SortApplied
 
-Public Event AddingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AddingItem
+<NonSerialized()> Public Event AddingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AddingItem
 
-Public Event AfterAddingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterAddingItem
+<NonSerialized()> Public Event AfterAddingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterAddingItem
 
-Public Event AddedItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IKeyedMutator(Of T).AddedItem
+<NonSerialized()> Public Event AddedItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IKeyedMutator(Of T).AddedItem
 
-Public Event AddItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).AddItemCanceled
+<NonSerialized()> Public Event AddItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).AddItemCanceled
 
-Public Event RemovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).RemovingItem
+<NonSerialized()> Public Event RemovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).RemovingItem
 
-Public Event AfterRemovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterRemovingItem
+<NonSerialized()> Public Event AfterRemovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyingListEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterRemovingItem
 
-Public Event RemovedItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IKeyedMutator(Of T).RemovedItem
+<NonSerialized()> Public Event RemovedItem As Common.Events.UtilFuncs.EventHandler(Of Object, ModifiedListEventArgs(Of T)) Implements IKeyedMutator(Of T).RemovedItem
 
-Public Event RemoveItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).RemoveItemCanceled
+<NonSerialized()> Public Event RemoveItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, ModifyListCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).RemoveItemCanceled
 
-Public Event MovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).MovingItem
+<NonSerialized()> Public Event MovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).MovingItem
 
-Public Event AfterMovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterMovingItem
+<NonSerialized()> Public Event AfterMovingItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovingListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).AfterMovingItem
 
-Public Event MovedItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).MovedItem
+<NonSerialized()> Public Event MovedItem As Common.Events.UtilFuncs.EventHandler(Of Object, MovedListItemEventArgs(Of T)) Implements IKeyedMutator(Of T).MovedItem
 
-Public Event MoveItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).MoveItemCanceled
+<NonSerialized()> Public Event MoveItemCanceled As Common.Events.UtilFuncs.EventHandler(Of Object, MoveListItemCanceledEventArgs(Of T)) Implements IKeyedMutator(Of T).MoveItemCanceled
 
 ''' <summary>
 ''' Adds an item to the list.

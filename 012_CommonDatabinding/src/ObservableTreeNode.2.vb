@@ -16,29 +16,29 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' </summary>
     Private Shared ReadOnly T_RAISES_PROP_CHNG As Boolean = GetType(T).GetInterface("INotifyPropertyChanged") IsNot Nothing
 
-    Public Event ListChanged(sender As Object, eventArgs As ListChangedEventArgs) Implements IBindingList.ListChanged
+    <NonSerialized()> Public Event ListChanged(sender As Object, eventArgs As ListChangedEventArgs) Implements IBindingList.ListChanged
 
 #Region " Events "
-    Public Event ChangingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T)) Implements ITreeNode(Of T).ChangingItem
-    Public Event AfterChangingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T)) Implements ITreeNode(Of T).AfterChangingItem
-    Public Event ChangedItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of T)) Implements ITreeNode(Of T).ChangedItem
-    Public Event ChangeItemCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of T)) Implements ITreeNode(Of T).ChangeItemCanceled
+    <NonSerialized()> Public Event ChangingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T)) Implements ITreeNode(Of T).ChangingItem
+    <NonSerialized()> Public Event AfterChangingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T)) Implements ITreeNode(Of T).AfterChangingItem
+    <NonSerialized()> Public Event ChangedItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of T)) Implements ITreeNode(Of T).ChangedItem
+    <NonSerialized()> Public Event ChangeItemCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of T)) Implements ITreeNode(Of T).ChangeItemCanceled
     '<param name="sender">The node that is about to be added to.</param>
     '<param name="args">
     'Provides the index of the node being added to, the new child node, and allows the add action to be
     'cancelled.
     '</param>
-    Public Event AddingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AddingChild
+    <NonSerialized()> Public Event AddingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AddingChild
     '<param name="sender">The node that was added to.</param>
     '<param name="args">
     'Provides the index and node that were added.
     '</param>
-    Public Event AfterAddingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AfterAddingChild
+    <NonSerialized()> Public Event AfterAddingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AfterAddingChild
     '<param name="sender">The node that was added to.</param>
     '<param name="args">
     'Provides the index and node that were added.
     '</param>
-    Public Event AddedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AddedChild
+    <NonSerialized()> Public Event AddedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AddedChild
     '<param name="sender">The node that is not added to.</param>
     '<param name="args">
     'Provides the index of the node being added to, if the add action were to be executed, and allows it to be cancelled.
@@ -46,70 +46,70 @@ Partial Public Class ObservableTreeNode(Of T)
     'But it should always reflect whether what the index would be if the node were added. This allows a newly added child node to be
     'repositioned, and so to avoid firing additional child added events.
     '</param>
-    Public Event AddChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T)) Implements ITreeNode(Of T).AddChildCanceled
+    <NonSerialized()> Public Event AddChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T)) Implements ITreeNode(Of T).AddChildCanceled
     '<param name="sender">The node that is about to remove a child.</param>
     '<param name="args">
     'Provides the index of the node being removed, the node being removed, and allows the delete action to be
     'cancelled.
     '</param>
-    Public Event RemovingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).RemovingChild
+    <NonSerialized()> Public Event RemovingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).RemovingChild
     '<param name="sender">The node that removed a child.</param>
     '<param name="args">
     'Provides the index of the node being removed, and allows the delete action to be
     'cancelled.
     '</param>
-    Public Event AfterRemovingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AfterRemovingChild
+    <NonSerialized()> Public Event AfterRemovingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).AfterRemovingChild
     '<param name="sender">The node that removed a child.</param>
     '<param name="args">
     'Provides the index of the node being removed, and the node object that was removed.
     '</param>
-    Public Event RemovedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).RemovedChild
+    <NonSerialized()> Public Event RemovedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T)) Implements ITreeNode(Of T).RemovedChild
     '<param name="sender">Tho node that is not removing a child node.</param>
     '<param name="args">
     'Provides the index of the node being removed, if it were to remove a child, and allows the remove to be cancelled. The index
     'can be fluid, reflecting where the child node would be removed from if it were to be removed, or the index of the child.
     'Either way, it should reflect what the index would be if the child node were to be removed from its parent.
     '</param>
-    Public Event RemoveChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T)) Implements ITreeNode(Of T).RemoveChildCanceled
+    <NonSerialized()> Public Event RemoveChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T)) Implements ITreeNode(Of T).RemoveChildCanceled
     '<param name="sender">The node which is about to be changed.</param>
     '<param name="args">Provides the current and new values, and allows the change to be canceled.</param>
-    Public Event ChangingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangingChild
+    <NonSerialized()> Public Event ChangingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangingChild
     '<param name="sender">The node which is about to be changed.</param>
     '<param name="args">Provides the current and new values, and allows the change to be canceled.</param>
-    Public Event AfterChangingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterChangingChild
+    <NonSerialized()> Public Event AfterChangingChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterChangingChild
     '<param name="sender">The node which was changed.</param>
     '<param name="args">Provides the old and new value of the node.</param>
-    Public Event ChangedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangedChild
+    <NonSerialized()> Public Event ChangedChild As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedListValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangedChild
     '<param name="sender">The node which was not changed.</param>
     '<param name="args">Provides the current and new values (which are what the current and new values would be if the change took came to fruition), and allows the change to be canceled.</param>
-    Public Event ChangeChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyListValueCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangeChildCanceled
-    Public Event ChangingParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangingParent
-    Public Event AfterChangingParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterChangingParent
-    Public Event ChangedParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangedParent
-    Public Event ChangeParentCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangeParentCanceled
+    <NonSerialized()> Public Event ChangeChildCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyListValueCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangeChildCanceled
+    <NonSerialized()> Public Event ChangingParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangingParent
+    <NonSerialized()> Public Event AfterChangingParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterChangingParent
+    <NonSerialized()> Public Event ChangedParent As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangedParent
+    <NonSerialized()> Public Event ChangeParentCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).ChangeParentCanceled
     '<param name="sender">The node which is about to be moved.</param>
     '<param name="args">
     'args—Provides the old and new indices of the child node, the value of hte child node which is being moved, and allows
     'the move to be canceled.
     '</param>
-    Public Event MovingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MovingItem
+    <NonSerialized()> Public Event MovingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MovingItem
     '<param name="sender">The node which is about to be moved.</param>
     '<param name="args">
     'args—Provides the old and new indices of the child node, and the value of hte child node which was moved.
     '</param>
-    Public Event AfterMovingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterMovingItem
+    <NonSerialized()> Public Event AfterMovingItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).AfterMovingItem
     '<param name="sender">The node which was not moved.</param>
     '<param name="args">
     'args—Provides the old and new indices of the child node, and the value of hte child node which would have been moved if
     'the move were to come to fruition, and allows the move to be canceled.
     '</param>
-    Public Event MovedItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovedListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MovedItem
+    <NonSerialized()> Public Event MovedItem As UtilFuncs.EventHandler(Of ITreeNode(Of T), MovedListItemEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MovedItem
     '<param name="sender">The node which was not moved.</param>
     '<param name="args">
     'args—Provides the old and new indices of the child node, and the value of hte child node which would have been moved if
     'the move were to come to fruition.
     '</param>
-    Public Event MoveItemCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), MoveListItemCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MoveItemCanceled
+    <NonSerialized()> Public Event MoveItemCanceled As UtilFuncs.EventHandler(Of ITreeNode(Of T), MoveListItemCanceledEventArgs(Of ITreeNode(Of T))) Implements ITreeNode(Of T).MoveItemCanceled
 #End Region
 
 #Region " Bools "

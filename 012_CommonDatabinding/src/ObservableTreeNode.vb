@@ -30,48 +30,48 @@ Partial Public Class ObservableTreeNode(Of T)
 #End Region
 #Region "TreeListBase Implementation"
 #Region "List Events"
-    Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
+    <NonSerialized()> Public Event ListChanged As ListChangedEventHandler Implements IBindingList.ListChanged
 #Region "Item Events"
     'Alerts a listener of a new item being made
-    Public Event CreateNewItem As CreateNewItemDelegate
+    <NonSerialized()> Public Event CreateNewItem As CreateNewItemDelegate
 
     'Alerts a parent that a child is going to be/was added.
-    Public Event AddingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
-    Public Event AfterAddingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event AddingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event AfterAddingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
     'Alerts a parent that a child was added in the specified index, and the child.
-    Public Event AddedChild As EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event AddedChild As EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T))
     'Alerts a parent that an addition of a child was canceled.
-    Public Event AddChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T))
+    <NonSerialized()> Public Event AddChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T))
 
     'Alerts a parent that a child is going to be/was removed from the specified index, and the child.
-    Public Event RemovingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
-    Public Event AfterRemovingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event RemovingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event AfterRemovingChild As EventHandler(Of ITreeNode(Of T), ModifyingTreeNodeEventArgs(Of T))
     'Alerts a parent that an child was removed from the specified index, and the child.
-    Public Event RemovedChild As EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T))
+    <NonSerialized()> Public Event RemovedChild As EventHandler(Of ITreeNode(Of T), ModifiedTreeNodeEventArgs(Of T))
     'Alerts a parent that a removal of a child was canceled.
-    Public Event RemoveChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T))
+    <NonSerialized()> Public Event RemoveChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyTreeNodeCanceledEventArgs(Of T))
 
 
-    Public Event ChangingItem As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T))
-    Public Event AfterChangingItem As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T))
-    Public Event ChangedItem As EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of T))
-    Public Event ChangeItemCanceled As EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of T))
+    <NonSerialized()> Public Event ChangingItem As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T))
+    <NonSerialized()> Public Event AfterChangingItem As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of T))
+    <NonSerialized()> Public Event ChangedItem As EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of T))
+    <NonSerialized()> Public Event ChangeItemCanceled As EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of T))
 
-    Public Event ChangingChild As EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T)))
-    Public Event AfterChangingChild As EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T)))
-    Public Event ChangedChild As EventHandler(Of ITreeNode(Of T), ModifiedListValueEventArgs(Of ITreeNode(Of T)))
-    Public Event ChangeChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyListValueCanceledEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangingChild As EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event AfterChangingChild As EventHandler(Of ITreeNode(Of T), ModifyingListValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangedChild As EventHandler(Of ITreeNode(Of T), ModifiedListValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangeChildCanceled As EventHandler(Of ITreeNode(Of T), ModifyListValueCanceledEventArgs(Of ITreeNode(Of T)))
 
 
-    Public Event ChangingParent As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T)))
-    Public Event AfterChangingParent As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T)))
-    Public Event ChangedParent As EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of ITreeNode(Of T)))
-    Public Event ChangeParentCanceled As EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangingParent As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event AfterChangingParent As EventHandler(Of ITreeNode(Of T), ModifyingValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangedParent As EventHandler(Of ITreeNode(Of T), ModifiedValueEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event ChangeParentCanceled As EventHandler(Of ITreeNode(Of T), ModifyValueCanceledEventArgs(Of ITreeNode(Of T)))
 
-    Public Event MovingItem As EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T)))
-    Public Event AfterMovingItem As EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T)))
-    Public Event MovedItem As EventHandler(Of ITreeNode(Of T), MovedListItemEventArgs(Of ITreeNode(Of T)))
-    Public Event MoveItemCanceled As EventHandler(Of ITreeNode(Of T), MoveListItemCanceledEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event MovingItem As EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event AfterMovingItem As EventHandler(Of ITreeNode(Of T), MovingListItemEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event MovedItem As EventHandler(Of ITreeNode(Of T), MovedListItemEventArgs(Of ITreeNode(Of T)))
+    <NonSerialized()> Public Event MoveItemCanceled As EventHandler(Of ITreeNode(Of T), MoveListItemCanceledEventArgs(Of ITreeNode(Of T)))
 #End Region
 #End Region
 #End Region

@@ -35,8 +35,8 @@ Public Class BasicStringIdentified
      ModifiedValueWithUndoEventArgs(Of String)) Implements IStringIdentified.ChangedStringID
 
     <NonSerialized()> _
-    Public Event ChangeStringIdCanceled As Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, _
-     ModifyValueCanceledEventArgs(Of String)) Implements IStringIdentified.ChangeStringIdCanceled
+    Public Event ChangeStringIDCanceled As Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, _
+     ModifyValueCanceledEventArgs(Of String)) Implements IStringIdentified.ChangeStringIDCanceled
 #End Region
 
 #Region " Properties "
@@ -62,7 +62,7 @@ Public Class BasicStringIdentified
             Dim result As ReasonedCancelEventArgs = _
              Common.Events.UtilFuncs.SimpleSetWithCallbacks(Of IStringIdentified, String)(Me, _stringID, value, _
               Sub(v As String) RaisePropertyChanged("StringID"), _
-              ChangingStringIDEvent, AfterChangingStringIDEvent, ChangedStringIDEvent, ChangeStringIdCanceledEvent, _
+              ChangingStringIDEvent, AfterChangingStringIDEvent, ChangedStringIDEvent, ChangeStringIDCanceledEvent, _
               "StringID change", undos)
             If undos IsNot Nothing AndAlso Not result.Cancel Then
                 undos.Add(New UndoablePropertyChange(Me, STRING_ID_PROP, oldVal, value, _

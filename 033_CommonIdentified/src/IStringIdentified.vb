@@ -41,7 +41,7 @@ Public Interface IStringIdentified
     ''' property has been set to true or when the new value was <c>equal to</c>
     ''' the old value.
     ''' </summary>
-    Event ChangeStringIdCanceled As Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, _
+    Event ChangeStringIDCanceled As Common.Events.UtilFuncs.EventHandler(Of IStringIdentified, _
      ModifyValueCanceledEventArgs(Of String))
 #End Region
 

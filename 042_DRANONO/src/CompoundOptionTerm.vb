@@ -73,8 +73,8 @@ Public Class CompoundOptionTerm
     GetType(IIsPresentInSolution))
 
   Private Class ResolveData
-    Public Property IsPresentList As ICollection(Of UID)
-    Public Property NotPresentEntries As ICollection(Of UID)
+    Public Property IsPresentList As System.Collections.Generic.ICollection(Of UID)
+    Public Property NotPresentEntries As System.Collections.Generic.ICollection(Of UID)
 
     ''' <summary>
     ''' This is True when both pending lists are Nothing or empty, meaning no stored ID is still

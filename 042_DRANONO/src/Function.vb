@@ -221,6 +221,35 @@ Public MustInherit Class [Function]
 
 #End Region ' OWNERSHIP
 
+#Region " MEASURE OF PERFORMANCE "
+
+    Private _baselineMOP As Double
+    Private _mopUnits As String = ""
+
+    ''' <summary>The baseline measure of performance (MOP) value that MOP multipliers scale.</summary>
+    Public Property BaselineMOP As Double
+        Get
+            Return _baselineMOP
+        End Get
+        Set(ByVal value As Double)
+            _baselineMOP = value
+            RaisePropertyChanged(NameOf(BaselineMOP))
+        End Set
+    End Property
+
+    ''' <summary>The units of the measure of performance (MOP) values.</summary>
+    Public Property MOPUnits As String
+        Get
+            Return _mopUnits
+        End Get
+        Set(ByVal value As String)
+            _mopUnits = value
+            RaisePropertyChanged(NameOf(MOPUnits))
+        End Set
+    End Property
+
+#End Region ' MEASURE OF PERFORMANCE
+
 #Region " CONSTRUCTION "
 
     Protected Sub New(ByVal forOwner As Common.Entities.IEntity)
@@ -234,10 +263,14 @@ Public MustInherit Class [Function]
         MyBase.New(name, True, True)
 
         Me.myOwner = forOwner
+        _baselineMOP = baseline
+        _mopUnits = mopUnits
     End Sub
 
     Protected Sub New(ByVal copy As [Function], ByVal forOwner As Common.Entities.IEntity, Optional ByVal copyUID As Boolean = True)
         MyBase.New(copy, copyUID)
+        _baselineMOP = copy.BaselineMOP
+        _mopUnits = copy.MOPUnits
 
         ' The owner comes from the argument rather than from the copy, so a copy can be attached
         ' to a different owner.

@@ -164,7 +164,7 @@ Public Class ModelTechnologyArea
     ''' Option ids waiting to be turned into options by ResolveAllReferences; Nothing when none are
     ''' pending.
     ''' </summary>
-    Private _opts2Resolve As ICollection(Of System.Guid)
+    Private _opts2Resolve As System.Collections.Generic.ICollection(Of System.Guid)
 
     Public Overrides Sub ResolveAllReferences()
         MyBase.ResolveAllReferences()

@@ -45,7 +45,7 @@ Public Class ModelTechnologySuboption
   ''' <summary>
   ''' The IDs of the variants that remain to be resolved
   ''' </summary>
-  Private _vars2Resolve As ICollection(Of Guid)
+  Private _vars2Resolve As System.Collections.Generic.ICollection(Of Guid)
 
 #End Region ' Variable Declarations
 

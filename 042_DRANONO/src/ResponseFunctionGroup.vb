@@ -517,7 +517,7 @@ Public Class ResponseFunctionGroup : Inherits Entity
       ''' <summary>
       ''' These are the IDs still waiting for a match. It is Nothing once all are linked.
       ''' </summary>
-      Public _toResolve As ICollection(Of Guid)
+      Public _toResolve As System.Collections.Generic.ICollection(Of Guid)
       ''' <summary>
       ''' This is the saved member order. Entries are replaced by converted IDs as they are
       ''' resolved.

@@ -25,11 +25,11 @@ Partial Public Class ResultViewManager
   ''' <summary>
   ''' Unlike the time periods, structures and filters are kept in UID-keyed lists.
   ''' </summary>
-  Private WithEvents mySelStructures As UIDObservableKeyedBindingListWithUndo(Of IEntity)
+  Private WithEvents mySelStructures As New UIDObservableKeyedBindingListWithUndo(Of IEntity)
 
-  Private WithEvents myVisFilters As UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
+  Private WithEvents myVisFilters As New UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
 
-  Private WithEvents mySelFilters As UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
+  Private WithEvents mySelFilters As New UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
 
 #End Region ' disconnected observable lists
 

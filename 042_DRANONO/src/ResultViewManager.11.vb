@@ -12,10 +12,10 @@ Partial Public Class ResultViewManager : Inherits Common.Entities.Entity
 #Region " Events "
 
     <CopyIgnore>
-    Private WithEvents myHilFilters As UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
+    Private WithEvents myHilFilters As New UIDObservableKeyedBindingListWithUndo(Of ISolutionFilter)
 
     <CopyIgnore>
-    Private WithEvents myColorFilters As UIDObservableKeyedBindingListWithUndo(Of IColorFilter)
+    Private WithEvents myColorFilters As New UIDObservableKeyedBindingListWithUndo(Of IColorFilter)
 
 #End Region
 

@@ -20,8 +20,8 @@ Partial Public Class ResultViewManager
     ''' in this class to the new list. The old list then stops raising events here, so replace a
     ''' list by assignment rather than by keeping a second reference.
     ''' </summary>
-    Private WithEvents mySRIs As UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)
-    Private WithEvents mySelSRIs As UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)
+    Private WithEvents mySRIs As New UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)
+    Private WithEvents mySelSRIs As New UIDObservableKeyedBindingListWithUndo(Of SolverRunInfo)
 #End Region
 
 End Class

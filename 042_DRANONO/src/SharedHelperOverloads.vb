@@ -101,12 +101,12 @@ Friend Module SharedHelperOverloads
     End Function
 
     <Extension>
-    Friend Function ExtractUIDs(Of T As IUniquelyIdentified)(fromCol As IEnumerable(Of T), Optional skipNullEntries As Boolean = True) As List(Of Guid)
+    Friend Function ExtractUIDs(Of T As IUniquelyIdentified)(fromCol As IEnumerable(Of T), Optional skipNullEntries As Boolean = True) As System.Collections.Generic.List(Of Guid)
         Return Common.Identified.UtilFuncs.ExtractUIDs(fromCol, skipNullEntries)
     End Function
 
     <Extension>
-    Friend Function ExtractUIDs(Of T As IUniquelyIdentified, ValT)(fromCol As IDictionary(Of T, ValT)) As Dictionary(Of Guid, ValT)
+    Friend Function ExtractUIDs(Of T As IUniquelyIdentified, ValT)(fromCol As IDictionary(Of T, ValT)) As System.Collections.Generic.Dictionary(Of Guid, ValT)
         Return Common.Identified.UtilFuncs.ExtractUIDs(fromCol)
     End Function
 
@@ -161,7 +161,7 @@ Friend Module SharedHelperOverloads
 
     <Extension>
     Friend Function ExtractIDDictionary(Of ValT)(from As IInputArchiveNode, tag As String, nodeName As String,
-                                                 Optional errLog As Log = Nothing, Optional defDesc As String = "") As IDictionary(Of Guid, ValT)
+                                                 Optional errLog As Log = Nothing, Optional defDesc As String = "") As System.Collections.Generic.IDictionary(Of Guid, ValT)
         Return UtilFuncs.ExtractIDDictionary(Of ValT)(from, tag, nodeName, errLog, defDesc)
     End Function
 

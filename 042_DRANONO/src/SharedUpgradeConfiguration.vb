@@ -90,7 +90,7 @@ Public Class SharedUpgradeConfiguration
         If _upgrades Is EMPTY_UPGS Then
             ' Capacity is the count of selected options, and keys are ordered by their
             ' position in SelectedTechnologyOptions.
-            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            _upgrades = New Common.Collections.SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
         End If
         _upgrades.Add(tecOpt, improv)
     End Sub

@@ -268,7 +268,7 @@ Public Class SuboptionDependencyTerm
         Return errLog
     End Function
 
-    Private _toResolve As ICollection(Of Guid)
+    Private _toResolve As System.Collections.Generic.ICollection(Of Guid)
 
     Public Function ResolveSuboptionReferences(Of SuboptT As TechnologySuboption)(terms As Common.Collections.IReadOnlyKeyedCollection(Of Guid, SuboptT),
                                                                                   Optional resolveFunc As Converter(Of Guid, Guid) = Nothing) As Integer

@@ -120,7 +120,7 @@ Public Class EntityProxy(Of EntityT As IEntity)
   Protected Overridable Sub AddEntityHandlers(ent As EntityT)
     If ent Is Nothing Then Return
 
-    AddHandler ent.ChangeStringIdCanceled, AddressOf entity_ChangeStringIDCanceled
+    AddHandler ent.ChangeStringIDCanceled, AddressOf entity_ChangeStringIDCanceled
     AddHandler ent.ChangeNotesCanceled, AddressOf entity_ChangeNotesCanceled
 
     AddHandler ent.ChangedStringID, AddressOf entity_ChangedStringID
@@ -131,7 +131,7 @@ Public Class EntityProxy(Of EntityT As IEntity)
   Protected Overridable Sub RemoveEntityHandlers(ent As EntityT)
     If ent Is Nothing Then Return
 
-    RemoveHandler ent.ChangeStringIdCanceled, AddressOf entity_ChangeStringIDCanceled
+    RemoveHandler ent.ChangeStringIDCanceled, AddressOf entity_ChangeStringIDCanceled
     RemoveHandler ent.ChangeNotesCanceled, AddressOf entity_ChangeNotesCanceled
 
     RemoveHandler ent.ChangedStringID, AddressOf entity_ChangedStringID

@@ -14,9 +14,9 @@ Public Interface IProgressChartProxy : Inherits IStringIdentified
 	''' <summary>
 	''' Both events pass this proxy as sender, so one handler can tell several charts apart.
 	''' </summary>
-	Event FormClosed As UtilFuncs.EventHandler(Of IProgressChartProxy, FormClosedEventArgs)
+	Event FormClosed As Common.Events.UtilFuncs.EventHandler(Of IProgressChartProxy, FormClosedEventArgs)
 
-	Event FormShown As UtilFuncs.EventHandler(Of IProgressChartProxy, EventArgs)
+	Event FormShown As Common.Events.UtilFuncs.EventHandler(Of IProgressChartProxy, EventArgs)
 
 #End Region 'Events
 

@@ -1,6 +1,6 @@
 Imports DRANONO.Common
-Imports DRANONO.Common.Events
-Imports DRANONO.Common.Undoing
+Imports Common.Events
+Imports Common.Undoing
 Imports DRANONO.DMD
 Public Class ModelSuboptionDependencyProxy : Inherits ResponseFunctionProxy(Of ModelSuboptionDependency)
 

@@ -140,10 +140,10 @@ End Sub
 ''' each option's undo step.
 ''' </summary>
 Protected Shared Sub SetIsSelected(ByVal ent As ModelTechnologyOption, ByVal value As Boolean, ByVal undos As Undoing.IUndoPack)
-Call CType(ent, TechnologyOption).SetIsSelected(undos, value)
+CType(ent, TechnologyOption).IsSelected(undos) = value
 End Sub
 Protected Shared Sub SetIsSingleUpdate(ByVal ent As ModelTechnologyOption, ByVal value As Boolean, ByVal undos As Undoing.IUndoPack)
-Call CType(ent, TechnologyOption).SetIsSingleUpdate(undos, value)
+CType(ent, TechnologyOption).IsSingleUpdate(undos) = value
 End Sub
 Private Sub entity_ChangedIsSelected(ByVal sender As TechnologyOption, ByVal args As Events.ModifiedValueWithUndoEventArgs(Of Boolean))
 ' While _chngInfo has events suspended, each option's own change raises no PropertyChanged

@@ -1,12 +1,12 @@
 Imports DRANONO.GUI.ProxyBase
 Imports DRANONO
-Imports DRANONO.Common.Events
+Imports Common.Events
 Imports DRANONO.DBBulkImport
-Imports DRANONO.Common.GUI
-Imports DRANONO.Common
-Imports DRANONO.Common.Undoing
-Imports DRANONO.Common.Tuples
-Imports DRANONO.Common.Util
+Imports Common.GUI
+Imports Common
+Imports Common.Undoing
+Imports Common.Tuples
+Imports Common.Util
 
 
 Public Class ModelTechnologySuboptionProxy

@@ -86,12 +86,12 @@ Partial Public Class frmBridgeBuyWizard
 
 		' Add entries to the wizardgrid.
 		If Me.myGenerator IsNot Nothing Then
-			Me.wgInput.AddEntry("Create Bridge Buy Variants", String.Empty)
+			Me.wgInput.AddEntry("Create Bridge Buy Variants", String.Empty, 0)
 			' Each step is at level 1 under the header row. The second argument names the form
 			' class and its assembly, separated by ";".
-			Me.wgInput.AddEntry("Unsupportability Date", "TMO.GUI.frmGetUnsupportabilityDate;TMO-AC-GUI", 1, , frmGetUnsupportabilityDate.CreateBridgeBuyDataTester(Me.myGenerator))
-			Me.wgInput.AddEntry("Desired Bridges", "TMO.GUI.frmGetDesiredBridges;TMO-AC-GUI", 1, , frmGetDesiredBridges.CreateBridgeBuyDataTester(Me.myGenerator))
-			Me.wgInput.AddEntry("Cost Effects", "TMO.GUI.frmGetBridgeCostEffects;TMO-AC-GUI", 1, , frmGetBridgeCostEffects.CreateBridgeBuyDataTester(Me.myGenerator))
+			Me.wgInput.AddEntry("Unsupportability Date", "DRANONO.GUI.frmGetUnsupportabilityDate;DRANONO.GUI", 1, , frmGetUnsupportabilityDate.CreateBridgeBuyDataTester(Me.myGenerator))
+			Me.wgInput.AddEntry("Desired Bridges", "DRANONO.GUI.frmGetDesiredBridges;DRANONO.GUI", 1, , frmGetDesiredBridges.CreateBridgeBuyDataTester(Me.myGenerator))
+			Me.wgInput.AddEntry("Cost Effects", "DRANONO.GUI.frmGetBridgeCostEffects;DRANONO.GUI", 1, , frmGetBridgeCostEffects.CreateBridgeBuyDataTester(Me.myGenerator))
 		End If
 	End Sub
 

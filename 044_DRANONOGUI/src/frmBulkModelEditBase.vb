@@ -770,7 +770,7 @@ Partial Public Class frmBulkModelEditBase
 
         'Create an undo pack for the change.
         Dim undos As New UndoPack($"Remove {CommUtilFuncs.MakePluralPhrase(entTypeName, delEnts, False, True)} across {CommUtilFuncs.MakePluralPhrase("Model", delMods, False, True)}.", _
-                                    ICompoundUndoable.BehaviorType.All)
+                                    ICompoundUndoable.BehaviorType.Sequential)
 
         'Delete the entities from their source collections.
         ResetGeneralProgressBar(delTotal, 0, 0, True, 1000, "Deleting")
@@ -939,7 +939,7 @@ Partial Public Class frmBulkModelEditBase
                 UndoStack.Merge(undos)
             End If
             ' The change detector is set whatever the dialog result.
-            MyChangeDetector(False, True, True, True) = True
+            NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 

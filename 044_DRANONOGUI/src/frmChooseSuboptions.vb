@@ -33,8 +33,8 @@ Public Class frmChooseSuboptions : Inherits TMOForm
   ''' being added twice. Both "chosen" grids bind to these lists in OnLoad, and the trees rebuild
   ''' their check marks from them.
   ''' </summary>
-  Private ReadOnly _chosenSuboptsDataSource As New Common.Databinding.UIDObservableKeyedBindingList(Of TechnologySuboption)(8, Common.Collections.SortType.Ascending)
-  Private ReadOnly _chosenCompOptDataSource As New Common.Databinding.UIDObservableKeyedBindingList(Of CompoundOption)(8, Common.Collections.SortType.Ascending)
+  Private ReadOnly _chosenSuboptsDataSource As New Common.Databinding.UIDObservableKeyedBindingList(Of TechnologySuboption)(8, Common.Collections.SortType.Default)
+  Private ReadOnly _chosenCompOptDataSource As New Common.Databinding.UIDObservableKeyedBindingList(Of CompoundOption)(8, Common.Collections.SortType.Default)
   Protected Friend WithEvents tsbExpandAll As ToolStripButton
   Protected Friend WithEvents tsbCollapseAll As ToolStripButton
   ''' <summary>

@@ -15,7 +15,7 @@ Imports Common.Util
 Imports Common.Wizard.GUI
 Imports C1Common
 Imports C1Common.FlexGrid
-Imports TMO.Controls
+Imports DRANONO.Controls
 Imports DRANONO.GUI.Controls
 
 Partial Public Class frmConfigureEvaluator
@@ -86,7 +86,7 @@ Partial Public Class frmConfigureEvaluator
     ''' <summary>
     ''' Keyed by unique ID and appended in insertion order. The initial capacity is 8.
     ''' </summary>
-    Private WithEvents myRespFuncs As New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(8, SortType.Append)
+    Private WithEvents myRespFuncs As New UIDObservableKeyedBindingListWithUndo(Of ResponseFunction)(8, SortType.Default)
 
     Private ReadOnly _propDescs As _
         New Common.Collections.Dictionary(Of C1FlexGrid, Common.Collections.IReadOnlyDictionary(Of String, String))(2)
@@ -478,7 +478,7 @@ Partial Public Class frmConfigureEvaluator
         ' Each assembly change pushes the undo pack carried by the event, so undo follows the
         ' evaluator's own events.
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myEvaluator_ChangedDirectAssemblyMapping(sender As Evaluator,
@@ -487,7 +487,7 @@ Partial Public Class frmConfigureEvaluator
         ' The class list depends on the assembly just mapped.
         ReloadEvaluatorClassCombo()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myEvaluator_ChangedDirectEvaluationClassMapping(sender As Evaluator,
@@ -498,7 +498,7 @@ Partial Public Class frmConfigureEvaluator
         ' The class column is unbound and read through GetUnboundValue, so the grid must be
         ' repainted to show the new mapping.
         gridRespFuncs.Invalidate()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myEvaluator_ChangedIndirectEvaluationDriver(sender As Evaluator,
@@ -585,11 +585,11 @@ Partial Public Class frmConfigureEvaluator
             AndAlso Assemblies().Item(iList) <> newAssemblies(0) Then
             Dim undoPack As New UndoPack(
                 "Replace Direct Assembly """ & Assemblies().Item(iList) & """ with """ & newAssemblies(0) & """.",
-                ICompoundUndoable.BehaviorType.All
+                ICompoundUndoable.BehaviorType.Sequential
                 )
             ' Assigning through the indexer with an undo pack lets the change be undone as one
             ' step.
-            Assemblies()(iList, undoPack) = newAssemblies(0)
+            Assemblies().Item(iList, undoPack) = newAssemblies(0)
         End If
 
     End Sub
@@ -661,7 +661,7 @@ Partial Public Class frmConfigureEvaluator
         Handles myEvaluator.RemovedDirectAssembly
         ReloadAssemblyCombo()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Function ChooseAssemblies(Optional initDir As String = "", Optional multiSel As Boolean = False) As String()
@@ -890,7 +890,7 @@ Partial Public Class frmConfigureEvaluator
         Using custForm As New frmEditDirectEvaluatorParams(myEvaluator, GetSelectedAssembly(), Nothing, utils)
             If (custForm.ShowDialog = DialogResult.OK) Then
                 UndoStack.Merge(utils.UndoStack)
-                Me(False, True, True, True) = True
+                Me.NeedsChecks(False, True, True, True) = True
             End If
         End Using
     End Sub

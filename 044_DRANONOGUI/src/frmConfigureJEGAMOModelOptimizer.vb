@@ -82,7 +82,7 @@ Partial Public Class frmConfigureJEGAMOModelOptimizer
     Protected Overrides Function DisplayEvaluatorForm(ByVal evaler As Evaluator) As System.Windows.Forms.DialogResult
         ' The form type is looked up from the evaluator's runtime type, so evaler must not be
         ' Nothing.
-        Using evConfig As frmConfigureEvaluator = UtilFuncs.CreateObjectInstance(Of frmConfigureEvaluator)( _
+        Using evConfig As frmConfigureEvaluator = Common.Reflection.UtilFuncs.CreateObjectInstance(Of frmConfigureEvaluator)( _
             EvaluationFormManager.FormType(evaler.GetType), evaler, Nothing, Me.MyUtilities)
             Return evConfig.ShowDialog()
         End Using
@@ -94,7 +94,7 @@ Partial Public Class frmConfigureJEGAMOModelOptimizer
 
     Protected Overrides Function DisplayFitnessAssessorForm(ByVal assessor As FitnessAssessor) As DialogResult
         ' Unlike the evaluator form, this form is given the model.
-        Using evConfig As frmConfigureFitnessAssessor = UtilFuncs.CreateObjectInstance(Of frmConfigureFitnessAssessor)( _
+        Using evConfig As frmConfigureFitnessAssessor = Common.Reflection.UtilFuncs.CreateObjectInstance(Of frmConfigureFitnessAssessor)( _
             FitnessAssessmentFormManager.FormType(assessor.GetType), assessor, Me.myModel, Nothing, Me.MyUtilities)
             Return evConfig.ShowDialog()
         End Using
@@ -153,7 +153,7 @@ Partial Public Class frmConfigureJEGAMOModelOptimizer
     ''' designer form.  If this constructor if used in such a way that the form is shown modeless, it is liable to
     ''' fail.
     ''' </remarks>
-    Public Sub New(ByVal m As Model, ByVal jInterface As JEGAMOOptimizer, ByVal parent As Form, ByVal utils As DRANONOForm.Utilities)
+    Public Sub New(ByVal m As Model, ByVal jInterface As JEGAMOOptimizer, ByVal parent As Form, ByVal utils As TMOForm.Utilities)
 
         ' myModel is still Nothing while the base constructor runs, so any override called
         ' from there cannot use the model.

@@ -139,10 +139,10 @@ Public Class frmConfigureJEGAMOOptmizer
         ' the caller's log.
         Dim tabLog As New Common.Logging.Log
 
-        tabLog.AddEntry(Me.SetError(Of Control)(Me.txtNichePct, jMoo.CheckNichingPercentage(Nothing), ErrorIconAlignment.MiddleRight, 12))
-        tabLog.AddEntry(Me.SetError(Of Control)(Me.txtMaxNicheDes, jMoo.CheckMaxNicheDesigns(Nothing), ErrorIconAlignment.MiddleRight, 12))
-        tabLog.AddEntry(Me.SetError(Of Control)(Me.comboNiching, jMoo.CheckNicherName(Nothing), ErrorIconAlignment.MiddleRight, 12))
-        tabLog.AddEntry(Me.SetError(Of Control)(Me.txtMaxNicheCacheSize, jMoo.CheckMaxNicheCacheSize(Nothing), ErrorIconAlignment.MiddleRight, 12))
+        tabLog.AddEntry(Me.SetError(Me.txtNichePct, jMoo.CheckNichingPercentage(Nothing), ErrorIconAlignment.MiddleRight, 12))
+        tabLog.AddEntry(Me.SetError(Me.txtMaxNicheDes, jMoo.CheckMaxNicheDesigns(Nothing), ErrorIconAlignment.MiddleRight, 12))
+        tabLog.AddEntry(Me.SetError(Me.comboNiching, jMoo.CheckNicherName(Nothing), ErrorIconAlignment.MiddleRight, 12))
+        tabLog.AddEntry(Me.SetError(Me.txtMaxNicheCacheSize, jMoo.CheckMaxNicheCacheSize(Nothing), ErrorIconAlignment.MiddleRight, 12))
 
         ' The category is cast straight to an image index, so category values must match the tab
         ' image list order; -1 clears the icon.
@@ -166,7 +166,7 @@ Public Class frmConfigureJEGAMOOptmizer
         Dim tabLog As New Common.Logging.Log
 
 
-        tabLog.AddEntry(Me.SetError(Of Control)(Me.txtDomCutoff, jMoo.CheckDominationCutoff(Nothing), ErrorIconAlignment.MiddleRight, 12))
+        tabLog.AddEntry(Me.SetError(Me.txtDomCutoff, jMoo.CheckDominationCutoff(Nothing), ErrorIconAlignment.MiddleRight, 12))
 
         Me.tpSelection.ImageIndex = If(tabLog.IsEmpty, -1, CInt(tabLog.MostSeriousEntryCategory))
 
@@ -251,7 +251,7 @@ Public Class frmConfigureJEGAMOOptmizer
     ''' <param name="jInterface">The JEGAMOOptimizer to be configured through this form.</param>
     ''' <param name="parent">The parent for this form.</param>
     ''' <param name="utils">The utilities class containing shared utility members for the application.</param>
-    Public Sub New(ByVal jInterface As DRANONO.JEGAMOOptimizer, ByVal parent As System.Windows.Forms.Form, ByVal utils As DRANONOForm.Utilities)
+    Public Sub New(ByVal jInterface As DRANONO.JEGAMOOptimizer, ByVal parent As System.Windows.Forms.Form, ByVal utils As TMOForm.Utilities)
 
         ' The same optimizer is given to the base form as a SOLLENIXInterface and is also kept here
         ' under its own type.

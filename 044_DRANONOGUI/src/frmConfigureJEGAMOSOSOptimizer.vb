@@ -1,8 +1,8 @@
 Option Explicit On
 
 Imports DRANONO
-Imports TMO.Common
-Imports TMO.Common.Collections
+Imports Common
+Imports Common.Collections
 
 
 ''' <summary>Provides a form for configuring SOLLENIX MO Algorithms for use with System Of Systems solving.</summary>
@@ -83,7 +83,7 @@ Partial Public Class frmConfigureJEGAMOSOSOptimizer
     ''' Recurses depth-first through every nested subechelon, so each echelon's constraints are
     ''' added once per appearance in the tree.
     ''' </summary>
-    Protected Overridable Sub ReloadUnusedRFGrid(ByVal forEch As Echelon)
+    Protected Overridable Overloads Sub ReloadUnusedRFGrid(ByVal forEch As Echelon)
         Me.LoadUnusedRespFuncs(Of EchelonConstraint)(forEch.Constraints)
         'Now add the funcs from subechelons.
         For Each ec As Echelon In forEch.Subechelons
@@ -91,7 +91,7 @@ Partial Public Class frmConfigureJEGAMOSOSOptimizer
         Next
     End Sub
 
-    Protected Overridable Sub ReloadUnusedRFGrid(ByVal forMod As Model)
+    Protected Overridable Overloads Sub ReloadUnusedRFGrid(ByVal forMod As Model)
         Me.LoadUnusedRespFuncs(Of ModelConstraint)(forMod.Constraints)
         Me.LoadUnusedRespFuncs(Of NecessitationModelSuboptionDependency)(forMod.NecessitationSuboptionDependencies)
         Me.LoadUnusedRespFuncs(Of ObviationModelSuboptionDependency)(forMod.ObviationSuboptionDependencies)

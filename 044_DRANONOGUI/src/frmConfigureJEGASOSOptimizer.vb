@@ -1,4 +1,4 @@
-Imports TMO.Common
+Imports Common
 
 Public Class frmConfigureJEGASOSOptimizer
     Inherits Global.DRANONO.GUI.frmConfigureSOLLENIX

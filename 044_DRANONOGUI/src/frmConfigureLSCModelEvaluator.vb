@@ -185,7 +185,7 @@ Partial Public Class frmConfigureLSCModelEvaluator
         Using folderDialog As New FolderBrowserDialog
             folderDialog.Description = "Choose a folder in which to copy all the indicated files back " &
                 "to after each job."
-            Dim folder = DRANONODriver.INSTANCE.Solver.DataDirectory
+            Dim folder = TMODriver.INSTANCE.Solver.DataDirectory
             ' Environment variables are expanded so the dialog receives a concrete path.
             folderDialog.SelectedPath = Common.Util.UtilFuncs.ResolveEnvironmentVariables(folder)
             Dim result = folderDialog.ShowDialog()

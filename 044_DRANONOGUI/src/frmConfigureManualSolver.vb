@@ -71,7 +71,7 @@ Public Class frmConfigureManualSolver
     End Property
 
     Protected Overrides Function UpdateAlgorithmTabErrorIndicators(Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
-        UtilFuncs.ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'validate members that are unique to this form
         If (myManSolver Is Nothing) Then Return errLog

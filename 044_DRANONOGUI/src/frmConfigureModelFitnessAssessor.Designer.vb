@@ -1,10 +1,10 @@
 Imports libmo.GUI
-Imports TMO.Targets
+Imports DRANONO.Targets
 Imports Common.Util
-Imports TMO.Test.Targets
-Imports TMO.Controls.GUI
+Imports DRANONO.Test.Targets
+Imports DRANONO.Controls.GUI
 Imports Common.GUI.Binding
-Imports TMO.Attack.Strategic
+Imports DRANONO.Attack.Strategic
 
 Partial Class frmConfigureModelFitnessAssessor
   Inherits frmConfigureFitnessAssessor

@@ -64,9 +64,9 @@ Public Class frmConfigureSOLLENIX
     ''' </param>
     ''' <param name="parent">The parent form of this configuration form.</param>
     ''' <param name="utils">
-    ''' The <see cref="DRANONOForm.Utilities"/> to be used by the new form.
+    ''' The <see cref="TMOForm.Utilities"/> to be used by the new form.
     ''' </param>
-    Public Sub New(ByVal jInterface As SOLLENIXInterface, ByVal parent As Form, ByVal utils As DRANONOForm.Utilities)
+    Public Sub New(ByVal jInterface As SOLLENIXInterface, ByVal parent As Form, ByVal utils As TMOForm.Utilities)
         ' The base form receives the interface before the designer controls exist. This form's own
         ' field is set only after InitializeComponent.
         MyBase.New(jInterface, parent, utils)
@@ -901,7 +901,7 @@ Public Class frmConfigureSOLLENIX
     Private Sub txtTimeout_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtTimeout.KeyPress
         ' Only the text is restored. Because txtTimeout_Validated re-parses the text, the
         ' interface then receives the value it already held.
-        If e.KeyChar = ControlChars.Esc Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Me.ResetTimeoutField()
         End If
     End Sub

@@ -1,5 +1,5 @@
-Imports TMO.Common.Collections
-Imports TMO.Common.Reflection
+Imports Common.Collections
+Imports Common.Reflection
 
 Public Class frmConfigureSOLLENIXModelOptimizer
     Inherits frmConfigureSOLLENIX

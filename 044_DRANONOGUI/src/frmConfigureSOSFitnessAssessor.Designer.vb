@@ -1,7 +1,7 @@
-Imports TMO.Targets
+Imports DRANONO.Targets
 Imports Common.Util
 Imports Common.GUI.Binding
-Imports TMO.Attack.Strategic
+Imports DRANONO.Attack.Strategic
 
 Partial Class frmConfigureSOSFitnessAssessor
   Inherits frmConfigureFitnessAssessor

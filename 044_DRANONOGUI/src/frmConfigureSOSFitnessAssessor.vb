@@ -1,13 +1,13 @@
-Imports TMO.Targets
-Imports TMO.UnitTesting
+Imports DRANONO.Targets
+Imports DRANONO.UnitTesting
 Imports Common.Util
 Imports Common.Reflection
-Imports TMO.Test.Targets
+Imports DRANONO.Test.Targets
 Imports Common.GUI.Binding
-Imports TMO.Controls.GUI
+Imports DRANONO.Controls.GUI
 Imports Common.Entities
 Imports Common.Collections
-Imports TMO.Attack.Strategic
+Imports DRANONO.Attack.Strategic
 
 Partial Public Class frmConfigureSOSFitnessAssessor
   Inherits frmConfigureFitnessAssessor

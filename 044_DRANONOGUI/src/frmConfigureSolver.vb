@@ -20,7 +20,7 @@ Imports Common.Entities
 ''' ReloadUnusedRFGrid. Each base version throws ApplicationError, and OnLoad calls several of them.
 ''' </summary>
 Public Class frmConfigureSolver
-    Inherits DRANONOForm
+    Inherits TMOForm
 
 #Region "Zeugs that needs to be overridden by child classes (utility Subroutines and Functions, etc.)"
     ''' <summary>
@@ -278,7 +278,7 @@ Public Class frmConfigureSolver
     ''' to any particular response group by the Solver Wizard or within a saved data file,
     ''' to be used to bind to the gridUnusedRespFuncs grid.
     ''' </summary>    
-    Private _unusedSource As New UIDObservableKeyedBindingList(Of ResponseFunction)(8, SortType.SORTED)
+    Private _unusedSource As New UIDObservableKeyedBindingList(Of ResponseFunction)(8, SortType.Default)
     ''' <summary>
     ''' An empty collection of <see cref="ResponseFunction"/>s that's suitable
     ''' for binding to (such as when there is <c>Nothing</c> selected in the 
@@ -496,8 +496,11 @@ Public Class frmConfigureSolver
 
         MyBase.New(parent, utils)
         InitializeComponent()
-        myEvaluator = Nothing
-        myFitnessAssessor = Nothing
+        myEvaluator = solver.Evaluator
+        myFitnessAssessor = solver.FitnessAssessor
+        mySolver = solver
+        SolverInterfaceBindingSource.DataSource = solver
+        ResponseFunctionGroupBindingSource.DataSource = solver.ResponseFunctionGroups
 
         ' Same comparer registration as the protected constructor. Both paths need it before
         ' OnLoad binds the grid.
@@ -616,7 +619,7 @@ Public Class frmConfigureSolver
     Private Sub respFuncList_SortApplied(ByVal who As ISortable(Of ResponseFunction), _
                                          ByVal args As EventArgs)
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
 
     End Sub
 
@@ -679,9 +682,17 @@ Public Class frmConfigureSolver
 
 #Region "Response Group Related Event Handlers"
     Private Sub AddAllRFGroupListeners()
+        If mySolver Is Nothing Then Return
+        For Each rfGroup As ResponseFunctionGroup In mySolver.ResponseFunctionGroups
+            AddRFGroupListeners(rfGroup)
+        Next
     End Sub
 
     Private Sub RemoveAllRFGroupListeners()
+        If mySolver Is Nothing Then Return
+        For Each rfGroup As ResponseFunctionGroup In mySolver.ResponseFunctionGroups
+            RemoveRFGroupListeners(rfGroup)
+        Next
     End Sub
 
 
@@ -698,7 +709,7 @@ Public Class frmConfigureSolver
         ' reads _unusedSource.Count.
         RefreshUnusedRFGrid()
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         ' The pack produced by the list change goes onto this form's undo stack, so the move can
         ' be undone from here.
         myUndoStack.Push(args.UndoPack)
@@ -718,7 +729,7 @@ Public Class frmConfigureSolver
 
         RefreshUnusedRFGrid()
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         myUndoStack.Push(args.UndoPack)
 
         ManageMoveButtons()
@@ -737,14 +748,14 @@ Public Class frmConfigureSolver
 
         DisplayEvaluatorForm(myEvaluator)
         ' The form is flagged whatever the dialog returns.
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
 
     End Sub
     Private Sub btnEditFtnsAssess_Click(ByVal sender As Object, ByVal e As EventArgs) _
         Handles btnEditFtnsAssess.Click
 
         DisplayFitnessAssessorForm(myFitnessAssessor)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
 
     End Sub
 
@@ -780,7 +791,8 @@ Public Class frmConfigureSolver
 #Region "Response Group List Management - Adding and removing Response Groups"
 
     Private Sub btnAddRFGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAddRFGroup.Click
-
+        Dim groups As IKeyedCollectionWithUndo(Of Guid, ResponseFunctionGroup) = mySolver.ResponseFunctionGroups
+        groups.Add(New ResponseFunctionGroup(GenerateTempName(Of ResponseFunctionGroup)("Response Group", 1, groups, False, False)))
     End Sub
 
     ''' <summary>
@@ -808,7 +820,7 @@ Public Class frmConfigureSolver
                 ' GetTypeAndIDString. The sort is marked handled, and AfterSort is called directly
                 ' so the undo entry is still pushed.
                 grpFuncs.Sort(New RFTypeAndIDStringComp(e.[Order]), _
-                              SortType.UNSORTED)
+                              SortType.Default)
                 e.Handled = True
                 gridGroupFuncs_AfterSort(sender, e)
             End If
@@ -831,7 +843,7 @@ Public Class frmConfigureSolver
         If e.Col = rfIdx Then
             ' Only the ResponseFunction column is sorted here. No undo entry is made for sorting
             ' the unused list.
-            _unusedSource.Sort(New RFTypeAndIDStringComp(e.[Order]), SortType.UNSORTED)
+            _unusedSource.Sort(New RFTypeAndIDStringComp(e.[Order]), SortType.Default)
             e.Handled = True
         End If
     End Sub
@@ -902,7 +914,7 @@ Public Class frmConfigureSolver
         Dim undoPack As New UndoPack("Move selected (" & rfsToMove.Count _
                                      & ") unused response functions into " _
                                      & rfGroup.GetTypeAndIDString() & ".", _
-                                     ICompoundUndoable.BehaviorType.Undo_Individually)
+                                     ICompoundUndoable.BehaviorType.Sequential)
         ' This tag is how the undo stack handlers recognise packs from these buttons and wrap
         ' their undo or redo in BeginUpdate/EndUpdate.
         undoPack.Tag = UNDO_TAG
@@ -943,7 +955,7 @@ Public Class frmConfigureSolver
         Dim undoPack As New UndoPack("Move all (" & rfsToMove.Count _
                                      & ") unused response functions into " _
                                      & rfGroup.GetTypeAndIDString() & ".", _
-                                     ICompoundUndoable.BehaviorType.Undo_Individually)
+                                     ICompoundUndoable.BehaviorType.Sequential)
         undoPack.Tag = UNDO_TAG
 
         gridGroupFuncs.BeginUpdate()
@@ -980,7 +992,7 @@ Public Class frmConfigureSolver
         Dim undoPack As New UndoPack("Remove selected (" & rfsToMove.Count _
                                      & ") used response functions from " _
                                      & rfGroup.GetTypeAndIDString() & ".", _
-                                     ICompoundUndoable.BehaviorType.Undo_Individually)
+                                     ICompoundUndoable.BehaviorType.Sequential)
         undoPack.Tag = UNDO_TAG
 
         gridGroupFuncs.BeginUpdate()
@@ -1018,7 +1030,7 @@ Public Class frmConfigureSolver
         Dim undoPack As New UndoPack("Remove all (" & rfsToMove.Count _
                                      & ") used response functions from " _
                                      & rfGroup.GetTypeAndIDString() & ".", _
-                                     ICompoundUndoable.BehaviorType.Undo_Individually)
+                                     ICompoundUndoable.BehaviorType.Sequential)
         undoPack.Tag = UNDO_TAG
 
         gridGroupFuncs.BeginUpdate()
@@ -1040,7 +1052,7 @@ Public Class frmConfigureSolver
 
     Private Sub btnRemRFGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemRFGroup.Click
         Dim rfGps As IReadOnlyCollection(Of ResponseFunctionGroup) = GetSelectedBoundRowItems(Of ResponseFunctionGroup)(gridRFGroups, False)
-        Dim undoPack As New UndoPack("Remove selected response function groups.", ICompoundUndoable.BehaviorType.Undo_Individually)
+        Dim undoPack As New UndoPack("Remove selected response function groups.", ICompoundUndoable.BehaviorType.Sequential)
         undoPack.Tag = UNDO_TAG
 
         gridGroupFuncs.BeginUpdate()

@@ -8,8 +8,8 @@ Imports Common.GUI.Util
 Imports Common.GUI.Util.UtilFuncs
 Imports Common.Logging
 Imports Common.Logging.UtilFuncs
-Imports TMO.Solvers
-Imports TMO.Solvers.Mathematica
+Imports DRANONO.Solvers
+Imports DRANONO.Solvers.Mathematica
 ''' <summary>
 ''' A GUI form for specifying the randSeed property as well as the inherited 
 ''' properties of SolverInterface.

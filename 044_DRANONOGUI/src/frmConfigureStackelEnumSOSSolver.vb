@@ -131,7 +131,7 @@ Public Class frmConfigureStackelEnumSOSSolver : Inherits GUI.frmConfigureStackel
     End Sub
 
     ''' <summary>Repopulates the unused rf grid</summary>
-    Protected Overridable Sub ReloadUnusedRFGrid(ByVal forEch As Echelon)
+    Protected Overridable Overloads Sub ReloadUnusedRFGrid(ByVal forEch As Echelon)
 
         '//////////////////////////////////////////////////////////////////////////////////////////////////////////////
         'add all of this system's questions
@@ -146,7 +146,7 @@ Public Class frmConfigureStackelEnumSOSSolver : Inherits GUI.frmConfigureStackel
     End Sub
 
     ''' <summary>Repopulates the unused rf grid</summary>
-    Protected Overridable Sub ReloadUnusedRFGrid(ByVal forMod As Model)
+    Protected Overridable Overloads Sub ReloadUnusedRFGrid(ByVal forMod As Model)
 
         '//////////////////////////////////////////////////////////////////////////////////////////////////////////////
         'add all of this system's questions

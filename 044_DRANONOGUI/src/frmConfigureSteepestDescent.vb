@@ -68,7 +68,7 @@ Public Class frmConfigureSteepestDescent
 
     Protected Sub New()
         InitializeComponent()
-        mySteepDescInterface = New SteepestDescentModelOptimizer(New Model(TMODriver.INSTANCE.SystemOfSystems))
+        mySteepDescInterface = New SteepestDescentModelOptimizer(New Model(TMODriver.INSTANCE.SystemOfSystems, "Model"))
         myEvaluator = mySteepDescInterface.Evaluator
     End Sub
 

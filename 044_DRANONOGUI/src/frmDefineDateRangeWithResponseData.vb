@@ -1,11 +1,11 @@
-Imports DRANONO.Common.Time
-Imports DRANONO.Common.Logging
-Imports DRANONO.Common.Logging.GUI
-Imports DRANONO.Common.GUI.Util
-Imports DRANONO.Common.Util
+Imports Common.Time
+Imports Common.Logging
+Imports Common.Logging.GUI
+Imports Common.GUI.Util
+Imports Common.Util
 
 Public Class frmDefineDateRangeWithResponseData
-    Inherits DRANONOForm
+    Inherits TMOForm
     ''' <summary>
     ''' One shared instance serves every open copy of this dialog.
     ''' </summary>
@@ -58,11 +58,11 @@ Public Class frmDefineDateRangeWithResponseData
     ''' edit each field in place.
     ''' </summary>
     Protected Class ResponseDataImpl
-        Inherits DRANONO.TMOAC.ResponseData
-        Public Sub New(Optional relImp As Double = 1.0, Optional limit As Double = 0.0, Optional objective As Double = 0.0, Optional stiffness As ResponseFunction.StiffnessLevel = ResponseFunction.StiffnessLevel.Med, Optional aboveObjVal As ResponseFunction.ValueBeyondObjective = ResponseFunction.ValueBeyondObjective.Off)
+        Inherits DRANONO.ResponseData
+        Public Sub New(Optional relImp As Double = 1.0, Optional limit As Double = 0.0, Optional objective As Double = 0.0, Optional stiffness As ResponseFunction.StiffnessLevel = ResponseFunction.StiffnessLevel.Medium, Optional aboveObjVal As ResponseFunction.ValueBeyondObjective = ResponseFunction.ValueBeyondObjective.Low)
             MyBase.New(relImp, limit, objective, stiffness, aboveObjVal)
         End Sub
-        Public Sub New(copy As DRANONO.TMOAC.ResponseData)
+        Public Sub New(copy As DRANONO.ResponseData)
             MyBase.New(copy)
         End Sub
 
@@ -136,7 +136,7 @@ Public Class frmDefineDateRangeWithResponseData
         tsMain.Visible = False
 
         ' Set the cancel button
-        Me.CancelButton = Me.btnCancel
+        CType(Me, Form).CancelButton = Me.btnCancel
 
         ' Set up the combo box for the stiffness
         For Each o In System.Enum.GetValues(GetType(ResponseFunction.StiffnessLevel))
@@ -216,7 +216,7 @@ Public Class frmDefineDateRangeWithResponseData
         End If
     End Sub
 
-    Public Sub New(startDate As Date, endDate As Date, initRD As ResponseData, utils As DRANONOForm.Utilities)
+    Public Sub New(startDate As Date, endDate As Date, initRD As ResponseData, utils As TMOForm.Utilities)
         MyBase.New(Nothing, utils)
 
         InitializeComponent()
@@ -227,13 +227,13 @@ Public Class frmDefineDateRangeWithResponseData
         ' _respData, so every constructor has to set it.
         Me.SetResponseData(New ResponseDataImpl(initRD))
     End Sub
-    Public Sub New(startDate As Date, endDate As Date, utils As DRANONOForm.Utilities)
+    Public Sub New(startDate As Date, endDate As Date, utils As TMOForm.Utilities)
         MyBase.New(Nothing, utils)
         InitializeComponent()
 
         Me.StartDate = startDate
         Me.EndDate = endDate
-        Me.SetResponseData(New ResponseDataImpl(1.0, 0.0, 0.0, ResponseFunction.StiffnessLevel.Med, ResponseFunction.ValueBeyondObjective.Off))
+        Me.SetResponseData(New ResponseDataImpl(1.0, 0.0, 0.0, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low))
     End Sub
 
 

@@ -144,7 +144,7 @@ Public Class frmDefineDateRangeWithValue
 
 
         ' Get the cancel button working.
-        Me.CancelButton = btnCancel
+        CType(Me, Form).CancelButton = btnCancel
 
         ' This reapplies whatever DateFormat holds, replacing the designer's custom format.
         dtpRngEnd.Format = DateTimePickerFormat.Custom

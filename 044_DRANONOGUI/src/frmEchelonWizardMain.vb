@@ -101,7 +101,7 @@ Public Class frmEchelonWizardMain
         End If
 
         ' Without an echelon, no notes are checked for to-dos.
-        Return Common.Logging.Log.CreateOrClear(toDoLog)
+        Return Common.Logging.UtilFuncs.ValidateLog(toDoLog)
     End Function
 
     Protected Overrides Sub OnChangedInputWizardEntry(ByVal wizGrid As Common.Wizard.GUI.WizardGrid, ByVal e As Common.Events.ModifiedValueEventArgs(Of Common.Wizard.GUI.WizardTreeEntry))
@@ -120,14 +120,14 @@ Public Class frmEchelonWizardMain
             ' headers and level 1 rows are their leaves.
             curRow = wgInput.AddRemoveEntryIf(True, _echSetEnt, "Echelon Settings", 0, curRow, "", Nothing)
                 ' The text before the semicolon is the type name of the editor form for this leaf.
-                curRow = wgInput.AddRemoveEntryIf(True, _echAllEnt, "All", 1, curRow, "TMO.GUI.frmEditEchelon;TMO-AC-GUI", frmEditEchelon.CreateEchelonDataTester(myEchelon))
+                curRow = wgInput.AddRemoveEntryIf(True, _echAllEnt, "All", 1, curRow, "DRANONO.GUI.frmEditEchelon;DRANONO.GUI", frmEditEchelon.CreateEchelonDataTester(myEchelon))
 
             curRow = wgInput.AddRemoveEntryIf(True, _echModEnt, "Model Assignments", 0, curRow, "", Nothing)
-                curRow = wgInput.AddRemoveEntryIf(True, _echModAllEnt, "All", 1, curRow, "TMO.GUI.frmEditEchelonModels;TMO-AC-GUI", frmEditEchelonModels.CreateEchelonDataTester(myEchelon))
+                curRow = wgInput.AddRemoveEntryIf(True, _echModAllEnt, "All", 1, curRow, "DRANONO.GUI.frmEditEchelonModels;DRANONO.GUI", frmEditEchelonModels.CreateEchelonDataTester(myEchelon))
 
             'constraints
             curRow = wgInput.AddRemoveEntryIf(True, _conEnt, "Constraints", 0, curRow, "", Nothing)
-                curRow = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, curRow, "TMO.GUI.frmEditEchelonConstraints;TMO-AC-GUI", frmEditEchelonConstraints.CreateEchelonDataTester(myEchelon))
+                curRow = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, curRow, "DRANONO.GUI.frmEditEchelonConstraints;DRANONO.GUI", frmEditEchelonConstraints.CreateEchelonDataTester(myEchelon))
         End If
     End Sub
 
@@ -410,7 +410,7 @@ Public Class frmEchelonWizardMain
             Dim tp As Type = reg.FindIssuerType(key)
 
             Dim ctrl As New Common.Logging.GUI.ucLogEntryPrototypeViewer(proto, tp, True)
-            Using dlg As New Common.GUI.BasicDialog(Of Common.Logging.GUI.ucLogEntryPrototypeViewer)("Log Entry Prototype", ctrl, True, True)
+            Using dlg As New Common.GUI.Util.BasicDialog(Of Common.Logging.GUI.ucLogEntryPrototypeViewer)("Log Entry Prototype", ctrl, True, True)
                 dlg.ShowDialog()
             End Using
         End If

@@ -5,7 +5,7 @@ Imports Common.Util.UtilFuncs
 Imports C1Common.FlexGrid.UtilFuncs
 Imports DRANONO.GUI.Controls.UtilFuncs
 Imports Common.Databinding
-Imports TMO.WellConst
+Imports DRANONO.WellConst
 Imports DRANONO
 Imports Common
 
@@ -26,7 +26,7 @@ Public Class frmEditDirectEvaluatorParams
     ''' Holds only parameter keys, kept sorted ascending. Values are read from the model per cell in
     ''' GetUnboundValue.
     ''' </summary>
-    Private WithEvents myParamSrc As New ObservableBindingList(Of String)(5, SortType.Ascending)
+    Private WithEvents myParamSrc As New ObservableBindingList(Of String)(5, SortType.Default)
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)

@@ -51,7 +51,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
             ManageResponseDataPanes()
             ' Raised only after the grids, panes and buttons show the new function.
             RaiseEvent SelectedResponseFunctionChanged(Me, New ModifiedValueEventArgs(Of ResponseFunction)(oldVal, myRespFunc))
-            Me(False, True, False, False) = True
+            Me.NeedsChecks(False, True, False, False) = True
         End Set
     End Property
 
@@ -147,7 +147,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         _enabledCheckStyle.TextAlign = C1.Win.C1FlexGrid.TextAlignEnum.CenterCenter
         _enabledCheckStyle.ImageAlign = C1.Win.C1FlexGrid.ImageAlignEnum.CenterCenter
 
-        gridRespFunc.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridRespFunc.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
 
         ManageUseCheckColumns()
 
@@ -930,7 +930,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         ' Each model change comes with its own undo pack, which is pushed here so edits made in
         ' the grid can be undone from the form.
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myRespFunc_ChangedEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of ResponseFunction.EvaluationModeEnum)) Handles myRespFunc.ChangedEvaluationMode
@@ -938,19 +938,19 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         ' checkbox columns follow it.
         ManageUseCheckColumns()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myRespFunc_ChangedPeriodResponseData(sender As ResponseFunction, args As Common.Events.ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData)) Handles myRespFunc.ChangedPeriodResponseData
         gridPerRespData.Invalidate()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myRespFunc_ChangedSingleValueResponseData(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of ResponseData)) Handles myRespFunc.ChangedSingleValueResponseData
         gridSingVal.Invalidate()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myRespFunc_ChangedUseCumulativeResponses(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of Boolean)) Handles myRespFunc.ChangedUseCumulativeResponses
@@ -962,7 +962,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         UndoStack.Push(args.UndoPack)
         ManageResponseDataPanes()
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myRespFunc_ChangedUsePeriodResponses(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of Boolean)) Handles myRespFunc.ChangedUsePeriodResponses
         gridPerRespData.Enabled = args.NewValue
@@ -971,7 +971,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         UndoStack.Push(args.UndoPack)
         ManageResponseDataPanes()
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myRespFunc_ChangedUseSingleValueResponse(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of Boolean)) Handles myRespFunc.ChangedUseSingleValueResponse
         gridSingVal.Enabled = args.NewValue
@@ -980,7 +980,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         UndoStack.Push(args.UndoPack)
         ManageResponseDataPanes()
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub cmsItemCopyCumDownLinear_Click(sender As System.Object, e As System.EventArgs) Handles cmsItemCopyCumDownLinear.Click
@@ -1055,7 +1055,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         ' Every write below goes into this one pack, so the whole copy down can be undone as a
         ' single step. Its description is built from the grid kind, the source start date, the
         ' function and the transform name.
-        Dim undos As New Common.Undoing.UndoPack("Copy " & whatAll & " of " & myRespFunc.GetTypeAndIDString & " down " & transType & ".", Common.Undoing.ICompoundUndoable.BehaviorType.RangeSquash)
+        Dim undos As New Common.Undoing.UndoPack("Copy " & whatAll & " of " & myRespFunc.GetTypeAndIDString & " down " & transType & ".", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
         Dim rd As RespDataWrapper = GetResponseDataWrapper(inGrid, i)
 
         ' Only rows below the selected row are written. The selected row is the source and is
@@ -1205,24 +1205,24 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
     End Sub
 
     Private Sub myRespFunc_ChangedImprovementType(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of ImprovementType)) Handles myRespFunc.ChangedImprovementType
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
 
     Private Sub myRespFunc_ChangedStringID(sender As Common.Identified.IStringIdentified, args As Common.Events.ModifiedValueWithUndoEventArgs(Of String)) Handles myRespFunc.ChangedStringID
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myRespFunc_ChangedUnits(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of String)) Handles myRespFunc.ChangedUnits
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
 
     Private Sub myRespFunc_ChangedNotes(sender As Common.Entities.IEntity, args As Common.Events.ModifiedValueWithUndoEventArgs(Of String)) Handles myRespFunc.ChangedNotes
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 

@@ -236,7 +236,7 @@ Partial Class frmEditEchelonConstraints
         '
         'EchelonConstraintBindingSource
         '
-        Me.EchelonConstraintBindingSource.DataSource = GetType(Global.TMO.EchelonConstraint)
+        Me.EchelonConstraintBindingSource.DataSource = GetType(Global.DRANONO.EchelonConstraint)
         '
         'splitMain
         '
@@ -528,7 +528,7 @@ Partial Class frmEditEchelonConstraints
         '
         'ModelConstraintBindingSource
         '
-        Me.ModelConstraintBindingSource.DataSource = GetType(Global.TMO.ModelConstraint)
+        Me.ModelConstraintBindingSource.DataSource = GetType(Global.DRANONO.ModelConstraint)
         '
         'gbEchCons2
         '

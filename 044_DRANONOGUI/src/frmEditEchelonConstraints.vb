@@ -24,11 +24,11 @@ Public Class frmEditEchelonConstraints
 	''' </summary>
 	Private Shared ReadOnly EVAL_MODE_COMBO_STR As String
 
-	Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(LogMessageManager.Style.Message, _
+	Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(LogMessageManager.Style.OK, _
 																	 New Size(500, 125), _
 																	 Nothing, "", "", -1, True, False, _
 																	 "Deletion Failed")
-	Protected Shared ReadOnly MMAddFailed As New LogMessageManager(LogMessageManager.Style.Message, _
+	Protected Shared ReadOnly MMAddFailed As New LogMessageManager(LogMessageManager.Style.OK, _
 																   New Size(500, 125), _
 																   Nothing, "", "", -1, True, False, _
 																   "Addition Failed")
@@ -203,8 +203,8 @@ Public Class frmEditEchelonConstraints
 			AddHandler m.Click, AddressOf conProtoMenuItem_Click
 		Next
 
-		gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
-		gridUserDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+		gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
+		gridUserDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
 
 		gridUserDefCons.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
 		gridPreDefCons.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
@@ -267,8 +267,8 @@ Public Class frmEditEchelonConstraints
 		RemoveAllModelListeners()
 	    RemoveAllSubechelonListeners()
 		gridUserDefCons.RebindGrid(EMPTY_ECH_CON_SRC, EMPTY_ECH_CON_SRC, AddressOf echConsList_SortApplied)
-		gridModCons.RebindGrid(Nothing, Nothing, AddressOf modConsList_SortApplied)
-		gridSubechCons.RebindGrid(Nothing, Nothing, AddressOf subEchConsList_SortApplied)
+		gridModCons.RebindGrid(Of ModelConstraint)(Nothing, Nothing, AddressOf modConsList_SortApplied)
+		gridSubechCons.RebindGrid(Of EchelonConstraint)(Nothing, Nothing, AddressOf subEchConsList_SortApplied)
 		If _mcSortUndo IsNot Nothing Then _mcSortUndo.Disabled = True
 		If _ecSortUndo IsNot Nothing Then _ecSortUndo.Disabled = True
 		MyBase.OnFormClosed(e)
@@ -702,7 +702,7 @@ Public Class frmEditEchelonConstraints
 	''' lists only refreshes checks.
 	''' </summary>
 	Private Sub echConsList_SortApplied(who As ISortable(Of EchelonConstraint), args As EventArgs)
-		DirtyBit = True
+		NeedsChecks = True
 	End Sub
 
 	''' <summary>
@@ -862,25 +862,25 @@ Public Class frmEditEchelonConstraints
     Private Sub model_AddedConstraint(who As Model, args As ModifiedListWithUndoEventArgs(Of ModelConstraint))
         GetModConGridDataSource().Add(args.Item)
         AddModelConstraintListeners(args.Item)
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub model_RemovedConstraint(who As Model, args As ModifiedListWithUndoEventArgs(Of ModelConstraint))
         GetModConGridDataSource().Remove(args.Item)
         RemoveModelConstraintListeners(args.Item)
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub echelon_AddedConstraint(who As Echelon, args As ModifiedListWithUndoEventArgs(Of EchelonConstraint))
         GetSubechConGridDataSource().Add(args.Item)
         AddSubechConstraintListeners(args.Item)
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub echelon_RemovedConstraint(who As Echelon, args As ModifiedListWithUndoEventArgs(Of EchelonConstraint))
         GetSubechConGridDataSource().Remove(args.Item)
         RemoveSubechConstraintListeners(args.Item)
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub AddConstraintListeners(con As EchelonConstraint)
@@ -928,7 +928,7 @@ Public Class frmEditEchelonConstraints
             gridUserDefCons.Row = args.Index + gridUserDefCons.Rows.Fixed
             gridUserDefCons.Col = gridUserDefCons.Cols("StringID").Index
         End If
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub myEchelon_AddedPreDefinedConstraint(who As Echelon, args As ModifiedListEventArgs(Of EchelonConstraint)) Handles myEchelon.AddedPreDefinedConstraint
@@ -937,7 +937,7 @@ Public Class frmEditEchelonConstraints
             gridPreDefCons.Row = args.Index + gridPreDefCons.Rows.Fixed
             gridPreDefCons.Col = gridPreDefCons.Cols("StringID").Index
         End If
-        DirtyBit = True
+        NeedsChecks = True
     End Sub
 
     Private Sub myEchelon_AddConstraintCanceled(who As Echelon, args As ModifyListCanceledEventArgs(Of EchelonConstraint)) Handles myEchelon.AddConstraintCanceled
@@ -961,7 +961,7 @@ Public Class frmEditEchelonConstraints
             UpdateModConChecks()
             ManageModConGrid()
         End If
-        DirtyBit = True
+        NeedsChecks = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -1053,8 +1053,8 @@ Public Class frmEditEchelonConstraints
 
             Dim newName As String = GenerateTempName(prevGUID, 1, cons, False, False)
             cons.Add(New EchelonConstraint(myEchelon, newName, "",
-                                           ImprovementType.increase, True, True, False,
-                                           ResponseFunction.EvaluationModeEnum.Algebraic))
+                                           ImprovementType.MAXIMIZE, True, True, False,
+                                           ResponseFunction.EvaluationModeEnum.Internal))
             prevGUID = newName
             sspbProgress.Value = i
         Next
@@ -1107,7 +1107,7 @@ Public Class frmEditEchelonConstraints
 		If _opProg.IsDone Then
 			UpdateModConChecks()
 		End If
-		DirtyBit = True
+		NeedsChecks = True
 		UndoStack.Push(args.UndoPack)
 	End Sub
 
@@ -1115,7 +1115,7 @@ Public Class frmEditEchelonConstraints
 		If _opProg.IsDone Then
 			UpdateSubechConChecks()
 		End If
-		DirtyBit = True
+		NeedsChecks = True
 		UndoStack.Push(args.UndoPack)
 	End Sub
 
@@ -1431,7 +1431,7 @@ Public Class frmEditEchelonConstraints
 		End Using
 		AddConstraintListeners(_editCon)
 		_editCon = Nothing
-		DirtyBit = True
+		NeedsChecks = True
 	End Sub
 
 	''' <summary>
@@ -1446,7 +1446,7 @@ Public Class frmEditEchelonConstraints
 	End Sub
 
 	Private Sub cmsItemUserDefCopy_Click(sender As Object, e As EventArgs) Handles cmsItemUserDefCopy.Click
-		DuplicateItems(gridUserDefCons, AddressOf DropConstraint)
+		DuplicateItems(Of EchelonConstraint)(gridUserDefCons, AddressOf DropConstraint)
 	End Sub
 
 	Private Sub cmsItemUserDefShowAllMsgs_Click(sender As Object, e As EventArgs) Handles cmsItemUserDefShowAllMsgs.Click

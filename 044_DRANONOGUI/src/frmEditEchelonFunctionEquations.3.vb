@@ -1,7 +1,7 @@
 Imports DRANONO
 Imports Common.UI.DataControl
-Imports TMO.UI.Windows.Forms
-Imports TMO.UI.Windows.Forms.EquationControl.Common
+Imports DRANONO.UI.Windows.Forms
+Imports DRANONO.UI.Windows.Forms.EquationControl.Common
 
 Partial Public Class frmEditEchelonFunctionEquations
     Inherits TMOEchelonForm
@@ -678,7 +678,7 @@ Partial Public Class frmEditEchelonFunctionEquations
             GetModFuncGridDataSource.Add(args.Item)
         End If
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>
@@ -686,18 +686,18 @@ Partial Public Class frmEditEchelonFunctionEquations
     ''' </summary>
     Private Sub model_RemovedFunction(who As Model, args As Common.Events.ModifiedListWithUndoEventArgs(Of ModelFunction))
         If GetModFuncGridDataSource.Remove(args.Item) Then
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
     Private Sub subEch_AddedFunction(who As Echelon, args As Common.Events.ModifiedListWithUndoEventArgs(Of EchelonFunction))
         GetSubechFuncGridDataSource.Add(args.Item)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub subEch_RemovedFunction(who As Echelon, args As Common.Events.ModifiedListWithUndoEventArgs(Of EchelonFunction))
         GetSubechFuncGridDataSource.Remove(args.Item)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region
@@ -774,11 +774,11 @@ Partial Public Class frmEditEchelonFunctionEquations
 #Region "Subechelon change handlers"
 
     Private Sub myEchelon_AddedSubechelon(who As StructureNode, args As Common.Events.ModifiedListWithUndoEventArgs(Of Echelon)) Handles myEchelon.AddedSubechelon
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub myEchelon_RemovedSubechelon(who As StructureNode, args As Common.Events.ModifiedListWithUndoEventArgs(Of Echelon)) Handles myEchelon.RemovedSubechelon
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region

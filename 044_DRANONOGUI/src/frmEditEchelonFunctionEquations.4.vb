@@ -1,5 +1,5 @@
-Imports TMO.Scripting
-Imports TMO.Common
+Imports DRANONO.Scripting
+Imports Common
 Imports Common.Extensions
 Imports C1Common
 Imports Common.Collections
@@ -36,7 +36,7 @@ Partial Public Class frmEditEchelonFunctionEquations
     End Sub
 
 
-    Private Sub func_ChangedSimpleCutsets(ByVal who As Common.Function, ByVal cs As SimpleCutset, ByVal undos As IUndoPack)
+    Private Sub func_ChangedSimpleCutsets(ByVal who As [Function], ByVal cs As SimpleCutset, ByVal undos As IUndoPack)
         Dim ef As EchelonFunction = CType(who, EchelonFunction)
 
         ' Grid and tab refreshes are skipped while _opProg is not done; the Delete key handler
@@ -60,24 +60,24 @@ Partial Public Class frmEditEchelonFunctionEquations
         End If
 
         ' HasChanges is set and the undo pack pushed once per add, remove or change event.
-        Me.HasChanges = True
+        Me.NeedsChecks = True
         UndoStack.Push(undos)
     End Sub
 
-    Private Sub func_AddedSimpleCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SimpleCutset))
+    Private Sub func_AddedSimpleCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SimpleCutset))
         ' The new cutset gets listeners before the shared handler runs, so its later edits also
         ' refresh the grids and push undo entries.
         AddSimpleCutsetListeners(args.Item)
         func_ChangedSimpleCutsets(who, args.Item, args.UndoPack)
     End Sub
-    Private Sub func_RemovedSimpleCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SimpleCutset))
+    Private Sub func_RemovedSimpleCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SimpleCutset))
         ' The removed cutset is detached so it no longer drives this form. The change is still
         ' recorded and its undo pack pushed.
         RemoveSimpleCutsetListeners(args.Item)
         func_ChangedSimpleCutsets(who, args.Item, args.UndoPack)
     End Sub
 
-    Private Sub func_ChangedMofNCutsets(ByVal who As Common.Function, ByVal cs As MofNCutset, ByVal undos As IUndoPack)
+    Private Sub func_ChangedMofNCutsets(ByVal who As [Function], ByVal cs As MofNCutset, ByVal undos As IUndoPack)
         Dim ef As EchelonFunction = CType(who, EchelonFunction)
 
         If GetSelectedEchFunc() Is ef AndAlso GetSelectedCutset(Of Cutset)() Is cs Then
@@ -89,20 +89,20 @@ Partial Public Class frmEditEchelonFunctionEquations
         gridModFuncs.Cols("Quantity").Invalidate()
         ManageMofNTermTabLabels()
 
-        Me.HasChanges = True
+        Me.NeedsChecks = True
         UndoStack.Push(undos)
     End Sub
 
-    Private Sub func_AddedMofNCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of MofNCutset))
+    Private Sub func_AddedMofNCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of MofNCutset))
         AddMofNCutsetListeners(args.Item)
         func_ChangedMofNCutsets(who, args.Item, args.UndoPack)
     End Sub
-    Private Sub func_RemovedMofNCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of MofNCutset))
+    Private Sub func_RemovedMofNCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of MofNCutset))
         RemoveMofNCutsetListeners(args.Item)
         func_ChangedMofNCutsets(who, args.Item, args.UndoPack)
     End Sub
 
-    Private Sub func_ChangedParCutsets(ByVal who As Common.Function, ByVal cs As ParallelCutset, ByVal undos As IUndoPack)
+    Private Sub func_ChangedParCutsets(ByVal who As [Function], ByVal cs As ParallelCutset, ByVal undos As IUndoPack)
         Dim ef As EchelonFunction = CType(who, EchelonFunction)
         If GetSelectedEchFunc() Is ef AndAlso GetSelectedCutset(Of Cutset)() Is cs Then
             UpdateSubEchFuncChecks(cs)
@@ -113,15 +113,15 @@ Partial Public Class frmEditEchelonFunctionEquations
         gridModFuncs.Cols("Quantity").Invalidate()
         ManageParallelTermTabLabels()
 
-        Me.HasChanges = True
+        Me.NeedsChecks = True
         UndoStack.Push(undos)
     End Sub
 
-    Private Sub func_AddedParCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ParallelCutset))
+    Private Sub func_AddedParCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ParallelCutset))
         AddParallelCutsetListeners(args.Item)
         func_ChangedParCutsets(who, args.Item, args.UndoPack)
     End Sub
-    Private Sub func_RemovedParCutset(ByVal who As Common.Function, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ParallelCutset))
+    Private Sub func_RemovedParCutset(ByVal who As [Function], ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ParallelCutset))
         RemoveParallelCutsetListeners(args.Item)
         func_ChangedParCutsets(who, args.Item, args.UndoPack)
     End Sub
@@ -182,7 +182,7 @@ Partial Public Class frmEditEchelonFunctionEquations
                 BreakAllAssociations(term)
             End If
 
-            Me.HasChanges = True
+            Me.NeedsChecks = True
         End If
     End Sub
 
@@ -511,32 +511,32 @@ Partial Public Class frmEditEchelonFunctionEquations
     End Sub
 
     Private Sub echFuncList_SortApplied(ByVal who As ISortable(Of EchelonFunction), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         gbCutsets.StringIdentified = Me.GetSelectedEchFunc()
     End Sub
 
     Private Sub currSimpleList_SortApplied(ByVal who As ISortable(Of SimpleCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub potSimpleList_SortApplied(ByVal who As ISortable(Of SimpleCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub currParallelList_SortApplied(ByVal who As ISortable(Of ParallelCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub potParallelList_SortApplied(ByVal who As ISortable(Of ParallelCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub currMofNList_SortApplied(ByVal who As ISortable(Of MofNCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub potMofNList_SortApplied(ByVal who As ISortable(Of MofNCutset), ByVal args As EventArgs)
-        Me.HasChanges(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridModFuncs_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridModFuncs.BeforeSort
@@ -551,7 +551,7 @@ Partial Public Class frmEditEchelonFunctionEquations
             ' rather than by the grid's own sort, and e.Handled stops the grid from sorting it
             ' again.
             If e.Col = qtyCol Then
-                gmfs.Sort(New QuantityComparer(GetSelectedCutset(Of Cutset)(), e.Order), SortType.Indexed)
+                gmfs.Sort(New QuantityComparer(GetSelectedCutset(Of Cutset)(), e.Order), SortType.Default)
                 e.Handled = True
                 ' Called directly so the new comparer is captured into the undo entry created
                 ' above and pushed onto the undo stack.

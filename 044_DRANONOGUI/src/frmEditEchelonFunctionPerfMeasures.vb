@@ -1,15 +1,15 @@
 Imports System.ComponentModel
 Imports C1.Win.C1Command
-Imports TMO.Common.GUI.Util
+Imports Common.GUI.Util
 Imports C1.Win.C1FlexGrid
 Imports DRANONO
-Imports TMO.Common
-Imports TMO.Common.Collections
-Imports TMO.Common.Databinding
-Imports TMO.Common.Application.GUI
-Imports TMO.Common.Logging
-Imports TMO.Common.Undoing
-Imports TMO.Common.Events
+Imports Common
+Imports Common.Collections
+Imports Common.Databinding
+Imports Common.Application.GUI
+Imports Common.Logging
+Imports Common.Undoing
+Imports Common.Events
 Imports System.Windows.Forms.MouseButtons
 
 Public Class frmEditEchelonFunctionPerfMeasures
@@ -262,7 +262,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
         C1Common.FlexGrid.UtilFuncs.RegisterGridForTrimOnPaste(gridPerfMeas)
         With gridPerfMeas
             .Cols("ImprovementType").DataMap = _
-                C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+                C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
 
             ' EVAL_MODE_COMBO_STR is built once in the shared constructor.
             .Cols("EvaluationMode").ComboList = _
@@ -448,7 +448,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
         If who Is GetSelectedEchFunc() Then
             AddPerformanceMeasureListeners(args.Item)
         End If
-        Me.DataEdited = True
+        Me.NeedsChecks = True
         ' Every addition is pushed as its own undo entry.
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -468,7 +468,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
         If who Is GetSelectedEchFunc() Then
             RemovePerformanceMeasureListeners(args.Item)
         End If
-        Me.DataEdited = True
+        Me.NeedsChecks = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -617,7 +617,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
     End Sub
 
     Private Sub perfMeasList_SortApplied(who As ISortable(Of EchelonPerformanceMeasure), args As EventArgs)
-        Me.DataEdited = True
+        Me.NeedsChecks = True
     End Sub
 
 #End Region 'Sorting Event Handlers

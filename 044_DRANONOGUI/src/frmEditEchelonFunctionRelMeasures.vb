@@ -135,9 +135,9 @@ Public Class frmEditEchelonFunctionRelMeasures
 
 #Region " CONSTRUCTION/INIT "
     Shared Sub New()
-        MMRemoveFailed = New LogMessageManager(, New Size(500, 125),,,,,, False, "Deletion Failed")
-        MMAddFailed = New LogMessageManager(, New System.Drawing.Size(500, 125),,,,,, False, "Addition Failed")
-        MMRelMeasDropFailed = New LogMessageManager(, New System.Drawing.Size(500, 125),,,,,, False, "Reliability Measure Drop Failed")
+        MMRemoveFailed = New LogMessageManager(LogMessageManager.Style.OK, New Size(500, 125),,,,,, False, "Deletion Failed")
+        MMAddFailed = New LogMessageManager(LogMessageManager.Style.OK, New System.Drawing.Size(500, 125),,,,,, False, "Addition Failed")
+        MMRelMeasDropFailed = New LogMessageManager(LogMessageManager.Style.OK, New System.Drawing.Size(500, 125),,,,,, False, "Reliability Measure Drop Failed")
         '####
         Dim descs As New Dictionary(Of String, String)(5)
         descs.Add("StringID", "The name of the echelon function.")
@@ -709,7 +709,7 @@ Public Class frmEditEchelonFunctionRelMeasures
         End Using
         AddReliabilityMeasureListeners(Me._editRM)
         Me._editRM = Nothing
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region ' FLOW CONTROL

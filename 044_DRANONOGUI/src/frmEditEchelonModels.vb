@@ -293,7 +293,7 @@ Public Class frmEditEchelonModels
     Private Sub modelList_SortApplied(ByVal who As ISortable(Of Model), ByVal args As EventArgs)
         UpdateAllModelCheckBoxes()
         UpdateAllRowCellStyles()
-        modified(False, True, True, False) = True
+        NeedsChecks(False, True, True, False) = True
     End Sub
 
     '======================== Error Indicators =========================
@@ -302,14 +302,14 @@ Public Class frmEditEchelonModels
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Validate rows
-        errLog.Merge(gridModels.UpdateRowErrors(AddressOf New MyEchelonDataTester(myEchelon).Test, _
+        errLog.Merge(gridModels.UpdateRowErrors(Of Model)(AddressOf New MyEchelonDataTester(myEchelon).Test, _
                                                 True, False))
 
         Return errLog
     End Function
 
     Private Function UpdateModelRowError(ByVal rIndex As Integer) As Common.Logging.Log
-        Return gridModels.UpdateRowError(rIndex, AddressOf New MyEchelonDataTester(myEchelon).Test, True, False)
+        Return gridModels.UpdateRowError(Of Model)(rIndex, AddressOf New MyEchelonDataTester(myEchelon).Test, True, False)
     End Function
 
     '========================= StructureNode Events =====================
@@ -318,7 +318,7 @@ Public Class frmEditEchelonModels
         gridModels.Rows(GetRowOf(args.Dependent)).Invalidate()
 
         ' Indicate that a change has been made
-        modified(False, True, True, False) = True
+        NeedsChecks(False, True, True, False) = True
         ' Each accepted quantity change gets its own undo entry, pushed after the row is redrawn.
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -334,7 +334,7 @@ Public Class frmEditEchelonModels
         gridModels.Rows(row).Invalidate()
 
         ' Indicate that a change has been made
-        modified(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
     '========================= SystemOfSystems Events =====================
@@ -343,20 +343,20 @@ Public Class frmEditEchelonModels
         gridModels.Rows(GetRowOf(args.Dependent)).Invalidate()
 
         ' Indicate that a change has been made
-        modified(False, True, True, False) = True
+        NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub mySOS_AddedModel(who As SystemOfSystems, args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedModel
         GetModelGridDataSource.Insert(args.Index, args.Item)
 
         ' Indicate that a change has been made
-        modified(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
     Private Sub mySOS_RemovedModel(who As SystemOfSystems, args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedModel
         GetModelGridDataSource.Remove(args.Item)
 
         ' Indicate that a change has been made
-        modified(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     '============================== Grid Error ===============================

@@ -289,7 +289,7 @@ Partial Public Class frmEditModelComponents
         gridComps.Cols("DowntimeUnits").ComboList = allowDowntimes
         ' Failure rate units are shown through an enum data map keyed on "Name" rather than a
         ' plain combo list.
-        gridComps.Cols("FailureRateUnits").DataMap = GetEnumDataMap(Of FailureRate.UnitsEnum)("Name", Nothing)
+        gridComps.Cols("FailureRateUnits").DataMap = GetEnumDataMap(Of FailureRate.UnitsEnum)("Name")
         gridComps.Cols("Notes").Style = gridComps.Styles("NotesStyle")
 
         ' Rebind the grid 
@@ -685,7 +685,7 @@ Partial Public Class frmEditModelComponents
         If e.Col = qtyCol Then
             ' Quantity has its own comparer because the grid cannot sort these values through a
             ' string representation.
-            l.Sort(New QuantityComparer(e.Order), SortType.Manual)
+            l.Sort(New QuantityComparer(e.Order), SortType.Default)
             ' Marking the event handled stops the grid's own sort on this column.
             e.Handled = True
             ' AfterSort is called directly so that this handled path also records the new comparer
@@ -707,7 +707,7 @@ Partial Public Class frmEditModelComponents
     End Sub
 
     Private Sub compList_SortApplied(who As ISortable(Of ModelComponent), args As EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Shared Function SingularUnitString(ofUnits As TimeAccumulation.Units) As String

@@ -440,7 +440,7 @@ Partial Public Class frmEditModelCompoundOptions
     End Sub
 
     Private Sub depGrid_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridCompOpts.MouseMove
-        C1Common.UtilFuncs.HandleAllToolTip(sender, OPT_PROP_DESCS, Me.toolTip, BasicFilter.COMPOUND_OPTIONS, e, True, False, True, TypeNameStyle.Lower, True)
+        C1Common.UtilFuncs.HandleAllToolTip(sender, OPT_PROP_DESCS, Me.toolTip, 13, e, True, False, True, 8, True)
     End Sub
 
 #Region "Dependency Term Grid"
@@ -477,10 +477,10 @@ Partial Public Class frmEditModelCompoundOptions
             ' The current absence map goes in, and the edited one is read back after OK.
             dlg.MustBeAbsentList = currTerm.DesiredNotPresentMap
 
-            If dlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 Dim suboptions As IReadOnlyKeyedCollection(Of Guid, TechnologySuboption) = dlg.SelectedSuboptions
                 Dim compOpts As IReadOnlyKeyedCollection(Of Guid, CompoundOption) = dlg.SelectedCompoundOptions
-                Dim undoPack As New UndoPack("Edit the contents of " + currTerm.GetTypeAndIDString() + " of " + currOption.GetTypeAndIDString() + ".", ICompoundUndoable.BehaviorType.Operational)
+                Dim undoPack As New UndoPack("Edit the contents of " + currTerm.GetTypeAndIDString() + " of " + currOption.GetTypeAndIDString() + ".", ICompoundUndoable.BehaviorType.Sequential)
 
                 ' Clearing and re-adding into one undo pack lets a single undo restore the
                 ' previous elements. Suboptions are added before compound options, which sets
@@ -526,7 +526,7 @@ Partial Public Class frmEditModelCompoundOptions
         End If
 
         If isColHdr OrElse isRowHdr Then
-            C1Common.UtilFuncs.HandleAllToolTip(sender, TERM_PROP_DESCS, Me.toolTip, BasicFilter.COMPOUND_OPTIONS, e, True, False, True, TypeNameStyle.Lower, True)
+            C1Common.UtilFuncs.HandleAllToolTip(sender, TERM_PROP_DESCS, Me.toolTip, 13, e, True, False, True, 8, True)
             Return
         End If
 
@@ -571,7 +571,7 @@ Partial Public Class frmEditModelCompoundOptions
     Private Sub list_SortApplied_ForChecks(Of T)(ByVal who As ISortable(Of T), ByVal args As EventArgs)
         ' the only property changes to the graph that can occur because of a sort are changes to the order in
         ' which objects are listed
-        Me.NeedsErrorCheck(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 #End Region
 
@@ -777,7 +777,7 @@ Partial Public Class frmEditModelCompoundOptions
     Private Sub optTerm_AddRemoveDependent(ByVal who As CompoundOptionTerm, ByVal args As ModifiedListWithUndoEventArgs(Of IIsPresentInSolution))
         Me.RebuildCompTermsGridCols()
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub compOpt_AddedCompoundTerm(ByVal who As CompoundOption, ByVal args As ModifiedListWithUndoEventArgs(Of CompoundOptionTerm))
@@ -786,19 +786,19 @@ Partial Public Class frmEditModelCompoundOptions
         ' undo stack.
         Me.AddOptionTermHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub soDep_RemovedDependencyTerm(ByVal who As SuboptionDependency, ByVal args As ModifiedListWithUndoEventArgs(Of CompoundOptionTerm))
         Me.RebuildCompTermsGridCols()
         Me.RemoveOptionTermHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub soDep_ChangedTargetSuboption(ByVal who As SuboptionDependency, ByVal args As ModifiedValueWithUndoEventArgs(Of TechnologySuboption))
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myModel_AddedCompoundOption(ByVal who As Model, ByVal args As ModifiedListWithUndoEventArgs(Of ModelCompoundOption)) Handles myModel.AddedCompoundOption
@@ -811,14 +811,14 @@ Partial Public Class frmEditModelCompoundOptions
         ' AddModelListeners.
         Me.AddCompoundOptHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub myModel_RemovedCompoundOption(ByVal who As Model, ByVal args As ModifiedListWithUndoEventArgs(Of ModelCompoundOption)) Handles myModel.RemovedCompoundOption
         ' Unhooks the removed option together with the handlers of all of its terms.
         Me.RemoveCompoundOptHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me.NeedsErrorCheck(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 #End Region
 
@@ -916,7 +916,7 @@ Partial Public Class frmEditModelCompoundOptions
 #End Region
 
     Private Sub gridCompTerms_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridCompTerms.MouseDoubleClick
-        If e.Button = Windows.Forms.MouseButtons.Left Then
+        If e.Button = System.Windows.Forms.MouseButtons.Left Then
             Dim hti As HitTestInfo = Me.gridCompTerms.HitTest(e.X, e.Y)
             ' Finds element columns by the caption given in RebuildOptTermsGridCols; changing one
             ' caption means changing both.

@@ -277,7 +277,7 @@ Partial Public Class frmEditModelConstraints
       AddHandler tsmi.Click, AddressOf conProtoMenuItem_Click
     Next
 
-    gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+    gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
     ' The user-defined grid shares the pre-defined grid's map instead of building its own.
     gridUserDefCons.Cols("ImprovementType").DataMap = gridPreDefCons.Cols("ImprovementType").DataMap
     gridUserDefCons.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
@@ -728,7 +728,7 @@ Partial Public Class frmEditModelConstraints
 
   Private Sub modConsList_SortApplied(ByVal who As ISortable(Of ModelConstraint),
                                       ByVal args As EventArgs)
-    Me.Modified(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
@@ -826,7 +826,7 @@ Partial Public Class frmEditModelConstraints
           GenerateTempName(baseName, 1, newUserCons, False, False)
 
       newUserCons.Add(New ModelConstraint(myModel, tempName, "", ImprovementType.Maximize,
-                              True, True, False, ResponseFunction.EvaluationModeEnum.None))
+                              True, True, False, ResponseFunction.EvaluationModeEnum.Internal))
       ' Each name is generated from the previous one, not from the fixed base name.
       baseName = tempName
       sspbProgress.Value = i
@@ -860,7 +860,7 @@ Partial Public Class frmEditModelConstraints
       Handles myModel.AddedConstraint
 
     AddConstraintListeners(args.Item)
-    Me.Modified(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
   End Sub
 
@@ -877,7 +877,7 @@ Partial Public Class frmEditModelConstraints
       gridPreDefCons.Col = gridPreDefCons.Cols("Units").Index
     End If
 
-    Me.Modified(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   Private Sub myModel_AddedUserDefinedConstraint(
@@ -892,7 +892,7 @@ Partial Public Class frmEditModelConstraints
       gridUserDefCons.Col = gridUserDefCons.Cols("StringID").Index
     End If
 
-    Me.Modified(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   Private Sub myModel_AddConstraintCanceled(
@@ -975,7 +975,7 @@ Partial Public Class frmEditModelConstraints
     End If
 
     RemoveConstraintListeners(args.Item)
-    Me.Modified(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
   End Sub
 
@@ -1356,7 +1356,7 @@ Partial Public Class frmEditModelConstraints
       AddConstraintListeners(_editCon)
       _editCon = Nothing
       ' The form is marked modified whatever result the dialog returned.
-      Me.Modified(False, True, True, True) = True
+      Me.NeedsChecks(False, True, True, True) = True
     End If
   End Sub
 

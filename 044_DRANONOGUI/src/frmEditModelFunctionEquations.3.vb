@@ -17,10 +17,10 @@ Imports Common.Application
 Imports Common.Application.GUI
 Imports Common.Curves
 Imports Common.Logging
-Imports TMO.Common
+Imports DRANONO.Common
 Imports DRANONO
 Imports DRANONO.GUI.Controls
-Imports TMO.Progress.GUI
+Imports DRANONO.Progress.GUI
 
 Partial Public Class frmEditModelFunctionEquations
     Inherits TMOModelForm

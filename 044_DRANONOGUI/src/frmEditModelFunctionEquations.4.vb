@@ -106,7 +106,7 @@ Partial Public Class frmEditModelFunctionEquations
             ' selected cutset and unchecked breaks the link. The choice is made from the cell
             ' state after the edit.
             If gridComps.GetCellCheck(e.Row, compChecksCol) = CheckEnum.Checked Then CreateAllAssociations(GetComp(e.Row)) Else BreakAllAssociations(GetComp(e.Row))
-            Me(False, True, True, False) = True 'means something is dirty.
+            Me.NeedsChecks(False, True, True, False) = True 'means something is dirty.
             ' The function grid is repainted because its rows show the equations that this
             ' edit has just changed.
             gridFuncs.Invalidate()
@@ -406,7 +406,7 @@ Partial Public Class frmEditModelFunctionEquations
         gbCutsets.StringIdentified = GetSelectedModFunc()
         ' Reordering functions is treated as an edit and uses the same dirty flags as checking
         ' a component.
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridCurrSimpleTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridCurrSimpleTerms.BeforeSort
@@ -431,7 +431,7 @@ Partial Public Class frmEditModelFunctionEquations
     Private Sub currSimpleList_SortApplied(ByVal who As Common.Collections.ISortable(Of SimpleCutset), ByVal args As System.EventArgs)
         ' Sorting a term list is an edit, so the form is marked dirty just as it is after a
         ' check.
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridPotSimpleTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridPotSimpleTerms.BeforeSort
@@ -450,7 +450,7 @@ Partial Public Class frmEditModelFunctionEquations
     End Sub
 
     Private Sub potSimpleList_SortApplied(ByVal who As Common.Collections.ISortable(Of SimpleCutset), ByVal args As System.EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridCurrParTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridCurrParTerms.BeforeSort
@@ -469,7 +469,7 @@ Partial Public Class frmEditModelFunctionEquations
     End Sub
 
     Private Sub currParallelList_SortApplied(ByVal who As Common.Collections.ISortable(Of ParallelCutset), ByVal args As System.EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridPotParTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridPotParTerms.BeforeSort
@@ -488,7 +488,7 @@ Partial Public Class frmEditModelFunctionEquations
     End Sub
 
     Private Sub potParallelList_SortApplied(ByVal who As Common.Collections.ISortable(Of ParallelCutset), ByVal args As System.EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridCurrMofNTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridCurrMofNTerms.BeforeSort
@@ -507,7 +507,7 @@ Partial Public Class frmEditModelFunctionEquations
     End Sub
 
     Private Sub currMofNList_SortApplied(ByVal who As Common.Collections.ISortable(Of MofNCutset), ByVal args As System.EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridPotMofNTerms_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridPotMofNTerms.BeforeSort
@@ -526,7 +526,7 @@ Partial Public Class frmEditModelFunctionEquations
     End Sub
 
     Private Sub potMofNList_SortApplied(ByVal who As Common.Collections.ISortable(Of MofNCutset), ByVal args As System.EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridFuncs_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridFuncs.BeforeSort

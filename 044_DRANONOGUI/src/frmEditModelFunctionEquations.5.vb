@@ -6,7 +6,7 @@ Imports Common.Application.GUI
 Imports Common.Data.Extensions
 Imports Common.Entities.Data.Extensions
 Imports Common.Undoing
-Imports TMO.DataValidation
+Imports DRANONO.DataValidation
 Imports C1Common
 
 Partial Public Class frmEditModelFunctionEquations

@@ -7,7 +7,7 @@ Imports Common.GUI.CustomControls.Grid
 Imports Common.GUI.Util
 Imports Common.Logging
 Imports Common.Logging.GUI
-Imports TMO.EditContext
+Imports DRANONO.EditContext
 Imports DRANONO.GUI.UtilFuncs
 Partial Public Class frmEditModelFunctionEquations
     Inherits TMOModelForm

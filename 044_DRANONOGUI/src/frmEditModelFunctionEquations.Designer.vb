@@ -1,5 +1,5 @@
 Partial Class frmEditModelFunctionEquations
-    Inherits GUI.DRANONOModelForm
+    Inherits GUI.TMOModelForm
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -13,7 +13,7 @@ Partial Class frmEditModelFunctionEquations
         Me.btnAddNewModFunc = New System.Windows.Forms.Button()
         Me.splitMain = New System.Windows.Forms.SplitContainer()
         Me.SplitContainer2 = New System.Windows.Forms.SplitContainer()
-        Me.gbFuncs = New DRANONO.Common.CustomControls.ImageGroupBox()
+        Me.gbFuncs = New Common.CustomControls.ImageGroupBox()
         Me.btnDelFuncs = New System.Windows.Forms.Button()
         Me.gridFuncs = New C1.Win.C1FlexGrid.C1FlexGrid()
         Me.cmsFuncs = New System.Windows.Forms.ContextMenuStrip(Me.components)
@@ -28,7 +28,7 @@ Partial Class frmEditModelFunctionEquations
         Me.ToolStripMenuItem8 = New System.Windows.Forms.ToolStripSeparator()
         Me.cmsItemFuncShowAllMsgs = New System.Windows.Forms.ToolStripMenuItem()
         Me.txtNum2Add = New System.Windows.Forms.TextBox()
-        Me.gbCutsets = New DRANONO.Common.Identified.GUI.StringIDBoundGroupBox()
+        Me.gbCutsets = New Common.Identified.GUI.StringIDBoundGroupBox()
         Me.tcCutsets = New System.Windows.Forms.TabControl()
         Me.tpSimpleTerms = New System.Windows.Forms.TabPage()
         Me.tcSimpleTerms = New System.Windows.Forms.TabControl()
@@ -132,7 +132,7 @@ Partial Class frmEditModelFunctionEquations
         Me.cmsItemCreatePotMofNFromSel = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripMenuItem14 = New System.Windows.Forms.ToolStripSeparator()
         Me.cmsItemPotMofNShowAllMsgs = New System.Windows.Forms.ToolStripMenuItem()
-        Me.gbComps = New DRANONO.Common.CustomControls.ImageGroupBox()
+        Me.gbComps = New Common.CustomControls.ImageGroupBox()
         Me.gridComps = New C1.Win.C1FlexGrid.C1FlexGrid()
         Me.ModelComponentBindingSource = New System.Windows.Forms.BindingSource(Me.components)
         Me.tsmi5 = New System.Windows.Forms.ToolStripSeparator()
@@ -209,11 +209,11 @@ Partial Class frmEditModelFunctionEquations
         '
         'ParallelCutsetBindingSource
         '
-        Me.ParallelCutsetBindingSource.DataSource = GetType(Entities.ParallelCutset)
+        Me.ParallelCutsetBindingSource.DataSource = GetType(Global.DRANONO.ParallelCutset)
         '
         'ModelFunctionBindingSource
         '
-        Me.ModelFunctionBindingSource.DataSource = GetType(Entities.ModelFunction)
+        Me.ModelFunctionBindingSource.DataSource = GetType(Global.DRANONO.ModelFunction)
         '
         'btnAddNewModFunc
         '
@@ -275,7 +275,7 @@ Partial Class frmEditModelFunctionEquations
         Me.gbFuncs.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.gbFuncs.ForeColor = System.Drawing.Color.Black
         Me.gbFuncs.Image = Nothing
-        Me.gbFuncs.ImageAlign = DRANONO.Common.CustomControls.ImageGroupBox.ImageAlignment.TopLeft
+        Me.gbFuncs.ImageAlign = Common.CustomControls.ImageGroupBox.ImageAlignment.TopLeft
         Me.gbFuncs.ImageIndex = -1
         Me.gbFuncs.ImageList = Nothing
         Me.gbFuncs.Location = New System.Drawing.Point(3, 5)
@@ -606,7 +606,7 @@ Partial Class frmEditModelFunctionEquations
         '
         'SimpleCutsetBindingSource
         '
-        Me.SimpleCutsetBindingSource.DataSource = GetType(Entities.SimpleCutset)
+        Me.SimpleCutsetBindingSource.DataSource = GetType(Global.DRANONO.SimpleCutset)
         '
         'tpPotSimple
         '
@@ -1231,7 +1231,7 @@ Partial Class frmEditModelFunctionEquations
         '
         'MofNCutsetBindingSource
         '
-        Me.MofNCutsetBindingSource.DataSource = GetType(Entities.MofNCutset)
+        Me.MofNCutsetBindingSource.DataSource = GetType(Global.DRANONO.MofNCutset)
         '
         'tpPotMofN
         '
@@ -1381,7 +1381,7 @@ Partial Class frmEditModelFunctionEquations
         Me.gbComps.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.gbComps.ForeColor = System.Drawing.Color.Black
         Me.gbComps.Image = Nothing
-        Me.gbComps.ImageAlign = DRANONO.Common.CustomControls.ImageGroupBox.ImageAlignment.TopLeft
+        Me.gbComps.ImageAlign = Common.CustomControls.ImageGroupBox.ImageAlignment.TopLeft
         Me.gbComps.ImageIndex = -1
         Me.gbComps.ImageList = Nothing
         Me.gbComps.Location = New System.Drawing.Point(4, 5)
@@ -1418,7 +1418,7 @@ Partial Class frmEditModelFunctionEquations
         '
         'ModelComponentBindingSource
         '
-        Me.ModelComponentBindingSource.DataSource = GetType(Entities.ModelComponent)
+        Me.ModelComponentBindingSource.DataSource = GetType(Global.DRANONO.ModelComponent)
         '
         'tsmi5
         '

@@ -188,7 +188,7 @@ Public Class frmEditModelFunctionPerfMeasures
 
 
 		'Following is a fix for issue #1850 (Workaround for C1 bug in extended combo box in Flex Grid)
-		gridPerfMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+		gridPerfMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
 		gridPerfMeas.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
 
 		ManageAddPerfMeasButton()
@@ -707,7 +707,7 @@ Public Class frmEditModelFunctionPerfMeasures
 			e.Handled = True
 			Return
 		End If
-		If e.KeyChar = ControlChars.Esc Then
+		If e.KeyChar = ChrW(Keys.Escape) Then
 			txtNum2Add.Text = _num2Add.ToString
         End If
     End Sub

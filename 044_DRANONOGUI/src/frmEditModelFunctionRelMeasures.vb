@@ -171,7 +171,7 @@ Public Class frmEditModelFunctionRelMeasures
         RegisterGridForTrimOnPaste(gridFuncs)
         RegisterGridForTrimOnPaste(gridRelMeas)
 
-        gridRelMeas.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridRelMeas.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
         ' EVAL_MODE_COMBO_STR is built once in the shared constructor.
         gridRelMeas.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
         ManageAddRelMeasButton()
@@ -380,7 +380,7 @@ Public Class frmEditModelFunctionRelMeasures
         End If
 
         'Mark the form as needing checks
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         'Push the undo event onto the stack.  This way, the undo pack is reused to undo and redo the event forever more (which should do just fine)
         Me.UndoStack.Push(args.UndoPack)
     End Sub
@@ -402,7 +402,7 @@ Public Class frmEditModelFunctionRelMeasures
         End If
 
         'Mark the form as needing checks
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         'Push the undo event onto the stack.  This way, the undo pack is reused to undo and redo the event forever more (which should do just fine)
         Me.UndoStack.Push(args.UndoPack)
     End Sub
@@ -552,7 +552,7 @@ Public Class frmEditModelFunctionRelMeasures
 
     Private Sub relMeasList_SortApplied(ByVal who As Common.Collections.ISortable(Of ModelReliabilityMeasure), ByVal args As System.EventArgs)
         'Mark the form as needing checks
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region
@@ -825,7 +825,7 @@ Public Class frmEditModelFunctionRelMeasures
             Me.AddReliabilityMeasureListeners(Me._editRM)
             Me._editRM = Nothing
             'Mark the form as needing checks
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 

@@ -261,7 +261,7 @@ Partial Public Class frmEditModelResources
                 AddResourceListeners(res)
             End Using
 
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
@@ -522,7 +522,7 @@ Partial Public Class frmEditModelResources
     ''' Reordering the resource list counts as a change to the model.
     ''' </summary>
     Private Sub resList_SortApplied(who As ISortable(Of ModelResource), args As EventArgs)
-        Me(False, True, True) = True
+        Me.NeedsChecks(False, True, True) = True
     End Sub
 
 #End Region

@@ -1,5 +1,5 @@
 Imports DRANONO.GUI.Controls
-Imports TMO.Common.GUI
+Imports Common.GUI
 
 Public Class frmEditModelSchedule : Inherits TMOForm
 

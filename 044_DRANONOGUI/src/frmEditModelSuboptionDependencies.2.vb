@@ -1,9 +1,9 @@
 Imports C1.Win.C1FlexGrid
-Imports TMO.DisplayCodeHelper
-Imports TMO.MarkupLanguage
+Imports DRANONO.DisplayCodeHelper
+Imports DRANONO.MarkupLanguage
 Imports DRANONO.GUI.UtilFuncs
 Imports DRANONO.GUI.Controls
-Imports TMO.ModelDataTester
+Imports DRANONO.ModelDataTester
 Imports C1.Win.C1SuperTooltip
 Imports C1Common.FlexGrid.UtilFuncs
 Imports Common.Databinding
@@ -227,7 +227,7 @@ Partial Class frmEditModelSuboptionDependencies
 
         ' Builds a pipe-separated FlexGrid combo list from the stiffness enum. With two members A
         ' and B the result is "A|B|", with a trailing pipe.
-        For Each val In [Enum].GetValues(GetType(ResponseFunction.StiffnessLevel))
+        For Each val As Object In [Enum].GetValues(GetType(ResponseFunction.StiffnessLevel))
             strVals &= val.ToString & "|"
         Next
 

@@ -286,7 +286,7 @@ Partial Public Class frmEditModelSuboptionDependencies
             AddAllValueChangeEvents(sod, {"PeriodResponseData"})
             ' Set whatever the dialog result was, because PeriodResponseData events were detached
             ' during the dialog and reported nothing here.
-            Me.IsChanged(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
 
         End If ' sender = TargetSuboption
     End Sub
@@ -342,7 +342,7 @@ Partial Public Class frmEditModelSuboptionDependencies
                     ' The chooser is in SelectionMode.One, so this is the only choice. An empty
                     ' selection makes FirstOrDefault return Nothing, which clears the target.
                     sod.TargetSuboption = selSubopts.FirstOrDefault
-                    Me.IsChanged(False, True, True, True) = True
+                    Me.NeedsChecks(False, True, True, True) = True
                 End If
             End Using
         End If ' sod not nothing
@@ -414,7 +414,7 @@ Partial Public Class frmEditModelSuboptionDependencies
                         Dim selSubopts As IReadOnlyKeyedCollection(Of Guid, TechnologySuboption) = suboptChooser.SelectedSuboptions
                         ' The Clear and every Add record into this one pack, so the whole
                         ' replacement of the term's contents is one undo step.
-                        Dim newSubopts As UndoPack = New UndoPack("Edit the contents of " & selTerm.GetTypeAndIDString() & " of " & sod.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.OnlyWhenDoUndoCorrespond)
+                        Dim newSubopts As UndoPack = New UndoPack("Edit the contents of " & selTerm.GetTypeAndIDString() & " of " & sod.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.Sequential)
                         ' The selection replaces the term's suboptions rather than adding to them.
                         ' An empty selection leaves the term with no suboptions.
                         selTerm.Suboptions.Clear(newSubopts)
@@ -474,7 +474,7 @@ Partial Public Class frmEditModelSuboptionDependencies
 
     Private Sub list_SortApplied_ForChecks(Of T)(ByVal who As ISortable(Of T), ByVal args As System.EventArgs)
         ' This is passed to RebindGrid as the terms list's sort callback.
-        Me.IsChanged(False, True, True, False) = True ' Changes in data ordering doesn't require an update to data consistency checks but definitely requires a redisplay
+        Me.NeedsChecks(False, True, True, False) = True ' Changes in data ordering doesn't require an update to data consistency checks but definitely requires a redisplay
     End Sub
 
 

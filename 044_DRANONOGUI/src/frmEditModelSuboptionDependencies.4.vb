@@ -1,10 +1,10 @@
 Imports C1.Win.C1FlexGrid
-Imports TMO.Common.Logging
-Imports TMO.Common.Logging.GUI
-Imports TMO.Common.GUI
-Imports TMO.Common.GUI.Util
-Imports TMO.Common.Collections
-Imports TMO.Common.Undoing
+Imports Common.Logging
+Imports Common.Logging.GUI
+Imports Common.GUI
+Imports Common.GUI.Util
+Imports Common.Collections
+Imports Common.Undoing
 
 Partial Public Class frmEditModelSuboptionDependencies
     Inherits TMOModelForm
@@ -206,7 +206,7 @@ Partial Public Class frmEditModelSuboptionDependencies
         Dim ie As New WebBrowser
         Using bd As New BasicDialog(Of WebBrowser)(ie, True, True)
             bd.Size = New System.Drawing.Size(800, 400)
-            bd.Text = DRANONO.Common.Entities.UtilFuncs.TypeNameUpper(selDep, "{0} ""{1}""") & " Description"
+            bd.Text = Common.Entities.UtilFuncs.TypeNameUpper(selDep, "{0} ""{1}""") & " Description"
             bd.RejectButton.Visible = False
             bd.AcceptButton.Text = "Close"
             ' Centres the Close button; with the 800 wide dialog and a 75 wide button, Left is
@@ -402,16 +402,16 @@ Partial Public Class frmEditModelSuboptionDependencies
     ''' <summary>
     ''' The term may belong to either grid, so both grids' column counts are rebuilt.
     ''' </summary>
-    Private Sub depTerm_AddRemoveSuboption(ByVal who As SuboptionDependencyTerm, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of TechnologySuboption))
+    Private Sub depTerm_AddRemoveSuboption(ByVal who As SuboptionDependencyTerm, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of TechnologySuboption))
         RebuildNecTermsGridCols()
         RebuildObvTermsGridCols()
         ' Every model edit made through this form reaches the undo stack through these
         ' handlers and marks the form changed.
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub soDep_AddedDependencyTerm(ByVal who As SuboptionDependency, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of SuboptionDependencyTerm))
+    Private Sub soDep_AddedDependencyTerm(ByVal who As SuboptionDependency, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SuboptionDependencyTerm))
         RebuildNecTermsGridCols()
         RebuildObvTermsGridCols()
         ' Attaching handlers to the new term is what routes its later suboption changes into
@@ -419,25 +419,25 @@ Partial Public Class frmEditModelSuboptionDependencies
         AddDependencyTermHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub soDep_RemovedDependencyTerm(ByVal who As SuboptionDependency, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of SuboptionDependencyTerm))
+    Private Sub soDep_RemovedDependencyTerm(ByVal who As SuboptionDependency, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of SuboptionDependencyTerm))
         RebuildNecTermsGridCols()
         RebuildObvTermsGridCols()
         ' Handlers are detached from a removed term so it no longer affects this form.
         RemoveDependencyTermHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub soDep_ChangedTargetSuboption(ByVal who As SuboptionDependency, ByVal args As DRANONO.Common.Events.ModifiedValueWithUndoEventArgs(Of TechnologySuboption))
+    Private Sub soDep_ChangedTargetSuboption(ByVal who As SuboptionDependency, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of TechnologySuboption))
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = False
+        NeedsChecks(False, True, True) = False
     End Sub
 
-    Private Sub myModel_AddedObviationSuboptionDependency(ByVal who As Model, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of ObviationModelSuboptionDependency)) Handles myModel.AddedObviationSuboptionDependency
+    Private Sub myModel_AddedObviationSuboptionDependency(ByVal who As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ObviationModelSuboptionDependency)) Handles myModel.AddedObviationSuboptionDependency
         ' The list index plus Rows.Fixed gives the grid row; the cursor is put on the new
         ' dependency's name cell.
         gridObvSuboptDep.Row = args.Index + gridObvSuboptDep.Rows.Fixed
@@ -445,34 +445,34 @@ Partial Public Class frmEditModelSuboptionDependencies
         AddObvDepHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub myModel_RemovedObviationSuboptionDependency(ByVal who As Model, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of ObviationModelSuboptionDependency)) Handles myModel.RemovedObviationSuboptionDependency
+    Private Sub myModel_RemovedObviationSuboptionDependency(ByVal who As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ObviationModelSuboptionDependency)) Handles myModel.RemovedObviationSuboptionDependency
         ' Handlers are detached from a removed dependency so it no longer affects this form.
         RemoveObvDepHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub myModel_AddedNecessitationSuboptionDependency(ByVal who As Model, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of NecessitationModelSuboptionDependency)) Handles myModel.AddedNecessitationSuboptionDependency
+    Private Sub myModel_AddedNecessitationSuboptionDependency(ByVal who As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of NecessitationModelSuboptionDependency)) Handles myModel.AddedNecessitationSuboptionDependency
         gridNecSuboptDep.Row = args.Index + gridNecSuboptDep.Rows.Fixed
         gridNecSuboptDep.Col = gridNecSuboptDep.Cols.Item("StringID").Index
         AddNecDepHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub myModel_RemovedNecessitationSuboptionDependency(ByVal who As Model, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of NecessitationModelSuboptionDependency)) Handles myModel.RemovedNecessitationSuboptionDependency
+    Private Sub myModel_RemovedNecessitationSuboptionDependency(ByVal who As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of NecessitationModelSuboptionDependency)) Handles myModel.RemovedNecessitationSuboptionDependency
         RemoveNecDepHandlers(args.Item)
 
         UndoStack.Push(args.UndoPack)
-        MyChanges(False, True, True) = True
+        NeedsChecks(False, True, True) = True
     End Sub
 
-    Private Sub myModel_AddRemoveTechnologyOption(ByVal sender As Model, ByVal args As DRANONO.Common.Events.ModifiedListWithUndoEventArgs(Of ModelTechnologyOption)) Handles myModel.AddedTechnologyOption, myModel.RemovedTechnologyOption
+    Private Sub myModel_AddRemoveTechnologyOption(ByVal sender As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ModelTechnologyOption)) Handles myModel.AddedTechnologyOption, myModel.RemovedTechnologyOption
         ManageAddNecSuboptDepButton()
         ManageAddObvSuboptDepButton()
     End Sub

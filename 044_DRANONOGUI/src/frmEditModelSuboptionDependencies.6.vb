@@ -3,10 +3,10 @@ Imports C1Common.FlexGrid
 Imports System.ComponentModel
 Imports System.Reflection
 Imports DRANONO
-Imports TMO.Common
-Imports TMO.Common.GUI.Util
-Imports TMO.Common.Logging
-Imports TMO.Common.Budgeting
+Imports Common
+Imports Common.GUI.Util
+Imports Common.Logging
+Imports Common.Budgeting
 Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
 
     Protected Shared ReadOnly MMRemoveFailed As New Common.Logging.GUI.LogMessageManager( _
@@ -80,7 +80,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         ''' unselected dependency always yields an empty log.
         ''' </summary>
         Public Shared Function Test(ByVal dt As SuboptionDependencyTerm, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             Dim dep As SuboptionDependency = dt.SuboptionDependency
             If (Not dep.IsSelected) Then Return errLog
             errLog.AddEntry(dt.CheckNotes)
@@ -106,7 +106,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         ''' out so each caller can decide how term problems are reported.
         ''' </summary>
         Public Shared Function TestAllButTerms(ByVal sod As ModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             errLog.AddEntry(sod.CheckStringID)
             errLog.AddEntry(sod.CheckNotes)
@@ -126,7 +126,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         ''' message list.
         ''' </summary>
         Public Shared Function Test(ByVal sod As ModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             TestAllButTerms(sod, errLog)
             Dim termsLog As Common.Logging.Log = sod.CheckTerms(Nothing)
@@ -143,7 +143,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         ''' term message appears in the combined log.
         ''' </summary>
         Public Shared Function TestFull(ByVal sod As ObviationModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             TestAllButTerms(sod, errLog)
             sod.Model.CheckNotObviatingAllSuboptionsOfOption(sod, errLog)
@@ -152,7 +152,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         End Function
 
         Public Shared Function TestFull(ByVal sod As NecessitationModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             TestAllButTerms(sod, errLog)
             sod.Model.CheckNotNecessitatingMultipleSuboptionsOfOption(sod, errLog)
@@ -161,7 +161,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         End Function
 
         Public Shared Function TestFull(ByVal sod As ModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             TestAllButTerms(sod, errLog)
             sod.CheckTerms(errLog)
@@ -173,7 +173,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         End Function
 
         Public Shared Function Test(ByVal sod As ObviationModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             ' The cast selects the base overload, which runs the shared checks and the term
             ' summary. Obviation-specific checks are then added on top.
@@ -188,7 +188,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         End Function
 
         Public Shared Function Test(ByVal sod As NecessitationModelSuboptionDependency, ByVal errLog As Common.Logging.Log) As Common.Logging.Log
-            Common.Logging.ValidateLog(errLog)
+            Common.Logging.UtilFuncs.ValidateLog(errLog)
             If (Not sod.IsSelected) Then Return errLog
             Test(CType(sod, ModelSuboptionDependency), errLog)
             sod.CheckForSameOptionRequires(errLog)
@@ -282,7 +282,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         InitializeComponent()
     End Sub
 
-    Public Sub New(ByVal model As Model, ByVal parent As Windows.Forms.Form, ByVal utils As TMOForm.Utilities)
+    Public Sub New(ByVal model As Model, ByVal parent As System.Windows.Forms.Form, ByVal utils As TMOForm.Utilities)
         MyBase.New(model, parent, utils)
         InitializeComponent()
     End Sub

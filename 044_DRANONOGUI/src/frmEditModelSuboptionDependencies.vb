@@ -1,20 +1,20 @@
 Imports DRANONO
-Imports TMO.Common
-Imports TMO.Common.GUI
-Imports TMO.Common.Ranges
-Imports TMO.Common.Identified
-Imports TMO.Common.Identified.GUI
-Imports TMO.Common.Undoing
-Imports TMO.Common.Databinding
-Imports TMO.Common.Collections
-Imports TMO.Common.Logging
-Imports TMO.Common.Logging.GUI
-Imports TMO.Common.Exceptions
-Imports TMO.Progress
-Imports TMO.Common.GUI.CustomControls
-Imports TMO.Common.GUI.Controls
+Imports Common
+Imports Common.GUI
+Imports Common.Ranges
+Imports Common.Identified
+Imports Common.Identified.GUI
+Imports Common.Undoing
+Imports Common.Databinding
+Imports Common.Collections
+Imports Common.Logging
+Imports Common.Logging.GUI
+Imports Common.Exceptions
+Imports DRANONO.Progress
+Imports Common.GUI.CustomControls
+Imports Common.GUI.Controls
 Imports C1.Win.C1FlexGrid
-Imports TMO.TMOModel.Application
+Imports DRANONO.TMOModel.Application
 Imports System.ComponentModel
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
@@ -49,12 +49,12 @@ Partial Public Class frmEditModelSuboptionDependencies
     ''' <summary>
     ''' The property descriptions dictionary for the dependency grids.
     ''' </summary>
-    Private Shared ReadOnly DEP_PROP_DESCS As DRANONO.Common.Collections.IReadOnlyDictionary(Of String, String)
+    Private Shared ReadOnly DEP_PROP_DESCS As Common.Collections.IReadOnlyDictionary(Of String, String)
 
     ''' <summary>
     ''' The property descriptions dictionary for the terms grid.
     ''' </summary>
-    Private Shared ReadOnly TERM_PROP_DESCS As DRANONO.Common.Collections.IReadOnlyDictionary(Of String, String)
+    Private Shared ReadOnly TERM_PROP_DESCS As Common.Collections.IReadOnlyDictionary(Of String, String)
 
     Private _disabledStyle As CellStyle
 

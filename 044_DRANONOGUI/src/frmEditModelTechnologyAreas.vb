@@ -484,7 +484,7 @@ Public Class frmEditModelTechnologyAreas
 
         ' Adding or removing an area passes True as the last flag. The option and sort handlers
         ' below pass False there.
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         ' Every model list change is pushed here as it happens, so undo order follows event order.
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -495,7 +495,7 @@ Public Class frmEditModelTechnologyAreas
 
     Private Sub myModel_RemovedTechnologyArea(ByVal who As Model, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ModelTechnologyArea)) Handles myModel.RemovedTechnologyArea
         RemoveTecAreaListeners(args.Item)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -620,7 +620,7 @@ Public Class frmEditModelTechnologyAreas
 
     Private Sub tecArea_AddedOption(ByVal who As ModelTechnologyArea, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ModelTechnologyOption))
         AddTecOptListeners(args.Item)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
 
         ' The available list depends on the selected area's own options, so only that area's
@@ -636,7 +636,7 @@ Public Class frmEditModelTechnologyAreas
 
     Private Sub tecArea_RemovedOption(ByVal who As ModelTechnologyArea, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of ModelTechnologyOption))
         RemoveTecOptListeners(args.Item)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
 
         If who Is GetSelectedTecArea() Then
@@ -1102,7 +1102,7 @@ Public Class frmEditModelTechnologyAreas
     End Sub
 
     Private Sub tecOptList_SortApplied(ByVal who As Common.Collections.ISortable(Of ModelTechnologyOption), ByVal args As EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub gridTecVars_BeforeSort(ByVal sender As Object, ByVal e As SortColEventArgs) Handles gridTecVars.BeforeSort
@@ -1129,12 +1129,12 @@ Public Class frmEditModelTechnologyAreas
     End Sub
 
     Private Sub tecVarList_SortApplied(ByVal who As Common.Collections.ISortable(Of ModelTechnologyVariable), ByVal args As EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 
     Private Sub areaList_SortApplied(ByVal who As Common.Collections.ISortable(Of ModelTechnologyArea), ByVal args As EventArgs)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub txtNumAreas2Add_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles _

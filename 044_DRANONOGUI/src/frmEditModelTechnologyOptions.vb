@@ -1423,7 +1423,7 @@ Public Class frmEditModelTechnologyOptions
             Dim newVariants As Com.Collections.IReadOnlyKeyedCollection(Of Guid, TechnologySuboption) = bbsom.AllBridgeSuboptions
             Dim currVariantColl As Com.Databinding.IKeyedCollectionWithUndo(Of Guid, ModelTechnologySuboption) = opt.ModelSuboptions
             Dim up As New Com.Undoing.UndoPack("Install bridge buy suboption variants for " & DirectCast(so, TechnologySuboption).GetTypeAndIDString(),
-                                                Com.Undoing.ICompoundUndoable.BehaviorType.FirstFailure)
+                                                Com.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
             For Each v As ModelTechnologySuboptionVariant In newVariants
                 ind += 1
@@ -1702,7 +1702,7 @@ Public Class frmEditModelTechnologyOptions
                 ' I don't care about first because would have a caption att * anyway
                 Dim bls As TechnologySuboption = activeTO.BaselineSuboption
                 If Not bls Is Nothing Then
-                    Dim bloindex As Integer = activeTO.Suboptions.IndexOf(bls) + gridSubopts.Rows.Fixed
+                    Dim bloindex As Integer = CType(activeTO.Suboptions, Common.Collections.IReadOnlyList(Of TechnologySuboption)).IndexOf(bls) + gridSubopts.Rows.Fixed
 
                     With gridSubopts.Rows
                         If bloindex < .Count Then

@@ -1,7 +1,7 @@
 Imports C1.Win.C1FlexGrid
 Imports C1Common.FlexGrid
-Imports TMO.Common.Events
-Imports TMO.Common.UI
+Imports Common.Events
+Imports Common.UI
 
 Partial Public Class frmEditModelTechnologySuboption
     Inherits TMOModelForm

@@ -176,7 +176,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		With gntResMods
 			.ChartGroups(0).Use3D = False
 
-			Dim highlight As DataHighlight = .ChartGroups(0).ChartData.HighLight
+			Dim highlight As Highlight = .ChartGroups(0).ChartData.HighLight
 			' The point under the mouse is highlighted with a yellow-to-white diagonal gradient.
 			highlight.Activation = HighlightActivationEnum.PointUnderCursor
 			highlight.FillStyle.Color1 = Color.Yellow
@@ -193,13 +193,13 @@ Partial Public Class frmEditModelTechnologySuboption
 		RemoveSuboptionListeners(mySuboption)
 		RemoveAllEqModListeners()
 
-		RebindGrid(gridFuncs, Nothing, Nothing,
+		RebindGrid(Of ModelFunction)(gridFuncs, Nothing, Nothing,
 				   Sub(s, evt) funcList_SortApplied(s, evt))
-		RebindGrid(gridCons, Nothing, Nothing,
+		RebindGrid(Of ModelConstraint)(gridCons, Nothing, Nothing,
 				   Sub(s, evt) conList_SortApplied(s, evt))
-		RebindGrid(gridRess, Nothing, Nothing,
+		RebindGrid(Of ModelResource)(gridRess, Nothing, Nothing,
 				   Sub(s, evt) resList_SortApplied(s, evt))
-		RebindGrid(gridComps, Nothing, Nothing,
+		RebindGrid(Of ModelComponent)(gridComps, Nothing, Nothing,
 				   Sub(s, evt) compList_SortApplied(s, evt))
 
 		UnbindEqModsGrid()
@@ -302,7 +302,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		If mod_eq.Function Is Nothing OrElse mod_eq.Cutset Is Nothing Then
 			col.ComboList = String.Empty
 		Else
-			Dim ct As EquationTerm
+			Dim ct As IEquationTerm
 
 			' initialize the combo list with the Func's term name & units (or name/units for a CCT, if apropriate)
 			If TypeOf mod_eq.Cutset Is SimpleCutset Then
@@ -424,7 +424,7 @@ Partial Public Class frmEditModelTechnologySuboption
 	Private Sub RebindConImplEffectsGrid()
 		Dim tframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe() ' includes startDate
 
-		RebindGrid(gridConImplEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Ascending), Nothing, Nothing)
+		RebindGrid(gridConImplEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Default), Nothing, Nothing)
 
 		' add dates as the row captions (or we can simply provide a caption node like with our grids, or not label them at all)
 		Dim row = gridConImplEffs.Rows.Fixed 'was 1 so skips initial values/dates
@@ -440,7 +440,7 @@ Partial Public Class frmEditModelTechnologySuboption
 	Private Sub RebindConSustEffectsGrid()
 		Dim tframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe() ' includes startDate
 
-		RebindGrid(gridConSustEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Ascending), Nothing, Nothing)
+		RebindGrid(gridConSustEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Default), Nothing, Nothing)
 
 		' add dates as the row captions (or we can simply provide a caption node like with our grids, or not label them at all)
 		Dim row = gridConSustEffs.Rows.Fixed 'was 1 so skips initial values/dates
@@ -455,7 +455,7 @@ Partial Public Class frmEditModelTechnologySuboption
 	Private Sub RebindConSalvEffectsGrid()
 		Dim tframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe() ' includes startDate
 
-		RebindGrid(gridConSalvEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Ascending), Nothing, Nothing)
+		RebindGrid(gridConSalvEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(tframe, 0, SortType.Default), Nothing, Nothing)
 
 		' add dates as the row captions (or we can simply provide a caption node like with our grids, or not label them at all)
 		Dim row = gridConSalvEffs.Rows.Fixed 'was 1 so skips initial values/dates
@@ -477,7 +477,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		Dim tester As New MyModelDataTester(mySuboption)
 
 		' validate
-		Dim log As Log = UpdateRowErrors(Of Constraint)(gridCons, AddressOf tester.CheckConstraint, True, False)
+		Dim log As Log = UpdateRowErrors(Of Constraint)(gridCons, AddressOf tester.Test, True, False)
 
 		' update category icon
 		cdtpConEffs.ImageIndex = If(log.IsEmpty, -1, log.MostSeriousEntryCategory)
@@ -489,7 +489,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		Dim tester As New MyModelDataTester(mySuboption)
 
 		' validate
-		Dim log As Log = UpdateRowErrors(Of Resource)(gridRess, AddressOf tester.CheckRes, True, False)
+		Dim log As Log = UpdateRowErrors(Of Resource)(gridRess, AddressOf tester.Test, True, False)
 
 		' update category icon
 		cdtpResEffs.ImageIndex = If(log.IsEmpty, -1, log.MostSeriousEntryCategory)
@@ -501,7 +501,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		Dim tester As New MyModelDataTester(mySuboption)
 
 		' validate
-		Dim log As Log = UpdateRowErrors(Of EquationModification)(gridFuncEqMods, AddressOf tester.CheckEqMod, True, False)
+		Dim log As Log = UpdateRowErrors(Of EquationModification)(gridFuncEqMods, AddressOf tester.Test, True, False)
 
 		' update category icon
 		tpEqMods.ImageIndex = If(log.IsEmpty, -1, log.MostSeriousEntryCategory)

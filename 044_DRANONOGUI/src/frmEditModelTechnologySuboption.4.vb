@@ -202,7 +202,7 @@ Partial Public Class frmEditModelTechnologySuboption
                 Dim effPropInfo As Reflection.PropertyInfo = If(e.Col = dtMultColIndex, EFF_COMPDT_PROP, EFF_COMPFR_PROP)
                 Dim statPropInfo As Reflection.PropertyInfo = If(e.Col = dtMultColIndex, STAT_COMPDT_PROP, STAT_COMPFR_PROP)
 
-                compList.Sort(New EffectComparer(Of ModelComponent, Double)(Me.mySuboption, e.Order, effPropInfo, statPropInfo), Common.Collections.SortType.EntireList)
+                compList.Sort(New EffectComparer(Of ModelComponent, Double)(Me.mySuboption, e.Order, effPropInfo, statPropInfo), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 ' With e.Handled set, the grid skips its own sort. AfterSort is called here so
@@ -211,14 +211,14 @@ Partial Public Class frmEditModelTechnologySuboption
             ElseIf (e.Col = Me.gridComps.Cols("ResDowntime").Index) Then
                 ' Sort on the Total Resulting Failure Downtime column
 
-                compList.Sort(New ResultDTComparer(Me.mySuboption, e.Order), Common.Collections.SortType.EntireList)
+                compList.Sort(New ResultDTComparer(Me.mySuboption, e.Order), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 Me.gridComps_AfterSort(sender, e)
             ElseIf (e.Col = Me.gridComps.Cols("ResFailRate").Index) Then
                 ' Sort on the Total Resulting Failure Rate column
 
-                compList.Sort(New ResultFRComparer(Me.mySuboption, e.Order), Common.Collections.SortType.EntireList)
+                compList.Sort(New ResultFRComparer(Me.mySuboption, e.Order), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 Me.gridComps_AfterSort(sender, e)
@@ -416,13 +416,13 @@ Partial Public Class frmEditModelTechnologySuboption
             ' use the grid's own sort.
             If (e.Col = Me.gridFuncs.Cols("MOPMult").Index) Then
                 ' Sort on the Effective Systemic Consequences of Failure column
-                funcList.Sort(New EffectComparer(Of ModelFunction, Double)(Me.mySuboption, e.Order, EFF_SFMOP_PROP, STAT_SFMOP_PROP), Common.Collections.SortType.EntireList)
+                funcList.Sort(New EffectComparer(Of ModelFunction, Double)(Me.mySuboption, e.Order, EFF_SFMOP_PROP, STAT_SFMOP_PROP), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 Me.gridFuncs_AfterSort(sender, e)
             ElseIf e.Col = Me.gridFuncs.Cols("ResMOP").Index Then
                 ' Sort on the Total Resulting Systemic Consequences of Failure column
-                funcList.Sort(New ResultMOPComparer(Me.mySuboption, e.Order), Common.Collections.SortType.EntireList)
+                funcList.Sort(New ResultMOPComparer(Me.mySuboption, e.Order), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 Me.gridFuncs_AfterSort(sender, e)
@@ -463,7 +463,7 @@ Partial Public Class frmEditModelTechnologySuboption
                 Dim sortDir As System.ComponentModel.ListSortDirection = If(e.Order = SortFlags.Descending, System.ComponentModel.ListSortDirection.Descending, System.ComponentModel.ListSortDirection.Ascending)
                 ' Terms are compared by their string identifiers, not by the property's own
                 ' ordering.
-                eqModList.Sort(New Common.Collections.PropertyComparer(Of EquationModification)(EQ_TERM_PROP, sortDir, StringIdentifiedComparer(Of IEquationTerm).INSTANCE, False), Common.Collections.SortType.EntireList)
+                eqModList.Sort(New Common.Collections.PropertyComparer(Of EquationModification)(EQ_TERM_PROP, sortDir, StringIdentifiedComparer(Of IEquationTerm).INSTANCE, False), Common.Collections.SortType.Default)
 
                 e.Handled = True
                 Me.gridFuncEqMods_AfterSort(sender, e)
@@ -480,7 +480,7 @@ Partial Public Class frmEditModelTechnologySuboption
 
     Private Sub eqModList_SortApplied(ByVal who As Common.Collections.ISortable(Of EquationModification), ByVal args As EventArgs)
         ' Checks and values are reapplied so that the per-row styles follow the new row order.
-        Me.RefreshValues(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region

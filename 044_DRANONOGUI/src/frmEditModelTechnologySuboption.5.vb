@@ -296,7 +296,7 @@ Partial Public Class frmEditModelTechnologySuboption
       Dim valueD As Double = CDbl(e.Value)
       If e.Row = 1 Then mySuboption.UsabilityProbability(GetProbDate(e.Col)) = valueD
       If e.Row = 2 Then mySuboption.ImplementabilityProbability(GetProbDate(e.Col)) = valueD
-      Me.DataChanged(False, True, True, False) = True
+      Me.NeedsChecks(False, True, True, False) = True
     End If
   End Sub
 
@@ -329,7 +329,7 @@ Partial Public Class frmEditModelTechnologySuboption
     End If
     ManageConEffGrids()
     UpdateConstraintChecks()
-    Me.DataChanged(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
   End Sub
 
@@ -345,7 +345,7 @@ Partial Public Class frmEditModelTechnologySuboption
     End If
     ManageConEffGrids()
     UpdateConstraintChecks()
-    Me.DataChanged(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
   End Sub
 
@@ -410,7 +410,7 @@ Partial Public Class frmEditModelTechnologySuboption
 
   Private Function ManageDelEqModButton() As Boolean
     ' Enabled while at least one modification row is selected.
-    btnDelEqMods.Enabled = (UtilFuncs.SelectedRowCount(gridFuncEqMods, False) > 0)
+    btnDelEqMods.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridFuncEqMods, False) > 0)
     Return btnDelEqMods.Enabled
   End Function
 
@@ -420,12 +420,12 @@ Partial Public Class frmEditModelTechnologySuboption
     ' grid row, e.g. index 4 with 1 fixed row is grid row 5.
     Dim i As Integer = DirectCast(GetConsGridDataSource(), System.Collections.IList).Add(args.Item)
     UpdateConstraintCheck(i + gridCons.Rows.Fixed)
-    Me.DataChanged(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   Private Sub myModel_RemovedConstraint( _
     ByVal who As Model, ByVal args As ModifiedListWithUndoEventArgs(Of ModelConstraint)) Handles myModel.RemovedConstraint
-    Me.DataChanged(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   Private Sub myModel_RemovedTechnologyOption( _
@@ -451,7 +451,7 @@ Partial Public Class frmEditModelTechnologySuboption
     ' Both probability kinds share a date column, so only the column for the changed date is
     ' repainted.
     gridProbs.Cols.Item(GetProbabilityColumn(args.Dependent)).Invalidate()
-    Me.DataChanged(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
     UndoStack.Push(args.UndoPack)
   End Sub
 
@@ -462,7 +462,7 @@ Partial Public Class frmEditModelTechnologySuboption
       mySuboption.ChangeUsabilityProbabilityCanceled, _
       mySuboption.ChangeImplementabilityProbabilityCanceled
     Me.DisplayCancellationReasons(args, True)
-    Me.DataChanged(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   ''' <summary>
@@ -477,7 +477,7 @@ Partial Public Class frmEditModelTechnologySuboption
     RebuildConImplEffectsRows()
     RebuildConSalvEffectsRows()
     RebuildResourceGantt()
-    Me.DataChanged(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub myModel_ChangedTimeUnits(ByVal who As ITimeframeProvider, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of Common.Time.TimeAccumulation.Units)) Handles myModel.ChangedTimeUnits
@@ -487,7 +487,7 @@ Partial Public Class frmEditModelTechnologySuboption
     RebuildConImplEffectsRows()
     RebuildConSalvEffectsRows()
     RebuildResourceGantt()
-    Me.DataChanged(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub grid_MouseMove( _
@@ -525,8 +525,8 @@ Partial Public Class frmEditModelTechnologySuboption
     With gridProbs
       Dim r As Integer = .MouseRow
       Dim c As Integer = .MouseCol
-      Dim isColHeader As Boolean = UtilFuncs.IsColumnHeader(gridProbs, c, r)
-      Dim isRowHeader As Boolean = UtilFuncs.IsRowHeader(gridProbs, c, r)
+      Dim isColHeader As Boolean = C1Common.FlexGrid.UtilFuncs.IsColumnHeader(gridProbs, c, r)
+      Dim isRowHeader As Boolean = C1Common.FlexGrid.UtilFuncs.IsRowHeader(gridProbs, c, r)
       If Not (isColHeader Or isRowHeader) Then
         toolTip.SetToolTip(gridProbs, Nothing)
         Exit Sub
@@ -551,7 +551,7 @@ Partial Public Class frmEditModelTechnologySuboption
   End Sub
 
   Private Function GetEqMod(ByVal ofRow As Integer) As EquationModification
-    Return UtilFuncs.GetBoundRowItem(Of EquationModification)(gridFuncEqMods, ofRow)
+    Return C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of EquationModification)(gridFuncEqMods, ofRow)
   End Function
 
   Private Sub gridFuncEqMods_GetUnboundValue( _
@@ -615,7 +615,7 @@ Partial Public Class frmEditModelTechnologySuboption
   ''' copy items need at least one data row.
   ''' </summary>
   Private Sub cmsEqMods_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmsEqMods.Opening
-    Dim selCount As Integer = UtilFuncs.SelectedRowCount(gridFuncEqMods, False)
+    Dim selCount As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridFuncEqMods, False)
     cmsItemDelEqMod.Enabled = (selCount > 0)
     cmsItemDelEqMod.Text = "Delete Modification"
     If (selCount <> 1) Then cmsItemDelEqMod.Text += "s (" & selCount & ")"

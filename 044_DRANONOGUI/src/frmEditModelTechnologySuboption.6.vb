@@ -651,7 +651,7 @@ Partial Public Class frmEditModelTechnologySuboption
            gridConSalvEffs.Invalidate()
 
         'Mark the option as dirty, update the undo stack
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -669,7 +669,7 @@ Partial Public Class frmEditModelTechnologySuboption
             gridConImplEffs.Invalidate()
 
         'Mark the option as dirty, update the undo stack
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -687,7 +687,7 @@ Partial Public Class frmEditModelTechnologySuboption
           gridConSustEffs.Invalidate()
 
         'Mark the option as dirty, update the undo stack
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -742,7 +742,7 @@ Partial Public Class frmEditModelTechnologySuboption
         Dim cumulativeEffects As TechnologySuboption.EffectMatrix(Of Constraint, Double) = _
             mySuboption.ConstraintEffects(con)
         Dim tech As ModelTechnologySuboption = Me.mySuboption
-        Dim implementable As Boolean = Me.myOption.MaintainBaselineSuboption
+        Dim implementable As Boolean = Me.myOption.MaintainBaselineSuboption IsNot tech
 
         Dim timeframe As Common.Collections.IReadOnlySortedIndexSet(Of DateTime) = myModel.EnumerateTimeframe()
 

@@ -3,7 +3,7 @@ Imports Common.Collections
 Imports Common.Tuples
 Imports Common.Undoing
 Imports Common.Util
-Imports TMO.ModelTechnology.Entities
+Imports DRANONO.ModelTechnology.Entities
 
 Partial Public Class frmEditModelTechnologySuboption
     Inherits DRANONO.GUI.TMOModelForm
@@ -370,7 +370,7 @@ Partial Public Class frmEditModelTechnologySuboption
 
         ' Recorded last, so the enablement above is computed from the same cell that the chosen
         ' command will act on.
-        _strikeCell = UtilFuncs.MakeTuple(tmpRow, tmpCol)
+        _strikeCell = Common.Tuples.UtilFuncs.MakeTuple(tmpRow, tmpCol)
     End Sub
 
 #End Region

@@ -510,7 +510,7 @@ Public Class frmEditModelTechnologyVariables
         ' A resort rebinds the ranges, and the reorder counts as an edit.
         RebindRangesGrid()
         ManageRangePanelText()
-        ChangesMade = True
+        NeedsChecks = True
     End Sub
 
 #Region "Context Menus"
@@ -718,7 +718,7 @@ Public Class frmEditModelTechnologyVariables
             Dim errLog As New Log
 
             errLog.AddEntry(tecVar.CheckStringID())
-            Dim rngLog As Log = tecVar.CheckHasRangeLimits(Nothing)
+            Dim rngLog As Log = tecVar.CheckHasRangeLimits(errLog:=Nothing)
             If rngLog.IsEmpty() Then tecVar.CheckManageableAtAllTimes(rngLog)
             If rngLog.IsEmpty() Then tecVar.CheckAllRangeLimits(rngLog)
             If Not rngLog.HasErrors() Then tecVar.CheckImplementabilityProbabilities(rngLog)

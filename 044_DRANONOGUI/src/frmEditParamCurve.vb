@@ -2,7 +2,7 @@ Imports Common.Curves.GUI
 Imports Common.Curves
 
 Public Class frmEditParamCurve
-    Inherits DRANONO.GUI.DRANONOForm
+    Inherits DRANONO.GUI.TMOForm
 
     Private WithEvents myTimefameProvider As ITimeframeProvider
 

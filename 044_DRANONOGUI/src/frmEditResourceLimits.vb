@@ -3,7 +3,7 @@ Imports Common.Entities
 Imports Common.Collections
 Imports Common.Util
 Imports Common.Numeric
-Imports TMO.Controls
+Imports DRANONO.Controls
 Imports Common.Application
 Imports Common.Application.GUI
 Imports C1Common.Chart
@@ -212,7 +212,7 @@ Public Class frmEditResourceLimits
         Using defDRF As New frmDefineDateRangeWithResponseData(TFP.StartDate, TFP.EndDate, MyUtilities)
             If defDRF.ShowDialog <> DialogResult.OK Then Exit Sub
             Dim neDR As DateRange = defDRF.Range
-            Dim undos As New UndoPack("Addition of response data range " & neDR.ToString(myResource.DateDisplayFormat) & " for " & myResource.GetTypeAndIDString, ICompoundUndoable.BehaviorType.PropChanges)
+            Dim undos As New UndoPack("Addition of response data range " & neDR.ToString(myResource.DateDisplayFormat) & " for " & myResource.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Sequential)
             OnRangeDataChanged(neDR, defDRF.ResponseData, undos)
             UndoStack.Push(undos)
         End Using
@@ -222,7 +222,7 @@ Public Class frmEditResourceLimits
         If _currBar Is Nothing Then Exit Sub
         ' A range is deleted by writing Nothing for it.
         Dim drToClr As New DateRange(_currBar.Data.StartDate, _currBar.Data.EndDate)
-        Dim clearUndos As New UndoPack("Deletion of response data range " & drToClr.ToString(myResource.DateDisplayFormat) & " for " & myResource.GetTypeAndIDString, ICompoundUndoable.BehaviorType.PropChanges)
+        Dim clearUndos As New UndoPack("Deletion of response data range " & drToClr.ToString(myResource.DateDisplayFormat) & " for " & myResource.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Sequential)
         ClearRange(drToClr, clearUndos)
         UndoStack.Push(clearUndos)
     End Sub
@@ -270,7 +270,7 @@ Public Class frmEditResourceLimits
                     For Each kvp As KeyValuePair(Of DateRange, ResponseData) In drpmp
                         ' Colour follows the limit's place between the smallest and largest limit
                         ' in the map.
-                        cos(ind) = Common.Color.UtilFuncs.ComputeRainbowColor(kvp.Value.Limit, minlimit, maxlimit, 255, True)
+                        cos(ind) = UtilFuncs.ComputeRainbowColor(kvp.Value.Limit, minlimit, maxlimit, 255, True)
                         st(ind) = kvp.Key.Lower
                         en(ind) = kvp.Key.Upper
                         ' .SeriesList.Count is 0 after the clear, which is the index the new
@@ -351,7 +351,7 @@ Public Class frmEditResourceLimits
             Dim oidr As New DateRange(_currBar.Data.StartDate, _currBar.Data.EndDate)
             Dim prevData As ResponseData = myResource.PeriodResponseData(oidr)
             Dim undos As New UndoPack("Change of start date for limit range for " & myResource.GetTypeAndIDString & " " & oidr.ToString(myResource.DateDisplayFormat) _
-                    & " to " & Me.dtpCurrRngBegin.Value.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+                    & " to " & Me.dtpCurrRngBegin.Value.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
             ' Only the start moves; the end is taken from the range as stored.
             Dim ndr As New DateRange(Me.dtpCurrRngBegin.Value, oidr.Upper)
             OnRangeChanged(oidr, ndr, prevData, undos)
@@ -392,7 +392,7 @@ Public Class frmEditResourceLimits
             Dim oidr As New DateRange(_currBar.Data.StartDate, _currBar.Data.EndDate)
             Dim prevData As ResponseData = myResource.PeriodResponseData(oidr)
             Dim undos As New UndoPack("Change of end date for limit range for " & myResource.GetTypeAndIDString & " " & oidr.ToString(myResource.DateDisplayFormat) _
-                & " to " & Me.dtpCurrRngEnd.Value.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+                & " to " & Me.dtpCurrRngEnd.Value.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
             ' Only the end moves; the start is taken from the range as stored.
             Dim ndr As New DateRange(oidr.Lower, Me.dtpCurrRngEnd.Value)
             OnRangeChanged(oidr, ndr, prevData, undos)
@@ -464,7 +464,7 @@ Public Class frmEditResourceLimits
             Dim nuData As ResponseData = eetlf.ResponseData
             Dim nuDR As DateRange = eetlf.Range
             Dim undos As New UndoPack("Edit of response data for " & myResource.GetTypeAndIDString & " changing " & oidr.ToString(myResource.DateDisplayFormat) _
-                & " = " & exData.ToString(myResource.DateDisplayFormat) & " to " & nuDR.ToString(myResource.DateDisplayFormat) & " = " & nuData.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+                & " = " & exData.ToString(myResource.DateDisplayFormat) & " to " & nuDR.ToString(myResource.DateDisplayFormat) & " = " & nuData.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
             OnRangeChanged(oidr, nuDR, nuData, undos, rebuild)
             UndoStack.Push(undos)
         End Using
@@ -502,7 +502,7 @@ Public Class frmEditResourceLimits
         'NOTE: Checking Markable.DateDurationEquals would probably be ideal, but it would also be good to avoid having to create scenario:
         If oldDurMark = newMark Then Exit Sub
         Dim resToFillUndos As New UndoPack("Fill right of limit range for " & myResource.GetTypeAndIDString & " changing " & oldDurMark.ToString(myResource.DateDisplayFormat) _
-            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
         OnRangeChanged(oldDurMark, newMark, myResource.PeriodResponseData(oldDurMark), resToFillUndos)
         UndoStack.Push(resToFillUndos)
     End Sub
@@ -532,7 +532,7 @@ Public Class frmEditResourceLimits
         'NOTE: Checking Markable.DateDurationEquals would probably be ideal, but it would also be good to avoid having to create scenario:
         If oldDurMark = newMark Then Exit Sub
         Dim resToFillUndos As New UndoPack("Fill left of limit range for " & myResource.GetTypeAndIDString & " changing " & oldDurMark.ToString(myResource.DateDisplayFormat) _
-            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
         OnRangeChanged(oldDurMark, newMark, myResource.PeriodResponseData(oldDurMark), resToFillUndos)
         UndoStack.Push(resToFillUndos)
     End Sub
@@ -566,7 +566,7 @@ Public Class frmEditResourceLimits
         'NOTE: Checking Markable.DateDurationEquals would probably be ideal, but it would also be good to avoid having to create scenario:
         If oldDurMark = newMark Then Exit Sub
         Dim resToFillUndos As New UndoPack("Fill both of limit range for " & myResource.GetTypeAndIDString & " changing " & oldDurMark.ToString(myResource.DateDisplayFormat) _
-            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+            & " to " & newMark.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
         Me.OnRangeChanged(oldDurMark, newMark, myResource.PeriodResponseData(oldDurMark), resToFillUndos)
         UndoStack.Push(resToFillUndos)
     End Sub
@@ -577,13 +577,13 @@ Public Class frmEditResourceLimits
         ' creation, push the event's own undo pack here; the others leave _pushUndo False and push
         ' their pack themselves.
         If _pushUndo Then UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myResource_ChangedPeriodResponseData(ByVal sender As ResponseFunction, ByVal args As ModifiedDependentValueWithUndoEventArgs(Of DateRange, ResponseData)) Handles myResource.ChangedPeriodResponseData
         RebuildGantt()
         If _pushUndo Then UndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub myResource_ChangePropCanceled(Of T, EArgT As ReasonedCancelEventArgs)(ByVal sender As T, ByVal args As EArgT)
@@ -723,14 +723,14 @@ Public Class frmEditResourceLimits
 
     Private Sub OnBarMoved(ByVal oldRng As DateRange, ByVal newRng As DateRange)
         Dim undos As New UndoPack("Move of response data range for " & myResource.GetTypeAndIDString & " from " & oldRng.ToString(myResource.DateDisplayFormat) _
-            & " to " & newRng.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+            & " to " & newRng.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
         OnRangeChanged(oldRng, newRng, myResource.PeriodResponseData(oldRng), undos)
         UndoStack.Push(undos)
     End Sub
 
     Private Sub OnBarSized(ByVal oldRng As DateRange, ByVal newRng As DateRange)
         Dim undos As New UndoPack("Change of response data range size for " & myResource.GetTypeAndIDString & " from " & oldRng.ToString(myResource.DateDisplayFormat) _
-           & " to " & newRng.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.PropChanges)
+           & " to " & newRng.ToString(myResource.DateDisplayFormat) & ".", ICompoundUndoable.BehaviorType.Sequential)
         OnRangeChanged(oldRng, newRng, myResource.PeriodResponseData(oldRng), undos)
         UndoStack.Push(undos)
     End Sub

@@ -153,7 +153,7 @@ Partial Class frmEditSOSCompoundOptions
         '
         'CompoundOptionTermBindingSource
         '
-        Me.CompoundOptionTermBindingSource.DataSource = GetType(Global.TMO.CompoundOptionTerm)
+        Me.CompoundOptionTermBindingSource.DataSource = GetType(Global.DRANONO.CompoundOptionTerm)
         '
         'frmEditSOSCompoundOptions
         '

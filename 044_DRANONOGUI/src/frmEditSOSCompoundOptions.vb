@@ -4,7 +4,7 @@ Imports Common.Collections
 Imports Common.Events
 Imports Common.Logging
 Imports Common.Undoing
-Imports TMO.TechnologySuboption
+Imports DRANONO.TechnologySuboption
 
 Public Class frmEditSOSCompoundOptions
     Inherits TMOSOSForm
@@ -381,7 +381,7 @@ Public Class frmEditSOSCompoundOptions
 
                 ' The Clear and every Add share one UndoPack, and the clear runs before the new
                 ' choices are added.
-                Dim undo As New UndoPack("Edit the contents of " & compTerm.GetTypeAndIDString() & " of " & compOpt.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.DoAll)
+                Dim undo As New UndoPack("Edit the contents of " & compTerm.GetTypeAndIDString() & " of " & compOpt.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.Sequential)
                 compTerm.Dependents.Clear(undo)
                 For Each subOpt In seltechsuboptions
                     compTerm.Dependents.Add(subOpt, undo)

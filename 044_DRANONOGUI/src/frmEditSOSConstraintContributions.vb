@@ -155,8 +155,8 @@ Public Class frmEditSOSConstraintContributions
 		RebindSOSConGrid()
 
 		' Create the model constraint DataTable and load the rows:
-		Dim modConSrc As New UIDObservableKeyedBindingList(Of ModelConstraint)(InitialCapacity:=8,
-		Sorted:=SortType.Automatic)
+		Dim modConSrc As New UIDObservableKeyedBindingList(Of ModelConstraint)(threshold:=8,
+		sortType:=SortType.Default)
 		' Sorting by the Model column uses this comparer instead of the property's default
 		' comparison.
 		modConSrc.RegisterComparer(MODEL_PROP, StringIdentifiedComparer(Of Model).INSTANCE)
@@ -173,8 +173,8 @@ Public Class frmEditSOSConstraintContributions
 		gridModCons.DataSource = modConSrc
 		AddHandler modConSrc.SortApplied, AddressOf modConsList_SortApplied
 
-		Dim echConSrc As New UIDObservableKeyedBindingList(Of EchelonConstraint)(InitialCapacity:=8,
-		Sorted:=SortType.Automatic)
+		Dim echConSrc As New UIDObservableKeyedBindingList(Of EchelonConstraint)(threshold:=8,
+		sortType:=SortType.Default)
 		' Sorting by the Echelon column uses this comparer instead of the property's default
 		' comparison.
 		echConSrc.RegisterComparer(ECHELON_PROP, StringIdentifiedComparer(Of Echelon).INSTANCE)
@@ -340,7 +340,7 @@ Public Class frmEditSOSConstraintContributions
 #Region "SOS"
 	Private Sub sosConsList_SortApplied(ByVal who As ISortable(Of SOSConstraint), ByVal args As EventArgs)
 		' Reordering the SOS constraint list counts as an unsaved change.
-		Me.HasUnsavedChanges(all:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 #End Region
 
@@ -465,7 +465,7 @@ Public Class frmEditSOSConstraintContributions
 		' rebuild would overwrite check cells that have not yet been applied. Every single change
 		' still pushes its own undo pack.
 		If _opProg.IsDone Then UpdateModConChecks()
-		Me.HasUnsavedChanges(all:=True) = True
+		Me.NeedsChecks() = True
 		undoStack.Push(args.UndoPack)
 
 	End Sub
@@ -474,7 +474,7 @@ Public Class frmEditSOSConstraintContributions
 		' Same batching rule as for model constraints: the echelon checks are rebuilt only once
 		' the batch is done.
 		If _opProg.IsDone Then UpdateEchConChecks()
-		Me.HasUnsavedChanges(all:=True) = True
+		Me.NeedsChecks() = True
 		undoStack.Push(args.UndoPack)
 	End Sub
 	Private Sub model_AddedConstraint(ByVal who As Model,
@@ -485,13 +485,13 @@ Public Class frmEditSOSConstraintContributions
 
 		' Structural changes to a model's constraints also set outOfSync. A change to
 		' contributions alone does not.
-		Me.HasUnsavedChanges(all:=True, outOfSync:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 	Private Sub model_RemovedConstraint(ByVal who As Model,
 						ByVal args As ModifiedListWithUndoEventArgs(Of ModelConstraint))
 		' Removal does not rebuild the checks, unlike addition.
 		GetModConGridDataSource().Remove(args.Item)
-		Me.HasUnsavedChanges(all:=True, outOfSync:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 
 	Private Sub echelon_AddedConstraint(ByVal who As Echelon,
@@ -500,13 +500,13 @@ Public Class frmEditSOSConstraintContributions
 
 		UpdateEchConChecks()
 
-		Me.HasUnsavedChanges(all:=True, outOfSync:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 	Private Sub echelon_RemovedConstraint(ByVal who As Echelon,
 						ByVal args As ModifiedListWithUndoEventArgs(Of EchelonConstraint))
 		GetEchConGridDataSource().Remove(args.Item)
 		' Removal does not rebuild the checks, unlike addition.
-		Me.HasUnsavedChanges(all:=True, outOfSync:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 
 	Private Function GetSelectedSOSCon() As SOSConstraint
@@ -563,7 +563,7 @@ Public Class frmEditSOSConstraintContributions
 	''' </summary>
 	Private Sub modConsList_SortApplied(ByVal who As ISortable(Of ModelConstraint), ByVal args As EventArgs)
 		UpdateModConChecks()
-		Me.HasUnsavedChanges(all:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 	Private Sub gridEchCons_BeforeSort(ByVal sender As System.Object, ByVal e As SortColEventArgs) Handles gridEchCons.BeforeSort
 		Dim srcList = TryCast(gridEchCons.DataSource, ISortable(Of EchelonConstraint))
@@ -581,7 +581,7 @@ Public Class frmEditSOSConstraintContributions
 
 	Private Sub echConsList_SortApplied(ByVal who As ISortable(Of EchelonConstraint), ByVal args As EventArgs)
 		UpdateEchConChecks()
-		Me.HasUnsavedChanges(all:=True) = True
+		Me.NeedsChecks() = True
 	End Sub
 
 	Private Sub UpdateModConChecks()

@@ -1,4 +1,4 @@
-Imports TMO.SOSConstraint
+Imports DRANONO.SOSConstraint
 
 Imports C1.Win.C1FlexGrid
 Imports Common.Application
@@ -241,7 +241,7 @@ Public Class frmEditSOSConstraints
         Next conProto
 
         '---- build the enum data maps of improvement type and eval mode
-        gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridPreDefCons.Cols("ImprovementType").DataMap = GetEnumDataMap(Of ImprovementType)("Name")
         ' Both grids share one data map for ImprovementType.
         gridUserDefCons.Cols("ImprovementType").DataMap = gridPreDefCons.Cols("ImprovementType").DataMap
 
@@ -662,7 +662,7 @@ Public Class frmEditSOSConstraints
     Private Sub sosConsList_SortApplied(ByVal who As ISortable(Of SOSConstraint), ByVal args As EventArgs)
         ' A sort replayed by undo or redo changes row order, so the form state is refreshed
         ' without pushing a new undo record.
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region
@@ -754,7 +754,7 @@ Public Class frmEditSOSConstraints
             ' Each name is generated against the collection that already holds the earlier
             ' additions of this batch.
             name = GenerateTempName(baseName, 1, udcs, False, False)
-            udcs.Add(New SOSConstraint(mySOS, name, "", ImprovementType.Minimize, True, True, False, ResponseFunction.EvaluationModeEnum.Sum))
+            udcs.Add(New SOSConstraint(mySOS, name, "", ImprovementType.Minimize, True, True, False, ResponseFunction.EvaluationModeEnum.Internal))
             ' The next name is generated from the one just made rather than from "Constraint".
             baseName = name
             sspbProgress.Value = i
@@ -794,7 +794,7 @@ Public Class frmEditSOSConstraints
         ' Attaches listeners to the new constraint and pushes the add onto the undo stack so it
         ' can be undone.
         AddConstraintListeners(args.Item)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -813,7 +813,7 @@ Public Class frmEditSOSConstraints
             gridPreDefCons.Row = args.Index + gridPreDefCons.Rows.Fixed
             gridPreDefCons.Col = gridPreDefCons.Cols("Units").Index
         End If
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>
@@ -829,7 +829,7 @@ Public Class frmEditSOSConstraints
             gridUserDefCons.Row = args.Index + gridUserDefCons.Rows.Fixed
             gridUserDefCons.Col = gridUserDefCons.Cols("StringID").Index
         End If
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>
@@ -918,7 +918,7 @@ Public Class frmEditSOSConstraints
         ' An undo that re-adds the constraint goes through mySOS_AddedConstraint, which attaches
         ' them again.
         RemoveConstraintListeners(args.Item)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -1221,7 +1221,7 @@ Public Class frmEditSOSConstraints
         AddConstraintListeners(_editCon)
         _editCon = Nothing
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub cmsItemCopyCon_Click(sender As Object, e As EventArgs) Handles cmsItemUserDefCopy.Click

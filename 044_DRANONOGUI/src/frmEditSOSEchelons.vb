@@ -1,4 +1,4 @@
-Imports TMO.ChangeDetector
+Imports DRANONO.ChangeDetector
 Imports Common.Collections
 Imports C1.Win.C1FlexGrid
 Imports C1Common.FlexGrid
@@ -215,7 +215,7 @@ Partial Public Class frmEditSOSEchelons
 
     Protected Sub gridEchelons_MouseDoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles gridEchelons.MouseDoubleClick
         With gridEchelons
-            If e.Button = Windows.Forms.MouseButtons.Left Then
+            If e.Button = System.Windows.Forms.MouseButtons.Left Then
                 Dim hti As HitTestInfo = .HitTest(e.X, e.Y)
                 If hti.Column = .Cols("StringID").Index Then
 
@@ -411,13 +411,13 @@ Partial Public Class frmEditSOSEchelons
         RemoveEchelonListeners(ech)
         Dim echCopyUndo As New UndoStack
 
-        Dim dresult As Windows.Forms.DialogResult
+        Dim dresult As System.Windows.Forms.DialogResult
         Using f As New frmEchelonWizardMain(ech, New Utilities(echCopyUndo, MyChangeDetector, myChangeSaver))
             dresult = f.ShowDialog
         End Using
         AddEchelonListeners(ech)
 
-        If dresult = Windows.Forms.DialogResult.OK Then
+        If dresult = System.Windows.Forms.DialogResult.OK Then
             'Success
             echCopyUndo.ClearRedos()
             ' Only on OK are the wizard's changes merged in as undoable history, with their redos
@@ -427,7 +427,7 @@ Partial Public Class frmEditSOSEchelons
         End If
 
         ' Marks the form as changed whatever the dialog result.
-        Me.HasChanged = True
+        Me.NeedsChecks = True
 
     End Sub
 
@@ -555,7 +555,7 @@ Partial Public Class frmEditSOSEchelons
         AddAllEchelonListeners(e.Item)
         RebuildAllEchelonList()
         RebuildEchelonTree()
-        Me.HasChanged = True
+        Me.NeedsChecks = True
         UndoStack.Push(e.UndoPack)
     End Sub
 
@@ -567,7 +567,7 @@ Partial Public Class frmEditSOSEchelons
         RemoveAllEchelonListeners(e.Item)
         RebuildAllEchelonList()
         RebuildEchelonTree()
-        Me.HasChanged = True
+        Me.NeedsChecks = True
         UndoStack.Push(e.UndoPack)
     End Sub
 
@@ -752,7 +752,7 @@ Partial Public Class frmEditSOSEchelons
                                      e As System.Windows.Forms.KeyEventArgs) _
      Handles gridEchelons.KeyDown
         '
-        If e.KeyCode = Windows.Forms.Keys.Delete Then
+        If e.KeyCode = System.Windows.Forms.Keys.Delete Then
 
             '
             Dim selCount As Int32 = SelectedRowCount(gridEchelons, True)

@@ -359,7 +359,7 @@ Public Class frmEditSOSEchelonsAssignModels
             End With
 
             ' Set once after the whole loop, not for each cell.
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
 
             Return
         End If
@@ -423,7 +423,7 @@ Public Class frmEditSOSEchelonsAssignModels
                 End If
             Next
 
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
@@ -789,7 +789,7 @@ Public Class frmEditSOSEchelonsAssignModels
     Private Sub stNode_ChangedOwnedModelQuantity(ByVal stNode As StructureNode, ByVal args As ModifiedDependentValueWithUndoEventArgs(Of Model, Integer)) Handles mySOS.ChangedOwnedModelQuantity, mySOS.ChangedModelMultiplicty
         RefreshData(stNode, args.Dependent)
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -818,7 +818,7 @@ Public Class frmEditSOSEchelonsAssignModels
     Private Sub stNode_ChangedOwnedModels(ByVal stNode As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedOwnedModel, mySOS.RemovedOwnedModel
         RefreshData(stNode, args.Item)
 
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -880,7 +880,7 @@ Public Class frmEditSOSEchelonsAssignModels
     Private Sub mySOS_ChangedModels(ByVal who As SystemOfSystems, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedModel, mySOS.RemovedModel
         RebuildEchelonTree()
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>
@@ -893,7 +893,7 @@ Public Class frmEditSOSEchelonsAssignModels
             .AutoSizeCol(.Cols("StringID").Index)
         End With
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>

@@ -15,29 +15,29 @@ Imports Common.Logging
 Imports Common.Logging.LogEntry
 Imports Common.Time
 Imports DRANONO
-Imports TMO.Collections
-Imports TMO.Curves
-Imports TMO.Curves.Entities
-Imports TMO.Curves.Entities.KeyedCurveFeatsMultiStateKeyedCurveSetND
-Imports TMO.DataManagement
+Imports DRANONO.Collections
+Imports DRANONO.Curves
+Imports DRANONO.Curves.Entities
+Imports DRANONO.Curves.Entities.KeyedCurveFeatsMultiStateKeyedCurveSetND
+Imports DRANONO.DataManagement
 Imports Common.Extensions.DictionaryExtensions
-Imports TMO.Entities.Cloning
-Imports TMO.Entities.Comparer
-Imports TMO.Entities.Visitors
+Imports DRANONO.Entities.Cloning
+Imports DRANONO.Entities.Comparer
+Imports DRANONO.Entities.Visitors
 Imports DRANONO.GUI.Res
 Imports Common.Extensions.NullableExtensions
 Imports Common.Extensions.MathExtensions
 Imports Common.LinqUtils.TryCatchLogExceptionExtensions
 Imports Common.Extensions.ByRefExtensions
 Imports System.ComponentModel.DataAnnotations
-Imports TMO.Entities
+Imports DRANONO.Entities
 Imports Common.Extensions.AssignExtensions
-Imports TMO.Generators
-Imports TMO.Entities.Cutsets
-Imports TMO.Entities.Exceptions
-Imports TMO.Entities.Exceptions.Empty
-Imports TMO.Entities.Exceptions.NoRelationship
-Imports TMO.Entities.Exceptions.NullData
+Imports DRANONO.Generators
+Imports DRANONO.Entities.Cutsets
+Imports DRANONO.Entities.Exceptions
+Imports DRANONO.Entities.Exceptions.Empty
+Imports DRANONO.Entities.Exceptions.NoRelationship
+Imports DRANONO.Entities.Exceptions.NullData
 
 
 Imports Common.Controls.Threading
@@ -253,14 +253,14 @@ Partial Public Class frmEditSOSFunctionEquations
         ' Setup the grids to be incrementally sorted and maintain original ordering, then
         ' set the grid's binding.
         Dim modFuncsList =
-            New UIDObservableKeyedBindingList(Of ModelFunction)(0, SortType.Incremental)
+            New UIDObservableKeyedBindingList(Of ModelFunction)(0, SortType.Default)
         ' Sorting by the model column compares with StringIdentifiedComparer, so the order follows
         ' the model rather than the cell's display text.
         modFuncsList.RegisterComparer(MODEL_PROP, StringIdentifiedComparer(Of Model).INSTANCE)
         C1Common.FlexGrid.UtilFuncs.RebindGrid(Of ModelFunction)(gridModFuncs, modFuncsList, Nothing, Nothing)
 
         Dim subEchFuncsList =
-                New UIDObservableKeyedBindingList(Of EchelonFunction)(8, SortType.Incremental)
+                New UIDObservableKeyedBindingList(Of EchelonFunction)(8, SortType.Default)
         ' Same as above, for the echelon column of the sub-echelon grid.
         subEchFuncsList.RegisterComparer(ECHELON_PROP, StringIdentifiedComparer(Of Echelon).INSTANCE)
         C1Common.FlexGrid.UtilFuncs.RebindGrid(Of EchelonFunction)(gridSubEchFuncs, subEchFuncsList, Nothing, Nothing)

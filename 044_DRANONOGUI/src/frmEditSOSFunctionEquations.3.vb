@@ -7,12 +7,12 @@ Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Chart
 Imports C1.Win.C1Command
 Imports C1.Win.C1SuperTooltip
-Imports TMO.Common.Logging
-Imports TMO.Common.Undoing
-Imports TMO.Common.Events
-Imports TMO.C1Common.FlexGrid
+Imports Common.Logging
+Imports Common.Undoing
+Imports Common.Events
+Imports DRANONO.C1Common.FlexGrid
 Imports System.Math
-Imports TMO.Common.Application.GUI
+Imports Common.Application.GUI
 
 Partial Public Class frmEditSOSFunctionEquations
     Inherits TMOSOSForm
@@ -345,7 +345,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' Changes are flagged and the undo pack is pushed even when the changed cutset is not the
         ' one on screen.
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -406,23 +406,23 @@ Partial Public Class frmEditSOSFunctionEquations
     Private Sub model_AddedFunction(who As Model, args As ModifiedListWithUndoEventArgs(Of ModelFunction))
         ' Keeps the model function grid's list in step with the model's own function list.
         GetModFuncGridDataSource().Add(args.Item)
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub model_RemovedFunction(who As Model, args As ModifiedListWithUndoEventArgs(Of ModelFunction))
         GetModFuncGridDataSource().Remove(args.Item)
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub subEch_AddedFunction(who As Echelon, args As ModifiedListWithUndoEventArgs(Of EchelonFunction))
         ' Keeps the sub-echelon function grid's list in step with the echelon's function list.
         GetSubechFuncGridDataSource().Add(args.Item)
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub subEch_RemovedFunction(who As Echelon, args As ModifiedListWithUndoEventArgs(Of EchelonFunction))
         GetSubechFuncGridDataSource().Remove(args.Item)
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region
@@ -483,11 +483,11 @@ Partial Public Class frmEditSOSFunctionEquations
 
 #Region "mySOS events"
     Private Sub mySOS_AddedSubechelon(who As StructureNode, args As ModifiedListWithUndoEventArgs(Of Echelon)) Handles mySOS.AddedSubechelon
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedSubechelon(who As StructureNode, args As ModifiedListWithUndoEventArgs(Of Echelon)) Handles mySOS.RemovedSubechelon
-        HasChanges(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     ' Update the Quantity UnboundGridColumn when an Owned Model's Quanity has Changed
@@ -618,7 +618,7 @@ Partial Public Class frmEditSOSFunctionEquations
                 BreakAllAssociations(term)
             End If
 
-            HasChanges(False, True, True, True) = True
+            NeedsChecks(False, True, True, True) = True
         End If
 
     End Sub

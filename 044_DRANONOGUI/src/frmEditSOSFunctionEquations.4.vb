@@ -277,7 +277,7 @@ Partial Public Class frmEditSOSFunctionEquations
   ''' When the system function list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub sosFuncList_SortApplied(who As Common.Collections.ISortable(Of SOSFunction), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
 
     gbCutsets.StringIdentified = GetSelectedFunc()
   End Sub
@@ -286,42 +286,42 @@ Partial Public Class frmEditSOSFunctionEquations
   '''When the current simple list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub currSimpleList_SortApplied(who As Common.Collections.ISortable(Of SimpleCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   ''' <summary>
   ''' When the potential simple list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub potSimpleList_SortApplied(who As Common.Collections.ISortable(Of SimpleCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   ''' <summary>
   '''When the current parallel list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub currParallelList_SortApplied(who As Common.Collections.ISortable(Of ParallelCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   ''' <summary>
   ''' When the potential parallel list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub potParallelList_SortApplied(who As Common.Collections.ISortable(Of ParallelCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   ''' <summary>
   '''When the current mofn list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub currMofNList_SortApplied(who As Common.Collections.ISortable(Of MofNCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   ''' <summary>
   ''' When the potential mofn list is sorted, we need to handle visible stuff.
   ''' </summary>
   Private Sub potMofNList_SortApplied(who As Common.Collections.ISortable(Of MofNCutset), args As EventArgs)
-    Me(False, True, True, True) = True
+    Me.NeedsChecks(False, True, True, True) = True
   End Sub
 
   Private Sub gridModFuncs_BeforeSort(sender As Object, e As SortColEventArgs) Handles gridModFuncs.BeforeSort

@@ -17,7 +17,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' The selected row count sets both which items are enabled and the count shown in
         ' their labels.
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridPotParTerms, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridPotParTerms, False)
 
         cmsItemDelPotPar.Enabled = numSel > 0
         cmsItemCopyPotPar.Enabled = numSel > 0
@@ -39,7 +39,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' Creating a term from a selection needs rows picked in either function grid, and also
         ' a selected function for the new term.
-        cmsItemCreatePotParFromSel.Enabled = (UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
+        cmsItemCreatePotParFromSel.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
 
         ' This is Nothing when no single cutset of this type is selected, and every use below
         ' checks for that.
@@ -64,7 +64,7 @@ Partial Public Class frmEditSOSFunctionEquations
     Private Sub cmsPotSimple_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmsPotSimple.Opening
         ' The same rules as the potential parallel menu apply here, for the potential simple
         ' grid.
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridPotSimpleTerms, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridPotSimpleTerms, False)
 
         cmsItemDelPotSimple.Enabled = numSel > 0
         cmsItemCopyPotSimple.Enabled = numSel > 0
@@ -77,7 +77,7 @@ Partial Public Class frmEditSOSFunctionEquations
         cmsItemCopyPotSimple.Text = "Copy Cutset"
         If numSel <> 1 Then cmsItemCopyPotSimple.Text += "s (" & numSel & ")"
 
-        cmsItemCreatePotSimpleFromSel.Enabled = (UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
+        cmsItemCreatePotSimpleFromSel.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
 
         Dim cutsetToStats As SimpleCutset = GetSelectedCutset(Of SimpleCutset)(gridPotSimpleTerms)
         With cmsItemPotSimpleShowAllMsgs
@@ -97,7 +97,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' The same rules as the potential parallel menu apply here, for the current M of N
         ' grid.
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridCurrMofNTerms, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridCurrMofNTerms, False)
 
         cmsItemDelCurrMofN.Enabled = numSel > 0
         cmsItemCopyCurrMofN.Enabled = numSel > 0
@@ -110,7 +110,7 @@ Partial Public Class frmEditSOSFunctionEquations
         cmsItemCopyCurrMofN.Text = "Copy Cutset"
         If numSel <> 1 Then cmsItemCopyCurrMofN.Text += "s (" & numSel & ")"
 
-        cmsItemCreateCurrMofNFromSel.Enabled = (UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
+        cmsItemCreateCurrMofNFromSel.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
 
         Dim cutsetToStats As MofNCutset = GetSelectedCutset(Of MofNCutset)(gridCurrMofNTerms)
         With cmsItemCurrMofNShowAllMsgs
@@ -130,7 +130,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' The same rules as the potential parallel menu apply here, for the current parallel
         ' grid.
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridCurrParTerms, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridCurrParTerms, False)
 
         cmsItemDelCurrPar.Enabled = numSel > 0
         cmsItemCopyCurrPar.Enabled = numSel > 0
@@ -143,7 +143,7 @@ Partial Public Class frmEditSOSFunctionEquations
         cmsItemCopyCurrPar.Text = "Copy Cutset"
         If numSel <> 1 Then cmsItemCopyCurrPar.Text += "s (" & numSel & ")"
 
-        cmsItemCreateCurrParFromSel.Enabled = (UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
+        cmsItemCreateCurrParFromSel.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
 
         Dim cutsetToStats As ParallelCutset = GetSelectedCutset(Of ParallelCutset)(gridCurrParTerms)
         With cmsItemCurrParShowAllMsgs
@@ -163,7 +163,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         ' The same rules as the potential parallel menu apply here, for the current simple
         ' grid.
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridCurrSimpleTerms, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridCurrSimpleTerms, False)
 
         cmsItemDelCurrSimple.Enabled = numSel > 0
         cmsItemCopyCurrSimple.Enabled = numSel > 0
@@ -176,7 +176,7 @@ Partial Public Class frmEditSOSFunctionEquations
         cmsItemCopyCurrSimple.Text = "Copy Cutset"
         If numSel <> 1 Then cmsItemCopyCurrSimple.Text += "s (" & numSel & ")"
 
-        cmsItemCreateCurrSimpleFromSel.Enabled = (UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
+        cmsItemCreateCurrSimpleFromSel.Enabled = (C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridSubEchFuncs, False) > 0 OrElse C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridModFuncs, False) > 0) AndAlso GetSelectedFunc() IsNot Nothing
 
         Dim cutsetToStats As SimpleCutset = GetSelectedCutset(Of SimpleCutset)(gridCurrSimpleTerms)
         With cmsItemCurrSimpleShowAllMsgs
@@ -194,7 +194,7 @@ Partial Public Class frmEditSOSFunctionEquations
     ''' </summary>
     Private Sub cmsFuncs_Opening(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles cmsFuncs.Opening
 
-        Dim numSel As Integer = UtilFuncs.SelectedRowCount(gridFuncs, False)
+        Dim numSel As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridFuncs, False)
 
         ' Visualizing MOP effects works on one function, so any other count, zero included,
         ' disables it.
@@ -367,7 +367,7 @@ Partial Public Class frmEditSOSFunctionEquations
         ' The selection is counted when Delete goes down, and the progress trackers are reset
         ' to that count so the deletion can report against it.
         If e.KeyCode = Keys.Delete Then
-            Dim numSelected As Integer = UtilFuncs.SelectedRowCount(gridCurrSimpleTerms, True)
+            Dim numSelected As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridCurrSimpleTerms, True)
             _opProg.Reset(numSelected, 0)
             ResetGeneralProgressBar(numSelected, 0, 0, True, 0, "Deleting")
         End If
@@ -392,7 +392,7 @@ Partial Public Class frmEditSOSFunctionEquations
             ' The payload is the selected bound items, not row indices. Only Copy is allowed,
             ' so the source grid keeps its rows. DoDragDrop does not return until the drag
             ' ends.
-            gridCurrSimpleTerms.DoDragDrop(UtilFuncs.GetSelectedBoundRowItems(Of SimpleCutset)(gridCurrSimpleTerms, True), DragDropEffects.Copy)
+            gridCurrSimpleTerms.DoDragDrop(C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of SimpleCutset)(gridCurrSimpleTerms, True), DragDropEffects.Copy)
         End If
 
     End Sub
@@ -456,7 +456,7 @@ Partial Public Class frmEditSOSFunctionEquations
         ' The progress count is taken from this grid's selection at the time the key is
         ' pressed.
         If e.KeyCode = Keys.Delete Then
-            Dim numSelected As Integer = UtilFuncs.SelectedRowCount(gridPotSimpleTerms, True)
+            Dim numSelected As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridPotSimpleTerms, True)
             _opProg.Reset(numSelected, 0)
             ResetGeneralProgressBar(numSelected, 0, 0, True, 0, "Deleting")
         End If
@@ -475,7 +475,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         If _inDragMode Then
             ' This starts a copy-only drag of the selected potential simple cutsets.
-            gridPotSimpleTerms.DoDragDrop(UtilFuncs.GetSelectedBoundRowItems(Of SimpleCutset)(gridPotSimpleTerms, True), DragDropEffects.Copy)
+            gridPotSimpleTerms.DoDragDrop(C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of SimpleCutset)(gridPotSimpleTerms, True), DragDropEffects.Copy)
         End If
 
     End Sub
@@ -543,7 +543,7 @@ Partial Public Class frmEditSOSFunctionEquations
         If e.KeyCode = Keys.Delete Then
             ' The selection is counted before deletion so progress has a total to report
             ' against.
-            Dim numSelected As Integer = UtilFuncs.SelectedRowCount(gridCurrParTerms, True)
+            Dim numSelected As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridCurrParTerms, True)
             _opProg.Reset(numSelected, 0)
             ResetGeneralProgressBar(numSelected, 0, 0, True, 0, "Deleting")
         End If
@@ -563,7 +563,7 @@ Partial Public Class frmEditSOSFunctionEquations
         If _inDragMode Then
             ' Dragging from this grid copies the selected parallel cutsets. The source rows
             ' stay in place.
-            gridCurrParTerms.DoDragDrop(UtilFuncs.GetSelectedBoundRowItems(Of ParallelCutset)(gridCurrParTerms, True), DragDropEffects.Copy)
+            gridCurrParTerms.DoDragDrop(C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of ParallelCutset)(gridCurrParTerms, True), DragDropEffects.Copy)
         End If
 
     End Sub
@@ -625,7 +625,7 @@ Partial Public Class frmEditSOSFunctionEquations
         End If
 
         If e.KeyCode = Keys.Delete Then
-            Dim numSelected As Integer = UtilFuncs.SelectedRowCount(gridPotParTerms, True)
+            Dim numSelected As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridPotParTerms, True)
             _opProg.Reset(numSelected, 0)
             ResetGeneralProgressBar(numSelected, 0, 0, True, 0, "Deleting")
         End If
@@ -644,7 +644,7 @@ Partial Public Class frmEditSOSFunctionEquations
 
         If _inDragMode Then
             ' The selected potential parallel cutsets are offered for copy only.
-            gridPotParTerms.DoDragDrop(UtilFuncs.GetSelectedBoundRowItems(Of ParallelCutset)(gridPotParTerms, True), DragDropEffects.Copy)
+            gridPotParTerms.DoDragDrop(C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of ParallelCutset)(gridPotParTerms, True), DragDropEffects.Copy)
         End If
 
     End Sub

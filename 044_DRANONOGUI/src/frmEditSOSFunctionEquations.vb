@@ -1,4 +1,4 @@
-Imports TMO.Logging.Data
+Imports DRANONO.Logging.Data
 Imports C1.Win.C1FlexGrid
 Imports RefCode = TMO.EnumGettable(Of DRANONO.RefCode)
 Imports System.ComponentModel
@@ -10,7 +10,7 @@ Imports Common.Calculations
 
 Imports Common.Logging.GUI
 Imports Common.Identified
-Imports TMO.TMODB
+Imports DRANONO.TMODB
 Imports Common.Identified.GUI
 Imports Common.Serialization
 Imports Common.Undoing

@@ -257,7 +257,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
         C1Common.FlexGrid.UtilFuncs.RegisterGridForTrimOnPaste(gridFuncs)
         C1Common.FlexGrid.UtilFuncs.RegisterGridForTrimOnPaste(gridPerfMeas)
 
-        gridPerfMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridPerfMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
         gridPerfMeas.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
 
         ManageAddPerfMeasButton()
@@ -428,7 +428,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
             AddPerformanceMeasureListeners(args.Item)
         End If
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -449,7 +449,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
             RemovePerformanceMeasureListeners(args.Item)
         End If
 
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
     ''' <summary>
@@ -579,7 +579,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
     ''' </summary>
     Private Sub funcList_SortApplied(ByVal who As ISortable(Of SOSFunction), ByVal args As EventArgs)
         gridFuncs_SelChange()
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     ''' <summary>
@@ -608,7 +608,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
     End Sub
 
     Private Sub perfMeasList_SortApplied(ByVal who As ISortable(Of SOSPerformanceMeasure), ByVal args As EventArgs)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region ' Performance Measures List Event Handlers
@@ -780,7 +780,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
             txtNum2Add_Validating(sender, x)
             If Not x.Cancel Then btnAddNewSOSFunc_Click(sender, e)
             e.Handled = True
-        ElseIf e.KeyChar = ControlChars.Esc Then
+        ElseIf e.KeyChar = ChrW(Keys.Escape) Then
             txtNum2Add.Text = _num2Add.ToString
         End If
     End Sub ' txtNum2Add_KeyPress
@@ -849,7 +849,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
         End Using
         AddPerformanceMeasureListeners(_editPM)
         _editPM = Nothing
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Class ExtData
@@ -860,7 +860,7 @@ Partial Public Class frmEditSOSFunctionPerfMeasures
     ''' Copies go through DropSOSFunction, the same path used by dropping onto the grid.
     ''' </summary>
     Private Sub cmsItemCopyFunc_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmsItemCopyFunc.Click
-        DuplicateItems(gridFuncs, AddressOf DropSOSFunction)
+        DuplicateItems(Of SOSFunction)(gridFuncs, AddressOf DropSOSFunction)
     End Sub
 
     Private Sub cmsItemFuncCopyWithHead_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmsItemFuncCopyWithHead.Click

@@ -1,6 +1,6 @@
 Imports C1.Win.C1FlexGrid
 Imports OSF = TMO.SystemOfSystems.ReliabilityMeasurePrototype
-Imports TMO.Common.GUI
+Imports Common.GUI
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmEditSOSFunctionRelMeasures

@@ -1,5 +1,5 @@
 Imports DRANONO.GUI.Controls
-Imports TMO.SystemOfSystems
+Imports DRANONO.SystemOfSystems
 Imports C1.Win.C1FlexGrid
 
 ''' <summary>
@@ -197,7 +197,7 @@ Public Class frmEditSOSFunctionRelMeasures
         C1Common.FlexGrid.UtilFuncs.RegisterGridForTrimOnPaste(gridRelMeas)
         ' The data map and combo list are assigned after the grids are rebound in the steps
         ' above.
-        gridRelMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+        gridRelMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
         ' This text is built once in the shared constructor from the evaluation mode enum.
         gridRelMeas.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
         ManageAddRelMeasButton()
@@ -542,7 +542,7 @@ Public Class frmEditSOSFunctionRelMeasures
     End Sub
 
     Private Sub relMeasList_SortApplied(ByVal who As Common.Collections.ISortable(Of SOSReliabilityMeasure), ByVal args As EventArgs)
-        Me.SetModified(True)
+        Me.NeedsChecks() = True
     End Sub
 
 
@@ -798,7 +798,7 @@ Public Class frmEditSOSFunctionRelMeasures
         AddReliabilityMeasureListeners(_editRM)
         _editRM = Nothing
         ' The form is marked modified whatever the dialog result was.
-        Me.SetModified(True)
+        Me.NeedsChecks() = True
     End Sub
 
 #End Region

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-Imports TMO.UtilFuncs
+Imports DRANONO.UtilFuncs
 Imports DRANONO.GUI.Controls.UtilFuncs
 
 Imports Common.Application.GUI
@@ -104,9 +104,9 @@ Public Class frmEditSOSModelConstraints
 
         'Add data maps
         gridUserDefCons.Cols("ImprovementType").DataMap =
-            GetEnumDataMap(Of ResponseFunctionProxy(Of ModelConstraint).ImprovementTypeEnum)("Name", Nothing)
+            GetEnumDataMap(Of ResponseFunctionProxy(Of ModelConstraint).ImprovementTypeEnum)("Name")
         gridPreDefCons.Cols("ImprovementType").DataMap =
-            GetEnumDataMap(Of ResponseFunctionProxy(Of ModelConstraint).ImprovementTypeEnum)("Name", Nothing)
+            GetEnumDataMap(Of ResponseFunctionProxy(Of ModelConstraint).ImprovementTypeEnum)("Name")
 
         'register the proxy tags
         RegisterProxyTag(PRE_DEF_TAG, True, gridPreDefCons)
@@ -936,7 +936,7 @@ Public Class frmEditSOSModelConstraints
         ' all.
         Dim myPack As New UndoPack("Add " & MakePluralPhrase("Constraint", _numUserDefCon2Add, False, True) &
                                    " to " & MakePluralPhrase("selected Model", checkedModels.Count, False, True) & ".",
-                                   ICompoundUndoable.BehaviorType.Undo)
+                                   ICompoundUndoable.BehaviorType.Sequential)
 
         'run through the user defined constraints to try to add
         Dim baseName As String = "Constraint"
@@ -952,9 +952,9 @@ Public Class frmEditSOSModelConstraints
             For Each mdl In checkedModels
                 'create a new constraint
                 mdl.UserDefinedConstraints.Add(New ModelConstraint(mdl, uniqueName, "",
-                                                                   ImprovementType.None, True,
+                                                                   ImprovementType.MAXIMIZE, True,
                                                                    True, False,
-                                                                   ResponseFunction.EvaluationModeEnum.Fitness), myPack)
+                                                                   ResponseFunction.EvaluationModeEnum.Internal), myPack)
 
                 'update the progress bar
                 sspbProgress.Value += 1
@@ -988,7 +988,7 @@ Public Class frmEditSOSModelConstraints
         Dim proto As ToolStripMenuItem = DirectCast(sender, ToolStripMenuItem)
         Dim item As StringIDToolStripMenuItem(Of Model.ConstraintPrototype) = DirectCast(sender, StringIDToolStripMenuItem(Of Model.ConstraintPrototype))
         Dim selection As IReadOnlyCollection(Of Model) = GetCheckedModels("Selection")
-        Dim sharedEntityPack As UndoPack = New UndoPack(ICompoundUndoable.BehaviorType.Undo)
+        Dim sharedEntityPack As UndoPack = New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
         Dim addedCount As Integer = 0
         For Each mdl As Model In selection

@@ -528,7 +528,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
     Private Sub gridNecDeps_SelChange(sender As Object, e As EventArgs) Handles gridNecDeps.SelChange
         ' SelChange also fires when the selection set has not changed. Comparing row indexes
         ' avoids rebuilding the term grid in that case. Nothing means this is the first change.
-        If (_selNecDepRows Is Nothing OrElse Not ItemListEquality(_selNecDepRows, SelectedRows(gridNecDeps, False), RowIndexComparer.INSTANCE)) Then
+        If (_selNecDepRows Is Nothing OrElse Not Common.Collections.UtilFuncs.ItemListEquality(_selNecDepRows, SelectedRows(gridNecDeps, False), RowIndexComparer.INSTANCE)) Then
             ManageDeleteNecDepsButton()
             ManageAddNecTermsButton()
             NeedsProxyReload(NEC_DEP_TERMS_TAG) = True
@@ -541,7 +541,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
     End Sub
 
     Private Sub gridObvDeps_SelChange(sender As Object, e As EventArgs) Handles gridObvDeps.SelChange
-        If (_selObvDepRows Is Nothing OrElse Not ItemListEquality(_selObvDepRows, SelectedRows(gridObvDeps, False), RowIndexComparer.INSTANCE)) Then
+        If (_selObvDepRows Is Nothing OrElse Not Common.Collections.UtilFuncs.ItemListEquality(_selObvDepRows, SelectedRows(gridObvDeps, False), RowIndexComparer.INSTANCE)) Then
             ManageDeleteObvDepsButton()
             ManageAddObvTermsButton()
             NeedsProxyReload(OBV_DEP_TERMS_TAG) = True
@@ -1119,7 +1119,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
 
             ' A single UndoPack holds the additions to every model, so one undo reverts them all.
             ' The progress maximum is one step per model.
-            Dim pck As New UndoPack("Add a Necessitation Suboption Dependency to " & MakePluralPhrase("selected Model", selMdls.Count, False, True) & ".", ICompoundUndoable.BehaviorType.DOS)
+            Dim pck As New UndoPack("Add a Necessitation Suboption Dependency to " & MakePluralPhrase("selected Model", selMdls.Count, False, True) & ".", ICompoundUndoable.BehaviorType.Sequential)
 
             Dim name As String = GenerateTempName(Of ModelSuboptionDependency)("Necessitation Suboption Dependency", 1, sibs, False, False)
             sslStatus.Text = "Adding """ + name + """"
@@ -1178,7 +1178,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
 
         With gridModels.Rows
 
-            Dim pck As New UndoPack("Add an Obviation Suboption Dependency to " & MakePluralPhrase("selected Model", selMdls.Count, False, True) & ".", ICompoundUndoable.BehaviorType.DOS)
+            Dim pck As New UndoPack("Add an Obviation Suboption Dependency to " & MakePluralPhrase("selected Model", selMdls.Count, False, True) & ".", ICompoundUndoable.BehaviorType.Sequential)
 
             Dim name As String = GenerateTempName(Of ModelSuboptionDependency)("Obviation Suboption Dependency", 1, sibs, False, False)
             sslStatus.Text = "Adding """ + name + """"
@@ -1245,7 +1245,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
         ResetGeneralProgressBar(depCount, 0, 0, True, 1000, "Adding")
 
         With depGrid.Rows
-            Dim pck As New UndoPack("Add a term to " & MakePluralPhrase(" selected dependency", depCount, False, True) & ".", ICompoundUndoable.BehaviorType.DOS)
+            Dim pck As New UndoPack("Add a term to " & MakePluralPhrase(" selected dependency", depCount, False, True) & ".", ICompoundUndoable.BehaviorType.Sequential)
 
             ' The name is checked against terms of all selected dependencies, so every new term
             ' shares one name.
@@ -1321,7 +1321,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
         Next
 
         Dim pck As New UndoPack("Remove " & MakePluralPhrase("Dependency Term", terms, False, True) & " in " & MakePluralPhrase("Dependency", deps, False, True) _
-                                + " across " & MakePluralPhrase("Model", dep_tgts, False, True) & ".", ICompoundUndoable.BehaviorType.DOS)
+                                + " across " & MakePluralPhrase("Model", dep_tgts, False, True) & ".", ICompoundUndoable.BehaviorType.Sequential)
 
         ResetGeneralProgressBar(top_terms, 0, 0, True, 1000, "Deleting")
 

@@ -14,7 +14,7 @@ Imports Common.Logging
 Imports Common.Application
 Imports Common.Identified
 Imports C1.Win.C1FlexGrid
-Imports TMO.UtilFuncs
+Imports DRANONO.UtilFuncs
 Imports C1Common.FlexGrid.UtilFuncs
 
 Partial Public Class frmEditSOSModelTechnologyOptions
@@ -557,7 +557,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
 
     Protected Sub DelSubOpts()
         'get the list of options
-        Dim toDel As IReadOnlyCollection(Of ModelTechnologySuboptionProxy) = Me.GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
+        Dim toDel As IReadOnlyCollection(Of ModelTechnologySuboptionProxy) = GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
 
         'check to make sure items are selected
         If toDel.Count = 0 Then

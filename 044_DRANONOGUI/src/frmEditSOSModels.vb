@@ -211,7 +211,7 @@ Public Class frmEditSOSModels
 
         ' Builds the pipe-separated combo list, for example "a|b|", with a trailing separator
         ' after the last unit.
-        For Each val In DRANONO.SystemOfSystems.ALLOWED_DURATION_UNITS
+        For Each val As Object In DRANONO.SystemOfSystems.ALLOWED_DURATION_UNITS
             units &= val.ToString & "|"
         Next
 
@@ -259,7 +259,7 @@ Public Class frmEditSOSModels
     Private Sub mySOS_ChangedMultiplicity(who As SystemOfSystems, args As ModifiedDependentValueWithUndoEventArgs(Of Model, Integer)) Handles mySOS.ChangedModelMultiplicty
         ' The list index plus the fixed rows gives the grid row to repaint.
         gridModels.Rows(who.Models.IndexOf(args.Dependent) + gridModels.Rows.Fixed).Invalidate()
-        ChangePending(False, True, True, False) = True
+        NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -420,7 +420,7 @@ Public Class frmEditSOSModels
             gridModels.Col = gridModels.Cols("StringID").Index
         End If
 
-        ChangePending(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -435,7 +435,7 @@ Public Class frmEditSOSModels
     Private Sub mySOS_RemovedModel(who As SystemOfSystems, args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedModel
         RemoveModelListeners(args.Item)
         UndoStack.Push(args.UndoPack)
-        ChangePending(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemoveModelCanceled(who As SystemOfSystems, args As ModifyListCanceledEventArgs(Of Model)) Handles mySOS.RemoveModelCanceled
@@ -599,7 +599,7 @@ Public Class frmEditSOSModels
 
         ' Set whatever the dialog result, since the wizard can change the model before it is
         ' cancelled.
-        ChangePending(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub OnResetChangeDetector(cd As SimpleEqualityChangeDetector(Of Model))
@@ -699,7 +699,7 @@ Public Class frmEditSOSModels
     End Sub
 
     Private Sub modelList_SortApplied(who As ISortable(Of Model), args As EventArgs)
-        ChangePending(False, True, True, False) = True
+        NeedsChecks(False, True, True, False) = True
     End Sub
 
     Private Sub txtNum2Add_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txtNum2Add.KeyPress

@@ -178,7 +178,7 @@ Public Class frmEditSOSResources
             ' stack.
             resUndoStack.ClearRedos()
             UndoStack.Merge(resUndoStack)
-            Me(False, True, True, True) = True
+            Me.NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
@@ -430,7 +430,7 @@ Public Class frmEditSOSResources
     ''' Passed as the sort-applied callback when the grid is rebound.
     ''' </summary>
     Private Sub resList_SortApplied(who As ISortable(Of SOSResource), args As EventArgs)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region  ' Applying Sorts to Resource List

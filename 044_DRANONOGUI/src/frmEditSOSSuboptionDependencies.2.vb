@@ -1,10 +1,10 @@
-Imports DRANONO.Common.Identified.GUI
+Imports Common.Identified.GUI
 Imports DRANONO.Serialization
 Imports DRANONO.IO.Serialization
 Imports DRANONO.DB
 Imports DRANONO.Curves.GUI
 Imports DRANONO.DRANONOMath.Curves
-Imports DRANONO.Common.GUI
+Imports Common.GUI
 Imports DRANONO.Reflection
 Imports DRANONO.Logging
 Imports DRANONO.OS.OSM

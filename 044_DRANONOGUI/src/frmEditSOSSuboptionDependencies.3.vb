@@ -250,7 +250,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         ' grid's own sort, and AfterSort is called directly so this sort lands on the undo stack
         ' like any other.
         If e.Col = targIndex Then
-            s.Sort(New TargetOptionComparer(Of NecessitationSOSSuboptionDependency)(e.Order), SortType.Custom)
+            s.Sort(New TargetOptionComparer(Of NecessitationSOSSuboptionDependency)(e.Order), SortType.Default)
             e.Handled = True
             gridNecSuboptDep_AfterSort(sender, e)
         End If
@@ -273,7 +273,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         _obvDepSortUndo = New UndoableSort(Of ObviationSOSSuboptionDependency)(s, "Sort obviation dependency list by """ & gridObvSuboptDep.Cols(e.Col).Caption & """ (" & e.Order.ToString & ")")
         Dim targIndex As Integer = gridObvSuboptDep.Cols("TargetOption").Index
         If e.Col = targIndex Then
-            s.Sort(New TargetOptionComparer(Of ObviationSOSSuboptionDependency)(e.Order), SortType.Custom)
+            s.Sort(New TargetOptionComparer(Of ObviationSOSSuboptionDependency)(e.Order), SortType.Default)
             e.Handled = True
             gridObvSuboptDep_AfterSort(sender, e)
         End If

@@ -135,7 +135,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
             ' single compound undo step.
             Dim upack As New UndoPack(
                 "Edit the contents of " & term.GetTypeAndIDString() & " of " &
-                sod.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.Normal)
+                sod.GetTypeAndIDString() & ".", ICompoundUndoable.BehaviorType.Sequential)
             ' Clearing before adding leaves the term holding exactly the chosen suboptions. An
             ' OK with nothing chosen leaves the term empty.
             term.Suboptions.Clear(upack)

@@ -11,9 +11,9 @@ Imports Common.Events
 Imports Common.Identified
 Imports Common.Logging
 Imports Common.Undoing
-Imports TMO.Commands
-Imports TMO.Identified
-Imports TMO.Systems
+Imports DRANONO.Commands
+Imports DRANONO.Identified
+Imports DRANONO.Systems
 Imports TMOForm.Utilities
 
 
@@ -109,7 +109,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
     Handles btnAddNewNecDep.Click, cmsItemAddNecDep.Click
         Dim nsds As IList(Of NecessitationSOSSuboptionDependency) = GetNecDepGridDataSource()
         Dim newName As String = _
-            UtilFuncs.GenerateTempName(Of NecessitationSOSSuboptionDependency) _
+            Common.Identified.UtilFuncs.GenerateTempName(Of NecessitationSOSSuboptionDependency) _
                 ("Necessitates Suboption Dependency", 1, nsds, False, False)
         Dim nsd As New NecessitationSOSSuboptionDependency(SystemOfSystems, newName)
         Dim utils As New Utilities(New UndoStack, New NullChangeDetector, _
@@ -236,7 +236,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         RebuildNecTermsGridCols()
         RebuildObvTermsGridCols()
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub soDep_AddedDependencyTerm(ByVal who As SuboptionDependency, _
@@ -247,7 +247,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         ' undo stack.
         AddDependencyTermHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub soDep_RemovedDependencyTerm(ByVal who As SuboptionDependency, _
@@ -258,14 +258,14 @@ Partial Public Class frmEditSOSSuboptionDependencies
         ' here.
         RemoveDependencyTermHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub soDep_ChangedTargetSuboption(ByVal who As SuboptionDependency, _
     ByVal args As ModifiedValueWithUndoEventArgs(Of TechnologySuboption))
         ' A target change only records undo. The term grids are not rebuilt here.
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region 'General term grid
@@ -283,7 +283,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         gridObvSuboptDep.Col = gridObvSuboptDep.Cols("StringID").Index
         AddObvDepHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedObviationSuboptionDependency(ByVal who As SystemOfSystems, _
@@ -293,7 +293,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         ' paths instead.
         RemoveObvDepHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_AddedNecessitationSuboptionDependency(ByVal who As SystemOfSystems, _
@@ -303,7 +303,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         gridNecSuboptDep.Col = gridNecSuboptDep.Cols("StringID").Index
         AddNecDepHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedNecessitationSuboptionDependency(ByVal who As SystemOfSystems, _
@@ -311,7 +311,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
     Handles mySOS.RemovedNecessitationSuboptionDependency
         RemoveNecDepHandlers(args.Item)
         UndoStack.Push(args.UndoPack)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
 
     End Sub
 

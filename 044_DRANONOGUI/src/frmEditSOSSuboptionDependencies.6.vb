@@ -786,11 +786,11 @@ Partial Public Class frmEditSOSSuboptionDependencies
   Private Sub cmsItemCopyNecDep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemCopyNecDep.Click
     ' Duplicating reuses the drop routine as its add step, so duplicates follow the same cloning
     ' and naming rules as dropped items.
-    DuplicateItems(gridNecSuboptDep, AddressOf DropNecDep)
+    DuplicateItems(Of NecessitationSOSSuboptionDependency)(gridNecSuboptDep, AddressOf DropNecDep)
   End Sub
 
   Private Sub cmsItemCopyObvDep_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemCopyObvDep.Click
-    DuplicateItems(gridObvSuboptDep, AddressOf DropObvDep)
+    DuplicateItems(Of ObviationSOSSuboptionDependency)(gridObvSuboptDep, AddressOf DropObvDep)
   End Sub
 
 #End Region
@@ -798,7 +798,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
 
   Private Sub cmsItemCopyObvTerm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemCopyObvTerm.Click
     ' Terms are duplicated into whichever obviation dependency is selected when each one is added.
-    DuplicateItems(gridObvTerms, AddressOf DropObvDepTerm)
+    DuplicateItems(Of SuboptionDependencyTerm)(gridObvTerms, AddressOf DropObvDepTerm)
   End Sub
 
 #End Region
@@ -807,7 +807,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
   Private Sub cmsItemCopyNecTerm_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemCopyNecTerm.Click
     ' Terms are duplicated into whichever necessitation dependency is selected when each one is
     ' added.
-    DuplicateItems(gridNecTerms, AddressOf DropNecDepTerm)
+    DuplicateItems(Of SuboptionDependencyTerm)(gridNecTerms, AddressOf DropNecDepTerm)
   End Sub
 
 #End Region
@@ -821,7 +821,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
   ''' </summary>
   Private Sub gridSuboptDep_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridNecSuboptDep.MouseDoubleClick, gridObvSuboptDep.MouseDoubleClick
     ' Right and middle double clicks do nothing.
-    If e.Button <> Windows.Forms.MouseButtons.Left Then Return
+    If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
 
     Dim grid As C1FlexGrid = CType(sender, C1FlexGrid)
     ' The hit row is passed as a grid row, fixed rows included, to GetSuboptDep.
@@ -838,7 +838,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
   ''' cell is clicked on a necessitation suboption dependency term grid.
   ''' </summary>
   Private Sub gridNecDepTerm_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridNecTerms.MouseDoubleClick
-    If e.Button <> Windows.Forms.MouseButtons.Left Then Return
+    If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
 
     Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridNecTerms.HitTest(e.X, e.Y)
     ' The caption must match exactly. Renaming the column caption turns off this double click.
@@ -852,7 +852,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
   ''' cell is clicked on a obviation suboption dependency term grid.
   ''' </summary>
   Private Sub gridObvDepTerm_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridObvTerms.MouseDoubleClick
-    If e.Button <> Windows.Forms.MouseButtons.Left Then Return
+    If e.Button <> System.Windows.Forms.MouseButtons.Left Then Return
 
     Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridObvTerms.HitTest(e.X, e.Y)
     ' Same exact caption match as the necessitation term grid.

@@ -1,7 +1,7 @@
-Imports TMO.Common.Application.GUI
+Imports Common.Application.GUI
 Imports Rack = TMO.CustomControls.RackPanel
 Imports PS = TMO.Common.Util.GettableSettableStrings(Of System.Drawing.Point)
-Imports TMO.Common
+Imports Common
 
 Partial Public Class frmEditSOSTechnologyAreas
 
@@ -890,7 +890,7 @@ Partial Public Class frmEditSOSTechnologyAreas
         gridTecVars.MouseMove, gridTecAreas.MouseMove, gridTecOpts.MouseMove
         Dim grid As C1.Win.C1FlexGrid.C1FlexGrid = DirectCast(sender, C1.Win.C1FlexGrid.C1FlexGrid)
         ' Tooltip text comes from the table registered for this grid.
-        C1Common.UtilFuncs.HandleAllToolTip(grid, _propDescs(grid), toolTip, , e, True)
+        C1Common.UtilFuncs.HandleAllToolTip(grid, _propDescs(grid), toolTip, GRID_ERROR_ICON_WIDTH, e, True)
     End Sub
 
     Private Sub gridTecOpts_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridTecOpts.BeforeSort
@@ -1219,7 +1219,7 @@ Partial Public Class frmEditSOSTechnologyAreas
 
         Dim selOpts As Common.Collections.IReadOnlyCollection(Of SOSTechnologyOption) = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItems(Of SOSTechnologyOption)(gridAvailOpts, True)
         If selOpts.Count = 0 Then Exit Sub
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Add " & selOpts.Count & " selected options into " & curArea.GetTypeAndIDString(), Common.Undoing.ICompoundUndoable.BehaviorType.Ancestor)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Add " & selOpts.Count & " selected options into " & curArea.GetTypeAndIDString(), Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
         For Each opt As SOSTechnologyOption In selOpts
             curArea.SOSOptions.Add(opt, undoPack)
         Next

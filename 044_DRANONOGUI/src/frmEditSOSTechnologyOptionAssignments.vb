@@ -115,23 +115,23 @@ Partial Public Class frmEditSOSTechnologyOptionAssignments
         Me.AddTecOptListeners(args.Item)
         Me.RebuildTecOptCols()
         Me.SetAllCellStyles()
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedTechnologyOptions(ByVal who As SystemOfSystems,
                                                ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) Handles mySOS.RemovedTechnologyOption
         Me.RemoveTecOptListeners(args.Item)
         Me.RebuildTecOptCols()
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_AddedModel(ByVal who As SystemOfSystems, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedModel
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedModel(ByVal who As SystemOfSystems,
                                    ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedModel
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region
@@ -293,7 +293,7 @@ Partial Public Class frmEditSOSTechnologyOptionAssignments
     Private Sub model_ChangedSharedTechnologyOption(ByVal who As Model,
                                                     ByVal args As ModifiedListWithUndoEventArgs(Of SharedModelTechnologyOption))
         Me.RefreshData(who, args.Item.Parent)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub
 

@@ -419,7 +419,7 @@ Public Class frmEditSOSTechnologyOptions
                 UndoStack.Merge(stck)
             End If
 
-            [Set](False, True, True, True) = True
+            NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
@@ -463,7 +463,7 @@ Public Class frmEditSOSTechnologyOptions
             gridTecOpts.Row = gridTecOpts.Rows.Fixed + args.Index
             gridTecOpts.Col = gridTecOpts.Cols("StringID").Index
         End If
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -476,7 +476,7 @@ Public Class frmEditSOSTechnologyOptions
                                               ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) _
          Handles mySOS.RemovedTechnologyOption
         RemoveTecOptListeners(args.Item)
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -583,7 +583,7 @@ Public Class frmEditSOSTechnologyOptions
             gridSubopts.Col = gridSubopts.Cols("StringID").Index
         End If
         UndoStack.Push(args.UndoPack)
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub tecOpt_AddSuboptCanceled(ByVal who As SOSTechnologyOption, ByVal args As ModifyListCanceledEventArgs(Of SOSTechnologySuboption))
@@ -593,7 +593,7 @@ Public Class frmEditSOSTechnologyOptions
     Private Sub tecOpt_RemovedSuboption(ByVal who As SOSTechnologyOption, ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologySuboption))
         RemoveSuboptListeners(args.Item)
         ManageEditSuboptionProbButton()
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -612,7 +612,7 @@ Public Class frmEditSOSTechnologyOptions
     ''' </summary>
     Private Sub subOpt_AddedSuboptionVariant(who As SOSTechnologySuboption, args As ModifiedListWithUndoEventArgs(Of SOSTechnologySuboptionVariant))
         AddSuboptListeners(args.Item)
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -622,7 +622,7 @@ Public Class frmEditSOSTechnologyOptions
 
     Private Sub subOpt_RemovedSuboptionVariant(who As SOSTechnologySuboption, args As ModifiedListWithUndoEventArgs(Of SOSTechnologySuboptionVariant))
         RemoveSuboptListeners(args.Item)
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -876,7 +876,7 @@ Public Class frmEditSOSTechnologyOptions
     ''' </summary>
     Private Sub tecOptList_SortApplied(ByVal who As ISortable(Of SOSTechnologyOption), ByVal args As EventArgs)
         RebindSuboptGrid()
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub gridSubopts_BeforeSort(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.SortColEventArgs) Handles gridSubopts.BeforeSort
@@ -900,7 +900,7 @@ Public Class frmEditSOSTechnologyOptions
     End Sub
 
     Private Sub subOptList_SortApplied(ByVal who As ISortable(Of SOSTechnologySuboption), ByVal args As EventArgs)
-        [Set](False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub txtNumOpt2Add_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtNumOpt2Add.KeyPress
@@ -969,7 +969,7 @@ Public Class frmEditSOSTechnologyOptions
                 UndoStack.Merge(stck)
             End If
 
-            [Set](False, True, True, True) = True
+            NeedsChecks(False, True, True, True) = True
         End If
     End Sub
 
@@ -1096,7 +1096,7 @@ Public Class frmEditSOSTechnologyOptions
                 Dim insInd = bscOption.SOSSuboptions.IndexOf(subOpt)
                 Dim newVars = manager.AllBridgeSuboptions
                 Dim varList = bscOption.SOSSuboptions
-                Dim undoP As New UndoPack("Install bridge buy suboption variants for " & subOpt.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Serial)
+                Dim undoP As New UndoPack("Install bridge buy suboption variants for " & subOpt.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Sequential)
 
                 'insert any new variant
                 For Each [variant] As SOSTechnologySuboptionVariant In newVars
@@ -1125,7 +1125,7 @@ Public Class frmEditSOSTechnologyOptions
                     varList.Remove(variantGuid, undoP)
                 Next
             End If
-            [Set](False, True, True, False) = True
+            NeedsChecks(False, True, True, False) = True
         End If
     End Sub
 
@@ -1182,7 +1182,7 @@ Public Class frmEditSOSTechnologyOptions
                 Dim bs = selTecOpt.BaselineSuboption
                 If bs IsNot Nothing Then
                     ' Assumes grid rows follow the order of the option's Suboptions list.
-                    Dim ind = selTecOpt.Suboptions.IndexOf(bs) + gridSubopts.Rows.Fixed
+                    Dim ind = CType(selTecOpt.Suboptions, Common.Collections.IReadOnlyList(Of TechnologySuboption)).IndexOf(bs) + gridSubopts.Rows.Fixed
                     With gridSubopts.Rows
                         ' The bounds check guards against a stale row count, and the EndsWith test
                         ' keeps repeated changes from adding a second "*".

@@ -166,9 +166,9 @@ Partial Public Class frmEditSOSTechnologySuboption
         RemoveAllEqModListeners()
 
         'release contents of each grid to avoid dispose problems from C1
-        RebindGrid(gridFuncs, Nothing, Nothing, AddressOf funcList_SortApplied)
-        RebindGrid(gridCons, Nothing, Nothing, AddressOf conList_SortApplied)
-        RebindGrid(gridRess, Nothing, Nothing, AddressOf resList_SortApplied)
+        RebindGrid(Of SOSFunction)(gridFuncs, Nothing, Nothing, AddressOf funcList_SortApplied)
+        RebindGrid(Of SOSConstraint)(gridCons, Nothing, Nothing, AddressOf conList_SortApplied)
+        RebindGrid(Of SOSResource)(gridRess, Nothing, Nothing, AddressOf resList_SortApplied)
         UnbindEqModsGrid()
 
         'gridProbs must be cleared before SOSTechnologyOptionBindingSource as it contains a binding source that is a child of the Option
@@ -266,7 +266,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
         Dim column As Column = gridFuncEqMods.Cols("EquationTermNoBind")
 
-        Dim f As Func = eqMod.Function
+        Dim f As [Function] = eqMod.Function
         Dim c As Cutset = eqMod.Cutset
 
         ' With no function or no cutset the term list is empty, so no term can be picked.
@@ -387,7 +387,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     Private Sub RebindConImplEffectsGrid()
         Dim timeframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe()
-        RebindGrid(gridConImplEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Ascending), Nothing, Nothing)
+        RebindGrid(gridConImplEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Default), Nothing, Nothing)
         ' Captions start at the first non-fixed row and follow the timeframe in ascending order,
         ' one row per date.
         Dim colIndex As Integer = gridConImplEffs.Rows.Fixed
@@ -399,7 +399,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     Private Sub RebindConSustEffectsGrid()
         Dim timeframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe()
-        RebindGrid(gridConSustEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Ascending), Nothing, Nothing)
+        RebindGrid(gridConSustEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Default), Nothing, Nothing)
         Dim colIndex As Integer = gridConSustEffs.Rows.Fixed
         For Each dt As Date In timeframe
             gridConSustEffs.Rows(colIndex).Caption = dt.ToShortDateString()
@@ -409,7 +409,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     Private Sub RebindConSalvEffectsGrid()
         Dim timeframe As IReadOnlySortedIndexSet(Of Date) = mySuboption.EnumerateTimeframe()
-        RebindGrid(gridConSalvEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Ascending), Nothing, Nothing)
+        RebindGrid(gridConSalvEffs, New KeyIsValueObservableKeyedBindingList(Of Date)(timeframe, 0, SortType.Default), Nothing, Nothing)
         Dim colIndex As Integer = gridConSalvEffs.Rows.Fixed
         For Each dt As Date In timeframe
             gridConSalvEffs.Rows(colIndex).Caption = dt.ToShortDateString()
@@ -430,7 +430,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     ''' <summary>tests the catalog entry then updates the indicators and tooltips</summary>
     Private Function UpdateConGridRowErrors(Optional ByVal errLog As Log = Nothing) As Log
         ' A tester is created for the current suboption on each call.
-        Dim dataTester As Func(Of Constraint, Log) = AddressOf New MySOSDataTester(mySuboption).TestCon
+        Dim dataTester As Func(Of Constraint, Log) = AddressOf New MySOSDataTester(mySuboption).Test
         Dim validityLog As Log = UpdateRowErrors(Of Constraint)(gridCons, dataTester, True, False)
         ' An index of -1 clears the tab icon; otherwise the tab shows the icon for the most
         ' serious logged category.
@@ -440,7 +440,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     ''' <summary>tests the catalog entry then updates the indicators and tooltips</summary>
     Private Function UpdateResourceGridRowErrors(Optional ByVal errLog As Log = Nothing) As Log
-        Dim dataTester As Func(Of Resource, Log) = AddressOf New MySOSDataTester(mySuboption).TestRes
+        Dim dataTester As Func(Of Resource, Log) = AddressOf New MySOSDataTester(mySuboption).Test
         Dim validityLog As Log = UpdateRowErrors(Of Resource)(gridRess, dataTester, True, False)
         cdtpResEffs.ImageIndex = If(validityLog.IsEmpty, -1, validityLog.MostSeriousEntryCategory)
         Return errLog.Merge(validityLog)
@@ -448,7 +448,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     ''' <summary>tests the catalog entry then updates the indicators and tooltips</summary>
     Private Function UpdateEqModGridRowErrors(Optional ByVal errLog As Log = Nothing) As Log
-        Dim dataTester As Func(Of EquationModification, Log) = AddressOf New MySOSDataTester(mySuboption).TestEqMod
+        Dim dataTester As Func(Of EquationModification, Log) = AddressOf New MySOSDataTester(mySuboption).Test
         Dim validityLog As Log = UpdateRowErrors(Of EquationModification)(gridFuncEqMods, dataTester, True, False)
         tpEqMods.ImageIndex = If(validityLog.IsEmpty, -1, validityLog.MostSeriousEntryCategory)
         ' The function-effects tab mirrors the icon of the equation-modification tab.

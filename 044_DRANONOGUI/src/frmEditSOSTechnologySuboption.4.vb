@@ -301,7 +301,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 			Dim ascending As ListSortDirection = If(e.Order = C1.Win.C1FlexGrid.SortFlags.Descending, ListSortDirection.Descending, ListSortDirection.Ascending)
 			' The term column is sorted here instead of by the grid: modifications are
 			' compared by EQ_TERM_PROP using StringIdentifiedComparer.
-			list.Sort(New PropertyComparer(Of EquationModification)(EQ_TERM_PROP, ascending, StringIdentifiedComparer(Of IEquationTerm).INSTANCE, False), SortType.ListAndMembers)
+			list.Sort(New PropertyComparer(Of EquationModification)(EQ_TERM_PROP, ascending, StringIdentifiedComparer(Of IEquationTerm).INSTANCE, False), SortType.Default)
 			' Raise the after sort event manually
 			e.Handled = True
 			' With Handled set, the grid does not sort this column itself. Calling AfterSort
@@ -318,7 +318,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 	End Sub
 
 	Private Sub eqModList_SortApplied(who As ISortable(Of EquationModification), args As EventArgs)
-		Me(False, True, True, False) = True
+		Me.NeedsChecks(False, True, True, False) = True
 	End Sub
 
 #End Region
@@ -374,7 +374,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 	''' <remarks></remarks>
 	Private Function GetConSustEffectDates(rowIndex As Integer, colIndex As Integer) As Pair(Of Date, Date)
 		' Out-of-range cells return a Date.MinValue pair. Callers test only First.
-		Return If(Not IsSustEffectDateCell(rowIndex, colIndex), UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), UtilFuncs.MakePair(Of Date, Date)(GetConSustEffectRowDate(rowIndex), GetConSustEffectColDate(colIndex)))
+		Return If(Not IsSustEffectDateCell(rowIndex, colIndex), Common.Util.UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), Common.Util.UtilFuncs.MakePair(Of Date, Date)(GetConSustEffectRowDate(rowIndex), GetConSustEffectColDate(colIndex)))
 	End Function
 
 
@@ -386,7 +386,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 	''' <returns>First will be implementation date, second will be use date</returns>
 	''' <remarks></remarks>
 	Private Function GetConSalvEffectDates(rowIndex As Integer, colIndex As Integer) As Pair(Of Date, Date)
-		Return If(Not IsSalvEffectDateCell(rowIndex, colIndex), UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), UtilFuncs.MakePair(Of Date, Date)(GetConSalvEffectRowDate(rowIndex), GetConSalvEffectColDate(colIndex)))
+		Return If(Not IsSalvEffectDateCell(rowIndex, colIndex), Common.Util.UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), Common.Util.UtilFuncs.MakePair(Of Date, Date)(GetConSalvEffectRowDate(rowIndex), GetConSalvEffectColDate(colIndex)))
 	End Function
 
 	''' <summary>
@@ -397,7 +397,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 	''' <returns>First will be implementation date, second will be use date</returns>
 	''' <remarks></remarks>
 	Private Function GetConImplEffectDates(rowIndex As Integer, colIndex As Integer) As Pair(Of Date, Date)
-		Return If(Not IsImplEffectDateCell(rowIndex, colIndex), UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), UtilFuncs.MakePair(Of Date, Date)(GetConImplEffectRowDate(rowIndex), GetConImplEffectColDate(colIndex)))
+		Return If(Not IsImplEffectDateCell(rowIndex, colIndex), Common.Util.UtilFuncs.MakePair(Of Date, Date)(Date.MinValue, Date.MinValue), Common.Util.UtilFuncs.MakePair(Of Date, Date)(GetConImplEffectRowDate(rowIndex), GetConImplEffectColDate(colIndex)))
 	End Function
 
 #End Region

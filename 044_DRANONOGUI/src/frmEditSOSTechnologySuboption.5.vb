@@ -195,7 +195,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         If e.Row = 2 Then
             mySuboption.ImplementabilityProbability(GetProbDate(e.Col)) = val
         End If
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region
@@ -220,7 +220,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
     Private Sub mySuboption_AddedConstraintValueEffects(ByVal who As TechnologySuboption, args As SingleValueWithUndoEventArgs(Of Constraint)) Handles mySuboption.AddedConstraintEffects
         UpdateConstraintChecks()
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -238,7 +238,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         ManageConEffGrids()
 
         UpdateConstraintChecks()
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         ' Every effect change raised by the suboption lands on this form's undo stack, whatever
         ' caused it.
         UndoStack.Push(args.UndoPack)
@@ -254,7 +254,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         ManageConEffGrids()
 
         UpdateConstraintChecks()
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -345,11 +345,11 @@ Partial Public Class frmEditSOSTechnologySuboption
         Dim newIndex As Integer = CType(GetConsGridDataSource(), IList).Add(args.Item)
         UpdateConstraintCheck(newIndex + gridCons.Rows.Fixed)
 
-        Me.Dirty(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedConstraint(ByVal who As SystemOfSystems, ByVal args As ModifiedListWithUndoEventArgs(Of SOSConstraint)) Handles mySOS.RemovedConstraint
-        Me.Dirty(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
 #End Region
@@ -385,13 +385,13 @@ Partial Public Class frmEditSOSTechnologySuboption
         ' covers both rows.
         gridProbs.Cols(GetProbabilityColumn(args.Dependent)).Invalidate()
 
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub mySuboption_ChangeUsabilityProbabilityCanceled(ByVal who As TechnologySuboption, args As ModifyDependentValueCanceledEventArgs(Of Date, Double)) Handles mySuboption.ChangeUsabilityProbabilityCanceled, mySuboption.ChangeImplementabilityProbabilityCanceled
         DisplayCancellationReasons(args, True)
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region
@@ -410,7 +410,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         RebuildConImplEffectsRows()
         RebuildConSalvEffectsRows()
         RebuildResourceGantt()
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
     ''' <summary>
@@ -423,7 +423,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         RebuildConImplEffectsRows()
         RebuildConSalvEffectsRows()
         RebuildResourceGantt()
-        Me.Dirty(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 #End Region

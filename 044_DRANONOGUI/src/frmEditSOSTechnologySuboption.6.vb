@@ -501,7 +501,7 @@ Partial Public Class frmEditSOSTechnologySuboption
                gridConSalvEffs.Invalidate()
            End If
 
-           Me.HasUnsavedChanges = True
+           Me.NeedsChecks = True
            UndoStack.Push(args.UndoPack)
        End Sub
 
@@ -510,7 +510,7 @@ Partial Public Class frmEditSOSTechnologySuboption
                gridConImplEffs.Invalidate()
            End If
 
-           Me.HasUnsavedChanges = True
+           Me.NeedsChecks = True
            UndoStack.Push(args.UndoPack)
        End Sub
 
@@ -519,7 +519,7 @@ Partial Public Class frmEditSOSTechnologySuboption
                gridConSustEffs.Invalidate()
            End If
 
-           Me.HasUnsavedChanges = True
+           Me.NeedsChecks = True
            UndoStack.Push(args.UndoPack)
        End Sub
 

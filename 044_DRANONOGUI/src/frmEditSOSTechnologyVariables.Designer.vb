@@ -1,6 +1,6 @@
 Imports C1.Win.C1FlexGrid
 Imports DRANONO.GUI.Controls
-Imports TMO.Time
+Imports DRANONO.Time
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmEditSOSTechnologyVariables

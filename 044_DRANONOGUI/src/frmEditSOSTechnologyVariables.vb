@@ -10,8 +10,8 @@ Imports Common.Logging.GUI
 Imports Common.Logging.UtilFuncs
 Imports Common.Undoing
 Imports Common.Util
-Imports TMO.Time
-Imports TMO.Undoing
+Imports DRANONO.Time
+Imports DRANONO.Undoing
 Imports C1Common.FlexGrid
 Imports DRANONO.GUI.Controls
 
@@ -213,7 +213,7 @@ Partial Public Class frmEditSOSTechnologyVariables
             tecVar.CheckManageableAtAllTimes(log)
             ' Limit values are only checked once every range has limits. Otherwise just the
             ' missing-limit messages are reported.
-            Dim rangeLog As Log = tecVar.CheckHasRangeLimits(Nothing)
+            Dim rangeLog As Log = tecVar.CheckHasRangeLimits(errLog:=Nothing)
             If rangeLog.IsEmpty Then
                 tecVar.CheckAllRangeLimits(rangeLog)
             End If
@@ -444,7 +444,7 @@ Partial Public Class frmEditSOSTechnologyVariables
     End Sub
 
     Private Sub tecVarList_SortApplied(ByVal who As ISortable(Of SOSTechnologyVariable), ByVal args As System.EventArgs)
-        Me(False, True, True, True) = True
+        Me.NeedsChecks(False, True, True, True) = True
     End Sub
 #End Region
 

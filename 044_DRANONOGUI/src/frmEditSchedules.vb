@@ -1,7 +1,7 @@
-Imports TMO.Common.GUI
-Imports TMO.Common.Identified
-Imports TMO.Common.Events
-Imports TMO.Common.Undoing
+Imports Common.GUI
+Imports Common.Identified
+Imports Common.Events
+Imports Common.Undoing
 
 Public Class frmEditSchedules : Inherits TMOForm
 

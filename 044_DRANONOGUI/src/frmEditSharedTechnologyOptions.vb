@@ -435,7 +435,7 @@ Public Class frmEditSharedTechnologyOptions
             End If
 
             ' The form is marked as needing a save whatever the dialog returned.
-            Me.NeedsSaved = True
+            Me.NeedsChecks = True
         End If 'not null
     End Sub
 
@@ -474,7 +474,7 @@ Public Class frmEditSharedTechnologyOptions
             gridTecOpts.Row = newRow
         End If 'single operation
 
-        Me.NeedsSaved = True
+        Me.NeedsChecks = True
         ' Each addition or removal pushes exactly one undo pack onto the form's stack.
         UndoStack.Push(args.UndoPack)
 
@@ -487,7 +487,7 @@ Public Class frmEditSharedTechnologyOptions
 
     Private Sub myModel_RemovedSharedTechnologyOption(ByVal who As Model, ByVal args As ModifiedListWithUndoEventArgs(Of SharedModelTechnologyOption)) Handles myModel.RemovedSharedTechnologyOption
         RemoveTecOptListeners(args.Item)
-        Me.NeedsSaved = True
+        Me.NeedsChecks = True
         UndoStack.Push(args.UndoPack)
 
         UpdateSOSTecOptList()
@@ -547,7 +547,7 @@ Public Class frmEditSharedTechnologyOptions
 
         AddSuboptListeners(subOpt)
 
-        Me.NeedsSaved = True
+        Me.NeedsChecks = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -568,7 +568,7 @@ Public Class frmEditSharedTechnologyOptions
 
         RemoveSuboptListeners(subOpt)
 
-        Me.NeedsSaved = True
+        Me.NeedsChecks = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -748,7 +748,7 @@ Public Class frmEditSharedTechnologyOptions
     Private Sub subOptList_SortApplied(ByVal who As ISortable(Of SharedModelTechnologySuboption), ByVal args As EventArgs)
         ' A suboption sort only marks the model as changed. An option sort refreshes the suboption
         ' grid instead.
-        Me.NeedsSaved = True
+        Me.NeedsChecks = True
     End Sub
 
 #End Region 'Grid related stuff

@@ -4,7 +4,7 @@ Imports Common.Util
 Imports C1.Win.C1FlexGrid
 
 Public Class frmEditSuboptionDependencyApplicability
-    Inherits DRANONO.GUI.DRANONOForm
+    Inherits DRANONO.GUI.TMOForm
 
     Public Sub New()
         MyBase.New()

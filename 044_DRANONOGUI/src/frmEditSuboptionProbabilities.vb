@@ -279,7 +279,7 @@ Public Class frmEditSuboptionProbabilities
     End Sub
 
     Private Sub myOption_ChangedStringID(ByVal who As Common.Identified.IStringIdentified, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of String)) Handles myOption.ChangedStringID
-        Me.Modified = True
+        Me.NeedsChecks = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -441,7 +441,7 @@ Public Class frmEditSuboptionProbabilities
 
     Private Sub subOptList_SortApplied(ByVal who As Common.Collections.ISortable(Of TechnologySuboption), ByVal args As System.EventArgs)
         ' Sorting moves rows, so the styles are recomputed and the form counts as modified.
-        Me.Modified = True
+        Me.NeedsChecks = True
         Me.SetAllCellStyles()
     End Sub
 
@@ -544,7 +544,7 @@ Public Class frmEditSuboptionProbabilities
         ElseIf Me.IsImplProbRow(e.Row) Then
             subOpt.ImplementabilityProbability(Me.GetDate(e.Col)) = CType(e.Value, Double)
         End If
-        Me.Modified = True
+        Me.NeedsChecks = True
     End Sub
 
 #End Region

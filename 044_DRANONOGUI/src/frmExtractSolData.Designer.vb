@@ -69,7 +69,7 @@ Partial Class frmExtractSolData
         Me.ucExtractSolDat.Size = New System.Drawing.Size(811, 539)
         Me.ucExtractSolDat.TabIndex = 4
         Me.ucExtractSolDat.ViewManager = Nothing
-        Me.ucExtractSolDat.ViewType = Global.DRANONO.GUI.Controls.ucExtractSolutionData.ViewTypeEnum.NonDifferntiatedRoadmap
+        Me.ucExtractSolDat.ViewType = Global.DRANONO.GUI.Controls.ucExtractSolutionData.ViewTypeEnum.ALL
         '
         'frmExtractSolData
         '

@@ -1,8 +1,8 @@
-Imports TMO.Common.GUI
-Imports TMO.Common.Identified
-Imports TMO.Common.Events
-Imports TMO.Common.IO
-Imports TMO.Common.Undoing
+Imports Common.GUI
+Imports Common.Identified
+Imports Common.Events
+Imports Common.IO
+Imports Common.Undoing
 
 Public Class frmExtractSolData : Inherits TMOForm
 

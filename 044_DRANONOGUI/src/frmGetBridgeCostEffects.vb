@@ -1,4 +1,4 @@
-Imports TMO.Controls
+Imports DRANONO.Controls
 Imports C1.Win.C1FlexGrid
 
 Imports Common
@@ -11,7 +11,7 @@ Imports Common.Undoing
 Imports Common.Util
 Imports C1Common.FlexGrid.UtilFuncs
 Imports Common.Databinding
-Imports TMO.EffectEstimation
+Imports DRANONO.EffectEstimation
 Imports Common.Application.GUI.frmBase
 
 Partial Public Class frmGetBridgeCostEffects
@@ -153,7 +153,7 @@ Partial Public Class frmGetBridgeCostEffects
     ''' </summary>
     Private Sub subOpt_ChangedConstraintEffects(ByVal who As TechnologySuboption, ByVal args As UndoPackEventArgs)
         gridConSustEffs.Invalidate()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -163,7 +163,7 @@ Partial Public Class frmGetBridgeCostEffects
 
     Private Sub RebindConSustEffectsGrid()
         RebindGrid(gridConSustEffs, _
-                   New KeyIsValueObservableKeyedBindingList(Of Date)(mySuboption.EnumerateTimeframe(), 0, SortType.Ascending), _
+                   New KeyIsValueObservableKeyedBindingList(Of Date)(mySuboption.EnumerateTimeframe(), 0, SortType.Default), _
                    Nothing, _
                    Nothing)
     End Sub
@@ -408,7 +408,7 @@ Partial Public Class frmGetBridgeCostEffects
         RebuildConSustEffectsRows()
 
         myUndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myGenerator_RemovedSuboptionVariant(ByVal sender As BridgeSuboptionManager, ByVal args As ModifiedListWithUndoEventArgs(Of TechnologySuboption)) Handles myGenerator.RemovedSuboptionVariant
         ' Listeners are detached first, so the removed variant no longer raises events on this
@@ -418,7 +418,7 @@ Partial Public Class frmGetBridgeCostEffects
         RebuildConSustEffectsRows()
 
         myUndoStack.Push(args.UndoPack)
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
 
 

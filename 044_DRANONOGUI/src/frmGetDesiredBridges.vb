@@ -97,21 +97,21 @@ Public Class frmGetDesiredBridges
         Else
             myGenerator.BuyOptions.Remove(myInterval)
         End If
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myTimeProvider_ChangedStartDate(sender As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of Date)) Handles myTimeProvider.ChangedStartDate
         ' Offsets are measured from positions in the timeframe, so any timeframe change rebuilds
         ' the checkboxes.
         ReloadBuyOptionChecks()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myTimeProvider_ChangedNumTimeIntervals(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of Integer)) Handles myTimeProvider.ChangedNumTimeIntervals
         ReloadBuyOptionChecks()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myTimeProvider_ChangedTimeUnits(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Handles myTimeProvider.ChangedTimeUnits
         ReloadBuyOptionChecks()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub myGenerator_AddedDesiredBridgeBuy(sender As BridgeSuboptionManager, args As ModifiedListWithUndoEventArgs(Of Integer)) Handles myGenerator.AddedDesiredBridgeBuy
         For Each c As CheckBox In flpBuys.Controls.OfType(Of CheckBox)
@@ -145,7 +145,7 @@ Public Class frmGetDesiredBridges
     End Sub
     Private Sub myGenerator_ChangedUnsupportabilityDate(who As BridgeSuboptionManager, args As ModifiedValueWithUndoEventArgs(Of Date)) Handles myGenerator.ChangedUnsupportabilityDate
         ReloadBuyOptionChecks()
-        Me(False, True, True, False) = True
+        Me.NeedsChecks(False, True, True, False) = True
     End Sub
     Private Sub btnCheckAll_Click(sender As Object, e As EventArgs) Handles btnCheckAll.Click
         For Each c As CheckBox In flpBuys.Controls.OfType(Of CheckBox)

@@ -3,7 +3,7 @@
 ''' </summary>
 ''' <remarks></remarks>
 Public Class frmGetPercentage
-    Inherits DRANONOForm
+    Inherits TMOForm
 #Region "Shared Members"
     Protected Shared ReadOnly MMInvalidInput As New Common.Logging.GUI.LogMessageManager(Common.GUI.Util.GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 100), Nothing, String.Empty, String.Empty, 250, True, False, "Input Check Failed")
 #End Region

@@ -146,7 +146,7 @@ Public Class frmGetUnsupportabilityDate
     ' date.
     If rb.Checked Then
       myGenerator.UnsupportabilityDate = DirectCast(rb.Tag, Date)
-      Me(False, True, True, False) = True
+      Me.NeedsChecks(False, True, True, False) = True
     End If
   End Sub
 
@@ -156,7 +156,7 @@ Public Class frmGetUnsupportabilityDate
     ' Repainting makes the grid query GetUnboundValue again for the new values.
     gridAllProbs.Invalidate()
     ' Call a simplified Data Changed.  No usages or check prereqs changed.
-    Me(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub myTimeProvider_ChangedNumTimeIntervals(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of Integer)) _
@@ -165,7 +165,7 @@ Public Class frmGetUnsupportabilityDate
     RecreateRadios()
     RebuildProbColumns()
     ' Call a simplified Data Changed.  No usages or check prereqs changed.
-    Me(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub myTimeProvider_ChangedTimeUnits(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) _
@@ -173,7 +173,7 @@ Public Class frmGetUnsupportabilityDate
     RecreateRadios()
     RebuildProbColumns()
     ' Call a simplified Data Changed.  No usages or check prereqs changed.
-    Me(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub myTimeProvider_ChangedStartDate(sender As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of Date)) _
@@ -181,7 +181,7 @@ Public Class frmGetUnsupportabilityDate
     RecreateRadios()
     RebuildProbColumns()
     ' Call a simplified Data Changed.  No usages or check prereqs changed.
-    Me(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 
   Private Sub myGenerator_ChangedUnsupportabilityDate(who As BridgeSuboptionManager, args As ModifiedValueWithUndoEventArgs(Of Date)) _
@@ -212,7 +212,7 @@ Public Class frmGetUnsupportabilityDate
     ResetDateRadio()
 
     ' Call a simplified Data Changed.  No usages or check prereqs changed.
-    Me(False, True, True, False) = True
+    Me.NeedsChecks(False, True, True, False) = True
   End Sub
 #End Region
 #End Region

@@ -1,5 +1,5 @@
-Imports TMO.Common.Progress
-Imports TMO.Common.Progress.GUI
+Imports Common.Progress
+Imports Common.Progress.GUI
 
 ''' <summary>
 ''' Represents a form with a progress bar and a label, used to visually display the progress of and information about a certain operation.

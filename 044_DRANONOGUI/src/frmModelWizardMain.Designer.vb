@@ -98,7 +98,7 @@ Partial Public Class frmModelWizardMain
         '
         Me.legTasks.ColumnInfo = resources.GetString("legTasks.ColumnInfo")
         Me.legTasks.DataSource = resources.GetObject("legTasks.DataSource")
-        Me.legTasks.Log = CType(resources.GetObject("legTasks.Log"), Global.TMO.Common.Logging.Log)
+        Me.legTasks.Log = CType(resources.GetObject("legTasks.Log"), Global.Common.Logging.Log)
         Me.legTasks.Rows.Count = 1
         Me.legTasks.Rows.DefaultSize = 19
         Me.legTasks.Size = New System.Drawing.Size(1072, 148)

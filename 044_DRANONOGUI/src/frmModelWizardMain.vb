@@ -1,12 +1,12 @@
-Imports TMO.Common
-Imports TMO.Common.GUI
-Imports TMO.Common.Logging
-Imports TMO.Common.Logging.GUI
-Imports TMO.Common.Events
-Imports TMO.Common.Identified
-Imports TMO.Common.Entities
-Imports TMO.Common.Wizard
-Imports TMO.Common.Wizard.GUI
+Imports Common
+Imports Common.GUI
+Imports Common.Logging
+Imports Common.Logging.GUI
+Imports Common.Events
+Imports Common.Identified
+Imports Common.Entities
+Imports Common.Wizard
+Imports Common.Wizard.GUI
 Imports System.ComponentModel
 
 Partial Public Class frmModelWizardMain
@@ -142,27 +142,27 @@ Partial Public Class frmModelWizardMain
             ' different assembly when loading for SM.
             irow = wgInput.AddRemoveEntryIf(True, _modAllEnt, "All", 1, irow, If(_smLoad,
                                                                             "TMO_SM.GUI.frmEditModel;TMO-SM-GUI",
-                                                                            "TMO.GUI.frmEditModel;TMO-AC-GUI"),
+                                                                            "DRANONO.GUI.frmEditModel;DRANONO.GUI"),
                                                                             GUI.frmEditModel.CreateModelDataTester(myModel))
 
             irow = wgInput.AddRemoveEntryIf(True, _conEnt, "Constraints", 0, irow, "", Nothing)
-            irow = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, irow, "TMO.GUI.frmEditModelConstraints;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, irow, "DRANONO.GUI.frmEditModelConstraints;DRANONO.GUI",
                                             GUI.frmEditModelConstraints.CreateModelDataTester(myModel))
 
             irow = wgInput.AddRemoveEntryIf(hasTechOptions Or hasCompOptions, _tecEnt, "Technologies", 0, irow, "", Nothing)
-            irow = wgInput.AddRemoveEntryIf(hasTechOptions, _tecOptEnt, "Options", 1, irow, "TMO.GUI.frmEditModelTechnologyOptions;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(hasTechOptions, _tecOptEnt, "Options", 1, irow, "DRANONO.GUI.frmEditModelTechnologyOptions;DRANONO.GUI",
                                             GUI.frmEditModelTechnologyOptions.CreateModelDataTester(myModel))
-            irow = wgInput.AddRemoveEntryIf(hasTechOptions, _compOptEnt, "Compound Options", 1, irow, "TMO.GUI.frmEditModelCompoundOptions;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(hasTechOptions, _compOptEnt, "Compound Options", 1, irow, "DRANONO.GUI.frmEditModelCompoundOptions;DRANONO.GUI",
                                             GUI.frmEditModelCompoundOptions.CreateModelDataTester(myModel))
 
-            irow = wgInput.AddRemoveEntryIf(hasSharedOptions, _sharedTecOptEnt, "Shared Options", 1, irow, "TMO.GUI.frmEditSharedTechnologyOptions;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(hasSharedOptions, _sharedTecOptEnt, "Shared Options", 1, irow, "DRANONO.GUI.frmEditSharedTechnologyOptions;DRANONO.GUI",
                                             GUI.frmEditSharedTechnologyOptions.CreateModelDataTester(myModel))
 
-            irow = wgInput.AddRemoveEntryIf(hasTechAreas, _tecAreaEnt, "Areas", 1, irow, "TMO.GUI.frmEditModelTechnologyAreas;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(hasTechAreas, _tecAreaEnt, "Areas", 1, irow, "DRANONO.GUI.frmEditModelTechnologyAreas;DRANONO.GUI",
                                             GUI.frmEditModelTechnologyAreas.CreateModelDataTester(myModel))
 
             irow = wgInput.AddRemoveEntryIf(hasSuboptions, _sodEnt, "Suboption Dependencies", 0, irow, "", Nothing)
-            irow = wgInput.AddRemoveEntryIf(hasSuboptions, _sodAllEnt, "All", 1, irow, "TMO.GUI.frmEditModelSuboptionDependencies;TMO-AC-GUI",
+            irow = wgInput.AddRemoveEntryIf(hasSuboptions, _sodAllEnt, "All", 1, irow, "DRANONO.GUI.frmEditModelSuboptionDependencies;DRANONO.GUI",
                                             GUI.frmEditModelSuboptionDependencies.CreateModelDataTester(myModel))
 
         End If

@@ -1,5 +1,5 @@
 Imports ChartFX.WinForms
-Imports DRANONO.Common.Util
+Imports Common.Util
 
 Imports SOLLENIX.FrontEnd.Managed
 
@@ -8,7 +8,7 @@ Imports SOLLENIX.FrontEnd.Managed
 '''   on a chart as they arrive.
 ''' </summary>
 Public Class frmMsgBoardData
-  Inherits DRANONOForm
+  Inherits TMOForm
 
 #Region " Properties & Variables "
 
@@ -72,7 +72,7 @@ Public Class frmMsgBoardData
     ' Only the value parse runs on the caller's thread, so a bad message throws from here;
     ' BeginInvoke posts the chart update to the form's UI thread, which needs the window handle to
     ' still exist.
-    BeginInvoke(New UtilFuncs.UnarySub(Of Double)(AddressOf AppendDataPoint), ExtractValue(msg))
+    BeginInvoke(New Common.Util.UtilFuncs.UnarySub(Of Double)(AddressOf AppendDataPoint), ExtractValue(msg))
 
     Return True
   End Function
@@ -120,7 +120,7 @@ Public Class frmMsgBoardData
   ''' with no parent and default arguments.
   ''' </summary>
   Public Sub New()
-    MyBase.New(Nothing, New DRANONOForm.Utilities(New Common.Undoing.UndoStack(), New DRANONOForm.NullChangeDetector(), New DRANONOForm.NullChangeSaver()))
+    MyBase.New(Nothing, New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), New TMOForm.NullChangeSaver()))
 
     ' This call is required by the Windows Form Designer.
     InitializeComponent()
@@ -135,7 +135,7 @@ Public Class frmMsgBoardData
   Public Sub New(ByVal parent As Form, ByVal dataTag As String, _
                  Optional ByVal senderType As String = "", _
                  Optional ByVal senderID As ULong = 0)
-    MyBase.New(parent, New DRANONOForm.Utilities(New Common.Undoing.UndoStack(), New DRANONOForm.NullChangeDetector(), New DRANONOForm.NullChangeSaver()))
+    MyBase.New(parent, New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), New TMOForm.NullChangeSaver()))
 
     ' This call is required by the Windows Form Designer.
     InitializeComponent()

@@ -53,7 +53,7 @@ Partial Class frmParetoPlot
         '
         'ucParetoPlot
         '
-        Me.ucParetoPlot.CurrentView = DRANONO.GUI.Controls.ucParetoPlot3D.ViewEnum.XYZ
+        Me.ucParetoPlot.CurrentView = DRANONO.GUI.Controls.ucParetoPlot3D.ViewEnum.NorthEast
         Me.ucParetoPlot.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ucParetoPlot.Location = New System.Drawing.Point(0, 66)
         Me.ucParetoPlot.Name = "ucParetoPlot"

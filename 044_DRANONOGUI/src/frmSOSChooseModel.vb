@@ -155,7 +155,7 @@ Public Class frmSOSChooseModel
 	End Sub
 
 	Private Sub modelList_SortApplied(who As ISortable(Of Model), args As EventArgs)
-		Me(False, True, True, True) = True
+		Me.NeedsChecks(False, True, True, True) = True
 	End Sub
 
 

@@ -237,10 +237,10 @@ Partial Public Class frmSOSWizardMain
         ' Entries must be added in tree order. The level argument places an entry under the
         ' nearest preceding entry of the level above, and idx carries the insert position from one
         ' call to the next.
-        idx = wgInput.AddRemoveEntryIf(True, _sosAllEnt, "All", 1, idx, "TMO.GUI.frmEditSOS;TMO-AC-GUI", frmEditSOS.CreateSOSDataTester(mySOS)) ' 0,0
+        idx = wgInput.AddRemoveEntryIf(True, _sosAllEnt, "All", 1, idx, "DRANONO.GUI.frmEditSOS;DRANONO.GUI", frmEditSOS.CreateSOSDataTester(mySOS)) ' 0,0
 
         idx = wgInput.AddRemoveEntryIf(True, _modEnt, "Models", 0, idx) ' 1
-        idx = wgInput.AddRemoveEntryIf(True, _modAllEnt, "All", 1, idx, "TMO.GUI.frmEditSOSModels;TMO-AC-GUI", frmEditSOSModels.CreateSOSDataTester(mySOS)) ' 1,0
+        idx = wgInput.AddRemoveEntryIf(True, _modAllEnt, "All", 1, idx, "DRANONO.GUI.frmEditSOSModels;DRANONO.GUI", frmEditSOSModels.CreateSOSDataTester(mySOS)) ' 1,0
         idx = wgInput.AddRemoveEntryIf(True, _modBulkEnt, "Bulk Editing", 1, idx) ' 1,1
 
         ' This entry doesn't have it's own GridEditor
@@ -250,30 +250,30 @@ Partial Public Class frmSOSWizardMain
         ' Rows.Fixed at 0 (as set in the designer) and five entries added so far, idx is 5, so row
         ' 4 gets the bulk style. Moving this line after the next call would style the wrong row.
         wgInput.Rows(bulkRowNum).Style = _bulkStyle
-        idx = wgInput.AddRemoveEntryIf(True, _modTechOptEnt, "Technology Options", 2, idx, "TMO.GUI.frmEditSOSModelTechnologyOptions;TMO-AC-GUI", frmEditSOSModelTechnologyOptions.CreateSOSDataTester(mySOS)) ' 1,1,0
-        idx = wgInput.AddRemoveEntryIf(True, _modConEnt, "Constraints", 2, idx, "TMO.GUI.frmEditSOSModelConstraints;TMO-AC-GUI", frmEditSOSModelConstraints.CreateSOSDataTester(mySOS)) ' 1,1,1
-        idx = wgInput.AddRemoveEntryIf(True, _modSODEnt, "Suboption Dependencies", 2, idx, "TMO.GUI.frmEditSOSModelSuboptionDependencies;TMO-AC-GUI", frmEditSOSModelSuboptionDependencies.CreateSOSDataTester(mySOS)) ' 1,1,2
+        idx = wgInput.AddRemoveEntryIf(True, _modTechOptEnt, "Technology Options", 2, idx, "DRANONO.GUI.frmEditSOSModelTechnologyOptions;DRANONO.GUI", frmEditSOSModelTechnologyOptions.CreateSOSDataTester(mySOS)) ' 1,1,0
+        idx = wgInput.AddRemoveEntryIf(True, _modConEnt, "Constraints", 2, idx, "DRANONO.GUI.frmEditSOSModelConstraints;DRANONO.GUI", frmEditSOSModelConstraints.CreateSOSDataTester(mySOS)) ' 1,1,1
+        idx = wgInput.AddRemoveEntryIf(True, _modSODEnt, "Suboption Dependencies", 2, idx, "DRANONO.GUI.frmEditSOSModelSuboptionDependencies;DRANONO.GUI", frmEditSOSModelSuboptionDependencies.CreateSOSDataTester(mySOS)) ' 1,1,2
 
         idx = wgInput.AddRemoveEntryIf(True, _echEnt, "Echelons", 0, idx) ' 2
-        idx = wgInput.AddRemoveEntryIf(True, _echAllEnt, "All", 1, idx, "TMO.GUI.frmEditSOSEchelons;TMO-AC-GUI", frmEditSOSEchelons.CreateSOSDataTester(mySOS)) ' 2,0
-        idx = wgInput.AddRemoveEntryIf(True, _echModAssnEnt, "Model Assignments", 1, idx, "TMO.GUI.frmEditSOSEchelonsAssignModels;TMO-AC-GUI", frmEditSOSEchelonsAssignModels.CreateSOSDataTester(mySOS)) ' 2,1
+        idx = wgInput.AddRemoveEntryIf(True, _echAllEnt, "All", 1, idx, "DRANONO.GUI.frmEditSOSEchelons;DRANONO.GUI", frmEditSOSEchelons.CreateSOSDataTester(mySOS)) ' 2,0
+        idx = wgInput.AddRemoveEntryIf(True, _echModAssnEnt, "Model Assignments", 1, idx, "DRANONO.GUI.frmEditSOSEchelonsAssignModels;DRANONO.GUI", frmEditSOSEchelonsAssignModels.CreateSOSDataTester(mySOS)) ' 2,1
 
         idx = wgInput.AddRemoveEntryIf(True, _conEnt, "Constraints", 0, idx) ' 3
-        idx = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, idx, "TMO.GUI.frmEditSOSConstraints;TMO-AC-GUI", frmEditSOSConstraints.CreateSOSDataTester(mySOS)) ' 3,0
-        idx = wgInput.AddRemoveEntryIf(True, _conContribEnt, "Contributors", 1, idx, "TMO.GUI.frmEditSOSConstraintContributions;TMO-AC-GUI", frmEditSOSConstraintContributions.CreateSOSDataTester(mySOS)) ' 3,1
+        idx = wgInput.AddRemoveEntryIf(True, _conAllEnt, "All", 1, idx, "DRANONO.GUI.frmEditSOSConstraints;DRANONO.GUI", frmEditSOSConstraints.CreateSOSDataTester(mySOS)) ' 3,0
+        idx = wgInput.AddRemoveEntryIf(True, _conContribEnt, "Contributors", 1, idx, "DRANONO.GUI.frmEditSOSConstraintContributions;DRANONO.GUI", frmEditSOSConstraintContributions.CreateSOSDataTester(mySOS)) ' 3,1
 
         ' The Technologies heading uses the union of its children's conditions (useTO, useTVs Or
         ' useTO, useTA), so it appears only when at least one child page can appear. If a child's
         ' condition changes, this condition must change with it.
         idx = wgInput.AddRemoveEntryIf(useTO Or useTVs Or useTA, _tecEnt, "Technologies", 0, idx) ' 4
 
-        idx = wgInput.AddRemoveEntryIf(useTO, _tecOptEnt, "Options", 1, idx, "TMO.GUI.frmEditSOSTechnologyOptions;TMO-AC-GUI", frmEditSOSTechnologyOptions.CreateSOSDataTester(mySOS)) ' 4,0
-        idx = wgInput.AddRemoveEntryIf(useTVs Or useTO, _tecModAssnEnt, "Model Assignments", 1, idx, "TMO.GUI.frmEditSOSTechnologyOptionAssignments;TMO-AC-GUI", frmEditSOSTechnologyOptionAssignments.CreateSOSDataTester(mySOS)) ' 4,1
-        idx = wgInput.AddRemoveEntryIf(useTA, _tecAreaEnt, "Areas", 1, idx, "TMO.GUI.frmEditSOSTechnologyAreas;TMO-AC-GUI", frmEditSOSTechnologyAreas.CreateSOSDataTester(mySOS)) ' 4,2
+        idx = wgInput.AddRemoveEntryIf(useTO, _tecOptEnt, "Options", 1, idx, "DRANONO.GUI.frmEditSOSTechnologyOptions;DRANONO.GUI", frmEditSOSTechnologyOptions.CreateSOSDataTester(mySOS)) ' 4,0
+        idx = wgInput.AddRemoveEntryIf(useTVs Or useTO, _tecModAssnEnt, "Model Assignments", 1, idx, "DRANONO.GUI.frmEditSOSTechnologyOptionAssignments;DRANONO.GUI", frmEditSOSTechnologyOptionAssignments.CreateSOSDataTester(mySOS)) ' 4,1
+        idx = wgInput.AddRemoveEntryIf(useTA, _tecAreaEnt, "Areas", 1, idx, "DRANONO.GUI.frmEditSOSTechnologyAreas;DRANONO.GUI", frmEditSOSTechnologyAreas.CreateSOSDataTester(mySOS)) ' 4,2
 
         ' Displays the Suboption Dependency Page
         idx = wgInput.AddRemoveEntryIf(useSODs, _sodEnt, "Suboption Dependencies", 0, idx) ' 5
-        idx = wgInput.AddRemoveEntryIf(useSODs, _sodAllEnt, "All", 1, idx, "TMO.GUI.frmEditSOSSuboptionDependencies;TMO-AC-GUI", frmEditSOSSuboptionDependencies.CreateSOSDataTester(mySOS)) ' 5,0
+        idx = wgInput.AddRemoveEntryIf(useSODs, _sodAllEnt, "All", 1, idx, "DRANONO.GUI.frmEditSOSSuboptionDependencies;DRANONO.GUI", frmEditSOSSuboptionDependencies.CreateSOSDataTester(mySOS)) ' 5,0
 
     End Sub
 

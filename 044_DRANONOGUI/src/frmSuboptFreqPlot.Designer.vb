@@ -60,7 +60,7 @@ Partial Class frmSuboptFreqPlot
         Me.ucSuboptFreq.Size = New System.Drawing.Size(961, 420)
         Me.ucSuboptFreq.TabIndex = 4
         Me.ucSuboptFreq.ViewManager = Nothing
-        Me.ucSuboptFreq.ViewType = Controls.ucSuboptFreqCharts.ViewTypeEnum.TiePoints
+        Me.ucSuboptFreq.ViewType = Global.DRANONO.GUI.Controls.ucSuboptFreqCharts.ViewTypeEnum.Unweighted
         '
         'frmSuboptFreqPlot
         '

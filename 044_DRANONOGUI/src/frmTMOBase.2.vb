@@ -7,7 +7,7 @@ Imports System.Threading
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Command
 
-Imports TMO.Progress.GUI
+Imports DRANONO.Progress.GUI
 
 Imports Common.Application.GUI
 Imports Common.Collections
@@ -307,10 +307,12 @@ Partial Public Class frmTMOBase
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
 
+#If DESIGNER_SAFE <> "OFF" Then
         If Not Me.DesignMode Then
             MsgBox("The application cannot be run when the DESIGNER_SAFE flag is set to something other than OFF.  Please change the flag value to OFF in the project settings before attempting to execute the application.")
             Application.Exit()
         End If
+#End If
     End Sub
 
     '''<summary>

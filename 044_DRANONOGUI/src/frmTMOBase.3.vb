@@ -17,7 +17,7 @@ Imports System.Numerics
 Imports System.Windows.Forms
 
 Imports DRANONO
-Imports TMO.Testing.TestFuncs
+Imports DRANONO.Testing.TestFuncs
 
 Imports Common.Collections
 Imports Common.Collections.GUI
@@ -369,7 +369,7 @@ Partial Public Class frmTMOBase
                 ' open, and no worker is started.
                 If fmt Is Nothing Then Throw New Exception("Cannot find information necessary to handle files of the specified type (No Type Supplied).")
 
-                Dim opData As New FileOperationData(fileName, whatKind, fmt, FileOperation.OpenOrLoad)
+                Dim opData As New FileOperationData(fileName, whatKind, fmt, FileOperation.Load)
 
                 ' Menus, toolbar and progress grid are disabled so no other command acts on
                 ' the data while it loads.
@@ -819,7 +819,7 @@ Partial Public Class frmTMOBase
         If toCont = GraphicalMessageManager.OperationResult.Cancel OrElse _
             toCont = GraphicalMessageManager.OperationResult.No Then
             Return False
-        ElseIf toCont = GraphicalMessageManager.OperationResult.Continue OrElse _
+        ElseIf toCont = GraphicalMessageManager.OperationResult.OK OrElse _
              toCont = GraphicalMessageManager.OperationResult.Yes Then
             Return True
         Else

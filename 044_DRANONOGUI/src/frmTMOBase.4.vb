@@ -367,7 +367,7 @@ Partial Public Class frmTMOBase
   ''' </summary>
   Protected Overrides Sub OnUndoStackChanged(e As EventArgs)
     MyBase.OnUndoStackChanged(e)
-    Me(True, True, True, True, True) = True
+    Me.NeedsChecks(True, True, True, True, True) = True
     NeedsSpaceSizeLabelUpdate = True
   End Sub
 
@@ -464,7 +464,7 @@ Partial Public Class frmTMOBase
     ' system remains.
     Me.UndoStack.ClearRedos()
     Me.UndoStack.ClearUndos()
-    Me(False, True, True, True, False) = True
+    Me.NeedsChecks(False, True, True, True, False) = True
     ' Assigning the WithEvents field moves this form's mySOS handlers from the old system to the
     ' new one. It must follow the undo clearing above so no undo step outlives the system it was
     ' made for.
@@ -658,7 +658,7 @@ Partial Public Class frmTMOBase
     MyBase.OnHelpAbout(e)
     ' A form shown with ShowDialog is not disposed when it closes, so Using releases it.
     Using frmAbout As New frmSplashScreen()
-      frmAbout.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle
+      frmAbout.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
       frmAbout.ControlBox = True
       frmAbout.ShowDialog()
     End Using

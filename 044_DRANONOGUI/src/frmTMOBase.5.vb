@@ -14,7 +14,7 @@ Imports Common.Serialization
 Imports Common.Util
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Command
-Imports TMO.UtilFuncs
+Imports DRANONO.UtilFuncs
 
 Partial Public Class frmTMOBase
   Inherits Common.Application.GUI.frmNavSubforms

@@ -64,7 +64,7 @@ Partial Public Class frmTMOBase
         Dim opData As FileOperationData = DirectCast(e.Argument, FileOperationData)
 
         Select Case opData.Operation
-            Case FileOperation.Open
+            Case FileOperation.Load
                 ExecuteLoad(DirectCast(e.Argument, FileOperationData), e)
             Case FileOperation.Save
                 ExecuteSave(DirectCast(e.Argument, FileOperationData), e)
@@ -87,7 +87,7 @@ Partial Public Class frmTMOBase
         ClearProgressIndicators()
 
         Select Case result.First.Operation
-            Case FileOperation.Open, FileOperation.Import
+            Case FileOperation.Load, FileOperation.Import
                 OnFileLoaded(result.First, result.Second)
             Case FileOperation.Save, FileOperation.Export
                 OnFileSaved(result.First, result.Second)
@@ -586,7 +586,7 @@ Partial Public Class frmTMOBase
             Dim entityRef As String = ign.ToString()
             Dim ent As Entity = TryCast(ign, Entity)
             If ent IsNot Nothing Then
-                entityRef = ent.TypeNameUpper("{0} ""{1}""")
+                entityRef = Common.Entities.UtilFuncs.TypeNameUpper(ent, "{0} ""{1}""")
             End If
             cmsItemHideMsgEntity.Text = hide & " For " & entityRef & " Only"
 

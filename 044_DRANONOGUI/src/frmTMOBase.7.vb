@@ -89,7 +89,7 @@ Partial Public Class frmTMOBase
 
     Shared Sub New()
         ' SET UP THE ICON OF THE SPACE DETAILS MANAGER
-        MMSpaceDetails.Icon = LogEntry.Icon(LogCategories.[NOTES])
+        MMSpaceDetails.Icon = LogEntry.Icon(LogCategories.Information)
 
         ' SET UP THE ICONS FOR THE SOLVER MENU
         Dim tempDic As New Dictionary(Of LogCategories, Image)(15)
@@ -166,6 +166,7 @@ Partial Public Class frmTMOBase
         myChngManager.First = New TMOForm.SerializedSOSChangeDetector(myApp)
         myChngManager.Second = New ChangeSaver(Me)
         Me.FileFormatManager = TMODriver.FileFormatManager
+        AddHandler My.Settings.PropertyChanged, AddressOf settings_PropertyChanged
     End Sub
 #End Region
 

@@ -7,7 +7,7 @@ Imports Common.Events
 Imports Common.Util
 Imports Common.Wizard.GUI
 Imports C1.Win.C1FlexGrid
-Imports TMO.Common.Progress.GUI
+Imports Common.Progress.GUI
 Imports Common.CurveManagement.GUI
 #End Region
 
@@ -374,7 +374,7 @@ Partial Public Class frmTMOBase
 		''' used.
 		''' </summary>
 		Private Sub myViewMgr_ChangedSolverRunInfo(ByVal sender As ResultViewManager, _
-								ByVal args As Events.ModifiedListWithUndoEventArgs(Of Entities.Run.SolverRunInfo)) _
+								ByVal args As ModifiedListWithUndoEventArgs(Of SolverRunInfo)) _
 								Handles myViewMgr.AddedSolverRunInfo, myViewMgr.RemovedSolverRunInfo
 			RefreshSolverRunInfoRows()
 		End Sub
@@ -413,7 +413,7 @@ Partial Public Class frmTMOBase
 			Dim sosExtractor As New SOSResponseSetExtractor()
 			Dim modelExtractor As New ModelResponseSetExtractor(Me.Model)
 			Dim mapProviderExtractor As New ModelUpgradeMapProviderExtractor(Me.Model)
-			Dim solver As Run.SolverInterface = Me.SolverRunInfo.Solver
+			Dim solver As SolverInterface = Me.SolverRunInfo.Solver
 			With grid
 				' Add model record row first.
 				.Rows.InsertRange(currRow, 7 + solver.ResponsesInstalled.Count)

@@ -1,9 +1,9 @@
-Imports TMO.UI
-Imports TMO.UI.TrianglePlots
-Imports TMO.RDO
-Imports TMO.OptModel
-Imports TMO.UI.Controls
-Imports TMO.FilesystemManager
+Imports DRANONO.UI
+Imports DRANONO.UI.TrianglePlots
+Imports DRANONO.RDO
+Imports DRANONO.OptModel
+Imports DRANONO.UI.Controls
+Imports DRANONO.FilesystemManager
 
 Partial Public Class frmTMOBase
     Inherits Common.Application.GUI.frmNavSubforms

@@ -725,7 +725,7 @@ Public Class frmViewManager
         ' This uses the same hard-limit settings as the Find Closest to Feasible search, so the
         ' value shown matches what that search compares. It is empty when there is no current
         ' solution.
-        Me.txtCumViol.Text = If(currSolInfo Is Nothing, String.Empty, currSolInfo.Solution.CumulativeViolation(ResponseFunction.HardnessCalcEnum.HardLimitValue, True, True).ToString())
+        Me.txtCumViol.Text = If(currSolInfo Is Nothing, String.Empty, currSolInfo.Solution.CumulativeViolation(ResponseFunction.HardnessCalcEnum.HardOnly, True, True).ToString())
     End Sub
     Private Sub UpdateOverallFitnessField()
         Dim currSolInfo As ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
@@ -1043,7 +1043,7 @@ Public Class frmViewManager
         ' This reuses the highest-value search with a cumulative-violation extractor instead of
         ' the fitness extractor.
         Me.myViewMgr.CurrentSolutionInfo = Me.myViewMgr.FindHighestValueSolution(New SOSResponseSetExtractor(),
-                                                                                 New CumulativeViolationExtractor(ResponseFunction.HardnessCalcEnum.HardLimitValue, True, True))
+                                                                                 New CumulativeViolationExtractor(ResponseFunction.HardnessCalcEnum.HardOnly, True, True))
     End Sub
 
     Private Sub myViewMgr_AddSolverRunInfoCanceled(sender As ResultViewManager, args As Common.Events.ModifyListCanceledEventArgs(Of SolverRunInfo)) Handles myViewMgr.AddSolverRunInfoCanceled, myViewMgr.RemoveSolverRunInfoCanceled

@@ -97,7 +97,7 @@
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.plotUnavail.CurrentDateRange = Nothing
         Me.plotUnavail.CurrentTerm = Nothing
-        Me.plotUnavail.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Term
+        Me.plotUnavail.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
         Me.plotUnavail.Function = Nothing
         Me.plotUnavail.Location = New System.Drawing.Point(0, 0)
         Me.plotUnavail.MaxShownTerms = -1
@@ -129,7 +129,7 @@
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.plotDowntime.CurrentDateRange = Nothing
         Me.plotDowntime.CurrentTerm = Nothing
-        Me.plotDowntime.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Term
+        Me.plotDowntime.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
         Me.plotDowntime.Function = Nothing
         Me.plotDowntime.Location = New System.Drawing.Point(0, 0)
         Me.plotDowntime.MaxShownTerms = -1
@@ -161,7 +161,7 @@
             Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.plotFailureRate.CurrentDateRange = Nothing
         Me.plotFailureRate.CurrentTerm = Nothing
-        Me.plotFailureRate.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Term
+        Me.plotFailureRate.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
         Me.plotFailureRate.Function = Nothing
         Me.plotFailureRate.Location = New System.Drawing.Point(0, 0)
         Me.plotFailureRate.MaxShownTerms = -1
@@ -207,7 +207,7 @@
         '
         'EchelonFunctionBindingSource
         '
-        Me.EchelonFunctionBindingSource.DataSource = GetType(GALBERIX.Common.MaintenanceModeling.StructureNodes.EchelonFunction)
+        Me.EchelonFunctionBindingSource.DataSource = GetType(Global.DRANONO.EchelonFunction)
         '
         'frmVisEchelonFunctionContribs
         '

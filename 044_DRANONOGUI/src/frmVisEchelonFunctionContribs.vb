@@ -17,10 +17,10 @@ Public Class frmVisEchelonFunctionContribs
             Return Test(echFunc, New Log())
         End Function
         Public Shared Function Test(echFunc As EchelonFunction, errLog As Log) As Log
-            Return UtilFuncs.ValidateLog(errLog)
+            Return Common.Logging.UtilFuncs.ValidateLog(errLog)
         End Function
         Public Shared Function Test(ech As Echelon, Optional ByVal errLog As Log = Nothing) As Log
-            Return UtilFuncs.ValidateLog(errLog)
+            Return Common.Logging.UtilFuncs.ValidateLog(errLog)
         End Function
 
         Public Overrides Function TestEntry(entry As Common.Wizard.GUI.WizardTreeEntry, mgr As Common.Wizard.GUI.WizardTreeManager) As Log

@@ -67,7 +67,7 @@ Partial Class frmVisModelFunctionContribs
         Me.ucAllFuncPlots.AllowSortControl = True
         Me.ucAllFuncPlots.CurrentDateRange = Nothing
         Me.ucAllFuncPlots.CurrentTerm = Nothing
-        Me.ucAllFuncPlots.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Each
+        Me.ucAllFuncPlots.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
         Me.ucAllFuncPlots.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ucAllFuncPlots.Function = Nothing
         Me.ucAllFuncPlots.FunctionSource = Nothing

@@ -2,7 +2,7 @@
 Imports DRANONO.GUI.Controls
 
 #If DEBUG Then
-Imports TMO.Testing
+Imports DRANONO.Testing
 Imports Common.Testing
 
 #End If

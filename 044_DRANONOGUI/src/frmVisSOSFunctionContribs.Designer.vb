@@ -87,7 +87,7 @@ Partial Class frmVisSOSFunctionContribs
           Or (System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right)), System.Windows.Forms.AnchorStyles)
   Me.plotUnavail.CurrentDateRange = Nothing
   Me.plotUnavail.CurrentTerm = Nothing
-  Me.plotUnavail.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Unavailability
+  Me.plotUnavail.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
   Me.plotUnavail.Function = Nothing
   Me.plotUnavail.Location = New System.Drawing.Point(0, 0)
   Me.plotUnavail.MaxShownTerms = -1
@@ -118,7 +118,7 @@ Partial Class frmVisSOSFunctionContribs
           Or (System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right)), System.Windows.Forms.AnchorStyles)
   Me.plotDowntime.CurrentDateRange = Nothing
   Me.plotDowntime.CurrentTerm = Nothing
-  Me.plotDowntime.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Unavailability
+  Me.plotDowntime.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
   Me.plotDowntime.Function = Nothing
   Me.plotDowntime.Location = New System.Drawing.Point(0, 0)
   Me.plotDowntime.MaxShownTerms = -1
@@ -149,7 +149,7 @@ Partial Class frmVisSOSFunctionContribs
           Or (System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right)), System.Windows.Forms.AnchorStyles)
   Me.plotFailureRate.CurrentDateRange = Nothing
   Me.plotFailureRate.CurrentTerm = Nothing
-  Me.plotFailureRate.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.Unavailability
+  Me.plotFailureRate.DisplayType = DRANONO.GUI.Controls.ucFctnContribPlot.DisplayTypeEnum.AllTerms
   Me.plotFailureRate.Function = Nothing
   Me.plotFailureRate.Location = New System.Drawing.Point(0, 0)
   Me.plotFailureRate.MaxShownTerms = -1

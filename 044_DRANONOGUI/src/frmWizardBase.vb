@@ -14,7 +14,7 @@ Imports C1Common.FlexGrid
 Public Class frmWizardBase
     Inherits Common.Application.GUI.frmNavSubforms
 
-    Sub New(ByVal utils As DRANONOForm.Utilities)
+    Sub New(ByVal utils As TMOForm.Utilities)
         MyBase.New(utils.UndoStack)
         InitializeComponent()
         Utilities = utils
@@ -25,7 +25,7 @@ Public Class frmWizardBase
 
     Private ReadOnly _cancelStack As UndoOnCancelStack
 
-    Protected Property Utilities As DRANONOForm.Utilities
+    Protected Property Utilities As TMOForm.Utilities
 
     Protected Shared ReadOnly MMFailedUndos As New LogMessageManager( _
         Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 400), Nothing, _
@@ -121,8 +121,8 @@ Public Class frmWizardBase
         ccdBottom.BringToFront()
         If Not Me.DesignMode Then
             ' A taboo change in the registry flags an error recheck.
-            AddHandler DRANONODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
-            AddHandler DRANONODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
+            AddHandler TMODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
+            AddHandler TMODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
         End If
         RealTimeErrorCheck = My.Settings.RealTimeErrorCheck
     End Sub

@@ -1,5 +1,5 @@
-Imports TMO.Collections.Normalizer
-Imports TMO.Normalizer
+Imports DRANONO.Collections.Normalizer
+Imports DRANONO.Normalizer
 Imports Common.Events
 Imports Common.Entities
 Imports Common.Identified

@@ -161,15 +161,15 @@ Public Class ucQuadQuadQuadNormInput
             Dim rf As ResponseFunction = GetResponseFunction(ofRow)
             If Not rf Is Nothing Then
                 LoadData(gridByInst, ofRow, _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard))
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low))
             End If
         End With
     End Sub
@@ -233,15 +233,15 @@ Public Class ucQuadQuadQuadNormInput
             Dim t As Type = Me.GetType(ofRow)
             If Not t Is Nothing Then
                 LoadData(gridByType, ofRow,
-                        .Parameters(t, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustKeep),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustKeep),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustKeep),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard))
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low))
             End If
         End With
     End Sub
@@ -416,15 +416,15 @@ Public Class ucQuadQuadQuadNormInput
 
         ' All nine packs are checked into the same log, so one row can report several failing
         ' combinations at once.
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustKeep, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard), ResponseFunction.StiffnessLevel.LowStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustKeep, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard), ResponseFunction.StiffnessLevel.MediumStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustKeep), ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustKeep, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard), ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MayDiscard, String.Empty, result)
-        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard), ResponseFunction.StiffnessLevel.HighStiffness, ResponseFunction.ValueBeyondObjective.MustDiscard, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High), ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium), ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low), ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High), ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium), ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low), ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High), ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium), ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium, String.Empty, result)
+        myQQQNorm.CheckParameterPack(packExtract(item, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low), ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low, String.Empty, result)
         Return result
     End Function
     Private Function ParamExtract(t As Type, stiff As ResponseFunction.StiffnessLevel, vbo As ResponseFunction.ValueBeyondObjective) As QuadQuadQuadNormalizer.ParameterPack

@@ -170,9 +170,9 @@ Namespace Global.DRANONO
 
     Private WithEvents myBuys As ObservableBindingListWithUndo(Of Integer)
     Private WithEvents allBridgeSubopts As _
-      New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Ascending)
+      New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Default)
     Private WithEvents newBridgeSubopts As _
-      New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Ascending)
+      New UIDObservableKeyedBindingListWithUndo(Of TechnologySuboption)(8, SortType.Default)
     Private ReadOnly _origUseProbs As Dictionary(Of Date, Double)
     Private ReadOnly _origImpProbs As Dictionary(Of Date, Double)
 
@@ -273,7 +273,7 @@ Namespace Global.DRANONO
         ' routes through the indexed setter, so both paths share one change pipeline and raise the
         ' same events.
         UnsupportabilityDate(BuildChangeUndoPack(Of Date)("unsupportability date", Me, _unsupDate, unsupDate,
-                                                          ICompoundUndoable.BehaviorType.Normal)) = unsupDate
+                                                          ICompoundUndoable.BehaviorType.Sequential)) = unsupDate
       End Set
     End Property
 
@@ -1055,7 +1055,7 @@ Namespace Global.DRANONO
       ' myBuys must exist before DiscoverUnsupportabilityDate runs on the next line, because a
       ' date change reaches me_ChangedUnsupportabilityDate, which walks myBuys.
       myBuys = New ObservableBindingListWithUndo(Of Integer)(mySubopt.InnerTimeProvider.NumTimeIntervals,
-                                                             SortType.Ascending)
+                                                             SortType.Default)
       ' This runs here as well as inside DiscoverExistingBridgeVariants, because that method
       ' returns before discovering the date when the suboption has no variants.
       DiscoverUnsupportabilityDate(Nothing)
@@ -1081,7 +1081,7 @@ Namespace Global.DRANONO
       ' their own.
       mySubopt = copy.mySubopt
       _unsupDate = copy._unsupDate
-      myBuys = New ObservableBindingListWithUndo(Of Integer)(copy.myBuys, SortType.Ascending)
+      myBuys = New ObservableBindingListWithUndo(Of Integer)(copy.myBuys, SortType.Default)
     End Sub
 
   End Class

@@ -18,7 +18,7 @@ Public MustInherit Class DataTester
 	Protected Sub New()
 		' Assigning the WithEvents field hooks ChangedSOS, which reaches subclasses through
 		' OnAppChangedSOS.
-		Me.myApp = TMODriver.INSTANCE()
+		Me.myApp = TMODriver.INSTANCE
 	End Sub
 
 #End Region ' Constructors

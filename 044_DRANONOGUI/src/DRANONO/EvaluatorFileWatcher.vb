@@ -141,7 +141,7 @@ Public Class EvaluatorFileWatcher
     newWatcher.ExistenceWatchPath = forFSItem
 
     ' A path already watched keeps its existing watcher, and the new one is discarded unused.
-    If _fsWatchers.Contains(newWatcher.ExistenceWatchPath) Then Exit Sub
+    If _fsWatchers.ContainsKey(newWatcher.ExistenceWatchPath) Then Exit Sub
 
     Try
       ' Events are enabled only when the watcher's directory exists. Any failure is ignored, and

@@ -1,0 +1,40 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DRANONO
+Imports DRANONO.GUI
+
+Public Class DranonoGuiTests
+    Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
+        Dim t As Type = o.GetType() : Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+        Do Until t.GetProperty(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
+        Return t.GetProperty(n, F Or BindingFlags.DeclaredOnly).GetValue(o)
+    End Function
+    <Fact> Public Sub MainFormAddsModelThroughSOSWizard()
+        Dim failure As Exception = Nothing
+        Dim th As New Threading.Thread(Sub()
+            Try
+                Dim main As New frmTMOMain() : main.Show() : Application.DoEvents()
+                Dim sos As SystemOfSystems = TMODriver.INSTANCE.SystemOfSystems, before As Integer = sos.Models.Count
+                Dim tmr As New System.Windows.Forms.Timer With {.Interval = 200} ' drives the modal wizard
+                AddHandler tmr.Tick, Sub()
+                    Dim wiz = Application.OpenForms.OfType(Of frmSOSWizardMain)().FirstOrDefault()
+                    If wiz Is Nothing Then Return
+                    tmr.Stop()
+                    Dim wg = DirectCast(M(wiz, "wgInput"), Common.Wizard.GUI.WizardGrid)
+                    wg.CurrentEntry = wg.Entries.First(Function(en) If(en.Content, "").StartsWith("DRANONO.GUI.frmEditSOSModels;"))
+                    Application.DoEvents()
+                    DirectCast(M(Application.OpenForms.OfType(Of frmEditSOSModels)().Single(), "btnAddNew"), Button).PerformClick()
+                    DirectCast(M(wiz, "btnFinish"), Button).PerformClick()
+                End Sub
+                tmr.Start()
+                DirectCast(M(main, "btnEditSOS"), Button).PerformClick() ' returns when the wizard closes
+                Assert.Equal(before + 1, sos.Models.Count)
+                main.Dispose() ' Close would ask whether to save the changed input
+            Catch ex As Exception
+                failure = ex
+            End Try
+        End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+End Class
