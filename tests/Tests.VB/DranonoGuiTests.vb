@@ -3,6 +3,9 @@ Imports System.Windows.Forms
 Imports DRANONO
 Imports DRANONO.GUI
 
+' The GUI tests share Application.OpenForms; run the tests one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class DranonoGuiTests
     Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
         Dim t As Type = o.GetType() : Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic

@@ -1,4 +1,4 @@
-Namespace MDT.SpecificationDBDataSetTableAdapters
+Namespace SpecificationDBDataSetTableAdapters
     
     '''<summary>
     '''Represents the connection and commands used to retrieve and save data.
@@ -145,6 +145,14 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             tableMapping.ColumnMappings.Add("FUse75", "FUse75")
             tableMapping.ColumnMappings.Add("FUse100", "FUse100")
             tableMapping.ColumnMappings.Add("Volume", "Volume")
+            tableMapping.ColumnMappings.Add("UnitSystem", "UnitSystem")
+            tableMapping.ColumnMappings.Add("Weight", "Weight")
+            tableMapping.ColumnMappings.Add("Eff0", "Eff0")
+            tableMapping.ColumnMappings.Add("FUse0", "FUse0")
+            tableMapping.ColumnMappings.Add("OpCost", "OpCost")
+            tableMapping.ColumnMappings.Add("RecoverableHeatRate", "RecoverableHeatRate")
+            tableMapping.ColumnMappings.Add("VoltageReal", "VoltageReal")
+            tableMapping.ColumnMappings.Add("VoltageReactive", "VoltageReactive")
             Me._adapter.TableMappings.Add(tableMapping)
             Me._adapter.DeleteCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.DeleteCommand.Connection = Me.Connection
@@ -174,15 +182,18 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.InsertCommand.Connection = Me.Connection
-            Me._adapter.InsertCommand.CommandText = "INSERT INTO [dbo].[NaturalGasGeneratorSpecs] ([Id], [GUID], [StringID], [Notes], "& _ 
-                "[Capacity], [StartupTime], [StartProbabilities], [StartFailMTTRDistStr], [Cost], "& _ 
-                "[Eff25], [Eff50], [Eff75], [Eff100], [FUse25], [FUse50], [FUse75], [FUse100], [V"& _ 
-                "olume]) VALUES (@Id, @GUID, @StringID, @Notes, @Capacity, @StartupTime, @StartPr"& _ 
-                "obabilities, @StartFailMTTRDistStr, @Cost, @Eff25, @Eff50, @Eff75, @Eff100, @FUs"& _ 
-                "e25, @FUse50, @FUse75, @FUse100, @Volume);"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, St"& _ 
-                "ringID, Notes, Capacity, StartupTime, StartProbabilities, StartFailMTTRDistStr, "& _ 
-                "Cost, Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FUse100, Volume FROM "& _ 
-                "NaturalGasGeneratorSpecs WHERE (Id = @Id)"
+            Me._adapter.InsertCommand.CommandText = "INSERT INTO [dbo].[NaturalGasGeneratorSpecs] ([Id], [GUID], [StringID], [Notes],"& _ 
+                " [Capacity], [StartupTime], [StartProbabilities], [StartFailMTTRDistStr], [Cost]"& _ 
+                ", [Eff25], [Eff50], [Eff75], [Eff100], [FUse25], [FUse50], [FUse75], [FUse100], "& _ 
+                "[Volume], [UnitSystem], [Weight], [Eff0], [FUse0], [OpCost], [RecoverableHeatRat"& _ 
+                "e], [VoltageReal], [VoltageReactive]) VALUES (@Id, @GUID, @StringID, @Notes, @Ca"& _ 
+                "pacity, @StartupTime, @StartProbabilities, @StartFailMTTRDistStr, @Cost, @Eff25,"& _ 
+                " @Eff50, @Eff75, @Eff100, @FUse25, @FUse50, @FUse75, @FUse100, @Volume, @UnitSys"& _ 
+                "tem, @Weight, @Eff0, @FUse0, @OpCost, @RecoverableHeatRate, @VoltageReal, @Volta"& _ 
+                "geReactive);"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, StringID, Notes, Capacity, StartupTime, StartProbabilities, Sta"& _ 
+                "rtFailMTTRDistStr, Cost, Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FU"& _ 
+                "se100, Volume, UnitSystem, Weight, Eff0, FUse0, OpCost, RecoverableHeatRate, Vol"& _ 
+                "tageReal, VoltageReactive FROM NaturalGasGeneratorSpecs WHERE (Id = @Id)"
             Me._adapter.InsertCommand.CommandType = Global.System.Data.CommandType.Text
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@GUID", Global.System.Data.SqlDbType.UniqueIdentifier, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "GUID", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
@@ -202,24 +213,34 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@FUse75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse75", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@FUse100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse100", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@UnitSystem", Global.System.Data.SqlDbType.Text, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "UnitSystem", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Weight", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Weight", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Eff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Eff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@FUse0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@OpCost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "OpCost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@RecoverableHeatRate", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "RecoverableHeatRate", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReal", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReal", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReactive", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReactive", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.UpdateCommand.Connection = Me.Connection
-            Me._adapter.UpdateCommand.CommandText = "UPDATE [dbo].[NaturalGasGeneratorSpecs] SET [Id] = @Id, [GUID] = @GUID, [StringID"& _ 
-                "] = @StringID, [Notes] = @Notes, [Capacity] = @Capacity, [StartupTime] = @Startu"& _ 
-                "pTime, [StartProbabilities] = @StartProbabilities, [StartFailMTTRDistStr] = @Sta"& _ 
-                "rtFailMTTRDistStr, [Cost] = @Cost, [Eff25] = @Eff25, [Eff50] = @Eff50, [Eff75] ="& _ 
-                " @Eff75, [Eff100] = @Eff100, [FUse25] = @FUse25, [FUse50] = @FUse50, [FUse75] = "& _ 
-                "@FUse75, [FUse100] = @FUse100, [Volume] = @Volume WHERE (([Id] = @Original_Id) A"& _ 
-                "ND ([GUID] = @Original_GUID) AND ((@IsNull_Capacity = 1 AND [Capacity] IS NULL) O"& _ 
-                "R ([Capacity] = @Original_Capacity)) AND ([StartupTime] = @Original_StartupTime)"& _ 
-                " AND ([Cost] = @Original_Cost) AND ([Eff25] = @Original_Eff25) AND ([Eff50] = @O"& _ 
-                "riginal_Eff50) AND ([Eff75] = @Original_Eff75) AND ([Eff100] = @Original_Eff100)"& _ 
-                " AND ([FUse25] = @Original_FUse25) AND ([FUse50] = @Original_FUse50) AND ([FUse7"& _ 
-                "5] = @Original_FUse75) AND ([FUse100] = @Original_FUse100) AND ([Volume] = @Orig"& _ 
-                "inal_Volume));"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, StringID, Notes, Capacity, Star"& _ 
-                "tupTime, StartProbabilities, StartFailMTTRDistStr, Cost, Eff25, Eff50, Eff75, Ef"& _ 
-                "f100, FUse25, FUse50, FUse75, FUse100, Volume FROM NaturalGasGeneratorSpecs WHER"& _ 
-                "E (Id = @Id)"
+            Me._adapter.UpdateCommand.CommandText = "UPDATE [dbo].[NaturalGasGeneratorSpecs] SET [Id] = @Id, [GUID] = @GUID, [StringI"& _ 
+                "D] = @StringID, [Notes] = @Notes, [Capacity] = @Capacity, [StartupTime] = @Start"& _ 
+                "upTime, [StartProbabilities] = @StartProbabilities, [StartFailMTTRDistStr] = @St"& _ 
+                "artFailMTTRDistStr, [Cost] = @Cost, [Eff25] = @Eff25, [Eff50] = @Eff50, [Eff75] "& _ 
+                "= @Eff75, [Eff100] = @Eff100, [FUse25] = @FUse25, [FUse50] = @FUse50, [FUse75] ="& _ 
+                " @FUse75, [FUse100] = @FUse100, [Volume] = @Volume, [UnitSystem] = @UnitSystem, "& _ 
+                "[Weight] = @Weight, [Eff0] = @Eff0, [FUse0] = @FUse0, [OpCost] = @OpCost, [Recov"& _ 
+                "erableHeatRate] = @RecoverableHeatRate, [VoltageReal] = @VoltageReal, [VoltageRe"& _ 
+                "active] = @VoltageReactive WHERE (([Id] = @Original_Id) AND ([GUID] = @Original_"& _ 
+                "GUID) AND ((@IsNull_Capacity = 1 AND [Capacity] IS NULL) OR ([Capacity] = @Origi"& _ 
+                "nal_Capacity)) AND ([StartupTime] = @Original_StartupTime) AND ([Cost] = @Origin"& _ 
+                "al_Cost) AND ([Eff25] = @Original_Eff25) AND ([Eff50] = @Original_Eff50) AND ([E"& _ 
+                "ff75] = @Original_Eff75) AND ([Eff100] = @Original_Eff100) AND ([FUse25] = @Orig"& _ 
+                "inal_FUse25) AND ([FUse50] = @Original_FUse50) AND ([FUse75] = @Original_FUse75)"& _ 
+                " AND ([FUse100] = @Original_FUse100) AND ([Volume] = @Original_Volume));"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, StringID, Notes, Capacity, StartupTime, StartProbabilities, Sta"& _ 
+                "rtFailMTTRDistStr, Cost, Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FU"& _ 
+                "se100, Volume, UnitSystem, Weight, Eff0, FUse0, OpCost, RecoverableHeatRate, Vol"& _ 
+                "tageReal, VoltageReactive FROM NaturalGasGeneratorSpecs WHERE (Id = @Id)"
             Me._adapter.UpdateCommand.CommandType = Global.System.Data.CommandType.Text
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@GUID", Global.System.Data.SqlDbType.UniqueIdentifier, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "GUID", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
@@ -254,6 +275,14 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_FUse75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse75", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_FUse100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse100", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@UnitSystem", Global.System.Data.SqlDbType.Text, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "UnitSystem", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Weight", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Weight", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Eff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Eff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@FUse0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "FUse0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@OpCost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "OpCost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@RecoverableHeatRate", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "RecoverableHeatRate", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReal", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReal", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReactive", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReactive", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
         End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
@@ -269,9 +298,10 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._commandCollection = New Global.System.Data.SqlClient.SqlCommand(0) {}
             Me._commandCollection(0) = New Global.System.Data.SqlClient.SqlCommand()
             Me._commandCollection(0).Connection = Me.Connection
-            Me._commandCollection(0).CommandText = "SELECT Id, GUID, StringID, Notes, Capacity, StartupTime, StartProbabilities, Star"& _ 
-                "tFailMTTRDistStr, Cost, Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FUse"& _ 
-                "100, Volume FROM dbo.NaturalGasGeneratorSpecs"
+            Me._commandCollection(0).CommandText = "SELECT Id, GUID, StringID, Notes, Capacity, StartupTime, StartProbabilities, Sta"& _ 
+                "rtFailMTTRDistStr, Cost, Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FU"& _ 
+                "se100, Volume, UnitSystem, Weight, Eff0, FUse0, OpCost, RecoverableHeatRate, Vol"& _ 
+                "tageReal, VoltageReactive FROM dbo.NaturalGasGeneratorSpecs"
             Me._commandCollection(0).CommandType = Global.System.Data.CommandType.Text
         End Sub
         

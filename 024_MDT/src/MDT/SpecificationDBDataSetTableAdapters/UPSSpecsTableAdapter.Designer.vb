@@ -1,4 +1,4 @@
-Namespace MDT.SpecificationDBDataSetTableAdapters
+Namespace SpecificationDBDataSetTableAdapters
     
     '''<summary>
     '''Represents the connection and commands used to retrieve and save data.
@@ -137,10 +137,23 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             tableMapping.ColumnMappings.Add("MinStateOfCharge", "MinStateOfCharge")
             tableMapping.ColumnMappings.Add("MaxStateOfCharge", "MaxStateOfCharge")
             tableMapping.ColumnMappings.Add("DesiredStateOfCharge", "DesiredStateOfCharge")
-            tableMapping.ColumnMappings.Add("ChargingEfficiency", "ChargingEfficiency")
-            tableMapping.ColumnMappings.Add("DischargingEfficiency", "DischargingEfficiency")
+            tableMapping.ColumnMappings.Add("ChargeEff50", "ChargeEff50")
+            tableMapping.ColumnMappings.Add("DischargeEff50", "DischargeEff50")
             tableMapping.ColumnMappings.Add("Cost", "Cost")
             tableMapping.ColumnMappings.Add("Volume", "Volume")
+            tableMapping.ColumnMappings.Add("UnitSystem", "UnitSystem")
+            tableMapping.ColumnMappings.Add("ChargeEff25", "ChargeEff25")
+            tableMapping.ColumnMappings.Add("ChargeEff75", "ChargeEff75")
+            tableMapping.ColumnMappings.Add("ChargeEff100", "ChargeEff100")
+            tableMapping.ColumnMappings.Add("DischargeEff25", "DischargeEff25")
+            tableMapping.ColumnMappings.Add("DischargeEff75", "DischargeEff75")
+            tableMapping.ColumnMappings.Add("DischargeEff100", "DischargeEff100")
+            tableMapping.ColumnMappings.Add("Weight", "Weight")
+            tableMapping.ColumnMappings.Add("ChargeEff0", "ChargeEff0")
+            tableMapping.ColumnMappings.Add("DischargeEff0", "DischargeEff0")
+            tableMapping.ColumnMappings.Add("OpCost", "OpCost")
+            tableMapping.ColumnMappings.Add("VoltageReal", "VoltageReal")
+            tableMapping.ColumnMappings.Add("VoltageReactive", "VoltageReactive")
             Me._adapter.TableMappings.Add(tableMapping)
             Me._adapter.DeleteCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.DeleteCommand.Connection = Me.Connection
@@ -148,10 +161,10 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
                 "l_GUID) AND ([MaxChargeRate] = @Original_MaxChargeRate) AND ([MaxDischargeRate] "& _ 
                 "= @Original_MaxDischargeRate) AND ([EnergyCapacity] = @Original_EnergyCapacity) "& _ 
                 "AND ([MinStateOfCharge] = @Original_MinStateOfCharge) AND ([MaxStateOfCharge] = "& _ 
-                "@Original_MaxStateOfCharge) AND ([DesiredStateOfCharge] = @Original_DesiredStat"& _ 
-                "eOfCharge) AND ([ChargingEfficiency] = @Original_ChargingEfficiency) AND ([Disch"& _ 
-                "argingEfficiency] = @Original_DischargingEfficiency) AND ([Cost] = @Original_Cos"& _ 
-                "t) AND ([Volume] = @Original_Volume))"
+                "@Original_MaxStateOfCharge) AND ([DesiredStateOfCharge] = @Original_DesiredState"& _ 
+                "OfCharge) AND ([ChargeEff50] = @Original_ChargeEff50) AND ([DischargeEff50] = @O"& _ 
+                "riginal_DischargeEff50) AND ([Cost] = @Original_Cost) AND ([Volume] = @Original_"& _ 
+                "Volume))"
             Me._adapter.DeleteCommand.CommandType = Global.System.Data.CommandType.Text
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_GUID", Global.System.Data.SqlDbType.UniqueIdentifier, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "GUID", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
@@ -161,21 +174,27 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_MinStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MinStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_MaxStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MaxStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DesiredStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DesiredStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
-            Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_ChargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargingEfficiency", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
-            Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DischargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargingEfficiency", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_ChargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff50", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DischargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff50", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Cost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Cost", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.DeleteCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.InsertCommand.Connection = Me.Connection
-            Me._adapter.InsertCommand.CommandText = "INSERT INTO [dbo].[UPSSpecs] ([Id], [GUID], [StringID], [Notes], [MaxChargeRate],"& _ 
-                " [MaxDischargeRate], [EnergyCapacity], [MinStateOfCharge], [MaxStateOfCharge], [D"& _ 
-                "esiredStateOfCharge], [ChargingEfficiency], [DischargingEfficiency], [Cost], [Vo"& _ 
-                "lume]) VALUES (@Id, @GUID, @StringID, @Notes, @MaxChargeRate, @MaxDischargeRate,"& _ 
-                " @EnergyCapacity, @MinStateOfCharge, @MaxStateOfCharge, @DesiredStateOfCharge, @"& _ 
-                "ChargingEfficiency, @DischargingEfficiency, @Cost, @Volume);"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, St"& _ 
-                "ringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacity, MinStateOfCharge"& _ 
-                ", MaxStateOfCharge, DesiredStateOfCharge, ChargingEfficiency, DischargingEfficie"& _ 
-                "ncy, Cost, Volume FROM UPSSpecs WHERE (Id = @Id)"
+            Me._adapter.InsertCommand.CommandText = "INSERT INTO [dbo].[UPSSpecs] ([Id], [GUID], [StringID], [Notes], [MaxChargeRate]"& _ 
+                ", [MaxDischargeRate], [EnergyCapacity], [MinStateOfCharge], [MaxStateOfCharge], "& _ 
+                "[DesiredStateOfCharge], [ChargeEff50], [DischargeEff50], [Cost], [Volume], [Unit"& _ 
+                "System], [ChargeEff25], [ChargeEff75], [ChargeEff100], [DischargeEff25], [Discha"& _ 
+                "rgeEff75], [DischargeEff100], [Weight], [ChargeEff0], [DischargeEff0], [OpCost],"& _ 
+                " [VoltageReal], [VoltageReactive]) VALUES (@Id, @GUID, @StringID, @Notes, @MaxCh"& _ 
+                "argeRate, @MaxDischargeRate, @EnergyCapacity, @MinStateOfCharge, @MaxStateOfChar"& _ 
+                "ge, @DesiredStateOfCharge, @ChargeEff50, @DischargeEff50, @Cost, @Volume, @UnitS"& _ 
+                "ystem, @ChargeEff25, @ChargeEff75, @ChargeEff100, @DischargeEff25, @DischargeEff"& _ 
+                "75, @DischargeEff100, @Weight, @ChargeEff0, @DischargeEff0, @OpCost, @VoltageRea"& _ 
+                "l, @VoltageReactive);"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacit"& _ 
+                "y, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargeEff50, Discha"& _ 
+                "rgeEff50, Cost, Volume, UnitSystem, ChargeEff25, ChargeEff75, ChargeEff100, Disc"& _ 
+                "hargeEff25, DischargeEff75, DischargeEff100, Weight, ChargeEff0, DischargeEff0, "& _ 
+                "OpCost, VoltageReal, VoltageReactive FROM UPSSpecs WHERE (Id = @Id)"
             Me._adapter.InsertCommand.CommandType = Global.System.Data.CommandType.Text
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@GUID", Global.System.Data.SqlDbType.UniqueIdentifier, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "GUID", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
@@ -187,28 +206,47 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@MinStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MinStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@MaxStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MaxStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DesiredStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DesiredStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
-            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargingEfficiency", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
-            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargingEfficiency", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff50", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff50", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Cost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Cost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@UnitSystem", Global.System.Data.SqlDbType.Text, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "UnitSystem", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff25", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff25", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff75", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff100", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff25", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff25", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff75", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff100", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Weight", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Weight", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@OpCost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "OpCost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReal", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReal", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.InsertCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReactive", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReactive", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand = New Global.System.Data.SqlClient.SqlCommand()
             Me._adapter.UpdateCommand.Connection = Me.Connection
-            Me._adapter.UpdateCommand.CommandText = "UPDATE [dbo].[UPSSpecs] SET [Id] = @Id, [GUID] = @GUID, [StringID] = @StringID, ["& _ 
-                "Notes] = @Notes, [MaxChargeRate] = @MaxChargeRate, [MaxDischargeRate] = @MaxDisc"& _ 
-                "hargeRate, [EnergyCapacity] = @EnergyCapacity, [MinStateOfCharge] = @MinStateOfC"& _ 
-                "harge, [MaxStateOfCharge] = @MaxStateOfCharge, [DesiredStateOfCharge] = @Desired"& _ 
-                "StateOfCharge, [ChargingEfficiency] = @ChargingEfficiency, [DischargingEfficienc"& _ 
-                "y] = @DischargingEfficiency, [Cost] = @Cost, [Volume] = @Volume WHERE (([Id] = @"& _ 
-                "Original_Id) AND ([GUID] = @Original_GUID) AND ([MaxChargeRate] = @Original_MaxC"& _ 
-                "hargeRate) AND ([MaxDischargeRate] = @Original_MaxDischargeRate) AND ([EnergyCap"& _ 
-                "acity] = @Original_EnergyCapacity) AND ([MinStateOfCharge] = @Original_MinStateO"& _ 
-                "fCharge) AND ([MaxStateOfCharge] = @Original_MaxStateOfCharge) AND ([DesiredStat"& _ 
-                "eOfCharge] = @Original_DesiredStateOfCharge) AND ([ChargingEfficiency] = @Origina"& _ 
-                "l_ChargingEfficiency) AND ([DischargingEfficiency] = @Original_DischargingEffici"& _ 
-                "ency) AND ([Cost] = @Original_Cost) AND ([Volume] = @Original_Volume));"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT I"& _ 
-                "d, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacity, MinSt"& _ 
-                "ateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargingEfficiency, Dischar"& _ 
-                "gingEfficiency, Cost, Volume FROM UPSSpecs WHERE (Id = @Id)"
+            Me._adapter.UpdateCommand.CommandText = "UPDATE [dbo].[UPSSpecs] SET [Id] = @Id, [GUID] = @GUID, [StringID] = @StringID, "& _ 
+                "[Notes] = @Notes, [MaxChargeRate] = @MaxChargeRate, [MaxDischargeRate] = @MaxDis"& _ 
+                "chargeRate, [EnergyCapacity] = @EnergyCapacity, [MinStateOfCharge] = @MinStateOf"& _ 
+                "Charge, [MaxStateOfCharge] = @MaxStateOfCharge, [DesiredStateOfCharge] = @Desire"& _ 
+                "dStateOfCharge, [ChargeEff50] = @ChargeEff50, [DischargeEff50] = @DischargeEff50"& _ 
+                ", [Cost] = @Cost, [Volume] = @Volume, [UnitSystem] = @UnitSystem, [ChargeEff25] "& _ 
+                "= @ChargeEff25, [ChargeEff75] = @ChargeEff75, [ChargeEff100] = @ChargeEff100, [D"& _ 
+                "ischargeEff25] = @DischargeEff25, [DischargeEff75] = @DischargeEff75, [Discharge"& _ 
+                "Eff100] = @DischargeEff100, [Weight] = @Weight, [ChargeEff0] = @ChargeEff0, [Dis"& _ 
+                "chargeEff0] = @DischargeEff0, [OpCost] = @OpCost, [VoltageReal] = @VoltageReal, "& _ 
+                "[VoltageReactive] = @VoltageReactive WHERE (([Id] = @Original_Id) AND ([GUID] = "& _ 
+                "@Original_GUID) AND ([MaxChargeRate] = @Original_MaxChargeRate) AND ([MaxDischar"& _ 
+                "geRate] = @Original_MaxDischargeRate) AND ([EnergyCapacity] = @Original_EnergyCa"& _ 
+                "pacity) AND ([MinStateOfCharge] = @Original_MinStateOfCharge) AND ([MaxStateOfCh"& _ 
+                "arge] = @Original_MaxStateOfCharge) AND ([DesiredStateOfCharge] = @Original_Desi"& _ 
+                "redStateOfCharge) AND ([ChargeEff50] = @Original_ChargeEff50) AND ([DischargeEff"& _ 
+                "50] = @Original_DischargeEff50) AND ([Cost] = @Original_Cost) AND ([Volume] = @O"& _ 
+                "riginal_Volume));"&Global.Microsoft.VisualBasic.ChrW(13)&Global.Microsoft.VisualBasic.ChrW(10)&"SELECT Id, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacit"& _ 
+                "y, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargeEff50, Discha"& _ 
+                "rgeEff50, Cost, Volume, UnitSystem, ChargeEff25, ChargeEff75, ChargeEff100, Disc"& _ 
+                "hargeEff25, DischargeEff75, DischargeEff100, Weight, ChargeEff0, DischargeEff0, "& _ 
+                "OpCost, VoltageReal, VoltageReactive FROM UPSSpecs WHERE (Id = @Id)"
             Me._adapter.UpdateCommand.CommandType = Global.System.Data.CommandType.Text
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@GUID", Global.System.Data.SqlDbType.UniqueIdentifier, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "GUID", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
@@ -220,8 +258,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@MinStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MinStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@MaxStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MaxStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DesiredStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DesiredStateOfCharge", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
-            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargingEfficiency", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
-            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargingEfficiency", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff50", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff50", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Cost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Cost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Id", Global.System.Data.SqlDbType.Int, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Id", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
@@ -232,10 +270,23 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_MinStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MinStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_MaxStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "MaxStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DesiredStateOfCharge", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DesiredStateOfCharge", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
-            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_ChargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargingEfficiency", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
-            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DischargingEfficiency", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargingEfficiency", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_ChargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff50", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_DischargeEff50", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff50", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Cost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Cost", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
             Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Original_Volume", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Volume", Global.System.Data.DataRowVersion.Original, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@UnitSystem", Global.System.Data.SqlDbType.Text, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "UnitSystem", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff25", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff25", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff75", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff100", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff25", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff25", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff75", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff75", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff100", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff100", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@Weight", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "Weight", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@ChargeEff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "ChargeEff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@DischargeEff0", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "DischargeEff0", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@OpCost", Global.System.Data.SqlDbType.Money, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "OpCost", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReal", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReal", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
+            Me._adapter.UpdateCommand.Parameters.Add(New Global.System.Data.SqlClient.SqlParameter("@VoltageReactive", Global.System.Data.SqlDbType.Float, 0, Global.System.Data.ParameterDirection.Input, 0, 0, "VoltageReactive", Global.System.Data.DataRowVersion.Current, false, Nothing, "", "", ""))
         End Sub
         
         <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
@@ -252,8 +303,10 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me._commandCollection(0) = New Global.System.Data.SqlClient.SqlCommand()
             Me._commandCollection(0).Connection = Me.Connection
             Me._commandCollection(0).CommandText = "SELECT Id, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacit"& _ 
-                "y, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargingEfficiency,"& _ 
-                " DischargingEfficiency, Cost, Volume FROM dbo.UPSSpecs"
+                "y, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargeEff50, Discha"& _ 
+                "rgeEff50, Cost, Volume, UnitSystem, ChargeEff25, ChargeEff75, ChargeEff100, Disc"& _ 
+                "hargeEff25, DischargeEff75, DischargeEff100, Weight, ChargeEff0, DischargeEff0, "& _ 
+                "OpCost, VoltageReal, VoltageReactive FROM dbo.UPSSpecs"
             Me._commandCollection(0).CommandType = Global.System.Data.CommandType.Text
         End Sub
         
@@ -313,7 +366,7 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0"),  _
          Global.System.ComponentModel.Design.HelpKeywordAttribute("vs.data.TableAdapter"),  _
          Global.System.ComponentModel.DataObjectMethodAttribute(Global.System.ComponentModel.DataObjectMethodType.Delete, true)>  _
-        Public Overloads Overridable Function Delete(ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargingEfficiency As Double, ByVal Original_DischargingEfficiency As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
+        Public Overloads Overridable Function Delete(ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargeEff50 As Double, ByVal Original_DischargeEff50 As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
             Me.Adapter.DeleteCommand.Parameters(0).Value = CType(Original_Id,Integer)
             Me.Adapter.DeleteCommand.Parameters(1).Value = CType(Original_GUID,System.Guid)
             Me.Adapter.DeleteCommand.Parameters(2).Value = CType(Original_MaxChargeRate,Double)
@@ -322,8 +375,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me.Adapter.DeleteCommand.Parameters(5).Value = CType(Original_MinStateOfCharge,Double)
             Me.Adapter.DeleteCommand.Parameters(6).Value = CType(Original_MaxStateOfCharge,Double)
             Me.Adapter.DeleteCommand.Parameters(7).Value = CType(Original_DesiredStateOfCharge,Double)
-            Me.Adapter.DeleteCommand.Parameters(8).Value = CType(Original_ChargingEfficiency,Double)
-            Me.Adapter.DeleteCommand.Parameters(9).Value = CType(Original_DischargingEfficiency,Double)
+            Me.Adapter.DeleteCommand.Parameters(8).Value = CType(Original_ChargeEff50,Double)
+            Me.Adapter.DeleteCommand.Parameters(9).Value = CType(Original_DischargeEff50,Double)
             Me.Adapter.DeleteCommand.Parameters(10).Value = CType(Original_Cost,Decimal)
             Me.Adapter.DeleteCommand.Parameters(11).Value = CType(Original_Volume,Double)
             Dim previousConnectionState As Global.System.Data.ConnectionState = Me.Adapter.DeleteCommand.Connection.State
@@ -345,7 +398,7 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0"),  _
          Global.System.ComponentModel.Design.HelpKeywordAttribute("vs.data.TableAdapter"),  _
          Global.System.ComponentModel.DataObjectMethodAttribute(Global.System.ComponentModel.DataObjectMethodType.Insert, true)>  _
-        Public Overloads Overridable Function Insert(ByVal Id As Integer, ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargingEfficiency As Double, ByVal DischargingEfficiency As Double, ByVal Cost As Decimal, ByVal Volume As Double) As Integer
+        Public Overloads Overridable Function Insert(ByVal Id As Integer, ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargeEff50 As Double, ByVal DischargeEff50 As Double, ByVal Cost As Decimal, ByVal Volume As Double) As Integer
             Me.Adapter.InsertCommand.Parameters(0).Value = CType(Id,Integer)
             Me.Adapter.InsertCommand.Parameters(1).Value = CType(GUID,System.Guid)
             If (StringID Is Nothing) Then
@@ -364,8 +417,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me.Adapter.InsertCommand.Parameters(7).Value = CType(MinStateOfCharge,Double)
             Me.Adapter.InsertCommand.Parameters(8).Value = CType(MaxStateOfCharge,Double)
             Me.Adapter.InsertCommand.Parameters(9).Value = CType(DesiredStateOfCharge,Double)
-            Me.Adapter.InsertCommand.Parameters(10).Value = CType(ChargingEfficiency,Double)
-            Me.Adapter.InsertCommand.Parameters(11).Value = CType(DischargingEfficiency,Double)
+            Me.Adapter.InsertCommand.Parameters(10).Value = CType(ChargeEff50,Double)
+            Me.Adapter.InsertCommand.Parameters(11).Value = CType(DischargeEff50,Double)
             Me.Adapter.InsertCommand.Parameters(12).Value = CType(Cost,Decimal)
             Me.Adapter.InsertCommand.Parameters(13).Value = CType(Volume,Double)
             Dim previousConnectionState As Global.System.Data.ConnectionState = Me.Adapter.InsertCommand.Connection.State
@@ -387,7 +440,7 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0"),  _
          Global.System.ComponentModel.Design.HelpKeywordAttribute("vs.data.TableAdapter"),  _
          Global.System.ComponentModel.DataObjectMethodAttribute(Global.System.ComponentModel.DataObjectMethodType.Update, true)>  _
-        Public Overloads Overridable Function Update(ByVal Id As Integer, ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargingEfficiency As Double, ByVal DischargingEfficiency As Double, ByVal Cost As Decimal, ByVal Volume As Double, ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargingEfficiency As Double, ByVal Original_DischargingEfficiency As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
+        Public Overloads Overridable Function Update(ByVal Id As Integer, ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargeEff50 As Double, ByVal DischargeEff50 As Double, ByVal Cost As Decimal, ByVal Volume As Double, ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargeEff50 As Double, ByVal Original_DischargeEff50 As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
             Me.Adapter.UpdateCommand.Parameters(0).Value = CType(Id,Integer)
             Me.Adapter.UpdateCommand.Parameters(1).Value = CType(GUID,System.Guid)
             If (StringID Is Nothing) Then
@@ -406,8 +459,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me.Adapter.UpdateCommand.Parameters(7).Value = CType(MinStateOfCharge,Double)
             Me.Adapter.UpdateCommand.Parameters(8).Value = CType(MaxStateOfCharge,Double)
             Me.Adapter.UpdateCommand.Parameters(9).Value = CType(DesiredStateOfCharge,Double)
-            Me.Adapter.UpdateCommand.Parameters(10).Value = CType(ChargingEfficiency,Double)
-            Me.Adapter.UpdateCommand.Parameters(11).Value = CType(DischargingEfficiency,Double)
+            Me.Adapter.UpdateCommand.Parameters(10).Value = CType(ChargeEff50,Double)
+            Me.Adapter.UpdateCommand.Parameters(11).Value = CType(DischargeEff50,Double)
             Me.Adapter.UpdateCommand.Parameters(12).Value = CType(Cost,Decimal)
             Me.Adapter.UpdateCommand.Parameters(13).Value = CType(Volume,Double)
             Me.Adapter.UpdateCommand.Parameters(14).Value = CType(Original_Id,Integer)
@@ -418,8 +471,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
             Me.Adapter.UpdateCommand.Parameters(19).Value = CType(Original_MinStateOfCharge,Double)
             Me.Adapter.UpdateCommand.Parameters(20).Value = CType(Original_MaxStateOfCharge,Double)
             Me.Adapter.UpdateCommand.Parameters(21).Value = CType(Original_DesiredStateOfCharge,Double)
-            Me.Adapter.UpdateCommand.Parameters(22).Value = CType(Original_ChargingEfficiency,Double)
-            Me.Adapter.UpdateCommand.Parameters(23).Value = CType(Original_DischargingEfficiency,Double)
+            Me.Adapter.UpdateCommand.Parameters(22).Value = CType(Original_ChargeEff50,Double)
+            Me.Adapter.UpdateCommand.Parameters(23).Value = CType(Original_DischargeEff50,Double)
             Me.Adapter.UpdateCommand.Parameters(24).Value = CType(Original_Cost,Decimal)
             Me.Adapter.UpdateCommand.Parameters(25).Value = CType(Original_Volume,Double)
             Dim previousConnectionState As Global.System.Data.ConnectionState = Me.Adapter.UpdateCommand.Connection.State
@@ -441,8 +494,8 @@ Namespace MDT.SpecificationDBDataSetTableAdapters
          Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Data.Design.TypedDataSetGenerator", "17.0.0.0"),  _
          Global.System.ComponentModel.Design.HelpKeywordAttribute("vs.data.TableAdapter"),  _
          Global.System.ComponentModel.DataObjectMethodAttribute(Global.System.ComponentModel.DataObjectMethodType.Update, true)>  _
-        Public Overloads Overridable Function Update(ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargingEfficiency As Double, ByVal DischargingEfficiency As Double, ByVal Cost As Decimal, ByVal Volume As Double, ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargingEfficiency As Double, ByVal Original_DischargingEfficiency As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
-            Return Me.Update(Original_Id, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacity, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargingEfficiency, DischargingEfficiency, Cost, Volume, Original_Id, Original_GUID, Original_MaxChargeRate, Original_MaxDischargeRate, Original_EnergyCapacity, Original_MinStateOfCharge, Original_MaxStateOfCharge, Original_DesiredStateOfCharge, Original_ChargingEfficiency, Original_DischargingEfficiency, Original_Cost, Original_Volume)
+        Public Overloads Overridable Function Update(ByVal GUID As System.Guid, ByVal StringID As String, ByVal Notes As String, ByVal MaxChargeRate As Double, ByVal MaxDischargeRate As Double, ByVal EnergyCapacity As Double, ByVal MinStateOfCharge As Double, ByVal MaxStateOfCharge As Double, ByVal DesiredStateOfCharge As Double, ByVal ChargeEff50 As Double, ByVal DischargeEff50 As Double, ByVal Cost As Decimal, ByVal Volume As Double, ByVal Original_Id As Integer, ByVal Original_GUID As System.Guid, ByVal Original_MaxChargeRate As Double, ByVal Original_MaxDischargeRate As Double, ByVal Original_EnergyCapacity As Double, ByVal Original_MinStateOfCharge As Double, ByVal Original_MaxStateOfCharge As Double, ByVal Original_DesiredStateOfCharge As Double, ByVal Original_ChargeEff50 As Double, ByVal Original_DischargeEff50 As Double, ByVal Original_Cost As Decimal, ByVal Original_Volume As Double) As Integer
+            Return Me.Update(Original_Id, GUID, StringID, Notes, MaxChargeRate, MaxDischargeRate, EnergyCapacity, MinStateOfCharge, MaxStateOfCharge, DesiredStateOfCharge, ChargeEff50, DischargeEff50, Cost, Volume, Original_Id, Original_GUID, Original_MaxChargeRate, Original_MaxDischargeRate, Original_EnergyCapacity, Original_MinStateOfCharge, Original_MaxStateOfCharge, Original_DesiredStateOfCharge, Original_ChargeEff50, Original_DischargeEff50, Original_Cost, Original_Volume)
         End Function
     End Class
     
