@@ -6,28 +6,12 @@ Public Class DBManagerTests
     ' My.Settings' connection string of 039: the SQL Server stand-in on 127.0.0.1,14330.
     Private Const ConnStr As String = "Data Source=127.0.0.1,14330;AttachDbFilename={0};Integrated Security=False;User ID=sa;Password=x"
 
-    Private Shared Function PortOpen() As Boolean
-        Try
-            Using c As New Net.Sockets.TcpClient("127.0.0.1", 14330) : Return True : End Using
-        Catch ex As Net.Sockets.SocketException
-            Return False
-        End Try
-    End Function
-
     ' frmChoosePrevDB lists an earlier version's folder (under UtilFuncs.COM_DOC_PTH: the current directory
     ' under Mono), copies it into this version's folder and updates it; the stand-in is started here unless one runs.
     <Fact>
     Public Sub ChoosePrevDBCopiesAndUpdatesAnEarlierDatabase()
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        While Not IO.File.Exists(IO.Path.Combine(root, "MDT.sln")) : root = IO.Path.GetDirectoryName(root) : End While
-        Dim server As Process = Nothing
-        If Not PortOpen() Then
-            server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --port 14330 --init ""{1}""",
-                IO.Path.Combine(root, "stubs/SqlServerStandIn/bin/Debug/SqlServerStandIn.exe"),
-                IO.Path.Combine(root, "038_MDT/src/Database/SpecificationDB.sql"))) With {.UseShellExecute = False})
-            For i = 1 To 100 : If PortOpen() Then Exit For Else Threading.Thread.Sleep(100)
-            Next
-        End If
+        Dim root = SpecDbServer.Root
+        SpecDbServer.Start()
         Dim oldPth = IO.Path.Combine(UtilFuncs.COM_DOC_PTH, "Microgrid Design Tool v1.0.740.0")
         Dim newPth = UtilFuncs.NEW_PTH_PRE & "1.4.2799.0"
         Dim t = GetType(frmChoosePrevDB)
@@ -78,10 +62,9 @@ Public Class DBManagerTests
             End Using
         Finally
             SqlClient.SqlConnection.ClearAllPools()
-            For Each d In {oldPth, newPth}
-                If IO.Directory.Exists(d) Then IO.Directory.Delete(d, True)
+            For Each folder In {oldPth, newPth}
+                If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
             Next
-            If server IsNot Nothing Then server.Kill() : server.WaitForExit()
         End Try
     End Sub
 End Class

@@ -1,0 +1,68 @@
+Imports MDT
+Imports Common.Serialization
+
+Public Class MdtModelTests
+    ' One microgrid: a bus with a load section, a diesel generator and the line between bus and load; a water
+    ' pump hangs on the bus through a line of its own.
+    Private Shared Function Build(d As Driver, ByRef pump As WaterPump, ByRef pumpLine As Line) As Microgrid
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
+        Dim yrs = Common.Time.TimeAccumulation.Units.Years
+        Dim ls As New LoadSection(bus, "Load1") With {.Period = 1, .Interval = 1, .PeriodUnits = yrs, .IntervalUnits = yrs}
+        ls.LoadDataSets.Add(New LoadDataWithTier("Load1 data", ls, 50.0) With {.LoadTier = d.LoadTiers(0)})
+        bus.LoadSections.Add(ls)
+        Dim spec As New DieselGeneratorSpec("DG 100 kW") With {.Capacity = 100}
+        d.DieselGeneratorSpecifications.Add(spec)
+        Dim dg As New DieselGenerator(bus, "DG1") : dg.Specifications.Add(spec) : bus.DieselGenerators.Add(dg)
+        Dim ln As New Line(mg, "Line1") : mg.Lines.Add(ln) : ln.FirstNode = bus : ln.SecondNode = ls
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        pump = New WaterPump(wn, bus, "Pump1") : wn.Pumps.Add(pump) : bus.LoadSections.Add(pump)
+        pumpLine = New Line(mg, "PumpLine") : mg.Lines.Add(pumpLine) : pumpLine.FirstNode = bus : pumpLine.SecondNode = pump
+        Return mg
+    End Function
+
+    <Fact>
+    Public Sub SiteSavesReloadsAndRunsIslanded()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Build(d, pump, pumpLine)
+
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".mbf")
+        Dim saveLog = SerializerUtils.GetSerializer("SAVE INPUT", SerializerUtils.FindFileFormat("SAVE INPUT", ".mbf", True), path).Save("INPUT", d)
+        Assert.False(saveLog.HasErrors, saveLog.ToString())
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim loadLog = SerializerUtils.GetSerializer("OPEN INPUT", SerializerUtils.FindFileFormat("OPEN INPUT", ".mbf", True), path).Load("INPUT", d, Nothing)
+        Assert.False(loadLog.HasErrors, loadLog.ToString())
+        IO.File.Delete(path)
+        Dim mg = d.Site.Microgrids.Single(Function(m) m.StringID = "MG1")
+        Assert.Equal(2, mg.Lines.Count)
+        Assert.Equal("DG1", mg.Busses.Single().DieselGenerators.Single().StringID)
+
+        Dim ri As DRANONO.SolverRunInfo = d.GetCurrentRunInfo(Driver.AnalysisTypeEnum.ISLANDED)
+        d.SolverRunInfos.Add(ri)
+        Dim solver = ri.Solver
+        Assert.False(solver.Setup(Nothing).HasErrors)
+        While Not solver.IsFinishedStepping
+            solver.Run(Nothing)
+        End While
+        solver.TakeDown(Nothing)
+        Assert.NotEmpty(ri.AllData.HighestIterationData)
+    End Sub
+
+    ' WaterPump's handler of its microgrid's RemovedLine: with no line left to a bus, the pump leaves the bus.
+    <Fact>
+    Public Sub RemovingThePumpsLineDetachesItFromTheBus()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Dim mg = Build(d, pump, pumpLine)
+        Dim bus = pump.Bus
+        Assert.Contains(pump, bus.LoadSections)
+        mg.Lines.Remove(pumpLine)
+        Assert.Null(pump.Bus)
+        Assert.DoesNotContain(pump, bus.LoadSections)
+    End Sub
+End Class
