@@ -16,7 +16,9 @@ Partial Public NotInheritable Class Driver
 
   Shared Sub New()
     FileFormatManager = New Common.Serialization.FileFormatManager()
-    LogEntryRegistry = New StringLogEntryRegistry(Of Integer)()
+    ' One registry with DRANONO's: the model's DRANONO classes log through TMODriver.LogEntryRegistry, and a
+    ' prototype keeps the tag its first registry gives it, so a second registry would hand out the same tags.
+    LogEntryRegistry = DRANONO.TMODriver.LogEntryRegistry
     LOGENTMGR = New LogEntryManager(Of Integer)(GetType(Driver))
     ResetSerializers()
 
