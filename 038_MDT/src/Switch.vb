@@ -153,6 +153,10 @@ doneStats:
 
 #End Region
 
+  Public Shared Shadows Sub RegisterAllLogEntries(reg As LogEntryRegistry(Of Integer, String))
+    SpecifiedUnreliableFragileSiteEntity(Of SwitchSpec).RegisterAllLogEntries(reg) : LOGENTMGR.RegisterAllEntries(reg)
+  End Sub
+
   Public Shared Shadows Sub CompressLogEntries(errLog As Log, Optional entTypeName As String = "switches", Optional threshold As Integer = 10 )
     SpecifiedUnreliableFragileSiteEntity(Of SwitchSpec).CompressLogEntries(errLog, entTypeName, threshold)
   End Sub

@@ -427,18 +427,18 @@ Partial Public MustInherit Class ResponseFunction
     Public Overrides Function Deserialize(typeTag As Object, from As IInputArchiveNode, forAppVersion As Version, Optional errLog As Log = Nothing) As Log
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
         Dim ctxt As String = from.Name
-        _improvementType = CType(Common.Serialization.UtilFuncs.ExtractObject(Of Byte)(from, "ImprovementType", CByte(ImprovementType.MINIMIZE), errLog, ctxt, ""), ImprovementType)
-        _units = Common.Serialization.UtilFuncs.ExtractObject(Of String)(from, "Units", String.Empty, errLog, ctxt, "")
-        _useCumulativeResponses = Common.Serialization.UtilFuncs.ExtractObject(Of Boolean)(from, "UseCumulativeResponses", False, errLog, ctxt, "")
-        _usePeriodResponses = Common.Serialization.UtilFuncs.ExtractObject(Of Boolean)(from, "UsePeriodResponses", False, errLog, ctxt, "")
-        _useSingleValueResponse = Common.Serialization.UtilFuncs.ExtractObject(Of Boolean)(from, "UseSingleValueResponse", False, errLog, ctxt, "")
+        _improvementType = CType(Common.Serialization.UtilFuncs.ExtractByte(from, "ImprovementType", CByte(ImprovementType.MINIMIZE), errLog, ctxt, ""), ImprovementType)
+        _units = Common.Serialization.UtilFuncs.ExtractString(from, "Units", String.Empty, errLog, ctxt, "")
+        _useCumulativeResponses = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseCumulativeResponses", False, errLog, ctxt, "")
+        _usePeriodResponses = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UsePeriodResponses", False, errLog, ctxt, "")
+        _useSingleValueResponse = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseSingleValueResponse", False, errLog, ctxt, "")
         _singValRespData = Common.Serialization.UtilFuncs.ExtractObject(Of ResponseData)(from, "SingleValueResponseData", Nothing, Nothing, ctxt, "")
         Dim perMap = Common.Serialization.UtilFuncs.ExtractObject(Of IReadOnlyDateRangeMap(Of ResponseData))(from, "PeriodResponseData", Nothing, Nothing, ctxt, "")
         _periodRespData = If(perMap Is Nothing, New DateRangeMap(Of ResponseData)(True), New DateRangeMap(Of ResponseData)(perMap))
         Dim cumMap = Common.Serialization.UtilFuncs.ExtractObject(Of IReadOnlyDateRangeMap(Of ResponseData))(from, "CumulativeResponseData", Nothing, Nothing, ctxt, "")
         _cumRespData = If(cumMap Is Nothing, New DateRangeMap(Of ResponseData)(True), New DateRangeMap(Of ResponseData)(cumMap))
-        _evalMode = CType(Common.Serialization.UtilFuncs.ExtractObject(Of Byte)(from, "EvaluationMode", CByte(EvaluationModeEnum.Internal), errLog, ctxt, ""), EvaluationModeEnum)
-        _selected = Common.Serialization.UtilFuncs.ExtractObject(Of Boolean)(from, "IsSelected", True, errLog, ctxt, "")
+        _evalMode = CType(Common.Serialization.UtilFuncs.ExtractByte(from, "EvaluationMode", CByte(EvaluationModeEnum.Internal), errLog, ctxt, ""), EvaluationModeEnum)
+        _selected = Common.Serialization.UtilFuncs.ExtractBoolean(from, "IsSelected", True, errLog, ctxt, "")
         If _dtDisplayFormat Is Nothing Then _dtDisplayFormat = DEFAULT_DATE_FORMAT
         Return errLog
     End Function

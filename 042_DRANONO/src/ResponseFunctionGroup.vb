@@ -524,7 +524,7 @@ Public Class ResponseFunctionGroup : Inherits Entity
       ''' </summary>
       Public _origOrder As IList(Of Guid)
 
-      Public Sub New(toResolve As ICollection(Of Guid))
+      Public Sub New(toResolve As System.Collections.Generic.ICollection(Of Guid))
          _toResolve = toResolve
          ' The order list is a separate copy. It is written to while _toResolve is being
          ' enumerated, and writing into the enumerated List itself would invalidate the For

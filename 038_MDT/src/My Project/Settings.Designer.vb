@@ -25,12 +25,12 @@ Namespace My
                 Dim cs As String = CType(Me("SpecificationDBConnectionString"), String)
                 ' .NET Framework's SqlClient replaces |DataDirectory| with the AppDomain's
                 ' "DataDirectory" data (UtilFuncs.InitializeDB sets it); Mono's rejects the token,
-                ' so it is replaced here when that data is set.
+                ' so it is replaced here, as a full path, when that data is set.
                 Const TOKEN As String = "|DataDirectory|"
                 Dim dataDir As String = TryCast(Global.System.AppDomain.CurrentDomain.GetData("DataDirectory"), String)
                 Dim i As Integer = cs.IndexOf(TOKEN, Global.System.StringComparison.OrdinalIgnoreCase)
                 If i >= 0 AndAlso Not String.IsNullOrEmpty(dataDir) Then
-                    cs = cs.Substring(0, i) & Global.System.IO.Path.Combine(dataDir, cs.Substring(i + TOKEN.Length).TrimStart("\"c, "/"c))
+                    cs = cs.Substring(0, i) & Global.System.IO.Path.GetFullPath(Global.System.IO.Path.Combine(dataDir, cs.Substring(i + TOKEN.Length).TrimStart("\"c, "/"c)))
                 End If
                 Return cs
             End Get

@@ -131,7 +131,7 @@ Public Class CommandLineApplication
       ' Must run before anything opens the specification database. Connection strings using
       ' |DataDirectory| resolve against the value set here.
       InitializeDB()
-      Driver.INSTANCE.Interface = Driver.InterfaceEnum.UI
+      Driver.INSTANCE.Interface = Driver.InterfaceEnum.COMMAND_LINE
       Dim thisApp As New CommandLineApplication
       Return thisApp.Run(cmdArgs)
     Catch e As Exception
@@ -282,7 +282,7 @@ Public Class CommandLineApplication
       into.WriteLine("Version Info: ")
       into.WriteLine(hrule)
       into.Write("MDT ")
-      into.Write(My.Application.Info.Version.ToString())
+      into.Write(Global.My.Application.Info.Version.ToString())
       into.Write(" Built: ")
       into.WriteLine(dispVers)
     End If
@@ -593,9 +593,9 @@ Public Class CommandLineApplication
     Try
 
       'C:\Users\Public\Documents\Microgrid Design Toolkit v<version>
-      db_path = Path.Combine( _
+      db_path = IO.Path.Combine( _
           Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments), _
-          "Microgrid Design Toolkit v" & My.Application.Info.Version.ToString())
+          "Microgrid Design Toolkit v" & Global.My.Application.Info.Version.ToString())
       ' A newly created folder has no database file in it, so the existence check below still
       ' fails on that first run.
       If Not Directory.Exists(db_path) Then
@@ -617,7 +617,7 @@ Public Class CommandLineApplication
     'Extract the DB name from the connection string and see if it appears
     'at the DB path.
     Dim dbName As String = ExtractDBName()
-    If Not File.Exists(Path.Combine(db_path, dbName)) Then
+    If Not File.Exists(IO.Path.Combine(db_path, dbName)) Then
       Dim errLog As New Log( _
           LogCategories.Error, _
           "Unable to find the Specification Database """ & dbName & """ in path """ & db_path & """." _
@@ -630,7 +630,7 @@ Public Class CommandLineApplication
   Private Shared Function ExtractDBName() As String
 
     'Just finds the first AttachDbFilename keyword instance in the SpecificationDBConnectionString.
-    Dim setting As String = My.Settings.SpecificationDBConnectionString
+    Dim setting As String = Global.My.Settings.SpecificationDBConnectionString
     ' The connection string must contain AttachDbFilename followed somewhere by a semicolon. If
     ' either is absent, IndexOf returns -1 and the IndexOf or Substring call below throws.
     Dim attachDB As Integer = setting.IndexOf("AttachDbFilename")

@@ -38,7 +38,7 @@ namespace MDT.PRM
         /// <summary>Copies an integer-binned table into a histogram (bins in ascending order).</summary>
         private static unsafe void LoadIntegerValueHistogram(global::PRM.EntryTable* table, HistogramStat into)
         {
-            if (table == null || into == null) return;
+            if (table == null || (object)into == null) return;
             NativeLayouts.EntryVector* v = &table->table;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.VectorEntry* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(e->first, e->second);
@@ -47,7 +47,7 @@ namespace MDT.PRM
         /// <summary>Copies a fuel-level histogram (bins are whole percents) into a histogram.</summary>
         private static unsafe void LoadIntegerValueHistogram(global::PRM.DieselTankStatistics.Histogram* table, HistogramStat into)
         {
-            if (table == null || into == null) return;
+            if (table == null || (object)into == null) return;
             NativeLayouts.HandleVector* v = &table->bins;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.NativeHandle* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(Math.Round(e->first), e->second);
@@ -56,7 +56,7 @@ namespace MDT.PRM
         /// <summary>Copies a real-binned table into a histogram (bins in ascending order).</summary>
         private static unsafe void LoadRealValueHistogram(global::PRM.HandleTable* table, HistogramStat into)
         {
-            if (table == null || into == null) return;
+            if (table == null || (object)into == null) return;
             NativeLayouts.HandleVector* v = &table->table;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.NativeHandle* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(e->first, e->second);
@@ -97,7 +97,7 @@ namespace MDT.PRM
             foreach (FailureProcess process in part.Failures)
             {
                 FailureMode fm = sMap.get_ManagedFailureMode(process.Native) ?? process.Source as FailureMode;
-                if (fm != null) Put((mn, mx, s, c) => managedStat.SetOutageAttributionStatistics(fm, mn, mx, s, c), &process.Attribution->acc);
+                if ((object)fm != null) Put((mn, mx, s, c) => managedStat.SetOutageAttributionStatistics(fm, mn, mx, s, c), &process.Attribution->acc);
             }
         }
 
@@ -142,7 +142,7 @@ namespace MDT.PRM
         {
             SimSite sim = Module1.SharedTarget(nativeMGSln->_Rep) as SimSite;
             PowerUtilityStatistics pus = new PowerUtilityStatistics();
-            if (sim != null)
+            if ((object)sim != null)
             {
                 LoadUnreliableStatistics(sim.UtilityStats, pus);
                 Put(pus.SetOperatingDurationStatistics, &sim.UtilityStats->operational.acc.full);
@@ -150,11 +150,11 @@ namespace MDT.PRM
                 foreach (FailureProcess process in sim.UtilityFailures)
                 {
                     FailureMode fm = sMap.get_ManagedFailureMode(process.Native);
-                    if (fm != null) Put((mn, mx, s, c) => pus.SetOutageAttributionStatistics(fm, mn, mx, s, c), &process.Attribution->acc);
+                    if ((object)fm != null) Put((mn, mx, s, c) => pus.SetOutageAttributionStatistics(fm, mn, mx, s, c), &process.Attribution->acc);
                 }
             }
             site.PowerUtilityStatistics = pus;
-            if (sim != null) LoadMissionStatistics(sim, site);
+            if ((object)sim != null) LoadMissionStatistics(sim, site);
         }
 
         /// <summary>
@@ -169,8 +169,8 @@ namespace MDT.PRM
                 MissionStatisticBase stats;
                 Mission mission = m.Source as Mission;
                 MissionFunction function = m.Source as MissionFunction;
-                if (mission != null) stats = new MissionStatistics();
-                else if (function != null) stats = new MissionFunctionStatistics();
+                if ((object)mission != null) stats = new MissionStatistics();
+                else if ((object)function != null) stats = new MissionFunctionStatistics();
                 else continue;
                 stats.TotalAvailability = m.Time > 0.0 ? m.UpTime / m.Time : 1.0;
                 stats.PostStartupAvailability = m.PostStartupTime > 0.0 ? m.PostStartupUpTime / m.PostStartupTime : 1.0;
@@ -180,7 +180,7 @@ namespace MDT.PRM
                     double key = bin.Key;
                     Summarize(bin.Value, (mn, mx, s, c) => stats.AddDropDataRecord(key, mn, mx, s, c));
                 }
-                if (mission != null) site.set_MissionStatistics(mission, (MissionStatistics)stats);
+                if ((object)mission != null) site.set_MissionStatistics(mission, (MissionStatistics)stats);
                 else site.set_MissionFunctionStatistics(function, (MissionFunctionStatistics)stats);
             }
         }
@@ -205,7 +205,7 @@ namespace MDT.PRM
         private static unsafe void LoadSiteThermalLoadStatistics(NativeLayouts.NativeSiteStruct* nativeMGSln, SiteStatistics siteStat)
         {
             SimSite sim = Module1.SharedTarget(nativeMGSln->_Rep) as SimSite;
-            if (sim == null) return;
+            if ((object)sim == null) return;
             global::PRM.ThermalLoadStatistics* t = sim.ThermalStats;
             ThermalLoadStatistics thermal = new ThermalLoadStatistics();
             Put(thermal.SetTotalLoadServedStatistics, &t->served.acc);
@@ -311,11 +311,11 @@ namespace MDT.PRM
                     LoadDieselTankStatistics((global::PRM.DieselTankStatistics*)nt->_Ptr, ts);
                     mgr.set_DieselTankStatistics(dt, ts);
                 }
-                if (grid != null)
+                if ((object)grid != null)
                     foreach (SimTank tank in grid.Tanks)
                     {
                         PropaneTank pt = tank.Source as PropaneTank;
-                        if (pt == null) continue;
+                        if ((object)pt == null) continue;
                         PropaneTankStatistics ps = new PropaneTankStatistics();
                         Put(ps.SetQuantityUsedStatistics, &tank.Stats->used.acc.full);
                         LoadIntegerValueHistogram(&tank.Stats->fuel_level, ps.FuelLevel);
@@ -346,7 +346,7 @@ namespace MDT.PRM
                     LoadUnreliableStatistics(&n->unreliable, ss);
                     LoadOperableStatistics(0m, totalSimTime, &n->operable, ss);
                     SimPart part = Module1.SharedTarget(ns->_Rep) as SimPart;
-                    if (part != null) LoadOutageAttributions(sMap, part, ss);
+                    if ((object)part != null) LoadOutageAttributions(sMap, part, ss);
                     mgr.set_SwitchStatistics(sw, ss);
                 }
             }
@@ -362,7 +362,7 @@ namespace MDT.PRM
                 FuelBasedGeneratorStatistics fs = new FuelBasedGeneratorStatistics(true, true);
                 LoadDieselGeneratorStatistics(sMap, br.GetDieselGeneratorSpecification(dg), totalSimTime, (global::PRM.DieselGeneratorStatistics*)n->_Ptr, fs);
                 SimPart part = Module1.SharedTarget(n->_Rep) as SimPart;
-                if (part != null) LoadOutageAttributions(sMap, part, fs);
+                if ((object)part != null) LoadOutageAttributions(sMap, part, fs);
                 br.set_DieselGeneratorStatistics(dg, fs);
             }
             foreach (NaturalGasGenerator ngg in br.NaturalGasGenerators)
@@ -372,17 +372,17 @@ namespace MDT.PRM
                 FuelBasedGeneratorStatistics fs = new FuelBasedGeneratorStatistics(true, true);
                 LoadNaturalGasGeneratorStatistics(sMap, br.GetNaturalGasGeneratorSpecification(ngg), totalSimTime, (global::PRM.NaturalGasGeneratorStatistics*)n->_Ptr, fs);
                 SimPart part = Module1.SharedTarget(n->_Rep) as SimPart;
-                if (part != null) LoadOutageAttributions(sMap, part, fs);
+                if ((object)part != null) LoadOutageAttributions(sMap, part, fs);
                 br.set_NaturalGasGeneratorStatistics(ngg, fs);
             }
-            if (grid != null)
+            if ((object)grid != null)
                 foreach (SimGenerator gen in grid.Generators)
                 {
                     PropaneGenerator pg = gen.Source as PropaneGenerator;
-                    if (pg == null || !br.PropaneGenerators.Contains(pg)) continue;
+                    if ((object)pg == null || !br.PropaneGenerators.Contains(pg)) continue;
                     FuelBasedGeneratorStatistics fs = new FuelBasedGeneratorStatistics(true, true);
                     PropaneGeneratorSpec spec = br.GetPropaneGeneratorSpecification(pg);
-                    LoadFuelBasedGeneratorStatistics(sMap, spec == null ? 0m : spec.OperationalCost, totalSimTime, gen.Stats, fs);
+                    LoadFuelBasedGeneratorStatistics(sMap, (object)spec == null ? 0m : spec.OperationalCost, totalSimTime, gen.Stats, fs);
                     LoadOutageAttributions(sMap, gen, fs);
                     br.set_PropaneGeneratorStatistics(pg, fs);
                 }
@@ -436,10 +436,10 @@ namespace MDT.PRM
                 LoadOperableStatistics(0m, totalSimTime, &p->operable, us);
                 br.set_InverterStatistics(inv, us);
             }
-            foreach (ILoadSection ls in br.LoadSections)
+            foreach (ILoadSection ls in new List<ILoadSection>(br.LoadSections))
             {
                 LoadSection section = ls as LoadSection;
-                if (section == null) continue;
+                if ((object)section == null) continue;
                 NativeLayouts.NativeLoadSectionStruct* n = sMap.get_NativeLoadSection(section);
                 if (n == null) continue;
                 LoadSectionStatistics lss = new LoadSectionStatistics();
@@ -455,7 +455,7 @@ namespace MDT.PRM
             LoadOperableStatistics(0m, 0.0, &nativeStat->operable, managedStat);
             LoadCapacityLimitedStatistics(&nativeStat->capacity, managedStat);
             LoadPowerflowStatistics(&nativeStat->path.flow, managedStat);
-            if (part != null) LoadOutageAttributions(sMap, part, managedStat);
+            if ((object)part != null) LoadOutageAttributions(sMap, part, managedStat);
         }
     }
 }

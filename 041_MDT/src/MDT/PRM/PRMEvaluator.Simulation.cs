@@ -80,7 +80,7 @@ namespace MDT.PRM
                 engine.Advanced = (t, horizon) =>
                 {
                     SimulationAdvancedEventHandler handler = OnSimulationAdvanced;
-                    if (handler != null) handler(siteConfig, t);
+                    if ((object)handler != null) handler(siteConfig, t);
                 };
 
                 using (MDTPRMMap sMap = new MDTPRMMap(realized.Site))
@@ -114,7 +114,7 @@ namespace MDT.PRM
             SimSite site = new SimSite();
             site.Source = realized;
             PowerUtility utility = realized.Site.PowerUtility;
-            if (utility != null)
+            if ((object)utility != null)
                 foreach (FailureMode fm in utility.FailureModes)
                 {
                     FailureProcess process = new FailureProcess(fm, fm.MTBF, fm.MTTR);
@@ -139,7 +139,7 @@ namespace MDT.PRM
                 SimGrid grid = new SimGrid();
                 grid.Source = mgr;
                 site.Grids.Add(grid);
-                PRMMicrogridSettings mgSets = settings == null ? null : settings.get_MicrogridSettings(mgr.Microgrid);
+                PRMMicrogridSettings mgSets = (object)settings == null ? null : settings.get_MicrogridSettings(mgr.Microgrid);
 
                 NativeLayouts.NativeGridStruct gh;
                 gh._Ptr = (long)grid.Stats;
@@ -154,9 +154,9 @@ namespace MDT.PRM
                     DieselTankSpec spec = mgr.GetDieselTankSpecification(dt);
                     SimTank tank = new SimTank();
                     tank.Source = dt;
-                    tank.Capacity = spec == null ? 0.0 : spec.Capacity;
-                    tank.Infinite = mgSets != null && mgSets[dt];
-                    ApplyRefueling(tank, mgSets == null ? null : mgSets.DieselRefuelingStrategySettings);
+                    tank.Capacity = (object)spec == null ? 0.0 : spec.Capacity;
+                    tank.Infinite = (object)mgSets != null && mgSets[dt];
+                    ApplyRefueling(tank, (object)mgSets == null ? null : mgSets.DieselRefuelingStrategySettings);
                     grid.Tanks.Add(tank);
                     tanks[dt] = tank;
                     NativeLayouts.NativeDieselTankStruct th;
@@ -171,9 +171,9 @@ namespace MDT.PRM
                     PropaneTankSpec spec = mgr.GetPropaneTankSpecification(pt);
                     SimTank tank = new SimTank();
                     tank.Source = pt;
-                    tank.Capacity = spec == null ? 0.0 : spec.Capacity;
-                    tank.Infinite = mgSets != null && mgSets.get_UseInfinitePropane(pt);
-                    ApplyRefueling(tank, mgSets == null ? null : mgSets.PropaneRefuelingStrategySettings);
+                    tank.Capacity = (object)spec == null ? 0.0 : spec.Capacity;
+                    tank.Infinite = (object)mgSets != null && mgSets.get_UseInfinitePropane(pt);
+                    ApplyRefueling(tank, (object)mgSets == null ? null : mgSets.PropaneRefuelingStrategySettings);
                     grid.Tanks.Add(tank);
                     tanks[pt] = tank;
                 }
@@ -201,13 +201,13 @@ namespace MDT.PRM
                         for (int band = 0; band < 2; band++)
                         {
                             Utilities.CachedSeries series = band == 0 ? bands.First : bands.Second;
-                            if (series == null || series.Count == 0) continue;
+                            if ((object)series == null || series.Count == 0) continue;
                             SimLoad load = new SimLoad();
                             load.Source = ls;
                             load.Tier = band == 0 ? used[0].Priority : used[used.Count - 1].Priority;
                             load.Kw = series.Values;
                             grid.Loads.Add(load);
-                            if (section != null && sMap.get_NativeLoadSection(section) == null)
+                            if ((object)section != null && sMap.get_NativeLoadSection(section) == null)
                             {
                                 NativeLayouts.NativeLoadSectionStruct lh;
                                 lh._Ptr = (long)load.Stats;
@@ -365,7 +365,7 @@ namespace MDT.PRM
         /// </summary>
         private static bool IsTrue(Common.Collections.ITreeNode<object> node, Func<object, bool> served)
         {
-            if (node == null) return true;
+            if ((object)node == null) return true;
             if (node is AndNode)
             {
                 foreach (Common.Collections.ITreeNode<object> child in node.ChildNodes)
@@ -381,7 +381,7 @@ namespace MDT.PRM
             if (node is NotNode)
                 return node.ChildNodes.Count == 0 || !IsTrue(node.ChildNodes[0], served);
             MofNNode mOfN = node as MofNNode;
-            if (mOfN != null)
+            if ((object)mOfN != null)
             {
                 int count = 0;
                 foreach (Common.Collections.ITreeNode<object> child in node.ChildNodes)
@@ -390,7 +390,7 @@ namespace MDT.PRM
             }
             object value = node.Value;
             MissionFunction function = value as MissionFunction;
-            if (function != null) return IsTrue(function.TopNode, served);
+            if ((object)function != null) return IsTrue(function.TopNode, served);
             if (value is ILoadSection) return served(value);
             foreach (Common.Collections.ITreeNode<object> child in node.ChildNodes)
                 if (!IsTrue(child, served)) return false;
@@ -400,7 +400,7 @@ namespace MDT.PRM
         /// <summary>Sets a tank's refueling from its strategy: a delivery the strategy's period after a low level.</summary>
         private static void ApplyRefueling(SimTank tank, RefuelingStrategySettings strategy)
         {
-            if (strategy == null) return;
+            if ((object)strategy == null) return;
             if (strategy.RefuelingPeriod > 0.0) tank.RefuelDelay = strategy.RefuelingPeriod;
         }
 
@@ -424,7 +424,8 @@ namespace MDT.PRM
             }
             finally
             {
-                Module1.DropHolder(nUnrel._Rep);
+                // The part belongs to its grid: free this temporary handle without disposing it.
+                Module1.FreeSlot(&nUnrel._Rep->handle); Module1.delete(nUnrel._Rep, (ulong)sizeof(global::PRM.SharedBlock));
             }
         }
 
@@ -436,7 +437,7 @@ namespace MDT.PRM
         {
             FailureProcess process = new FailureProcess(fm, fm.MTBF, fm.MTTR);
             SimPart part = Module1.SharedTarget(nUnrel->_Rep) as SimPart;
-            if (part != null) part.Failures.Add(process);
+            if ((object)part != null) part.Failures.Add(process);
             return process.Native;
         }
 
@@ -445,7 +446,7 @@ namespace MDT.PRM
             SimGenerator gen = new SimGenerator();
             gen.Source = g;
             gen.Fuel = fuel;
-            if (spec != null)
+            if ((object)spec != null)
             {
                 gen.RatedKw = spec.Capacity;
                 gen.FuelUse = ToArray(spec.FuelUseValues);
@@ -465,7 +466,7 @@ namespace MDT.PRM
             SimRenewable r = new SimRenewable();
             r.Source = g;
             r.Kind = kind;
-            r.RatedKw = spec == null ? 0.0 : spec.Capacity;
+            r.RatedKw = (object)spec == null ? 0.0 : spec.Capacity;
             r.Factor = factors;
             grid.Renewables.Add(r);
             MakeAllNativeFailureModes(sMap, g, spec, r);
@@ -476,7 +477,7 @@ namespace MDT.PRM
         {
             SimBattery bat = new SimBattery();
             bat.Source = b;
-            if (spec != null)
+            if ((object)spec != null)
             {
                 bat.CapacityKwh = spec.EnergyCapacity;
                 bat.MaxChargeKw = spec.MaxChargeRate;
@@ -493,14 +494,14 @@ namespace MDT.PRM
 
         private static double[] ToArray(IEnumerable<double> values)
         {
-            return values == null ? new double[0] : new List<double>(values).ToArray();
+            return (object)values == null ? new double[0] : new List<double>(values).ToArray();
         }
 
         private static double MeanOrOne(IEnumerable<double> values)
         {
             double sum = 0.0;
             int n = 0;
-            if (values != null) foreach (double v in values) { sum += v; n++; }
+            if ((object)values != null) foreach (double v in values) { sum += v; n++; }
             return n == 0 || sum <= 0.0 ? 1.0 : sum / n;
         }
 
@@ -514,16 +515,16 @@ namespace MDT.PRM
         private static double[] HourlyProfile(ILoadContainer container, LoadTier tier)
         {
             double[] hours = new double[8760];
-            if (container == null) return hours;
+            if ((object)container == null) return hours;
             double period = container.get_PeriodInUnits(Common.Time.TimeAccumulation.Units.Hours);
             double interval = container.get_IntervalInUnits(Common.Time.TimeAccumulation.Units.Hours);
             if (period <= 0.0) period = 1.0;
             if (interval < period) interval = period;
             foreach (LoadDataWithTier data in container.LoadDataSets)
             {
-                if (tier != null && !data.get_HasLoadOfType(tier)) continue;
+                if ((object)tier != null && !data.get_HasLoadOfType(tier)) continue;
                 IList<double> list = data.LoadDataList;
-                if (list == null || list.Count == 0) continue;
+                if ((object)list == null || list.Count == 0) continue;
                 for (int h = 0; h < hours.Length; h++)
                 {
                     int idx = (int)Math.Floor((h % interval) / period);
@@ -541,7 +542,7 @@ namespace MDT.PRM
         {
             LoadSection section = ls as LoadSection;
             Common.Util.Pair<Utilities.CachedSeries, Utilities.CachedSeries> cached = default(Common.Util.Pair<Utilities.CachedSeries, Utilities.CachedSeries>);
-            if (section != null)
+            if ((object)section != null)
             {
                 _lcLock.AcquireReaderLock(Int32.MaxValue);
                 try
@@ -562,7 +563,7 @@ namespace MDT.PRM
             }
             Common.Util.Pair<Utilities.CachedSeries, Utilities.CachedSeries> bands =
                 new Common.Util.Pair<Utilities.CachedSeries, Utilities.CachedSeries>(new Utilities.CachedSeries(first), new Utilities.CachedSeries(tiers.Count > 1 ? rest : new double[0]));
-            if (section != null)
+            if ((object)section != null)
             {
                 _lcLock.AcquireWriterLock(Int32.MaxValue);
                 try
@@ -610,7 +611,7 @@ namespace MDT.PRM
         /// <summary>The hourly output fractions of a solar resource, from the solar cache.</summary>
         private double[] SolarFactors(SolarResource resource)
         {
-            if (resource == null) return new double[0];
+            if ((object)resource == null) return new double[0];
             Utilities.CachedValue cached = null;
             _scLock.AcquireReaderLock(Int32.MaxValue);
             try { if (_solarCache.TryGetValue(resource, ref cached)) return cached.Profile; }
@@ -625,7 +626,7 @@ namespace MDT.PRM
         /// <summary>The hourly output fractions of a wind resource, from the wind cache.</summary>
         private double[] WindFactors(WindResource resource)
         {
-            if (resource == null) return new double[0];
+            if ((object)resource == null) return new double[0];
             Utilities.CachedValue cached = null;
             _wcLock.AcquireReaderLock(Int32.MaxValue);
             try { if (_windCache.TryGetValue(resource, ref cached)) return cached.Profile; }
@@ -640,7 +641,7 @@ namespace MDT.PRM
         /// <summary>The hourly output fractions of a hydro resource, from the hydro cache.</summary>
         private double[] HydroFactors(HydroResource resource)
         {
-            if (resource == null) return new double[0];
+            if ((object)resource == null) return new double[0];
             Utilities.CachedValue cached = null;
             _hcLock.AcquireReaderLock(Int32.MaxValue);
             try { if (_hydroCache.TryGetValue(resource, ref cached)) return cached.Profile; }
@@ -658,10 +659,10 @@ namespace MDT.PRM
         /// </summary>
         private static double[] ResourceFactors(SiteDataResource resource)
         {
-            if (resource == null) return new double[0];
+            if ((object)resource == null) return new double[0];
             double[] hours = HourlyProfile(resource, null);
             IList<double> data = resource.ResourceData;
-            if (data != null && data.Count > 0)
+            if ((object)data != null && data.Count > 0)
             {
                 double period = resource.get_PeriodInUnits(Common.Time.TimeAccumulation.Units.Hours);
                 double interval = resource.get_IntervalInUnits(Common.Time.TimeAccumulation.Units.Hours);
