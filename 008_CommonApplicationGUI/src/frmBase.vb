@@ -621,6 +621,9 @@ Public Class frmBase
     ' Application.Idle is a shared event. Unhooking here stops idle passes on a closed form and
     ' drops the application's reference to it.
     RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
+    ' An idle pass already under way (another form's handler pumping messages closed this one)
+    ' still reaches this form once; with no checks queued it does nothing.
+    NeedsChecks(True, True, True) = False
 
     MyBase.OnFormClosed(e)
 

@@ -160,7 +160,7 @@ Public Class MSCInvestmentsCostConstraint
             Dim derToken = "WindInvestment[" + i.ToString + "]"
             Dim value As Double = Me.GetTokenValue(derToken)
             If (value <> -1.0) Then
-                result.Add(New MSCInvestmentOutput(windNames(i - 1), value, True, False))
+                result.Add(New MSCInvestmentOutput(windNames(i - 1), value, False, True))
             End If
         Next
         Return result

@@ -6,7 +6,8 @@ Imports System.Text
 ''' Runs a Pyomo model script of the microgrid sizing capability on its data file with the chosen
 ''' solver and saves the solver results as JSON. The interpreter and the scripts are expected under a
 ''' "python" folder next to this assembly (as for the INP importer); where that folder holds no
-''' interpreter, the one on the PATH is used.
+''' interpreter, the one on the PATH is used. Where the interpreter has no Pyomo, the script is run
+''' on its own with the same options (the stand-in model of stubs/MSC).
 ''' </summary>
 Public Class PyomoEvaluator
 
@@ -65,6 +66,21 @@ Public Class PyomoEvaluator
         End Get
     End Property
 
+    ''' <summary>True when the interpreter can import Pyomo (probed once).</summary>
+    Private Shared ReadOnly Property HasPyomo As Boolean
+        Get
+            If _hasPyomo Is Nothing Then
+                Using p As Process = Process.Start(New ProcessStartInfo(Interpreter, "-c ""import pyomo""") With {.UseShellExecute = False, .CreateNoWindow = True, .RedirectStandardError = True})
+                    p.StandardError.ReadToEnd()
+                    p.WaitForExit()
+                    _hasPyomo = (p.ExitCode = 0)
+                End Using
+            End If
+            Return _hasPyomo.Value
+        End Get
+    End Property
+    Private Shared _hasPyomo As Boolean? = Nothing
+
     ''' <summary>
     ''' Logs an error for each folder the runs need that is missing.
     ''' </summary>
@@ -96,8 +112,8 @@ Public Class PyomoEvaluator
             .UseShellExecute = False,
             .WorkingDirectory = DataDirectory,
             .FileName = Interpreter,
-            .Arguments = "-m pyomo.scripting.pyomo_main solve --solver=" & solverName &
-                         " --json --save-results=""" & outPath & """ """ & ScriptPath & """ """ & datPath & """"
+            .Arguments = If(HasPyomo, "-m pyomo.scripting.pyomo_main solve ", """" & ScriptPath & """ ") & "--solver=" & solverName &
+                         " --json --save-results=""" & outPath & """ " & If(HasPyomo, """" & ScriptPath & """ ", "") & """" & datPath & """"
         }
 
         Using proc As New Process With {.StartInfo = startInfo}

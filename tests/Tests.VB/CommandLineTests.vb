@@ -74,6 +74,29 @@ Public Class CommandLineTests
         Assert.True(New FileInfo(outFile).Length > 0)
     End Sub
 
+    ' -s Sizing on a site with sizing inputs (hourly load, time-of-use rates, a demand charge; a battery,
+    ' solar, a diesel DER and a wind turbine to choose from): the sizing solver runs the model twice,
+    ' without and with purchases, and the results are saved. The model is the stand-in of stubs/MSC: its
+    ' script goes in the "python" folder beside the program, its data template in
+    ' Microgrid_Design_Tool_Dependencies under the current directory (Mono gives no Common Documents).
+    <Fact>
+    Public Sub SizingRunWritesItsResults()
+        Dim stubs = Path.Combine(_f.Root, "stubs/MSC")
+        Dim pyDir = Path.Combine(_f.Root, "024_MDT/src/bin/Debug/python")
+        Dim tplDir = Path.Combine(_f.WorkDir, "Microgrid_Design_Tool_Dependencies")
+        Directory.CreateDirectory(pyDir)
+        Directory.CreateDirectory(tplDir)
+        File.Copy(Path.Combine(stubs, "MSC.py"), Path.Combine(pyDir, "MSC.py"), True)
+        File.Copy(Path.Combine(stubs, "MSCInputTemplate.dat"), Path.Combine(tplDir, "MSCInputTemplate.dat"), True)
+
+        Dim outFile = Path.Combine(_f.WorkDir, "msc.mof")
+        Dim r = _f.Run("-i", _f.Example("msc.mbf"), "-o", outFile, "-s", "Sizing")
+        Assert.True(r.Code = 0, r.Out & r.Err)
+        Assert.Contains("Microgrid Sizing Solver: finished", r.Out)
+        Assert.Contains("Output written to " & outFile, r.Out)
+        Assert.True(New FileInfo(outFile).Length > 0)
+    End Sub
+
     <Fact>
     Public Sub MissingOutputFileGivesUsageAndCode2()
         Dim r = _f.Run("-i", _f.Example("islanded.mbf"))
