@@ -149,16 +149,18 @@ Public Class UPSSpec
         Me.Notes = specRow.Notes
         Me.MaxChargeRate = specRow.MaxChargeRate
         Me.MaxDischargeRate = specRow.MaxDischargeRate
-        ' Efficiency index k holds the value at (k+1)*25 percent. For example, ChargeEff50
-        ' goes to index 1, and index 3 is full rate.
-        Me.ChargeEfficiencies(0) = specRow.ChargeEff25
-        Me.ChargeEfficiencies(1) = specRow.ChargeEff50
-        Me.ChargeEfficiencies(2) = specRow.ChargeEff75
-        Me.ChargeEfficiencies(3) = specRow.ChargeEff100
-        Me.DischargeEfficiencies(0) = specRow.DischargeEff25
-        Me.DischargeEfficiencies(1) = specRow.DischargeEff50
-        Me.DischargeEfficiencies(2) = specRow.DischargeEff75
-        Me.DischargeEfficiencies(3) = specRow.DischargeEff100
+        ' Efficiency index k holds the value at k*25 percent, as for batteries. For example,
+        ' ChargeEff50 goes to index 2, and index 4 is full rate.
+        Me.ChargeEfficiencies(0) = specRow.ChargeEff0
+        Me.ChargeEfficiencies(1) = specRow.ChargeEff25
+        Me.ChargeEfficiencies(2) = specRow.ChargeEff50
+        Me.ChargeEfficiencies(3) = specRow.ChargeEff75
+        Me.ChargeEfficiencies(4) = specRow.ChargeEff100
+        Me.DischargeEfficiencies(0) = specRow.DischargeEff0
+        Me.DischargeEfficiencies(1) = specRow.DischargeEff25
+        Me.DischargeEfficiencies(2) = specRow.DischargeEff50
+        Me.DischargeEfficiencies(3) = specRow.DischargeEff75
+        Me.DischargeEfficiencies(4) = specRow.DischargeEff100
         Me.EnergyCapacity = specRow.EnergyCapacity
         Me.MaxStateOfCharge = specRow.MaxStateOfCharge
         Me.MinStateOfCharge = specRow.MinStateOfCharge

@@ -338,14 +338,15 @@ namespace Common.Distributions
             get { return Common.Util.UtilFuncs.GetTypeName<Exponential>(this, "Name"); }
         }
 
+        // The string forms give the mean, 1/Lambda: the parsers that read them back take the reciprocal.
         public override string ToString()
         {
-            return "Exponential[" + Lambda.ToString() + ", " + Location.ToString() + "]";
+            return "Exponential[" + (1.0 / Lambda).ToString() + ", " + Location.ToString() + "]";
         }
 
         public override string ToShortDetailString(string delim)
         {
-            return "E[" + Lambda.ToString() + delim + Location.ToString() + "]";
+            return "E[" + (1.0 / Lambda).ToString() + delim + Location.ToString() + "]";
         }
 
         public override string ToShortDetailString()
