@@ -360,8 +360,8 @@ Public Class MicrogridSizingSolver
   ''' <summary>
   ''' Creates a generic microgrid sizing capability solver with no models.
   ''' </summary>
-  Public Sub New(ByVal forSite As Site)
-    MyBase.New(forSite)
+  Public Sub New(ByVal forSOS As SystemOfSystems)
+    MyBase.New(forSOS)
   End Sub
 
 #End Region

@@ -246,13 +246,13 @@ Public MustInherit Class SingularSearchSpaceSolver
   ''' Defaults are a basic evaluator and a summing flat fitness assessor using the default
   ''' normalizer.
   ''' </summary>
-  Protected Sub New(forSOS As Site)
+  Protected Sub New(forSOS As SystemOfSystems)
     Me.New(forSOS,
            New BasicSOSEvaluator(forSOS),
            New SummingFlatSOSFitnessAssessor(forSOS, SolverInterface.DefaultNormalizer))
   End Sub
 
-  Protected Sub New(forSOS As Site, evaler As Evaluator, ftnsAssessor As FitnessAssessor)
+  Protected Sub New(forSOS As SystemOfSystems, evaler As Evaluator, ftnsAssessor As FitnessAssessor)
     MyBase.New("Singular Search Space Solver", forSOS)
 
     ' Set through the properties so that the type checks apply to the supplied evaluator and

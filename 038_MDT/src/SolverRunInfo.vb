@@ -81,7 +81,9 @@ Public Class SolverRunInfo
     Dim mscNode As IInputArchiveNode = from.FirstChildOfType(GetType(MicrogridSizingCapability), False)
 
     If mscNode IsNot Nothing Then
-      _msc = mscNode.Deserialize(Of MicrogridSizingCapability)(typeTag, errLog, MyBase.SystemOfSystems).First
+      ' A sizing run's system is the capability's internal one, not a Site; the capability then
+      ' takes the driver's site, which its ResolveAllReferences sets in any case.
+      _msc = mscNode.Deserialize(Of MicrogridSizingCapability)(typeTag, errLog, If(TryCast(MyBase.SystemOfSystems, Site), Driver.INSTANCE.Site)).First
       _msc.ResolveAllReferences()
     End If
 

@@ -94,7 +94,21 @@ Public Class CommandLineTests
         Assert.True(r.Code = 0, r.Out & r.Err)
         Assert.Contains("Microgrid Sizing Solver: finished", r.Out)
         Assert.Contains("Output written to " & outFile, r.Out)
-        Assert.True(New FileInfo(outFile).Length > 0)
+
+        ' The output opens again as the results viewer opens it (the run's system is the capability's
+        ' internal one, not a Site), with the sizing model's results back.
+        SpecDbServer.InitializeModelDB()
+        Dim d = MDT.Driver.INSTANCE
+        Dim loadLog = Common.Serialization.SerializerUtils.GetSerializer("OPEN OUTPUT", Common.Serialization.SerializerUtils.FindFileFormat("OPEN OUTPUT", ".mof", True), outFile).Load("OUTPUT", d, Nothing)
+        Assert.False(loadLog.HasErrors, loadLog.ToString())
+        Dim ri = d.SolverRunInfos.Last(Function(x) TypeOf x.Solver Is MDT.MicrogridSizingSolver)
+        Assert.NotNull(ri.MicrogridSizingCapability)
+        Dim sol = ri.AllData.AllData.SelectMany(Function(l) l).SelectMany(Function(it) it.Configurations).Single()
+        Assert.Contains("UpfrontCapitalCost", sol.Annotations)
+        For Each vm In d.ResultViewManagers.Where(Function(v) v.SolverRunInfos.Contains(ri)).ToList()
+            d.ResultViewManagers.Remove(vm)
+        Next
+        d.SolverRunInfos.Remove(ri)
     End Sub
 
     <Fact>

@@ -31,10 +31,13 @@ Friend Class SpecDbServer
     End Sub
 
     ''' <summary>Makes the specification database in a new folder (the stand-in builds a missing file
-    ''' from its schema) and points the model's connection there, as the programs' start does.</summary>
+    ''' from its schema) and points the model's connection there, as the programs' start does; once a
+    ''' test process, as the model's Driver keeps the database it started with.</summary>
     Friend Shared Function InitializeModelDB() As String
+        Static dir As String
+        If dir IsNot Nothing Then Return dir
         Start()
-        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mdt-test-" & Guid.NewGuid().ToString("N"))
+        dir = IO.Path.Combine(IO.Path.GetTempPath(), "mdt-test-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
         Using conn As New SqlClient.SqlConnection("Data Source=127.0.0.1,14330;AttachDbFilename=" & IO.Path.Combine(dir, "SpecificationDB.mdf") & ";User ID=mdt;Password=mdt")
             conn.Open()
