@@ -32,7 +32,15 @@ Public Class DranonoGuiTests
                 tmr.Start()
                 DirectCast(M(main, "btnEditSOS"), Button).PerformClick() ' returns when the wizard closes
                 Assert.Equal(before + 1, sos.Models.Count)
-                main.Dispose() ' Close would ask whether to save the changed input
+                ' Closed as the user closes it (so it leaves Application.Idle), answering Yes to closing without saving.
+                Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
+                AddHandler answer.Tick, Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
+                        f.DialogResult = DialogResult.Yes
+                    Next
+                End Sub
+                answer.Start() : main.Close() : answer.Stop()
+                Assert.True(main.IsDisposed)
             Catch ex As Exception
                 failure = ex
             End Try
