@@ -65,9 +65,12 @@ Public NotInheritable Class UtilFuncs
       ' With inherit True, an attribute on an overridden base property also counts.
       ' GetCustomAttribute throws AmbiguousMatchException if a property carries more than one
       ' such attribute.
-      Dim att As EventAffiliatedValueAttribute =
-            TryCast(Attribute.GetCustomAttribute(Prop, attTp, True),
-                    EventAffiliatedValueAttribute)
+      Dim att As EventAffiliatedValueAttribute
+      Try
+        att = TryCast(Attribute.GetCustomAttribute(Prop, attTp, True), EventAffiliatedValueAttribute)
+      Catch ex As AmbiguousMatchException ' Mono finds the base property by name and type, which an overload makes ambiguous
+        att = TryCast(Attribute.GetCustomAttribute(Prop, attTp, False), EventAffiliatedValueAttribute)
+      End Try
       If att Is Nothing Then Continue For
 
       Dim evtBaseNm As String = att.EventBaseName

@@ -145,7 +145,7 @@ Public Class AndDiagramNode
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As MofNNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(_node, New MofNNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(_node, New MofNNode(), undos)
     End Function
 
     ''' <summary>

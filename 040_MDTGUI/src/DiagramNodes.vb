@@ -109,7 +109,7 @@ Public Class OrDiagramNode
     End Function
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As MofNNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)
-        Return AddNewChildNode(_node, New DRANONO.MofNNode(Nothing), undos)
+        Return AddNewChildNode(_node, New DRANONO.MofNNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As MissionFunctionNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)

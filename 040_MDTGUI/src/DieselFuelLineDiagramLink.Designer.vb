@@ -293,7 +293,7 @@ Public Class DieselFuelLineDiagramLink : Inherits MDTGoLink
             Else
 
               ' Here, the disconnected  should still retain the previous generator
-              Dim upWrap As New UndoPack(ICompoundUndoable.BehaviorType.DescriptionEvaluatedNow)
+              Dim upWrap As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
               _rli.Generator.Tanks.Remove(_rli.Tank, upWrap)
               If _rli.MovingFromTank Then

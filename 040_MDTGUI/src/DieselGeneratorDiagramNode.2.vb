@@ -590,10 +590,10 @@ Partial Public MustInherit Class DroppableDiagramItemRep
     ''' onto.
     ''' </summary>
     Protected Function MakeDropOnMicrogridUndoPack(ByVal fromNode As IMicrogridEntity) As UndoPack
-        Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto " & fromNode.Microgrid.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Clean)
+        Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto " & fromNode.Microgrid.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
     End Function
     Protected Function MakeDropOnWaterNetUndoPack(ByVal fromNode As IWaterEntity) As UndoPack
-        Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto " & fromNode.WaterNetwork.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Clean)
+        Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto " & fromNode.WaterNetwork.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
     End Function
     ''' <summary>
     ''' Refusal used when a bus-attached entity type is dropped where there is no node. Its

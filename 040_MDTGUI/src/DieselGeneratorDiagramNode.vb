@@ -83,7 +83,7 @@ Public Class DieselGeneratorDiagramNode
                 ' The reliability indicator is added only when failures were recorded.
                 AddIndicator(New UnreliableIndicator(Me.Statistics, ComputeNextIndicatorLocation()))
             End If
-            AddIndicator(New FossilGeneratorStatIndicator(Me.Statistics, Unit.Gallon, ComputeNextIndicatorLocation()))
+            AddIndicator(New FossilGeneratorStatIndicator(Me.Statistics, Driver.Units.Gallon, ComputeNextIndicatorLocation()))
             'compare usage and capacity factor, should be usage measured as Q/P ends up H/year (P/Q capacity factor ends up with Q/H = P)
             Dim mgRealization = forSol.RealizedSite.MicrogridRealization(Me.myDGen.Microgrid)
             Dim bRealization = mgRealization.BusRealization(Me.myDGen.Bus)
@@ -393,10 +393,10 @@ Public Class DieselGeneratorDiagramNode
         End If
         Dim mg As Microgrid = onto.Microgrid
         Dim newDT As DieselTank = droppable.MakeItem(mg)
-        newDT.Location = ComputeDropLocation(newDT, myDGen, onto.gvDiagram)
+        newDT.Location = UtilFuncs.ComputeDropLocation(newDT, myDGen, onto.gvDiagram)
         ' UndoInReverse undoes the steps below from last to first. The generator drops the tank
         ' link before the tank leaves the microgrid.
-        Dim undos As IUndoPack = MakeDropOnOtherUndoPack(newDT, myDGen, ICompoundUndoable.BehaviorType.UndoInReverse)
+        Dim undos As IUndoPack = MakeDropOnOtherUndoPack(newDT, myDGen, ICompoundUndoable.BehaviorType.Sequential)
         ' The tank is added to the microgrid before the generator links to it, so the generator
         ' never refers to a tank outside the microgrid.
         mg.DieselTanks.Add(newDT, undos)
@@ -408,8 +408,8 @@ Public Class DieselGeneratorDiagramNode
         'create a new thermal load
         Dim mg As Microgrid = onto.Microgrid
         Dim newTL As ThermalLoad = droppable.MakeItem(mg)
-        newTL.Location = ComputeDropLocation(newTL, myDGen, onto.gvDiagram)
-        Dim undos As IUndoPack = MakeDropOnOtherUndoPack(newTL, myDGen, ICompoundUndoable.BehaviorType.UndoInReverse)
+        newTL.Location = UtilFuncs.ComputeDropLocation(newTL, myDGen, onto.gvDiagram)
+        Dim undos As IUndoPack = MakeDropOnOtherUndoPack(newTL, myDGen, ICompoundUndoable.BehaviorType.Sequential)
 
         'see if the thermal load will be placed in a complex option
         Dim cdo = DirectCast(Me.EntityComplexOption, MicrogridDesignOption)

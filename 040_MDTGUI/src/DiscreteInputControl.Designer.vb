@@ -50,7 +50,7 @@ Partial Class DiscreteInputControl
     '
     'DiscreteEntryBindingSource
     '
-    Me.DiscreteEntryBindingSource.DataSource = GetType(Common.Distributions.DiscreteEntry)
+    Me.DiscreteEntryBindingSource.DataSource = GetType(Global.MDT.DiscreteEntry)
     '
     'DiscreteInputControl
     '

@@ -19,7 +19,7 @@ Imports Northwoods.Go
 Imports System.Reflection
 Imports DRANONO
 
-Public Class ElectricLineDiagramLink
+Partial Public Class ElectricLineDiagramLink
     Inherits MDTGoLink
 
     ''' <summary>
@@ -80,7 +80,7 @@ Public Class ElectricLineDiagramLink
 
     Public Overrides ReadOnly Property EntityType As String
         Get
-            Return GetTypeName(GetType(Line), "Name")
+            Return Common.Util.UtilFuncs.GetTypeName(GetType(Line), "Name")
         End Get
     End Property
 
@@ -136,7 +136,7 @@ Public Class ElectricLineDiagramLink
         ' An asset whose Bus is already set would end up behind two busses, which is why the
         ' drop is refused below.
         If busEnt.Bus Is Nothing Then Return GetAllowedDropLog(evt.AllowedEffect, testRes.Second)
-        Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " on " & AorAnEntityType & " on the path to " & GetTypeAndIDString(asset) & " because it is already connected to " & busEnt.Bus.GetTypeAndIDString() & ".")
+        Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " on " & AorAnEntityType & " on the path to " & Common.Entities.UtilFuncs.GetTypeAndIDString(asset) & " because it is already connected to " & busEnt.Bus.GetTypeAndIDString() & ".")
     End Function
 
     ''' <summary>
@@ -153,7 +153,7 @@ Public Class ElectricLineDiagramLink
         Dim busEnt As IBusEntity = TryCast(asset, IBusEntity)
         If busEnt Is Nothing Then Return GetAllowedDropLog(evt.AllowedEffect, testRes.Second)
         If busEnt.Bus Is Nothing Then Return GetAllowedDropLog(evt.AllowedEffect, testRes.Second)
-        Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " on " & AorAnEntityType & " on the path to " & GetTypeAndIDString(asset) & " because it separates the asset from its owner " & GetTypeAndIDString(busEnt.Bus) & ".")
+        Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " on " & AorAnEntityType & " on the path to " & Common.Entities.UtilFuncs.GetTypeAndIDString(asset) & " because it separates the asset from its owner " & Common.Entities.UtilFuncs.GetTypeAndIDString(busEnt.Bus) & ".")
     End Function
 
     ''' <summary>
@@ -215,7 +215,7 @@ Public Class ElectricLineDiagramLink
         ' Any terminal asset that is not a LoadSection blocks the drop. A line that reaches no
         ' assets allows it.
         For Each asset In FindConnectedTerminalAssets(myLine, paths, Nothing)
-            If Not TypeOf (asset) Is LoadSection Then Return MakeNonePair(FirstCharUpper(droppable.AorAnEntityType) & " cannot be dropped onto " & myLine.GetTypeAndIDString() & " because " & myLine.StringID & " is on a path that contains a non-load section asset """ & GetTypeAndIDString(asset) & """")
+            If Not TypeOf (asset) Is LoadSection Then Return MakeNonePair(FirstCharUpper(droppable.AorAnEntityType) & " cannot be dropped onto " & myLine.GetTypeAndIDString() & " because " & myLine.StringID & " is on a path that contains a non-load section asset """ & Common.Entities.UtilFuncs.GetTypeAndIDString(asset) & """")
         Next
 
         ' On success every effect is allowed, not just evt.AllowedEffect.
@@ -637,7 +637,7 @@ Public Class ElectricLineDiagramLink
     ''' a pair matching no drop effect and the provided log is returned.</returns>
     ''' <remarks></remarks>
     Protected Function TestNotSplitAssetFromInverter(dropType As String, allowedEffect As DragDropEffects, Optional dtIsAcronym As Boolean = False, Optional errLog As Log = Nothing) As Pair(Of DragDropEffects, Log)
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         If Not SeparatesInverterFromAsset() Then Return GetAllowedDropLog(allowedEffect, errLog)
         ' The message uses the a/an form of dropType, in upper case when dtIsAcronym is set.
         errLog.AddEntry(LogCategories.Error, "Cannot drop " & MakeAorAnPhrase(dropType, dtIsAcronym) & " on a line that connects an inverter to an asset.  Note that inverters between busses and nodes are not currently supported.", Nothing)

@@ -46,7 +46,7 @@ Partial Class FixedCDFInputControl
     '
     'FixedCDFDistBindingSource
     '
-    Me.FixedCDFDistBindingSource.DataSource = GetType(Common.Distributions.FixedCDFDist)
+    Me.FixedCDFDistBindingSource.DataSource = GetType(FixedCDFDist)
     '
     'FixedCDFInputControl
     '

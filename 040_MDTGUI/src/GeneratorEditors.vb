@@ -66,15 +66,15 @@ Public Class ucEditStartProbs
     Protected Overrides Sub OnLoad(e As EventArgs)
         MyBase.OnLoad(e)
         gridProbs.DataSource = myValueWraps
-        AddHandler Application.Idle, AddressOf application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
 
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         MyBase.OnFormClosed(e)
         myFBSpec = Nothing
         myValueWraps = Nothing
-        ' Application.Idle is static, so the handler must be removed or it keeps this form alive.
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        ' System.Windows.Forms.Application.Idle is static, so the handler must be removed or it keeps this form alive.
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
 
     Private Sub application_Idle(sender As Object, args As EventArgs)
@@ -121,7 +121,7 @@ Public Class ucEditStartProbs
     Private Sub me_Dispose(sender As Object, e As EventArgs) Handles Me.Disposed
         myFBSpec = Nothing
         myValueWraps = Nothing
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
 
     Private Sub gridProbs_GridChanged(sender As Object, e As C1.Win.C1FlexGrid.GridChangedEventArgs) Handles gridProbs.GridChanged

@@ -43,7 +43,7 @@ Public Class InverterDiagramNode
     ''' A fresh PropertyEntry is built on each call, so callers never share one.
     ''' </summary>
     Public Overrides Function GetDisplayProperties(Optional sr As SiteRealization = Nothing) As PropertyEntry
-        Dim ret As New PropertyEntry()
+        Dim ret As New PropertyEntry("", Nothing, "", "", Nothing, Nothing, Nothing)
         ' Properties are loaded for the given site realization. Passing Nothing leaves that
         ' choice to the inverter.
         myInverter.LoadPropertyEntries(ret, sr)
@@ -113,7 +113,7 @@ Public Class InverterDiagramNode
         Dim b = myInverter.Bus
         ' The editor lists every inverter on this inverter's bus and starts with this one
         ' selected.
-        Dim ret As New frmInverters(b, sfUtils:=sfUtils) With {.InitialSelection = myInverter, .ShowToolBar = True}
+        Dim ret As New frmInverters(b, Nothing, sfUtils) With {.InitialSelection = myInverter, .ShowToolBar = True}
         ret.Text = "Edit Inverters of Bus " & b.StringID
         Return ret
     End Function
@@ -275,7 +275,7 @@ Public Class InverterDiagramNode
         Return AllowAllPair()
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As SwitchDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As SwitchDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -289,7 +289,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As TransformerDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As TransformerDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -300,7 +300,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As DieselGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As DieselGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -314,7 +314,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As PropaneGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As PropaneGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -325,7 +325,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As NaturalGasGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As NaturalGasGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -336,7 +336,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As WindGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As WindGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -347,7 +347,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As HydroGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As HydroGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -358,7 +358,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As SolarGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As SolarGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -369,7 +369,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As LoadSectionDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As LoadSectionDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
 
@@ -400,7 +400,7 @@ Public Class InverterDiagramNode
         Return res
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As BatteryDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As BatteryDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim myBus = MDT.UtilFuncs.FindSinglyConnectedBus(myInverter)
         If evt.Effect = DragDropEffects.Copy Then
@@ -411,7 +411,7 @@ Public Class InverterDiagramNode
         End If
     End Function
 
-    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As UPSDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, GUI.Line, IUndoPack)
+    Public Overrides Function ExecuteDrop(onto As GUI.ucDiagram, droppable As UPSDropRep, evt As System.Windows.Forms.DragEventArgs) As (IMicrogridEntity, Line, IUndoPack)
         Dim localDrop = droppable
         Dim ret As (IMicrogridEntity, Line, IUndoPack) = Nothing
         If evt.Effect = DragDropEffects.Copy Then

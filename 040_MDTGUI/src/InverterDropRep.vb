@@ -40,7 +40,7 @@ Public Class InverterDropRep : Inherits DroppableDiagramItemRep
         Dim ret As Inverter = New Inverter(forBus, modifiedName) With {.BaselineSpecification = InitialBaselineSpec}
         ' Both specs stay Nothing when the one-argument constructor was used, so the new inverter
         ' then gets a Nothing baseline and no allowable specifications are copied.
-        If InitialAllowableSpecs IsNot Nothing Then CopyTo(InitialAllowableSpecs, ret.Specifications)
+        If InitialAllowableSpecs IsNot Nothing Then Common.Collections.UtilFuncs.CopyTo(InitialAllowableSpecs, ret.Specifications)
         Return ret
     End Function
     Public Overrides Function IsDropEffectAllowed(ByVal onNode As GoObject, ByVal evt As DragEventArgs) As Common.Util.Pair(Of DragDropEffects, Common.Logging.Log)

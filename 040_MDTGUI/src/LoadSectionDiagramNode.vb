@@ -109,7 +109,7 @@ Public Class LoadSectionDiagramNode
         Return "Load"
     End Function
 
-    Public Overrides Function GetTooltipText(Optional dgPt As PointF = Nothing, Optional realSite As SiteRealization = Nothing, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHtml As Boolean = True) As String
+    Public Overrides Function GetTooltipText(dgPt As PointF, Optional realSite As SiteRealization = Nothing, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHtml As Boolean = True) As String
         Dim defText As String = GetDefaultTooltipText(dgPt, realSite, unitSys, inHtml)
         ' A non-empty default tooltip takes precedence over the load-specific text.
         If Not String.IsNullOrEmpty(defText) Then Return defText
@@ -133,7 +133,7 @@ Public Class LoadSectionDiagramNode
     Public Overrides Function GetEditor(sfUtils As SubformUtilities) As System.Windows.Forms.Form
         If myLS Is Nothing Then Return Nothing
         ' The editor lists all load sections of the bus, with this load preselected.
-        Dim toReturn As New frmLoadSections(CType(myLS, BusNodeEntity).Bus, sfUtils:=sfUtils) With {.InitialSelection = myLS, .ShowToolBar = True}
+        Dim toReturn As New frmLoadSections(CType(myLS, BusNodeEntity).Bus, Nothing, sfUtils) With {.InitialSelection = myLS, .ShowToolBar = True}
         toReturn.MinimumSize = New Size(800, 900)
         toReturn.Text = "Edit Load Sections of Bus " & CType(myLS, BusNodeEntity).Bus.StringID
         Return toReturn
@@ -325,7 +325,7 @@ Public Class LoadSectionDiagramNode
         ' The description counts the selected nodes other than this one, e.g. 4 selected loads
         ' give "Combine 3 other loads". All renames, moves and deletions below share this pack, so
         ' one undo reverses the whole merge.
-        Dim pUndoPack As New UndoPack("Combine " & (sels.Count - 1) & " other loads into """ & myLS.StringID & """.", ICompoundUndoable.BehaviorType.Mergable)
+        Dim pUndoPack As New UndoPack("Combine " & (sels.Count - 1) & " other loads into """ & myLS.StringID & """.", ICompoundUndoable.BehaviorType.Sequential)
         Dim myBus As Bus = CType(myLS, BusNodeEntity).Bus
         ' Paths are built once, before anything is deleted, so the path searches in the loop all
         ' see the network as it was before the merge.
@@ -343,7 +343,7 @@ Public Class LoadSectionDiagramNode
                     ' Each moved data set is renamed to a temporary name that does not clash with
                     ' the IDs already in this load's data sets. The rename goes into the same undo
                     ' pack, so undo restores the old name.
-                    Dim tempName = GenerateTempName(Of LoadDataWithTier)(ld.StringID, myLS.LoadDataSets)
+                    Dim tempName = GenerateTempName(Of LoadDataWithTier)(ld.StringID, , myLS.LoadDataSets)
                     ld.StringID(pUndoPack) = tempName
                     myLS.LoadDataSets.Add(ld, pUndoPack)
                 Next

@@ -32,7 +32,7 @@ Public Class LoadSectionDropRep
   End Function
   Public Overrides ReadOnly Property EntityType As String
     Get
-      Return Common.Util.UtilFuncs.GetTypeName(GetType(LoadSection), NameOf(LoadSection.Name))
+      Return Common.Util.UtilFuncs.GetTypeName(GetType(LoadSection), "Name")
     End Get
   End Property
   Public Sub New(newLSName As String)

@@ -286,10 +286,11 @@ Public Class MDTForm
   End Sub
 
   ''' <summary>
-  ''' Defaults: undo False, error True, save True, tasks True. Setting False with tasks True also
-  ''' clears the parent's task flag.
+  ''' Defaults: error True, save True, tasks True. Setting False with tasks True also clears the
+  ''' parent's task flag. It is the form's default property, so the subforms write
+  ''' <c>Me(False, True, True, True) = True</c>.
   ''' </summary>
-  Protected WriteOnly Property NeedsChecks(Optional ByVal undo As Boolean = False, Optional ByVal [error] As Boolean = True, Optional ByVal save As Boolean = True,
+  Default Protected WriteOnly Property NeedsChecks(ByVal undo As Boolean, Optional ByVal [error] As Boolean = True, Optional ByVal save As Boolean = True,
                                            Optional ByVal tasks As Boolean = True) As Boolean
       Set(ByVal value As Boolean)
           MyBase.NeedsChecks(undo, [error], save) = value

@@ -75,7 +75,7 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
 
         ' Must be paired with Dispose. Otherwise the box keeps receiving Idle calls after it
         ' leaves the view.
-        AddHandler Application.Idle, AddressOf application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
     Private WithEvents myGP As NodeGroup
     Private ReadOnly _rect As GoRoundedRectangle
@@ -420,10 +420,10 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
     ''' </summary>
     Public Sub ResetHandleSizes()
 
-        ResizeAllHandles(Me, MDTView, MDTView.ConvertViewToDoc(RESIZE_HANDLE_SIZE))
+        ResizeAllHandles(Me, MDTView, New SizeF(RESIZE_HANDLE_SIZE.Width / MDTView.DocScale, RESIZE_HANDLE_SIZE.Height / MDTView.DocScale))
     End Sub
     Protected Overridable Sub Dispose(disposing As Boolean) ' Just here in case we ever derive from this class
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
     ''' <summary>
     ''' Scales the selected objects inside the box by how far the dragged handle has moved since
@@ -570,37 +570,37 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
 
         Select Case Me.TextAlign
 
-            Case NodeGroup.TextAlignEnum.UpperLeft
+            Case NodeGroup.TextAlignEnum.TopLeft
                 Me.Label.Location = Me._rect.Location + New SizeF(5, 5)
 
-            Case NodeGroup.TextAlignEnum.UpperMiddle
+            Case NodeGroup.TextAlignEnum.TopCenter
                 Me.Label.Location = Me._rect.Location + New SizeF(TextCenterLocation(), 5)
 
-            Case NodeGroup.TextAlignEnum.UpperRight
+            Case NodeGroup.TextAlignEnum.TopRight
                 Me.Label.Location = Me._rect.Location + New SizeF(TextRightLocation(), 5)
 
             Case NodeGroup.TextAlignEnum.MiddleLeft
                 Me.Label.Location = Me._rect.Location + New SizeF(5, TextMiddleLocation())
 
-            Case NodeGroup.TextAlignEnum.MiddleMiddle
+            Case NodeGroup.TextAlignEnum.MiddleCenter
                 Me.Label.Location = Me._rect.Location + New SizeF(TextCenterLocation(), TextMiddleLocation())
 
             Case NodeGroup.TextAlignEnum.MiddleRight
                 Me.Label.Location = Me._rect.Location + New SizeF(TextRightLocation(), TextMiddleLocation())
 
-            Case NodeGroup.TextAlignEnum.LowerLeft
+            Case NodeGroup.TextAlignEnum.BottomLeft
                 Me.Label.Location = Me._rect.Location + New SizeF(5, TextBottomLocation())
 
-            Case NodeGroup.TextAlignEnum.LowerMiddle
+            Case NodeGroup.TextAlignEnum.BottomCenter
                 Me.Label.Location = Me._rect.Location + New SizeF(TextCenterLocation(), TextBottomLocation())
 
-            Case NodeGroup.TextAlignEnum.LowerRight
+            Case NodeGroup.TextAlignEnum.BottomRight
                 Me.Label.Location = Me._rect.Location + New SizeF(TextRightLocation(), TextBottomLocation())
         End Select
     End Sub
 
     ''' <summary>
-    ''' Application.Idle is a shared event, so it holds this instance until Dispose removes the
+    ''' System.Windows.Forms.Application.Idle is a shared event, so it holds this instance until Dispose removes the
     ''' handler.
     ''' </summary>
     Private Sub application_Idle(sender As Object, args As EventArgs)

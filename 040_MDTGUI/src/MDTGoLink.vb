@@ -13,7 +13,7 @@ Imports Northwoods.Go
 Imports Northwoods.Go.Layout
 Imports Northwoods.Go.Auto
 Imports DRANONO
-Imports TMO.Entities
+Imports DRANONO.Entities
 Imports Common.Units.Managed
 Imports Common.GUI
 Imports Common.GUI.Util
@@ -89,7 +89,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 		''' Each RelinkInfo holds its own compound undo pack, so the changes of one relink undo
 		''' together.
 		''' </summary>
-		Public ReadOnly Property UndoPack As IUndoPack = New Common.Undoing.UndoPack(ICompoundUndoable.BehaviorType.Compound)
+		Public ReadOnly Property UndoPack As IUndoPack = New Common.Undoing.UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
 		Public ReadOnly Property RemainingEntity As IEntity
 			Get
@@ -200,7 +200,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	Public Overridable Sub CreateInputIndicators()
 		' With no entity, or no to-do items, no indicator is added.
 		Dim tasks = GetEntity()?.CheckNotesForToDos(, True)
-		If Not IsNullOrEmpty(tasks) Then
+		If Not Common.Logging.UtilFuncs.IsNullOrEmpty(tasks) Then
 			_taskIndicator = New TasksIndicator(tasks, Point.Empty)
 			AddIndicator(_taskIndicator)
 		End If
@@ -213,10 +213,10 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	''' </summary>
 	Public ReadOnly Property HasVisibleErrorIndicator() As Boolean
 		Get
-			If IsNullOrEmpty(ErrorLog) Then
+			If Common.Logging.UtilFuncs.IsNullOrEmpty(ErrorLog) Then
 				Return False
 			End If
-			Return ErrorLog.MostSeriousEntryCategory >= Log.EntryCategory.ConversionError
+			Return ErrorLog.MostSeriousEntryCategory >= LogCategories.Warning
 		End Get
 	End Property
 
@@ -736,7 +736,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	''' </summary>
 	Public Overridable Function TestUsability(Optional errLog As Log = Nothing) As Log
 		Dim ent = GetEntity()
-		Return If(ent Is Nothing, ValidateLog(errLog), ent.VerifyUsability(errLog))
+		Return If(ent Is Nothing, Common.Logging.UtilFuncs.ValidateLog(errLog), ent.VerifyUsability(errLog))
 	End Function
 
 #End Region
@@ -895,7 +895,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	''' </summary>
 	Protected Function FindResultIndicator(onPt As Point) As DiagramIndicator
 		For Each resultIndicator In _dgIndicators
-			If resultIndicator.Contains(onPt) Then
+			If resultIndicator.ContainsPoint(onPt) Then
 				Return resultIndicator
 			End If
 		Next
@@ -947,7 +947,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	End Function
 
 	Protected Function MakeDropOnOtherUndoPack(fromNode As IStringIdentified, toNode As IStringIdentified) As UndoPack
-		Return New UndoPack("Drop new " + GetTypeAndIDString(fromNode) + " onto " + GetTypeAndIDString(toNode), ICompoundUndoable.BehaviorType.Compound)
+		Return New UndoPack("Drop new " + Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) + " onto " + Common.Entities.UtilFuncs.GetTypeAndIDString(toNode), ICompoundUndoable.BehaviorType.Sequential)
 	End Function
 
 	''' <summary>
@@ -1172,7 +1172,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 			Return
 		End If
 		Dim undos = New Common.Undoing.UndoPack("Merge all selected lines into a single line and remove all intermediate nodes.",
-				  ICompoundUndoable.BehaviorType.Compound)
+				  ICompoundUndoable.BehaviorType.Sequential)
 		For Each itm In _lineMergeRoute.Items
 			Dim asLnkDLink = TryCast(itm, ElectricLineDiagramLink)
 			If asLnkDLink IsNot Nothing Then

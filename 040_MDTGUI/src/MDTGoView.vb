@@ -52,7 +52,7 @@ Public Class MDTGoView
         Dim theDiag As ucDiagram = FindUCDiagram()
         If theDiag IsNot Nothing Then
             ' A Nothing log clears the tooltip.
-            theDiag.SetToolTip(If(toLog Is Nothing, String.Empty, toLog.HTMLTabularLogData(False, False, 8, True)))
+            theDiag.SetToolTip(If(toLog Is Nothing, String.Empty, Common.Logging.UtilFuncs.HTMLTabularLogData(toLog, False, False, 8, True)))
         End If
     End Sub
 
@@ -164,7 +164,7 @@ Public Class MDTGoView
         Dim newOpt As New MicrogridDesignOption(mg, newOptName)
         ' One compound pack collects every sub-pack added below, so a single undo reverts the new
         ' option and all of the transfers together.
-        Dim compUP As New MicrogridDesignOption.ComplexOptionUndoPack(mg, "Create complex design option """ & newOptName & """ from diagram selections.", ICompoundUndoable.BehaviorType.Simultaneous)
+        Dim compUP As New MicrogridDesignOption.ComplexOptionUndoPack(mg, "Create complex design option """ & newOptName & """ from diagram selections.", ICompoundUndoable.BehaviorType.Sequential)
         Dim myUCDiag As ucDiagram = FindUCDiagram()
         If myUCDiag IsNot Nothing Then
             newOpt.Color = myUCDiag.GetNextComplexOptionColor()
@@ -231,14 +231,14 @@ Public Class MDTGoView
                 Dim bng As MDTGoNode = TryCast(go, MDTGoNode)
                 If bng IsNot Nothing Then
                     Dim ei As ISpecifiedBase = TryCast(bng.GetEntity, ISpecifiedBase)
-                    If ei IsNot Nothing AndAlso IsNullOrEmpty(ei.BaseSpecifications) Then
+                    If ei IsNot Nothing AndAlso Common.Collections.UtilFuncs.IsNullOrEmpty(ei.BaseSpecifications) Then
                         Return True
                     End If
                 End If
                 Dim lg As MDTGoLink = TryCast(go, MDTGoLink)
                 If lg IsNot Nothing Then
                     Dim lei As ISpecifiedBase = TryCast(lg.GetEntity, ISpecifiedBase)
-                    If lei IsNot Nothing AndAlso IsNullOrEmpty(lei.BaseSpecifications) Then
+                    If lei IsNot Nothing AndAlso Common.Collections.UtilFuncs.IsNullOrEmpty(lei.BaseSpecifications) Then
                         Return True
                     End If
                 End If
@@ -274,7 +274,7 @@ Public Class MDTGoView
     ''' refreshed afterward into a pack named after the style's display name.
     ''' </summary>
     Public Sub LayoutItems(ByVal items As IGoCollection, ByVal style As LayoutStyle, Optional ByVal doLocRefresh As Boolean = True)
-        If Not IsNullOrEmpty(items) Then
+        If Not Common.Collections.UtilFuncs.IsNullOrEmpty(items) Then
             Dim lo As GoLayout = MakeLayout(items, style)
             StartTransaction()
             lo.PerformLayout()
@@ -710,7 +710,7 @@ Public Class MDTGoView
     ''' <summary>
     ''' Me(obj) is True only for a non-null object that belongs to this view's document.
     ''' </summary>
-    Default Private ReadOnly Property CanBeInSelection(ByVal obj As GoObject) As Boolean
+    Default Friend ReadOnly Property CanBeInSelection(ByVal obj As GoObject) As Boolean
         Get
             If obj Is Nothing OrElse obj.Document Is Nothing OrElse obj.Document IsNot Me.Document Then
                 Return False
@@ -849,7 +849,7 @@ Public Class MDTGoView
         If fullList.Count = 0 OrElse sels.Count = 0 Then
             Return
         End If
-        Dim togo As New UndoPack("Transfer all " & Pluralize(fullList.First.TypeName, False, True), ICompoundUndoable.BehaviorType.Simultaneous) With {.IsStacked = True}
+        Dim togo As New UndoPack("Transfer all " & Pluralize(fullList.First.TypeName, False, True), ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
         Dim itmCt As Integer = 0
         For Each go As GoObject In sels
             Dim gno As MDTGoNode = TryCast(go, MDTGoNode)
@@ -1189,7 +1189,7 @@ Public Class MDTGoView
                                   ByVal undos As IUndoPack)
         ' The pack stays stacked while it is filled and is unstacked before it goes to the parent
         ' pack. An empty pack is never added.
-        Dim togo As New UndoPack("Transfer all Busses", ICompoundUndoable.BehaviorType.Simultaneous) With {.IsStacked = True}
+        Dim togo As New UndoPack("Transfer all Busses", ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
         Dim itmCt As Integer = 0
         For Each prr In busInfo
             Dim bs As Bus = prr.First
@@ -1216,7 +1216,7 @@ Public Class MDTGoView
                                  ByVal mdo As MicrogridDesignOption,
                                  ByVal undos As IUndoPack)
         Dim itmCt As Integer = 0
-        Dim togo As New UndoPack("Transfer all Nodes", ICompoundUndoable.BehaviorType.Simultaneous) With {.IsStacked = True}
+        Dim togo As New UndoPack("Transfer all Nodes", ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
         For Each prr In nodeInfo
             Dim nd As Node = prr.First
             If prr.Second Then
@@ -1233,7 +1233,7 @@ Public Class MDTGoView
 
     Private Sub TransferAllLines(ByVal mdo As MicrogridDesignOption, ByVal sels As GoSelection, ByVal undos As IUndoPack)
         Dim itmCt As Integer = 0
-        Dim togo As New UndoPack("Transfer all Lines", ICompoundUndoable.BehaviorType.Simultaneous) With {.IsStacked = True}
+        Dim togo As New UndoPack("Transfer all Lines", ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
         For Each go As GoObject In sels
             Dim ldl As ElectricLineDiagramLink = TryCast(go, ElectricLineDiagramLink)
             If ldl IsNot Nothing Then
@@ -1303,7 +1303,7 @@ Public Class MDTGoView
         If fullList.Count = 0 OrElse sels.Count = 0 Then
             Return
         End If
-        Dim togo As New UndoPack("Transfer all " & Pluralize(fullList.First.TypeName, False, True), ICompoundUndoable.BehaviorType.Simultaneous) With {.IsStacked = True}
+        Dim togo As New UndoPack("Transfer all " & Pluralize(fullList.First.TypeName, False, True), ICompoundUndoable.BehaviorType.Sequential) With {.IsStacked = True}
         Dim itmCt As Integer = 0
         Dim theMG As Microgrid = relBus.Microgrid
         For Each go As GoObject In sels

@@ -36,7 +36,7 @@ Partial Public Class MDTSolverForm
       MyClass.New(Driver.INSTANCE.Solver)
    End Sub
 
-   Public Sub New(ByVal forSolver As TMO.SolverInterface)
+   Public Sub New(ByVal forSolver As DRANONO.SolverInterface)
       ' A null solver gives a null site. The CType throws if the solver's SystemOfSystems is not a
       ' Site.
       MyBase.New(If(forSolver Is Nothing, Nothing, CType(forSolver.SystemOfSystems, Site)))

@@ -24,7 +24,7 @@ Partial Public Class MDTUserControl
     Protected Shared ReadOnly PROTO_PROVIDER As New LogEntryPrototypeProvider
     Protected Shared ReadOnly MMPasteErrors As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
                                                                                          New Size(500, 400), Nothing, "The following messages were reported while pasting into the form:",
-                                                                                         "", -1, showOnce:=False, frozen:=False, summaryTitle:="Paste Messages")
+                                                                                         "", -1, True, False, "Paste Messages")
     Protected Shared ReadOnly MMPropChangeCanceled As LogMessageManager =
         New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New System.Drawing.Size(500, 125), Nothing,
         "", "", -1, True, False, "Property Change Canceled")
@@ -113,7 +113,7 @@ Partial Public Class MDTUserControl
     Public Overridable Function UpdateAllErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
         ' The base class finds no errors; it only returns the validated log for subclasses to
         ' extend.
-        Return Logging.ValidateLog(errLog)
+        Return Common.Logging.UtilFuncs.ValidateLog(errLog)
     End Function
 
     ''' <summary>
@@ -124,7 +124,7 @@ Partial Public Class MDTUserControl
     ''' it will have been appended with the new errors.</returns>
     Public Overridable Function UpdateAllTaskIndicators(Optional ByVal errLog As Log = Nothing) As Log
         ' Same as the error version: subclasses add task entries.
-        Return Logging.ValidateLog(errLog)
+        Return Common.Logging.UtilFuncs.ValidateLog(errLog)
     End Function
 
     ''' <summary>

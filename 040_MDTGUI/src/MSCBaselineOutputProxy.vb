@@ -1,4 +1,4 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 ''' <summary>
 ''' Opens a frmMSCBaselineOutput bound to this proxy's view manager. No response set extractor is

@@ -1,9 +1,9 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 Public Class MSCEvaluationProgressPlotProxy
    Inherits BasicProgressChartProxyImpl
 
-   Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, ByVal respSetExtract As TMO.IResponseSetExtractor, _
+   Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, ByVal respSetExtract As DRANONO.IResponseSetExtractor, _
                   Optional ByVal initVisible As Boolean = False)
       MyBase.New(title, vs, respSetExtract, initVisible)
    End Sub

@@ -3,10 +3,10 @@ Imports DRANONO.GUI
 Imports DRANONO.GUI.Controls
 
 Public Class MainFormPlotProxy
-   Inherits TMO.GUI.BasicProgressChartProxyImpl
+   Inherits DRANONO.GUI.BasicProgressChartProxyImpl
 
    Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, _
-                  ByVal respSetExtract As TMO.IResponseSetExtractor, Optional ByVal initVisible As Boolean = False)
+                  ByVal respSetExtract As DRANONO.IResponseSetExtractor, Optional ByVal initVisible As Boolean = False)
       MyBase.New(title, vs, respSetExtract, initVisible)
    End Sub
 

@@ -1,7 +1,7 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 Public Class ManualEditingPlotProxy
-   Inherits TMO.GUI.ManualEditingPlotProxy
+   Inherits DRANONO.GUI.ManualEditingPlotProxy
 
 
    Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, _

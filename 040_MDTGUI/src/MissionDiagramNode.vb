@@ -112,7 +112,7 @@ Public Class MissionDiagramNode
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As MofNNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New MofNNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New MofNNode(), undos)
     End Function
 
     ''' <summary>

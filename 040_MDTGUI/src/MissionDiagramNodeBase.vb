@@ -271,7 +271,7 @@ Public MustInherit Class MissionDiagramNodeBase
       ' The document point is made relative to the icon so it matches the indicator locations.
       Dim onPt As New Point(dgPt.X - myLoc.X, dgPt.Y - myLoc.Y)
       For Each indctr As DiagramIndicator In _dgIndicators
-        If indctr.IsOn(onPt) Then Return True
+        If indctr.ContainsPoint(onPt) Then Return True
       Next
       Return False
     End Get
@@ -293,7 +293,7 @@ Public MustInherit Class MissionDiagramNodeBase
     Dim myLoc As PointF = Icon.Location
     Dim checkPt As New Point(onPt.X - myLoc.X, onPt.Y - myLoc.Y)
     For Each indctr As DiagramIndicator In _dgIndicators
-      If indctr.IsOn(checkPt) Then Return indctr
+      If indctr.ContainsPoint(checkPt) Then Return indctr
     Next
     Return Nothing
   End Function
@@ -353,7 +353,7 @@ Public MustInherit Class MissionDiagramNodeBase
     ' Default is to do nothing, override to update entity's name with new label
   End Sub
 
-  Protected Overridable Sub Initialize()
+  Protected Overridable Overloads Sub Initialize()
     ' Order matters here. The icon size must be set before the ports are placed and the indicator
     ' locations computed, because both read the icon geometry.
     Initialize(Nothing, Me.GetImageString, GetLabelText)

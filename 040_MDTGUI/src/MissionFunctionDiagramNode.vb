@@ -110,7 +110,7 @@ Public Class MissionFunctionDiagramNode
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As MofNNodeDropRep,
                                         ByVal evt As DragEventArgs,
                                         Optional ByVal undos As Common.Undoing.IUndoPack = Nothing) As ITreeNode(Of Object)
-    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.MofNNode(Nothing), undos)
+    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.MofNNode(), undos)
   End Function
 
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As LoadSectionNodeDropRep,

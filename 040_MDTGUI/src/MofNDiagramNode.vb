@@ -133,7 +133,9 @@ Public Class MofNDiagramNode
     ''' </summary>
     Protected Overrides Sub Initialize()
         Dim imgList = RebuildImage()
-        MyBase.Initialize(imgList, 0, GetLabelText())
+        MyBase.Initialize(Nothing, Nothing, GetLabelText())
+        Dim img As Northwoods.Go.GoImage = TryCast(Me.Icon, Northwoods.Go.GoImage)
+        If img IsNot Nothing AndAlso imgList IsNot Nothing AndAlso imgList.Images.Count > 0 Then img.Image = imgList.Images(0)
         Me.Icon.Size = ICON_SIZE
         AddAllPorts()
     End Sub
@@ -146,7 +148,10 @@ Public Class MofNDiagramNode
         Dim dlg As New Common.GUI.Util.BasicDialog(Of TextBox)("Edit ""M"" of ""M of N Node""", New TextBox, True, True)
         dlg.Content.Text = myNode.M.ToString()
         If dlg.ShowDialog() <> DialogResult.Cancel Then
-            myNode.M = Int32.Parse(dlg.Content.Text())
+            ' M is set through its undoable form; the pack goes on the view's undo stack.
+            Dim undos As New Common.Undoing.UndoPack("Change M of " & Common.Entities.UtilFuncs.GetTypeAndIDString(myNode))
+            myNode.M(undos) = Int32.Parse(dlg.Content.Text())
+            UtilFuncs.GetParentSubformUtilites(view)?.UndoStack?.Push(undos)
         End If
         Return True
     End Function

@@ -56,10 +56,10 @@ Public Class NaturalGasGeneratorDiagramNode
 
 #End Region ' Property Chnaged/Proxy Event Handlers
 
-    Public Overrides Function GetDisplayProperties(Optional ByVal sr As SiteRealization = Nothing) As DiagramNodeNonSpecEntity.PropertyEntry
+    Public Overrides Function GetDisplayProperties(Optional ByVal sr As SiteRealization = Nothing) As PropertyEntry
         ' Assigning to the function name sets the return value. The empty entry is then filled
         ' in place by the generator.
-        GetDisplayProperties = New DiagramNodeNonSpecEntity.PropertyEntry("", Nothing, "", "", Nothing, Nothing, Nothing)
+        GetDisplayProperties = New PropertyEntry("", Nothing, "", "", Nothing, Nothing, Nothing)
         Me.NaturalGasGenerator.LoadPropertyEntries(GetDisplayProperties, sr)
     End Function
 
@@ -573,7 +573,7 @@ Public Class NaturalGasGeneratorDiagramNode
         newLoad.Location = UtilFuncs.ComputeDropLocation(newLoad, Me.myNGGen, onto.gvDiagram)
         ' The pack is created before any change, with AllAppend behavior, so the add, the link
         ' and the stored configuration below all land in one undoable step.
-        Dim undos As IUndoPack = MDTGoNode.MakeDropCreateUndoPack(newLoad, myNGGen, ICompoundUndoable.BehaviorType.AllAppend)
+        Dim undos As IUndoPack = MDTGoNode.MakeDropCreateUndoPack(newLoad, myNGGen, ICompoundUndoable.BehaviorType.Sequential)
         Dim cdo = TryCast(EntityComplexOption, MicrogridDesignOption)
         Dim installInCDO As Boolean = False
 

@@ -128,7 +128,7 @@ Public Class NotDiagramNode
         If multiple = True OrElse CType(Me._node, Common.Databinding.ObservableTreeNode(Of Object)).ChildNodes.Count > 0 Then
             Return UtilFuncs.MakeNonePair("A ""Not"" node can have only 1 child node.")
         Else
-            Return UtilFuncs.MakeAllowAllPair(Nothing)
+            Return UtilFuncs.MakeAllowAllPair()
         End If
     End Function
     ''' <summary>

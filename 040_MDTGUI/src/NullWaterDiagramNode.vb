@@ -351,7 +351,7 @@ Public Class NullWaterDiagramNode : Inherits MDTWaterNode
 
   Protected Function MakeReplaceWithOtherUndoPack(fromNode As IStringIdentified) As UndoPack
     ' AllOrNothing groups the replacement steps so they are undone or redone together.
-    Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto null node", ICompoundUndoable.BehaviorType.AllOrNothing)
+    Return New UndoPack("Drop new " & Common.Entities.UtilFuncs.GetTypeAndIDString(fromNode) & " onto null node", ICompoundUndoable.BehaviorType.Sequential)
   End Function
 
   Private Sub myBlnkNode_ChangedLocation(sender As ILocated, args As ModifiedValueWithUndoEventArgs(Of PointF)) _

@@ -3,9 +3,9 @@ Imports DRANONO.GUI
 Imports DRANONO.GUI.Controls
 
 Public Class ParetoPlotProxy
-   Inherits TMO.GUI.ParetoPlotProxy
+   Inherits DRANONO.GUI.ParetoPlotProxy
 
-   Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, ByVal de As TMO.IResponseSetExtractor, _
+   Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, ByVal de As DRANONO.IResponseSetExtractor, _
                   Optional ByVal initVisible As Boolean = False)
       MyBase.New(title, vs, de, initVisible)
    End Sub
@@ -15,7 +15,7 @@ Public Class ParetoPlotProxy
 
       ' The 3D control is put in only when the base returns a frmParetoPlot. Any other form is
       ' returned untouched.
-      Dim frm As TMO.GUI.frmParetoPlot = TryCast(ret, TMO.GUI.frmParetoPlot)
+      Dim frm As DRANONO.GUI.frmParetoPlot = TryCast(ret, DRANONO.GUI.frmParetoPlot)
       If Not frm Is Nothing Then
          frm.ParetoControl = New ucParetoPlot3D(MyBase.ViewManager)
       End If

@@ -195,7 +195,7 @@ Public Class PropaneFuelLineDiagramLink
 
             ' Remove runs before Add, and UndoInReverse undoes the Add first, so the generator
             ' never briefly holds both tanks or neither on undo.
-            Dim pck As New UndoPack(ICompoundUndoable.BehaviorType.UndoInReverse)
+            Dim pck As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
             _rli.Generator.Tanks.Remove(_rli.Tank, pck)
             ' The generator end stayed put, so the generator swaps its old tank for the tank just
             ' attached.

@@ -439,7 +439,7 @@ Public Class PropaneGeneratorDiagramNode
         newTank.Location = UtilFuncs.ComputeDropLocation(newTank, myPGen, onto.gvDiagram)
         ' ALL_OR_NOTHING ties the two steps below together, so undo removes both the tank and
         ' its link to this generator, or neither.
-        Dim undos = MakeDropOnOtherUndoPack(newTank, myPGen, ICompoundUndoable.BehaviorType.ALL_OR_NOTHING)
+        Dim undos = MakeDropOnOtherUndoPack(newTank, myPGen, ICompoundUndoable.BehaviorType.Sequential)
         ' The tank joins the microgrid before it is linked to the generator.
         mg.PropaneTanks.Add(newTank, undos)
         myPGen.Tanks.Add(newTank, undos)
@@ -451,7 +451,7 @@ Public Class PropaneGeneratorDiagramNode
         Dim mg = onto.Microgrid
         Dim newTherm = droppable.MakeItem(mg)
         newTherm.Location = UtilFuncs.ComputeDropLocation(newTherm, myPGen, onto.gvDiagram)
-        Dim undos = MakeDropOnOtherUndoPack(newTherm, myPGen, ICompoundUndoable.BehaviorType.ALL_OR_NOTHING)
+        Dim undos = MakeDropOnOtherUndoPack(newTherm, myPGen, ICompoundUndoable.BehaviorType.Sequential)
         ' Nothing here means the generator is not in a complex design option, and the new load
         ' then goes to the microgrid.
         Dim cDesignOpt = DirectCast(EntityComplexOption, MicrogridDesignOption)

@@ -1,4 +1,4 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 ''' <summary>
 ''' Supplies a configuration label and combo that stay in step with the view manager's current
@@ -7,8 +7,8 @@ Imports TMO, TMO.GUI, TMO.GUI.Controls
 Public Class SolConfigToolStripItems
 
 #Region " Properties "
-   Private WithEvents myViewMgr As TMO.ResultViewManager
-   Public ReadOnly Property ViewManager As TMO.ResultViewManager
+   Private WithEvents myViewMgr As DRANONO.ResultViewManager
+   Public ReadOnly Property ViewManager As DRANONO.ResultViewManager
       Get
          Return myViewMgr
       End Get
@@ -61,7 +61,7 @@ Public Class SolConfigToolStripItems
    End Sub
 
    Private Sub OnCurrentSolutionChanged()
-      Dim si As TMO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
+      Dim si As DRANONO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
 
       Dim neededRunInfo As SolverRunInfo = si?.RunInfo
       If neededRunInfo IsNot tsComboConfigNum.SelectedItem Then
@@ -90,7 +90,7 @@ Public Class SolConfigToolStripItems
          AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf tsComboConfigNum_SelectedIndexChanged
       End If
    End Sub
-   Private Sub myViewMgr_CurrentSolutionChanged(sender As TMO.ResultViewManager, args As EventArgs) Handles myViewMgr.CurrentSolutionChanged
+   Private Sub myViewMgr_CurrentSolutionChanged(sender As DRANONO.ResultViewManager, args As EventArgs) Handles myViewMgr.CurrentSolutionChanged
       If ucControl IsNot Nothing Then
          ' Invoke runs the update on the host's thread and waits for it to finish. With neither
          ' host set, the event is ignored.
@@ -110,7 +110,7 @@ Public Class SolConfigToolStripItems
       tsComboConfigNum.Items.Clear()
       tsComboConfigNum.SelectedIndex = -1
 
-      Dim si As TMO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
+      Dim si As DRANONO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
       Dim ri As SolverRunInfo = TryCast(selectedRunInfo, SolverRunInfo)
       If ri Is Nothing OrElse ri.Solver Is Nothing Then
          AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf tsComboConfigNum_SelectedIndexChanged
@@ -210,7 +210,7 @@ Public Class SolConfigToolStripItems
             Return
          End If
 
-         Dim si As TMO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
+         Dim si As DRANONO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
          Dim ri = si?.RunInfo
          Dim o As Object = si.IterationNumber
          If o Is Nothing Then
@@ -231,12 +231,12 @@ Public Class SolConfigToolStripItems
 #End Region
 
 #Region " Constructors "
-   Public Sub New(ucControl As UserControl, viewMgr As TMO.ResultViewManager)
+   Public Sub New(ucControl As UserControl, viewMgr As DRANONO.ResultViewManager)
       myViewMgr = viewMgr
       Me.ucControl = ucControl
    End Sub
 
-   Public Sub New(form As Form, viewMgr As TMO.ResultViewManager)
+   Public Sub New(form As Form, viewMgr As DRANONO.ResultViewManager)
       myViewMgr = viewMgr
       Me.myForm = form
    End Sub

@@ -46,7 +46,7 @@ Public Class SolarGeneratorDiagramNode
 #Region " Required "
 
     Public Overrides Function GetDisplayProperties(Optional ByVal sr As SiteRealization = Nothing) As PropertyEntry
-        Dim pe As New PropertyEntry
+        Dim pe As New PropertyEntry("", Nothing, "", "", Nothing, Nothing, Nothing)
         mySGen.LoadPropertyEntries(pe, sr)
         Return pe
     End Function

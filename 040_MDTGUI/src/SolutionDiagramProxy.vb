@@ -1,4 +1,4 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 ''' <summary>
 ''' Opens a frmSolutionDiagram bound to this proxy's view manager. No response set extractor is
@@ -7,7 +7,7 @@ Imports TMO, TMO.GUI, TMO.GUI.Controls
 Public Class SolutionDiagramProxy
    Inherits BasicProgressChartProxyImpl
 
-   Public Sub New(ByVal title As String, ByVal vs As TMO.ResultViewManager, Optional ByVal initVisible As Boolean = False)
+   Public Sub New(ByVal title As String, ByVal vs As DRANONO.ResultViewManager, Optional ByVal initVisible As Boolean = False)
       MyBase.New(title, vs, Nothing, initVisible)
    End Sub
 

@@ -1,7 +1,7 @@
-Imports TMO, TMO.GUI, TMO.GUI.Controls
+Imports DRANONO, DRANONO.GUI, DRANONO.GUI.Controls
 
 ''' <summary>
-''' Opens a frmSimulationProgress bound to this proxy's view manager. No response set extractor is
+''' Opens a Global.MELVARIA.GUI.frmSimulationProgress bound to this proxy's view manager. No response set extractor is
 ''' used, so the base class receives Nothing.
 ''' </summary>
 Public Class SolutionProgressPlotProxy
@@ -12,7 +12,7 @@ Public Class SolutionProgressPlotProxy
    End Sub
 
    Public Overrides Function ShowChart(ByVal mdiParent As System.Windows.Forms.Form) As System.Windows.Forms.Form
-      Dim f As New frmSimulationProgress(mdiParent, MyBase.ViewManager)     ' Create a new empty Form
+      Dim f As New Global.MELVARIA.GUI.frmSimulationProgress(mdiParent, MyBase.ViewManager)     ' Create a new empty Form
       MyBase.SetChartForm(f)                                              ' Assign the form to the proxy
       f.Show()                                         ' Show the form.
       Return f

@@ -3,7 +3,7 @@ Imports DRANONO.GUI
 Imports DRANONO.GUI.Controls
 
 Public Class SolutionTextProxy
-   Inherits TMO.GUI.SolutionTextProxy
+   Inherits DRANONO.GUI.SolutionTextProxy
 
    Public Sub New(ByVal title As String, ByVal vs As ResultViewManager, _
                   Optional ByVal initVisible As Boolean = False)
@@ -15,7 +15,7 @@ Public Class SolutionTextProxy
 
       ' The ucSolutionText control is put in only when the base returns a frmSolutionText. Any
       ' other form is returned untouched.
-      Dim frm As TMO.GUI.frmSolutionText = TryCast(ret, TMO.GUI.frmSolutionText)
+      Dim frm As DRANONO.GUI.frmSolutionText = TryCast(ret, DRANONO.GUI.frmSolutionText)
       If Not frm Is Nothing Then
          Dim s As New ucSolutionText
          frm.SolutionTextControl = s

@@ -48,8 +48,8 @@ Public Class SwitchDiagramNode
     ''' Load the properties into the given base group.
     ''' </summary>
     ''' <param name="sr">What site (if any) are the properties for</param>
-    Public Overrides Function GetDisplayProperties(Optional ByVal sr As SiteRealization = Nothing) As Util.PropertyEntry
-        Dim baseGroup As New PropertyEntry()
+    Public Overrides Function GetDisplayProperties(Optional ByVal sr As SiteRealization = Nothing) As PropertyEntry
+        Dim baseGroup As New PropertyEntry("", Nothing, "", "", Nothing, Nothing, Nothing)
         Me.mySwitch.LoadPropertyEntries(baseGroup, sr)
         Return baseGroup
     End Function
@@ -122,7 +122,7 @@ Public Class SwitchDiagramNode
         If Me.mySwitch Is Nothing Then Return Nothing
         ' The editor lists every switch in the microgrid, with this one preselected, rather
         ' than opening on this switch alone.
-        Return New GUI.frmSwitches(Me.mySwitch.Microgrid, sfUtils:=sfUtils) With {.InitialSelection = Me.mySwitch, .ShowToolBar = True}
+        Return New frmSwitches(Me.mySwitch.Microgrid, Nothing, sfUtils) With {.InitialSelection = Me.mySwitch, .ShowToolBar = True}
     End Function
 
     Protected Overrides Function GetParameterStudySelectionControl(sfUtils As SubformUtilities, type As PARAM_STUDY_TYPE) As System.Windows.Forms.Form
@@ -210,7 +210,7 @@ Public Class SwitchDiagramNode
         'We need to make sure the path meets our criterion here:
         If MDTGoNode.IsCopyAction(evt) Then
             'Then the path can only be allowed to have a UPS if all load-sections are reliable:
-            Dim paths = Me.mySwitch.Microgrid.BuildAllPaths(excludeProphetic:=False)
+            Dim paths = Me.mySwitch.Microgrid.BuildAllPaths(False)
             ' A UPS may replace the switch only if every terminal asset reachable through its
             ' paths is a LoadSection. The first asset of any other type rejects the drop and
             ' is named in the message. If no assets are found, the replacement is allowed.
@@ -228,7 +228,7 @@ Public Class SwitchDiagramNode
         'We need to make sure the path meets our criterion here:
         If MDTGoNode.IsCopyAction(evt) Then
             'Then the path can only be allowed to have an Inverter if none of the connected busses have a DG:
-            Dim paths = Me.mySwitch.Microgrid.BuildAllPaths(excludeProphetic:=False)
+            Dim paths = Me.mySwitch.Microgrid.BuildAllPaths(False)
             Dim assets = FindConnectedTerminalAssets(Of Switch)(Me.mySwitch, paths)
             Dim pathsOfSw = FindAllPaths(Me.mySwitch, paths)
 
@@ -467,7 +467,7 @@ Public Class SwitchDiagramNode
             undos = MDTGoNode.MakeReplacementUndoPack(Me.mySwitch, droppable)
             'Then we are actually changing the microgrid here with what the user actually wants:
             'Determine on which bus the UPS is connected to:
-            Dim ps = Me.mySwitch.Microgrid.BuildAllPaths(excludeProphetic:=False)
+            Dim ps = Me.mySwitch.Microgrid.BuildAllPaths(False)
             ' Paths are rebuilt with prophetic items included so the bus is found from the
             ' current paths of this switch.
             Dim path = FindAllPaths(Me.mySwitch, ps)
@@ -540,7 +540,7 @@ Public Class SwitchDiagramNode
 
     End Function
 
-    Public Overrides Sub ExecuteConnect(ByVal oNode As BusDiagramNode, ByVal connectingLink As Northwoods.Go.MDTGoLink, Optional ByVal undos As Undoing.IUndoPack = Nothing)
+    Public Overrides Sub ExecuteConnect(ByVal oNode As BusDiagramNode, ByVal connectingLink As MDTGoLink, Optional ByVal undos As Undoing.IUndoPack = Nothing)
         ' The base routine makes the switch-to-bus connection, recorded in the given undo pack
         ' when one is passed.
         Me.ExecuteConnectIntermediateToBus(Me.mySwitch, oNode, connectingLink, undos)

@@ -333,7 +333,7 @@ Public Class ThermalLoadDiagramLink : Inherits MDTGoLink
 
                         ' Every ThermalLoad setter call below records into this one pack, so the
                         ' whole reassignment is undone as a unit.
-                        Dim undos = New UndoPack(ICompoundUndoable.BehaviorType.Fork)
+                        Dim undos = New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
 
                         'Start by removing the load from both generators (since we know that generators can only be fuel consumers, they are required to have 0-1 loads)
 

@@ -201,55 +201,55 @@ Public Class ThermalLoadDiagramNode
 #Region "Drop Methods"
 
 
-    Public Overrides Function IsDropEffectAllowed(droppable As DieselGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As DieselGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As PropaneGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As PropaneGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As BusDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As BusDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As SwitchDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As SwitchDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As TransformerDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As TransformerDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As BatteryDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As BatteryDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As LoadSectionDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As LoadSectionDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As SolarGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As SolarGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As WindGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As WindGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As HydroGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As HydroGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As NaturalGasGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As NaturalGasGeneratorDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As NodeDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As NodeDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As ThermalLoadDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As ThermalLoadDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         ' Copy-dragging a thermal load onto a thermal load gets the replace-with-same rejection.
         ' Every other drop onto this node gets DragDropEffects.None with the reject-all message.
         If IsCopyAction(evt) Then
@@ -258,11 +258,11 @@ Public Class ThermalLoadDiagramNode
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As InverterDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As InverterDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(droppable As UPSDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As UPSDropRep, evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return MakeNonePair(GetRejectAllMethods)
     End Function
 
@@ -363,7 +363,7 @@ Public Class ThermalLoadDropRep
     End Function
 
     Public Overrides Function IsDropEffectAllowed(onNode As Northwoods.Go.GoObject,
-                                                 evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Logging.Log)
+                                                 evt As System.Windows.Forms.DragEventArgs) As Util.Pair(Of System.Windows.Forms.DragDropEffects, Common.Logging.Log)
         Return DispatchAllowedDropEffects(Of ThermalLoadDropRep)(Me, onNode, evt, Nothing)
     End Function
 

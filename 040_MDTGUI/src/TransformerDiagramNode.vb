@@ -185,7 +185,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As DieselGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As DieselGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' All generator and battery drops go through one shared test. The test is told the dropped
         ' entity's type and is given False for both flags.
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
@@ -197,7 +197,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As PropaneGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As PropaneGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -207,7 +207,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As NaturalGasGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As NaturalGasGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -217,7 +217,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As WindGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As WindGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -227,7 +227,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As HydroGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As HydroGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -237,7 +237,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As SolarGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As SolarGeneratorDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -247,7 +247,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As BatteryDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As BatteryDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, False, False)
     End Function
 
@@ -257,7 +257,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As BusDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As BusDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' Bus drops are unrestricted unless this transformer is on an asset path or related to
         ' one.
         If Not IsOnAssetPathOrRelated Then Return AllowAllPair()
@@ -275,7 +275,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As NodeDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As NodeDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' Same rule as for busses: unrestricted off an asset path, refused on one, with the
         ' message chosen by effect.
         If Not IsOnAssetPathOrRelated Then Return AllowAllPair()
@@ -291,7 +291,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As LoadSectionDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As LoadSectionDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' Load sections use the same shared test as generators. The only difference is True in the
         ' fourth argument instead of False.
         Return TestDropLinkOrReplaceIntermediateWithTerminalBusAsset(droppable, evt, droppable.EntityType, True, False)
@@ -303,7 +303,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As UPSDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As UPSDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' A copy drop replaces the transformer with a UPS. That is allowed only when every
         ' terminal asset it reaches is a load section. If it reaches none, the loop does nothing
         ' and the drop is allowed.
@@ -329,7 +329,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As InverterDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As InverterDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' A copy drop means replacing this transformer with the inverter. A plain drop means
         ' attaching an inverter through it to a single bus.
         If IsCopyAction(evt) Then
@@ -368,7 +368,7 @@ Public Class TransformerDiagramNode
     ''' <param name="droppable">The item to be dropped</param>
     ''' <param name="evt">The arguments specifying the drop event</param>
     ''' <returns>An indicator as to what drops are allowed and why not</returns>
-    Public Overrides Function IsDropEffectAllowed(droppable As TransformerDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(droppable As TransformerDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' A copy drop of a transformer onto a transformer would replace it with the same type, so
         ' it is always refused. Other effects go to the base check.
         If IsCopyAction(evt) Then Return RejectReplaceWithSame(evt) Else Return MyBase.IsDropEffectAllowed(droppable, evt)
@@ -379,10 +379,10 @@ Public Class TransformerDiagramNode
     ''' </summary>
     ''' <param name="other">The node for which we are checking</param>
     ''' <returns>Whether this connection is allowed.</returns>
-    Public Overrides Function CanBeConnectedTo(other As MDTGoNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As MDTGoNode) As Common.Logging.Log
         ' The complex-option check runs first, and only its errors end the test here. Otherwise
         ' the base class result is returned on its own.
-        Dim complexResult As Logging.Log = TestConnectionForComplexOptions(Me, other, Nothing)
+        Dim complexResult As Common.Logging.Log = TestConnectionForComplexOptions(Me, other, Nothing)
         If complexResult.HasErrors Then Return complexResult
         Return MyBase.CanBeConnectedTo(other)
     End Function
@@ -394,7 +394,7 @@ Public Class TransformerDiagramNode
     ''' this might be connected to</param>
     ''' <returns>An indication of whether the bus and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As BusDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As BusDiagramNode) As Common.Logging.Log
         ' Bus links use the shared intermediate-asset rule for this transformer.
         Return CheckIntermediateAssetCanBeConnectedToBus(myTrans, other)
     End Function
@@ -407,7 +407,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the diesel generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As DieselGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As DieselGeneratorDiagramNode) As Common.Logging.Log
         ' Generators, batteries and load sections all use the same terminal-to-intermediate test
         ' with False.
         Return TestCanConnectBusAssetToIntermediate(Of DieselGenerator, Transformer)(other.DieselGenerator, myTrans, False)
@@ -421,7 +421,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the propane generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As PropaneGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As PropaneGeneratorDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of PropaneGenerator, Transformer)(other.PropaneGenerator, myTrans, False)
     End Function
 
@@ -433,7 +433,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the natural gas generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As NaturalGasGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As NaturalGasGeneratorDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of NaturalGasGenerator, Transformer)(other.NaturalGasGenerator, myTrans, False)
     End Function
 
@@ -445,7 +445,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the wind generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As WindGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As WindGeneratorDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of WindGenerator, Transformer)(other.WindGenerator, myTrans, False)
     End Function
 
@@ -457,7 +457,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the solar generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As SolarGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As SolarGeneratorDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of SolarGenerator, Transformer)(other.SolarGenerator, myTrans, False)
     End Function
 
@@ -469,7 +469,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the hydro generator and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As HydroGeneratorDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As HydroGeneratorDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of HydroGenerator, Transformer)(other.HydroGenerator, myTrans, False)
     End Function
 
@@ -481,7 +481,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the battery and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As BatteryDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As BatteryDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of Battery, Transformer)(other.Battery, myTrans, False)
     End Function
 
@@ -493,7 +493,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the load section and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As LoadSectionDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As LoadSectionDiagramNode) As Common.Logging.Log
         Return TestCanConnectBusAssetToIntermediate(Of LoadSection, Transformer)(other.LoadSection, myTrans, False)
     End Function
 
@@ -505,7 +505,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the switch and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As SwitchDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As SwitchDiagramNode) As Common.Logging.Log
         ' Switches, inverters and UPS nodes are all intermediate assets, so they share one test.
         Return TestCanConnectIntermediateToIntermediate(other)
     End Function
@@ -518,7 +518,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the transformer and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As TransformerDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As TransformerDiagramNode) As Common.Logging.Log
         ' A transformer linked to itself is refused before the general
         ' intermediate-to-intermediate test runs.
         If other Is Me Then Return GetRejectSelfConnectLog(Me)
@@ -533,7 +533,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the inverter and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As InverterDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As InverterDiagramNode) As Common.Logging.Log
         Return TestCanConnectIntermediateToIntermediate(other)
     End Function
 
@@ -545,7 +545,7 @@ Public Class TransformerDiagramNode
     ''' that this might be connected to</param>
     ''' <returns>An indication of whether the UPS and this 
     ''' node can be connected.</returns>
-    Public Overrides Function CanBeConnectedTo(other As UPSDiagramNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As UPSDiagramNode) As Common.Logging.Log
         Return TestCanConnectIntermediateToIntermediate(other)
     End Function
 
@@ -774,7 +774,7 @@ Public Class TransformerDiagramNode
         Else
             ' The pack uses Explicit compound behaviour and is handed to the drop, which records
             ' its steps into it.
-            upac = MakeDropOnOtherUndoPack(droppable, myTrans, Common.Undoing.ICompoundUndoable.BehaviorType.Explicit)
+            upac = MakeDropOnOtherUndoPack(droppable, myTrans, Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
             rv = DoDropOnOtherBusEntity(Of LoadSection, Transformer) _
                            (onto, myTrans, Function(bb) droppable.MakeItem(bb), Function(bb, i, u) bb.LoadSections.Add(i, u), upac)
         End If
@@ -836,7 +836,7 @@ Public Class TransformerDiagramNode
             rv = (doIt.Item1, Nothing, doIt.Item2)
 
         Else
-            Dim upac As Common.Undoing.IUndoPack = MakeDropOnOtherUndoPack(droppable, myTrans, Common.Undoing.ICompoundUndoable.BehaviorType.Explicit)
+            Dim upac As Common.Undoing.IUndoPack = MakeDropOnOtherUndoPack(droppable, myTrans, Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
             rv = DoDropOnOtherBusEntity(Of UninterruptiblePowerSupply, Transformer) _
                                    (onto, myTrans, Function(b) droppable.MakeItem(b),
                                     Function(bb, i, u) bb.UninterruptiblePowerSupplies.Add(i, u), upac)
@@ -886,7 +886,7 @@ Public Class TransformerDiagramNode
     ''' Gets whether the result of dragging a node onto this node will do anything, this should also 
     ''' return what type of operation will be done for copy and not copy.
     ''' </summary>
-    Public Overrides ReadOnly Property IsDropEnabled As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides ReadOnly Property IsDropEnabled As Pair(Of DragDropEffects, Common.Logging.Log)
         Get
             ' A transformer that is not in its microgrid's Transformers collection accepts no
             ' drops. The caller gets the option-node refusal instead.
@@ -913,7 +913,7 @@ Public Class TransformerDiagramNode
     ''' <param name="dropType">A string representing what is being dropped.</param>
     ''' <param name="dtIsAcronym">Whether the dropType is an acronym and we need to use AN insteady of A.</param>
     ''' <returns>The effect and the error, if any.</returns>
-    Protected Function TestBusAssetDrop(dropType As String, Optional dtIsAcronym As Boolean = False) As Pair(Of DragDropEffects, Logging.Log)
+    Protected Function TestBusAssetDrop(dropType As String, Optional dtIsAcronym As Boolean = False) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' This succeeds only when the transformer is connected to exactly one bus. dtIsAcronym
         ' only changes the article in the message.
         Return TestConnectedToSingleBus(myTrans, dropType, dtIsAcronym)

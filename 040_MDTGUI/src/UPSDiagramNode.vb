@@ -217,7 +217,7 @@ Public Class UPSDiagramNode
     ''' <inheritdoc />
     Public Overrides Function IsDropEffectAllowed(droppable As NodeDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Log)
         ' Plain nodes cannot sit on asset paths, so replacing a UPS that is on one is refused.
-        If IsCopyAction(evt) AndAlso IsOnAssetPath Then Return UtilFuncs.MakeNonePair("Cannot replace " & AorAnEntityType & " with " & droppable.AorAnEntityType & " because " & Common.Util.UtilFuncs.Pluralize(droppable.EntityType, False, True) & " cannot be on asset paths.") 'if dropping onto a node that is on paths, reject drop
+        If IsCopyAction(evt) AndAlso IsOnAssetPathOrRelated Then Return UtilFuncs.MakeNonePair("Cannot replace " & AorAnEntityType & " with " & droppable.AorAnEntityType & " because " & Common.Util.UtilFuncs.Pluralize(droppable.EntityType, False, True) & " cannot be on asset paths.") 'if dropping onto a node that is on paths, reject drop
         Return DropEnabledOnlyTest()
     End Function
 
@@ -249,7 +249,7 @@ Public Class UPSDiagramNode
         Dim mg = onto.Microgrid 'microgrid to drop in
 
         Dim ls As New LoadSection(myUPS.Bus, droppable.LoadSectionName) 'make a load section
-        ls.Location = ComputeDropLocation(ls, myUPS, onto.gvDiagram) 'get the diagram-friendly location
+        ls.Location = UtilFuncs.ComputeDropLocation(ls, myUPS, onto.gvDiagram) 'get the diagram-friendly location
         ' The undo pack is made before the first change, and every later step records into it.
         ' One undo then reverts the add, the attach, the line and the applied configuration
         ' together.

@@ -1636,7 +1636,7 @@ Public NotInheritable Class UtilFuncs
             stc.LoadConfigurationData(Nothing, True)
             stc.GivePeriodAndInterval(toDrop, undos, True)
             Dim wd = stc.MakeLoadDataWithTier(toDrop, Function(lc) New WaterDemand(lc), Nothing)
-            toDrop.DemandDataSets.Add(wd, undos)
+            toDrop.LoadDataSets.Add(wd, undos)
         End If
     End Sub
 
@@ -1653,7 +1653,7 @@ Public NotInheritable Class UtilFuncs
         If itemCnt > 1 Then
             ' Several items share one named undo pack and a single grid update. Updates resume
             ' in Finally even if a removal throws.
-            If undos Is Nothing Then undos = New UndoPack("Remove " & MakePluralPhrase(itemTag, itemCnt, False, True) & " from " & ownerTag & ".", ICompoundUndoable.BehaviorType.NameAndContents)
+            If undos Is Nothing Then undos = New UndoPack("Remove " & MakePluralPhrase(itemTag, itemCnt, False, True) & " from " & ownerTag & ".", ICompoundUndoable.BehaviorType.Sequential)
             fromGrid.BeginUpdate()
             Try
                 For Each item As T In selRows
@@ -1968,11 +1968,11 @@ Public NotInheritable Class UtilFuncs
         Dim selRowCnt = ClipboardCount(Of T)("Archive", False)
 
         ' Wrap everything in an undo pack
-        into.LastUndoPack = New UndoPack("Pasting " & MakePluralPhrase(itemTag, selRowCnt, False, True) & " into " & ownerTag, ICompoundUndoable.BehaviorType.NameAndContents)
+        CObj(into).LastUndoPack = New UndoPack("Pasting " & MakePluralPhrase(itemTag, selRowCnt, False, True) & " into " & ownerTag, ICompoundUndoable.BehaviorType.Sequential)
 
         ' Now paste the items from the clipboard into the list
         Dim retval = PasteItemsFromClipboard(Of T)(into, intoGrid, New Log(), strictType, conArgs)
-        into.LastUndoPack = Nothing
+        CObj(into).LastUndoPack = Nothing
 
         ' Show any logged results
         If retval.Second.HasErrors OrElse retval.Second.HasWarnings Then
@@ -2091,7 +2091,7 @@ Public NotInheritable Class UtilFuncs
         ' Nothing or no assets: no prompt.
         If IsNullOrEmpty(assets) Then Return
 
-        Dim lbl As String = "The following assets are on paths connected to " & GetTypeAndIDString(remNode) & " that are not also found on other paths:"
+        Dim lbl As String = "The following assets are on paths connected to " & Common.Entities.UtilFuncs.GetTypeAndIDString(remNode) & " that are not also found on other paths:"
         For Each ent In assets
             lbl &= vbCrLf & vbTab & ent.GetTypeAndIDString
         Next
@@ -2100,7 +2100,7 @@ Public NotInheritable Class UtilFuncs
         ' Any answer other than Yes keeps the assets.
         If msgMgr.LastResponse <> GraphicalMessageManager.OperationResult.Yes Then Return
 
-        Dim uPack As New UndoPack(ICompoundUndoable.BehaviorType.NameAndContents)
+        Dim uPack As New UndoPack(ICompoundUndoable.BehaviorType.Sequential)
         ' One nested pack is added to the caller's pack before any removal, so all the
         ' removals undo together.
         undos.Add(uPack)
@@ -2503,7 +2503,7 @@ Public NotInheritable Class UtilFuncs
             Dim targTanks = tanksGetter(targetSpec)
             ' Targets whose tank list already equals the source list are skipped, and tanks
             ' are added as they are.
-            If ItemListEquality(Of TankT, TankT)(srcTanks, targTanks, Nothing) Then Continue For
+            If Common.Collections.UtilFuncs.ItemListEquality(Of TankT, TankT)(srcTanks, targTanks, Nothing) Then Continue For
             If clearFirst Then targTanks.Clear(undos)
             For Each s In srcTanks
                 targTanks.Add(s, undos)
@@ -2580,7 +2580,7 @@ Public NotInheritable Class UtilFuncs
     Private Shared Function AreSpecListsTheSame(Of SpecT As Specification, ItemT As {IEntity, ISpecified(Of SpecT)})(
                                                                  item1 As ItemT, item2 As ItemT) As Boolean
         ' The lists are compared by unique ID, not by content.
-        Return ItemListEquality(item1.Specifications, item2.Specifications, UniquelyIdentifiedComparer(Of SpecT).INSTANCE)
+        Return Common.Collections.UtilFuncs.ItemListEquality(item1.Specifications, item2.Specifications, UniquelyIdentifiedComparer(Of SpecT).INSTANCE)
     End Function
 
 #End Region

@@ -212,7 +212,7 @@ Public Class WaterJunctionDiagramNode
 #Region "Helper Methods: Tooltips"
 
   Private Function BuildHTMLJunctionTooltipTable(Optional includeTierCol As Boolean = True) As String
-    Dim myDemands = myWJ.DemandDataSets
+    Dim myDemands = myWJ.LoadDataSets
     ' With no demand data sets there is no table at all, not even a header.
     If myDemands.Count = 0 Then Return String.Empty
 

@@ -25,7 +25,7 @@ Public Class WaterJunctionDropRep
   Public Function MakeItem(wn As WaterNetwork) As WaterJunction
     ' The name starts from JunctionName and is made unique against the junctions already in wn, so
     ' repeated drops never clash.
-    Dim newName As String = UtilFuncs.GenerateTempName(JunctionName, 1, wn.Junctions, True, False)
+    Dim newName As String = Common.Identified.UtilFuncs.GenerateTempName(JunctionName, 1, wn.Junctions, True, False)
     Return New WaterJunction(wn, newName)
   End Function
 

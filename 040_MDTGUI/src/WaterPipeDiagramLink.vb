@@ -161,7 +161,7 @@ Public Class WaterPipeDiagramLink
         Dim parentSFUtils As SubformUtilities = UtilFuncs.GetParentSubformUtilites(goView)
         ' A fresh undo stack keeps the study's edits apart from the parent's history. Only the
         ' parent's solver runner is shared.
-        Dim sfUtils As New Common.Application.GUI.SubformUtilities(New Common.Undoing.UndoStack, Nothing, Nothing, parentSFUtils.SolverRunner)
+        Dim sfUtils As New SubformUtilities(New Common.Undoing.UndoStack, Nothing, Nothing, parentSFUtils.SolverRunner)
         ' The Using block disposes the form once the modal dialog closes. A Nothing form means
         ' there is nothing to show.
         Using form As System.Windows.Forms.Form = Me.GetParameterStudySelectionControl(goView, sfUtils, type)

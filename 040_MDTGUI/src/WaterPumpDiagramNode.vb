@@ -461,7 +461,7 @@ Public Class WaterPumpDiagramNode
 
         Else
 
-            Dim dropOnOtherUndos As Undoing.IUndoPack = MDTGoNode.MakeDropOnOtherUndoPack(droppable, Me.myWP, Undoing.ICompoundUndoable.BehaviorType.GROUP)
+            Dim dropOnOtherUndos As Undoing.IUndoPack = MDTGoNode.MakeDropOnOtherUndoPack(droppable, Me.myWP, Undoing.ICompoundUndoable.BehaviorType.Sequential)
             loadSecRes = Me.DoDropOnOtherBusEntity(Of UninterruptiblePowerSupply, WaterPump)(onto,
                                                                                              Me.myWP,
                                                                                              Function(b As Bus) droppable.MakeItem(b),

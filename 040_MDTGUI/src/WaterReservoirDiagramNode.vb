@@ -275,7 +275,7 @@ Public Class WaterReservoirDiagramNode
 
 #Region "Event Handlers"
 
-    Private Sub myWV_ChangedLocation(ByVal sender As Common.Interfaces.ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of System.Drawing.PointF)) Handles myWR.ChangedLocation
+    Private Sub myWV_ChangedLocation(ByVal sender As ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of System.Drawing.PointF)) Handles myWR.ChangedLocation
 		' Assigns only when the position differs, so a move that already matches the node is not
 		' reapplied.
 		If args.NewValue <> Me.Location Then

@@ -46,7 +46,7 @@ Public Class WaterTankDiagramNode
 
 #Region "Methods"
 
-	Public Overrides Function GetSpecification() As Common.Entities.Specification
+	Public Overrides Function GetSpecification() As Specification
         Return Me.mySpec
 	End Function
 
@@ -241,7 +241,7 @@ Public Class WaterTankDiagramNode
 
 #Region "Event Handlers"
 
-    Private Sub myWT_ChangedLocation(ByVal sender As Common.Interfaces.ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of System.Drawing.PointF)) Handles myWT.ChangedLocation
+    Private Sub myWT_ChangedLocation(ByVal sender As ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of System.Drawing.PointF)) Handles myWT.ChangedLocation
 		If args.NewValue <> Me.Location Then
 			Me.Location = args.NewValue
 		End If

@@ -37,7 +37,7 @@ Public Class WaterTankDropRep
         Return newWST
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal onNode As Northwoods.Go.GoObject, ByVal evt As DragEventArgs) As Common.Util.Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal onNode As Northwoods.Go.GoObject, ByVal evt As DragEventArgs) As Common.Util.Pair(Of DragDropEffects, Common.Logging.Log)
         Return DispatchAllowedDropEffects(Of WaterTankDropRep)(Me, onNode, evt, Nothing)
     End Function
 

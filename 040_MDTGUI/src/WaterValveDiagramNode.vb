@@ -129,9 +129,9 @@ Public Class WaterValveDiagramNode
 
 #Region " Drop Rule Defs "
 
-    Public Overrides Function CanBeConnectedTo(other As MDTGoNode) As Logging.Log
+    Public Overrides Function CanBeConnectedTo(other As MDTGoNode) As Common.Logging.Log
         ' The complex-option test runs first; base rules apply only when it reports no errors.
-        Dim badConn As Logging.Log = TestConnectionForComplexOptions(Me, other, Nothing)
+        Dim badConn As Common.Logging.Log = TestConnectionForComplexOptions(Me, other, Nothing)
         If badConn.HasErrors Then
             Return badConn
         Else
@@ -224,27 +224,27 @@ Public Class WaterValveDiagramNode
     ''' Water items dropped on the valve allow every effect but carry the neighbour-limit log.
     ''' No target is passed, so only the existing neighbours decide it.
     ''' </summary>
-    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterPumpDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterPumpDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return MakeAllowAllPair(CheckTooManyConnections())
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterValveDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterValveDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return MakeAllowAllPair(CheckTooManyConnections())
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterReservoirDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterReservoirDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return MakeAllowAllPair(CheckTooManyConnections())
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterTankDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterTankDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return MakeAllowAllPair(CheckTooManyConnections())
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterJunctionDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal droppable As WaterJunctionDropRep, ByVal evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         Return MakeAllowAllPair(CheckTooManyConnections())
     End Function
 
-    Public Overrides ReadOnly Property IsDropEnabled() As Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides ReadOnly Property IsDropEnabled() As Pair(Of DragDropEffects, Common.Logging.Log)
         Get
             ' Always allows drops here; the per-item limits come from the IsDropEffectAllowed
             ' overloads.
@@ -266,7 +266,7 @@ Public Class WaterValveDiagramNode
     ''' Valves can have at most two connections because they are single-directional 
     ''' </summary>
     ''' <returns>The reject log if too many connections, or a blank log if everything is fine.</returns>
-    Protected Function CheckTooManyConnections(Optional ByVal toConnTo As IWaterNode = Nothing) As Logging.Log
+    Protected Function CheckTooManyConnections(Optional ByVal toConnTo As IWaterNode = Nothing) As Common.Logging.Log
         'count all connected pipes
         Dim connPipes As Common.Collections.IList(Of WaterPipe) = MDT.UtilFuncs.FindAllPipes(myWV, False)
         ' Counts pipes per distinct neighbour, leaving out the valve itself and pipe ends with
@@ -318,7 +318,7 @@ Public Class WaterValveDiagramNode
         Next
         ' Two or more neighbours means the new connection would be a third, so it is rejected.
         ' With zero or one neighbour, the empty log allows it.
-        Return If(numConnNodes >= 2, New Logging.Log(Logging.LogCategories.Error, "Water valves can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it."), MDTGoNode.EMPTY_LOG)
+        Return If(numConnNodes >= 2, New Common.Logging.Log(Logging.LogCategories.Error, "Water valves can have only two connections. If more connections are desired, use a junction on one side and connect multiple pipes to it."), MDTGoNode.EMPTY_LOG)
     End Function
 
 #End Region 'Drop Rule Defs
@@ -391,7 +391,7 @@ Public Class WaterValveDiagramNode
         End If
     End Sub
 
-    Private Sub myWV_ChangedLocation(ByVal sender As Common.Entities.ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of PointF)) Handles myWV.ChangedLocation
+    Private Sub myWV_ChangedLocation(ByVal sender As ILocated, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of PointF)) Handles myWV.ChangedLocation
         ' Location is written only when it differs from the valve's new location.
         If (Not args.NewValue = Me.Location) Then
             Me.Location = args.NewValue

@@ -36,7 +36,7 @@ Public Class WaterValveDropRep
         Return newWST
     End Function
 
-    Public Overrides Function IsDropEffectAllowed(ByVal onNode As Northwoods.Go.GoObject, ByVal evt As DragEventArgs) As Common.Util.Pair(Of DragDropEffects, Logging.Log)
+    Public Overrides Function IsDropEffectAllowed(ByVal onNode As Northwoods.Go.GoObject, ByVal evt As DragEventArgs) As Common.Util.Pair(Of DragDropEffects, Common.Logging.Log)
         Return DispatchAllowedDropEffects(Of WaterValveDropRep)(Me, onNode, evt, Nothing)
     End Function
 

@@ -66,7 +66,7 @@ Public Class WindGeneratorDiagramNode
 
             ' With no bus realization, or one without a realization, there is no spec, so the
             ' capacity below falls to 0.
-            Dim wSpec As WindGeneratorSpec = If(bz Is Nothing OrElse bz.Realization Is Nothing, Nothing, bz.WindGeneratorSpecification(myWGen))
+            Dim wSpec As WindGeneratorSpec = If(bz Is Nothing, Nothing, bz.WindGeneratorSpecification(myWGen))
             Dim wCapacity As Double = If(wSpec Is Nothing, 0, wSpec.Capacity)
             ' Zero fixed wind generation gives 0 rather than dividing by zero. Example: 200 kW
             ' capacity over 800 of fixed wind generation gives 0.25.
@@ -143,7 +143,7 @@ Public Class WindGeneratorDiagramNode
 
     Protected Overrides Function GetParameterStudySelectionControl(sfUtils As SubformUtilities, type As PARAM_STUDY_TYPE) As Form
         If myWGen Is Nothing Then Return Nothing
-        Return GetParameterStudySelectionControlForBusEntity(myWGen, UtilFuncs.EachWordUpper(EntityType), sfUtils, type)
+        Return GetParameterStudySelectionControlForBusEntity(myWGen, Common.Util.UtilFuncs.EachWordUpper(EntityType), sfUtils, type)
     End Function
 
     Public Overrides Function CanBeConnectedTo(other As MDTGoNode) As Log

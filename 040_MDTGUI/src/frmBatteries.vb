@@ -257,8 +257,8 @@ Public Class frmBatteries
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
-        Return errLog.Merge(UpdateRowErrors(gridBats, AddressOf MyDataTester.Test))
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
+        Return errLog.Merge(UpdateRowErrors(Of Battery)(gridBats, AddressOf MyDataTester.Test))
     End Function
 
     Private Sub myBus_AddedBattery(ByVal sender As Bus, ByVal args As ModifiedListWithUndoEventArgs(Of Battery)) Handles myBus.AddedBattery
@@ -269,7 +269,7 @@ Public Class frmBatteries
     End Sub
     Private Sub myBus_AddBatteryCanceled(ByVal sender As Bus, ByVal args As ModifyListCanceledEventArgs(Of Battery)) Handles myBus.AddBatteryCanceled
         DisplayCancellationReasons(args, MMAddFailed, True)
-        [Set](False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myBus_RemovingBattery(ByVal sender As Bus, ByVal args As ModifyingListEventArgs(Of Battery)) Handles myBus.RemovingBattery
@@ -286,7 +286,7 @@ Public Class frmBatteries
     Private Sub myBus_RemovedBattery(ByVal sender As Bus, ByVal args As ModifiedListWithUndoEventArgs(Of Battery)) Handles myBus.RemovedBattery
         RemoveBatteryHandlers(args.Item)
 
-        [Set](False, True, True) = True
+        Me(False, True, True) = True
 
         '  Code to deal with paths and dangling assets:
         PromptForAssetRemoval(args.Item, args.UndoPack, _dangleList, MMDanglingAssets)
@@ -301,7 +301,7 @@ Public Class frmBatteries
     End Sub
     Private Sub myBus_RemoveBatteryCanceled(ByVal sender As Bus, ByVal args As ModifyListCanceledEventArgs(Of Battery)) Handles myBus.RemoveBatteryCanceled
         DisplayCancellationReasons(args, MMRemoveFailed, True)
-        [Set](False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region
@@ -474,7 +474,7 @@ Public Class frmBatteries
 
         ' Every change below goes into this one pack, so the whole copy-down undoes in a single
         ' step.
-        Dim up As New UndoPack("Copy all selected items from " & selBat.GetTypeAndIDString & " down to all batteries below.", ICompoundUndoable.BehaviorType.Reverse)
+        Dim up As New UndoPack("Copy all selected items from " & selBat.GetTypeAndIDString & " down to all batteries below.", ICompoundUndoable.BehaviorType.Sequential)
 
         ' A column is copied only if the selection spans it. For example, c1=2 and c2=5 include
         ' column 3.

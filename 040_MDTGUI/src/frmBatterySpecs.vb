@@ -349,10 +349,10 @@ Public Class frmBatterySpecs
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Each row is checked with MyDataTester.Test, which calls VerifyUsability on the row's
         ' specification.
-        Return errLog.Merge(UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test, True, False))
+        Return errLog.Merge(UpdateRowErrors(Of BatterySpec)(gridSpecs, AddressOf MyDataTester.Test, True, False))
     End Function
 
     Private Sub myDriver_AddedBatterySpecification(sender As Driver, args As ModifiedListWithUndoEventArgs(Of BatterySpec)) Handles myDriver.AddedBatterySpecification
@@ -360,7 +360,7 @@ Public Class frmBatterySpecs
         AddBatterySpecHandlers(args.Item)
 
         'Indicate there are unsaved changes
-        UnsavedChanges(False, True, True, True) = True
+        Me(False, True, True, True) = True
 
         'Make sure it can be undone
         UndoStack.Push(args.UndoPack)
@@ -370,14 +370,14 @@ Public Class frmBatterySpecs
         DisplayCancellationReasons(args, MMAddFailed, True)
         ' The cancel path marks changes with a different third argument from the success path and
         ' pushes nothing onto the undo stack.
-        UnsavedChanges(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
     Private Sub myDriver_RemovedBatterySpecification(sender As Driver, args As ModifiedListWithUndoEventArgs(Of BatterySpec)) Handles myDriver.RemovedBatterySpecification
         'Remove the event handlers for this spec
         RemoveBatterySpecHandlers(args.Item)
 
         'Indicate there are unsaved changes
-        UnsavedChanges(False, True, True, True) = True
+        Me(False, True, True, True) = True
 
         'Make sure it can be undone
         UndoStack.Push(args.UndoPack)
@@ -385,7 +385,7 @@ Public Class frmBatterySpecs
     Private Sub myDriver_RemoveBatterySpecificationCanceled(sender As Driver, args As ModifyListCanceledEventArgs(Of BatterySpec)) Handles myDriver.RemoveBatterySpecificationCanceled
         'Notify the user the specification couldn't be removed (stop edit is already being executed)
         DisplayCancellationReasons(args, MMRemoveFailed, True)
-        UnsavedChanges(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
 
@@ -396,7 +396,7 @@ Public Class frmBatterySpecs
         ' The failure mode column is filled by the shared helper. When that helper does not handle
         ' the cell, the efficiency column gets fixed placeholder text, because its values are only
         ' shown in the drop-down.
-        If Not GetUnboundFailureModeCellValue(gridSpecs, e) Then
+        If Not GetUnboundFailureModeCellValue(Of BatterySpec)(gridSpecs, e) Then
             Dim effCol = gridSpecs.Cols("EfficienciesCol").Index
             Dim item = GetBoundRowItem(Of BatterySpec)(gridSpecs, e.Row)
             ' Rows without a bound item, such as the add-new row, get no value.
@@ -409,7 +409,7 @@ Public Class frmBatterySpecs
     End Sub
 
     Private Sub gridSpecs_BeforeEdit(sender As Object, e As RowColEventArgs) Handles gridSpecs.BeforeEdit
-        If Not SpecGridBeforeEdit(gridSpecs, e, _fmEditor) Then
+        If Not SpecGridBeforeEdit(Of BatterySpec)(gridSpecs, e, _fmEditor) Then
             Dim effCol = gridSpecs.Cols("EfficienciesCol").Index
             Dim item = GetBoundRowItem(Of BatterySpec)(gridSpecs, e.Row)
             ' Rows without a bound item, such as the add-new row, stay editable.
@@ -523,7 +523,7 @@ Public Class frmBatterySpecs
         Dim li = specs.IndexOf(srcSpec)
 
         ' Every setter below records its change into this one pack.
-        Dim big As New UndoPack("Copy all selected items from " & srcSpec.GetTypeAndIDString() & " down to all battery specifications below.", ICompoundUndoable.BehaviorType.Direct)
+        Dim big As New UndoPack("Copy all selected items from " & srcSpec.GetTypeAndIDString() & " down to all battery specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         'Do the copy down for eaach column
         DoCopyDown(maxCharge, li, Function(spec) spec.MaxChargeRate, Sub(spec, val) spec.MaxChargeRate(big) = val)

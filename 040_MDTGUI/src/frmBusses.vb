@@ -334,7 +334,7 @@ Partial Public Class frmBusses
         Dim clearAssetCache As Boolean = mg.ResetDefaultAssetPathCache(True).First
         Dim clearPathCache As Boolean = mg.ResetPathCacheWithOptions(True).First
         Try
-            Return errLog.Merge(UpdateRowErrors(gridBusses,
+            Return errLog.Merge(UpdateRowErrors(Of Bus)(gridBusses,
 				                                AddressOf MyDataTester.Test,
 				                                True,
 				                                False))
@@ -528,7 +528,7 @@ Partial Public Class frmBusses
         ' step.
         Dim up As New UndoPack("Copy all selected items from " & b.GetTypeAndIDString() &
                                " down to all busses below.",
-                               ICompoundUndoable.BehaviorType.Child)
+                               ICompoundUndoable.BehaviorType.Sequential)
 
         DoCopyDown(priorityCol, busIyx, Function(bus) bus.Priority, Sub(bus, val) bus.Priority(up) = val)
 		DoCopyDown(notesCol, busIyx, Function(bus) bus.Notes, Sub(bus, val) bus.Notes(up) = val)

@@ -60,7 +60,7 @@ Partial Public Class frmChooseUnresolvedSpecs
         '
         'UnresolvedSpecInfoBindingSource
         '
-        Me.UnresolvedSpecInfoBindingSource.DataSource = GetType(MDT.GUI.UnresolvedSpecInfo)
+        Me.UnresolvedSpecInfoBindingSource.DataSource = GetType(Global.MDT.UnresolvedSpecInfo)
         '
         'labInstructions
         '

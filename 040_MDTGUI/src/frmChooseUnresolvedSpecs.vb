@@ -216,7 +216,7 @@ Public Class frmChooseUnresolvedSpecs
         InitializeComponent()
         ' The grid binds to this list in OnLoad, and selection keys are the items read back from
         ' the grid's rows.
-        _unresolved = New ObservableBindingList(Of UnresolvedSpecInfo)(unresolved, 0, SortType.Ascending)
+        _unresolved = New ObservableBindingList(Of UnresolvedSpecInfo)(unresolved, 0, SortType.Default)
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub

@@ -239,13 +239,13 @@ Public Class frmDERTechnologies
 	End Sub
 
 	Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-		ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-		Return errLog.Merge(UpdateRowErrors(gridDERs, AddressOf MyDataTester.Test, True))
+		Return errLog.Merge(UpdateRowErrors(Of DER)(gridDERs, AddressOf MyDataTester.Test, True))
 	End Function
 
 	Private Function UpdateFieldErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-		ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 
 		Return errLog
 	End Function

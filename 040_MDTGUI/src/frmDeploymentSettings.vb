@@ -101,7 +101,7 @@ Partial Public Class frmDeploymentSettings
     End Function
 
     Public Function CheckDeploymentDuration(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Dim dur As Integer = 0
         ' The text must be a whole number of days from 0 to 365. Empty text fails the parse and is
@@ -139,7 +139,7 @@ Partial Public Class frmDeploymentSettings
     End Sub
 
     Protected Function UpdateFieldErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'update the site name error
         errLog.AddEntry(SetError(txtSiteName, mySite.CheckStringID(), ErrorIconAlignment.MiddleRight))

@@ -19,7 +19,7 @@ Imports Common.Threading
 Imports C1Common
 Imports C1Common.FlexGrid
 Imports DRANONO.GUI.Controls
-Imports TMO.Terrain.GUI
+Imports DRANONO.Terrain.GUI
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Input
 
@@ -258,9 +258,9 @@ Public Class frmDieselGens
 
     '   Misc.
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Return errLog.Merge(UpdateRowErrors(gridGens, AddressOf MyDataTester.Test, True, False))
+        Return errLog.Merge(UpdateRowErrors(Of DieselGenerator)(gridGens, AddressOf MyDataTester.Test, True, False))
     End Function
 
     '   Bus Events
@@ -268,7 +268,7 @@ Public Class frmDieselGens
         '  set update flags for Entity Grid. Grid entries will get updated when form becomes active  
         AddDieselGeneratorHandlers(args.Item)
         ' Flags only; the grid and error marks update when the form becomes active.
-        Me(formNeedsErrorCheck:=True, formNeedsGridUpdate:=True) = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -276,7 +276,7 @@ Public Class frmDieselGens
         ' Nothing was added, so no error check is needed, but the grid is refreshed to drop
         ' the rejected row.
         DisplayCancellationReasons(args, MMAddFailed)
-        Me(formNeedsErrorCheck:=False, formNeedsGridUpdate:=True) = True
+        gridGens.Invalidate()
     End Sub
 
     ''' <summary>
@@ -296,7 +296,7 @@ Public Class frmDieselGens
     Private Sub myBus_RemovedDieselGenerator(sender As Bus, args As ModifiedListWithUndoEventArgs(Of DieselGenerator)) Handles myBus.RemovedDieselGenerator
         '  set update flags for Entity Grid. Grid entries will get updated when form becomes active
         RemoveDieselGeneratorHandlers(args.Item)
-        Me(formNeedsErrorCheck:=True, formNeedsGridUpdate:=True) = True
+        Me(False, True, True, True) = True
 
         ' Runs before the pack is pushed, so any asset removals the user accepts can go into
         ' the same undo pack.
@@ -310,7 +310,7 @@ Public Class frmDieselGens
 
     Private Sub myBus_RemoveDieselGeneratorCanceled(sender As Bus, args As ModifyListCanceledEventArgs(Of DieselGenerator)) Handles myBus.RemoveDieselGeneratorCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
-        Me(formNeedsErrorCheck:=False, formNeedsGridUpdate:=True) = True
+        gridGens.Invalidate()
     End Sub
 
     '   Grid events
@@ -524,7 +524,7 @@ Public Class frmDieselGens
             If gen IsNot Nothing Then
                 ' Behavior And groups the clear and every add, so one undo restores the
                 ' previous tanks. An empty selection leaves the generator with no tanks.
-                Dim clrPak As New UndoPack("Change the diesel tanks of " & gen.GetTypeAndIDString, ICompoundUndoable.BehaviorType.And)
+                Dim clrPak As New UndoPack("Change the diesel tanks of " & gen.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Sequential)
                 gen.Tanks.Clear(clrPak)
                 For Each tank In _tankEditor.Selections
                     gen.Tanks.Add(tank, clrPak)
@@ -579,14 +579,14 @@ Public Class frmDieselGens
 
             ' Every copy below writes into this one pack, so a single undo reverts the whole
             ' copy-down.
-            ur = New UndoPack("Copy all selected items from " & gen.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.And)
+            ur = New UndoPack("Copy all selected items from " & gen.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
 
             'copy the specs down
             If selRange.c1 <= specCol AndAlso selRange.c2 >= specCol Then _
-                CopySpecsDown(myBus.DieselGenerators, li, True, ur)
+                CopySpecsDown(Of DieselGeneratorSpec, DieselGenerator)(myBus.DieselGenerators, li, True, ur)
 
             If selRange.c1 <= baselineSpecCol AndAlso selRange.c2 >= baselineSpecCol Then _
-                CopyBaselineSpecDown(myBus.DieselGenerators, li, ur)
+                CopyBaselineSpecDown(Of DieselGeneratorSpec, DieselGenerator)(myBus.DieselGenerators, li, ur)
 
             'copy the failure modes down
             If selRange.c1 <= fmCol AndAlso selRange.c2 >= fmCol Then _

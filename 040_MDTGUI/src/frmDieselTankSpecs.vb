@@ -14,7 +14,7 @@ Imports C1Common
 Imports C1Common.FlexGrid
 Imports C1.Win.C1FlexGrid
 Imports DRANONO
-Imports TMO.Extensions
+Imports DRANONO.Extensions
 Imports DRANONO.GUI.Controls
 
 Public Partial Class frmDieselTankSpecs
@@ -238,7 +238,7 @@ Public Partial Class frmDieselTankSpecs
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Row flags use VerifyUsability, which is a separate check from the wizard entry tests in
         ' MyDataTester.
         Return errLog.Merge(gridSpecs.UpdateRowErrors(Function(e As DieselTankSpec) MyDataTester.Test(e), True, False))
@@ -344,7 +344,7 @@ Public Partial Class frmDieselTankSpecs
 
             ' One undo pack collects the changes from every column below, so a single undo reverts
             ' the whole copy-down.
-            Dim undo As New UndoPack($"Copy all selected items from {spec.GetTypeAndIDString()} down to all diesel tank specifications below.", ICompoundUndoable.BehaviorType.IsDominant)
+            Dim undo As New UndoPack($"Copy all selected items from {spec.GetTypeAndIDString()} down to all diesel tank specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
             DoCopyDown(capCol, b0ndx, Function(bs) bs.Capacity, Sub(b, val) b.Capacity(undo) = val)
             DoCopyDown(costCol, b0ndx, Function(b) b.Cost, Sub(b, val) b.Cost(undo) = val)

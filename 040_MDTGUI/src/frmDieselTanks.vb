@@ -299,9 +299,9 @@ Partial Public Class frmDieselTanks
 
         AddTankHandlers(args.Item)
 
-        ' An added tank's undo pack is collected, while a cancelled addition clears the flag
-        ' instead.
-        Me(UNDOCOLLECT) = True
+        ' An added tank asks for the error, save and task checks; a cancelled addition changes
+        ' nothing.
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -314,7 +314,6 @@ Partial Public Class frmDieselTanks
         Handles myMicrogrid.AddDieselTankCanceled
 
         Call DisplayCancellationReasons(args, MMAddFailed)
-        Me(UNDOCOLLECT) = False
 
     End Sub
 
@@ -329,9 +328,8 @@ Partial Public Class frmDieselTanks
 
         RemoveTankHandlers(args.Item)
 
-        ' As with additions, the removal's undo pack is collected only when the removal went
-        ' through.
-        Me(UNDOCOLLECT) = True
+        ' As with additions, the checks are asked for only when the removal went through.
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -344,7 +342,6 @@ Partial Public Class frmDieselTanks
         Handles myMicrogrid.RemoveDieselTankCanceled
 
         Call DisplayCancellationReasons(args, MMRemoveFailed)
-        Me(UNDOCOLLECT) = False
 
     End Sub
 
@@ -544,17 +541,17 @@ Partial Public Class frmDieselTanks
         ' SingleStep lets every value copied by this click be undone as one step. The same pack is
         ' captured by every setter below.
         Dim up As New UndoPack("Copy all selected items from " & fl.GetTypeAndIDString &
-                               " down to all tanks below.", ICompoundUndoable.BehaviorType.SingleStep)
+                               " down to all tanks below.", ICompoundUndoable.BehaviorType.Sequential)
 
 
         ' The specifications are copied down only when the selection spans their column.
         If sel.c1 <= iSpecsCol AndAlso sel.c2 >= iSpecsCol Then
-            UtilFuncs.CopySpecsDown(myMicrogrid.DieselTanks, li, True, up)
+            UtilFuncs.CopySpecsDown(Of DieselTankSpec, DieselTank)(myMicrogrid.DieselTanks, li, True, up)
         End If
 
         ' The baseline specification is copied down only when the selection spans its column.
         If sel.c1 <= iBaseCol AndAlso sel.c2 >= iBaseCol Then
-            UtilFuncs.CopyBaselineSpecDown(myMicrogrid.DieselTanks, li, up)
+            UtilFuncs.CopyBaselineSpecDown(Of DieselTankSpec, DieselTank)(myMicrogrid.DieselTanks, li, up)
         End If
 
         ' Copy down the remaining data for each of the rows
@@ -621,9 +618,8 @@ Partial Public Class frmDieselTanks
         With errLog
             ' Each bound row is checked with the same test the wizard uses, so the grid and the
             ' wizard agree on what counts as an error.
-            .Merge({C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of DieselTank)(gridTanks,
-                                                                Function(dt) MyDataTester.Test(dt),
-                                                                includeEntire:=True)})
+            .Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of DieselTank)(gridTanks,
+                                                                Function(dt As DieselTank) MyDataTester.Test(dt)))
         End With
 
         Return errLog

@@ -17,8 +17,22 @@ Public Class frmEditLoadSection : Inherits MDTForm
     ''' <summary>
     ''' These descriptions supply the column tooltips shown on mouse move.
     ''' </summary>
-    Private Shared ReadOnly LS_PROP_DESC As IReadOnlyDictionary(Of String, String) = LoadSection.Log.WithNestedItemsPropertyDescDictionary.
-                                                                               LevelUp.MDTItem.Log.PropertyDescriptionDictionary
+    Private Shared ReadOnly LS_PROP_DESC As IReadOnlyDictionary(Of String, String) = MakeLoadSectionDescriptions()
+
+    ''' <summary>The column descriptions of a load section, as frmLoadSections shows them.</summary>
+    Private Shared Function MakeLoadSectionDescriptions() As Common.Collections.Dictionary(Of String, String)
+        Dim descs As New Common.Collections.Dictionary(Of String, String) From {
+            {"Priority", LoadSection.PriorityDescription},
+            {"Period", LoadSection.PeriodDescription},
+            {"PeriodUnits", LoadSection.PeriodUnitsDescription},
+            {"Interval", LoadSection.IntervalDescription},
+            {"IntervalUnits", LoadSection.IntervalUnitsDescription},
+            {"AvgLoadCol", "The time weighted average of all loads on this section."},
+            {"StartDay", LoadSection.StartDayDescription}}
+        AddEntityColumnDescriptions(descs, "load section")
+        AddVoltageColumnDescriptions(descs, "load section", Nothing)
+        Return descs
+    End Function
     ''' <summary>
     ''' This one shared list is the placeholder source for every instance whenever no section is
     ''' shown, so it must stay empty.
@@ -89,7 +103,7 @@ Public Class frmEditLoadSection : Inherits MDTForm
 #End Region ' Handles
 #Region "Row Error Indicators"
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Dim lsGridLog = UpdateRowErrors(Of LoadSection)(gridLoadSection, AddressOf TestLoadSection, True, False)
 

@@ -97,18 +97,6 @@ Public Class frmEditWaterJunction
 
 #End Region
 
-#Region " GlobalChangeKey Class Extension "
-
-  Partial Public Class GlobalChangeKey
-
-    ''' <summary> Aggregates Load Change (New and Deleted), and Customer Demand change. And cascades to WaterDemand Change. </summary>
-    Public Const LoadChange As String = GenericChangeKey.LoadChange & FIELD_DELIM & GenericChangeKey.DemandChange & FIELD_DELIM & GenericChangeKey.WaterDemandChange
-
-
-  End Class
-
-#End Region
-
 #Region " Properties "
 
   Private _dangleList As Common.Collections.HashSet(Of IEntity)
@@ -303,7 +291,7 @@ Public Class frmEditWaterJunction
       Dim nameColIdx As Integer = .Cols("AvgLoadCol").Index
       ' Only AvgLoadCol is unbound here. It shows the second item of DemandValues, described to
       ' users as the time-weighted average load.
-      If (e.Col = nameColIdx) Then e.Value = wj.DemandValues.Second
+      If (e.Col = nameColIdx) Then e.Value = wj.LoadValues.Second
     End With
 
   End Sub
@@ -339,7 +327,7 @@ Public Class frmEditWaterJunction
   ''' </summary>
   ''' <param name="errLog"></param>
   Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-    ValidateLog(errLog)
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of WaterJunction)(Me.gridJunctions, AddressOf TestWaterJunction, True, False))
 
@@ -374,9 +362,7 @@ Public Class frmEditWaterJunction
   Private Sub loadContainer_AddedLoadDataSet(sender As ILoadContainer, args As ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
     AddTierConfigHandlers(args.Item)
 
-    ' LoadChange aggregates the load, demand and water demand change keys, so one flag covers all
-    ' three.
-    Dirty(GlobalChangeKey.LoadChange) = True
+    NeedsChecks(False) = True
     ' Pushing the pack lets this addition be undone from this form's undo stack.
     UndoStack.Push(args.UndoPack)
 
@@ -385,14 +371,13 @@ Public Class frmEditWaterJunction
   Private Sub loadContainer_AddLoadDataSetCanceled(sender As ILoadContainer, args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
     DisplayCancellationReasons(args, MMAddFailed, True)
 
-    ' A canceled addition leaves nothing changed, so the LoadChange flag is cleared.
-    Dirty(GlobalChangeKey.LoadChange) = False
+    ' A canceled addition leaves nothing changed, so no check is requested.
   End Sub
 
   Private Sub loadContainer_RemovedLoadDataSet(sender As ILoadContainer, args As ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
     RemoveTierConfigHandlers(args.Item)
 
-    Dirty(GlobalChangeKey.LoadChange) = True
+    NeedsChecks(False) = True
     UndoStack.Push(args.UndoPack)
 
   End Sub
@@ -400,8 +385,7 @@ Public Class frmEditWaterJunction
   Private Sub loadContainer_RemoveLoadDataSetCanceled(sender As ILoadContainer, args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
     DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-    ' A canceled removal leaves nothing changed, so the LoadChange flag is cleared.
-    Dirty(GlobalChangeKey.LoadChange) = False
+    ' A canceled removal leaves nothing changed, so no check is requested.
   End Sub
 
 #End Region

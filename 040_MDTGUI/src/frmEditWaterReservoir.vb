@@ -276,7 +276,7 @@ Public Class frmEditWaterReservoir
 #Region ". ToolTip section "
 
   Private Sub gridReservoirs_MouseMove(sender As Object, e As MouseEventArgs) Handles gridReservoirs.MouseMove
-    HandleAllToolTip(gridReservoirs, WR_PROP_DESC, toolTip, 13, e, True, False, True, 8, True)
+    C1Common.UtilFuncs.HandleAllToolTip(gridReservoirs, WR_PROP_DESC, toolTip, 13, e, True, False, True, 8, True)
   End Sub
 
 #End Region ' ToolTip section

@@ -98,7 +98,7 @@ Partial Public Class frmFailureModes
     DefaultInitializeGrid(gridModes, True, True)
     RebindFailureModeGrid()
 
-    Dim ut = GetTypeAndIDString(myUnreliable)
+    Dim ut = Common.Entities.UtilFuncs.GetTypeAndIDString(myUnreliable)
     Text = "Edit Failure Modes of " & FirstCharUpper(ut)
 
     ' Clipboard actions are handled by grid keys, so the toolbar's file and edit buttons are
@@ -240,7 +240,7 @@ Partial Public Class frmFailureModes
   End Sub
 
   Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-    ValidateLog(errLog)
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     'Update the error indicators and get any error messages.
     Return errLog.Merge(UpdateRowErrors(Of FailureMode)(gridModes, AddressOf MyDataTester.Test, True, False))
@@ -256,8 +256,7 @@ Partial Public Class frmFailureModes
     'The list may not automatically refresh if a sort was done
     'on the table before the add so rebinding the list ensures
     'the list fires a ListChanged event.
-    gridModes.DoOnInvalidateAndEndUpdate(
-      AddressOf RebindFailureModeGrid)
+    RebindFailureModeGrid()
 
     ' The undo entry is pushed only after the rebind has been scheduled, so undoing acts on a grid
     ' that is already tracking the changed list.
@@ -293,8 +292,7 @@ Partial Public Class frmFailureModes
     'The list may not automatically refresh if a sort was done
     'on the table before the add so rebinding the list ensures
     'the list fires a ListChanged event.
-    gridModes.DoOnInvalidateAndEndUpdate(
-      AddressOf RebindFailureModeGrid)
+    RebindFailureModeGrid()
 
     UndoStack.Push(args.UndoPack)
   End Sub
@@ -337,7 +335,7 @@ Partial Public Class frmFailureModes
   End Sub
 
   Private Sub DeleteSelectedItems(e As System.Windows.Forms.KeyEventArgs)
-    Dim ut As String = GetTypeAndIDString(myUnreliable)
+    Dim ut As String = Common.Entities.UtilFuncs.GetTypeAndIDString(myUnreliable)
     ' The key is marked handled only when at least one item was actually deleted. Otherwise the
     ' key goes on to the grid's normal processing.
     e.Handled = (UtilFuncs.DeleteSelectedItems(Of Guid, FailureMode)(
@@ -346,7 +344,7 @@ Partial Public Class frmFailureModes
   End Sub
 
   Private Sub PasteSelectedItemsFromClipboard(e As System.Windows.Forms.KeyEventArgs)
-    Dim ut As String = GetTypeAndIDString(myUnreliable)
+    Dim ut As String = Common.Entities.UtilFuncs.GetTypeAndIDString(myUnreliable)
     UtilFuncs.PasteItemsFromClipboard(Of Guid, FailureMode)(myUnreliable.FailureModes,
                   gridModes, True, EachWordUpper(GetTypeName(Of FailureMode)("Name")), ut, MMPasteErrors)
     ' Paste is always marked handled, even when it reports errors, so the grid's AutoClipboard
@@ -404,7 +402,7 @@ Partial Public Class frmFailureModes
       Return entryLog
     End Function
     Public Shared Function Test(fm As FailureMode) As Log
-      Return fm.VerifyUsability(Nothing)
+      Return fm.VerifyUsability(CType(Nothing, Log))
     End Function
 
 

@@ -60,7 +60,7 @@ Partial Public Class frmGenerateSpecs(Of GenT As {SpecificationGenerator, New}, 
         MyBase.OnLoad(e)
         If Me._gen IsNot Nothing Then
             Dim typ As String
-            typ = UtilFuncs.EachWordUpper(UtilFuncs.Pluralize(Me._gen.SpecificationTypeName, False, True))
+            typ = Common.Util.UtilFuncs.EachWordUpper(Common.Util.UtilFuncs.Pluralize(Me._gen.SpecificationTypeName, False, True))
             ' The designer title is "Generate {0}", so this fills the placeholder with the
             ' pluralized type name. It runs on each load and needs the placeholder still in Text.
             Me.Text = String.Format(Me.Text, typ)

@@ -5,8 +5,8 @@ Imports System.ComponentModel, Common.Collections, Common.Databinding, Common.Ev
 Partial Public Class frmHydroGenSpecs
 
 #Region "Log Message Managers"
-    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, , New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, , New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 #End Region
 
 #Region "Class Fields"
@@ -231,7 +231,7 @@ Partial Public Class frmHydroGenSpecs
 
     Private Sub HighlightAllUsedSpecRows()
         Dim allUsedSpecs = FindAllUsedBusItemSpecifications(Of HydroGeneratorSpec, HydroGenerator)(Function(b) b.HydroGenerators, Function(bo) bo.HydroGenerators)
-        gridSpecs.HighlightAllItemRows(allUsedSpecs, "Highlight")
+        UtilFuncs.HighlightAllItemRows(gridSpecs, allUsedSpecs, "Highlight")
     End Sub
 
     Private Sub gridSpecs_KeyDown(sender As Object, e As KeyEventArgs) Handles gridSpecs.KeyDown
@@ -279,7 +279,7 @@ Partial Public Class frmHydroGenSpecs
         ' error indicators.
         AddHydroGeneratorSpecHandlers(args.Item)
 
-        _needsErrorCheck(False, True, True) = True
+        Me(False, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -288,7 +288,7 @@ Partial Public Class frmHydroGenSpecs
 
         ' A canceled add pushes nothing on the undo stack, and the last error-check flag stays
         ' False.
-        _needsErrorCheck(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub myDriver_RemovedHydroGeneratorSpecification(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of HydroGeneratorSpec)) Handles myDriver.RemovedHydroGeneratorSpecification
@@ -296,7 +296,7 @@ Partial Public Class frmHydroGenSpecs
         ' calls back into this form.
         RemoveHydroGeneratorSpecHandlers(args.Item)
 
-        _needsErrorCheck(False, True, True) = True
+        Me(False, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -305,7 +305,7 @@ Partial Public Class frmHydroGenSpecs
 
         ' A canceled removal pushes nothing on the undo stack, and the last error-check flag stays
         ' False.
-        _needsErrorCheck(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub gridSpecs_GetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue

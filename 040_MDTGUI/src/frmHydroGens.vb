@@ -315,7 +315,7 @@ Public Class frmHydroGens
         ' Handlers are attached before the controls refresh and the undo pack is pushed.
         AddHydroGeneratorHandlers(args.Item)
 
-        Me.UpdateControls(needsErrorCheck:=True)
+        Me(False, True, True, True) = True
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -323,7 +323,7 @@ Public Class frmHydroGens
     Private Sub myBus_AddHydroGeneratorCanceled(ByVal sender As Bus, ByVal args As Common.Events.ModifyListCanceledEventArgs(Of HydroGenerator)) Handles myBus.AddHydroGeneratorCanceled
         DisplayCancellationReasons(args, MMAddFailed)
 
-        Me.UpdateControls(False, True)
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myBus_RemovingHydroGenerator(ByVal sender As Bus, ByVal args As Common.Events.ModifyingListEventArgs(Of HydroGenerator)) Handles myBus.RemovingHydroGenerator
@@ -339,7 +339,7 @@ Public Class frmHydroGens
     Private Sub myBus_RemovedHydroGenerator(ByVal sender As Bus, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of HydroGenerator)) Handles myBus.RemovedHydroGenerator
         RemoveHydroGeneratorHandlers(args.Item)
 
-        Me.UpdateControls(needsErrorCheck:=True)
+        Me(False, True, True, True) = True
 
         'Clean up the list of dangling assets
         PromptForAssetRemoval(args.Item, args.UndoPack, _dangleList, MMDanglingAssets)
@@ -355,7 +355,7 @@ Public Class frmHydroGens
     Private Sub myBus_RemoveHydroGeneratorCanceled(ByVal sender As Bus, ByVal args As Common.Events.ModifyListCanceledEventArgs(Of HydroGenerator)) Handles myBus.RemoveHydroGeneratorCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
 
-        Me.UpdateControls(False, True)
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub gridGens_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gridGens.KeyDown
@@ -374,11 +374,11 @@ Public Class frmHydroGens
             End If
 
             'Delete the generator's resource, if none is selected, do nothing.	
-            Dim resCol As Integer = gridGens.Cols.Item(GetPropName(Function(s As HydroGenerator) s.HydroResource)).Index
+            Dim resCol As Integer = gridGens.Cols.Item(NameOf(HydroGenerator.HydroResource)).Index
             Dim sel As CellRange = gridGens.Selection
             Dim selContainsResourceCol As Boolean = sel.ContainsCol(resCol)
             Dim selContainsOnlyResourceCol As Boolean = (sel.c1 = resCol AndAlso sel.c2 = resCol)
-            Dim vals As Common.Collections.IReadOnlyCollection(Of HydroGenerator) = GetSelectedBoundRowItems(Of HydroGenerator)(gridGens, includeNew:=False)
+            Dim vals As Common.Collections.IReadOnlyCollection(Of HydroGenerator) = GetSelectedBoundRowItems(Of HydroGenerator)(gridGens, True)
             Dim undo As UndoPack = Nothing
 
             ' The resource column is cleared only when whole rows were not deleted above and the
@@ -620,13 +620,13 @@ Public Class frmHydroGens
             Dim genIndex As Integer = myBus.HydroGenerators.IndexOf(hg)
 
             ' All column copies share this atomic pack, so one undo reverts the whole copy-down.
-            undo = New UndoPack("Copy all selected items from " & hg.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Atomic)
+            undo = New UndoPack("Copy all selected items from " & hg.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
             '  Handle the "special" column either specifications or the baseline specification
             If sel.c1 <= specsColIndex AndAlso sel.c2 >= specsColIndex Then
-                CopySpecsDown(Me.myBus.HydroGenerators, genIndex, True, undo)
+                CopySpecsDown(Of HydroGeneratorSpec, HydroGenerator)(Me.myBus.HydroGenerators, genIndex, True, undo)
             End If
             If sel.c1 <= baselineSpecColIndex AndAlso sel.c2 >= baselineSpecColIndex Then
-                CopyBaselineSpecDown(Me.myBus.HydroGenerators, genIndex, undo)
+                CopyBaselineSpecDown(Of HydroGeneratorSpec, HydroGenerator)(Me.myBus.HydroGenerators, genIndex, undo)
             End If
 
             If sel.c1 <= failModesColIndex AndAlso sel.c2 >= failModesColIndex Then

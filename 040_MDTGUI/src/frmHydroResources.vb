@@ -299,9 +299,9 @@ Partial Public Class frmHydroResources
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Return errLog.Merge(UpdateRowErrors(gridHydroResources, AddressOf MyDataTester.Test))
+        Return errLog.Merge(UpdateRowErrors(Of HydroResource)(gridHydroResources, AddressOf MyDataTester.Test))
     End Function
 
 #Region "Handlers for HydroResource Events"
@@ -319,7 +319,7 @@ Partial Public Class frmHydroResources
         ' would duplicate them.
         AddHydroResourceHandlers(args.Item)
 
-        SetNeedsErrorCheck(True) ' it's true anyway due to the bubble up concept, this just signals it more clearly to the code
+        Me(False, True, True, True) = True ' it's true anyway due to the bubble up concept, this just signals it more clearly to the code
 
         ' Pushing the pack lets the add be undone from this form's undo stack. Removal below does
         ' the same.
@@ -336,7 +336,7 @@ Partial Public Class frmHydroResources
     Private Sub myHydroResources_AddHydroResourceCanceled(sender As Site, args As ModifyListCanceledEventArgs(Of HydroResource)) Handles mySite.AddHydroResourceCanceled
         DisplayCancellationReasons(args, MMAddFailed, True)
 
-        SetDirty() ' it was already dirty, the action failed
+        Me(False, True, True, True) = True ' it was already dirty, the action failed
     End Sub
 
     ''' <summary> Event handler for when a Hydro Resource is removed. </summary>
@@ -349,7 +349,7 @@ Partial Public Class frmHydroResources
     Private Sub myHydroResources_RemovedHydroResource(sender As Site, args As ModifiedListWithUndoEventArgs(Of HydroResource)) Handles mySite.RemovedHydroResource
         RemoveHydroResourceHandlers(args.Item)
 
-        SetNeedsErrorCheck(True) ' it's true anyway due to the bubble up concept, this just signals it more clearly to the code
+        Me(False, True, True, True) = True ' it's true anyway due to the bubble up concept, this just signals it more clearly to the code
 
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -364,7 +364,7 @@ Partial Public Class frmHydroResources
     Private Sub myHydroResources_RemoveHydroResourceCanceled(sender As Site, args As ModifyListCanceledEventArgs(Of HydroResource)) Handles mySite.RemoveHydroResourceCanceled
         DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-        SetDirty() ' it was already dirty, the action failed
+        Me(False, True, True, True) = True ' it was already dirty, the action failed
     End Sub
 
 #End Region ' Handlers for Hydro Resource Events

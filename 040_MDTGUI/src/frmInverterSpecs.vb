@@ -318,11 +318,11 @@ Public Class frmInverterSpecs
 #Region " VALIDATION "
 
   Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-    ValidateLog(errLog)
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
     ' errLog is optional and may be Nothing, so it goes through ValidateLog before Merge is called
     ' on it. Row results come from MyDataTester.Test.
     Return errLog.Merge( _
-      UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test, True, False))
+      UpdateRowErrors(Of InverterSpec)(gridSpecs, AddressOf MyDataTester.Test, True, False))
   End Function
 
 #End Region 'VALIDATION
@@ -488,7 +488,7 @@ Public Class frmInverterSpecs
       'start a compound pack for everything (so it can all be undone at once):
       Dim pack As New UndoPack( _
         "Copy all selected items from " & row.GetTypeAndIDString & " down to all inverter specifications below.", _
-        ICompoundUndoable.BehaviorType.AggregateContiguously)
+        ICompoundUndoable.BehaviorType.Sequential)
 
       'do cell-based copies:
       DoCopyDown(Of Decimal)(craOpCostCol, specIdx, Function(spec) spec.OperationalCost, Sub(spec, val) spec.OperationalCost(pack) = val)

@@ -324,7 +324,7 @@ Public Class frmInverters
     'Fixes (or adds) row error indicators based on current data.
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
         ' errLog is optional, so it goes through ValidateLog before Merge is called on it.
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Each row is checked with Inverter.VerifyUsability through MyDataTester.Test.
         Return errLog.Merge(UpdateRowErrors(gridInverters, Function(e) MyDataTester.Test(e)))
     End Function
@@ -608,15 +608,15 @@ Public Class frmInverters
 
         'Create an undo pack.
         Dim up As New UndoPack("Copy all selected items from " & insp.GetTypeAndIDString() & " down to all inverters below.",
-                               ICompoundUndoable.BehaviorType.Compound)
+                               ICompoundUndoable.BehaviorType.Sequential)
 
 
         'Copy columns.
-        If sel.c1 <= sCol AndAlso sel.c2 >= sCol Then CopySpecsDown(myBus.Inverters, nSpec, True, up)
+        If sel.c1 <= sCol AndAlso sel.c2 >= sCol Then CopySpecsDown(Of InverterSpec, Inverter)(myBus.Inverters, nSpec, True, up)
         ' Every column copy here, and the cell copies below, write into the same compound pack
         ' "up". A column is copied only when it lies inside the selection's column range, so a
         ' selection spanning columns c1 to c2 copies only the columns between them.
-        If sel.c1 <= bsCol AndAlso sel.c2 >= bsCol Then CopyBaselineSpecDown(myBus.Inverters, nSpec, up)
+        If sel.c1 <= bsCol AndAlso sel.c2 >= bsCol Then CopyBaselineSpecDown(Of InverterSpec, Inverter)(myBus.Inverters, nSpec, up)
         If sel.c1 <= fmCol AndAlso sel.c2 >= fmCol Then CopyFailureModesDown(myBus.Inverters, nSpec, True, up)
         If sel.c1 <= frCol AndAlso sel.c2 >= frCol Then CopyFragilityCurvesDown(myBus.Inverters, nSpec, True, up)
 

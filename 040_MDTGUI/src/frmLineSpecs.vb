@@ -198,7 +198,7 @@ Public Class frmLineSpecs
         If myDriver IsNot Nothing Then
             'Add all the line specification events to ensure to track their 
             'various values
-            myDriver.LineSpecifications.ExecuteForEach(AddressOf AddLineSpecHandlers, 500)
+            Common.Threading.UtilFuncs.ExecuteForEach(Of LineSpec)(myDriver.LineSpecifications, AddressOf AddLineSpecHandlers, 500)
         End If
     End Sub
 
@@ -213,7 +213,7 @@ Public Class frmLineSpecs
 
     Protected Sub RemoveAllLineSpecHandlers()
         If myDriver IsNot Nothing Then
-            myDriver.LineSpecifications.ExecuteForEach(AddressOf RemoveLineSpecHandlers, 500)
+            Common.Threading.UtilFuncs.ExecuteForEach(Of LineSpec)(myDriver.LineSpecifications, AddressOf RemoveLineSpecHandlers, 500)
         End If
     End Sub
 
@@ -316,9 +316,8 @@ Public Class frmLineSpecs
 #End Region
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
-        Return {UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test)}.
-                         Merge(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
+        Return errLog.Merge(UpdateRowErrors(Of LineSpec)(gridSpecs, AddressOf MyDataTester.Test))
     End Function
 
     ''' <summary>
@@ -327,7 +326,7 @@ Public Class frmLineSpecs
     ''' </summary>
     Private Sub myDriver_AddedLineSpecification(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of LineSpec)) Handles myDriver.AddedLineSpecification
         AddLineSpecHandlers(args.Item)
-        Me.NeedTaskRefresh = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -337,7 +336,7 @@ Public Class frmLineSpecs
     ''' </summary>
     Private Sub myDriver_AddLineSpecificationCanceled(ByVal sender As Driver, ByVal args As ModifyListCanceledEventArgs(Of LineSpec)) Handles myDriver.AddLineSpecificationCanceled
         DisplayCancellationReasons(args, MMAddFailed)
-        NeedErrorRefresh = True
+        Me(False, True, False, True) = True
     End Sub
 
 
@@ -346,13 +345,13 @@ Public Class frmLineSpecs
     ''' </summary>
     Private Sub myDriver_RemovedLineSpecification(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of LineSpec)) Handles myDriver.RemovedLineSpecification
         RemoveLineSpecHandlers(args.Item)
-        Me.NeedTaskRefresh = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myDriver_RemoveLineSpecificationCanceled(ByVal sender As Driver, ByVal args As ModifyListCanceledEventArgs(Of LineSpec)) Handles myDriver.RemoveLineSpecificationCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
-        NeedErrorRefresh = True
+        Me(False, True, False, True) = True
     End Sub
 
 
@@ -430,7 +429,7 @@ Public Class frmLineSpecs
             ' A single UndoPack is shared by every setter below, so a whole copy-down undoes as
             ' one step.
             Dim undo As New UndoPack("Copy all selected items from " & cd.GetTypeAndIDString() & " down to all line specifications below.",
-                                     ICompoundUndoable.BehaviorType.Reverse)
+                                     ICompoundUndoable.BehaviorType.Sequential)
 
             DoCopyDown(iCost, index, Function(spec As LineSpec) spec.OperationalCost, Sub(spec As LineSpec, val As Decimal) spec.OperationalCost(undo) = val)
             DoCopyDown(iCapCost, index, Function(spec As LineSpec) spec.Cost, Sub(spec As LineSpec, val As Decimal) spec.Cost(undo) = val)

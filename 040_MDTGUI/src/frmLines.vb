@@ -263,8 +263,8 @@ Public Class frmLines
 #Region "Error Indication"
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
-        Return errLog.Merge(UpdateRowErrors(gridLines, AddressOf MyDataTester.Test))
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
+        Return errLog.Merge(UpdateRowErrors(Of Line)(gridLines, AddressOf MyDataTester.Test))
     End Function
 
 #End Region
@@ -276,13 +276,13 @@ Public Class frmLines
     ''' </summary>
     Private Sub myMicrogrid_AddedLine(ByVal sender As Microgrid, ByVal args As ModifiedListWithUndoEventArgs(Of Line)) Handles myMicrogrid.AddedLine
         AddLineHandlers(args.Item)
-        RowChanges(True) = True
+        Me(True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myMicrogrid_AddLineCanceled(ByVal sender As Microgrid, ByVal args As ModifyListCanceledEventArgs(Of Line)) Handles myMicrogrid.AddLineCanceled
         DisplayCancellationReasons(args, MMAddFailed)
-        RowChanges(False, , , True) = True
+        Me(False, , , True) = True
     End Sub
 
     ''' <summary>
@@ -290,13 +290,13 @@ Public Class frmLines
     ''' </summary>
     Private Sub myMicrogrid_RemovedLine(ByVal sender As Microgrid, ByVal args As ModifiedListWithUndoEventArgs(Of Line)) Handles myMicrogrid.RemovedLine
         RemoveLineHandlers(args.Item)
-        RowChanges(True) = True
+        Me(True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myMicrogrid_RemoveLineCanceled(ByVal sender As Microgrid, ByVal args As ModifyListCanceledEventArgs(Of Line)) Handles myMicrogrid.RemoveLineCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
-        RowChanges(False, , , True) = True
+        Me(False, , , True) = True
     End Sub
 #End Region
 
@@ -625,7 +625,7 @@ Public Class frmLines
 
             ' Everything copied down shares this single LIFO pack, so one undo reverses the
             ' whole copy-down.
-            cdPack = New UndoPack("Copy all selected items from " & lSrc.GetTypeAndIDString & " down to all lines below.", ICompoundUndoable.BehaviorType.LIFO)
+            cdPack = New UndoPack("Copy all selected items from " & lSrc.GetTypeAndIDString & " down to all lines below.", ICompoundUndoable.BehaviorType.Sequential)
 
             ' Collection-valued columns are copied only when the selected column range spans
             ' them.

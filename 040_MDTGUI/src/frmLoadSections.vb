@@ -524,10 +524,10 @@ Public Class frmLoadSections
     ''' <returns> The error log indicating problems with each row. </returns>
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
         'Do data tests to ensure it is ok there are no critical errors
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' The per-row results are merged into the caller's log, so this returns the same log it
         ' was given.
-        Return errLog.Merge(UpdateRowErrors(gridLoadSects, AddressOf MyDataTester.Test, True, False))
+        Return errLog.Merge(UpdateRowErrors(Of ILoadSection)(gridLoadSects, AddressOf MyDataTester.Test, True, False))
     End Function
 
     ''' <summary> Event handler when the bus adds a load section. </summary>
@@ -538,7 +538,7 @@ Public Class frmLoadSections
         ' Handlers are attached before the refresh so the new section's property changes are heard
         ' from the start.
         AddLoadSectionHandlers(args.Item) 'add the handlers.
-        Me.RefreshForm(False, True, True, True)
+        Me(False, True, True, True) = True
         'push the undoable event:
         myUndoStack.Push(args.UndoPack)
     End Sub
@@ -550,7 +550,7 @@ Public Class frmLoadSections
       Handles myBus.AddLoadSectionCanceled
         ' Shows why the addition was refused. No undo pack is pushed because nothing changed.
         DisplayCancellationReasons(args, MMAddFailed)
-        Me.RefreshForm(False, True, False, True)
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary>
@@ -593,7 +593,7 @@ Public Class frmLoadSections
         ' Handlers are removed first so the removed section no longer raises events into this
         ' form.
         RemoveLoadSectionHandlers(args.Item) 'Remove the handlers so as not to leak memory
-        Me.RefreshForm(False, True, True, True)
+        Me(False, True, True, True) = True
 
         ' The prompt is skipped only when the removal carries an undo pack and runs inside a
         ' transaction. In that case RemovingLoadSection also skipped building the dangle list.
@@ -621,7 +621,7 @@ Public Class frmLoadSections
       Handles myBus.RemoveLoadSectionCanceled
         ' Shows why the removal was refused. The dangle list is left as it is.
         DisplayCancellationReasons(args, MMRemoveFailed)
-        Me.RefreshForm(False, True, False, True)
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region
@@ -636,7 +636,7 @@ Public Class frmLoadSections
     Private Sub loadSection_AddedTierLoadConfiguration(ByVal sender As ILoadContainer, ByVal args As ModifiedListWithUndoEventArgs(Of LoadDataWithTier))
         ' A newly added load data set gets its handlers before the form refreshes.
         AddTierConfigHandlers(args.Item) 'add the handlers.
-        Me.RefreshForm(False, True, True, True)
+        Me(False, True, True, True) = True
         'push the undoable event:
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -646,7 +646,7 @@ Public Class frmLoadSections
     ''' <param name="args">   The arguments associated with the needed addition event. </param>
     Private Sub loadSection_AddLoadDataSetCanceled(ByVal sender As ILoadContainer, ByVal args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
         DisplayCancellationReasons(args, MMAddFailed)
-        Me.RefreshForm(False, True, False, True)
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary>
@@ -658,7 +658,7 @@ Public Class frmLoadSections
         ' The removed data set's handlers are detached so its later changes no longer reach this
         ' form.
         RemoveTierConfigHandlers(args.Item) 'remove the handlers.
-        Me.RefreshForm(False, True, True, True)
+        Me(False, True, True, True) = True
 
         'push the undoable event:
         UndoStack.Push(args.UndoPack)
@@ -669,7 +669,7 @@ Public Class frmLoadSections
     ''' <param name="args">   The arguments associated with the needed addition event. </param>
     Private Sub loadSection_RemoveLoadDataSetCanceled(ByVal sender As ILoadContainer, ByVal args As ModifyListCanceledEventArgs(Of LoadDataWithTier))
         DisplayCancellationReasons(args, MMRemoveFailed)
-        Me.RefreshForm(False, True, False, True)
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region

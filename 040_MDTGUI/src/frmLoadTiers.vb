@@ -304,7 +304,7 @@ Public Class frmLoadTiers
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Update all rows
-        errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Me.gridTiers, AddressOf MyDataTester.Test, True, False))
+        errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of LoadTier)(Me.gridTiers, AddressOf MyDataTester.Test, True, False))
 
         'Return the log
         Return errLog
@@ -321,7 +321,7 @@ Public Class frmLoadTiers
         AddLoadTierHandlers(args.Item)
 
         'Flag the changes
-        Me.ObjectListModified = True
+        Me(False, True, True, True) = True
 
         'Update undo/redo stacks
         UndoStack.Push(args.UndoPack)
@@ -331,7 +331,7 @@ Public Class frmLoadTiers
         DisplayCancellationReasons(args, MMAddFailed, True)
 
         'Flag the changes
-        Me.ObjectListModified = True
+        Me(False, True, False, True) = True
     End Sub
     ''' <summary>
     ''' A removed tier no longer raises events into this form.
@@ -341,7 +341,7 @@ Public Class frmLoadTiers
         RemoveLoadTierHandlers(args.Item)
 
         'Flag the changes
-        Me.ObjectListModified = True
+        Me(False, True, True, True) = True
 
         'Update undo/redo stacks
         UndoStack.Push(args.UndoPack)
@@ -351,16 +351,16 @@ Public Class frmLoadTiers
         DisplayCancellationReasons(args, MMRemoveFailed, True)
 
         'Flag the changes
-        Me.ObjectListModified = True
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary>
     ''' A move is handled the same way as a property change on every tier.
     ''' </summary>
-    Private Sub myDriver_MovedLoadTier(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of LoadTier)) Handles myDriver.MovedLoadTier
+    Private Sub myDriver_MovedLoadTier(ByVal sender As Driver, ByVal args As MovedListItemWithUndoEventArgs(Of LoadTier)) Handles myDriver.MovedLoadTier
         entity_ChangedProp_ForAll(sender, args)
     End Sub
-    Private Sub myDriver_MoveLoadTierCanceled(ByVal sender As Driver, ByVal args As ModifyListCanceledEventArgs(Of LoadTier)) Handles myDriver.MoveLoadTierCanceled
+    Private Sub myDriver_MoveLoadTierCanceled(ByVal sender As Driver, ByVal args As MoveListItemCanceledEventArgs(Of LoadTier)) Handles myDriver.MoveLoadTierCanceled
         entity_ChangePropCanceled(sender, args)
     End Sub
 
@@ -409,7 +409,7 @@ Public Class frmLoadTiers
 
             ' One pack is shared by both copy-downs, so the priority and notes changes form a
             ' single compound step whose parts are reversed in reverse order.
-            Dim pack As New UndoPack("Copy all selected items from " & t.GetTypeAndIDString() & " down to all load tiers below.", ICompoundUndoable.BehaviorType.REVERSE_ORDER)
+            Dim pack As New UndoPack("Copy all selected items from " & t.GetTypeAndIDString() & " down to all load tiers below.", ICompoundUndoable.BehaviorType.Sequential)
 
             ' The setter records each change into the pack rather than as a separate step.
             DoCopyDown(priorityCol, indx, Function(spec As LoadTier) spec.Priority, Sub(spec As LoadTier, val As Integer) spec.Priority(pack) = val)

@@ -6,9 +6,9 @@ Imports Common.Events
 Imports Common.Util
 
 Imports DRANONO
-Imports TMO.Eliciting
+Imports DRANONO.Eliciting
 Imports DRANONO.GUI
-Imports TMO.MultiAttrSeq.A2PS
+Imports DRANONO.MultiAttrSeq.A2PS
 
 Imports C1Common, C1Common.FlexGrid.UtilFuncs
 
@@ -21,7 +21,7 @@ Partial Public Class frmMDT
 
     Partial Protected MustInherit Class RunRecord
 
-        Public ReadOnly Property SolverRunInfos As IKeyedCollectionWithUndo(Of Guid, SolverRunInfo)
+        Public ReadOnly Property SolverRunInfos As IKeyedCollectionWithUndo(Of Guid, DRANONO.SolverRunInfo)
             Get
                 Return myViewMgr.SolverRunInfos
             End Get
@@ -258,7 +258,7 @@ Partial Public Class frmMDT
         ''' Additions and removals both rebuild the whole result set list instead of applying the
         ''' change in args.
         ''' </summary>
-        Private Sub myViewMgr_ChangedSolverRunInfo(sender As ResultViewManager, args As ModifiedListWithUndoEventArgs(Of SolverRunInfo)) Handles myViewMgr.AddedSolverRunInfo, myViewMgr.RemovedSolverRunInfo
+        Private Sub myViewMgr_ChangedSolverRunInfo(sender As Object, args As EventArgs) Handles myViewMgr.AddedSolverRunInfo, myViewMgr.RemovedSolverRunInfo
             RefreshSolverRunInfoRows()
         End Sub
 

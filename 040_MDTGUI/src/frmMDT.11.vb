@@ -176,7 +176,7 @@ Partial Public Class frmMDT
             ' InsertProxy advances r and rowRange by reference. After it returns, r is one past
             ' the proxy row.
             Me.InsertProxy(r, firstRow, rowRange,
-                                   Function() New DRANONO.GUI.MSCEvaluationProgressPlotProxy("Evaluation Progress", viewMgr, SOSResponseSetExt, True))
+                                   Function() New MSCEvaluationProgressPlotProxy("Evaluation Progress", viewMgr, SOSResponseSetExt, True))
 
             ' Brings Second back to 1. With firstRow 10, rows 10 and 11 are filled,
             ' RowRange.Second is 1 and 12 is returned, which is one past the last row, unlike the

@@ -33,6 +33,7 @@ Partial Public Class frmMDT
 		Closed
 		Canceled
 		Deferred
+		Failed
 	End Enum
 
 End Class

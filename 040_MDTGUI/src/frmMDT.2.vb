@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 Option Infer Off
 
-Imports TMO.MDT
+Imports DRANONO.MDT
 
 Imports Common
 Imports Common.Databinding
@@ -108,7 +108,7 @@ Partial Public Class frmMDT
 
 			' In system sizing mode a run record may have no row yet, so it is skipped rather than
 			' given an error icon.
-			If (AnalysisMode = Driver.AnalysisTypeEnum.SystemSizing AndAlso row Is Nothing) Then Continue For
+			If (AnalysisMode = Driver.AnalysisTypeEnum.SIZING AndAlso row Is Nothing) Then Continue For
 
 			row.UserData = errLog
 			Me.gridProgressView.SetCellImage(row.Index, 0, errLog.IconImage(13, 13))

@@ -313,7 +313,7 @@ Partial Public Class frmMDT : Inherits frmNavBaseWithTasks
     ''' <param name="wizGrid"></param>
     ''' <param name="wizEntry"></param>
     ''' <remarks></remarks>
-    Protected Sub OnChangedInputWizardEntry _
+    Protected Overloads Sub OnChangedInputWizardEntry _
     (ByVal wizGrid As WizardGrid, ByVal wizEntry As WizardTreeEntry)
         If wizEntry Is Nothing Then Return
         Dim subFrmUtils As New SubformUtilities(Me.myUndoStack, Me.myChangeSaver, Me.myChangeDetector, Nothing, _uiConfig)
@@ -342,7 +342,7 @@ Partial Public Class frmMDT : Inherits frmNavBaseWithTasks
         MyBase.OnUndoStackChanged(e)
 
         'All forms that may change as a result of these changes should be updated.
-        Me(True, True, True, True, True) = True
+        NeedsChecks(True, True, True, True, True) = True
         Me.NeedsSpaceSizeLabelUpdate = True
     End Sub
 
@@ -376,7 +376,7 @@ Partial Public Class frmMDT : Inherits frmNavBaseWithTasks
         UndoStack.ClearUndos()
 
         LoadInputGridItems()
-        Me(False, True, True, True, False) = True 'Only input screen significantly supports undo / redo.
+        NeedsChecks(False, True, True, True, False) = True 'Only input screen significantly supports undo / redo.
         Me.NeedsSpaceSizeLabelUpdate = True
     End Sub
 
@@ -519,7 +519,7 @@ Partial Public Class frmMDT : Inherits frmNavBaseWithTasks
 
             CheckForBackups(fName)
 
-            Dim data As New FileOperationData(fName, whatKind, fmt, FileOperation.NONE)
+            Dim data As New FileOperationData(fName, whatKind, fmt, FileOperation.Load)
             ' Menus, toolbars and navigation are disabled before the worker starts so no other
             ' operation can begin during the load.
             Me.tsMain.Enabled = False
@@ -541,7 +541,7 @@ Partial Public Class frmMDT : Inherits frmNavBaseWithTasks
             MMOpenFailed.HeaderText = "Opening file """ + fName + """ resulted in the following messages:"
             MMOpenFailed.Show(MDT.UtilFuncs.MakeErrorLog("An exception of type " + ex.GetType().FullName + " occurred " +
                     "when attempting to read file """ + fName + """ reading """ +
-                    ex.ExtractFullMessage(True, False) + """.  No file was loaded."))
+                    Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) + """.  No file was loaded."))
             ' The user's choice about seeing this message again is saved in the settings.
             My.Settings.ShowFileLoadErrors = MMOpenFailed.WillShow
         Finally

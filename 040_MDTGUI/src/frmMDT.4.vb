@@ -19,7 +19,7 @@ Imports DRANONO
 Imports DRANONO.GUI
 Imports DRANONO.GUI.Collections
 Imports DRANONO.GUI.Util
-Imports TMO.UtilFuncs
+Imports DRANONO.UtilFuncs
 
 Partial Public Class frmMDT
     Inherits frmNavBaseWithTasks
@@ -123,7 +123,7 @@ Partial Public Class frmMDT
                 Try
                     'Create the backup file
                     Dim backupFileName As String = Driver.MakeFullBackupFileName(fileName)
-                    Dim opData As New FileOperationData(backupFileName, "SAVE INPUT", format, FileOperation.SaveBackup)
+                    Dim opData As New FileOperationData(backupFileName, "SAVE INPUT", format, FileOperation.Backup)
                     ' The toolbars, menus, navigation bar and progress grid are disabled before
                     ' the worker starts, so no edit or second file operation can begin during
                     ' serialization. This method does not re-enable them.
@@ -187,7 +187,7 @@ Partial Public Class frmMDT
             End If
 
             Try
-                Dim opData As New FileOperationData(fileName, whatKind, format, FileOperation.SaveTarget)
+                Dim opData As New FileOperationData(fileName, whatKind, format, FileOperation.Save)
 
                 tsMain.Enabled = False
                 msMain.Enabled = False
@@ -606,13 +606,13 @@ Partial Public Class frmMDT
     Protected Function CheckRunRecordInputs(ByVal rr As InProgressRunRecord, Optional ByVal errLog As Log = Nothing) As Log
 
         ' Use a validated log.
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' For each results set...
         For Each res As SolverRunInfo In rr.SolverRunInfos
 
             ' Check for sizing mode.
-            If (AnalysisMode = Driver.AnalysisTypeEnum.SizingOnly) AndAlso (Not (res.Site.NonGUIDEquals(myDriver.Site))) Then
+            If (AnalysisMode = Driver.AnalysisTypeEnum.SIZING) AndAlso (Not (res.Site.NonGUIDEquals(myDriver.Site))) Then
                 ' Input mismatches are reported only in sizing-only and microgrid-sizing modes;
                 ' other modes add nothing. Each mismatching run adds its own entry.
                 errLog.AddEntry(LogCategories.Information, "The input associated with the results of """ &
@@ -623,7 +623,7 @@ Partial Public Class frmMDT
             End If
 
             ' Check for microgrid sizing mode.
-            If (AnalysisMode = Driver.AnalysisTypeEnum.MicrogridSizing) AndAlso
+            If (AnalysisMode = Driver.AnalysisTypeEnum.SIZING) AndAlso
                 (Not (res.MicrogridSizingCapability.NonGUIDEquals(myDriver.MicrogridSizingCapability))) Then
                 errLog.AddEntry(LogCategories.Information, "The input associated with the results of """ &
                                 res.StringID & """ does Not exactly match the current input.  The " &
@@ -644,7 +644,7 @@ Partial Public Class frmMDT
     Protected Function CheckAllRunRecordInputs(Optional ByVal errLog As Log = Nothing) As Log
 
         ' Use a validated log.
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' For each results set...
         For Each rr As InProgressRunRecord In _inProgRunRecords
@@ -748,13 +748,13 @@ Partial Public Class frmMDT
 
             ' Errors get a Yes/No/Cancel dialog with the caller's footer. Warnings alone get a
             ' Yes/No dialog asking whether to ignore them.
-            lmm.DialogStyle = LogMessageManager.Style.YesNoCancel
+            lmm.DialogStyle = LogMessageManager.Style.YES_NO_CANCEL
 
             If (errTxt.Length <> 0) Then
                 lmm.FooterText = errTxt
             End If
         Else
-            lmm.DialogStyle = LogMessageManager.Style.YesNo
+            lmm.DialogStyle = LogMessageManager.Style.YES_NO
             lmm.FooterText = "Do you wish to ignore these messages?" & (ControlChars.NewLine) & warnTxt
         End If
 
@@ -777,7 +777,7 @@ Partial Public Class frmMDT
 
         ' Interpret the user's response.
         Select Case lmm.UserResponse
-            Case GraphicalMessageManager.OperationResult.Canceled
+            Case GraphicalMessageManager.OperationResult.CANCEL
                 Return False
             Case GraphicalMessageManager.OperationResult.Yes 'We got a green light to proceed.
                 Return True

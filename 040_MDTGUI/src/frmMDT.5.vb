@@ -442,9 +442,9 @@ Partial Public Class frmMDT
     ''' </summary>
     Private Sub myPRMEvaler_OnSimulationAdvanced(ByVal config As SOSUpgradeConfiguration, ByVal simTime As Double)
         Dim prRow As InProgressRunRecord = Nothing
-        For Each irr In _inProgRunRecords
-            If irr.SolverRunInfo.Contains(config) Then
-                prRow = irr
+        For Each runRec As InProgressRunRecord In _inProgRunRecords
+            If runRec.SolverRunInfo.Contains(config) Then
+                prRow = runRec
                 Exit For
             End If
         Next
@@ -545,32 +545,32 @@ Partial Public Class frmMDT
     ''' </summary>
     Private Sub runningSolver_AfterSetupInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverSuccessfullySetUp(sender)))
+        Me.Invoke(New Action(Sub() OnSolverAfterSetup(sender)))
     End Sub
 
     Private Sub runningSolver_AfterSteppedInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverFinishedSimulationStep(sender)))
+        Me.Invoke(New Action(Sub() OnSolverAfterStepped(sender)))
     End Sub
 
     Private Sub runningSolver_AfterTakenDownInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverSuccessfullyTookDown(sender)))
+        Me.Invoke(New Action(Sub() OnSolverAfterTakenDown(sender)))
     End Sub
 
     Private Sub runningSolver_BeforeSetupInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverStartingSetup(sender)))
+        Me.Invoke(New Action(Sub() OnSolverBeforeSetup(sender)))
     End Sub
 
     Private Sub runningSolver_BeforeSteppedInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverStartingSimulationStep(sender)))
+        Me.Invoke(New Action(Sub() OnSolverBeforeStepped(sender)))
     End Sub
 
     Private Sub runningSolver_BeforeTakenDownInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
         If Me.IsDisposed Then Return 'Error thread
-        Me.Invoke(New Action(Sub() OnSolverStartingTakedown(sender)))
+        Me.Invoke(New Action(Sub() OnSolverBeforeTakenDown(sender)))
     End Sub
 
     Private Sub runningSolver_FinishedInvoke(ByVal sender As SolverInterface, ByVal args As EventArgs)
@@ -691,50 +691,50 @@ Partial Public Class frmMDT
     ''' </summary>
     Private Sub myDriver_ChangedSolver(ByVal who As Driver, ByVal args As ModifiedValueEventArgs(Of SolverInterface)) Handles myDriver.ChangedSolver
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedSolver(myDriver, args)))
+            New Action(Sub() OnDriverChangedSolver(args)))
         NeedsRecordsCheck = True
     End Sub
 
     Private Sub myDriver_ChangedParameterStudyConfigSolver(ByVal who As Driver, ByVal args As ModifiedValueEventArgs(Of SolverInterface)) _
         Handles myDriver.ChangedParameterStudySolver
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedParameterStudyConfigSolver(myDriver, args)))
+            New Action(Sub() OnDriverChangedParameterStudyConfigSolver(args)))
         NeedsRecordsCheck = True
     End Sub
 
     Private Sub myDriver_ChangedSite(ByVal sender As Driver, ByVal args As ModifiedValueEventArgs(Of Site)) Handles myDriver.ChangedSite
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedSite(myDriver, args)))
+            New Action(Sub() OnDriverChangedSite(args)))
     End Sub
 
     Private Sub myDriver_ChangedPRMSettings(ByVal sender As Driver, ByVal args As ModifiedValueEventArgs(Of PRMSettings)) _
     Handles myDriver.ChangedPRMSettings
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedPRMSettings(myDriver, args)))
+            New Action(Sub() OnDriverChangedPRMSettings(args)))
     End Sub
 
     Private Sub myDriver_ChangedMSC(ByVal sender As Driver, ByVal args As ModifiedValueEventArgs(Of MicrogridSizingCapability)) _
         Handles myDriver.ChangedMSC
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedMSC(myDriver, args)))
+            New Action(Sub() OnDriverChangedMSC(args)))
     End Sub
 
     Private Sub myDriver_ChangedParameterStudyConfig(ByVal sender As Driver, ByVal args As ModifiedValueEventArgs(Of ParameterStudyConfig)) _
         Handles myDriver.ChangedParameterStudyConfig
         Me.Invoke(
-            New Action(Sub() frmMDT_ChangedParameterStudyConfig(myDriver, args)))
+            New Action(Sub() OnDriverChangedParameterStudyConfig(args)))
     End Sub
 
     Private Sub myDriver_AddedRunInfo(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of SolverRunInfo)) _
         Handles myDriver.AddedRunInfo
         Me.Invoke(
-            New Action(Sub() frmMDT_AddedRunInfo(myDriver, args)))
+            New Action(Sub() OnRunInfoAdded(args.Item)))
     End Sub
 
     Private Sub myDriver_AddedResultViewer(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of ResultViewManager)) _
         Handles myDriver.AddedResultViewer
         Me.Invoke(
-            New Action(Sub() frmMDT_AddedResultViewer(myDriver, args)))
+            New Action(Sub() OnResultViewerAdded(args.Item)))
     End Sub
 
 #End Region 'Driver Event Continuation Overrides

@@ -320,7 +320,7 @@ Partial Public Class frmMDT
       ' new log holding only the error is made. Otherwise the error is added to the log already
       ' returned, so the caller always gets a pair with fOpData and a log.
       Dim rtn As Pair(Of FileOperationData, Log) = e.Result
-      If (rtn Is Nothing) Then
+      If (e.Result Is Nothing) Then
         e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
       Else
         rtn.Second.addentry(LogCategories.Error, msg, Nothing)
@@ -380,7 +380,7 @@ Partial Public Class frmMDT
     Catch ex As Exception
       Dim msg As String = "An exception of type " & ex.GetType().FullName & " reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """ was caught while saving file """ & fOpData.FileName & """.  The saved data may be incomplete or no data may have been saved at all. "
       Dim rtn As Pair(Of FileOperationData, Log) = e.Result
-      If (rtn Is Nothing) Then
+      If (e.Result Is Nothing) Then
         e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
       Else
         rtn.Second.addentry(LogCategories.Error, msg, Nothing)
@@ -417,7 +417,7 @@ Partial Public Class frmMDT
     Catch ex As Exception
       Dim msg As String = "An exception of type " & ex.GetType().FullName & " reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """ was caught while backing up file """ & fOpData.FileName & """.  The saved data may be incomplete or no data may have been saved at all. "
       Dim rtn As Pair(Of FileOperationData, Log) = e.Result
-      If (rtn Is Nothing) Then
+      If (e.Result Is Nothing) Then
         e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
       Else
         rtn.Second.addentry(LogCategories.Error, msg, Nothing)
@@ -486,7 +486,7 @@ Partial Public Class frmMDT
     Catch ex As Exception
       Dim msg As String = "An exception of type " & ex.GetType().FullName & " reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """ was caught while loading file """ & fOpData.FileName & """.  The loaded data may be incomplete or no data may have been loaded at all. "
       Dim rtn As Pair(Of FileOperationData, Log) = e.Result
-      If (rtn Is Nothing) Then
+      If (e.Result Is Nothing) Then
         e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
       Else
         rtn.Second.addentry(LogCategories.Error, msg, Nothing)
@@ -725,7 +725,7 @@ Partial Public Class frmMDT
     Catch ex As Exception
       Dim msg As String = "An exception of type " & ex.GetType().FullName & " reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """ was caught while exporting file """ & fOpData.FileName & """.  The exported data may be incomplete or no data may have been exported at all. "
       Dim rtn As Pair(Of FileOperationData, Log) = e.Result
-      If (rtn Is Nothing) Then
+      If (e.Result Is Nothing) Then
         e.Result = Common.Util.UtilFuncs.MakePair(fOpData, New Log(LogCategories.Error, msg))
       Else
         rtn.Second.addentry(LogCategories.Error, msg, Nothing)

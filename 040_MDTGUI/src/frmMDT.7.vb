@@ -62,7 +62,7 @@ Partial Public Class frmMDT
             Case FileOperation.Export
                 ExecuteExport(data, e)
 
-            Case FileOperation.BackupSave
+            Case FileOperation.Backup
                 ExecuteBackup(data, e)
 
         End Select
@@ -137,7 +137,7 @@ Partial Public Class frmMDT
             Return CStr(Me.Invoke(Function() GetGeneralStatusLabelText()))
         End Get
         Set(ByVal value As String)
-            Me.Invoke(Sub() SetGeneralStatusText(value))
+            Me.Invoke(Sub() SetGeneralStatusLabelText(value))
         End Set
     End Property
 
@@ -280,18 +280,18 @@ Partial Public Class frmMDT
                 MMSaveBeforeRun.Show()
 
                 ' The run goes ahead whether or not the user chose to save.
-                If MMSaveBeforeRun.LastResponse = GraphicalMessageManager.OperationResult.Save Then Me.SaveFile("SAVE INPUT")
+                If MMSaveBeforeRun.LastResponse = GraphicalMessageManager.OperationResult.YES Then Me.SaveFile("SAVE INPUT")
 
             End If
 
             ' finally, we do the solver checks to see if a solver run should proceed.
 
-            Dim analysis As AnalysisTypeEnum = Me.AnalysisType
+            Dim analysis As Driver.AnalysisTypeEnum = Me.AnalysisType
 
             ' Here we do a special check of making sure that the parameter study solver is
             ' properly initialized.  Should probably do this before these error checks below
             ' So that the parameter study solver can be included in the tests.
-            If analysis = AnalysisTypeEnum.ParameterStudy Then
+            If analysis = Driver.AnalysisTypeEnum.PARAMETER_STUDY Then
                 ' A fresh parameter study solver is built for every study run. It takes the main
                 ' solver's response groups and clones of its evaluator and fitness assessor rather
                 ' than the same instances.
@@ -354,7 +354,7 @@ Partial Public Class frmMDT
         Dim parts(5) As Object
 
         ' The bgw argument contains the analysys type that this work was initiated for.
-        Dim anType As AnalysisTypeEnum = DirectCast(e.Argument, AnalysisTypeEnum)
+        Dim anType As Driver.AnalysisTypeEnum = DirectCast(e.Argument, Driver.AnalysisTypeEnum)
 
         Try
             ' Set on the worker thread and cleared in bgwSolver_RunWorkerCompleted.
@@ -870,13 +870,13 @@ Partial Public Class frmMDT
                 Dim cForm As Form = proxy.ShowChart(Me)
                 cForm.Icon = My.Resources.Icon
 
-                If TypeOf cForm Is frmSimulationProgress Then
+                If TypeOf cForm Is Global.MELVARIA.GUI.frmSimulationProgress Then
                     ' Simulation progress is forwarded only while a simulation progress chart is
                     ' shown. Hiding it removes the same handler.
                     AddHandler myPRMEvaler.OnSimulationAdvanced, AddressOf myPRMEvaler_OnSimulationAdvanced
                 End If
             Else
-                If TypeOf proxy.ChartForm Is frmSimulationProgress Then
+                If TypeOf proxy.ChartForm Is Global.MELVARIA.GUI.frmSimulationProgress Then
                     RemoveHandler myPRMEvaler.OnSimulationAdvanced, AddressOf myPRMEvaler_OnSimulationAdvanced
                 End If
 

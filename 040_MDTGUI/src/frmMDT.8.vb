@@ -194,7 +194,7 @@ Partial Public Class frmMDT
             .Clear()
 
             If sri IsNot Nothing Then
-                Dim allData As IDataAccessFacade = sri.Solver.AllData
+                Dim allData As DRANONO.IterationDataSet = sri.Solver.AllData
                 cmsResultItemViewInput.Text = "View Input"
 
                 .Add(cmsResultItemViewInput)
@@ -692,14 +692,14 @@ Partial Public Class frmMDT
     ' Enables testing of the wizard grid that matches the analysis type.
     Private Sub ManageWizardTesting()
         ' A parameter study counts as not islanded, so the sizing grid is the one tested.
-        Dim islandedAnalysis As Boolean = AnalysisType() = Driver.AnalysisTypeEnum.IslandedSystemAnalysis
+        Dim islandedAnalysis As Boolean = AnalysisType() = Driver.AnalysisTypeEnum.ISLANDED
         wgInput.EnableTesting(True) = islandedAnalysis
         wgSizingInput.EnableTesting(True) = Not islandedAnalysis
     End Sub
 
     Private Sub ManageRunButtonTip()
         ' A parameter study also gets the sizing run text.
-        If (AnalysisType() = Driver.AnalysisTypeEnum.IslandedSystemAnalysis) Then
+        If (AnalysisType() = Driver.AnalysisTypeEnum.ISLANDED) Then
             tsbRun.Text = "Execute Islanded Analysis/Optimization"
             tsbRun.ToolTipText = "Execute Islanded Analysis/Optimization"
         Else
@@ -711,7 +711,7 @@ Partial Public Class frmMDT
     Private ReadOnly Property AnalysisType() As Driver.AnalysisTypeEnum
         Get
             If Me.IsParamStudyAnalysis Then
-                Return Driver.AnalysisTypeEnum.ParamStudyAnalysis
+                Return Driver.AnalysisTypeEnum.PARAMETER_STUDY
             End If
 
             ' Each mode tab's Tag must hold an AnalysisTypeEnum value.

@@ -242,11 +242,11 @@ Partial Public Class frmMDT
         If Not selection.Value Then Continue For
         Dim issue = selection.Key
         Select Case issue.Issue
-          Case UnresolvedSpecInfo.IssueEnum.NotInstalled
+          Case UnresolvedSpecInfo.IssueEnum.Missing
             ' Only a True result counts as an install. Failures are reported through the
             ' canceled events and collected in _failedSpecAddLog.
             If issue.Specification.InstallSelf(Nothing) Then installs += 1
-          Case UnresolvedSpecInfo.IssueEnum.ConfigMismatch
+          Case UnresolvedSpecInfo.IssueEnum.Different
             If issue.Specification.UpdateSelf(Nothing) Then updates += 1
         End Select
       Next
@@ -391,7 +391,7 @@ Partial Public Class frmMDT
 
           Public Event ProxyFormShown As Common.Events.UtilFuncs.EventHandler(Of RunRecord, ProxyFormDisplayEventArgs)
 
-          Private WithEvents myViewMgr As ResultViewManager
+          Protected WithEvents myViewMgr As ResultViewManager
 
           ''' <summary>
           ''' This is the grid column that holds record data.

@@ -10,7 +10,7 @@ Imports Common.Logging.GUI
 Imports Common.Serialization
 Imports Common.GUI.Util
 Imports DRANONO
-Imports TMO.Tuples
+Imports DRANONO.Tuples
 Imports DRANONO.GUI.TMOForm
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Command

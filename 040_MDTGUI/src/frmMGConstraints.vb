@@ -155,14 +155,14 @@ Public Class frmMGConstraints
     ' Any failure in reading or applying the saved layout is swallowed, so the form opens with its
     ' designer layout instead of failing to load.
     Try
-      Dim cfg As CustomSavedData = UIConfiguration
+      Dim cfg As CustomSavedData = Utilities.UIConfiguration
       If cfg Is Nothing Then Return
       ' Load and save must use the same configuration key. A layout saved under any other key is
       ' never read back.
       Dim layout As Object = cfg.ConfigurationEntry("frmMGListing:TabLayout")
       If layout Is Nothing Then Return
 
-      ApplyDockingTabLayout(Me, layout.ToString)
+      C1Common.Command.UtilFuncs.ApplyDockingTabLayout(Me, layout.ToString)
     Catch
     End Try
 
@@ -178,10 +178,10 @@ Public Class frmMGConstraints
   Protected Sub SaveTabLayout()
     ' Unlike loading, saving has no Try block, so a failure here reaches OnFormClosing or
     ' OnBeforeSaveChanges.
-    Dim cfg As CustomSavedData = UIConfiguration
+    Dim cfg As CustomSavedData = Utilities.UIConfiguration
     If cfg Is Nothing Then Return
 
-    cfg.ConfigurationEntry("frmMGListing:TabLayout") = ExtractDockingTabLayout(Me)
+    cfg.ConfigurationEntry("frmMGListing:TabLayout") = C1Common.Command.UtilFuncs.ExtractDockingTabLayout(Me)
   End Sub
 
   ''' <summary>
@@ -348,7 +348,7 @@ Public Class frmMGConstraints
   ''' <CreationDate>2020-04-22</CreationDate>
   ''' <ModificationHistory></ModificationHistory>
   Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-    ValidateLog(errLog)
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     ' Merge is called on errLog right after this, so errLog must not be Nothing once this call
     ' returns. Each row is checked with the per-microgrid overload of Test.
@@ -372,7 +372,7 @@ Public Class frmMGConstraints
 
     If mg IsNot Nothing Then
       AddMicrogridHandlers(mg)
-      Dirty = True
+      NeedsChecks(False) = True
       UndoStack.Push(args.UndoPack)
       ' The selection is re-read after an add so the editor matches whatever row is now selected.
       SetConEditMicrogrid()
@@ -396,7 +396,7 @@ Public Class frmMGConstraints
 
     If mg IsNot Nothing Then
       RemoveMicrogridHandlers(mg)
-      Dirty = True
+      NeedsChecks(False) = True
       UndoStack.Push(args.UndoPack)
     End If
   End Sub
@@ -410,7 +410,7 @@ Public Class frmMGConstraints
   ''' <CreationDate>2020-01-23</CreationDate>
   ''' <ModificationHistory></ModificationHistory>
   Private Sub gridMicrogrids_MouseMove(sender As Object, e As MouseEventArgs) Handles gridMicrogrids.MouseMove
-    HandleAllToolTip(gridMicrogrids, MG_PROP_DESC, toolTip, 13, e)
+    C1Common.UtilFuncs.HandleAllToolTip(gridMicrogrids, MG_PROP_DESC, toolTip, 13, e)
   End Sub
 #End Region
 

@@ -798,7 +798,7 @@ Public Class frmMGDesignOptions
   Private Function UpdateRowErrorIndicators _
       (Optional ByVal errLog As Log = Nothing) As Log
     ' Update row error indicators
-    ValidateLog(errLog)
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
 
     ' UpdateRowErrors runs MyDataTester.Test(Microgrid) per bound row; the merged log is kept as
     ' the return value.
@@ -853,7 +853,7 @@ Public Class frmMGDesignOptions
 
     ' Only a microgrid or water network reaching this point marks the form changed and pushes an
     ' undo pack. Other model types push nothing.
-    Changed = True
+    Me(False, True, True, True) = True
 
     ' The site's undo pack is kept on this form's stack so the addition can be undone here.
     UndoStack.Push(undos)
@@ -874,7 +874,7 @@ Public Class frmMGDesignOptions
     RemoveMicrogridHandlers(mg)
 
     ' Removal is recorded the same way as addition so undo can restore the microgrid.
-    Changed = True
+    Me(False, True, True, True) = True
 
     UndoStack.Push(undos)
   End Sub
@@ -890,7 +890,7 @@ Public Class frmMGDesignOptions
     ' Add handlers to the water network
     AddWaterNetworkHandlers(wn)
 
-    Changed = True
+    Me(False, True, True, True) = True
 
     UndoStack.Push(undos)
   End Sub
@@ -907,7 +907,7 @@ Public Class frmMGDesignOptions
     RemoveWaterNetworkHandlers(wn)
 
     ' Removal is recorded the same way as addition so undo can restore the water network.
-    Changed = True
+    Me(False, True, True, True) = True
 
     UndoStack.Push(undos)
   End Sub

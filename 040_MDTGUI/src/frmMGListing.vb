@@ -1,8 +1,8 @@
 Imports MDT
 Imports MDT.UtilFuncs
 Imports DRANONO
-Imports TMO.UtilFuncs
-Imports TMO.Common.UtilFuncs
+Imports DRANONO.UtilFuncs
+Imports DRANONO.Common.UtilFuncs
 Imports Common
 Imports Common.Collections
 Imports Common.Data.UtilFuncs
@@ -741,7 +741,7 @@ Partial Public Class frmMGListing
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        Return errLog.Merge(UpdateRowErrors(gridMicrogrids,
+        Return errLog.Merge(UpdateRowErrors(Of Microgrid)(gridMicrogrids,
                                             AddressOf frmMGListing.MyDataTester.Test, True, False))
     End Function
 
@@ -763,7 +763,7 @@ Partial Public Class frmMGListing
             AddMicrogridHandlers(mg)
             ' A microgrid added to the site gets handlers, and its undo pack goes on this form's
             ' stack.
-            Me.Modified(False, True, True, True) = True
+            Me(False, True, True, True) = True
             UndoStack.Push(undos)
             Call SetDiagramMicrogrid()
         End If
@@ -772,7 +772,7 @@ Partial Public Class frmMGListing
     Private Sub OnRemovedMicrogrid(ByVal mg As Microgrid, ByVal undos As IUndoPack)
         If mg IsNot Nothing Then
             RemoveMicrogridHandlers(mg)
-            Me.Modified(False, True, True, True) = True
+            Me(False, True, True, True) = True
             UndoStack.Push(undos)
         End If
     End Sub
@@ -780,15 +780,15 @@ Partial Public Class frmMGListing
     Private Sub mySite_AddModelCanceled(sender As DRANONO.SystemOfSystems, args As ModifyListCanceledEventArgs(Of DRANONO.Model)) Handles mySite.AddModelCanceled
         If TypeOf (args.Item) Is Microgrid Then
             DisplayCancellationReasons(args, MMAddFailed, True)
-            Me.Modified(False, True, False, True) = True
+            Me(False, True, False, True) = True
         End If
     End Sub
 
     Private Sub OnAddedWaterNetwork(ByVal wn As WaterNetwork, ByVal undos As IUndoPack)
         If wn IsNot Nothing Then
             AddWaterNetworkHandlers(wn)
-            Me.Modified(False, True, True, True) = True
-            If mySite.WaterNetwork Is wn Then
+            Me(False, True, True, True) = True
+            If mySite.Models.Contains(wn) Then
                 SetDiagramWaterNetwork()
             End If
         End If
@@ -797,8 +797,8 @@ Partial Public Class frmMGListing
     Private Sub OnRemovedWaterNetwork(ByVal wn As WaterNetwork, ByVal undos As IUndoPack)
         If wn IsNot Nothing Then
             RemoveWaterNetworkHandlers(wn)
-            Me.Modified(False, True, True, True) = True
-            If mySite.WaterNetwork Is wn Then
+            Me(False, True, True, True) = True
+            If mySite.Models.Contains(wn) Then
                 ' Only flags a rebuild and leaves the diagram itself unchanged here.
                 ucCurrMGDiagram.NeedsRebuild = True
             End If
@@ -808,7 +808,7 @@ Partial Public Class frmMGListing
     Private Sub mySite_RemoveMicrogridCanceled(sender As DRANONO.SystemOfSystems, args As ModifyListCanceledEventArgs(Of DRANONO.Model)) Handles mySite.RemoveModelCanceled
         If TypeOf (args.Item) Is Microgrid Then
             DisplayCancellationReasons(args, MMRemoveFailed, True)
-            Me.Modified(False, True, False, True) = True
+            Me(False, True, False, True) = True
         End If
     End Sub
 
@@ -853,7 +853,7 @@ Partial Public Class frmMGListing
             newUndoStack.ClearRedos()
             UndoStack.Merge(newUndoStack)
         End If
-        Me.Modified(False, True, True, True) = True
+        Me(False, True, True, True) = True
         gridMicrogrids.Invalidate()
     End Sub
 
@@ -886,7 +886,7 @@ Partial Public Class frmMGListing
             Dim mgIndex As Integer = Site.Microgrids.IndexOf(primary)
 
             ' All three copy-downs record into one atomic pack, so they undo as a single step.
-            Dim mgUndos As New UndoPack("Copy all selected items from " & primary.GetTypeAndIDString() & " down to all grids below.", ICompoundUndoable.BehaviorType.Atomic)
+            Dim mgUndos As New UndoPack("Copy all selected items from " & primary.GetTypeAndIDString() & " down to all grids below.", ICompoundUndoable.BehaviorType.Sequential)
             DoCopyDown(Of UInteger)(minRunFossilCol, mgIndex, Function(spec) spec.MinRunningFossilGenerators, Sub(spec, val) spec.MinRunningFossilGenerators(mgUndos) = val)
             DoCopyDown(Of Double)(spinResCol, mgIndex, Function(spec) spec.SpinningReserve, Sub(spec, val) spec.SpinningReserve(mgUndos) = val)
             DoCopyDown(Of String)(notesCol, mgIndex, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(mgUndos) = val)

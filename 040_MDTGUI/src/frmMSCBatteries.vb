@@ -238,6 +238,7 @@ Public Class frmMSCBatteries
         ' Binds again at load time because the parameterless and parent-only constructors leave
         ' myBattery unset until the property is assigned. If it is still Nothing here, the fields
         ' show no data.
+        UtilFuncs.ConvertCheckStateBindings(ckbRequireBat, ckbAllowInvest)
         BatteryBindingSource.DataSource = myBattery
 
         ' Every bound text box gets the same three hooks: Escape reverts, Validated reverts, and a
@@ -288,7 +289,7 @@ Public Class frmMSCBatteries
     Protected Overridable Function UpdateFieldErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
         ' The optional log is used with Merge below, so ValidateLog is called before the first
         ' field is checked.
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         errLog.Merge(SetError(txtPowerFixedCost, myBattery.CheckPowerFixedCost))
         errLog.Merge(SetError(txtPowerVariableCost, myBattery.CheckPowerVariableCost))

@@ -11,12 +11,10 @@ Partial Public Class frmMSCGeneral
 
 #Region "Shared Data"
     Protected Shared Shadows ReadOnly MMRemoveFailed As Logging.GUI.LogMessageManager = _
-        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125),
-                                          headerText:="Deletion Failed")
+        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
 
     Protected Shared Shadows ReadOnly MMAddFailed As Logging.GUI.LogMessageManager = _
-        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125),
-                                          headerText:="Addition Failed")
+        New Logging.GUI.LogMessageManager(MDTForm.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
 
 #End Region

@@ -53,7 +53,7 @@ Partial Public Class frmMSCLoadSections
 		MyBase.OnLoad(e)
 		' The grid setup runs only at run time, not in the designer.
 		If Not DesignMode Then
-			gridLoadSects.Cols("StartDay").DataMap = GetEnumDataMap(Of DayTypeEnum)("Name", Nothing)
+			gridLoadSects.Cols("StartDay").DataMap = GetEnumDataMap(Of DayTypeEnum)("Name")
 			' Timing fields are locked because new sections always get a fixed one-hour period.
 			gridLoadSects.Cols("Interval").AllowEditing = False
 			gridLoadSects.Cols("IntervalUnits").AllowEditing = False
@@ -83,7 +83,7 @@ Partial Public Class frmMSCLoadSections
 		' don't fire them, then reattach.
 		RemoveLoadSectionHandlers(args.Item)
 		args.Item.Period = 1
-		args.Item.PeriodUnits = TimeAccumulation.Units.Hour
+		args.Item.PeriodUnits = TimeAccumulation.Units.Hours
 		AddLoadSectionHandlers(args.Item)
 		Me(False, True, True, True) = True
 		UndoStack.Push(args.UndoPack)

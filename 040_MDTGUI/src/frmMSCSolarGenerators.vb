@@ -77,6 +77,7 @@ Public Class frmMSCSolarGenerators
         MyBase.OnLoad(e)
 
         'Properly initialize the data sources for all the controls in this form. 
+        UtilFuncs.ConvertCheckStateBindings(ckbRequireInvest, cbUseInvestments)
         MSCSolarGeneratorBindingSource.DataSource = mySolarGenerator
 
         'Set our solar resource selector form to be a drop down form. 

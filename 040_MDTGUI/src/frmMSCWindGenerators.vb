@@ -15,7 +15,7 @@ Imports C1.Win.C1FlexGrid , _
        System.Runtime.CompilerServices , _
        System.Text , _
        System.Windows.Forms , _
-       TMO
+       DRANONO
 
 ''' <summary>The edit form for the wind generators of a <see cref="MicrogridSizingCapability"/>.</summary>
 Partial Public Class frmMSCWindGenerators
@@ -154,7 +154,7 @@ Partial Public Class frmMSCWindGenerators
     If Not DesignMode Then
 
       'Initialize the flex grid
-      TMO.GUI.Controls.UtilFuncs.DefaultInitializeGrid(gridWindGenerators, True, True)
+      DRANONO.GUI.Controls.UtilFuncs.DefaultInitializeGrid(gridWindGenerators, True, True)
 
       ' The grid is bound before the note editor is tied to it and before the item handlers are
       ' added.

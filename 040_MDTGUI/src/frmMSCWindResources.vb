@@ -47,7 +47,7 @@ Public Class frmMSCWindResources
         AddWindResourceHandlers(args.Item)
 
         'Toggle results ref and record undo pack
-        ResultsReady = True
+        Me(False, True, True, True) = True
         ' Only the pack carried by the add event is pushed, so the default period set above is not
         ' a separate undo step.
         UndoStack.Push(args.UndoPack)

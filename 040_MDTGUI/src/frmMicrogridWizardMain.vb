@@ -177,7 +177,7 @@ Public Class frmMicrogridWizardMain
         If myMicrogrid Is Nothing Then
             Me.Text = $"Edit Microgrid Properties"
         Else
-            Me.Text = $"Edit {UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString())}"
+            Me.Text = $"Edit {Common.Util.UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString())}"
         End If
     End Sub
 

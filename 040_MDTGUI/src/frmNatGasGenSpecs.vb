@@ -507,7 +507,7 @@ Public Class frmNatGasGenSpecs
             Dim si As Integer = lst.IndexOf(rbi)
             ' MergeChildren gathers every per-column copy into one undo entry for the whole
             ' copy-down.
-            Dim undoP As New Common.Undoing.UndoPack("Copy all selected items from " + rbi.GetTypeAndIDString() + " down to all natural gas generator specifications below.", Common.Undoing.ICompoundUndoable.BehaviorType.MergeChildren)
+            Dim undoP As New Common.Undoing.UndoPack("Copy all selected items from " + rbi.GetTypeAndIDString() + " down to all natural gas generator specifications below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
             DoCopyDown(cSi, si, Function(spec As NaturalGasGeneratorSpec) spec.Capacity, Sub(spec As NaturalGasGeneratorSpec, val As Double) spec.Capacity(undoP) = val)
             DoCopyDown(stupTiSi, si, Function(spec As NaturalGasGeneratorSpec) spec.StartupTime, Sub(spec As NaturalGasGeneratorSpec, val As Double) spec.StartupTime(undoP) = val)
             DoCopyDown(rhrSi, si, Function(spec As NaturalGasGeneratorSpec) spec.RecoverableHeatRate, Sub(spec As NaturalGasGeneratorSpec, val As Double) spec.RecoverableHeatRate(undoP) = val)

@@ -54,7 +54,7 @@ Public Class frmNatGasGens
         Set(ByVal value As Bus)
             ' Unbind from the old bus's list before the bus changes. Rebind only after MyBase.Bus
             ' is set, because RebindGeneratorGrid reads myBus.
-            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
             MyBase.Bus = value
             RebindGeneratorGrid()
         End Set
@@ -123,7 +123,7 @@ Public Class frmNatGasGens
 
         ' Bind to the empty list so the grid lets go of the bus's generator list when the form
         ' closes.
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
 
         Me._specEditor.Close()
         Me._fmEditor.Close()
@@ -228,7 +228,7 @@ Public Class frmNatGasGens
 #End Region
 
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
     End Sub
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) _
         Handles gridGens.BeforeDragRow
@@ -279,7 +279,7 @@ Public Class frmNatGasGens
         Handles myBus.AddNaturalGasGeneratorCanceled
         Me.DisplayCancellationReasons(args, MMAddFailed)
         ' A cancelled add changed nothing, so the form is not marked as changed.
-        Me.ContentsChanged() = False
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myBus_RemovingNaturalGasGenerator(ByVal sender As Bus, ByVal args As ModifyingListEventArgs(Of NaturalGasGenerator)) _
@@ -309,7 +309,7 @@ Public Class frmNatGasGens
         Handles myBus.RemoveNaturalGasGeneratorCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed)
         ' A cancelled removal changed nothing, so the form is not marked as changed.
-        Me.ContentsChanged() = False
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region
@@ -517,7 +517,7 @@ Public Class frmNatGasGens
             ' Every copy-down below writes into this one pack, so a single undo reverts the whole
             ' Copy Down.
             Dim up As New UndoPack("Copy all selected items from " & gen.GetTypeAndIDString() _
-                                   & " down to all generators below.", ICompoundUndoable.BehaviorType.None)
+                                   & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
 
             ' A column is copied only if it lies within the selected column span. With columns 2
             ' to 5 selected and specifications at 3, specifications are copied.

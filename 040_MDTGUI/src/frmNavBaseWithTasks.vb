@@ -127,7 +127,7 @@ Public Class frmNavBaseWithTasks
     ''' The tasks flag defaults to False, so calls that pass only the base three flags never
     ''' trigger a task rescan.
     ''' </summary>
-    Default Protected Overloads WriteOnly Property NeedsChecks(ByVal undo As Boolean, Optional ByVal [error] As Boolean = True, Optional ByVal save As Boolean = True, Optional ByVal tasks As Boolean = False) As Boolean
+    Default Protected Shadows WriteOnly Property NeedsChecks(ByVal undo As Boolean, Optional ByVal [error] As Boolean = True, Optional ByVal save As Boolean = True, Optional ByVal tasks As Boolean = False) As Boolean
         Set(value As Boolean)
             MyBase.NeedsChecks(undo, [error], save) = value
             If tasks Then
@@ -523,7 +523,7 @@ Public Class frmNavBaseWithTasks
         If ents.Count > 1 Then
             up = New Common.Undoing.UndoPack(
                 "Remove " & Common.Util.UtilFuncs.MakePluralPhrase("selected task", ents.Count, False, True),
-                Common.Undoing.ICompoundUndoable.BehaviorType.AggregateChildren
+                Common.Undoing.ICompoundUndoable.BehaviorType.Sequential
             )
         Else
             Dim ent As Common.Logging.LogEntry = ents.First

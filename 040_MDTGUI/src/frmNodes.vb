@@ -254,7 +254,7 @@ Public Class frmNodes
     End Function
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         Return errLog.Merge(UpdateRowErrors(Of Node)(gridNodes,
                                                      Function(e As Node) MyDataTester.Test(e)))
     End Function
@@ -267,7 +267,7 @@ Public Class frmNodes
 #Region "Adding and Removing Nodes"
     Private Sub myMicrogrid_AddedNode(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of Node)) Handles myMicrogrid.AddedNode
         AddNodeHandlers(args.Item)
-        Me.NeedsErrorCheck(checkSubforms:=True, checkOwner:=True) = True
+        Me(False, True, True, True) = True
         ' Pushing the add's undo pack lets the addition be undone from this form.
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -275,26 +275,26 @@ Public Class frmNodes
     Private Sub myMicrogrid_AddNodeCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of Node)) Handles myMicrogrid.AddNodeCanceled
         DisplayCancellationReasons(args, MMAddFailed)
         ' A cancelled add requests a check of subforms only, not of the owner.
-        Me.NeedsErrorCheck(isNew:=False, checkSubforms:=True) = True
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myMicrogrid_RemovingNode(sender As Microgrid, args As ModifyingListEventArgs(Of Node)) Handles myMicrogrid.RemovingNode
         ' Dangling assets must be found before the node leaves the list, while paths through it
         ' can still be built. Inside an undo transaction no list is built here.
         If Not myUndoStack.InTransaction Then
-            _dangleList = UtilFuncs.GetUniqueAssets(myMicrogrid.BuildAllPaths(),
+            _dangleList = MDT.UtilFuncs.GetUniqueAssets(myMicrogrid.BuildAllPaths(),
                                              args.Item)
         End If
     End Sub
 
     Private Sub myMicrogrid_RemovedNode(ByVal sender As Microgrid, ByVal args As ModifiedListWithUndoEventArgs(Of Node)) Handles myMicrogrid.RemovedNode
         RemoveNodeHandlers(args.Item)
-        Me.NeedsErrorCheck(checkSubforms:=True, checkOwner:=True) = True
+        Me(False, True, True, True) = True
         ' Runs before the undo pack is pushed, and receives the same pack as the removal.
         UtilFuncs.PromptForAssetRemoval(args.Item, args.UndoPack, _dangleList, MMDanglingAssets)
         ' When the undo stack does not accept the pack, a new error check is requested.
         If Not UndoStack.Push(args.UndoPack) Then
-            NeedsErrorCheck(isNew:=True) = True
+            Me.NeedsErrorCheck = True
         End If
         ' Cleared so a later removal made inside a transaction does not reuse this node's asset
         ' list.
@@ -303,7 +303,7 @@ Public Class frmNodes
 
     Private Sub myMicrogrid_RemoveNodeCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of Node)) Handles myMicrogrid.RemoveNodeCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
-        Me.NeedsErrorCheck(isNew:=False, checkSubforms:=True) = True
+        Me(False, True, False, True) = True
     End Sub
 #End Region
 
@@ -394,7 +394,7 @@ Public Class frmNodes
             ' One pack for all three columns, so a copy-down undoes as a single step.
             Dim undoPack = New UndoPack(String.Format("Copy all selected items from {0} down to all nodes below.",
                                                       nextNode.GetTypeAndIDString),
-                                                      ICompoundUndoable.BehaviorType.Interval)
+                                                      ICompoundUndoable.BehaviorType.Sequential)
 
             ' Each call copies one column. Columns outside the selection are left to the shared
             ' copy-down helper.

@@ -102,7 +102,7 @@ Partial Public Class frmPRMSettings
     ''' </summary>
     Private Sub gridDieselTanks_GetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridDieselTanks.GetUnboundValue
 
-        Dim ifCol As Integer = gridDieselTanks.Cols(NameOf(DieselTank.InfiniteFuel)).Index
+        Dim ifCol As Integer = gridDieselTanks.Cols("InfiniteFuel").Index
 
         If e.Col = ifCol Then
 
@@ -127,7 +127,7 @@ Partial Public Class frmPRMSettings
     ''' </summary>
     Private Sub gridDieselTanks_SetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridDieselTanks.SetUnboundValue
 
-        Dim ifCol As Integer = gridDieselTanks.Cols(NameOf(DieselTank.InfiniteFuel)).Index
+        Dim ifCol As Integer = gridDieselTanks.Cols("InfiniteFuel").Index
 
         If e.Col = ifCol Then
 
@@ -151,7 +151,7 @@ Partial Public Class frmPRMSettings
     ''' </summary>
     Private Sub gridPropaneTanks_GetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridPropaneTanks.GetUnboundValue
 
-        Dim ifCol As Integer = gridPropaneTanks.Cols(NameOf(PropaneTank.InfiniteFuel)).Index
+        Dim ifCol As Integer = gridPropaneTanks.Cols("InfiniteFuel").Index
 
         If e.Col = ifCol Then
 
@@ -173,7 +173,7 @@ Partial Public Class frmPRMSettings
     ''' </summary>
     Private Sub gridPropaneTanks_SetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridPropaneTanks.SetUnboundValue
 
-        Dim ifCol As Integer = gridPropaneTanks.Cols(NameOf(PropaneTank.InfiniteFuel)).Index
+        Dim ifCol As Integer = gridPropaneTanks.Cols("InfiniteFuel").Index
 
         If e.Col = ifCol Then
 
@@ -385,7 +385,7 @@ Partial Public Class frmPRMSettings
         ' GetUnboundValue re-reads the stored value.
         MyBase.entity_ChangedProp_ForAll(Of PRMMicrogridSettings)(sender, args)
 
-        gridDieselTanks.Cols(NameOf(DieselTank.InfiniteFuel)).Invalidate()
+        gridDieselTanks.Cols("InfiniteFuel").Invalidate()
 
     End Sub
 
@@ -395,7 +395,7 @@ Partial Public Class frmPRMSettings
 
         ' After a cancel, the redraw shows the value that was kept instead of the one the user
         ' entered.
-        gridDieselTanks.Cols(NameOf(DieselTank.InfiniteFuel)).Invalidate()
+        gridDieselTanks.Cols("InfiniteFuel").Invalidate()
 
     End Sub
 
@@ -403,7 +403,7 @@ Partial Public Class frmPRMSettings
 
         MyBase.entity_ChangedProp_ForAll(Of PRMMicrogridSettings)(sender, args)
 
-        gridPropaneTanks.Cols(NameOf(PropaneTank.InfiniteFuel)).Invalidate()
+        gridPropaneTanks.Cols("InfiniteFuel").Invalidate()
 
     End Sub
 
@@ -411,7 +411,7 @@ Partial Public Class frmPRMSettings
 
         entity_ChangePropCanceled(sender, args)
 
-        gridPropaneTanks.Cols(NameOf(PropaneTank.InfiniteFuel)).Invalidate()
+        gridPropaneTanks.Cols("InfiniteFuel").Invalidate()
 
     End Sub
 
@@ -466,7 +466,7 @@ Partial Public Class frmPRMSettings
             Dim selMG = selMGs.First
 
             Dim allDiesels As New BindingList(Of DieselTank)
-            CopyTo(selMG.DieselTanks, allDiesels)
+            Common.Collections.UtilFuncs.CopyTo(selMG.DieselTanks, allDiesels)
             For Each mgOption In selMG.DesignOptions
                 For Each dt In mgOption.DieselTanks
                     ' Contains is a linear search, so this merge is quadratic in the number of
@@ -500,7 +500,7 @@ Partial Public Class frmPRMSettings
         If selMGs.Count = 1 Then
             Dim selMG = selMGs.First()
             Dim allPropanes As New BindingList(Of PropaneTank)
-            CopyTo(selMG.PropaneTanks, allPropanes)
+            Common.Collections.UtilFuncs.CopyTo(selMG.PropaneTanks, allPropanes)
             For Each mgOption In selMG.DesignOptions
                 For Each pt In mgOption.PropaneTanks
                     If Not allPropanes.Contains(pt) Then allPropanes.Add(pt)

@@ -31,8 +31,7 @@ Partial Public Class frmPRMSettings
     Private ReadOnly _mgSettings As New BindingList(Of SettingRowWrapper)
     Private ReadOnly _propDescs As New Dictionary(Of C1FlexGrid, IReadOnlyDictionary(Of String, String))(4)
 
-    'Underlying entity objects:
-    Private Property myPowerUtility As PowerUtility
+    'Underlying entity objects: myPowerUtility (WithEvents) is declared in frmPRMSettings.3.vb.
 
     ''' <summary>
     ''' Derives the summary box state from eight tracking flags: all set gives Checked, none set
@@ -277,7 +276,7 @@ Partial Public Class frmPRMSettings
 
         ' Precision only applies to the Accurate power-flow type, so its combo box and label are
         ' hidden for every other type.
-        Dim useAccurate As Boolean = comboPFType.SelectedItem.Equals(PRMSettings.PowerflowTypeEnum.Accurate)
+        Dim useAccurate As Boolean = comboPFType.SelectedItem.Equals(PRMSettings.PowerflowTypeEnum.AC)
         comboPFPrec.Visible = useAccurate
         labPFPrec.Visible = useAccurate
     End Sub
@@ -302,11 +301,11 @@ Partial Public Class frmPRMSettings
     Shared Sub New()
         UtilFuncs.AddEntityColumnDescriptions(MG_PROP_DESC, "microgrid")
         DT_PROP_DESC = New Dictionary(Of String, String) From {
-            {NameOf(DieselTank.InfiniteFuel), "Whether or not to simulate this tank as though it is infinite in capacity."}
+            {"InfiniteFuel", "Whether or not to simulate this tank as though it is infinite in capacity."}
         }
         UtilFuncs.AddEntityColumnDescriptions(DT_PROP_DESC, "diesel tank")
         PT_PROP_DESC = New Dictionary(Of String, String) From {
-            {NameOf(PropaneTank.InfiniteFuel), "Whether or not to simulate this tank as though it is infinite in capacity."}
+            {"InfiniteFuel", "Whether or not to simulate this tank as though it is infinite in capacity."}
         }
         UtilFuncs.AddEntityColumnDescriptions(PT_PROP_DESC, "propane tank")
         ' Keys are SettingRowWrapper property names taken with NameOf, so renaming a wrapper
@@ -488,14 +487,14 @@ Partial Public Class frmPRMSettings
             ' Diesel results for every microgrid are merged before any propane results. An empty
             ' MicrogridSettings adds nothing from either loop.
             For Each mgSets As PRMMicrogridSettings In settings.MicrogridSettings
-                Dim dieselLog As Log = mgSets.CheckUseInfiniteDieselFuelSettings(Nothing)
+                Dim dieselLog As Log = mgSets.CheckUseInfiniteDieselFuelSettings(CType(Nothing, Log))
                 Dim dieselNav As New UtilFuncs.ControlNavigation(0)
                 UpdateUserData(dieselLog, entry, New Pair(Of String, UtilFuncs.BasicNavigation)("gridDieselTanks", dieselNav))
                 errLog.Merge(New Log() {dieselLog})
             Next
 
             For Each mgSets As PRMMicrogridSettings In settings.MicrogridSettings
-                Dim propaneLog As Log = mgSets.CheckUseInfinitePropaneSettings(Nothing)
+                Dim propaneLog As Log = mgSets.CheckUseInfinitePropaneSettings(CType(Nothing, Log))
                 Dim propaneNav As New UtilFuncs.ControlNavigation(0)
                 UpdateUserData(propaneLog, entry, New Pair(Of String, UtilFuncs.BasicNavigation)("gridPropaneTanks", propaneNav))
                 errLog.Merge(New Log() {propaneLog})

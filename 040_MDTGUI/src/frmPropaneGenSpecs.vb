@@ -502,7 +502,7 @@ Public Class frmPropaneGenSpecs
 
     Private Function UpdateRowErrorIndicators(Optional errLog as Log = Nothing) as Log
 
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Return errLog.Merge(UpdateRowErrors(Of PropaneGeneratorSpec)(gridSpecs, Function(e as PropaneGeneratorSpec) MyDataTester.Test(e), True, False))
         
@@ -537,7 +537,7 @@ Public Class frmPropaneGenSpecs
 
         ' The failure-mode column is served by the helper. The columns below are filled only when
         ' the helper did not supply a value.
-        If (Not GetUnboundFailureModeCellValue(gridSpecs, e)) Then
+        If (Not GetUnboundFailureModeCellValue(Of PropaneGeneratorSpec)(gridSpecs, e)) Then
 
             Dim lColPerfVals As Integer = gridSpecs.Cols("PerfVals").Index
             Dim lColStartFailureMTTR As Integer = gridSpecs.Cols("StartFailureMTTRCol").Index
@@ -696,7 +696,7 @@ Public Class frmPropaneGenSpecs
 
         ' Binds the current row's specification, the driver collection and the current selection
         ' for each column copy.
-        DoCopyDown(GetBoundRowItem(Of PropaneGeneratorSpec)(gridSpecs, gridSpecs.Row), Driver.INSTANCE.PropaneGeneratorSpecifications, gridSpecs.Selection, forCol, li, valGet, specSet)
+        UtilFuncs.DoCopyDown(GetBoundRowItem(Of PropaneGeneratorSpec)(gridSpecs, gridSpecs.Row), Driver.INSTANCE.PropaneGeneratorSpecifications, gridSpecs.Selection, forCol, li, valGet, specSet)
 
     End Sub
 
@@ -737,7 +737,7 @@ Public Class frmPropaneGenSpecs
             Dim li As Integer = lDGSpecs.IndexOf(dgSpec)
 
             ' A Compound pack, so the whole copy-down is undone as one step.
-            Dim cdPack As New UndoPack("Copy all selected items from " & dgSpec.GetTypeAndIDString & " down to all propane generator specifications below.", ICompoundUndoable.BehaviorType.Compound)
+            Dim cdPack As New UndoPack("Copy all selected items from " & dgSpec.GetTypeAndIDString & " down to all propane generator specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
                     DoCopyDown(lColNameplate, li, Function(spec) spec.Capacity, Sub(spec, val) spec.Capacity(cdPack) = val)
                     DoCopyDown(lColPerfVals, li, Function(spec) spec.StartupTime, Sub(spec, val) spec.StartupTime(cdPack) = val)

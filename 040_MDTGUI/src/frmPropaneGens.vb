@@ -327,7 +327,7 @@ Public Class frmPropaneGens
         AfterGridSort(gridGens, _genSortUndo)
     End Sub
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Rows are marked with the usability check from MyDataTester.Test.
         Return errLog.Merge(UpdateRowErrors(gridGens, Function(e) MyDataTester.Test(e), True, False))
     End Function
@@ -336,7 +336,7 @@ Public Class frmPropaneGens
         AddPropaneGeneratorHandlers(args.Item)
 
         'Either the form or the unit will be invalid now which will set the object's bindings as dirty.
-        Dirty(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
 
         'Fix for #1689
         UndoStack.Push(args.UndoPack)
@@ -346,7 +346,7 @@ Public Class frmPropaneGens
         'Display a message stating the object could not be added
         DisplayCancellationReasons(args, MMAddFailed, True)
 
-        Dirty(False, True, False, True) = True
+        NeedsChecks(False, True, False, True) = True
     End Sub
     Private Sub myBus_RemovingPropaneGenerator(sender As Bus, args As ModifyingListEventArgs(Of PropaneGenerator)) Handles myBus.RemovingPropaneGenerator
         ' Runs before the generator leaves the bus, so the paths still include it. Inside an undo
@@ -362,7 +362,7 @@ Public Class frmPropaneGens
         RemovePropaneGeneratorHandlers(args.Item)
 
         'Either the form or the unit will be invalid now which will set the object's bindings as dirty.
-        Dirty(False, True, True, True) = True
+        NeedsChecks(False, True, True, True) = True
 
         'Fix for #24
         UtilFuncs.PromptForAssetRemoval(args.Item, args.UndoPack, _dangleList, MMDanglingAssets)
@@ -379,7 +379,7 @@ Public Class frmPropaneGens
         'Display a message stating the object could not be removed
         DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-        Dirty(False, True, False, True) = True
+        NeedsChecks(False, True, False, True) = True
     End Sub
 
     Private Sub gridGens_KeyDown(sender As Object, e As KeyEventArgs) Handles gridGens.KeyDown
@@ -594,7 +594,7 @@ Public Class frmPropaneGens
 
             ' One atomic undo pack, so the clear and every re-add undo as a single step. The tanks
             ' end up in selection order. An empty selection leaves the generator with no tanks.
-            Dim up As New UndoPack("Change the propane tanks of " & gen.GetTypeAndIDString, ICompoundUndoable.BehaviorType.CompoundAtomic)
+            Dim up As New UndoPack("Change the propane tanks of " & gen.GetTypeAndIDString, ICompoundUndoable.BehaviorType.Sequential)
             gen.Tanks.Clear(up)
             For Each t As PropaneTank In _tankEditor.Selections
                 gen.Tanks.Add(t, up)
@@ -649,7 +649,7 @@ Public Class frmPropaneGens
         Dim genIndex As Integer = myBus.PropaneGenerators.IndexOf(sourceGen)
         ' Every column copied below goes into this one atomic pack, so the whole copy-down undoes
         ' at once.
-        Dim up As New UndoPack("Copy all selected items from " & sourceGen.GetTypeAndIDString() & " down to all generators below.", ICompoundUndoable.BehaviorType.CompoundAtomic)
+        Dim up As New UndoPack("Copy all selected items from " & sourceGen.GetTypeAndIDString() & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
 
         ' Each column is copied only when the selection spans it, that is when c1 <= column <= c2.
         If s.c1 <= specTab AndAlso s.c2 >= specTab Then UtilFuncs.CopySpecsDown(Of PropaneGeneratorSpec, PropaneGenerator)(myBus.PropaneGenerators, genIndex, True, up)

@@ -149,7 +149,7 @@ Public Class frmPropaneTankSpecs
 
    Protected Overloads Sub AddAllPropaneTankSpecHandlers()
       If (myDriver IsNot Nothing) Then
-         Threading.ExecuteForEach(Of PropaneTankSpec)(myDriver.PropaneTankSpecifications, Sub(b) AddPropaneTankSpecHandlers(b), 500)
+         Common.Threading.UtilFuncs.ExecuteForEach(Of PropaneTankSpec)(myDriver.PropaneTankSpecifications, Sub(b) AddPropaneTankSpecHandlers(b), 500)
       End If
    End Sub
 
@@ -169,7 +169,7 @@ Public Class frmPropaneTankSpecs
 
    Protected Overloads Sub RemoveAllPropaneTankSpecHandlers()
       If (myDriver IsNot Nothing) Then
-         Threading.ExecuteForEach(Of PropaneTankSpec)(myDriver.PropaneTankSpecifications, Sub(b) RemovePropaneTankSpecHandlers(b), 500)
+         Common.Threading.UtilFuncs.ExecuteForEach(Of PropaneTankSpec)(myDriver.PropaneTankSpecifications, Sub(b) RemovePropaneTankSpecHandlers(b), 500)
       End If
    End Sub
 
@@ -272,11 +272,11 @@ Public Class frmPropaneTankSpecs
    ''' <returns></returns>
    ''' <remarks></remarks>
    Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-      ValidateLog(errLog)
+      Common.Logging.UtilFuncs.ValidateLog(errLog)
 
       ' Row highlighting uses MyDataTester.Test, the usability check, not the ErrorTest used by
       ' the wizard tree.
-      Return errLog.Merge({UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test, True, False)})
+      Return errLog.Merge({UpdateRowErrors(Of PropaneTankSpec)(gridSpecs, AddressOf MyDataTester.Test, True, False)})
    End Function
 
 #End Region
@@ -290,7 +290,7 @@ Public Class frmPropaneTankSpecs
       AddPropaneTankSpecHandlers(args.Item)
 
       ' Update the gui status
-      [Then] = (NeedUpdate Or NeedVerify Or NeedHighlighting)
+      Me(False, True, True, True) = True
 
       ' Push the UndoPack onto the undo stack - Make undoable.
       UndoStack.Push(args.UndoPack)
@@ -301,7 +301,7 @@ Public Class frmPropaneTankSpecs
       Me.DisplayCancellationReasons(args, MMAddFailed, True)
 
       ' Update the gui status
-      [Then] = (NeedUpdate Or NeedHighlighting)
+      Me(False, True, False, True) = True
 
    End Sub
 
@@ -310,7 +310,7 @@ Public Class frmPropaneTankSpecs
       RemovePropaneTankSpecHandlers(args.Item)
 
       ' Update the gui status
-      [Then] = (NeedUpdate Or NeedVerify Or NeedHighlighting)
+      Me(False, True, True, True) = True
 
       ' Push the UndoPack onto the undo stack - Make undoable.
       UndoStack.Push(args.UndoPack)
@@ -321,7 +321,7 @@ Public Class frmPropaneTankSpecs
       Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
 
       ' Update the gui
-      [Then] = (NeedUpdate Or NeedHighlighting)
+      Me(False, True, False, True) = True
 
    End Sub
 
@@ -379,7 +379,7 @@ Public Class frmPropaneTankSpecs
       Dim li = Driver.INSTANCE.PropaneTankSpecifications.IndexOf(spec)
       ' All five setters record onto this one serial UndoPack, so the whole copy-down forms a
       ' single undo step.
-      Dim upk = New UndoPack($"Copy all selected items from {spec.GetTypeAndIDString} down to all propane tank specifications below.", ICompoundUndoable.BehaviorType.Serial)
+      Dim upk = New UndoPack($"Copy all selected items from {spec.GetTypeAndIDString} down to all propane tank specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
       DoCopyDown(capacityCol, li, Function(pts) pts.Capacity, Sub(pts, val) pts.Capacity(upk) = val)
       DoCopyDown(costCol, li, Function(pts) pts.Cost, Sub(pts, val) pts.Cost(upk) = val)

@@ -229,13 +229,13 @@ Public Class frmPropaneTanks
     Protected Overridable Sub AddTankHandlers(dt As PropaneTank)
         If dt Is Nothing Then Return
         AddAllAffiliatedValueEvents(dt, Me)
-        AddAllListChangeEvents(dt, Me, NameOf(PropaneTank.Specification))
+        AddAllListChangeEvents(dt, Me, "Specification")
     End Sub
 
     Protected Overridable Sub RemoveTankHandlers(dt As PropaneTank)
         If dt Is Nothing Then Return
         RemoveAllAffiliatedValueEvents(dt, Me)
-        RemoveAllListChangeEvents(dt, Me, NameOf(PropaneTank.Specification))
+        RemoveAllListChangeEvents(dt, Me, "Specification")
     End Sub
 
     Protected Overrides Sub OnAfterRedo(e As UndoableEventArgs)
@@ -283,36 +283,36 @@ Public Class frmPropaneTanks
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Grid rows use the same test as the wizard, so row flags and wizard errors agree.
-        Return errLog.Merge(UpdateRowErrors(gridTanks, Function(e) MyDataTester.Test(e)))
+        Return errLog.Merge(UpdateRowErrors(Of PropaneTank)(gridTanks, Function(e As PropaneTank) MyDataTester.Test(e)))
     End Function
 
     Private Sub myMicrogrid_AddedPropaneTank(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of PropaneTank)) Handles myMicrogrid.AddedPropaneTank
         ' Added tanks get the same handlers that AddMicrogridHandlers attaches to tanks
         ' present at bind time.
         AddTankHandlers(args.Item)
-        Me.Item(False, True, True) = True
+        Me(False, True, True) = True
         ' The pack is pushed here so the add can be undone from this form.
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myMicrogrid_AddPropaneTankCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of PropaneTank)) Handles myMicrogrid.AddPropaneTankCanceled
         Me.DisplayCancellationReasons(args, MMAddFailed, True)
-        Me.Item(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub myMicrogrid_RemovedPropaneTank(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of PropaneTank)) Handles myMicrogrid.RemovedPropaneTank
         ' Handlers come off the removed tank so it no longer drives this form.
         RemoveTankHandlers(args.Item)
-        Me.Item(False, True, True) = True
+        Me(False, True, True) = True
         ' The pack is pushed here so the removal can be undone from this form.
         UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myMicrogrid_RemovePropaneTankCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of PropaneTank)) Handles myMicrogrid.RemovePropaneTankCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
-        Me.Item(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub gridTanks_KeyDown(sender As Object, e As KeyEventArgs) Handles gridTanks.KeyDown
@@ -435,14 +435,14 @@ Public Class frmPropaneTanks
         Dim li As Integer = myMicrogrid.PropaneTanks.IndexOf(b)
         ' One serial pack gathers every column copied below, so a single undo reverts the
         ' whole copy down.
-        Dim up = New UndoPack("Copy all selected items from " & b.GetTypeAndIDString & " down to all tanks below.", ICompoundUndoable.BehaviorType.SerialUndo)
+        Dim up = New UndoPack("Copy all selected items from " & b.GetTypeAndIDString & " down to all tanks below.", ICompoundUndoable.BehaviorType.Sequential)
         ' Spec columns are copied only when the inclusive selection range c1..c2 spans them.
         ' The other columns go through DoCopyDown, which gets the selection itself.
         If sel.c1 <= specCol AndAlso sel.c2 >= specCol Then
-            CopySpecsDown(myMicrogrid.PropaneTanks, li, True, up)
+            CopySpecsDown(Of PropaneTankSpec, PropaneTank)(myMicrogrid.PropaneTanks, li, True, up)
         End If
         If sel.c1 <= baseCol AndAlso sel.c2 >= baseCol Then
-            CopyBaselineSpecDown(myMicrogrid.PropaneTanks, li, up)
+            CopyBaselineSpecDown(Of PropaneTankSpec, PropaneTank)(myMicrogrid.PropaneTanks, li, up)
         End If
         DoCopyDown(Of Decimal)(repCol, li, Function(spec) spec.RetrofitCost, Sub(spec, val) spec.RetrofitCost(up) = val)
         DoCopyDown(Of Double)(qCol, li, Function(spec) spec.InitialQuantity, Sub(spec, val) spec.InitialQuantity(up) = val)

@@ -40,6 +40,7 @@ Public Class frmReliabilitySummary
     ' Add any initialization after the InitializeComponent() call.
 
     Me.myViewMgr = viewMgr
+    ucRelGrid.ViewManager = viewMgr
 
   End Sub
 

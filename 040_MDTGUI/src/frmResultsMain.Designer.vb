@@ -34,15 +34,15 @@ Partial Class frmResultsMain
         Me.cdtpSuboptFilters = New C1.Win.C1Command.C1DockingTabPage()
         Me.C1DockingTabPage1 = New C1.Win.C1Command.C1DockingTabPage()
         Me.ccdMain = New C1.Win.C1Command.C1CommandDock()
-        Me.ucPareto = New MDT.GUI.Controls.ucParetoPlot3D()
-        Me.ucResponseValues = New MDT.GUI.Controls.ucResponseValuesChart()
-        Me.ucSolDiagram = New MDT.GUI.Controls.ucSolutionDiagram()
-        Me.ucMissDiagram = New MDT.GUI.Controls.ucSolutionMissionDiagram()
-        Me.ucSuboptFreqs = New MDT.GUI.Controls.ucSuboptFreqCharts()
-        Me.ucRespFuncPCC = New MDT.GUI.Controls.ucResponseFuncPCC()
-        Me.ucFilterChecks = New MDT.GUI.Controls.ucSuboptFilterChecks()
-        Me.ucRespFuncGpPCC = New MDT.GUI.Controls.ucRespFuncGroupPCC()
-        Me.ucProperties = New MDT.GUI.Controls.ucPropertiesGrid()
+        Me.ucPareto = New DRANONO.GUI.Controls.ucParetoPlot3D()
+        Me.ucResponseValues = New MDT.GUI.ucResponseValuesChart()
+        Me.ucSolDiagram = New MDT.GUI.ucSolutionDiagram()
+        Me.ucMissDiagram = New MDT.GUI.ucSolutionMissionDiagram()
+        Me.ucSuboptFreqs = New MDT.GUI.ucSuboptFreqCharts()
+        Me.ucRespFuncPCC = New DRANONO.GUI.Controls.ucResponseFuncPCC()
+        Me.ucFilterChecks = New MDT.GUI.ucSuboptFilterChecks()
+        Me.ucRespFuncGpPCC = New DRANONO.GUI.Controls.ucResponseGroupPCC()
+        Me.ucProperties = New MDT.GUI.ucPropertiesGrid()
         CType(Me.MMInputCheckFailedBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.panFormBtns.SuspendLayout()
         CType(Me.ccdRight, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -270,7 +270,7 @@ Partial Class frmResultsMain
         '
         'ucPareto
         '
-        Me.ucPareto.CurrentView = MDT.GUI.Controls.ucParetoPlot3D.ViewEnum.eRespRelationships
+        Me.ucPareto.CurrentView = DRANONO.GUI.Controls.ucParetoPlot3D.ViewEnum.NorthEast
         Me.ucPareto.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ucPareto.Location = New System.Drawing.Point(0, 0)
         Me.ucPareto.Name = "ucPareto"
@@ -317,7 +317,7 @@ Partial Class frmResultsMain
         'ucSuboptFreqs
         '
         Me.ucSuboptFreqs.BackColor = System.Drawing.Color.White
-        Me.ucSuboptFreqs.DataType = MDT.GUI.Controls.ucSuboptFreqCharts.DataTypeEnum.eFisher
+        Me.ucSuboptFreqs.DataType = MDT.GUI.ucSuboptFreqCharts.DataTypeEnum.All
         Me.ucSuboptFreqs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.ucSuboptFreqs.Location = New System.Drawing.Point(0, 24)
         Me.ucSuboptFreqs.Name = "ucSuboptFreqs"
@@ -325,7 +325,7 @@ Partial Class frmResultsMain
         Me.ucSuboptFreqs.Size = New System.Drawing.Size(605, 227)
         Me.ucSuboptFreqs.TabIndex = 0
         Me.ucSuboptFreqs.ViewManager = Nothing
-        Me.ucSuboptFreqs.ViewType = MDT.GUI.Controls.ucSuboptFreqCharts.ViewTypeEnum.eByAttribute
+        Me.ucSuboptFreqs.ViewType = MDT.GUI.ucSuboptFreqCharts.ViewTypeEnum.Unweighted
         '
         'ucRespFuncPCC
         '
@@ -421,24 +421,24 @@ Partial Class frmResultsMain
     Protected Friend WithEvents cdtRight As C1.Win.C1Command.C1DockingTab
     Protected Friend WithEvents cdtMain As C1.Win.C1Command.C1DockingTab
     Protected Friend WithEvents cdtpPareto As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucPareto As Controls.ucParetoPlot3D
+    Protected Friend WithEvents ucPareto As DRANONO.GUI.Controls.ucParetoPlot3D
     Protected Friend WithEvents cdtpProperties As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucProperties As Controls.ucPropertiesGrid
+    Protected Friend WithEvents ucProperties As MDT.GUI.ucPropertiesGrid
     Protected Friend WithEvents ccdBottom As C1.Win.C1Command.C1CommandDock
     Protected Friend WithEvents cdtBottom As C1.Win.C1Command.C1DockingTab
     Protected Friend WithEvents cdtpSuboptFreq As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucSuboptFreqs As Controls.ucSuboptFreqCharts
+    Protected Friend WithEvents ucSuboptFreqs As MDT.GUI.ucSuboptFreqCharts
     Protected Friend WithEvents cdtpMetricFilter As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucRespFuncPCC As Controls.ucResponseFuncPCC
+    Protected Friend WithEvents ucRespFuncPCC As DRANONO.GUI.Controls.ucResponseFuncPCC
     Protected Friend WithEvents cdtpDiagram As C1.Win.C1Command.C1DockingTabPage
     Protected Friend WithEvents cdtpMissionDiagram As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucSolDiagram As Controls.ucSolutionDiagram
-    Protected Friend WithEvents ucMissDiagram As Controls.ucSolutionMissionDiagram
+    Protected Friend WithEvents ucSolDiagram As MDT.GUI.ucSolutionDiagram
+    Protected Friend WithEvents ucMissDiagram As MDT.GUI.ucSolutionMissionDiagram
     Protected Friend WithEvents ccdMain As C1.Win.C1Command.C1CommandDock
     Protected Friend WithEvents cdtpSuboptFilters As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucFilterChecks As Controls.ucSuboptFilterChecks
+    Protected Friend WithEvents ucFilterChecks As MDT.GUI.ucSuboptFilterChecks
     Protected Friend WithEvents C1DockingTabPage1 As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucRespFuncGpPCC As Controls.ucRespFuncGroupPCC
+    Protected Friend WithEvents ucRespFuncGpPCC As DRANONO.GUI.Controls.ucResponseGroupPCC
     Protected Friend WithEvents cdtpReponseValues As C1.Win.C1Command.C1DockingTabPage
-    Protected Friend WithEvents ucResponseValues As Controls.ucResponseValuesChart
+    Protected Friend WithEvents ucResponseValues As MDT.GUI.ucResponseValuesChart
 End Class

@@ -68,9 +68,9 @@ Public Class frmSelectBus
         End Get
         Set(value As Collections.IReadOnlyCollection(Of MicrogridDesignOption))
             ' An equal list skips clearing and rebuilding.
-            If ItemListEquality(value, _includedOpts, Nothing) Then Return
+            If Common.Collections.UtilFuncs.ItemListEquality(value, _includedOpts, Nothing) Then Return
             _includedOpts.Clear()
-            CopyTo(value, _includedOpts)
+            Common.Collections.UtilFuncs.CopyTo(value, _includedOpts)
             If Me.IsHandleCreated Then
                 RebuildBusGrid()
             End If

@@ -48,9 +48,9 @@ Public Class frmSetBusProperties
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Return errLog.Merge(UpdateRowErrors(Me.gridBusses, AddressOf TestBus))
+        Return errLog.Merge(UpdateRowErrors(Of Bus)(Me.gridBusses, AddressOf TestBus))
     End Function
 
     Private Function TestBus(b As Bus) As Log

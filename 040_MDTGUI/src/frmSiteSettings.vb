@@ -198,7 +198,7 @@ Public Class frmSiteSettings
 	''' every entry is also added to errLog.
 	''' </summary>
 	Protected Function UpdateFieldErrorIndicators(Optional errLog As Log = Nothing) As Log
-		ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
         errLog.AddEntry(SetError(txtSiteName, mySite.CheckStringID(), ErrorIconAlignment.MiddleRight))
         errLog.AddEntry(SetError(txtUtilName, myPowerUtility.CheckStringID(), ErrorIconAlignment.MiddleRight))
 
@@ -486,7 +486,7 @@ Public Class frmSiteSettings
 	''' when the log is empty.
 	''' </summary>
 	Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-		ValidateLog(errLog)
+		Common.Logging.UtilFuncs.ValidateLog(errLog)
 
 		Dim tester As MyDataTester = New MyDataTester(mySite)
 		Dim dbtErrors As Log = UpdateRowErrors(Of DesignBasisThreat)(gridUtilDBTs, AddressOf tester.Test)
@@ -500,7 +500,7 @@ Public Class frmSiteSettings
 	End Function
 
 	Private Sub gridUtilDBTs_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles gridUtilDBTs.MouseMove
-		C1Common.UtilFuncs.HandleAllToolTip(gridUtilDBTs, FM_PROP_DESC, toolTip, , e)
+		C1Common.UtilFuncs.HandleAllToolTip(gridUtilDBTs, FM_PROP_DESC, toolTip, 13, e)
 	End Sub
 
 	''' <summary>

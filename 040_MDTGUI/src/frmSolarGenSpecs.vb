@@ -290,7 +290,7 @@ Public Class frmSolarGenSpecs
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Row indicators use VerifyUsability through MyDataTester.Test, not the wizard's ErrorTest
         ' checks.
@@ -355,7 +355,7 @@ Public Class frmSolarGenSpecs
     End Sub
 
     Private Sub gridSpecs_MouseMove(sender As Object, e As MouseEventArgs) Handles gridSpecs.MouseMove
-        If e.Button = Windows.Forms.MouseButtons.None Then
+        If e.Button = System.Windows.Forms.MouseButtons.None Then
             C1Common.UtilFuncs.HandleAllToolTip(gridSpecs, SGSPEC_PROP_DESC, toolTip, 13, e, True, False, True, 8, True)
         ElseIf e.Button = System.Windows.Forms.MouseButtons.Left _
            AndAlso gridSpecs.HitTest(e.X, e.Y).Column = 0 Then
@@ -403,7 +403,7 @@ Public Class frmSolarGenSpecs
             ' Every setter below records into this one pack, so all column changes from one
             ' copy-down share a single ordered undo pack.
             Dim dp = New UndoPack("Copy all selected items from " & theSpec.GetTypeAndIDString & _
-                " down to all solar generator specifications below.", ICompoundUndoable.BehaviorType.Ordered)
+                " down to all solar generator specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
             DoCopyDown(capIndex, li, Function(spec As SolarGeneratorSpec) spec.Capacity, _
                 Sub(spec As SolarGeneratorSpec, val As Double)

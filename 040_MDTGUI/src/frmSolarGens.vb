@@ -137,7 +137,7 @@ Public Class frmSolarGens : Inherits MDTBusForm
     ''' </summary>
     Shared Sub New()
         Dim propDesc As Dictionary(Of String, String) = New Dictionary(Of String, String)
-        propDesc.Add("Networked", Nwk.Generator(Of SolarGeneratorSpec).NetworkedDescription)
+        propDesc.Add("Networked", Generator(Of SolarGeneratorSpec).NetworkedDescription)
         propDesc.Add("SolarResource", SolarGenerator.SolarResourceDescription)
         GEN_PROP_DESC = propDesc
 
@@ -329,7 +329,7 @@ Public Class frmSolarGens : Inherits MDTBusForm
     End Sub
 
     Private Overloads Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         Return errLog.Merge(gridGens.UpdateRowErrors(Of SolarGenerator)(Function(gen) MyDataTester.Test(gen), True, False))
     End Function
 
@@ -656,7 +656,7 @@ Public Class frmSolarGens : Inherits MDTBusForm
                 Dim li As Integer = myBus.SolarGenerators.IndexOf(sptg)
                 ' Every copy below adds to this one grouped pack, so a single undo reverts the
                 ' whole copy-down.
-                Dim pack As New UndoPack("Copy all selected items from " & sptg.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Grouped)
+                Dim pack As New UndoPack("Copy all selected items from " & sptg.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
 
                 ' The four list-valued columns are copied only when the selection spans them.
                 ' Simple properties are passed with their column to DoCopyDown.

@@ -298,7 +298,7 @@ Public Class frmSolarResources
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Row errors use the same usability test as the data tester, so the grid marks the same
         ' items the checker reports.
         Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(gridSolarResources, Function(e As SolarResource) MyDataTester.Test(e), True, False))

@@ -64,7 +64,7 @@ Public Class frmSolutionCompare
     ''' <summary>
     ''' Any panel other than ucCompPanel1, including Nothing, maps to ucCompPanel1.
     ''' </summary>
-    Default Private ReadOnly Property OtherPanel(ByVal otherThan As ucSolutionComparePanel) As ucSolutionComparePanel
+    Default Friend ReadOnly Property OtherPanel(ByVal otherThan As ucSolutionComparePanel) As ucSolutionComparePanel
         Get
             If otherThan IsNot ucCompPanel1 Then
                 Return ucCompPanel1

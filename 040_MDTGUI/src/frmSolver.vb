@@ -329,7 +329,7 @@ Public Class frmSolver
         Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
 
         ' errLog is used directly below, so it must not be Nothing after this call.
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Controls directly on the Page
         errLog.AddEntry(Me.SetError(Me.txtRandSeed, Me.mySolver.CheckRandomSeed(), ErrorIconAlignment.MiddleRight))
@@ -506,7 +506,7 @@ Public Class frmSolver
     Private Function UpdateRowErrorIndicators( _
         Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
 
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' With a solution space of at most one point, no group checks run. ErrorTest applies the
         ' same threshold so the form and the wizard tree report the same problems.
@@ -851,7 +851,7 @@ Public Class frmSolver
 
 #End Region
 
-        Public ReadOnly Property Direction() As ComponentModel.ListSortDirection Implements IDirectionAware.Direction
+        Public ReadOnly Property Direction() As ComponentModel.ListSortDirection Implements IDirectionAwareComparer(Of ResponseFunction).Direction
             Get
                 Return If(Me._sortDir = SortFlags.Descending, ComponentModel.ListSortDirection.Descending, ComponentModel.ListSortDirection.Ascending)
             End Get
@@ -869,7 +869,7 @@ Public Class frmSolver
     ''' <summary>
     ''' Starts with room for 8 entries and basic sorting. BeforeSort re-sorts it on request.
     ''' </summary>
-    Private ReadOnly _unusedSource As New UIDObservableKeyedBindingList(Of ResponseFunction)(8, SortType.Basic)
+    Private ReadOnly _unusedSource As New UIDObservableKeyedBindingList(Of ResponseFunction)(8, SortType.Default)
     Private ReadOnly _propDescs As New Common.Collections.Dictionary(Of C1FlexGrid, Common.Collections.IReadOnlyDictionary(Of String, String))(4)
     Private _notesBinder As FlexGridNoteEditorTie
 
@@ -939,7 +939,7 @@ Public Class frmSolver
         If e.Col = rfCol Then
             Dim comp As New RFTypeAndIDStringComp(e.Order)
 
-            Me._unusedSource.Sort(comp, SortType.Sortable)
+            Me._unusedSource.Sort(comp, SortType.Default)
 
             ' The bound list itself has been reordered, so the grid must not sort again.
             e.Handled = True

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmSpecWizardMain
-    Inherits Common.Wizard.GUI.frmWizardBase
+    Inherits MDT.GUI.frmWizardBase
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

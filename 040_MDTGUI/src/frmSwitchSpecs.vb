@@ -253,10 +253,10 @@ Partial Public Class frmSwitchSpecs
     ''' <param name="errLog"> (Optional) The error log for errors, warnings, & messages. </param>
     ''' <returns> Updated Log. </returns>
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'Highlight errors
-        Return errLog.Merge(UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test, True, False))
+        Return errLog.Merge(UpdateRowErrors(Of SwitchSpec)(gridSpecs, AddressOf MyDataTester.Test, True, False))
     End Function
 
 
@@ -267,7 +267,7 @@ Partial Public Class frmSwitchSpecs
     Private Sub myDriver_AddedSwitchSpecification(sender As Driver, args As ModifiedListWithUndoEventArgs(Of SwitchSpec)) Handles myDriver.AddedSwitchSpecification
         AddSwitchSpecHandlers(args.Item)
 
-        Me.HasChanges(False, True, True, True) = True
+        Me(False, True, True, True) = True
         ' The add is recorded on this form's undo stack so it can be undone from here.
         UndoStack.Push(args.UndoPack)
     End Sub
@@ -281,7 +281,7 @@ Partial Public Class frmSwitchSpecs
 
         ' Unlike the success path, nothing is pushed to the undo stack because the list did not
         ' change.
-        Me.HasChanges(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary> Event handler. Called by myDriver for its RemovedSwitchSpecification events. Updates the local grid & change notifier. </summary>
@@ -291,7 +291,7 @@ Partial Public Class frmSwitchSpecs
         ' Detaches the removed spec so this form stops listening to it.
         RemoveSwitchSpecHandlers(args.Item)
 
-        Me.HasChanges(False, True, True, True) = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -302,17 +302,17 @@ Partial Public Class frmSwitchSpecs
     Private Sub myDriver_RemoveSwitchSpecificationCanceled(sender As Driver, args As ModifyListCanceledEventArgs(Of SwitchSpec)) Handles myDriver.RemoveSwitchSpecificationCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-        Me.HasChanges(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
     '******************************************************************************* Grid Customization *******************************************************************
 
     Private Sub gridSpecs_GetUnboundValue(sender As Object, e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
-        GetUnboundFailureModeCellValue(gridSpecs, e)
+        GetUnboundFailureModeCellValue(Of SwitchSpec)(gridSpecs, e)
     End Sub
 
     Private Sub gridSpecs_BeforeEdit(sender As Object, e As C1.Win.C1FlexGrid.RowColEventArgs) Handles gridSpecs.BeforeEdit
-        UtilFuncs.SpecGridBeforeEdit(gridSpecs, e, _fmEditor)
+        UtilFuncs.SpecGridBeforeEdit(Of SwitchSpec)(gridSpecs, e, _fmEditor)
     End Sub
 
     ''' <summary> Event handler. Called by cddcFailModes for its DropDownOpened events. Put the focus in the correct control on the
@@ -401,7 +401,7 @@ Partial Public Class frmSwitchSpecs
         Dim li As Integer = switchSpecs.IndexOf(bSpec)
         ' One compound pack collects every setter below, so a single undo reverts the whole copy
         ' down.
-        Dim pack As New UndoPack("Copy all selected items from " & bSpec.GetTypeAndIDString() & " down to all switch specifications below.", ICompoundUndoable.BehaviorType.ExecuteAll)
+        Dim pack As New UndoPack("Copy all selected items from " & bSpec.GetTypeAndIDString() & " down to all switch specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         DoCopyDown(OpCostCol, li, Function(spec) spec.OperationalCost, Sub(spec, val) spec.OperationalCost(pack) = val)
         DoCopyDown(costCol, li, Function(spec) spec.Cost, Sub(spec, val) spec.Cost(pack) = val)

@@ -202,7 +202,7 @@ Partial Public Class frmSwitches
         End If
 
         'Set up the flex grid
-        Me.gridSwitches.Cols("DefaultState").DataMap = GetEnumDataMap(Of Switch.DefaultStateEnum)("Name", Nothing)
+        Me.gridSwitches.Cols("DefaultState").DataMap = GetEnumDataMap(Of Switch.DefaultStateEnum)("Name")
 
         Me.cddcSpecs.DropDownForm = _specEditor
         Me.cddcFailModes.DropDownForm = _fmEditor
@@ -382,7 +382,7 @@ Partial Public Class frmSwitches
 #Region "Error Handling"
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        Call ValidateLog(errLog)
+        Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Row indicators use Test, which calls VerifyUsability, not the wizard's error test.
         Return errLog.Merge(UpdateRowErrors(Of Switch)(Me.gridSwitches, Function(e As Switch) MyDataTester.Test(e), True, False))
     End Function
@@ -412,7 +412,7 @@ Partial Public Class frmSwitches
         ' existing ones.
         AddSwitchHandlers(args.Item)
 
-        Me.Modified = True
+        Me(False, True, True, True) = True
         ' The undo pack comes with the event, so the add can be undone from this form.
         Me.UndoStack.Push(args.UndoPack)
     End Sub
@@ -422,7 +422,7 @@ Partial Public Class frmSwitches
 
         Me.DisplayCancellationReasons(args, MMAddFailed, True)
 
-        Me.Modified = False
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myMicrogrid_RemovedSwitch(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of Switch)) _
@@ -432,7 +432,7 @@ Partial Public Class frmSwitches
         ' notifies this form.
         RemoveSwitchHandlers(args.Item)
 
-        Me.Modified = True
+        Me(False, True, True, True) = True
         ' The removal's undo pack is pushed so the deletion can be undone.
         Me.UndoStack.Push(args.UndoPack)
     End Sub
@@ -442,7 +442,7 @@ Partial Public Class frmSwitches
 
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-        Me.Modified = False
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region
@@ -555,7 +555,7 @@ Partial Public Class frmSwitches
         ' copy-down.
         Dim undos As New UndoPack("Copy all selected items from " &
                                   sw.GetTypeAndIDString & " down to all switches below.",
-                                  ICompoundUndoable.BehaviorType.Additive)
+                                  ICompoundUndoable.BehaviorType.Sequential)
 
         ' A column is copied only when the selection's column span c1..c2 covers it.
         If sels.c1 <= colSpec AndAlso sels.c2 >= colSpec Then
@@ -606,7 +606,7 @@ Partial Public Class frmSwitches
     ''' </summary>
     Private Sub gridSwitches_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles gridSwitches.MouseMove
 
-        HandleAllToolTip(Me.gridSwitches, SWTCH_PROP_DESC, Me.toolTip, 13, e, True, False, True, 8, True)
+        C1Common.UtilFuncs.HandleAllToolTip(Me.gridSwitches, SWTCH_PROP_DESC, Me.toolTip, 13, e, True, False, True, 8, True)
 
     End Sub
 

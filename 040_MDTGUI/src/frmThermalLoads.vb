@@ -492,25 +492,25 @@ Public Class frmThermalLoads
     Private Sub myMicrogrid_AddedThermalLoad(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of ThermalLoad)) Handles myMicrogrid.AddedThermalLoad
         ' The new load's value events are connected so its later edits reach this form.
         AddThermalLoadHandlers(args.Item)
-        MyBase.Item(False, True, True, True) = True
+        Me(False, True, True, True) = True
         ' The add's undo pack goes onto this form's stack so the add can be undone here.
         Me.UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myMicrogrid_AddThermalLoadCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of ThermalLoad)) Handles myMicrogrid.AddThermalLoadCanceled
         Me.DisplayCancellationReasons(args, MMAddFailed, True)
         'Reset only the error status forms since the item did not get added.
-        MyBase.Item(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
     Private Sub myMicrogrid_RemovedThermalLoad(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of ThermalLoad)) Handles myMicrogrid.RemovedThermalLoad
         ' The removed load is disconnected so it no longer notifies this form.
         RemoveThermalLoadHandlers(args.Item)
-        MyBase.Item(False, True, True, True) = True
+        Me(False, True, True, True) = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myMicrogrid_RemoveThermalLoadCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of ThermalLoad)) Handles myMicrogrid.RemoveThermalLoadCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
         'Reset only the error status forms since the item did not get removed.
-        MyBase.Item(False, True, False, True) = True
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary>
@@ -620,7 +620,7 @@ Public Class frmThermalLoads
         Dim li As Integer = myMicrogrid.ThermalLoads.IndexOf(l)
         Dim pack As New UndoPack("Copy all selected items from " & l.GetTypeAndIDString &
                                  " down to all thermal loads below.",
-                                 ICompoundUndoable.BehaviorType.PathIndependent)
+                                 ICompoundUndoable.BehaviorType.Sequential)
 
         ' All six copy-downs share one UndoPack, so the whole Copy Down is undone as a single
         ' step.

@@ -409,9 +409,9 @@ Partial Public Class frmTransformerSpecs
     '''' <param name="errLog">A running record of the errors to be updated.</param>
     '''' <remarks>Never returns nothing!</remarks>
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)  ' replaces a Nothing Log with an empty, ready-to-use Log
+        Common.Logging.UtilFuncs.ValidateLog(errLog)  ' replaces a Nothing Log with an empty, ready-to-use Log
 
-        errLog.Merge(UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test))
+        errLog.Merge(UpdateRowErrors(Of TransformerSpec)(gridSpecs, AddressOf MyDataTester.Test))
 
         Return errLog
     End Function  'UpdateRowErrorIndicators
@@ -425,7 +425,7 @@ Partial Public Class frmTransformerSpecs
         ' pack is pushed so the form's undo stack can reverse the addition.
         AddTransformerSpecHandlers(args.Item)
 
-        Me.Changed = True
+        Me(False, True, True, True) = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub  'myDriver_AddedTransformerSpecification
 
@@ -436,7 +436,7 @@ Partial Public Class frmTransformerSpecs
 
         ' The rejected change leaves the list unchanged, so the error indicators are flagged
         ' to be recomputed.
-        Me.ErrorIndicatorsMustUpdate = True
+        Me(False, True, False, True) = True
     End Sub  'myDriver_AddTransformerSpecificationCanceled
 
     Private Sub myDriver_RemovedTransformerSpecification(ByVal sender As Driver,
@@ -446,7 +446,7 @@ Partial Public Class frmTransformerSpecs
         ' pack allows restoring it.
         RemoveTransformerSpecHandlers(args.Item)
 
-        Me.Changed = True
+        Me(False, True, True, True) = True
         Me.UndoStack.Push(args.UndoPack)
     End Sub  'myDriver_RemovedTransformerSpecification
 
@@ -457,7 +457,7 @@ Partial Public Class frmTransformerSpecs
 
         ' The rejected removal leaves the spec in place, so the error indicators are flagged
         ' to be recomputed.
-        Me.ErrorIndicatorsMustUpdate = True
+        Me(False, True, False, True) = True
     End Sub  'myDriver_RemoveTransformerSpecificationCanceled
 
 #End Region 'Driver Event Handlers
@@ -570,7 +570,7 @@ Partial Public Class frmTransformerSpecs
             ' Every setter below records into this one composite pack, so the whole copy down
             ' forms a single undo step.
             Dim pack As New UndoPack("Copy all selected items from " & curSpec.GetTypeAndIDString() &
-                                         " down to all transformer specifications below.", ICompoundUndoable.BehaviorType.Composite)
+                                         " down to all transformer specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
             DoCopyDown(Of Double)(capacityCol, curRow, Function(spec As TransformerSpec) spec.Capacity,
                                   Sub(spec As TransformerSpec, val As Double) spec.Capacity(pack) = val)

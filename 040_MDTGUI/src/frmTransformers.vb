@@ -236,7 +236,7 @@ Public Class frmTransformers
     ''' </summary>
     ''' <param name="errLog"></param> A log of potential errors.
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' errLog is optional and may be Nothing, so it goes through ValidateLog before Merge is
         ' called on it.
         Return errLog.Merge(UpdateRowErrors(Of Transformer)(gridTransformers, AddressOf MyDataTester.Test))
@@ -252,7 +252,7 @@ Public Class frmTransformers
         ' changes, including ones made by undo and redo.
         AddTransformerHandlers(args.Item)
 
-        [Set](False, True, True, True)
+        Me(False, True, True, True) = True
         ' An undo entry is pushed only for a completed add. The cancelled handlers push nothing.
         UndoStack.Push(args.UndoPack)
 
@@ -265,9 +265,9 @@ Public Class frmTransformers
     ''' <param name="args"></param>
     Private Sub myMicrogrid_AddTransformerCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of Transformer)) Handles myMicrogrid.AddTransformerCanceled
         ' A failed add shows its reasons in a modal "Addition Failed" message.
-        DisplayCancellationReasons(args, MMAddFailed,, True)
+        DisplayCancellationReasons(args, MMAddFailed, True)
 
-        [Set](False, True, False, True)
+        Me(False, True, False, True) = True
 
     End Sub
 
@@ -278,9 +278,9 @@ Public Class frmTransformers
     ''' <param name="args"></param>
     Private Sub myMicrogrid_RemoveTransformerCanceled(sender As Microgrid, args As ModifyListCanceledEventArgs(Of Transformer)) Handles myMicrogrid.RemoveTransformerCanceled
         ' A failed removal shows its reasons in a modal "Deletion Failed" message.
-        DisplayCancellationReasons(args, MMRemoveFailed,, True)
+        DisplayCancellationReasons(args, MMRemoveFailed, True)
 
-        [Set](False, True, False, True)
+        Me(False, True, False, True) = True
     End Sub
 
     ''' <summary>
@@ -292,7 +292,7 @@ Public Class frmTransformers
         ' Handlers on the removed transformer are dropped, so the form no longer reacts to it.
         RemoveTransformerHandlers(args.Item)
 
-        [Set](False, True, True, True)
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -407,7 +407,7 @@ Public Class frmTransformers
             ' This pack is passed to every copy step and to the cost and notes setters below, so
             ' all changes from one Copy Down are collected into it.
             Dim up = New UndoPack("Copy all selected items from " & s.GetTypeAndIDString() & " down to all transformers below.",
-                                  ICompoundUndoable.BehaviorType.OnlyLatest)
+                                  ICompoundUndoable.BehaviorType.Sequential)
 
             ' copy specs down first
             If (sel.c1 <= specIndex) AndAlso (sel.c2 >= specIndex) Then

@@ -20,8 +20,8 @@ Partial Public Class frmUPSSpecs
     Inherits MDTForm
 
 
-    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, deletionFailedStr, "", -1, True, False, "Deletion Failed")
-    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, additionFailedStr, "", -1, True, False, "Addition Failed")
+    Protected Shared ReadOnly MMRemoveFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
+    Protected Shared ReadOnly MMAddFailed As LogMessageManager = New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
     ''' <summary>
     ''' A shared empty list serves as the placeholder binding source, both for new rows and after
@@ -173,8 +173,8 @@ Partial Public Class frmUPSSpecs
         _notesBinder = New FlexGridNoteEditorTie(gridSpecs, "Notes")
 
         ' The two voltage columns share merged header cells and formatting.
-        gridSpecs.MergeDownAllHeaderCells("RealVoltage", "ReactiveVoltage")
-        gridSpecs.MergeAndFormatVoltageCells("RealVoltage", "ReactiveVoltage")
+        UtilFuncs.MergeDownAllHeaderCells(gridSpecs, "RealVoltage", "ReactiveVoltage")
+        UtilFuncs.MergeAndFormatVoltageCells(gridSpecs, "RealVoltage", "ReactiveVoltage")
 
     End Sub
 
@@ -300,7 +300,7 @@ Partial Public Class frmUPSSpecs
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        Return errLog.Merge(New Log() {gridSpecs.UpdateRowErrors(AddressOf MyDataTester.Test, True, False)})
+        Return errLog.Merge(New Log() {gridSpecs.UpdateRowErrors(Of UPSSpec)(AddressOf MyDataTester.Test, True, False)})
     End Function
 
 
@@ -310,7 +310,7 @@ Partial Public Class frmUPSSpecs
         AddUPSSpecHandlers(args.Item)
 
         ClearErrorIndicators()
-        Me.TaskBubbleChecked = False
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myDriver_AddUninterruptiblePowerSupplySpecificationCanceled(ByVal sender As Driver, ByVal args As ModifyListCanceledEventArgs(Of UPSSpec)) Handles myDriver.AddUninterruptiblePowerSupplySpecificationCanceled
@@ -318,7 +318,7 @@ Partial Public Class frmUPSSpecs
         DisplayCancellationReasons(args, MMAddFailed, True)
 
         ClearErrorIndicators()
-        Me.TaskBubbleChecked = False
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myDriver_RemovedUninterruptiblePowerSupplySpecification(ByVal sender As Driver, ByVal args As ModifiedListWithUndoEventArgs(Of UPSSpec)) Handles myDriver.RemovedUninterruptiblePowerSupplySpecification
@@ -327,7 +327,7 @@ Partial Public Class frmUPSSpecs
         RemoveUPSSpecHandlers(args.Item)
 
         ClearErrorIndicators()
-        Me.TaskBubbleChecked = False
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -335,11 +335,11 @@ Partial Public Class frmUPSSpecs
         DisplayCancellationReasons(args, MMRemoveFailed, True)
 
         ClearErrorIndicators()
-        Me.TaskBubbleChecked = False
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub gridSpecs_GetUnboundValue(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
-        If GetUnboundFailureModeCellValue(gridSpecs, e) Then
+        If GetUnboundFailureModeCellValue(Of UPSSpec)(gridSpecs, e) Then
             'failure mode column is custom stuff
         Else
             ' deal with charge and discharge rate sets as columns
@@ -356,7 +356,7 @@ Partial Public Class frmUPSSpecs
 
     Private Sub gridSpecs_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles gridSpecs.BeforeEdit
         ' The efficiencies logic below runs only when the shared handler returns False.
-        If Not SpecGridBeforeEdit(gridSpecs, e, _fmEditor) Then
+        If Not SpecGridBeforeEdit(Of UPSSpec)(gridSpecs, e, _fmEditor) Then
             Dim iEff As Integer = gridSpecs.Cols.Item("EfficienciesCol").Index
             Dim sel As UPSSpec = gridSpecs.GetBoundRowItem(Of UPSSpec)(e.Row)
             If sel Is Nothing Then
@@ -460,7 +460,7 @@ Partial Public Class frmUPSSpecs
         Dim deci As Integer = specs.IndexOf(curSpec)
         ' One pack collects every change made by this copy-down, so a single undo reverts all
         ' columns and rows together.
-        Dim copyPack As UndoPack = New UndoPack("Copy all selected items from " & curSpec.GetTypeAndIDString() & " down to all UPS specifications below.", ICompoundUndoable.BehaviorType.All)
+        Dim copyPack As UndoPack = New UndoPack("Copy all selected items from " & curSpec.GetTypeAndIDString() & " down to all UPS specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         ' go through each copy down option and handle them
         DoCopyDown(iMaxD, deci, Function(item) item.MaxDischargeRate, Sub(spec, val) spec.MaxDischargeRate(copyPack) = val)

@@ -431,7 +431,7 @@ Public Class frmUPSs
     ''' when the tests were performed.</returns>
     ''' <remarks></remarks>
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Each bound row's error icon comes from a full usability check of its unit.
         Return errLog.Merge(UpdateRowErrors(Of UninterruptiblePowerSupply)(gridUPSs, AddressOf MyDataTester.Test, True, False))
     End Function
@@ -753,7 +753,7 @@ Public Class frmUPSs
             ' Every copy-down step below records into this one pack, so a single undo reverts the
             ' whole copy.
             Dim pack As New UndoPack("Copy all selected items from " & thisSpec.GetTypeAndIDString() & " down to all UPSs below.", _
-                                     ICompoundUndoable.BehaviorType.ContinueOnFailure)
+                                     ICompoundUndoable.BehaviorType.Sequential)
 
             ' Each property is copied only when its column falls within the selected column range,
             ' from c1 through c2.

@@ -102,7 +102,7 @@ Public Class frmWNConstraints
 
             If tabLayout Is Nothing Then Return
 
-            ApplyDockingTabLayout(Me, tabLayout.ToString())
+            C1Common.Command.UtilFuncs.ApplyDockingTabLayout(Me, tabLayout.ToString())
         Catch
 
         End Try
@@ -111,7 +111,7 @@ Public Class frmWNConstraints
     Protected Sub SaveTabLayout()
         Dim sd As CustomSavedData = Utilities.UIConfiguration
         'Save the tab layout arrangment
-        If sd IsNot Nothing Then sd.ConfigurationEntry("frmMGListing:TabLayout") = ExtractDockingTabLayout(Me)
+        If sd IsNot Nothing Then sd.ConfigurationEntry("frmMGListing:TabLayout") = C1Common.Command.UtilFuncs.ExtractDockingTabLayout(Me)
     End Sub
 
     Protected Overrides Sub ClearErrorIndicators()
@@ -177,7 +177,7 @@ Public Class frmWNConstraints
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of WaterNetwork)(gridWaterNets, Function(e) MyDataTester.Test(e), True, False))
     End Function
@@ -193,7 +193,7 @@ Public Class frmWNConstraints
 
         Me.AddWaterNetworkHandlers(e)
         ' Set on every add or remove, before any validation has run.
-        Me.HasErrors = True
+        Me(False, True, True, True) = True
         ' Keeps the add undoable from this screen's undo stack.
         Me.UndoStack.Push(args.UndoPack)
 
@@ -209,7 +209,7 @@ Public Class frmWNConstraints
         End If
 
         Me.RemoveWaterNetworkHandlers(e)
-        Me.HasErrors = True
+        Me(False, True, True, True) = True
         ' Keeps the removal undoable from this screen's undo stack.
         Me.UndoStack.Push(args.UndoPack)
     End Sub

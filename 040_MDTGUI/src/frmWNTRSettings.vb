@@ -172,7 +172,7 @@ Public Class frmWNTRSettings
     ''' needs a line here as well as a tooltip in OnLoad.
     ''' </summary>
     Protected Overridable Function UpdateFieldErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         errLog.Merge({SetError(txtViscosity, mySettings.CheckViscosity())})
         errLog.Merge({SetError(txtMinPress, mySettings.CheckMinimumPressure())})
@@ -323,7 +323,7 @@ Public Class frmWNTRSettings
     ''' </summary>
     Private Sub OnAddedRule(args As ModifiedListWithUndoEventArgs(Of WaterRule))
         AddRuleControlPanel(args.Item)
-        HasChanged = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
         ManageDeleteAllRulesButton()
     End Sub
@@ -406,7 +406,7 @@ Public Class frmWNTRSettings
             If S IsNot Nothing Then panRules.Controls.Remove(S)
         End If
 
-        HasChanged = True
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
         ManageDeleteAllRulesButton()
     End Sub
@@ -427,7 +427,7 @@ Public Class frmWNTRSettings
         If mySettings.Rules.Count <= 0 Then Return
         If MMVerifyClearRules.WillShow Then
             MMVerifyClearRules.Show(MakeRuleRemoveAllLog())
-            If MMVerifyClearRules.LastResponse = GraphicalMessageManager.OperationResult.Cancelled Then Return
+            If MMVerifyClearRules.LastResponse = GraphicalMessageManager.OperationResult.CANCEL Then Return
         End If
         mySettings.Rules.Clear(New UndoPack("Remove all water network rules."))
     End Sub

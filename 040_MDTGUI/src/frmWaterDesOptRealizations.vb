@@ -121,7 +121,7 @@ Public Class frmWaterDesOptRealizations
         ' and the undo pack is kept for undo.
         gridReals.Cols("Included").Invalidate()
         myUndoStack.Push(args.UndoPack)
-        DirtyBit = True
+        Me(False, True, True, True) = True
     End Sub
     Private Sub myDesOpt_AfterAddingTabooRealization(sender As IComplexOption, args As ModifyingListEventArgs(Of String)) Handles myDesOpt.AfterAddingTabooRealization
         entity_AfterChangingProp(sender, args)
@@ -135,7 +135,7 @@ Public Class frmWaterDesOptRealizations
     Private Sub myDesOpt_RemovedTabooRealization(sender As IComplexOption, args As ModifiedListWithUndoEventArgs(Of String)) Handles myDesOpt.RemovedTabooRealization
         gridReals.Cols("Included").Invalidate()
         myUndoStack.Push(args.UndoPack)
-        DirtyBit = True
+        Me(False, True, True, True) = True
     End Sub
     Private Sub myDesOpt_RemoveTabooRealizationCanceled(sender As IComplexOption, args As ModifyListCanceledEventArgs(Of String)) Handles myDesOpt.RemoveTabooRealizationCanceled
         DisplayCancellationReasons(args, True)

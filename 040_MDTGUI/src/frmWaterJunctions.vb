@@ -375,7 +375,7 @@ Public Class frmWaterJunctions
             ' The average load column is filled from DemandValues.Second. SetUnboundValue does not
             ' handle it, so edits to it are not written back.
             If (e.Col = gridJunctions.Cols("AvgLoadCol").Index) Then
-                e.Value = wj.DemandValues.Second
+                e.Value = wj.LoadValues.Second
             ElseIf (e.Col = gridJunctions.Cols("StringID").Index) Then
                 e.Value = wj.StringID
             ElseIf (e.Col = gridJunctions.Cols("Notes").Index) Then
@@ -433,10 +433,10 @@ Public Class frmWaterJunctions
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Return errLog.Merge( _
-            UpdateRowErrors( _
+            UpdateRowErrors(Of WaterJunction)( _
                 gridJunctions, _
                 AddressOf MyDataTester.Test, _
                 True, False))
@@ -662,7 +662,7 @@ Public Class frmWaterJunctions
             ' the whole copy down. Rollback-on-failure undoes the copies already made if a later
             ' one fails.
             Dim upd As New UndoPack("Copy all selected items from " & wj.GetTypeAndIDString() & " down to all junctions below.", _
-                                               ICompoundUndoable.BehaviorType.RollbackOnFailure)
+                                               ICompoundUndoable.BehaviorType.Sequential)
 
             DoCopyDown(elevCol, _
                        smi, _
@@ -751,7 +751,7 @@ Public Class frmWaterJunctions
             wj.CheckIntervalUnits(log)
             wj.CheckPeriod(log)
             wj.CheckPeriodUnits(log)
-            wj.CheckHasDemands(log)
+            wj.CheckHasLoadConfigurations(log)
 
             Return wj.CheckLoadConfigurations(log)
         End Function

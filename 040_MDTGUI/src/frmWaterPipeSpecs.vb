@@ -318,9 +318,9 @@ Partial Public Class frmWaterPipeSpecs
 #Region " Validating "
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         Return errLog.Merge(
-            gridSpecs.UpdateRowErrors(AddressOf MyDataTester.Test, True, False)
+            gridSpecs.UpdateRowErrors(Of WaterPipeSpec)(AddressOf MyDataTester.Test, True, False)
             )
     End Function
 
@@ -365,12 +365,12 @@ Partial Public Class frmWaterPipeSpecs
 #Region " Fail Modes Editing "
 
     Private Sub gridSpecs_GetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
-        GetUnboundFailureModeCellValue(gridSpecs, e)
+        GetUnboundFailureModeCellValue(Of WaterPipeSpec)(gridSpecs, e)
     End Sub
 
     Private Sub gridSpecs_BeforeEdit(sender As Object, e As RowColEventArgs) Handles gridSpecs.BeforeEdit
         ' Handle not selecting a cell
-        SpecGridBeforeEdit(gridSpecs, e, _fmEditor)
+        SpecGridBeforeEdit(Of WaterPipeSpec)(gridSpecs, e, _fmEditor)
     End Sub
     Private Sub cddcFailModes_DropDownOpened(sender As Object, e As EventArgs) Handles cddcFailModes.DropDownOpened
         _fmEditor.GrabFocus()
@@ -434,7 +434,7 @@ Partial Public Class frmWaterPipeSpecs
 
         ' One pack gathers the changes from every column, so the whole copy down is recorded as a
         ' single step.
-        up = New UndoPack("Copy all selected items from " & refSpec.GetTypeAndIDString & " down to all pipe specifications below.", ICompoundUndoable.BehaviorType.OrderIndependent)
+        up = New UndoPack("Copy all selected items from " & refSpec.GetTypeAndIDString & " down to all pipe specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         ' Do operational cost
         DoCopyDown(costCol, li, Function(spec) spec.OperationalCost, Sub(spec, val) spec.OperationalCost(up) = val)

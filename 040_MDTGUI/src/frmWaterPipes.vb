@@ -212,7 +212,7 @@ Partial Public Class frmWaterPipes
         gridPipes.AutoSizeCol(firstNodeCol)
         gridPipes.AutoSizeCol(secondNodeCol)
         ' This shows the Status enum names in the InitialStatus column instead of raw values.
-        gridPipes.Cols("InitialStatus").DataMap = GetEnumDataMap(Of WaterPipe.Status)("Name", Nothing)
+        gridPipes.Cols("InitialStatus").DataMap = GetEnumDataMap(Of WaterPipe.Status)("Name")
 
         cddcSpecs.DropDownForm = _specEditor
         cddcFailModes.DropDownForm = _fmEditor
@@ -664,7 +664,7 @@ Partial Public Class frmWaterPipes
             ' pipes after it.
             Dim li As Integer = myWaterNet.Pipes.IndexOf(p)
             ' A Collective pack makes the whole copy-down one undo step.
-            up = New UndoPack("Copy all selected items from " & p.GetTypeAndIDString() & " down to all pipes below.", ICompoundUndoable.BehaviorType.Collective)
+            up = New UndoPack("Copy all selected items from " & p.GetTypeAndIDString() & " down to all pipes below.", ICompoundUndoable.BehaviorType.Sequential)
 
             ' Specs, baseline, failure modes and curves are copied only when the selection spans
             ' their column. With c1 = 2 and c2 = 5, any of these at column indices 2 through 5 are

@@ -73,7 +73,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
     ''' Holds the editor used to change the contents of the 
     ''' <see cref="WaterPumpSpec.FlowrateVsHeadValues"/> property.
     ''' </summary>
-    Private ReadOnly _hfEditor As ucFlowrateVsHeadEditor = New ucFlowrateVsHeadEditor
+    Private ReadOnly _hfEditor As Global.MELVARIA.GUI.ucFlowrateVsHeadEditor = New Global.MELVARIA.GUI.ucFlowrateVsHeadEditor
 
 #End Region
 
@@ -156,7 +156,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
         Me._notesBinder = New FlexGridNoteEditorTie(Me.gridSpecs, "Notes")
 
         'Add enum to display values
-        Me.gridSpecs.Cols("PumpType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterPumpSpec.Types)("Name", Nothing)
+        Me.gridSpecs.Cols("PumpType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterPumpSpec.Types)("Name")
 
         'Merge header cells for the voltages
         UtilFuncs.MergeDownAllHeaderCells(Me.gridSpecs, {"RealVoltage", "ReactiveVoltage"})
@@ -371,7 +371,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
 
         ' Each row's spec is checked with MyDataTester.Test, and the results are merged into
         ' errLog.
-        Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Me.gridSpecs, AddressOf MyDataTester.Test, True, False))
+        Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of WaterPumpSpec)(Me.gridSpecs, AddressOf MyDataTester.Test, True, False))
 
     End Function
 
@@ -387,7 +387,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
     Private Sub myDriver_AddedWaterPumpSpecification(sender As Driver, args As Common.Events.ModifiedListWithUndoEventArgs(Of WaterPumpSpec)) Handles myDriver.AddedWaterPumpSpecification
 
         AddWaterPumpSpecHandlers(args.Item)
-        Me.MakeDirty(False, True, True, True) = True
+        Me(False, True, True, True) = True
         ' Pushed here so an add made in the driver can be undone from this form.
         Me.UndoStack.Push(args.UndoPack)
 
@@ -406,7 +406,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
     Private Sub myDriver_AddWaterPumpSpecificationCanceled(sender As Driver, args As Common.Events.ModifyListCanceledEventArgs(Of WaterPumpSpec)) Handles myDriver.AddWaterPumpSpecificationCanceled
 
         Me.DisplayCancellationReasons(args, MMAddFailed, True)
-        Me.MakeDirty(False, True, False, True) = True
+        Me(False, True, False, True) = True
 
     End Sub
 
@@ -420,7 +420,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
     Private Sub myDriver_RemovedWaterPumpSpecification(sender As Driver, args As Common.Events.ModifiedListWithUndoEventArgs(Of WaterPumpSpec)) Handles myDriver.RemovedWaterPumpSpecification
 
         RemoveWaterPumpSpecHandlers(args.Item)
-        Me.MakeDirty(False, True, True, True) = True
+        Me(False, True, True, True) = True
         ' Handlers are detached before the undo pack is pushed, so the removed spec no longer
         ' raises events into this form.
         Me.UndoStack.Push(args.UndoPack)
@@ -436,7 +436,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
     Private Sub myDriver_RemoveWaterPumpSpecificationCanceled(sender As Driver, args As Common.Events.ModifyListCanceledEventArgs(Of WaterPumpSpec)) Handles myDriver.RemoveWaterPumpSpecificationCanceled
 
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)
-        Me.MakeDirty(False, True, False, True) = True
+        Me(False, True, False, True) = True
 
     End Sub
 
@@ -696,14 +696,14 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
             Me.gridSpecs.Select(e.Row, typeColIndex)
             Return False
 
-        ElseIf spec.PumpType <> WaterPumpSpec.Types.HeadVsFlowrate AndAlso e.Col = hvfColIndex Then
+        ElseIf spec.PumpType <> WaterPumpSpec.Types.Head AndAlso e.Col = hvfColIndex Then
 
             'If the message manager is already visible because you've clicked a different cell, then close it
             'then show it again (so it doesn't look wierd)
             If MMCantEditHeadFlowVals.IsVisible = False AndAlso MMCantEditHeadFlowVals.WillShow Then
 
                 'Create and display the message manager
-                MMCantEditHeadFlowVals.Log = New Log(LogCategories.Information, "To change the head vs. flow rate values of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.HeadVsFlowrate, "Name"))
+                MMCantEditHeadFlowVals.Log = New Log(LogCategories.Information, "To change the head vs. flow rate values of a pump specification, you must first change its type to " & Common.Util.UtilFuncs.GetEnumDisplayValue(Of WaterPumpSpec.Types)(WaterPumpSpec.Types.Head, "Name"))
 
                 'Do not show if caller refuse to show the message
                 MMCantEditHeadFlowVals.Show()

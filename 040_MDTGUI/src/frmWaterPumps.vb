@@ -1,4 +1,4 @@
-Imports MDT.TMO
+Imports MDT.DRANONO
 Imports DRANONO
 Imports DRANONO.GUI.Controls
 Imports System.ComponentModel
@@ -28,19 +28,19 @@ Public Class frmWaterPumps
 #Region "Grid messages"
     Protected Shared ReadOnly MMRemoveFailed As LogMessageManager =
         New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
-            New Size(500, 125), Nothing, deletion_failed_msg, "", -1, True, False,
+            New Size(500, 125), Nothing, "", "", -1, True, False,
             "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As LogMessageManager =
         New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
-            New Size(500, 125), Nothing, addition_failed_msg, "", -1, True, False,
+            New Size(500, 125), Nothing, "", "", -1, True, False,
             "Addition Failed")
     Protected Shared ReadOnly MMDanglingAssets As LogMessageManager =
         New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
-            New Size(500, 350), Nothing, dangling_assets_msg, "", -1, True, False,
+            New Size(500, 350), Nothing, "", "", -1, True, False,
             "Dangling Assets")
     Protected Shared ReadOnly MMCopyDownVoltage As LogMessageManager =
         New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK,
-            New Size(500, 350), Nothing, def_copy_down_log_msg, "", -1, True, False,
+            New Size(500, 350), Nothing, "", "", -1, True, False,
             "Voltage Modification")
 #End Region
     ''' <summary>
@@ -286,7 +286,7 @@ Public Class frmWaterPumps
         AddUnreliableHandlers(wp)
         AddFragileHandlers(wp)
 
-        AddAllListChangeEvents(wp, Me, NameOf(wp.Specification))
+        AddAllListChangeEvents(wp, Me, "Specification")
         AddAllAffiliatedValueEvents(wp, Me)
 
         AddHandler wp.AddedLoadDataSet, AddressOf waterPump_AddedLoadDataSet
@@ -303,7 +303,7 @@ Public Class frmWaterPumps
 
         RemoveUnreliableHandlers(wp)
         RemoveFragileHandlers(wp)
-        RemoveAllListChangeEvents(wp, Me, NameOf(wp.Specification))
+        RemoveAllListChangeEvents(wp, Me, "Specification")
         RemoveAllAffiliatedValueEvents(wp, Me)
 
         RemoveHandler wp.AddedLoadDataSet, AddressOf waterPump_AddedLoadDataSet
@@ -455,7 +455,7 @@ Public Class frmWaterPumps
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         'update row errors
         Return errLog.Merge _
             (UpdateRowErrors(Of WaterPump)(gridPumps, AddressOf MyDataTester.Test))
@@ -564,14 +564,13 @@ Public Class frmWaterPumps
         ' Handled only when at least one pump was deleted. Otherwise the grid's own Delete
         ' handling still runs.
         e.Handled = UtilFuncs.DeleteSelectedItems(Of Guid, WaterPump) _
-            (gridPumps, myWaterNet.Pumps, EachWordUpper(GetTypeName(Of WaterPump)(NameOf(
-   DRANONO.Network.Name))),
+            (gridPumps, myWaterNet.Pumps, EachWordUpper(GetTypeName(Of WaterPump)("Name")),
             myWaterNet.GetTypeAndIDString()) > 0
     End Sub
 
     Private Sub PasteSelectedItemsFromClipboard(ByVal e As KeyEventArgs)
         UtilFuncs.PasteItemsFromClipboard(Of Guid, WaterPump)(
-            myWaterNet.Pumps, gridPumps, True, EachWordUpper(GetTypeName(Of WaterPump)(NameOf(DRANONO.Network.Name))),
+            myWaterNet.Pumps, gridPumps, True, EachWordUpper(GetTypeName(Of WaterPump)("Name")),
             myWaterNet.GetTypeAndIDString(), MMPasteErrors, myWaterNet)
         ' The paste is always marked handled, so the grid's AutoClipboard paste of raw cell text
         ' never runs as well.
@@ -590,7 +589,7 @@ Public Class frmWaterPumps
     End Sub
 
     Private Sub gridPumps_MouseMove(sender As Object, e As MouseEventArgs) Handles gridPumps.MouseMove
-        HandleAllToolTip(gridPumps, WP_PROP_DESC, toolTip, mouseEventArgs:=e, allowAllRowStyles:=True)
+        C1Common.UtilFuncs.HandleAllToolTip(gridPumps, WP_PROP_DESC, toolTip, 13, e)
     End Sub
 
     Private Sub gridPumps_AfterAddRow(sender As Object, e As RowColEventArgs) Handles gridPumps.AfterAddRow
@@ -654,7 +653,7 @@ Public Class frmWaterPumps
         ' Every copy-down below records into this one pack, so the whole action undoes as a single
         ' step.
         Dim undoPack As New UndoPack("Copy all selected items from " & wp.GetTypeAndIDString() _
-                         & " down to all water pumps below.", ICompoundUndoable.BehaviorType.ParentOnly)
+                         & " down to all water pumps below.", ICompoundUndoable.BehaviorType.Sequential)
         'do specification columns
         If sel.c1 <= specCol AndAlso specCol <= sel.c2 Then _
             CopySpecsDown(Of WaterPumpSpec, WaterPump)(myWaterNet.Pumps, rowI, True, undoPack)

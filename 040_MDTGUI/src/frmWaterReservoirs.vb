@@ -552,7 +552,7 @@ Public Class frmWaterReservoirs : Inherits MDTWaterNetForm
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Each bound row is checked with MyDataTester.Test, and the row results are added to
         ' errLog.
-        Return errLog.Merge(gridReservoirs.UpdateRowErrors(AddressOf MyDataTester.Test))
+        Return errLog.Merge(gridReservoirs.UpdateRowErrors(Of WaterReservoir)(AddressOf MyDataTester.Test))
 
     End Function
 
@@ -662,7 +662,7 @@ Public Class frmWaterReservoirs : Inherits MDTWaterNetForm
         Dim wrIndex = myWaterNet.Reservoirs.IndexOf(wr)
         ' AllOrNothing groups every note change from this copy into a single undo step.
         Dim nSelUp As New Undoing.UndoPack("Copy all selected items from " & wr.GetTypeAndIDString & " down to all reservoirs below.",
-                                           Undoing.ICompoundUndoable.BehaviorType.AllOrNothing)
+                                           Undoing.ICompoundUndoable.BehaviorType.Sequential)
         ' Only the Notes column is copied; other selected columns are ignored for reservoirs.
         UtilFuncs.DoCopyDown(wr, myWaterNet.Reservoirs, selCells, notesCol, wrIndex,
                                 Function(spec As WaterReservoir) spec.Notes,

@@ -182,7 +182,7 @@ Partial Public Class frmWaterTankSpecs
     _notesBinder = New Entities.GUI.FlexGridNoteEditorTie(gridSpecs, "Notes")
 
     ' The Shape column shows each enum value's Name display value.
-    gridSpecs.Cols("Shape").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterStorageTankSpec.Shapes)("Name", Nothing)
+    gridSpecs.Cols("Shape").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterStorageTankSpec.Shapes)("Name")
 
     ManageShapeColumns()
 
@@ -342,8 +342,8 @@ Partial Public Class frmWaterTankSpecs
 
 
   Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-    ValidateLog(errLog)
-    Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(gridSpecs, AddressOf MyDataTester.Test))
+    Common.Logging.UtilFuncs.ValidateLog(errLog)
+    Return errLog.Merge(C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of WaterStorageTankSpec)(gridSpecs, AddressOf MyDataTester.Test))
   End Function
 
 
@@ -353,30 +353,30 @@ Partial Public Class frmWaterTankSpecs
   ''' </summary>
   Private Sub myDriver_AddedWaterStorageTankSpecification(sender As Driver, args As Events.ModifiedListWithUndoEventArgs(Of WaterStorageTankSpec)) Handles myDriver.AddedWaterStorageTankSpecification
     AddWaterStorageTankSpecHandlers(args.Item)
-    SetDirty()
+    Me(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
     SetShapeCellStyles(args.Item)
   End Sub
   Private Sub myDriver_AddWaterStorageTankSpecificationCanceled(sender As Driver, args As Events.ModifyListCanceledEventArgs(Of WaterStorageTankSpec)) Handles myDriver.AddWaterStorageTankSpecificationCanceled
     DisplayCancellationReasons(args, MMAddFailed)
     ' A cancelled add made no change, so nothing is pushed onto the undo stack.
-    SetDirty(False, False)
+    Me(False, True, False, True) = True
   End Sub
   Private Sub myDriver_RemovedWaterStorageTankSpecification(sender As Driver, args As Events.ModifiedListWithUndoEventArgs(Of WaterStorageTankSpec)) Handles myDriver.RemovedWaterStorageTankSpecification
     ' Detaches the form from a removed spec so its later events no longer reach this form.
     RemoveWaterStorageTankSpecHandlers(args.Item)
-    SetDirty()
+    Me(False, True, True, True) = True
     UndoStack.Push(args.UndoPack)
   End Sub
   Private Sub myDriver_RemoveWaterStorageTankSpecificationCanceled(sender As Driver, args As Events.ModifyListCanceledEventArgs(Of WaterStorageTankSpec)) Handles myDriver.RemoveWaterStorageTankSpecificationCanceled
     DisplayCancellationReasons(args, MMRemoveFailed)
-    SetDirty(False, False)
+    Me(False, True, False, True) = True
   End Sub
 
   Private Sub gridSpecs_GetUnboundValue(sender As Object, e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
     ' The failure mode column is filled by the shared helper. Only when it declines is the curve
     ' column filled here.
-    If Not UtilFuncs.GetUnboundFailureModeCellValue(gridSpecs, e) Then
+    If Not UtilFuncs.GetUnboundFailureModeCellValue(Of WaterStorageTankSpec)(gridSpecs, e) Then
       Dim VolVsLevColIndex = gridSpecs.Cols("VolVsLevCol").Index
       If e.Col = VolVsLevColIndex Then
         Dim spec As WaterStorageTankSpec = gridSpecs.GetBoundRowItem(Of WaterStorageTankSpec)(e.Row)
@@ -488,7 +488,7 @@ Partial Public Class frmWaterTankSpecs
 
         ' ReverseOrder makes undo revert the recorded changes last-first. A curve's clear is
         ' therefore undone only after the adds that followed it.
-        Dim undoPack As New UndoPack($"Copy all selected items from {src.GetTypeAndIDString} down to all water tank specifications below.", ICompoundUndoable.BehaviorType.ReverseOrder)
+        Dim undoPack As New UndoPack($"Copy all selected items from {src.GetTypeAndIDString} down to all water tank specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         DoCopyDown(operationalCostColIndex, myStartIndex, Function(spec) spec.OperationalCost, Sub(spec, val) spec.OperationalCost(undoPack) = val)
         DoCopyDown(costColIndex, myStartIndex, Function(spec) spec.Cost, Sub(spec, val) spec.Cost(undoPack) = val)

@@ -346,7 +346,7 @@ Public Class frmWaterTanks
 
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Each bound row is checked with the same Test the wizard uses, so grid markers and wizard
         ' errors agree.
@@ -362,14 +362,14 @@ Public Class frmWaterTanks
     ''' </summary>
     Private Sub myWaterNet_AddedWaterStorageTank(sender As WaterNetwork, args As ModifiedListWithUndoEventArgs(Of WaterStorageTank)) Handles myWaterNet.AddedWaterStorageTank
         Me.AddWaterStorageTankHandlers(args.Item)
-        Me.MarkDataChanged()
+        Me(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
 
     Private Sub myWaterNet_AddWaterStorageTankCanceled(sender As WaterNetwork, args As ModifyListCanceledEventArgs(Of WaterStorageTank)) Handles myWaterNet.AddWaterStorageTankCanceled
         DisplayCancellationReasons(args, MMAddFailed, True)
-        Me.MarkDataChanged(onlyIf:=False)
+        Me(False, True, False, True) = True
     End Sub
 
 
@@ -389,7 +389,7 @@ Public Class frmWaterTanks
     Private Sub myWaterNet_RemovedWaterStorageTank(sender As WaterNetwork, args As ModifiedListWithUndoEventArgs(Of WaterStorageTank)) Handles myWaterNet.RemovedWaterStorageTank
         ' Handlers come off first, so the removed tank's events no longer reach this form.
         Me.RemoveWaterStorageTankHandlers(args.Item)
-        Me.MarkDataChanged()
+        Me(False, True, True, True) = True
 
         ' Dangling assets are offered for removal with the same undo pack, before that pack is
         ' pushed.
@@ -404,7 +404,7 @@ Public Class frmWaterTanks
 
     Private Sub myWaterNet_RemoveWaterStorageTankCanceled(sender As WaterNetwork, args As ModifyListCanceledEventArgs(Of WaterStorageTank)) Handles myWaterNet.RemoveWaterStorageTankCanceled
         DisplayCancellationReasons(args, MMRemoveFailed, True)
-        Me.MarkDataChanged(onlyIf:=False)
+        Me(False, True, False, True) = True
     End Sub
 
 
@@ -481,7 +481,7 @@ Public Class frmWaterTanks
             ' Every copy below records into this one pack, so a single undo reverts the whole
             ' copy-down.
             pack = New UndoPack("Copy all selected items from " & selWT.GetTypeAndIDString &
-                                    " down to all water tanks below.", ICompoundUndoable.BehaviorType.BaselineCheckpoint)
+                                    " down to all water tanks below.", ICompoundUndoable.BehaviorType.Sequential)
             ' A column takes part only if the selection's column range covers it (c1 <= col <=
             ' c2).
             If (sel.c1 <= sCol AndAlso sel.c2 >= sCol) Then _

@@ -357,7 +357,7 @@ Partial Public Class frmWaterValveSpecs
     ''' Updates the error indicators of the grid rows.
     ''' </summary>
     Private Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Row errors come from MyDataTester.Test, which runs the spec's usability check.
         Return errLog.Merge(
             gridSpecs.UpdateRowErrors(Of WaterValveSpec)(AddressOf MyDataTester.Test, True, False))
@@ -391,7 +391,7 @@ Partial Public Class frmWaterValveSpecs
 
         Dim col As C1.Win.C1FlexGrid.Column = gridSpecs.Cols("ValveType")
         ' The ValveType column shows enum names through a data map instead of raw values.
-        col.DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterValveSpec.Types)("Name", Nothing)
+        col.DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterValveSpec.Types)("Name")
 
         ' The style is copied from Normal and carries the head loss drop-down as its editor. Only
         ' head loss cells of GPV rows get this editor through their style; other rows get the
@@ -428,7 +428,7 @@ Partial Public Class frmWaterValveSpecs
 #End Region
 
     Private Sub gridSpecs_GetUnboundValue(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridSpecs.GetUnboundValue
-        If Not GetUnboundFailureModeCellValue(gridSpecs, e) Then
+        If Not GetUnboundFailureModeCellValue(Of WaterValveSpec)(gridSpecs, e) Then
             Dim hlCol As Integer = gridSpecs.Cols("HeadLossCol").Index
             If e.Col = hlCol Then
                 Dim spec As WaterValveSpec = gridSpecs.GetBoundRowItem(Of WaterValveSpec)(e.Row)
@@ -505,7 +505,7 @@ Partial Public Class frmWaterValveSpecs
             Dim fromItem As Integer = specList.IndexOf(sourceSpec)
 
             ' All column copies share this one pack, so one undo reverts the whole copy-down.
-            Dim undos As New UndoPack("Copy all selected items from " & sourceSpec.GetTypeAndIDString & " down to all water valve specifications below.", ICompoundUndoable.BehaviorType.Parallel)
+            Dim undos As New UndoPack("Copy all selected items from " & sourceSpec.GetTypeAndIDString & " down to all water valve specifications below.", ICompoundUndoable.BehaviorType.Sequential)
             'Operational Cost
             DoCopyDown(operationalCostCol, fromItem, Function(spec) spec.OperationalCost,
                        Sub(spec, val) spec.OperationalCost(undos) = val)
@@ -627,7 +627,7 @@ Partial Public Class frmWaterValveSpecs
 
     Private Sub gridSpecs_BeforeEdit(ByVal sender As Object, ByVal e As RowColEventArgs) Handles gridSpecs.BeforeEdit
         ' The valve-type checks run only when SpecGridBeforeEdit returns False.
-        If Not SpecGridBeforeEdit(gridSpecs, e, _fmEditor) Then
+        If Not SpecGridBeforeEdit(Of WaterValveSpec)(gridSpecs, e, _fmEditor) Then
             Dim hlCol As Integer = gridSpecs.Cols("HeadLossCol").Index
             Dim spec As WaterValveSpec = gridSpecs.GetBoundRowItem(Of WaterValveSpec)(e.Row)
             If spec IsNot Nothing AndAlso TestForEditableCell(e, spec) Then

@@ -265,7 +265,7 @@ Public Class frmWaterValves
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Row errors come from Test, which is VerifyUsability and not the wizard checks in
         ' ErrorTest.
         Return errLog.Merge(gridValves.UpdateRowErrors(Function(e As WaterValve) MyDataTester.Test(e), True, False))

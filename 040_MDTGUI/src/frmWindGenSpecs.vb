@@ -104,7 +104,7 @@ Public Class frmWindGenSpecs
     End Sub
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        Common.Logging.ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         ' Row error marks come from VerifyUsability on each bound spec.
         Return errLog.Merge _
@@ -368,7 +368,7 @@ Public Class frmWindGenSpecs
             ' Every setter below is given this one pack, so the whole copy-down is undone and
             ' redone as a single series step.
             pack = New UndoPack("Copy all selected items from " & spec.GetTypeAndIDString _
-                                    & " down to all wind generator specifications below.", ICompoundUndoable.BehaviorType.Series)
+                                    & " down to all wind generator specifications below.", ICompoundUndoable.BehaviorType.Sequential)
             DoCopyDown(Of Double)(invokeCol, invokeIndex, Function(s) s.Capacity, Sub(s, v) s.Capacity(pack) = v)
             DoCopyDown(Of Decimal)(opCostCol, invokeIndex, Function(s) s.OperationalCost, Sub(s, v) s.OperationalCost(pack) = v)
             DoCopyDown(Of Decimal)(costCol, invokeIndex, Function(s) s.Cost, Sub(s, v) s.Cost(pack) = v)

@@ -242,14 +242,14 @@ Public Class frmWindGens
     ''' </summary>
     Private Sub myBus_AddedWindGenerator(sender As Bus, args As Common.Events.ModifiedListWithUndoEventArgs(Of WindGenerator)) Handles myBus.AddedWindGenerator
         AddWindGeneratorHandlers(args.Item)
-        Me.NeedsAllChecks = True
+        Me(False, True, True, True) = True
         MyBase.UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myBus_AddWindGeneratorCanceled(sender As Bus, args As Common.Events.ModifyListCanceledEventArgs(Of WindGenerator)) Handles myBus.AddWindGeneratorCanceled
         ' Shows why the addition was refused. Row checks are re-run, since the grid may show a row
         ' that never reached the list.
         DisplayCancellationReasons(args, MMAddFailed)
-        Me.NeedsRowChecks = True
+        Me(False, True, False, True) = True
     End Sub
 
     Private Sub myBus_RemovingWindGenerator(sender As Bus, args As Common.Events.ModifyingListEventArgs(Of WindGenerator)) Handles myBus.RemovingWindGenerator
@@ -263,7 +263,7 @@ Public Class frmWindGens
     End Sub
     Private Sub myBus_RemovedWindGenerator(sender As Bus, args As Common.Events.ModifiedListWithUndoEventArgs(Of WindGenerator)) Handles myBus.RemovedWindGenerator
         RemoveWindGeneratorHandlers(args.Item)
-        Me.NeedsAllChecks = True
+        Me(False, True, True, True) = True
         'Take care of dangling assets
         PromptForAssetRemoval(args.Item, args.UndoPack, Me._dangleList, MMDanglingAssets)
         ' When the undo stack does not accept the pack, an error check is flagged instead.
@@ -272,7 +272,7 @@ Public Class frmWindGens
     End Sub
     Private Sub myBus_RemoveWindGeneratorCanceled(sender As Bus, args As Common.Events.ModifyListCanceledEventArgs(Of WindGenerator)) Handles myBus.RemoveWindGeneratorCanceled
         DisplayCancellationReasons(args, MMRemoveFailed)
-        Me.NeedsRowChecks = True
+        Me(False, True, False, True) = True
     End Sub
 
 #End Region
@@ -490,13 +490,13 @@ Public Class frmWindGens
             Dim row As Integer = Me.myBus.WindGenerators.IndexOf(gen)
             ' One transaction pack gathers every copy below, so a single undo reverts the whole
             ' copy down.
-            Dim up As New UndoPack("Copy all selected items from " & gen.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Transaction)
+            Dim up As New UndoPack("Copy all selected items from " & gen.GetTypeAndIDString & " down to all generators below.", ICompoundUndoable.BehaviorType.Sequential)
             ' Each collection column is copied only when the selection spans it.
             If cr.c1 <= specCol AndAlso cr.c2 >= specCol Then
-                CopySpecsDown(Me.myBus.WindGenerators, row, True, up)
+                CopySpecsDown(Of WindGeneratorSpec, WindGenerator)(Me.myBus.WindGenerators, row, True, up)
             End If
             If cr.c1 <= baseSpecCol AndAlso cr.c2 >= baseSpecCol Then
-                CopyBaselineSpecDown(Me.myBus.WindGenerators, row, up)
+                CopyBaselineSpecDown(Of WindGeneratorSpec, WindGenerator)(Me.myBus.WindGenerators, row, up)
             End If
             If cr.c1 <= failCol AndAlso cr.c2 >= failCol Then
                 CopyFailureModesDown(Me.myBus.WindGenerators, row, True, up)

@@ -174,9 +174,9 @@ Public Class frmWindResources
     ''' Can be null, in which case a new Log object is created and returned.</param>
     ''' <returns>A <see cref="Log"/> object with the error messages.</returns>
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
-        Return errLog.Merge(UpdateRowErrors(gridWindResources, AddressOf MyDataTester.Test))
+        Return errLog.Merge(UpdateRowErrors(Of WindResource)(gridWindResources, AddressOf MyDataTester.Test))
     End Function
 #End Region
 
@@ -186,7 +186,7 @@ Public Class frmWindResources
         Handles mySite.AddedWindResource
         AddWindResourceHandlers(args.Item)
 
-        MyChangeTracker(False, True, True) = True
+        Me(False, True, True) = True
 
         ' Pushing the pack lets the addition be undone. The cancelled handlers push nothing
         ' because the list did not change.
@@ -197,7 +197,7 @@ Public Class frmWindResources
                                                         args As ModifyListCanceledEventArgs(Of WindResource)) _
         Handles mySite.AddWindResourceCanceled
         Me.DisplayCancellationReasons(args, MMAddFailed)
-        MyChangeTracker(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub myWindResources_RemovedWindResource(sender As Site,
@@ -206,7 +206,7 @@ Public Class frmWindResources
         ' The removed item's value event handlers are detached so it no longer raises them on this
         ' form.
         RemoveWindResourceHandlers(args.Item)
-        MyChangeTracker(False, True, True) = True
+        Me(False, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
 
@@ -214,7 +214,7 @@ Public Class frmWindResources
                                                            args As ModifyListCanceledEventArgs(Of WindResource)) _
         Handles mySite.RemoveWindResourceCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed)
-        MyChangeTracker(False, True, False) = True
+        Me(False, True, False) = True
     End Sub
 
     Private Sub myWindResources_MoveWindResourceCanceled(sender As Site,

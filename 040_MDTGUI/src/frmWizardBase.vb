@@ -178,7 +178,7 @@ Partial Public Class frmWizardBase
 #Region " Methods "
 
     Protected Overridable Function UpdateAllErrorIndicators(Optional errLog As Log = Nothing) As Log
-        Return UtilFuncs.ValidateLog(errLog)
+        Return Common.Logging.UtilFuncs.ValidateLog(errLog)
     End Function
 
     Protected Overridable Sub LoadInputGridItems()

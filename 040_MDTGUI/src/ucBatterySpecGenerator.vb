@@ -62,19 +62,19 @@ Public Class ucBatterySpecGenerator
     Protected Overrides Sub OnLoad(e As System.EventArgs)
         MyBase.OnLoad(e)
 
-        AddHandler txtEngCapInc.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
-        AddHandler txtMaxEngCap.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
-        AddHandler txtMinEngCap.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
-        AddHandler txtMaxChargeRateIncrement.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
-        AddHandler txtMaxMaxChargeRate.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
-        AddHandler txtMinMaxChargeRate.KeyUp, AddressOf UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtEngCapInc.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtMaxEngCap.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtMinEngCap.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtMaxChargeRateIncrement.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtMaxMaxChargeRate.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
+        AddHandler txtMinMaxChargeRate.KeyUp, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_KeyUp_EscapeRevert
 
-        AddHandler txtEngCapInc.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
-        AddHandler txtMaxEngCap.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
-        AddHandler txtMinEngCap.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
-        AddHandler txtMaxChargeRateIncrement.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
-        AddHandler txtMaxMaxChargeRate.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
-        AddHandler txtMinMaxChargeRate.Validated, AddressOf UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtEngCapInc.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtMaxEngCap.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtMinEngCap.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtMaxChargeRateIncrement.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtMaxMaxChargeRate.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
+        AddHandler txtMinMaxChargeRate.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
 
         ' Repeated here in case the generator was assigned before the control loaded.
         Me.ManageSweepLabels()
@@ -89,7 +89,7 @@ Public Class ucBatterySpecGenerator
         Get
             ' Any unit other than OnOffTime is shown as kWh. Callers must ensure myBatSpecGen is
             ' not Nothing.
-            If Me.myBatSpecGen.EnergyUnits = BatterySpecGenerator.EngCapUnitsEnum.OnOffTime Then
+            If Me.myBatSpecGen.EnergyUnits = BatterySpecGenerator.EngCapUnitsEnum.Hours Then
                 Return "Hours"
             Else
                 Return "kWh"

@@ -52,8 +52,8 @@ Partial Public Class ucCapacitatedImpedingSpecGenerator
         errLog = MyBase.UpdateFieldErrorIndicators(errLog)
         ' Before a generator is assigned, only the base indicators are set.
         If myImpSpecGen Is Nothing Then Return errLog
-        errLog.AddEntry(SetError(txtRealImp, myImpSpecGen.CheckResistance(Nothing), epMain, False, True, ErrorIconAlignment.MiddleRight, 12, True))
-        errLog.AddEntry(SetError(txtReactImp, myImpSpecGen.CheckReactance(Nothing), epMain, False, True, ErrorIconAlignment.MiddleRight, 12, True))
+        errLog.AddEntry(Common.Application.GUI.UtilFuncs.SetError(txtRealImp, myImpSpecGen.CheckResistance(Nothing), epMain, False, True, ErrorIconAlignment.MiddleRight, 12, True))
+        errLog.AddEntry(Common.Application.GUI.UtilFuncs.SetError(txtReactImp, myImpSpecGen.CheckReactance(Nothing), epMain, False, True, ErrorIconAlignment.MiddleRight, 12, True))
         Return errLog
     End Function
 

@@ -48,7 +48,7 @@ Partial Class ucChooseStoredResourceData
         '
         'StoredTierLoadConfigurationBindingSource
         '
-        Me.StoredTierLoadConfigurationBindingSource.DataSource = GetType(MDT.GUI.StoredTierLoadConfiguration)
+        Me.StoredTierLoadConfigurationBindingSource.DataSource = GetType(Global.MDT.StoredTierLoadConfiguration)
         '
         'panBtns
         '

@@ -58,5 +58,5 @@ Public Class ucChooseStoredResourceData
 
     End Sub
 
-    Private ReadOnly _data As New ObservableBindingList(Of StoredTierLoadConfiguration)(15, SortType.Ascending)
+    Private ReadOnly _data As New ObservableBindingList(Of StoredTierLoadConfiguration)(15, SortType.Default)
 End Class

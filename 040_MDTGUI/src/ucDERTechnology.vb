@@ -5,21 +5,21 @@ Imports Common.Logging
 ''' Panel that edits one DER technology through DERBindingSource; it is disabled whenever no DER is
 ''' assigned.
 ''' </summary>
-Public Class ucDERTechnology : Inherits Common.GUI.MDTUserControl
+Public Class ucDERTechnology : Inherits MDTUserControl
     ''' <summary>
-    ''' The currently displayed <see cref="entities.DER"/>, or Nothing if none is displayed.
+    ''' The currently displayed <see cref="DER"/>, or Nothing if none is displayed.
     ''' </summary>
-    Private WithEvents myDER As entities.DER
+    Private WithEvents myDER As DER
     ''' <summary>
-    ''' The <see cref="entities.DER"/> displayed in this <see cref="ucDERTechnology"/>.
+    ''' The <see cref="DER"/> displayed in this <see cref="ucDERTechnology"/>.
     ''' </summary>
     ''' <value>If the incoming value is null, the binding source shows <see cref="NULL_DER"/> and the control is disabled. Incoming values will not be assigned if they are equal to the currently assigned value, by <see cref="Object.ReferenceEquals"/>.</value>
-    ''' <returns>The currently assigned <see cref="entities.DER"/>.</returns>
-    Public Property DER() As entities.DER
+    ''' <returns>The currently assigned <see cref="DER"/>.</returns>
+    Public Property DER() As DER
         Get
             Return myDER
         End Get
-        Set(value As entities.DER)
+        Set(value As DER)
             ' Assignment should not be redundant
             If Not value Is myDER Then
                 ' Set Value
@@ -40,7 +40,7 @@ Public Class ucDERTechnology : Inherits Common.GUI.MDTUserControl
     ''' Shared placeholder so the bindings always have a DER instance to read while none is
     ''' assigned; every panel uses this same object.
     ''' </summary>
-    Private Shared ReadOnly NULL_DER As entities.DER = New entities.DER(CType(Nothing, entities.MicrogridSizingCapability))
+    Private Shared ReadOnly NULL_DER As DER = New DER(CType(Nothing, MicrogridSizingCapability))
 
     Public Sub New()
 
@@ -147,7 +147,7 @@ Public Class ucDERTechnology : Inherits Common.GUI.MDTUserControl
 
     Private Sub SetFuelTypeText()
         ' With no DER, both the value and the text are cleared.
-        Dim fuel As entities.FuelType = myDER?.FuelType
+        Dim fuel As FuelType = myDER?.FuelType
         cddcFuelType.Value = fuel
         cddcFuelType.Text = fuel?.StringID
     End Sub

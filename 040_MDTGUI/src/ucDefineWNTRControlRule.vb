@@ -122,8 +122,8 @@ Public Class ucDefineWNTRControlRule
 		' One chooser serves all three grids and lists elements of the rule's network.
 		_nodeEditor.WaterNetwork = myRule.WaterNetwork
 
-        gridConditions.Cols.Item("Operator").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionOperators)("Name", Nothing)
-        gridConditions.Cols.Item("Relation").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionRelationEnum)("Name", Nothing)
+        gridConditions.Cols.Item("Operator").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionOperators)("Name")
+        gridConditions.Cols.Item("Relation").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionRelationEnum)("Name")
 
         gridConditions.Styles.Item("AndOrStyle").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionOperators)("Name", AddressOf TestIsNA)
         gridConditions.Styles.Item("NAOnlyStyle").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ConditionOperators)("Name", AddressOf TestIsNotNA)
@@ -557,10 +557,10 @@ Public Class ucDefineWNTRControlRule
 
     End Sub
     Private Shared Function TestIsNA(ByVal cVal As ConditionOperators) As Boolean
-        Return (cVal = ConditionOperators.NotApplicable)
+        Return (cVal = ConditionOperators.NA)
     End Function
     Private Shared Function TestIsNotNA(ByVal cVal As ConditionOperators) As Boolean
-        Return (cVal <> ConditionOperators.NotApplicable)
+        Return (cVal <> ConditionOperators.NA)
     End Function
 
     ''' <summary>
@@ -597,7 +597,7 @@ Public Class ucDefineWNTRControlRule
                         If cond.Attribute.EnumerationValues.IsNullOrEmpty Then
                             grid.Cols.Item(e.Col).DataMap = Nothing
                         Else
-                            Dim Map = CType(C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(cond.Attribute.ValueType, "Name", Nothing), Dictionary(Of Object, String))
+                            Dim Map = CType(C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(cond.Attribute.ValueType, "Name"), Dictionary(Of Object, String))
                             grid.Cols.Item(e.Col).DataMap = Map
                         End If
                     End If

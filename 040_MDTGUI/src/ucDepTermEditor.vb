@@ -89,13 +89,13 @@ Public Class ucDepTermEditor
     End Sub
 
     Public Overridable Function UpdateAllErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
 
 #If DEBUG Then
         ' The whole-dependency check runs only in DEBUG builds. Release builds show row errors
         ' alone.
-        If Not myDep Is Nothing AndAlso Not myDep.VerifyUsability(errLog) Then
-            Debug.Print(myDep.GetType().Name + " Invalid: " & errLog.ToStringDefault())
+        If Not myDep Is Nothing AndAlso myDep.VerifyUsability(errLog).HasErrors Then
+            Debug.Print(myDep.GetType().Name + " Invalid: " & errLog.ToString())
         End If
 #End If
 
@@ -250,7 +250,7 @@ Public Class ucDepTermEditor
         If myComplexOption IsNot Nothing Then
             ' The realization list is rebuilt from the option on every open, so the choices always
             ' follow the row's current variable.
-            Dim variableReals As New UIDObservableKeyedBindingList(Of IComplexOptionRealization)(myComplexOption.Enumerate(False), 0, SortType.Ascending)
+            Dim variableReals As New UIDObservableKeyedBindingList(Of IComplexOptionRealization)(myComplexOption.Enumerate(False), 0, SortType.Default)
             _realSelector.Realizations = variableReals
             Dim targetDisplay = myBoundRowItem.SuboptionDisplayName
             Dim targetReal As IComplexOptionRealization = Nothing
@@ -269,7 +269,7 @@ Public Class ucDepTermEditor
         Else
             Dim mySpecBase = TryCast(optionEntity, ISpecifiedBase)
             If mySpecBase IsNot Nothing Then
-                Dim mySpecificationList = New UIDObservableKeyedBindingListWithUndo(Of Specification)(mySpecBase.BaseSpecifications, 0, SortType.Ascending)
+                Dim mySpecificationList = New UIDObservableKeyedBindingListWithUndo(Of Specification)(mySpecBase.BaseSpecifications, 0, SortType.Default)
                 _specSelector.Specifications = mySpecificationList
                 ' SuboptionEntity must hold a Guid here. Nothing maps to Guid.Empty, and an id not
                 ' in the list leaves targetSpec as Nothing, which clears the selection.

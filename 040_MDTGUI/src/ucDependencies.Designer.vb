@@ -93,7 +93,7 @@ Partial Class ucDependencies
         '
         'NecessitationModelSuboptionDependencyBindingSource
         '
-        Me.NecessitationModelSuboptionDependencyBindingSource.DataSource = GetType(Global.TMO.NecessitationModelSuboptionDependency)
+        Me.NecessitationModelSuboptionDependencyBindingSource.DataSource = GetType(Global.DRANONO.NecessitationModelSuboptionDependency)
         '
         'ucDependencies
         '

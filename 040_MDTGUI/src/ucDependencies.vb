@@ -368,7 +368,7 @@ Public Class ucDependencies : Inherits MDTUserControl
             If TypeOf tOpt Is IComplexOption Then
                 Dim t = CType(tOpt, IComplexOption)
                 'A complex option contains multiple datum, which correspond to a possible selection in the drop down list. 
-                Dim rl As New UIDObservableKeyedBindingList(Of IComplexOptionRealization)(t.Enumerate(False), 0, SortType.Ascending)
+                Dim rl As New UIDObservableKeyedBindingList(Of IComplexOptionRealization)(t.Enumerate(False), 0, SortType.Default)
                 'Sets the realization drop down list to have items from the complex option.
                 _realSelector.Realizations = rl
                 Dim selectedRealStringID = selectedDep.SuboptionDisplayName
@@ -385,7 +385,7 @@ Public Class ucDependencies : Inherits MDTUserControl
                 _realSelector.SelectedRealization = currentSelectedReal
             ElseIf TypeOf tOpt Is ISpecifiedBase Then
                 Dim t = CType(tOpt, ISpecifiedBase)
-                Dim sl As New UIDObservableKeyedBindingListWithUndo(Of Specification)(t.BaseSpecifications, 0, SortType.Ascending)
+                Dim sl As New UIDObservableKeyedBindingListWithUndo(Of Specification)(t.BaseSpecifications, 0, SortType.Default)
                 'Sets the specifications list drop down to have items from the option's BaseSpecifications property.
                 _specSelector.Specifications = sl
                 'Checking for the selected dep's targetsuboption to grab the appropriate specification and selecting it in the drop down.

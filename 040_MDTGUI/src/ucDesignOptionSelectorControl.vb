@@ -9,19 +9,19 @@ Partial Public Class ucDesignOptionSelectorControl
 
 #Region "Events"
 
-    Public Event ChangedSelectedRealization As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event ChangedSelectedRealization As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectCheckBoxCheckChanged As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event SelectCheckBoxCheckChanged As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectorDoubleClick As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event SelectorDoubleClick As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectorMouseEnter As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event SelectorMouseEnter As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectorMouseHover As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event SelectorMouseHover As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectorMouseLeave As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
+    Public Event SelectorMouseLeave As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, EventArgs)
 
-    Public Event SelectorMouseUp As UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, MouseEventArgs)
+    Public Event SelectorMouseUp As Common.Events.UtilFuncs.EventHandler(Of ucDesignOptionSelectorControl, MouseEventArgs)
 
 #End Region 'Events
 

@@ -11,7 +11,7 @@ Partial Public Class ucDiagram
                 ' specification. Otherwise the spec is left as Nothing because none has been
                 ' chosen.
                 If t.Specifications.Count = 0 Then
-                    nodeTank = New Microgrid.GNode(t)
+                    nodeTank = New Microgrid.GNode(t, t.NullStatus)
                 ElseIf t.IsFixed Then
                     nodeTank = New Microgrid.GNode(t, t.NullStatus, t.Specifications(0))
                 Else
@@ -108,7 +108,7 @@ Partial Public Class ucDiagram
                 ' specification. Otherwise the spec is left as Nothing because none has been
                 ' chosen.
                 If t.Specifications.Count = 0 Then
-                    nodeTank = New Microgrid.GNode(t)
+                    nodeTank = New Microgrid.GNode(t, t.NullStatus)
                 ElseIf t.IsFixed Then
                     nodeTank = New Microgrid.GNode(t, t.NullStatus, t.Specifications(0))
                 Else

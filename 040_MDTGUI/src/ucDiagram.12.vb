@@ -172,22 +172,22 @@ Partial Public Class ucDiagram
 
                 Dim switchNode = Me.MakeMGNode(Of Switch, SwitchSpec, UnreliableOperableStatistics) _
                                (mgNode.MGNode, mgNode,
-                                    Function(rlz, ent) rlz.SwitchSpec(ent),
+                                    Function(rlz, ent) rlz.GetSwitchSpecification(ent),
                                     Function(rlz, ent) rlz.SwitchStatistics(ent),
                                     Function(e, v, r, sp, st) New SwitchDiagramNode(e, v, r, sp, st))
                 If switchNode IsNot Nothing Then Return switchNode
 
                 Dim meterNode = Me.MakeMGNode(Of Transformer, TransformerSpec, CapacityLimitedUnreliableOperablePowerflowStatistics) _
                                (mgNode.MGNode, mgNode,
-                                    Function(rlz, ent) rlz.TransformerSpec(ent),
+                                    Function(rlz, ent) rlz.GetTransformerSpecification(ent),
                                     Function(rlz, ent) rlz.TransformerStatistics(ent),
                                     Function(e, v, r, sp, st) New TransformerDiagramNode(e, v, r, sp, st))
                 If meterNode IsNot Nothing Then Return meterNode
 
                 Dim generatorNode = Me.MakeMGNode(Of DieselGenerator, DieselGeneratorSpec, FuelBasedGeneratorStatistics) _
                                  (mgNode.MGNode, mgNode,
-                                    Function(rlz, ent) rlz.DieselGeneratorSpec(ent),
-                                    Function(rlz, ent) rlz.DieselGeneratorStatistics(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).GetDieselGeneratorSpecification(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).DieselGeneratorStatistics(ent),
                                     Function(e, v, r, sp, st) New DieselGeneratorDiagramNode(e, v, r, sp, st))
                 If generatorNode IsNot Nothing Then Return generatorNode
 
@@ -203,64 +203,64 @@ Partial Public Class ucDiagram
 
                 Dim propaneGeneratorNode = Me.MakeMGNode(Of PropaneGenerator, PropaneGeneratorSpec, FuelBasedGeneratorStatistics) _
                                          (mgNode.MGNode, mgNode,
-                                            Function(rlz, ent) rlz.PropaneGeneratorSpec(ent),
-                                            Function(rlz, ent) rlz.PropaneGeneratorStatistics(ent),
+                                            Function(rlz, ent) rlz.BusRealization(ent.Bus).GetPropaneGeneratorSpecification(ent),
+                                            Function(rlz, ent) rlz.BusRealization(ent.Bus).PropaneGeneratorStatistics(ent),
                                             Function(e, v, r, sp, st) New PropaneGeneratorDiagramNode(e, v, r, sp, st))
                 If propaneGeneratorNode IsNot Nothing Then Return propaneGeneratorNode
 
                 Dim dieselTankNode = Me.MakeMGNode(Of DieselTank, DieselTankSpec, DieselTankStatistics) _
                                     (mgNode.MGNode, mgNode,
-                                       Function(rlz, ent) rlz.DieselTankSpec(ent),
+                                       Function(rlz, ent) rlz.GetDieselTankSpecification(ent),
                                        Function(rlz, ent) rlz.DieselTankStatistics(ent),
                                        Function(e, v, r, sp, st) New DieselTankDiagramNode(e, v, r, sp, st))
                 If dieselTankNode IsNot Nothing Then Return dieselTankNode
 
                 Dim propaneTankNode = Me.MakeMGNode(Of PropaneTank, PropaneTankSpec, PropaneTankStatistics) _
                                     (mgNode.MGNode, mgNode,
-                                       Function(rlz, ent) rlz.PropaneTankSpec(ent),
+                                       Function(rlz, ent) rlz.GetPropaneTankSpecification(ent),
                                        Function(rlz, ent) rlz.PropaneTankStatistics(ent),
                                        Function(e, v, r, sp, st) New PropaneTankDiagramNode(e, v, r, sp, st))
                 If propaneTankNode IsNot Nothing Then Return propaneTankNode
 
                 Dim ng_Generator = Me.MakeMGNode(Of NaturalGasGenerator, NaturalGasGeneratorSpec, FuelBasedGeneratorStatistics) _
                                  (mgNode.MGNode, mgNode,
-                                    Function(rlz, ent) rlz.NaturalGasGeneratorSpec(ent),
-                                    Function(rlz, ent) rlz.NaturalGasGeneratorStatistics(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).GetNaturalGasGeneratorSpecification(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).NaturalGasGeneratorStatistics(ent),
                                     Function(e, v, r, sp, st) New NaturalGasGeneratorDiagramNode(e, v, r, sp, st))
                 If ng_Generator IsNot Nothing Then Return ng_Generator
 
                 Dim solarNode = Me.MakeMGNode(Of SolarGenerator, SolarGeneratorSpec, RenewableGeneratorStatistics) _
                               (mgNode.MGNode, mgNode,
-                                 Function(rlz, ent) rlz.SolarGeneratorSpec(ent),
-                                 Function(rlz, ent) rlz.SolarGeneratorStatistics(ent),
+                                 Function(rlz, ent) rlz.BusRealization(ent.Bus).GetSolarGeneratorSpecification(ent),
+                                 Function(rlz, ent) rlz.BusRealization(ent.Bus).SolarGeneratorStatistics(ent),
                                  Function(e, v, r, sp, st) New SolarGeneratorDiagramNode(e, v, r, sp, st))
                 If solarNode IsNot Nothing Then Return solarNode
 
                 Dim batteryNode = Me.MakeMGNode(Of Battery, BatterySpec, BatteryStatistics) _
                                 (mgNode.MGNode, mgNode,
-                                   Function(rlz, ent) rlz.BatterySpec(ent),
-                                   Function(rlz, ent) rlz.BatteryStatistics(ent),
+                                   Function(rlz, ent) rlz.BusRealization(ent.Bus).GetBatterySpecification(ent),
+                                   Function(rlz, ent) rlz.BusRealization(ent.Bus).BatteryStatistics(ent),
                                    Function(e, v, r, sp, st) New BatteryDiagramNode(e, v, r, sp, st))
                 If batteryNode IsNot Nothing Then Return batteryNode
 
                 Dim windNode = Me.MakeMGNode(Of WindGenerator, WindGeneratorSpec, RenewableGeneratorStatistics) _
                              (mgNode.MGNode, mgNode,
-                                Function(rlz, ent) rlz.WindGeneratorSpec(ent),
-                                Function(rlz, ent) rlz.WindGeneratorStatistics(ent),
+                                Function(rlz, ent) rlz.BusRealization(ent.Bus).GetWindGeneratorSpecification(ent),
+                                Function(rlz, ent) rlz.BusRealization(ent.Bus).WindGeneratorStatistics(ent),
                                 Function(e, v, r, sp, st) New WindGeneratorDiagramNode(e, v, r, sp, st))
                 If windNode IsNot Nothing Then Return windNode
 
                 Dim hydroNode = Me.MakeMGNode(Of HydroGenerator, HydroGeneratorSpec, RenewableGeneratorStatistics) _
                               (mgNode.MGNode, mgNode,
-                                 Function(rlz, ent) rlz.HydroGeneratorSpec(ent),
-                                 Function(rlz, ent) rlz.HydroGeneratorStatistics(ent),
+                                 Function(rlz, ent) rlz.BusRealization(ent.Bus).GetHydroGeneratorSpecification(ent),
+                                 Function(rlz, ent) rlz.BusRealization(ent.Bus).HydroGeneratorStatistics(ent),
                                  Function(e, v, r, sp, st) New HydroGeneratorDiagramNode(e, v, r, sp, st))
                 If hydroNode IsNot Nothing Then Return hydroNode
 
                 Dim upsNode = Me.MakeMGNode(Of UninterruptiblePowerSupply, UPSSpec, BatteryStatistics) _
                             (mgNode.MGNode, mgNode,
-                               Function(rlz, ent) rlz.UPSSpec(ent),
-                               Function(rlz, ent) rlz.UPSBatteryStatistics(ent),
+                               Function(rlz, ent) rlz.BusRealization(ent.Bus).GetUPSSpecification(ent),
+                               Function(rlz, ent) rlz.BusRealization(ent.Bus).UPSStatistics(ent),
                                Function(e, v, r, sp, st) New UPSDiagramNode(e, v, r, sp, st))
                 If upsNode IsNot Nothing Then Return upsNode
 
@@ -276,8 +276,8 @@ Partial Public Class ucDiagram
 
                 Dim inverterNode = Me.MakeMGNode(Of Inverter, InverterSpec, UnreliableStatistics) _
                                  (mgNode.MGNode, mgNode,
-                                    Function(rlz, ent) rlz.InverterSpec(ent),
-                                    Function(rlz, ent) rlz.InverterStatistics(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).GetInverterSpecification(ent),
+                                    Function(rlz, ent) rlz.BusRealization(ent.Bus).InverterStatistics(ent),
                                     Function(e, v, r, sp, st) New InverterDiagramNode(e, v, r, sp, st))
                 If inverterNode IsNot Nothing Then Return inverterNode
 

@@ -535,7 +535,7 @@ Partial Public Class ucDiagram
     Private Function FindAllFragileComponents() As IEnumerable(Of IFragile)
         Return myMicrogrid.GatherAllFragileElements(Nothing)
     End Function
-    Private Function FindAllFailureElements() As IEnumerable(Of IUnreliable(Of Engineering.FailureMode))
+    Private Function FindAllFailureElements() As IEnumerable(Of IUnreliable(Of FailureMode))
         Return myMicrogrid.GatherAllFailureElements(Nothing)
     End Function
     Private Sub HighlightAllPathElements(ByVal pth As Path, ByVal color As Color, Optional ByVal pStyle As Drawing2D.DashStyle = Drawing2D.DashStyle.Solid)

@@ -178,8 +178,8 @@ Partial Public Class ucDiagram
 
         Dim scls As Type = Me.GetType
         Dim bnd As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-        Dim mth As Reflection.MethodInfo = scls.GetMethod("ScaleUp", bnd)
-        Dim mthRev As Reflection.MethodInfo = scls.GetMethod("ScaleDown", bnd)
+        Dim mth As System.Reflection.MethodInfo = scls.GetMethod("ScaleUp", bnd)
+        Dim mthRev As System.Reflection.MethodInfo = scls.GetMethod("ScaleDown", bnd)
         Dim u As New UndoableComplimentaryMethodCall(Me, mthRev, mth, {}, {}, "Scale up the diagram by 2%")
         UndoStack.Push(u)
 
@@ -197,8 +197,8 @@ Partial Public Class ucDiagram
 
         Dim scls As Type = Me.GetType
         Dim bnd As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
-        Dim mth As Reflection.MethodInfo = scls.GetMethod("ScaleUp", bnd)
-        Dim mthRev As Reflection.MethodInfo = scls.GetMethod("ScaleDown", bnd)
+        Dim mth As System.Reflection.MethodInfo = scls.GetMethod("ScaleUp", bnd)
+        Dim mthRev As System.Reflection.MethodInfo = scls.GetMethod("ScaleDown", bnd)
         Dim u As New UndoableComplimentaryMethodCall(Me, mth, mthRev, {}, {}, "Scale down the diagram by 2%")
         UndoStack.Push(u)
 
@@ -266,8 +266,8 @@ Partial Public Class ucDiagram
         ' Begin File Output...
         Dim writer As New StreamWriter("C:/temp/all_loads.csv")
         writer.Write(",")
-        For Each ms In mySite.Microgrids
-            For Each bus In ms.Busses
+        For Each mgOfSite As Microgrid In mySite.Microgrids
+            For Each bus In mgOfSite.Busses
                 For Each ls In bus.LoadSections
                     For Each lwt In ls.LoadDataSets
                         writer.Write(ls.StringID & "/" & lwt.StringID & ",")
@@ -280,11 +280,11 @@ Partial Public Class ucDiagram
         ' that many values, or the indexing throws.
         For i As Integer = 0 To 35039
             writer.Write(i.ToString() & ",")
-            For Each ms In mySite.Microgrids
-                For Each bus In ms.Busses
+            For Each mgOfSite As Microgrid In mySite.Microgrids
+                For Each bus In mgOfSite.Busses
                     For Each ls In bus.LoadSections
                         For Each lwt In ls.LoadDataSets
-                            writer.Write(lwt.LoadDataList(i).ToString() & ",")
+                            writer.Write(lwt.LoadDataList()(i).ToString() & ",")
                         Next
                     Next
                 Next
@@ -360,7 +360,7 @@ Partial Public Class ucDiagram
         Dim _undos As UndoPack = Nothing
         If _itemCnt > 1 Then _
             _undos = New UndoPack("Delete multiple items from " &
-                                  myMicrogrid.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Transaction)
+                                  myMicrogrid.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
 
         ' Deletion runs in a fixed order: links first, then nodes, then group boxes.
         For Each lnk In selLinks

@@ -372,7 +372,7 @@ Partial Public Class ucDiagram
             If link IsNot Nothing Then
                 Dim indicatorList As IReadOnlyList(Of DiagramIndicator) = link.DiagramIndicators
                 For Each indicator As DiagramIndicator In indicatorList
-                    If indicator.HitTest(pt) Then
+                    If indicator.ContainsPoint(pt) Then
                         Return o
                     End If
                 Next

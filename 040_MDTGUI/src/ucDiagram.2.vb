@@ -8,8 +8,8 @@ Imports C1.Win.C1SuperTooltip
 Imports Microsoft.VisualBasic.ApplicationServices
 Imports Northwoods.Go
 Imports DRANONO
-Imports TMO.TMOPersistency
-Imports TMO.UI.Controls
+Imports DRANONO.TMOPersistency
+Imports DRANONO.UI.Controls
 Imports MDT.GUI.My.Resources
 #End Region
 
@@ -209,7 +209,7 @@ Partial Public Class ucDiagram
     End If
     If Not _hintShown Then
       ' Anchored to the bus highlight button and closed after 10000 ms.
-      cstHints.Show("<p style=""font-size:18px;""><b>Try starting with a Bus!</b></p><b>* </b>Click with the mouse and drag onto the diagram", tsbHighlightBusses, 10000)
+      cstHints.Show("<p style=""font-size:18px;""><b>Try starting with a Bus!</b></p><b>* </b>Click with the mouse and drag onto the diagram", tsHighlights, New Point(tsbHighlightBusses.Bounds.Left, tsbHighlightBusses.Bounds.Bottom), 10000)
       _hintShown = True
     End If
   End Sub

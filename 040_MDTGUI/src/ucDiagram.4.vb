@@ -55,7 +55,7 @@ Partial Public Class ucDiagram
        Protected Overridable Sub AddMicrogridDesignOptionHandlers(mdo As MicrogridDesignOption)
 
            ' mdo
-           Util.AddAllAffiliatedValueEvents(mdo, Me)
+           UtilFuncs.AddAllAffiliatedValueEvents(mdo, Me)
            ' Items added or removed later reach the control through these option events. Items
            ' already present are hooked below by walking each collection.
            AddHandler mdo.ChangedColor, AddressOf mdo_ChangedColor
@@ -110,7 +110,7 @@ Partial Public Class ucDiagram
        Protected Overridable Sub RemoveMicrogridDesignOptionHandlers(mdo As MicrogridDesignOption)
 
            ' mdo
-           Util.RemoveAllAffiliatedValueEvents(mdo, Me)
+           UtilFuncs.RemoveAllAffiliatedValueEvents(mdo, Me)
            RemoveHandler mdo.ChangedColor, AddressOf mdo_ChangedColor
            RemoveHandler mdo.AddedBusDesignOption, AddressOf mdo_AddedBusDesignOption
            RemoveHandler mdo.AddedNode, AddressOf mdo_AddedNode

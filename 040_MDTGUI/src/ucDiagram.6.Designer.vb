@@ -31,7 +31,7 @@ Partial Public Class ucDiagram
     'show the following message manager if the used is attempting to edit the 
     '  diagram when it should not be able to be edited
     Protected Shared ReadOnly MMReadOnlyDiagram As New LogMessageManager(PROTO_PROVIDER, _
-                                                                         LogMessageManager.Style.ErrorNoOK, _
+                                                                         LogMessageManager.Style.OK, _
                                                                          New Size(450, 175), Nothing, _
                                                                          "The following messages were reported while attempting to edit the diagram:", _
                                                                          String.Empty, , , , _
@@ -40,14 +40,14 @@ Partial Public Class ucDiagram
     'show the following message manager if there are dangling assets that should not be
     '  there, or the user is potentially disconnecting assets
     Protected Shared ReadOnly MMDanglingAssets As New LogMessageManager(PROTO_PROVIDER, _
-                                                                        LogMessageManager.Style.WarningOKCancel, _
+                                                                        LogMessageManager.Style.OK_CANCEL, _
                                                                         New Size(500, 350), Nothing, String.Empty, _
                                                                         String.Empty, , , , _
                                                                         "Dangling Assets")
 
     'show if a complex option modification 
     Protected Shared ReadOnly MMDeleteComplex As New LogMessageManager(PROTO_PROVIDER, _
-                                                                       LogMessageManager.Style.WarningOKCancel, _
+                                                                       LogMessageManager.Style.OK_CANCEL, _
                                                                        New Size(450, 100), Nothing, _
                                                                        "The following messages were reported while attempting to delete an item from a complex option:", _
                                                                        , , , , _
@@ -55,7 +55,7 @@ Partial Public Class ucDiagram
 
     'show if there are factor errors when modifying the Site's UnitSystem property
     Protected Shared ReadOnly MMConvertValues As New LogMessageManager(PROTO_PROVIDER, _
-                                                                       LogMessageManager.Style.WarningOKCancel, _
+                                                                       LogMessageManager.Style.OK_CANCEL, _
                                                                        New Size(450, 100), Nothing, _
                                                                        "The following messages were reported while changing the unit system:", _
                                                                        , , , , _
@@ -327,7 +327,7 @@ Partial Public Class ucDiagram
     End Sub
 
     'define what to do when the microgrid moves a node group
-    Private Sub myMicrogrid_MovedNodeGroup(sender As Microgrid, args As Common.Events.ModifiedListWithUndoEventArgs(Of MicrogridNodeGroup)) Handles myMicrogrid.MovedNodeGroup
+    Private Sub myMicrogrid_MovedNodeGroup(sender As Microgrid, args As Common.Databinding.MovedListItemWithUndoEventArgs(Of MicrogridNodeGroup)) Handles myMicrogrid.MovedNodeGroup
         NeedsRebuild = True
         PushUndo(args)
     End Sub
@@ -348,7 +348,7 @@ Partial Public Class ucDiagram
     End Sub
 
     'define what to do when the microgrid moves a node group
-    Private Sub mySite_MovedNodeGroup(sender As Site, args As Common.Events.ModifiedListWithUndoEventArgs(Of SiteNodeGroup)) Handles mySite.MovedNodeGroup
+    Private Sub mySite_MovedNodeGroup(sender As Site, args As Common.Databinding.MovedListItemWithUndoEventArgs(Of SiteNodeGroup)) Handles mySite.MovedNodeGroup
         NeedsRebuild = True
         PushUndo(args)
     End Sub
@@ -406,8 +406,8 @@ Partial Public Class ucDiagram
     Private Sub myPRMSets_ChangedPowerflowType(sender As PRMSettings, args As Common.Events.ModifiedValueWithUndoEventArgs(Of PRMSettings.PowerflowTypeEnum)) _
         Handles myPRMSets.ChangedPowerflowType
 
-        ShowVoltageAreasTab = (args.NewValue <> PRMSettings.PowerflowTypeEnum.NoPowerflow)
-        ShowPathResistanceColumns = (args.NewValue <> PRMSettings.PowerflowTypeEnum.NoPowerflow)
+        ShowVoltageAreasTab = (args.NewValue <> PRMSettings.PowerflowTypeEnum.None)
+        ShowPathResistanceColumns = (args.NewValue <> PRMSettings.PowerflowTypeEnum.None)
     End Sub
 
     'make sure the checkbox gets displayed in the right place in the node locator toolstrip
@@ -565,8 +565,6 @@ Partial Public Class ucDiagram
     Private Class GridWaterNetPropertyWrapper
         Implements ISitePropertyProvider
 
-        Implements ISitePropertyContainer
-
 
         Private _Microgrid As Microgrid
 
@@ -579,15 +577,15 @@ Partial Public Class ucDiagram
             End Set
         End Property
 
-        Public Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) Implements ISitePropertyContainer.LoadPropertyEntries
+        Public Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) Implements ISitePropertyProvider.LoadPropertyEntries
             If Microgrid IsNot Nothing Then Microgrid.LoadPropertyEntries(pe, sr)
         End Sub
 
-        Public Sub LoadSinglePropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) Implements ISitePropertyProvider.LoadSinglePropertyEntries
+        Public Sub LoadSinglePropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing)
             If Microgrid IsNot Nothing Then Microgrid.LoadPropertyEntries(pe, sr)
         End Sub
 
-        Public Sub LoadBothPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) Implements ISitePropertyProvider.LoadBothPropertyEntries
+        Public Sub LoadBothPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing)
             Dim mgPE As PropertyEntry = pe.AddSubProperty("Microgrid", Microgrid, "", "", Nothing, Nothing, Nothing)
 
             Microgrid.LoadPropertyEntries(mgPE, Nothing)
@@ -773,7 +771,7 @@ Partial Public Class ucDiagram
         Next
 
         gvDiagram.Selection.AddRange(goObjsToSelect)
-        gvDiagram.RequestFocus()
+        gvDiagram.Focus()
     End Sub
 
     Private Sub SelectVoltageAreaItems(va As VoltageArea)

@@ -23,13 +23,13 @@ Partial Public Class ucDiagram
 
     Public Sub AddSiteHandlers()
         If Not mySite Is Nothing Then 'The site may not yet be defined
-            mySite.NodeGroups.ExecuteForEach(Sub(b) b.AddAllAffiliatedValueEvents(Me), 500)
+            Common.Threading.UtilFuncs.ExecuteForEach(Of SiteNodeGroup)(mySite.NodeGroups, Sub(b) UtilFuncs.AddAllAffiliatedValueEvents(b, Me), 500)
         End If
     End Sub
 
     Public Sub RemoveSiteHandlers()
         If Not mySite Is Nothing Then 'The site may not yet be defined
-            mySite.NodeGroups.ExecuteForEach(Sub(b) b.AddAllAffiliatedValueEvents(Me), 500)
+            Common.Threading.UtilFuncs.ExecuteForEach(Of SiteNodeGroup)(mySite.NodeGroups, Sub(b) UtilFuncs.RemoveAllAffiliatedValueEvents(b, Me), 500)
         End If
     End Sub
 
@@ -422,7 +422,7 @@ Partial Public Class ucDiagram
         ManageCommandDock()
         ResetPropertyTabsLayout()
         ' Path resistance columns are shown for every powerflow type except fast decoupled.
-        ShowPathResistanceColumns = (CType(myPRMSets.PowerflowType, PowerflowTypeEnum) <> PowerflowTypeEnum.FastDecoupled)
+        ShowPathResistanceColumns = (CType(myPRMSets.PowerflowType, PRMSettings.PowerflowTypeEnum) <> PRMSettings.PowerflowTypeEnum.DC)
         ccdControls.Controls.Add(cdtOverview)
         ccdControls.Controls.Clear()
         cdtpOverview.Visible = True

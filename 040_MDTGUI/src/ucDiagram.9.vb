@@ -3,7 +3,7 @@ Imports System.ComponentModel
 Imports System.Reflection
 Imports GO
 Imports DRANONO
-Imports TMO.UI
+Imports DRANONO.UI
 
 Imports MSG = System.Windows.Forms.MessageBox
 Imports RESP = System.Windows.Forms.DialogResult

@@ -28,8 +28,8 @@ Partial Public Class ucDiagram
 
 #Region "Fields"
 
-    '''<summary>The buildout configuration being evaluated.</summary>
-    Private WithEvents mySite As Site
+    ' mySite (WithEvents, the buildout configuration being evaluated) is declared with
+    ' myMicrogrid in ucDiagram.6.Designer.vb.
 
     ''' <summary>
     ''' Flag indicating something in error checking/warning for paths has changed.

@@ -241,12 +241,12 @@ Public Class ucDieselTankSelector
         End Get
         Set(value As IReadOnlyCollection(Of MicrogridDesignOption))
             ' An unchanged option list skips the handler churn and the rebuild.
-            If ItemListEquality(value, _includedOpts, Nothing) Then Exit Property
+            If Common.Collections.UtilFuncs.ItemListEquality(value, _includedOpts, Nothing) Then Exit Property
             ' Handlers are detached before the set is cleared; otherwise the old options would
             ' keep calling RebuildCallback.
             Me.RemoveAllMGDesOptHandlers()
             Me._includedOpts.Clear()
-            CopyTo(value, _includedOpts)
+            Common.Collections.UtilFuncs.CopyTo(value, _includedOpts)
             Me.AddAllMGDesOptHandlers()
             Me.RebuildTankGrid()
         End Set

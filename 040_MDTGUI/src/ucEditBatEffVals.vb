@@ -13,18 +13,12 @@ Public Class ucEditBatEffVals
     ''' <summary>
     ''' Shared, so all instances report cancelled changes through the same manager.
     ''' </summary>
-    Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK _
-                                                        , size:=New Size(500, 125), _
-                                                        numRows:=-1, showDetail:=False, showDetailButton:=True, _
-                                                         msg:="Property Change Canceled")
+    Protected Shared ReadOnly MMPropChangeCanceled As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Property Change Canceled")
 
     ''' <summary>
     ''' Shared by all instances and used for both efficiency lists.
     ''' </summary>
-    Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO _
-                                                        , size:=New Size(500, 125), showDetail:=False, showDetailButton:=True, _
-                                                         msg:="Property Change Verification Needed", _
-                                                         longmsg:="Would you like to continue with the change?")
+    Protected Shared ReadOnly MMPropChangeCheck As New LogMessageManager(PROTO_PROVIDER, Common.GUI.Util.GraphicalMessageManager.Style.YES_NO, New Size(500, 125), Nothing, "", "Would you like to continue with the change?", -1, True, False, "Property Change Verification Needed")
 
 #End Region  'Traps
 
@@ -144,12 +138,12 @@ Public Class ucEditBatEffVals
     End Sub
 
     Private Sub myBatSpec_AfterChangingChargingEfficiency(sender As BatterySpec, args As Common.Events.ModifyingListValueEventArgs(Of Double)) Handles myBatSpec.AfterChangingChargingEfficiency
-        Call UtilFuncs.DisplayChangeVerification(Of Double)(args, MMPropChangeCheck)
+        Call UtilFuncs.DisplayChangeVerification(args, MMPropChangeCheck)
     End Sub
 
 
     Private Sub myBatSpec_AfterChangingDischargingEfficiency(sender As BatterySpec, args As Common.Events.ModifyingListValueEventArgs(Of Double)) Handles myBatSpec.AfterChangingDischargingEfficiency
-        Call UtilFuncs.DisplayChangeVerification(Of Double)(args, MMPropChangeCheck)
+        Call UtilFuncs.DisplayChangeVerification(args, MMPropChangeCheck)
     End Sub
 
     Private Sub myBatSpec_ChangedChargingEfficiency(sender As BatterySpec, args As Common.Events.ModifiedListValueWithUndoEventArgs(Of Double)) Handles myBatSpec.ChangedChargingEfficiency
@@ -165,14 +159,14 @@ Public Class ucEditBatEffVals
     ''' Respond to the change being canceled
     ''' </summary>
     Private Sub myBatSpec_ChangeChargingEfficiencyCanceled(sender As BatterySpec, args As Common.Events.ModifyListValueCanceledEventArgs(Of Double)) Handles myBatSpec.ChangeChargingEfficiencyCanceled
-        Call UtilFuncs.DisplayCancellationReasons(Of Double)(args, MMPropChangeCanceled, True)
+        Call UtilFuncs.DisplayCancellationReasons(args, MMPropChangeCanceled, True)
     End Sub
 
     ''' <summary>
     ''' Respond to the change being canceled
     ''' </summary>
     Private Sub myBatSpec_ChangeDischargingEfficiencyCanceled(sender As BatterySpec, args As Common.Events.ModifyListValueCanceledEventArgs(Of Double)) Handles myBatSpec.ChangeDischargingEfficiencyCanceled
-        Call UtilFuncs.DisplayCancellationReasons(Of Double)(args, MMPropChangeCanceled, True)
+        Call UtilFuncs.DisplayCancellationReasons(args, MMPropChangeCanceled, True)
     End Sub
 
     ''' <summary>

@@ -294,7 +294,7 @@ Partial Public Class ucEditFragilityCurves
             Dim h2 As Hazard = ucSelHaz.Selection
             If h2 Is Nothing Then h2 = New NullHazard
             ' Atomic, so adding under the new hazard and removing the old key undo as one step.
-            Dim pack As New UndoPack("Change Hazard for " & fc.GetTypeAndIDString & " from """ & If(h1.IsNull, "None", h1.StringID) & """ to " & If(h2.IsNull, "None", h2.StringID), ICompoundUndoable.BehaviorType.Atomic)
+            Dim pack As New UndoPack("Change Hazard for " & fc.GetTypeAndIDString & " from """ & If(h1.IsNull, "None", h1.StringID) & """ to " & If(h2.IsNull, "None", h2.StringID), ICompoundUndoable.BehaviorType.Sequential)
             With myFragile.FragilityCurves
                 ' The curve object stays the same and only its key changes. Without this, the
                 ' Removed handler would drop the curve from the grid list and strip its event
@@ -819,7 +819,7 @@ Partial Public Class ucEditFragilityCurves
         MyBase.New()
         ' Insertion order keeps rows in the order the curves were added, since the grid itself
         ' does not sort.
-        myFragCurves = New UIDObservableKeyedBindingListWithUndo(Of FragilityCurve)(4, Common.Collections.SortType.Insertion)
+        myFragCurves = New UIDObservableKeyedBindingListWithUndo(Of FragilityCurve)(4, Common.Collections.SortType.Default)
         ucDistEdit = New ucEditDistribution
         ucSelHaz = New ucHazardSelector()
 

@@ -239,7 +239,7 @@ Public Class ucEditHazards
 
   Private Overloads Function GetEntityNameString() As String
     If myDBT Is Nothing Then Return String.Empty
-    Return GetTypeAndIDString(myDBT)
+    Return Common.Entities.UtilFuncs.GetTypeAndIDString(myDBT)
   End Function
 
   Private Sub entity_AfterChangingProp(Of T)(
@@ -467,12 +467,12 @@ Public Class ucEditHazards
   End Sub
 
   Private Sub DeleteSelectedItems(e As KeyEventArgs, Optional undos As Undoing.IUndoPack = Nothing, Optional wholeRowsOnly As Boolean = False)
-    Dim dbtPtrn = GetTypeAndIDString(myDBT)
+    Dim dbtPtrn = Common.Entities.UtilFuncs.GetTypeAndIDString(myDBT)
     e.Handled = (UtilFuncs.DeleteSelectedItems(gridHazards, myDBT.Hazards, EachWordUpper(GetTypeName(Of Hazard)("Name")), _
                                                dbtPtrn, undos, wholeRowsOnly) > 0)
   End Sub
   Private Sub PasteSelectedItemsFromClipboard(e As KeyEventArgs)
-    Dim dbtPtrn = GetTypeAndIDString(myDBT)
+    Dim dbtPtrn = Common.Entities.UtilFuncs.GetTypeAndIDString(myDBT)
     UtilFuncs.PasteItemsFromClipboard(myDBT.Hazards, gridHazards, True, EachWordUpper(GetTypeName(Of Hazard)("Name")),
                                       dbtPtrn, MMPasteErrors)
     ' Paste is always marked handled, whether or not anything was pasted.
@@ -594,13 +594,13 @@ Public Class ucEditHazards
       Dim errLog As New Logging.Log
       ' A DBT with no hazards yields an empty log.
       For i = 0 To dbt.Hazards.Count - 1
-        dbt.Hazards(i).VerifyUsability(GetTypeAndIDString(dbt), errLog)
+        dbt.Hazards(i).VerifyUsability(Common.Entities.UtilFuncs.GetTypeAndIDString(dbt), errLog)
       Next
       Return errLog
     End Function
 
     Public Function Test(haz As Hazard) As Logging.Log
-      Return haz.VerifyUsability(GetTypeAndIDString(_dbt), Nothing)
+      Return haz.VerifyUsability(Common.Entities.UtilFuncs.GetTypeAndIDString(_dbt), Nothing)
     End Function
 
     Public Overrides Function TestEntry(entry As Wizard.GUI.WizardTreeEntry) As Logging.Log

@@ -104,8 +104,8 @@ Partial Public Class ucEditMGConstraints
     Public Overridable Function NavigateTo(ByVal pData As Object) As Boolean
         Dim dat As Pair(Of String, UtilFuncs.BasicNavigation)
 
-        dat = TryCast(pData, Pair(Of String, UtilFuncs.BasicNavigation))
-        If dat Is Nothing Then Return False
+        If Not TypeOf pData Is Pair(Of String, UtilFuncs.BasicNavigation) Then Return False
+        dat = DirectCast(pData, Pair(Of String, UtilFuncs.BasicNavigation))
 
         Dim objDat As UtilFuncs.ObjectNavigation = TryCast(dat.Second, UtilFuncs.ObjectNavigation)
         If objDat Is Nothing Then Return False
@@ -179,7 +179,7 @@ Partial Public Class ucEditMGConstraints
 
             ' One map is shared by every grid, and the enum's "Name" is used as the displayed
             ' text.
-            Dim stiffDict As Common.Collections.Dictionary(Of ResponseFunction.StiffnessLevel, String) = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ResponseFunction.StiffnessLevel)("Name", Nothing)
+            Dim stiffDict As Common.Collections.Dictionary(Of ResponseFunction.StiffnessLevel, String) = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ResponseFunction.StiffnessLevel)("Name")
             Me.gridCostMetrics.Cols.Item("SingleValueLimitStiffness").DataMap = stiffDict
             Me.gridLoadMetrics.Cols.Item("SingleValueLimitStiffness").DataMap = stiffDict
             Me.gridFuelMetrics.Cols.Item("SingleValueLimitStiffness").DataMap = stiffDict
@@ -192,7 +192,7 @@ Partial Public Class ucEditMGConstraints
             Me.gridMissionMetrics.Cols.Item("SingleValueLimitStiffness").DataMap = stiffDict
             Me.gridSummary.Cols.Item("SingleValueLimitStiffness").DataMap = stiffDict
 
-            Dim ImpTypeDict As Common.Collections.Dictionary(Of ImprovementType, String) = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name", Nothing)
+            Dim ImpTypeDict As Common.Collections.Dictionary(Of ImprovementType, String) = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
             Me.gridCostMetrics.Cols.Item("ImprovementType").DataMap = ImpTypeDict
             Me.gridLoadMetrics.Cols.Item("ImprovementType").DataMap = ImpTypeDict
             Me.gridFuelMetrics.Cols.Item("ImprovementType").DataMap = ImpTypeDict

@@ -46,14 +46,14 @@ Partial Public Class ucEditMGConstraints
   Private Shared ReadOnly CON_PROP_DESC As Common.Collections.IDictionary(Of String, String) = New Common.Collections.Dictionary(Of String, String) From {
                                                                                   {NameOf(MicrogridConstraint.IsSelected), "Whether or not this metric is selected for inclusion in the model."},
                                                                                   {NameOf(MicrogridConstraint.Units), "The units that describe the value of this metric."},
-                                                                                  {NameOf(MicrogridLoadConstraint.PhaseCol), MicrogridLoadConstraint.PhaseDescription},
+                                                                                  {"PhaseCol", MicrogridLoadConstraint.PhaseDescription},
                                                                                   {NameOf(MicrogridConstraint.ImprovementType), "The direction of improvement for the metric."},
                                                                                   {NameOf(MicrogridConstraint.SingleValueLimit), "The worst acceptable value for this metric."},
                                                                                   {NameOf(MicrogridConstraint.SingleValueObjective), "The goal value of this metric."},
                                                                                   {NameOf(MicrogridConstraint.SingleValueRelativeImportance), "The importance of this metrics satisfaction relative to all other metrics."},
                                                                                   {NameOf(MicrogridConstraint.SingleValueLimitStiffness), "The rigidity that should be applied to the limit."},
-                                                                                  {NameOf(MicrogridLoadConstraint.LoadTierCol), MicrogridLoadConstraint.LoadTierDescription},
-                                                                                  {NameOf(SiteMissionConstraint.MissionCol), SiteMissionConstraint.MissionDescription}
+                                                                                  {"LoadTierCol", MicrogridLoadConstraint.LoadTierDescription},
+                                                                                  {"MissionCol", SiteMissionConstraint.MissionDescription}
                                                                                   }
 #End Region
 #Region "Metric Creation"
@@ -97,7 +97,7 @@ Partial Public Class ucEditMGConstraints
 
     ' Penetration aims at a target value rather than at an extreme, unlike the other renewable
     ' metrics.
-    RegisterMGCon(Of MDT.PRM.AverageRenewablePenetrationConstraint)(RENEW_CON_TYPES, Driver.Units.Percent.ToUnitString(), DRANONO.ImprovementType.SeekValue)
+    RegisterMGCon(Of MDT.PRM.AverageRenewablePenetrationConstraint)(RENEW_CON_TYPES, Driver.Units.Percent.ToUnitString(), DRANONO.ImprovementType.SEEK_VALUE)
     RegisterMGCon(Of MDT.PRM.AverageEnergySuppliedByRenewables)(RENEW_CON_TYPES, Driver.Units.Percent.ToUnitString(), DRANONO.ImprovementType.Maximize)
     RegisterMGCon(Of MDT.PRM.AverageRenewableEnergySpilledConstraint)(RENEW_CON_TYPES, Driver.Units.KilowattHour.ToUnitString(), DRANONO.ImprovementType.Minimize)
     RegisterMGCon(Of MDT.PRM.AverageRenewableEnergySpilledPercentageConstraint)(RENEW_CON_TYPES, Driver.Units.Percent.ToUnitString(), DRANONO.ImprovementType.Minimize)
@@ -164,7 +164,7 @@ Partial Public Class ucEditMGConstraints
       ' Several selected metrics share one UndoPack with SingleStepUndo, so one undo restores all
       ' of them together. The count in the description is the selection size, and that size
       ' includes any Nothing entries.
-      Dim op = New UndoPack($"Remove {Common.Util.UtilFuncs.MakePluralPhrase("metric", items, False, True)} from the model.", ICompoundUndoable.BehaviorType.SingleStepUndo)
+      Dim op = New UndoPack($"Remove {Common.Util.UtilFuncs.MakePluralPhrase("metric", items, False, True)} from the model.", ICompoundUndoable.BehaviorType.Sequential)
       For Each it In selItems
         ' Nothing entries are skipped and are not counted as deleted.
         If it Is Nothing Then Continue For

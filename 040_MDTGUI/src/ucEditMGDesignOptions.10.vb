@@ -618,7 +618,7 @@ Partial Public Class ucEditMGDesignOptions
         ' it in the bus option's list, with every change recorded in the one pack.
         Dim pack2 As New UndoPack("Copy all selected items from " & bat.GetTypeAndIDString & _
                                       " down to all batteries below.",
-                                      ICompoundUndoable.BehaviorType.OnlyAtEnd)
+                                      ICompoundUndoable.BehaviorType.Sequential)
 
         ' Each kind of value is copied only when the selection spans its column. A selection
         ' covering only the notes column copies just the notes.

@@ -37,7 +37,7 @@ Partial Public Class ucEditMGDesignOptions
         ' Every copy call and setter below is handed this pack, so all changes from one click are
         ' recorded together and undone as a single step. The text names the source row so the undo
         ' entry shows where the values came from.
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + diesGen.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + diesGen.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         ' A setting is copied when its column lies anywhere inside the selected span, so one wide
         ' selection copies several settings in one click. With the selection covering columns 3 to
@@ -115,7 +115,7 @@ Partial Public Class ucEditMGDesignOptions
 
         ' One pack per click, as in the diesel handler, so a single undo reverts every propane
         ' item touched.
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + pGen.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + pGen.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of PropaneGeneratorSpec, PropaneGenerator)(bdoOption.PropaneGenerators, iPGenIndex, True, undos)
@@ -178,7 +178,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim iGenIndex As Integer = bdoOption.Inverters.IndexOf(selInverter)
 
         ' One pack per click, so a single undo reverts every inverter touched.
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + selInverter.GetTypeAndIDString + " down to all inverters below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + selInverter.GetTypeAndIDString + " down to all inverters below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of InverterSpec, Inverter)(bdoOption.Inverters, iGenIndex, True, undos)
@@ -232,7 +232,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim bdoOption As BusDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of BusDesignOption)((Me.gridBusOpts))
         Dim iGenIndex As Integer = bdoOption.NaturalGasGenerators.IndexOf(natGas)
 
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + natGas.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + natGas.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of NaturalGasGeneratorSpec, NaturalGasGenerator)(bdoOption.NaturalGasGenerators, iGenIndex, True, undos)
@@ -291,7 +291,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim bdoOption As BusDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of BusDesignOption)((Me.gridBusOpts))
         Dim iGenIndex As Integer = bdoOption.SolarGenerators.IndexOf(solar)
 
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + solar.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + solar.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of SolarGeneratorSpec, SolarGenerator)(bdoOption.SolarGenerators, iGenIndex, True, undos)
@@ -355,7 +355,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim iGenIndex As Integer = bdoOption.UninterruptiblePowerSupplies.IndexOf(ups)
 
         ' One pack per click, so a single undo reverts every UPS touched.
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + ups.GetTypeAndIDString + " down to all UPSs below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + ups.GetTypeAndIDString + " down to all UPSs below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of UPSSpec, UninterruptiblePowerSupply)(bdoOption.UninterruptiblePowerSupplies, iGenIndex, True, undos)
@@ -413,7 +413,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim bdoOption As BusDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of BusDesignOption)((Me.gridBusOpts))
         Dim iGenIndex As Integer = bdoOption.WindGenerators.IndexOf(wind)
 
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + wind.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + wind.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of WindGeneratorSpec, WindGenerator)(bdoOption.WindGenerators, iGenIndex, True, undos)
@@ -477,7 +477,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim bdoOption As BusDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of BusDesignOption)((Me.gridBusOpts))
         Dim iGenIndex As Integer = bdoOption.HydroGenerators.IndexOf(hydro)
 
-        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + hydro.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.StopOnFailure)
+        Dim undos As New Common.Undoing.UndoPack("Copy all selected items from " + hydro.GetTypeAndIDString + " down to all generators below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selRange.c1 <= iSpecCol AndAlso selRange.c2 >= iSpecCol Then
             CopySpecsDown(Of HydroGeneratorSpec, HydroGenerator)(bdoOption.HydroGenerators, iGenIndex, True, undos)

@@ -60,7 +60,7 @@ Partial Public Class ucEditMGDesignOptions
 
             ' Every write below passes this pack, including the helper calls, so all changes from
             ' one copy-down are recorded together in it.
-            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all tanks below.", ICompoundUndoable.BehaviorType.Simple)
+            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all tanks below.", ICompoundUndoable.BehaviorType.Sequential)
 
             ' A column is copied only when its index lies inside the selected column range c1..c2.
             ' A wide selection copies every listed column it spans, and a single cell copies just
@@ -113,7 +113,7 @@ Partial Public Class ucEditMGDesignOptions
             ' source keeps its values, and a last-row source changes nothing in these loops.
             Dim start As Integer = des.PropaneTanks.IndexOf(tbu)
 
-            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all tanks below.", ICompoundUndoable.BehaviorType.Simple)
+            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all tanks below.", ICompoundUndoable.BehaviorType.Sequential)
 
             If sel.c1 <= specCol AndAlso sel.c2 >= specCol Then CopySpecsDown(Of PropaneTankSpec, PropaneTank)(des.PropaneTanks, start, True, ut)
             If sel.c1 <= blSpecCol AndAlso sel.c2 >= blSpecCol Then CopyBaselineSpecDown(Of PropaneTankSpec, PropaneTank)(des.PropaneTanks, start, ut)
@@ -167,7 +167,7 @@ Partial Public Class ucEditMGDesignOptions
             ' Only lines after the source's index in des.Lines are written by the loops below.
             Dim start As Integer = des.Lines.IndexOf(tbu)
 
-            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all lines below.", ICompoundUndoable.BehaviorType.Simple)
+            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all lines below.", ICompoundUndoable.BehaviorType.Sequential)
 
             If sel.c1 <= specCol AndAlso sel.c2 >= specCol Then CopySpecsDown(Of LineSpec, Line)(des.Lines, start, True, ut)
             If sel.c1 <= blSpecCol AndAlso sel.c2 >= blSpecCol Then CopyBaselineSpecDown(Of LineSpec, Line)(des.Lines, start, ut)
@@ -238,7 +238,7 @@ Partial Public Class ucEditMGDesignOptions
             ' below.
             Dim start As Integer = des.Switches.IndexOf(tbu)
 
-            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all switches below.", ICompoundUndoable.BehaviorType.Simple)
+            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all switches below.", ICompoundUndoable.BehaviorType.Sequential)
 
             If sel.c1 <= specCol AndAlso sel.c2 >= specCol Then CopySpecsDown(Of SwitchSpec, Switch)(des.Switches, start, True, ut)
             If sel.c1 <= blSpecCol AndAlso sel.c2 >= blSpecCol Then CopyBaselineSpecDown(Of SwitchSpec, Switch)(des.Switches, start, ut)
@@ -292,7 +292,7 @@ Partial Public Class ucEditMGDesignOptions
             ' loop below.
             Dim start As Integer = des.Transformers.IndexOf(tbu)
 
-            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all transformers below.", ICompoundUndoable.BehaviorType.Simple)
+            Dim ut As New UndoPack("Copy all selected items from " & tbu.GetTypeAndIDString() & " down to all transformers below.", ICompoundUndoable.BehaviorType.Sequential)
 
             If sel.c1 <= specCol AndAlso sel.c2 >= specCol Then CopySpecsDown(Of TransformerSpec, Transformer)(des.Transformers, start, True, ut)
             If sel.c1 <= blSpecCol AndAlso sel.c2 >= blSpecCol Then CopyBaselineSpecDown(Of TransformerSpec, Transformer)(des.Transformers, start, ut)

@@ -125,8 +125,8 @@ Partial Public Class ucEditMGDesignOptions
 	''' goes to NavigateToItem.
 	''' </summary>
 	Public Overridable Function NavigateTo(pData As Object) As Boolean
-		Dim itemData = TryCast(pData, Pair(Of String, BasicNavigation))
-		If itemData IsNot Nothing Then
+		If TypeOf pData Is Pair(Of String, BasicNavigation) Then
+			Dim itemData = DirectCast(pData, Pair(Of String, BasicNavigation))
 			Dim tgt = TryCast(itemData.Second, ObjectNavigation)
 			Exit Function
 		End If

@@ -443,7 +443,7 @@ Partial Public Class ucEditMGDesignOptions
         AddHandler opt.AddedTabooRealization, AddressOf entity_ChangedProp_ForErrors
         AddHandler opt.RemovedTabooRealization, AddressOf entity_ChangedProp_ForErrors
 
-        Using frmEdit As New frmDesignOptRealizations(opt,, subformUtil)
+        Using frmEdit As New frmDesignOptRealizations(opt, Nothing, subformUtil)
             ' The restore is in Finally so the control's undo stack is re-enabled even if the
             ' dialog throws.
             Dim wasEn As Boolean = UndoStack.Enabled

@@ -138,7 +138,7 @@ Partial Public Class ucEditMGDesignOptions
         Else
             ' The allowed sections join the option's own load sections with those of its bus, so
             ' either owner's sections can be assigned.
-            Dim allowedLoadSects = UtilFuncs.MakeMultiCollectionView(Of ILoadSection)(
+            Dim allowedLoadSects = Common.Collections.UtilFuncs.MakeMultiCollectionView(Of ILoadSection)(
                 busOpt.LoadSections, busOpt.Bus.LoadSections)
             _sectSelector.AllowedSections = allowedLoadSects
             ' The owner column is shown because the list mixes sections from two owners.
@@ -339,7 +339,7 @@ Partial Public Class ucEditMGDesignOptions
                 ' restores the whole previous tank set, not one add or removal at a time.
                 Dim pack = New UndoPack("Change the diesel tanks of " &
                                            dgen.GetTypeAndIDString(),
-                                        Common.Undoing.ICompoundUndoable.BehaviorType.Simple)
+                                        Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
                 ' The list is cleared before the selections are added, so it ends up holding
                 ' exactly what is checked in the editor. An empty selection leaves the generator
@@ -403,7 +403,7 @@ Partial Public Class ucEditMGDesignOptions
                 ' restores the whole previous tank set.
                 Dim pack = New UndoPack("Change the propane tanks of " &
                                             pgen.GetTypeAndIDString(),
-                                        Common.Undoing.ICompoundUndoable.BehaviorType.Simple)
+                                        Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
                 ' Clearing first makes the list match the editor's selections exactly. With
                 ' nothing selected, the generator is left with no propane tanks.

@@ -148,7 +148,7 @@ Partial Public Class ucEditWNConstraints
 #End Region
 
     Public Overridable Function UpdateRowErrorIndicators(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         UpdateRowErrorIndicators(ctpCostMetrics, gridCostMetrics, errLog)
         UpdateRowErrorIndicators(ctpLoadMetrics, gridLoadMetrics, errLog)
         ' Summary rows get their own markers, but their log is not merged into errLog.
@@ -187,12 +187,12 @@ Partial Public Class ucEditWNConstraints
         If Not Me.DesignMode Then
             ' One map per enum is shared by all three grids so the same values display with the
             ' same names.
-            Dim stiffnessMap As Dictionary(Of DRANONO.ResponseFunction.StiffnessLevel, String) = GetEnumDataMap(Of DRANONO.ResponseFunction.StiffnessLevel)("Name", Nothing)
+            Dim stiffnessMap As Dictionary(Of DRANONO.ResponseFunction.StiffnessLevel, String) = GetEnumDataMap(Of DRANONO.ResponseFunction.StiffnessLevel)("Name")
             gridCostMetrics.Cols("SingleValueLimitStiffness").DataMap = stiffnessMap
             gridLoadMetrics.Cols("SingleValueLimitStiffness").DataMap = stiffnessMap
             gridSummary.Cols("SingleValueLimitStiffness").DataMap = stiffnessMap
 
-            Dim improvementMap As Dictionary(Of DRANONO.ImprovementType, String) = GetEnumDataMap(Of DRANONO.ImprovementType)("Name", Nothing)
+            Dim improvementMap As Dictionary(Of DRANONO.ImprovementType, String) = GetEnumDataMap(Of DRANONO.ImprovementType)("Name")
             gridCostMetrics.Cols("ImprovementType").DataMap = improvementMap
             gridLoadMetrics.Cols("ImprovementType").DataMap = improvementMap
             gridSummary.Cols("ImprovementType").DataMap = improvementMap
@@ -616,7 +616,7 @@ Partial Public Class ucEditWNConstraints
         ' ByRef lets the first call create the list. Every registered prototype uses single-value
         ' evaluation.
         If into Is Nothing Then into = New BindingList(Of WaterNetworkConstraint.Prototype)
-        into.Add(New WaterNetworkConstraint.Prototype(conTy, conName, units, impType, DRANONO.ResponseFunction.EvaluationModeEnum.SingleValue))
+        into.Add(New WaterNetworkConstraint.Prototype(conTy, conName, units, impType, DRANONO.ResponseFunction.EvaluationModeEnum.Internal))
     End Sub
 
     Private Shared Sub RegisterSiteCon(Of ConT)(ByRef into As BindingList(Of SiteConstraint.Prototype), ByVal units As String, ByVal impType As DRANONO.ImprovementType)
@@ -624,7 +624,7 @@ Partial Public Class ucEditWNConstraints
         Dim conName As String = GetDisplayName(conTy, "DisplayName")
 
         If into Is Nothing Then into = New BindingList(Of SiteConstraint.Prototype)
-        into.Add(New SiteConstraint.Prototype(conTy, conName, units, impType, DRANONO.ResponseFunction.EvaluationModeEnum.SingleValue))
+        into.Add(New SiteConstraint.Prototype(conTy, conName, units, impType, DRANONO.ResponseFunction.EvaluationModeEnum.Internal))
     End Sub
 
 #Region " SUMMARY GO TO OBJECT "

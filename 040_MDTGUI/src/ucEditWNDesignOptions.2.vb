@@ -111,7 +111,7 @@ Partial Public Class ucEditWNDesignOptions
         cddcTankSpecs.DropDownForm = _tSpecEditor
         cddcPumpSpecs.DropDownForm = _pmpSpecEditor
 
-        gridPumps.Cols("InitialStatus").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of LinkStatusEnum)("Name", Nothing)
+        gridPumps.Cols("InitialStatus").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WNTRSettings.LinkStatusEnum)("Name")
 
         'let drop-down editors be used in these grids
         DirectCast(gridPipes.Cols("FirstNodeCol"), RowCol).Editor = cddcPipeNodes

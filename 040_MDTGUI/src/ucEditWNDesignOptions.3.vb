@@ -30,20 +30,20 @@ Partial Public Class ucEditWNDesignOptions
         AddAllListChangeEvents(wdo, Me, New String() {"WaterPump", "WaterValve", "WaterPipe", "WaterJunction", "WaterReservoir", "WaterStorageTank"})
 
         'deal with added/removed children
-        AddHandler wdo.AddedWaterPump, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))(AddressOf wdo_AddedPump)
+        AddHandler wdo.AddedWaterPump, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))(AddressOf wdo_AddedPump)
         ' Children added or removed later get their handlers attached or detached through these
         ' events, so the loops below only need to cover children present now.
-        AddHandler wdo.RemovedWaterPump, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))(AddressOf wdo_RemovedPump)
-        AddHandler wdo.AddedWaterValve, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))(AddressOf wdo_AddedValve)
-        AddHandler wdo.RemovedWaterValve, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))(AddressOf wdo_RemovedValve)
-        AddHandler wdo.AddedWaterPipe, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))(AddressOf wdo_AddedPipe)
-        AddHandler wdo.RemovedWaterPipe, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))(AddressOf wdo_RemovedPipe)
-        AddHandler wdo.AddedWaterStorageTank, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))(AddressOf wdo_AddedTank)
-        AddHandler wdo.RemovedWaterStorageTank, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))(AddressOf wdo_RemovedTank)
-        AddHandler wdo.AddedWaterJunction, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))(AddressOf wdo_AddedJunction)
-        AddHandler wdo.RemovedWaterJunction, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))(AddressOf wdo_RemovedJunction)
-        AddHandler wdo.AddedWaterReservoir, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterReservoir))(AddressOf wdo_AddedReservoir)
-        AddHandler wdo.RemovedWaterReservoir, New EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterReservoir))(AddressOf wdo_RemovedReservoir)
+        AddHandler wdo.RemovedWaterPump, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPump))(AddressOf wdo_RemovedPump)
+        AddHandler wdo.AddedWaterValve, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))(AddressOf wdo_AddedValve)
+        AddHandler wdo.RemovedWaterValve, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterValve))(AddressOf wdo_RemovedValve)
+        AddHandler wdo.AddedWaterPipe, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))(AddressOf wdo_AddedPipe)
+        AddHandler wdo.RemovedWaterPipe, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterPipe))(AddressOf wdo_RemovedPipe)
+        AddHandler wdo.AddedWaterStorageTank, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))(AddressOf wdo_AddedTank)
+        AddHandler wdo.RemovedWaterStorageTank, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterStorageTank))(AddressOf wdo_RemovedTank)
+        AddHandler wdo.AddedWaterJunction, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))(AddressOf wdo_AddedJunction)
+        AddHandler wdo.RemovedWaterJunction, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterJunction))(AddressOf wdo_RemovedJunction)
+        AddHandler wdo.AddedWaterReservoir, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterReservoir))(AddressOf wdo_AddedReservoir)
+        AddHandler wdo.RemovedWaterReservoir, New Common.Events.UtilFuncs.EventHandler(Of WaterNetworkDesignOption, ModifiedListWithUndoEventArgs(Of WaterReservoir))(AddressOf wdo_RemovedReservoir)
 
         'add handlers to all realizations
         AddRealizationHandlers(wdo)
@@ -331,10 +331,10 @@ Partial Public Class ucEditWNDesignOptions
         ' Starts after the fixed header rows, which hold no bound item.
         Dim iFirst As Integer = g.Fixed
         For i As Integer = iFirst To g.Count - 1
-            Dim o As Object = g(i).GetBoundRowItem(Of Object)()
+            Dim o As Object = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of Object)(g(i))
             If o IsNot Nothing AndAlso o Is item Then
                 cdt.SelectedTab = tp
-                grid.SelectAndScrollToRow(o)
+                UtilFuncs.SelectAndScrollToRow(grid, o)
                 Return True
             End If
         Next
@@ -361,10 +361,10 @@ Partial Public Class ucEditWNDesignOptions
     Private Sub AddRealizationHandlers(ByVal toWDO As WaterNetworkDesignOption)
         If toWDO Is Nothing Then Return
 
-        AddHandler toWDO.AddedTabooRealization, New EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
+        AddHandler toWDO.AddedTabooRealization, New Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
         AddHandler toWDO.AfterAddingTabooRealization, AddressOf Me.entity_AfterChangingProp(Of IComplexOption)
         AddHandler toWDO.AddTabooRealizationCanceled, AddressOf Me.entity_ChangePropCanceled(Of IComplexOption)
-        AddHandler toWDO.RemovedTabooRealization, New EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
+        AddHandler toWDO.RemovedTabooRealization, New Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
         AddHandler toWDO.AfterRemovingTabooRealization, AddressOf Me.entity_AfterChangingProp(Of IComplexOption)
         AddHandler toWDO.RemoveTabooRealizationCanceled, AddressOf Me.entity_ChangePropCanceled(Of IComplexOption)
     End Sub
@@ -374,10 +374,10 @@ Partial Public Class ucEditWNDesignOptions
 
         ' RemoveHandler matches a delegate by target and method, so this new delegate still
         ' removes the one added in AddRealizationHandlers.
-        RemoveHandler toWDO.AddedTabooRealization, New EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
+        RemoveHandler toWDO.AddedTabooRealization, New Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
         RemoveHandler toWDO.AfterAddingTabooRealization, AddressOf Me.entity_AfterChangingProp(Of IComplexOption)
         RemoveHandler toWDO.AddTabooRealizationCanceled, AddressOf Me.entity_ChangePropCanceled(Of IComplexOption)
-        RemoveHandler toWDO.RemovedTabooRealization, New EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
+        RemoveHandler toWDO.RemovedTabooRealization, New Common.Events.UtilFuncs.EventHandler(Of IComplexOption, ModifiedListWithUndoEventArgs(Of String))(AddressOf wdo_AddedRemovedTabooRealization)
         RemoveHandler toWDO.AfterRemovingTabooRealization, AddressOf Me.entity_AfterChangingProp(Of IComplexOption)
         RemoveHandler toWDO.RemoveTabooRealizationCanceled, AddressOf Me.entity_ChangePropCanceled(Of IComplexOption)
     End Sub

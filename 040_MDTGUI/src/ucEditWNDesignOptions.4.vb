@@ -148,7 +148,7 @@ Partial Public Class ucEditWNDesignOptions
 #Region " Helpers "
 
     Private Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         errLog.Merge(UpdateRowErrors(Of WaterNetworkDesignOption)(gridDesOpts, AddressOf MyDataTester.Test, True))
         TestRowErrors(Of WaterPipe)(errLog, Nothing, gridPipes, cdtpPipes, AddressOf MyDataTester.Test)
         TestRowErrors(Of WaterPump)(errLog, Nothing, gridPumps, cdtpPumps, AddressOf MyDataTester.Test)
@@ -271,7 +271,7 @@ Partial Public Class ucEditWNDesignOptions
         Dim grid As C1FlexGrid = TryCast(sender, C1FlexGrid)
         If grid IsNot Nothing Then
 
-            C1Common.UtilFuncs.HandleAllToolTip(grid, Me._descPropMap(grid), toolTip, , e)
+            C1Common.UtilFuncs.HandleAllToolTip(grid, Me._descPropMap(grid), toolTip, 13, e)
 
         End If
 
@@ -283,7 +283,7 @@ Partial Public Class ucEditWNDesignOptions
         ' The generic property tooltip takes precedence. The EnumeratedSize text is used only when
         ' it did not handle the position.
         If grid IsNot Nothing AndAlso
-            Not C1Common.UtilFuncs.HandleAllToolTip(grid, Me._descPropMap(grid), toolTip, , e) Then
+            Not C1Common.UtilFuncs.HandleAllToolTip(grid, Me._descPropMap(grid), toolTip, 13, e) Then
 
             Dim bigIntColIndex As Integer = grid.Cols("EnumeratedSize").Index
             Dim ht As HitTestInfo = grid.HitTest(e.Location)

@@ -22,11 +22,7 @@ Partial Public Class ucEditWNDesignOptions
 
 #End Region 'Fields
 
-#Region "Properties"
-
-    Private Property myWaterNet As WaterNetwork
-
-#End Region 'Properties
+    ' myWaterNet (WithEvents) is declared in ucEditWNDesignOptions.vb.
 
 #Region "Event Handlers"
 

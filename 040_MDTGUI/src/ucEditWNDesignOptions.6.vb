@@ -152,7 +152,7 @@ Partial Public Class ucEditWNDesignOptions
         ' Every assignment below goes into this one pack, so the whole copy is undone as a single
         ' step. Building the description calls GetTypeAndIDString, so a bound reservoir must be
         ' selected here.
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selReservoir.GetTypeAndIDString() & " down to all reservoirs below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selReservoir.GetTypeAndIDString() & " down to all reservoirs below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         ' A column is copied only when it lies inside the selected column range. Example: with
         ' BaseHead at column 3, a selection of columns 2..4 copies it and a selection of 4..6 does
@@ -186,7 +186,7 @@ Partial Public Class ucEditWNDesignOptions
         ' every junction receives the values.
         Dim junctionIndex As Integer = designOption.Junctions.IndexOf(selJunction)
 
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selJunction.GetTypeAndIDString() & " down to all junctions below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selJunction.GetTypeAndIDString() & " down to all junctions below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         ' Emitter
         If selectionRange.c1 <= colEmitter AndAlso selectionRange.c2 >= colEmitter Then
@@ -231,7 +231,7 @@ Partial Public Class ucEditWNDesignOptions
         ' it in that list.
         Dim tankIndex As Integer = designOption.Tanks.IndexOf(selTank)
 
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selTank.GetTypeAndIDString() & " down to all tanks below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selTank.GetTypeAndIDString() & " down to all tanks below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selectionRange.c1 <= tankSpecCol AndAlso selectionRange.c2 >= tankSpecCol Then
             UtilFuncs.CopySpecsDown(Of WaterStorageTankSpec, WaterStorageTank)(designOption.Tanks, tankIndex, True, undoPack)
@@ -286,7 +286,7 @@ Partial Public Class ucEditWNDesignOptions
         Dim designOption As WaterNetworkDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of WaterNetworkDesignOption)(gridDesOpts)
         Dim valveIndex As Integer = designOption.Valves.IndexOf(selValve)
 
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selValve.GetTypeAndIDString() & " down to all valves below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selValve.GetTypeAndIDString() & " down to all valves below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selectionRange.c1 <= valveSpecCol AndAlso selectionRange.c2 >= valveSpecCol Then
             UtilFuncs.CopySpecsDown(Of WaterValveSpec, WaterValve)(designOption.Valves, valveIndex, True, undoPack)
@@ -339,7 +339,7 @@ Partial Public Class ucEditWNDesignOptions
         ' changed.
         Dim pipeIndex As Integer = designOption.Pipes.IndexOf(selPipe)
 
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selPipe.GetTypeAndIDString() & " down to all pipes below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selPipe.GetTypeAndIDString() & " down to all pipes below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selectionRange.c1 <= pipeSpecCol AndAlso selectionRange.c2 >= pipeSpecCol Then
             UtilFuncs.CopySpecsDown(Of WaterPipeSpec, WaterPipe)(designOption.Pipes, pipeIndex, True, undoPack)
@@ -411,7 +411,7 @@ Partial Public Class ucEditWNDesignOptions
         ' -1, every pump receives the values.
         Dim pumpIndex As Integer = designOption.Pumps.IndexOf(selPump)
 
-        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selPump.GetTypeAndIDString() & " down to all pumps below.", Common.Undoing.ICompoundUndoable.BehaviorType.OrderedAllOrNone)
+        Dim undoPack As Common.Undoing.UndoPack = New Common.Undoing.UndoPack("Copy all selected items from " & selPump.GetTypeAndIDString() & " down to all pumps below.", Common.Undoing.ICompoundUndoable.BehaviorType.Sequential)
 
         If selectionRange.c1 <= pumpSpecCol AndAlso selectionRange.c2 >= pumpSpecCol Then
             UtilFuncs.CopySpecsDown(Of WaterPumpSpec, WaterPump)(designOption.Pumps, pumpIndex, True, undoPack)

@@ -133,7 +133,7 @@ Partial Public Class ucEditWNDesignOptions
         ''' <summary>
         ''' Same row tagging as ErrorTest, applied to the to-do results.
         ''' </summary>
-        Public Shared Function TaskTest(entry As WizardTreeEntry, ByVal wn As WaterNetwork) As Log
+        Public Shared Overloads Function TaskTest(entry As WizardTreeEntry, ByVal wn As WaterNetwork) As Log
             Dim result As New Log
 
             For curOptNum As Integer = 0 To wn.DesignOptions.Count - 1

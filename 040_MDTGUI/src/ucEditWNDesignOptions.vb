@@ -39,42 +39,17 @@ Partial Public Class ucEditWNDesignOptions
     Private WithEvents myWaterNet As WaterNetwork
 
     ' undoable sorting
-    Private _optSortUndo As UndoableSort(Of WaterNetworkDesignOption),
-            _pipeSortUndo As UndoableSort(Of WaterPipe),
-            _reservoirSortUndo As UndoableSort(Of WaterReservoir),
-            _tankSortUndo As UndoableSort(Of WaterStorageTank),
-            _junctionSortUndo As UndoableSort(Of WaterJunction),
-            _valveSortUndo As UndoableSort(Of WaterValve),
-            _pumpSortUndo As UndoableSort(Of WaterPump)
+    ' The element grids' sort-undo slots are declared in ucEditWNDesignOptions.5.vb.
+    Private _optSortUndo As UndoableSort(Of WaterNetworkDesignOption)
 
-#Region "Edit Button Fields"
-    '
-    ' Edit buttons
-    '
-    Private ReadOnly _pSpecEditor As ucPipeSpecSelector,
-                    _tSpecEditor As ucTankSpecSelector,
-                    _vSpecEditor As ucValveSpecSelector,
-                    _pmpSpecEditor As ucPumpSpecSelector,
-                    _fmEditor As ucEditFailureModes,
-                    _fcEditor As ucEditFragilityCurves,
-                    _pipeNodeEditor As ucWaterNodeSelector
-#End Region
+' The edit-button editors and the note binders are declared (and created) in ucEditWNDesignOptions.7.vb.
 
-#Region "Note Display/Edit Fields"
-    ' fields for NoteDisplayEditor objects
-    Private ReadOnly _descPropMap As Dictionary(Of C1.Win.C1FlexGrid.C1FlexGrid, IReadOnlyDictionary(Of String, String)),
-        _notesBinders As List(Of FlexGridNoteEditorTie)
-#End Region
 
 #End Region
 
 #Region "Properties"
 
-    ''' <summary>
-    ''' An auto-property with no setter logic, so it stays Nothing until a caller assigns it and
-    ''' anything it is given is accepted as is.
-    ''' </summary>
-    Friend Overloads Property SubformUtilities() As SubformUtilities
+    ' SubformUtilities is declared in ucEditWNDesignOptions.2.vb.
 
 #End Region
 

@@ -88,7 +88,7 @@ Partial Class ucGenerateWindData
         '
         'DataGeneratorConfigBindingSource
         '
-        Me.DataGeneratorConfigBindingSource.DataSource = GetType(MDT.GUI.DataGeneratorConfig)
+        Me.DataGeneratorConfigBindingSource.DataSource = GetType(Global.MDT.DataGeneratorConfig)
         '
         'lblMean
         '

@@ -101,7 +101,7 @@ Partial Class ucGeneratorData
         '
         'DataGeneratorConfigBindingSource
         '
-        Me.DataGeneratorConfigBindingSource.DataSource = GetType(MDT.GUI.DataGeneratorConfig)
+        Me.DataGeneratorConfigBindingSource.DataSource = GetType(Global.MDT.DataGeneratorConfig)
         '
         'lblStdDev
         '

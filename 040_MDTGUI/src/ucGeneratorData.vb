@@ -199,7 +199,7 @@ Public Class ucGeneratorData
 		' The fixed year and day 1 only serve to format the month name. The day of month comes
 		' from the ordinal.
 		Dim thedate = New Date(2023, MonthOfYear, 1)
-		Dim strDayOfMonth As String = UtilFuncs.ToOrdinal(DayOfMonth)
+		Dim strDayOfMonth As String = Common.Util.UtilFuncs.ToOrdinal(DayOfMonth)
 
         labMonth.Text = thedate.ToString("MMMM") & " " & strDayOfMonth
     End Sub

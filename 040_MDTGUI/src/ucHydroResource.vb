@@ -68,7 +68,7 @@ Public Class ucHydroResource
 
         End Set
     End Property
-    Private Shared ReadOnly NULL_SECTION As New HydroResource(Nothing)
+    Private Shared ReadOnly NULL_SECTION As New HydroResource()
 
     Protected Shared ReadOnly MMImportFailed As New LogMessageManager(PROTO_PROVIDER, GraphicalMessageManager.Style.OK, New Drawing.Size(500, 125), Nothing, "", "", -1, True, False, "CSV Import Failed")
 
@@ -120,7 +120,7 @@ Public Class ucHydroResource
 
         If myHydroResource Is Nothing Then Return MyBase.ProcessKeyPreview(m)
 
-        Dim dat As ObservableBindingListWithUndo(Of Double) = myHydroResource.HydroData
+        Dim dat As ObservableBindingListWithUndo(Of Double) = myHydroResource.LoadDataList
         If dat.Count = 0 Then Return MyBase.ProcessKeyPreview(m)
 
         ' The first column after the fixed ones is TimePeriod, so the data index is Col - Fixed -
@@ -210,7 +210,7 @@ Public Class ucHydroResource
     End Sub
     Private Sub ReloadDataChart()
 
-        Me.chrtRecData.Data.Points = myHydroResource.HydroData.Count
+        Me.chrtRecData.Data.Points = myHydroResource.LoadDataList.Count
         Me.chrtRecData.Data.Series = 1
 
         Me.chrtRecData.AxisY.Max = 1.1
@@ -372,8 +372,8 @@ Public Class ucHydroResource
                     , myHydroResource.AfterChangingStringID _
                     , myHydroResource.AfterChangingIntervalUnits _
                     , myHydroResource.AfterChangingPeriodUnits _
-                    , myHydroResource.AfterChangingResourceDataList _
-                    , myHydroResource.AfterChangingResourceDataListItem
+                    , myHydroResource.AfterChangingLoadDataList _
+                    , myHydroResource.AfterChangingLoadDataListItem
 
         entity_AfterChangingProp(sender, args)
 
@@ -463,12 +463,12 @@ Public Class ucHydroResource
     ''' <summary>
     ''' The data column is unbound, so the grid has to be repainted to show the new values.
     ''' </summary>
-    Private Sub myHydroResource_ChangedResourceDataList(ByVal sender As SiteDataResource, ByVal args As ModifiedValueWithUndoEventArgs(Of ObservableBindingListWithUndo(Of Double))) Handles myHydroResource.ChangedResourceDataList
+    Private Sub myHydroResource_ChangedResourceDataList(sender As Object, args As EventArgs) Handles myHydroResource.ChangedLoadDataList
         Me.gridData.Invalidate()
         _needsChartReload = True
     End Sub
 
-    Private Sub myHydroResource_ChangedResourceDataListItem(ByVal sender As SiteDataResource, ByVal args As ModifiedListValueWithUndoEventArgs(Of Double)) Handles myHydroResource.ChangedResourceDataListItem
+    Private Sub myHydroResource_ChangedResourceDataListItem(sender As Object, args As EventArgs) Handles myHydroResource.ChangedLoadDataListItem
         Me.gridData.Invalidate()
         _needsChartReload = True
     End Sub
@@ -483,7 +483,7 @@ Public Class ucHydroResource
 #Region "Nested classes"
     ''' <summary>
     ''' A grid row that holds no value itself. It reads and writes one element of
-    ''' HydroResource.HydroData at _index.
+    ''' HydroResource.LoadDataList at _index.
     ''' </summary>
     Public Class HydroDataRow
 
@@ -497,7 +497,7 @@ Public Class ucHydroResource
                 ' With no resource this returns -1. When col is not below the data count it
                 ' returns 0. Otherwise it returns the element at _index, whichever col was given.
                 If HydroResource Is Nothing Then Return -1.0
-                Dim res As ObservableBindingListWithUndo(Of Double) = HydroResource.HydroData
+                Dim res As ObservableBindingListWithUndo(Of Double) = HydroResource.LoadDataList
                 If col >= res.Count Then Return 0.0
                 Return res(_index)
             End Get
@@ -509,7 +509,7 @@ Public Class ucHydroResource
         Default Public WriteOnly Property Item(ByVal col As Integer, ByVal undos As IUndoPack) As Double
             Set(value As Double)
                 If HydroResource IsNot Nothing Then _
-                    HydroResource.HydroData(_index, undos) = value
+                    HydroResource.LoadDataList.Item(_index, undos) = value
             End Set
         End Property
 

@@ -10,9 +10,9 @@ Public Class ucMSCInvestmentOutput
 
 #Region " Private Data "
 
-    Private myContInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Ascending)
-    Private myDERInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Ascending)
-    Private myWindInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Ascending)
+    Private myContInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Default)
+    Private myDERInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Default)
+    Private myWindInvestments As UIDObservableKeyedBindingList(Of MSCInvestmentOutput) = New UIDObservableKeyedBindingList(Of MSCInvestmentOutput)(8, SortType.Default)
     ''' <summary>
     ''' One empty list shared by every instance and all three grids; nothing in this class ever adds
     ''' to it.

@@ -107,11 +107,11 @@ Public Class ucMSCOutput
 #End Region
 
 #Region "Properties"
-  Public Overrides Property ViewManager() As ResultViewManager
+  Public Overrides Property ViewManager() As DRANONO.ResultViewManager
     Get
       Return MyBase.ViewManager
     End Get
-    Set(ByVal value As ResultViewManager)
+    Set(ByVal value As DRANONO.ResultViewManager)
       ' Unhook from the current manager's solver before replacing it, so a replaced solver no
       ' longer posts status updates to this view.
       If (TypeOf myViewMgr?.MainSolverRunInfo?.Solver Is MicrogridSizingSolver) Then

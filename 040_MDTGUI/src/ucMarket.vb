@@ -73,7 +73,7 @@ Public Class ucMarket
     ''' <summary>
     ''' A placeholder bound to MarketBindingSource whenever Market is Nothing.
     ''' </summary>
-    Private Shared ReadOnly NULL_MARKET As New MDT.Market(Nothing)
+    Private Shared ReadOnly NULL_MARKET As New MDT.Market(CType(Nothing, MicrogridSizingCapability))
     Protected Shared ReadOnly MMRemoveFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Deletion Failed")
     Protected Shared ReadOnly MMAddFailed As New LogMessageManager(MDTUserControl.PROTO_PROVIDER, Style.OK, New Size(500, 125), Nothing, "", "", -1, True, False, "Addition Failed")
 
@@ -185,9 +185,9 @@ Public Class ucMarket
 
             ' Enum columns display names rather than raw values. One month map is shared by every
             ' StartMonth and EndMonth column.
-            gridDemandRates.Cols("DemandType").DataMap = GetEnumDataMap(Of DemandTypeEnum)("Name", Nothing)
-            gridElectricityRates.Cols("DemandPeriod").DataMap = GetEnumDataMap(Of DemandPeriodEnum)("Name", Nothing)
-            Dim monthDM As Dictionary(Of MonthEnum, String) = GetEnumDataMap(Of MonthEnum)("Name", Nothing)
+            gridDemandRates.Cols("DemandType").DataMap = GetEnumDataMap(Of DemandTypeEnum)("Name")
+            gridElectricityRates.Cols("DemandPeriod").DataMap = GetEnumDataMap(Of DemandPeriodEnum)("Name")
+            Dim monthDM As Dictionary(Of MonthEnum, String) = GetEnumDataMap(Of MonthEnum)("Name")
             gridElectricityRates.Cols("StartMonth").DataMap = monthDM
             gridElectricityRates.Cols("EndMonth").DataMap = monthDM
             gridDemandRates.Cols("StartMonth").DataMap = monthDM
@@ -196,11 +196,11 @@ Public Class ucMarket
             gridNaturalGasPrices.Cols("EndMonth").DataMap = monthDM
             gridElectricityMarketPrices.Cols("StartMonth").DataMap = monthDM
             gridElectricityMarketPrices.Cols("EndMonth").DataMap = monthDM
-            gridElectricityMarketPrices.Cols("DayType").DataMap = GetEnumDataMap(Of DayTypeEnum)("Name", Nothing)
+            gridElectricityMarketPrices.Cols("DayType").DataMap = GetEnumDataMap(Of DayTypeEnum)("Name")
 
             ' Start hours use the enum's Name text, while end hours use its ShortName text.
-            Dim hourOfDayNamedDM As Dictionary(Of HourEnum, String) = GetEnumDataMap(Of HourEnum)("Name", Nothing)
-            Dim hourOfDayDM As Dictionary(Of HourEnum, String) = GetEnumDataMap(Of HourEnum)("ShortName", Nothing)
+            Dim hourOfDayNamedDM As Dictionary(Of HourEnum, String) = GetEnumDataMap(Of HourEnum)("Name")
+            Dim hourOfDayDM As Dictionary(Of HourEnum, String) = GetEnumDataMap(Of HourEnum)("ShortName")
 
             gridElectricityMarketPrices.Cols("StartHour").DataMap = hourOfDayNamedDM
             gridElectricityMarketPrices.Cols("EndHour").DataMap = hourOfDayDM

@@ -658,7 +658,7 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 		Dim currMission As Mission = gridMissions.GetSelectedBoundRowItem(Of Mission)()
 		' An UndoPack is built only for more than one deletion, e.g. "Delete 3 items from
 		' ...". A single deletion passes Nothing to DeleteEntity.
-		If toDelete.Count > 1 Then undo = New UndoPack("Delete " & toDelete.Count & " items from " & currMission.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.CombineByMSecDelta)
+		If toDelete.Count > 1 Then undo = New UndoPack("Delete " & toDelete.Count & " items from " & currMission.GetTypeAndIDString(), ICompoundUndoable.BehaviorType.Sequential)
 		For Each n In toDelete
 			n.DeleteEntity(undo)
 		Next
@@ -710,7 +710,7 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 		Else
 			Dim dropReps As List(Of MissionNodeDropRep) = TryCast(e.Data.GetData("DropNodes"), List(Of MissionNodeDropRep))
 			If dropReps IsNot Nothing Then
-				Dim undoPack As New UndoPack("Drop multiple nodes onto mission diagram.", ICompoundUndoable.BehaviorType.CombineByMSecDelta)
+				Dim undoPack As New UndoPack("Drop multiple nodes onto mission diagram.", ICompoundUndoable.BehaviorType.Sequential)
 				For Each dr As MissionNodeDropRep In dropReps
 					dr.DoDrop(Me, e, undoPack)
 				Next

@@ -47,8 +47,8 @@ Partial Public Class ucParamStudy
     ' Spec grid sort undo
     Private _specSortUndo As UndoableSort(Of Specification)
 
-    Private WithEvents _variableSelections As New UIDObservableKeyedBindingListWithUndo(Of VariableSelection)(8, SortType.Unsorted)
-    Private WithEvents _complexVariableSelections As New UIDObservableKeyedBindingListWithUndo(Of ComplexVariableSelection)(8, SortType.Unsorted)
+    Private WithEvents _variableSelections As New UIDObservableKeyedBindingListWithUndo(Of VariableSelection)(8, SortType.Default)
+    Private WithEvents _complexVariableSelections As New UIDObservableKeyedBindingListWithUndo(Of ComplexVariableSelection)(8, SortType.Default)
 #End Region
 
 #Region "PROPERTIES"
@@ -350,7 +350,7 @@ Partial Public Class ucParamStudy
 
         ' Get all base realizations for the selected option
         Dim realizations As UIDObservableKeyedBindingListWithUndo(Of IComplexOptionRealization) = _
-            New UIDObservableKeyedBindingListWithUndo(Of IComplexOptionRealization)(vs.DesignOption.Enumerate(False), 0, SortType.Unsorted)
+            New UIDObservableKeyedBindingListWithUndo(Of IComplexOptionRealization)(vs.DesignOption.Enumerate(False), 0, SortType.Default)
         ' Add the selection menu to the drop down
         _currentRealizationEditor.Realizations = realizations
 
@@ -990,7 +990,7 @@ Partial Public Class ucParamStudy
                 realizations = _
                     New UIDObservableKeyedBindingList(Of IComplexOptionRealization)(dsgnOpt.Enumerate(False),
                                                                                     0,
-                                                                                    SortType.Unsorted)
+                                                                                    SortType.Default)
                 RebindGrid(Me.gridRealizations, realizations, EMPTY_REALIZATION_SRC, AddressOf list_SortApplied)
             End If
         End If

@@ -90,15 +90,15 @@ Public Class ucPreDefLoadList
         'Remove water demand tab (until that is fully implemented)
         tcPreDefLoads.TabPages.Remove(tpDemand)
 
-        ' Reloads run from Application.Idle rather than from the watcher events, so a burst of
+        ' Reloads run from System.Windows.Forms.Application.Idle rather than from the watcher events, so a burst of
         ' file events only sets a flag and the folder is read once when the UI goes idle.
-        AddHandler Application.Idle, AddressOf application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
 
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        ' Application.Idle is a shared event, so without this removal it would keep calling into
+        ' System.Windows.Forms.Application.Idle is a shared event, so without this removal it would keep calling into
         ' this control after disposal.
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
         ' Dropping the reference also detaches the WithEvents handlers from the microgrid.
         myMicrogrid = Nothing
     End Sub

@@ -278,8 +278,8 @@ Public Class ucPropaneTankSelector
         Dim hasNodes As Boolean = False
         ' The header row is added only if some option has tanks, so an empty branch is never
         ' shown.
-        For Each d In Me._includedOpts
-            If d.PropaneTanks.Count > 0 Then
+        For Each dOpt As MicrogridDesignOption In Me._includedOpts
+            If dOpt.PropaneTanks.Count > 0 Then
                 hasNodes = True
                 Exit For
             End If
@@ -292,12 +292,12 @@ Public Class ucPropaneTankSelector
         currRow += 1
 
         'Start adding strings for each option
-        For Each d In Me._includedOpts
+        For Each dOpt As MicrogridDesignOption In Me._includedOpts
             ' Options without tanks get no name row.
-            If d.PropaneTanks.Count = 0 Then Continue For
-            Me.AddLabelRow(currRow, initDepth + 1, d.StringID)
+            If dOpt.PropaneTanks.Count = 0 Then Continue For
+            Me.AddLabelRow(currRow, initDepth + 1, dOpt.StringID)
             currRow += 1
-            currRow += Me.AddTankRows(currRow, initDepth + 2, d.PropaneTanks)
+            currRow += Me.AddTankRows(currRow, initDepth + 2, dOpt.PropaneTanks)
         Next
 
     End Sub

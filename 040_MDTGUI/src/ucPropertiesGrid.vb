@@ -291,7 +291,7 @@ Public Class ucPropertiesGrid
             t = seps.First
             If Not String.IsNullOrEmpty(t) Then ApplySingleFilter(t)
             For i As Integer = 1 To seps.Count - 1
-                t = seps.Item(i)
+                t = seps(i)
                 If Not String.IsNullOrEmpty(t) Then ApplySubsequentFilter(t)
             Next
         Finally
@@ -349,7 +349,7 @@ Public Class ucPropertiesGrid
 
     Private Shared Sub MakeParentsVisible(ofRow As Row)
         If Not ofRow.Visible OrElse Not ofRow.IsNode Then Return
-        Dim prnt As Node = ofRow.Node.Parent
+        Dim prnt As C1.Win.C1FlexGrid.Node = ofRow.Node.Parent
         If prnt IsNot Nothing Then
             prnt.Row.Visible = True
             MakeParentsVisible(prnt.Row)
@@ -362,7 +362,7 @@ Public Class ucPropertiesGrid
     ''' </summary>
     Private Shared Sub MakeChildrenVisible(ofRow As Row, Optional recursive As Boolean = True)
         If Not ofRow.Visible OrElse Not ofRow.IsNode Then Return
-        For Each curN As Node In ofRow.Node.Nodes
+        For Each curN As C1.Win.C1FlexGrid.Node In ofRow.Node.Nodes
             Dim rwCol As Row = curN.Row
             If Not rwCol.Visible Then
                 rwCol.Visible = True
@@ -384,7 +384,7 @@ Public Class ucPropertiesGrid
     ''' </summary>
     Private Function IsChildOfVisible(r As Row) As Boolean
         If Not r.IsNode Then Return False
-        Dim n As Node = r.Node
+        Dim n As C1.Win.C1FlexGrid.Node = r.Node
         If n.Parent Is Nothing Then Return False
         Return n.Parent.Row.Visible
     End Function
@@ -394,14 +394,24 @@ Public Class ucPropertiesGrid
     ''' String.Equals, so case must match and non-string data never matches. When no node matches,
     ''' the second item is the deepest node that did match, or Nothing.
     ''' </summary>
-    Private Function FindRow(rowPth As String) As (Boolean, Node)
+    ''' <summary>The nodes of the properties grid that have no parent, in row order.</summary>
+    Private Function TopLevelNodes() As C1.Win.C1FlexGrid.Node()
+        Dim result As New System.Collections.Generic.List(Of C1.Win.C1FlexGrid.Node)()
+        For r As Integer = gridProps.Rows.Fixed To gridProps.Rows.Count - 1
+            Dim rw As Row = gridProps.Rows(r)
+            If rw.IsNode AndAlso rw.Node.Parent Is Nothing Then result.Add(rw.Node)
+        Next r
+        Return result.ToArray()
+    End Function
+
+    Private Function FindRow(rowPth As String) As (Boolean, C1.Win.C1FlexGrid.Node)
         If rowPth.StartsWith("/") Then rowPth = rowPth.Substring(1)
         Dim pths As String() = rowPth.Split("/"c)
-        Dim nds As Node() = gridProps.Nodes
-        Dim lastN As Node = Nothing
+        Dim nds As C1.Win.C1FlexGrid.Node() = TopLevelNodes()
+        Dim lastN As C1.Win.C1FlexGrid.Node = Nothing
         For jj As Integer = 0 To pths.Count - 1
             Dim t = FindChildNode(nds, pths(jj))
-            Dim childN As Node = t.Item1
+            Dim childN As C1.Win.C1FlexGrid.Node = t.Item1
             If childN Is Nothing Then Return (False, lastN)
             If jj = pths.Count - 1 Then
                 Return (True, childN)
@@ -417,9 +427,9 @@ Public Class ucPropertiesGrid
     ''' Returns the matching node and the sibling before it. When nothing matches, the second item
     ''' is the last node.
     ''' </summary>
-    Private Function FindChildNode(ns As Node(), data As String) As (Node, Node)
-        Dim lastN As Node = Nothing
-        For Each n As Node In ns
+    Private Function FindChildNode(ns As C1.Win.C1FlexGrid.Node(), data As String) As (C1.Win.C1FlexGrid.Node, C1.Win.C1FlexGrid.Node)
+        Dim lastN As C1.Win.C1FlexGrid.Node = Nothing
+        For Each n As C1.Win.C1FlexGrid.Node In ns
             If data.Equals(n.Data) Then Return (n, lastN)
             lastN = n
         Next
@@ -1195,7 +1205,7 @@ Public Class ucPropertiesGrid
     Private Sub GetSolutionProperties(upgConfig As SOSUpgradeConfiguration, mgr As MicrogridRealization, pe As PropertyEntry)
         'this (below) probably should be its own method (but can't just be LoadPropertyValues() type b/c it requires upgConfig as well
         Dim settings As ModelUpgradeConfiguration = upgConfig.ModelUpgradeConfig(mgr.Microgrid)
-        For Each kvUpg As KeyValuePair(Of ModelTechnologyOption, IReadOnlyDateRangeMap(Of ModelTechnologySuboption)) In settings.Upgrades
+        For Each kvUpg In settings.Upgrades
             pe.AddSubProperty(kvUpg.Key.StringID, kvUpg.Value.First.Value,
                               "Variable Selections", "",
                               Nothing, kvUpg.Value.First.Value.Notes.HTMLify(True), Nothing)
@@ -1233,7 +1243,7 @@ Public Class ucPropertiesGrid
     Private Sub GetSolutionProperties(upgConfig As SOSUpgradeConfiguration, wnr As WaterNetworkRealization, pe As PropertyEntry)
         'this (below) probably should be its own method (but can't just be LoadPropertyValues() type b/c it requires upgConfig as well
         Dim settings As ModelUpgradeConfiguration = upgConfig.ModelUpgradeConfig(wnr.WaterNetwork)
-        For Each kvUpg As KeyValuePair(Of ModelTechnologyOption, IReadOnlyDateRangeMap(Of ModelTechnologySuboption)) In settings.Upgrades
+        For Each kvUpg In settings.Upgrades
             pe.AddSubProperty(kvUpg.Key.StringID, kvUpg.Value.First.Value,
                               "Variable Selections", "",
                               Nothing, kvUpg.Value.First.Value.Notes.HTMLify(True), Nothing)

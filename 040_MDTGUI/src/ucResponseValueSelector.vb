@@ -139,14 +139,14 @@ Public Class ucResponseValueSelector
 
                     Dim hasDsl = False, hasPrp = False, hasNG = False, hasSol = False, hasWnd = False, 
                         hasDslOuts = False, hasPrpOuts = False, hasNGOuts = False, hasMCs = False
-                    For Each site In _siteUpgradeConfig.RealizedSite.MicrogridRealizations
-                        If site.FixedDieselGeneration > 0 Then hasDsl = True
-                        If site.FixedPropaneGeneration > 0 Then hasPrp = True
-                        If site.FixedNaturalGasGeneration > 0 Then hasNG = True
-                        If site.FixedSolarGeneration > 0 Then hasSol = True
-                        If site.FixedWindGeneration > 0 Then hasWnd = True
-                        If Not site.MicrogridControllerStatistics Is Nothing Then hasMCs = True
-                        With site.GridStatistics
+                    For Each mgReal As MicrogridRealization In _siteUpgradeConfig.RealizedSite.MicrogridRealizations
+                        If mgReal.FixedDieselGeneration > 0 Then hasDsl = True
+                        If mgReal.FixedPropaneGeneration > 0 Then hasPrp = True
+                        If mgReal.FixedNaturalGasGeneration > 0 Then hasNG = True
+                        If mgReal.FixedSolarGeneration > 0 Then hasSol = True
+                        If mgReal.FixedWindGeneration > 0 Then hasWnd = True
+                        If Not mgReal.MicrogridControllerStatistics Is Nothing Then hasMCs = True
+                        With mgReal.GridStatistics
                             If .DieselUse.Sum > 0 Then hasDslOuts = True
                             If .PropaneUse.Sum > 0 Then hasPrpOuts = True
                             If .NaturalGasUse.Sum > 0 Then hasNGOuts = True
@@ -214,8 +214,8 @@ Public Class ucResponseValueSelector
                     ' Keyed by tier so each tier is listed once even when several sites or
                     ' priorities map to it. The value keeps the first priority seen for that tier.
                     Dim tiers As New Collections.Dictionary(Of LoadTier, Integer)()
-                    For Each site In _siteUpgradeConfig.RealizedSite.MicrogridRealizations
-                        Dim rStats As ILoadedStatistics = site.GridStatistics
+                    For Each mgReal As MicrogridRealization In _siteUpgradeConfig.RealizedSite.MicrogridRealizations
+                        Dim rStats As ILoadedStatistics = mgReal.GridStatistics
                         If rStats Is Nothing Then Exit Property
                         Dim minPriority As Integer = rStats.MinNonZeroTier
                         If minPriority < 0 Then Exit For

@@ -305,16 +305,16 @@ Public Class ucResponseValuesChart
         Dim energyCapInd As Integer = gridSpecs.Cols("EnergyCapacity").Index
 
         If e.Col = capacityColInd Then
-            gridData.Sort(New SpecCapacityComparer(e.Order), SortType.AddIfMissing)
+            gridData.Sort(New SpecCapacityComparer(e.Order), SortType.Default)
             e.Handled = True
         ElseIf e.Col = maxChargeRateColInd Then
-            gridData.Sort(New SpecMaxChargeRateComparer(e.Order), SortType.AddIfMissing)
+            gridData.Sort(New SpecMaxChargeRateComparer(e.Order), SortType.Default)
             e.Handled = True
         ElseIf e.Col = maxDischargeRateColInd Then
-            gridData.Sort(New SpecMaxDischargeRateComparer(e.Order), SortType.AddIfMissing)
+            gridData.Sort(New SpecMaxDischargeRateComparer(e.Order), SortType.Default)
             e.Handled = True
         ElseIf e.Col = energyCapInd Then
-            gridData.Sort(New SpecEnergyCapacityComparer(e.Order), SortType.AddIfMissing)
+            gridData.Sort(New SpecEnergyCapacityComparer(e.Order), SortType.Default)
             e.Handled = True
         End If
     End Sub
@@ -432,7 +432,7 @@ Public Class ucResponseValuesChart
 
         Dim casted_entity As ISpecifiedBase = TryCast(casted_entityProp.GetValue(_varTechOption), ISpecifiedBase)
         If casted_entity IsNot Nothing Then
-            Return New UIDObservableKeyedBindingList(Of Specification)(casted_entity.BaseSpecifications, 0, SortType.Replace)
+            Return New UIDObservableKeyedBindingList(Of Specification)(casted_entity.BaseSpecifications, 0, SortType.Default)
         Else
             Return Nothing
         End If
@@ -446,7 +446,7 @@ Public Class ucResponseValuesChart
             Return Nothing
         End If
 
-        Return New UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization)(mgOption.DesignOption.EnumerateFull(False), 0, SortType.Replace)
+        Return New UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization)(mgOption.DesignOption.EnumerateFull(False), 0, SortType.Default)
 
 
     End Function
@@ -497,7 +497,7 @@ Public Class ucResponseValuesChart
         ' Both grids are scanned every time. The grid still bound to an empty list contributes no
         ' rows, so only the active grid changes the chart.
         gridSource = Me.gridRealizations.DataSource
-        Dim filteredRealizationList As UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization) = New UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization)(8, SortType.Replace)
+        Dim filteredRealizationList As UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization) = New UIDObservableKeyedBindingList(Of MicrogridDesignOptionRealization)(8, SortType.Default)
         For Each gridRow As Row In Me.gridRealizations.Rows
             If gridRow.IsVisible AndAlso gridRow.DataSource IsNot Nothing Then
                 filteredRealizationList.Add(CType(gridRow.DataSource, MicrogridDesignOptionRealization))

@@ -1,11 +1,11 @@
 Imports DRANONO
-Imports TMO.Common
-Imports TMO.Common.Util
-Imports TMO.Common.Entities
+Imports DRANONO.Common
+Imports DRANONO.Common.Util
+Imports DRANONO.Common.Entities
 
 
 Public Class ucSimulationProgress
-    Inherits Controls.ucViewManaged
+    Inherits DRANONO.GUI.Controls.ucViewManaged
 
     Public Event OnDeletePressed(sender As ucSimulationProgress, args As EventArgs)
 
@@ -90,12 +90,12 @@ Public Class ucSimulationProgress
     Private Function GetTooltipText() As String
         Dim sb As New Text.StringBuilder
         For Each modIC In _sol.ModelUpgradeConfigs.Values
-            For Each kv As KeyValuePair(Of ModelTechnologyOption, IReadOnlyDateRangeMap(Of ModelTechnologySuboption)) In modIC.Upgrades
+            For Each kv In modIC.Upgrades
                 ' Only the first suboption in each date-range map is listed.
                 sb.Append(kv.Key.StringID).Append(": ").Append(kv.Value.First.Value.StringID).AppendLine()
             Next
         Next
-        Return UtilFuncs.HTMLify(sb.ToString, True)
+        Return Common.Util.UtilFuncs.HTMLify(sb.ToString, True)
     End Function
 
     Private Sub btnDelete_Click(sender As Object, e As EventArgs) Handles btnDelete.Click

@@ -61,7 +61,7 @@ Partial Public Class ucSingleLoadContainer
                 If lds Is Nothing OrElse lds(_index) = value Then
                     Exit Property
                 End If
-                lds(_index, undos) = value
+                lds.Item(_index, undos) = value
             End Set
         End Property
         Public Sub New(ByVal ls As ILoadContainer, ByVal tp As TimeSpan, ByVal r As Integer)
@@ -87,9 +87,9 @@ Partial Public Class ucSingleLoadContainer
         cddcGenData.DropDownForm = _dataGenDlg
         gridData.Dock = DockStyle.Fill
 
-        ' Application.Idle is a static event. It must be removed in me_Disposed, or it keeps this
+        ' System.Windows.Forms.Application.Idle is a static event. It must be removed in me_Disposed, or it keeps this
         ' control alive and keeps calling it.
-        AddHandler Application.Idle, AddressOf application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
         ManageGenerateDataControl()
         ManageSaveDataControl()
     End Sub
@@ -181,7 +181,7 @@ Partial Public Class ucSingleLoadContainer
         _dataGenDlg.Close()
         RemoveAllDataSetHandlers()
         myLoadCont = Nothing
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
     End Sub
     Public Property LoadContainer As ILoadContainer
         Get
@@ -322,7 +322,7 @@ Partial Public Class ucSingleLoadContainer
         Dim dailyInt As Boolean = False
         ' A yearly interval generates iI years. Any other interval generates one year and is cut
         ' down to the interval below.
-        If iSU = TimeAccumulation.Units.Year Then
+        If iSU = TimeAccumulation.Units.Years Then
             genCfg.YearlyPeriod = iI
             genCfg.DailyPeriods = 365 * iI
         Else
@@ -356,7 +356,7 @@ Partial Public Class ucSingleLoadContainer
 
         If dailyInt Then
             Dim sz As Integer
-            If iSU = TimeAccumulation.Units.Day Then
+            If iSU = TimeAccumulation.Units.Days Then
                 sz = dailyPer * iI
             Else
                 ' Units other than Day are sized as weeks: dailyPer * 7 * iI.

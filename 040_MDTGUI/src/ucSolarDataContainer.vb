@@ -110,7 +110,7 @@ Public Class ucSolarDataContainer
     If Not Is8760() Then
       ' The undo pack is created before the period change, so the resize and the generated values
       ' undo together as all-or-none.
-      _pvLibUndos = New InvalidatingUndoPack("Generate pvlib solar data for " & Common.Entities.UtilFuncs.GetTypeAndIDString(LoadContainer), ICompoundUndoable.BehaviorType.DoAllOrNone, gridData)
+      _pvLibUndos = New InvalidatingUndoPack("Generate pvlib solar data for " & Common.Entities.UtilFuncs.GetTypeAndIDString(LoadContainer), ICompoundUndoable.BehaviorType.Sequential, gridData)
       If MsgBox("In order to generate data using pvlib, the solar resource time frame must be 1 year of hourly increments. Would you like the change made for you?",
                 MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
         LoadContainer.SetPeriodAndInterval(1, TimeAccumulation.Units.Years, 1, TimeAccumulation.Units.Hours, _pvLibUndos, True)
@@ -206,7 +206,7 @@ Public Class ucSolarDataContainer
     ' If the click handler already created a pack for the period change, it is reused so
     ' everything undoes as one step.
     If _pvLibUndos Is Nothing Then
-      _pvLibUndos = New InvalidatingUndoPack("Generate pvlib solar data for " & Common.Entities.UtilFuncs.GetTypeAndIDString(LoadContainer), ICompoundUndoable.BehaviorType.DoAllOrNone, gridData)
+      _pvLibUndos = New InvalidatingUndoPack("Generate pvlib solar data for " & Common.Entities.UtilFuncs.GetTypeAndIDString(LoadContainer), ICompoundUndoable.BehaviorType.Sequential, gridData)
     End If
 
     ' Values go into the last grid column.

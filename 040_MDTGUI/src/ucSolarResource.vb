@@ -38,7 +38,7 @@ Partial Public Class ucSolarResource
     ''' </summary>
     Private Shared ReadOnly EMPTY_DAT_SRC As New System.ComponentModel.BindingList(Of SolarDataRow)
 
-    Private Shared ReadOnly NULL_REC As New SolarResource(Nothing)
+    Private Shared ReadOnly NULL_REC As New SolarResource()
 
     ''' <summary>
     ''' Shared across instances; shows the CSV reader's log as a warning.
@@ -160,7 +160,7 @@ Partial Public Class ucSolarResource
         ' Replaces the designer binding so the grid reads from the list this control resizes.
         Me.gridData.DataSource = _dataSrc
         ' Add idle event handling
-        AddHandler Application.Idle, AddressOf application_Idle
+        AddHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
 
         Me.Enabled = mySolarResource IsNot Nothing
 
@@ -194,7 +194,7 @@ Partial Public Class ucSolarResource
             Return MyBase.ProcessKeyPreview(m)
         End If
 
-        Dim datRes As ObservableBindingListWithUndo(Of Double) = mySolarResource.SolarData
+        Dim datRes As IListWithUndo(Of Double) = mySolarResource.LoadDataList
         If datRes.Count = 0 Then
             Return MyBase.ProcessKeyPreview(m)
         End If
@@ -345,7 +345,7 @@ Partial Public Class ucSolarResource
     End Sub
 
     Private Sub LoadFullDataSet(intoChrt As Chart)
-        intoChrt.Data.Points = mySolarResource.SolarData.Count
+        intoChrt.Data.Points = mySolarResource.LoadDataList.Count
         intoChrt.Data.Series = 1
 
         intoChrt.AxisY.Max = 1.1
@@ -372,16 +372,16 @@ Partial Public Class ucSolarResource
     ''' <summary>
     ''' A timing change rebuilds the grid at once rather than waiting for idle.
     ''' </summary>
-    Private Sub mySolarResource_ChangedDataTiming(sender As SiteDataResource, args As EventArgs) Handles mySolarResource.ChangedPeriod, mySolarResource.ChangedInterval, mySolarResource.ChangedPeriodUnits, mySolarResource.ChangedIntervalUnits
+    Private Sub mySolarResource_ChangedDataTiming(sender As Object, args As EventArgs) Handles mySolarResource.ChangedPeriod, mySolarResource.ChangedInterval, mySolarResource.ChangedPeriodUnits, mySolarResource.ChangedIntervalUnits
         ReloadDataGrid()
     End Sub
 
     ''' <summary>
-    ''' Application.Idle is a static event, so the handler must be removed here or it would keep
+    ''' System.Windows.Forms.Application.Idle is a static event, so the handler must be removed here or it would keep
     ''' calling into this control.
     ''' </summary>
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        RemoveHandler Application.Idle, AddressOf application_Idle
+        RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
         _dataGenDlg.Close()
         mySolarResource = Nothing
     End Sub
@@ -419,7 +419,7 @@ Partial Public Class ucSolarResource
         Using txtDlg
             txt.SelectAll()
             ' Cancelling leaves no file written and the resource unchanged.
-            If txtDlg.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+            If txtDlg.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         End Using
 
         ' The typed name plus ".msrd" forms the file name; FileMode.Create below replaces a file
@@ -483,7 +483,7 @@ Partial Public Class ucSolarResource
 
     '' Catches AfterChanging settings
     '' 
-    Private Sub mySolarResource_AfterChangingProp(sender As Common.Identified.IStringIdentified, args As Common.Events.ReasonedCancelEventArgs) Handles mySolarResource.AfterChangingInterval, mySolarResource.AfterChangingPeriod, mySolarResource.AfterChangingNotes, mySolarResource.AfterChangingStringID, mySolarResource.AfterChangingIntervalUnits, mySolarResource.AfterChangingPeriodUnits, mySolarResource.AfterChangingResourceDataListItem
+    Private Sub mySolarResource_AfterChangingProp(sender As Object, args As Common.Events.ReasonedCancelEventArgs) Handles mySolarResource.AfterChangingInterval, mySolarResource.AfterChangingPeriod, mySolarResource.AfterChangingNotes, mySolarResource.AfterChangingStringID, mySolarResource.AfterChangingIntervalUnits, mySolarResource.AfterChangingPeriodUnits, mySolarResource.AfterChangingLoadDataListItem
         entity_AfterChangingProp(sender, args)
     End Sub
 
@@ -593,12 +593,12 @@ Partial Public Class ucSolarResource
     ''' <summary>
     ''' The grid holds no copies; invalidating makes it read values again through GetUnboundValue.
     ''' </summary>
-    Private Sub mySolarResource_ChangedResourceDataList(sender As SiteDataResource, args As ModifiedValueWithUndoEventArgs(Of ObservableBindingListWithUndo(Of Double))) Handles mySolarResource.ChangedResourceDataList
+    Private Sub mySolarResource_ChangedResourceDataList(sender As Object, args As EventArgs) Handles mySolarResource.ChangedLoadDataList
         Me.gridData.Invalidate()
         Me._needsChartReload = True
     End Sub
 
-    Private Sub mySolarResource_ChangedResourceDataListItem(sender As SiteDataResource, args As ModifiedListValueWithUndoEventArgs(Of Double)) Handles mySolarResource.ChangedResourceDataListItem
+    Private Sub mySolarResource_ChangedResourceDataListItem(sender As Object, args As EventArgs) Handles mySolarResource.ChangedLoadDataListItem
         Me.gridData.Invalidate()
         Me._needsChartReload = True
     End Sub
@@ -636,7 +636,7 @@ Partial Public Class ucSolarResource
                     ' when the data list is missing or short.
                     Return -1
                 Else
-                    Dim dataBL As ObservableBindingListWithUndo(Of Double) = SolarResource.SolarData
+                    Dim dataBL As IListWithUndo(Of Double) = SolarResource.LoadDataList
 
                     If dataBL Is Nothing OrElse col >= dataBL.Count Then
                         Return 0
@@ -661,8 +661,8 @@ Partial Public Class ucSolarResource
         ''' </summary>
         Default Public WriteOnly Property Item(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
-                If SolarResource IsNot Nothing AndAlso SolarResource.SolarData IsNot Nothing Then
-                    SolarResource.SolarData(_index, undos) = value
+                If SolarResource IsNot Nothing AndAlso SolarResource.LoadDataList IsNot Nothing Then
+                    SolarResource.LoadDataList.Item(_index, undos) = value
                 End If
             End Set
         End Property

@@ -1,7 +1,7 @@
 Imports Common.Events
 Imports DRANONO.GUI.Controls
 Imports DRANONO
-Imports TMO.Common
+Imports DRANONO.Common
 
 ''' <summary>
 ''' Shows the current solution's site as a diagram. Refreshes wait for idle, except after a resize.

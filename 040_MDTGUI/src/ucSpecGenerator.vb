@@ -107,7 +107,7 @@ Public Class ucSpecGenerator
     End Function
 
     Protected Overridable Function UpdateRowErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         Return errLog.Merge(UpdateRowErrors(Of FailureMode)(gridFailModes, Function(fm As FailureMode)
                                                                                Return fm.VerifyUsability()
                                                                            End Function))
@@ -115,7 +115,7 @@ Public Class ucSpecGenerator
 
 
     Protected Overridable Function UpdateFieldErrorIndicators(Optional errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Without an entity the field error indicators are left unchanged.
         If mySpecGen Is Nothing Then Return errLog
 
@@ -281,7 +281,7 @@ Public Class ucSpecGenerator
     End Sub
 
     Private Sub DeleteSelectedItems(e As KeyEventArgs)
-        Dim sNewName As String = GetTypeAndIDString(mySpecGen)
+        Dim sNewName As String = Common.Entities.UtilFuncs.GetTypeAndIDString(mySpecGen)
         ' The key counts as handled only when at least one item was deleted; otherwise the grid's
         ' default Delete runs.
         e.Handled = UtilFuncs.DeleteSelectedItems(gridFailModes, mySpecGen.FailureModes, EachWordUpper(GetTypeName(Of FailureMode)("Name")),
@@ -289,7 +289,7 @@ Public Class ucSpecGenerator
     End Sub
 
     Private Sub PasteSelectedItemsFromClipboard(e As KeyEventArgs)
-        Dim sNewName As String = GetTypeAndIDString(mySpecGen)
+        Dim sNewName As String = Common.Entities.UtilFuncs.GetTypeAndIDString(mySpecGen)
         UtilFuncs.PasteItemsFromClipboard(mySpecGen.FailureModes, gridFailModes, True,
                                           EachWordUpper(GetTypeName(Of FailureMode)("Name")), sNewName,
                                           MMPasteErrors)

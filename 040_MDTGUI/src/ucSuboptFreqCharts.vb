@@ -67,15 +67,15 @@ Public Class ucSuboptFreqCharts
                     mgChart = Me.FindChart(mgConfig.Key)
 
                     If mgChart IsNot Nothing Then
-                        For Each design In mgConfig.Value.Upgrades.Keys
-                            Dim designOption = TryCast(design, MicrogridDesignOptionOption)
+                        For Each upgradeKey In mgConfig.Value.Upgrades.Keys
+                            Dim designOption = TryCast(upgradeKey, MicrogridDesignOptionOption)
 
                             If designOption IsNot Nothing Then
                                 Dim prevColor = designOption.DesignOption.Color
                                 ' Alpha 60 of 255 is about 24% opaque, so the option's hue shows
                                 ' faintly. For example, red (255,0,0) becomes (60,255,0,0).
                                 Dim newColor = Color.FromArgb(60, prevColor.R, prevColor.G, prevColor.B)
-                                mgChart.SectionColor(design) = newColor
+                                mgChart.SectionColor(upgradeKey) = newColor
                             End If
 
                         Next

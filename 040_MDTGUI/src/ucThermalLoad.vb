@@ -45,7 +45,7 @@ Public Class ucThermalLoad
                     Return -1
                 End If
 
-                Dim dat As ObservableBindingListWithUndo(Of Double) = Me.ThermalLoad.LoadData
+                Dim dat As ObservableBindingListWithUndo(Of Double) = Me.ThermalLoad.LoadDataList
                 If dat Is Nothing OrElse col >= dat.Count Then
                     Return 0
                 End If
@@ -60,8 +60,8 @@ Public Class ucThermalLoad
 
         Default Public WriteOnly Property Data(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
-                If Me.ThermalLoad IsNot Nothing AndAlso Me.ThermalLoad.LoadData IsNot Nothing Then
-                    Me.ThermalLoad.LoadData(_index, undos) = value
+                If Me.ThermalLoad IsNot Nothing AndAlso Me.ThermalLoad.LoadDataList IsNot Nothing Then
+                    Me.ThermalLoad.LoadDataList.Item(_index, undos) = value
                 End If
             End Set
         End Property
@@ -354,7 +354,7 @@ Public Class ucThermalLoad
         Me.gridData.Invalidate()
     End Sub
 
-    Private Sub myCurrThermLoad_ChangedLoadDataList(sender As ThermalLoad, args As ModifiedValueWithUndoEventArgs(Of ObservableBindingListWithUndo(Of Double))) _
+    Private Sub myCurrThermLoad_ChangedLoadDataList(sender As Object, args As EventArgs) _
         Handles myCurrThermLoad.ChangedLoadDataList
         Me.gridData.Invalidate()
     End Sub
@@ -393,11 +393,11 @@ Public Class ucThermalLoad
         End Using
 
         ' FileMode.Create below overwrites any existing profile with the same name.
-        Dim fileName As String = Path.Combine(Me.StoredProfileDataDirectory, nameDlg.InputName & ".msrd")
-        Dim loadData As New StoredThermalLoad(fileName)
+        Dim fileName As String = IO.Path.Combine(Me.StoredProfileDataDirectory, nameDlg.InputName & ".msrd")
+        Dim loadData As New StoredTierLoadConfiguration(fileName) With {.LoadTier = Me.myCurrThermLoad.LoadTier}
         loadData.Notes = nameDlg.InputNotes
         loadData.TakePeriodAndInterval(Me.myCurrThermLoad)
-        loadData.LoadData = Me.myCurrThermLoad.LoadData
+        loadData.LoadData = Me.myCurrThermLoad.LoadDataList
 
         Dim fs As New FileStream(fileName, FileMode.Create)
         Dim fmttr As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
@@ -486,7 +486,7 @@ Public Class ucThermalLoad
             Return MyBase.ProcessKeyPreview(m)
         End If
 
-        Dim idat As ObservableBindingListWithUndo(Of Double) = Me.myCurrThermLoad.LoadData
+        Dim idat As ObservableBindingListWithUndo(Of Double) = Me.myCurrThermLoad.LoadDataList
         If idat.Count = 0 Then
             Return MyBase.ProcessKeyPreview(m)
         End If

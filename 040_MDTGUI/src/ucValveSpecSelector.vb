@@ -50,7 +50,7 @@ Public Class ucValveSpecSelector
 
         ' Show valve types by enum name and unit systems through the shared map, in place of raw
         ' values.
-        gridSpecs.Cols("ValveType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterValveSpec.Types)("Name", Nothing)
+        gridSpecs.Cols("ValveType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterValveSpec.Types)("Name")
         gridSpecs.Cols("UnitSystem").DataMap = WaterNetwork.UnitSystemDataMap
 
     End Sub

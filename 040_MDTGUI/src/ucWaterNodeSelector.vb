@@ -98,7 +98,7 @@ Public Class ucWaterNodeSelector
             ' Returns without rebuilding when ItemListEquality reports a match. Otherwise handlers
             ' are removed from the old options before the set is cleared, so the old options stop
             ' triggering rebuilds.
-            If value.ItemListEquality(Me._includedOpts, Nothing) Then Return
+            If Common.Collections.UtilFuncs.ItemListEquality(value, Me._includedOpts, Nothing) Then Return
             Me.RemoveAllWNDesOptHandlers()
             Me._includedOpts.Clear()
             value.CopyTo(Me._includedOpts)

@@ -6,7 +6,7 @@ Partial Public Class ucWindGenerator
     Private WithEvents myWg As MSCWindGenerator
     Private ReadOnly _winResourceSelector As New ucWindResourceSelector
 
-    Private Shared ReadOnly NULL_WIND_GENERATOR As New MSCWindGenerator(Nothing)
+    Private Shared ReadOnly NULL_WIND_GENERATOR As New MSCWindGenerator()
 
     Public Sub New()
         InitializeComponent()

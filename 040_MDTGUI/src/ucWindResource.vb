@@ -27,7 +27,7 @@ Public Class ucWindResource
     ''' link between row objects and their corresponding grid rows. This is the way we can associate changes in entities
     ''' with the corresponding grid rows so that the proper focused row or cell is maintained.
     ''' </summary>
-    Private ReadOnly _dataSrc As New BindingList(Of WindDataRow)
+    Private ReadOnly _dataSrc As New System.ComponentModel.BindingList(Of WindDataRow)
 
     Private _needsDataReload As Boolean = False
     Private _needsChartReload As Boolean = False
@@ -67,7 +67,7 @@ Public Class ucWindResource
         Default Public Property Data(col As Integer) As Double
             Get
                 If WindResource Is Nothing Then Return -1
-                Dim ResourceDataList As ObservableBindingListWithUndo(Of Double) = WindResource.WindData
+                Dim ResourceDataList As ObservableBindingListWithUndo(Of Double) = WindResource.LoadDataList
                 If col >= ResourceDataList.Count Then Return 0.0R
                 Return ResourceDataList(_index)
             End Get
@@ -79,7 +79,7 @@ Public Class ucWindResource
         Default Public WriteOnly Property Data(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
                 If WindResource Is Nothing Then Return
-                WindResource.WindData(_index, undos) = value
+                WindResource.LoadDataList.Item(_index, undos) = value
             End Set
         End Property
 
@@ -120,7 +120,7 @@ Public Class ucWindResource
     ''' <summary>
     ''' One placeholder is shared by every instance of this control.
     ''' </summary>
-    Private Shared ReadOnly NULL_SECTION As New WindResource(Nothing)
+    Private Shared ReadOnly NULL_SECTION As New WindResource()
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
@@ -171,7 +171,7 @@ Public Class ucWindResource
             Return MyBase.ProcessKeyPreview(m)
         End If
 
-        Dim resourceDataList As ObservableBindingListWithUndo(Of Double) = myWindResource.WindData
+        Dim resourceDataList As ObservableBindingListWithUndo(Of Double) = myWindResource.LoadDataList
 
         If resourceDataList.Count = 0 Then
             'no index will apply anyway
@@ -275,7 +275,7 @@ Public Class ucWindResource
     End Sub
 
     Private Sub ReloadDataChart()
-        chrtRecData.Data.Points = myWindResource.WindData.Count
+        chrtRecData.Data.Points = myWindResource.LoadDataList.Count
         chrtRecData.Data.Series = 1
         chrtRecData.AxisY.Max = 1.1
         Dim pointsXView As ChartFX.WinForms.IDataArray = chrtRecData.Data.X
@@ -413,7 +413,7 @@ Public Class ucWindResource
         entity_ChangePropCanceled(sender, args)
     End Sub
 
-    Private Sub myWindResource_AfterChangingProp(sender As IStringIdentified, args As ReasonedCancelEventArgs) Handles myWindResource.AfterChangingStringID, myWindResource.AfterChangingNotes, myWindResource.AfterChangingIntervalUnits, myWindResource.AfterChangingPeriodUnits, myWindResource.AfterChangingInterval, myWindResource.AfterChangingPeriod, myWindResource.AfterChangingResourceDataList, myWindResource.AfterChangingResourceDataListItem
+    Private Sub myWindResource_AfterChangingProp(sender As IStringIdentified, args As ReasonedCancelEventArgs) Handles myWindResource.AfterChangingStringID, myWindResource.AfterChangingNotes, myWindResource.AfterChangingIntervalUnits, myWindResource.AfterChangingPeriodUnits, myWindResource.AfterChangingInterval, myWindResource.AfterChangingPeriod, myWindResource.AfterChangingLoadDataList, myWindResource.AfterChangingLoadDataListItem
         entity_AfterChangingProp(sender, args)
     End Sub
 #End Region 'PEM Validation
@@ -513,11 +513,11 @@ Public Class ucWindResource
     ''' <summary>
     ''' List changes only repaint. The row count is not rebuilt here.
     ''' </summary>
-    Private Sub myWindResource_ChangedResourceDataList(sender As SiteDataResource, args As ModifiedValueWithUndoEventArgs(Of ObservableBindingListWithUndo(Of Double))) Handles myWindResource.ChangedResourceDataList
+    Private Sub myWindResource_ChangedResourceDataList(sender As Object, args As EventArgs) Handles myWindResource.ChangedLoadDataList
         gridData.Invalidate()
         _needsChartReload = True
     End Sub
-    Private Sub myWindResource_ChangedResourceDataListItem(sender As SiteDataResource, args As ModifiedListValueWithUndoEventArgs(Of Double)) Handles myWindResource.ChangedResourceDataListItem
+    Private Sub myWindResource_ChangedResourceDataListItem(sender As Object, args As EventArgs) Handles myWindResource.ChangedLoadDataListItem
         gridData.Invalidate()
         _needsChartReload = True
     End Sub
@@ -539,7 +539,7 @@ Public Class ucWindResource
     ''' Bound to the grid while _dataSrc is rebuilt, so row adds and removes do not disturb the
     ''' grid's selection.
     ''' </summary>
-    Private Shared ReadOnly EMPTY_DAT_SRC As New BindingList(Of WindDataRow)
+    Private Shared ReadOnly EMPTY_DAT_SRC As New System.ComponentModel.BindingList(Of WindDataRow)
 
     ''' <summary>
     ''' Appended to the data column caption on each grid reload.

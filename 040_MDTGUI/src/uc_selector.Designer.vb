@@ -105,7 +105,7 @@ Partial Class ucMissionFuncSelector
         '
         'MissionFunctionBindingSource
         '
-        Me.MissionFunctionBindingSource.DataSource = GetType(MDT.GUI.MissionFunction)
+        Me.MissionFunctionBindingSource.DataSource = GetType(Global.MDT.MissionFunction)
         '
         'ucMissionFuncSelector
         '

@@ -11,7 +11,7 @@ Public Class ucMissionSelector
         ' MouseRow is below the fixed rows for header clicks and -1 outside the cells, so only a
         ' data row selects an item and closes the drop-down.
         If row >= gridMissions.Rows.Fixed AndAlso row < gridMissions.Rows.Count Then
-            _selMission = UtilFuncs.GetBoundRowItem(Of Mission)(Me.gridMissions, row)
+            _selMission = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of Mission)(Me.gridMissions, row)
             CloseDropDown()
         End If
     End Sub

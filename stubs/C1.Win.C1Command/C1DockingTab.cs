@@ -125,7 +125,7 @@ namespace C1.Win.C1Command
             {
                 if (value < -1 || value >= _pages.Count || value == _selected) return;
                 var ce = new SelectedIndexChangingEventArgs(_selected, value);
-                SelectedIndexChanging?.Invoke(this, ce);
+                if (_selected >= 0) SelectedIndexChanging?.Invoke(this, ce); // nothing is left when no page was shown
                 if (ce.Cancel) return;
                 var old = SelectedTab;
                 _selected = value;

@@ -597,6 +597,7 @@ namespace C1.Win.C1FlexGrid
                 && ListBindingHelper.GetList(_dataSource, DataMember) is IEnumerable en)
                 _list = en.Cast<object>().ToList();
             int oldRow = _row, oldCol = _col;
+            object oldItem = _row >= 0 && _row < _rows.Count ? _rows.List[_row].BoundItem : null;
             var keep = new Dictionary<object, Row>(ReferenceComparer.Instance);
             foreach (var r in _rows.List.Skip(_rows.Fixed))
                 if (r.BoundItem != null && !keep.ContainsKey(r.BoundItem)) keep[r.BoundItem] = r;
@@ -627,6 +628,14 @@ namespace C1.Win.C1FlexGrid
             if (_col < _cols.Fixed && _cols.Count > _cols.Fixed) _col = _colSel = _cols.Fixed;
             ApplyFiltersCore();
             LayoutChanged();
+            object nowItem = _row >= 0 && _row < _rows.Count ? _rows.List[_row].BoundItem : null;
+            if (_row != oldRow || !ReferenceEquals(nowItem, oldItem)) OnSelChange(EventArgs.Empty); // the cursor is on another row or item
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && _bindingList != null) _bindingList.ListChanged -= List_ListChanged;
+            base.Dispose(disposing);
         }
 
         private bool CanAddNew()
@@ -638,7 +647,8 @@ namespace C1.Win.C1FlexGrid
 
         private void List_ListChanged(object sender, ListChangedEventArgs e)
         {
-            if (InvokeRequired) { BeginInvoke(new ListChangedEventHandler(List_ListChanged), sender, e); return; }
+            if (IsDisposed) return;
+            if (InvokeRequired && IsHandleCreated) { BeginInvoke(new ListChangedEventHandler(List_ListChanged), sender, e); return; }
             int fixedRows = _rows.Fixed;
             switch (e.ListChangedType)
             {

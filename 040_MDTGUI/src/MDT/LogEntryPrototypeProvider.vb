@@ -33,7 +33,7 @@ Namespace Global.MDT
             End Get
         End Property
 
-        Public Property Taboo(le As Common.Logging.LogEntry) As Boolean Implements Common.Logging.GUI.ucLogEntryViewer.IPrototypeProvider.Taboo
+        Public Property Taboo(le As Common.Logging.LogEntry) As Boolean
             Get
                 Dim entryTag As String = Me.Tag(le)
                 ' An entry without a string tag is never taboo.

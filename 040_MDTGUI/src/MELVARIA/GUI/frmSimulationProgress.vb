@@ -28,7 +28,7 @@ Public Class frmSimulationProgress
 #End Region
 
 #Region "Member Variables"
-    Protected WithEvents myViewMgr As ResultViewManager
+    Protected WithEvents myViewMgr As Global.MDT.ResultViewManager
     Private WithEvents myEvaluator As Evaluator
 
     Private ReadOnly _conts As New ColList()
@@ -200,7 +200,7 @@ Public Class frmSimulationProgress
                 Dim cont As ucSimulationProgress = TryCast(c, ucSimulationProgress)
                 ' Panels still tracked whose configuration already has responses are removed as
                 ' finished.
-                If ((cont IsNot Nothing) AndAlso _conts.Contains(cont.Solution) AndAlso cont.Solution.HasResponses) Then
+                If ((cont IsNot Nothing) AndAlso _conts.Any(Function(x As ucSimulationProgress) x.Solution Is cont.Solution) AndAlso cont.Solution.HasResponses) Then
                     Me.Invoke(Sub() Me.OnEvaluationEnded(cont))
                 End If
             Next

@@ -1,4 +1,5 @@
 Option Strict On
+Imports MDT
 Imports MDT.GUI
 Imports DRANONO
 Imports DRANONO.GUI

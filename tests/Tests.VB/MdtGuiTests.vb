@@ -1,0 +1,74 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports C1.Win.C1FlexGrid
+Imports Common.Wizard.GUI
+Imports MDT
+Imports MDT.GUI
+
+Public Class MdtGuiTests
+    Private Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+    Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
+        Dim t As Type = o.GetType()
+        Do Until t.GetProperty(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
+        Return t.GetProperty(n, F Or BindingFlags.DeclaredOnly).GetValue(o)
+    End Function
+    Private Shared Sub Handle(o As Object, n As String, ParamArray args As Object()) ' a handler of a form
+        Dim t As Type = o.GetType()
+        Do Until t.GetMethod(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
+        Try
+            t.GetMethod(n, F Or BindingFlags.DeclaredOnly).Invoke(o, args)
+        Catch ex As TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Sub
+    Private Shared Function Entry(wg As WizardGrid, form As String) As WizardTreeEntry
+        Return wg.Entries.First(Function(en) If(en.Content, "").StartsWith("MDT.GUI." & form & ";"))
+    End Function
+
+    <Fact> Public Sub MainFormAddsMicrogridAndItsBus()
+        SpecDbServer.InitializeModelDB()
+        Dim failure As Exception = Nothing
+        Dim th As New Threading.Thread(Sub()
+            Try
+                Dim main As New frmMDT() : main.Show() : Application.DoEvents()
+                Handle(main, "OnFileNew", EventArgs.Empty)
+                Dim site As Site = Driver.INSTANCE.Site, before As Integer = site.Microgrids.Count
+                Handle(main, "cmsItemAddMicrogrid_Click", Nothing, EventArgs.Empty) ' the input tree's "Add Microgrid"
+                Assert.Equal(before + 1, site.Microgrids.Count)
+                Dim mg As Microgrid = site.Microgrids.Last()
+
+                Dim wg = DirectCast(M(main, "wgInput"), WizardGrid)
+                wg.CurrentEntry = Entry(wg, "frmMGListing") : Application.DoEvents()
+                Dim listing = Application.OpenForms.OfType(Of frmMGListing)().Single()
+                Dim tmr As New Timer With {.Interval = 200} ' drives the modal microgrid wizard
+                AddHandler tmr.Tick, Sub()
+                    Dim wiz = Application.OpenForms.OfType(Of frmMicrogridWizardMain)().FirstOrDefault()
+                    If wiz Is Nothing Then Return
+                    tmr.Stop()
+                    Dim wwg = DirectCast(M(wiz, "wgInput"), WizardGrid)
+                    wwg.CurrentEntry = Entry(wwg, "frmBusses") : Application.DoEvents()
+                    Dim grid = DirectCast(M(Application.OpenForms.OfType(Of frmBusses)().Single(), "gridBusses"), C1FlexGrid)
+                    grid.StartEditing(grid.Rows.Count - 1, grid.Cols("StringID").Index) ' typing on the new-row line adds a bus
+                    grid.FinishEditing()
+                    DirectCast(M(wiz, "btnFinish"), Button).PerformClick()
+                End Sub
+                tmr.Start()
+                Handle(listing, "EditMicrogrid", mg) ' returns when the wizard closes
+                Assert.Equal(1, mg.Busses.Count)
+                ' Closed as the user closes it (so it leaves Application.Idle), answering No to saving the input.
+                Dim answer As New Timer With {.Interval = 200}
+                AddHandler answer.Tick, Sub()
+                    For Each frm In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
+                        frm.DialogResult = DialogResult.No
+                    Next
+                End Sub
+                answer.Start() : main.Close() : answer.Stop()
+                Assert.True(main.IsDisposed)
+            Catch ex As Exception
+                failure = ex
+            End Try
+        End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+End Class
