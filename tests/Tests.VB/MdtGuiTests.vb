@@ -31,6 +31,14 @@ Public Class MdtGuiTests
         Dim th As New Threading.Thread(Sub()
             Try
                 Dim main As New frmMDT() : main.Show() : Application.DoEvents()
+                ' Asked whether to save the input (the driver holds other tests' model), the answer is No.
+                Dim answer As New Timer With {.Interval = 200}
+                AddHandler answer.Tick, Sub()
+                    For Each frm In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.GetType().Name = "MessageBoxForm").ToArray()
+                        frm.DialogResult = DialogResult.No
+                    Next
+                End Sub
+                answer.Start()
                 Handle(main, "OnFileNew", EventArgs.Empty)
                 Dim site As Site = Driver.INSTANCE.Site, before As Integer = site.Microgrids.Count
                 Handle(main, "cmsItemAddMicrogrid_Click", Nothing, EventArgs.Empty) ' the input tree's "Add Microgrid"
@@ -55,14 +63,7 @@ Public Class MdtGuiTests
                 tmr.Start()
                 Handle(listing, "EditMicrogrid", mg) ' returns when the wizard closes
                 Assert.Equal(1, mg.Busses.Count)
-                ' Closed as the user closes it (so it leaves Application.Idle), answering No to saving the input.
-                Dim answer As New Timer With {.Interval = 200}
-                AddHandler answer.Tick, Sub()
-                    For Each frm In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
-                        frm.DialogResult = DialogResult.No
-                    Next
-                End Sub
-                answer.Start() : main.Close() : answer.Stop()
+                main.Close() : answer.Stop() ' as the user closes it, so it leaves Application.Idle
                 Assert.True(main.IsDisposed)
             Catch ex As Exception
                 failure = ex

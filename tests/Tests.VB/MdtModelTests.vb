@@ -25,7 +25,7 @@ Public Class MdtModelTests
     Public Sub SiteSavesReloadsAndRunsIslanded()
         SpecDbServer.InitializeModelDB()
         Dim d As Driver = Driver.INSTANCE
-        d.DiscardSite()
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings() ' a new model, as File New makes it
         Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
         Build(d, pump, pumpLine)
 
