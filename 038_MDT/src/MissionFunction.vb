@@ -52,7 +52,7 @@ Public Class MissionFunction : Inherits SiteEntity
 
 	Public Sub New(ByVal s As Site, ByVal name As String)
 		MyBase.New(s, name, True, True)
-		Me.myLoadTree = New AndNode(Nothing)
+		Me.myLoadTree = New AndNode()
 		Me._resDat = Nothing
 		Me._redoDisabled = False
 		AddSiteHandlers()
@@ -65,7 +65,7 @@ Public Class MissionFunction : Inherits SiteEntity
 
   Public Sub New(ByVal copy As MissionFunction, ByVal forSite As Site, Optional ByVal copyUID As Boolean = False)
     MyBase.New(copy, forSite, copyUID)
-		Me.myLoadTree = New AndNode(Nothing)
+		Me.myLoadTree = New AndNode()
 		Me._resDat = Nothing
 		Me._redoDisabled = False
     ' Load sections belong to one site, so a clone for the same site can share them through a tree
@@ -205,7 +205,7 @@ Public Class MissionFunction : Inherits SiteEntity
     Dim parent As MissionNodeData = dummyTop.Value
     ' Assigning the WithEvents field moves the Handles subscriptions to the new node. Nodes added
     ' beneath it then raise events and build undo entries.
-    Me.myLoadTree = New AndNode(Nothing) With {.CheckForMultipleChildren = False}
+    Me.myLoadTree = New AndNode() With {.CheckForMultipleChildren = False}
     ReadAndInstallNodes(dummyTop, Me.myLoadTree)
 	End Sub
 
@@ -232,11 +232,11 @@ Public Class MissionFunction : Inherits SiteEntity
       toRet.Value = CType(ls, Object)
       Return ValueTuple.Create(CType(toRet, ITreeNode(Of Object)), False)
     End If
-    If nodeTypeS = GetTypeName(Of AndNode)("Name") Then Return ValueTuple.Create(CType(New AndNode(Nothing), ITreeNode(Of Object)), True)
-    If nodeTypeS = GetTypeName(Of OrNode)("Name") Then Return ValueTuple.Create(CType(New OrNode(Nothing), ITreeNode(Of Object)), True)
+    If nodeTypeS = GetTypeName(Of AndNode)("Name") Then Return ValueTuple.Create(CType(New AndNode(), ITreeNode(Of Object)), True)
+    If nodeTypeS = GetTypeName(Of OrNode)("Name") Then Return ValueTuple.Create(CType(New OrNode(), ITreeNode(Of Object)), True)
     ' M is restored from the saved data, for example 2 for a 2-of-3 node.
     If nodeTypeS = GetTypeName(Of MofNNode)("Name") Then Return ValueTuple.Create(CType(New MofNNode(fromNode.Value.M), ITreeNode(Of Object)), True)
-    If nodeTypeS = GetTypeName(Of NotNode)("Name") Then Return ValueTuple.Create(CType(New NotNode(Nothing), ITreeNode(Of Object)), True)
+    If nodeTypeS = GetTypeName(Of NotNode)("Name") Then Return ValueTuple.Create(CType(New NotNode(), ITreeNode(Of Object)), True)
 		Return ValueTuple.Create(Of ITreeNode(Of Object), Boolean)(Nothing, False)
 	End Function
 

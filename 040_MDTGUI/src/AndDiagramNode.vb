@@ -130,17 +130,17 @@ Public Class AndDiagramNode
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
         ' The new operator child starts empty. AddNewChildNode receives undos even when it is
         ' Nothing.
-        Return MissionDiagramNodeBase.AddNewChildNode(_node, New AndNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(_node, New AndNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As OrNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(_node, New OrNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(_node, New OrNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As NotNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(_node, New NotNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(_node, New NotNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As MofNNodeDropRep, evt As DragEventArgs,

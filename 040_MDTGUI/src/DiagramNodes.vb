@@ -97,15 +97,15 @@ Public Class OrDiagramNode
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As AndNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)
         ' A fresh, empty gate is created for each drop; the drop rep itself carries no gate data.
-        Return AddNewChildNode(_node, New DRANONO.AndNode(Nothing), undos)
+        Return AddNewChildNode(_node, New DRANONO.AndNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As OrNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)
-        Return AddNewChildNode(_node, New DRANONO.OrNode(Nothing), undos)
+        Return AddNewChildNode(_node, New DRANONO.OrNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As NotNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)
-        Return AddNewChildNode(_node, New DRANONO.NotNode(Nothing), undos)
+        Return AddNewChildNode(_node, New DRANONO.NotNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As MofNNodeDropRep, ByVal evt As System.Windows.Forms.DragEventArgs, Optional ByVal undos As IUndoPack = Nothing) As common.Collections.ITreeNode(Of Object)

@@ -97,17 +97,17 @@ Public Class MissionDiagramNode
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As AndNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
         ' Operator children are attached to myMiss.MissionFunctions, not to TreeNode.
-        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New AndNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New AndNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As OrNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New OrNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New OrNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As NotNodeDropRep, evt As DragEventArgs,
                                           Optional undos As IUndoPack = Nothing) As ITreeNode(Of Object)
-        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New NotNode(Nothing), undos)
+        Return MissionDiagramNodeBase.AddNewChildNode(myMiss.MissionFunctions, New NotNode(), undos)
     End Function
 
     Public Overrides Function ExecuteDrop(onto As ucMissionDiagram, droppable As MofNNodeDropRep, evt As DragEventArgs,

@@ -92,19 +92,19 @@ Public Class MissionFunctionDiagramNode
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As AndNodeDropRep,
                                         ByVal evt As DragEventArgs,
                                         Optional ByVal undos As Common.Undoing.IUndoPack = Nothing) As ITreeNode(Of Object)
-    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.AndNode(Nothing), undos)
+    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.AndNode(), undos)
   End Function
 
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As OrNodeDropRep,
                                         ByVal evt As DragEventArgs,
                                         Optional ByVal undos As Common.Undoing.IUndoPack = Nothing) As ITreeNode(Of Object)
-    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.OrNode(Nothing), undos)
+    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.OrNode(), undos)
   End Function
 
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As NotNodeDropRep,
                                         ByVal evt As DragEventArgs,
                                         Optional ByVal undos As Common.Undoing.IUndoPack = Nothing) As ITreeNode(Of Object)
-    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.NotNode(Nothing), undos)
+    Return AddNewChildNode(myMissFunc.TopNode, New DRANONO.NotNode(), undos)
   End Function
 
   Public Overrides Function ExecuteDrop(ByVal onto As ucMissionDiagram, ByVal droppable As MofNNodeDropRep,

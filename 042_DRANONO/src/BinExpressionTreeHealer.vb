@@ -239,7 +239,7 @@ Partial Public Class BinExpressionTreeHealer
                 ' The throwaway AndNode gives RuleSet.Apply a parent in which it can swap
                 ' focusedBranch for a simplified node. The result is then read back as the
                 ' And's only child.
-                Dim andNode As New AndNode(Nothing)
+                Dim andNode As New AndNode()
                 andNode.AddChild(focusedBranch)
 
                 focusedBranch.ApplyOption(so, dr)

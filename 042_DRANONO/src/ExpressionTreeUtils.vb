@@ -66,15 +66,15 @@ Public NotInheritable Class ExpressionTreeUtils
 
 #Region " Node Creation Functions "
     Public Shared Function [And]() As AndNode
-        Return New AndNode(Nothing)
+        Return New AndNode()
     End Function
 
     Public Shared Function [Or]() As OrNode
-        Return New OrNode(Nothing)
+        Return New OrNode()
     End Function
 
     Public Shared Function [Not]() As NotNode
-        Return New NotNode(Nothing)
+        Return New NotNode()
     End Function
 
     ''' <summary>
