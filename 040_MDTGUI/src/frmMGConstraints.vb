@@ -269,7 +269,7 @@ Public Class frmMGConstraints
   ''' <ModificationHistory>
   ''' </ModificationHistory>
   Private Sub SetConEditMicrogrid()
-    Dim mgs As IReadOnlyCollection(Of Microgrid) = gridMicrogrids.GetSelectedBoundRowItems(Of Microgrid)
+    Dim mgs As IReadOnlyCollection(Of Microgrid) = gridMicrogrids.GetSelectedBoundRowItems(Of Microgrid)(False)
     ' Only a single selected row gives the editor a microgrid. No selection or several selected
     ' rows give Nothing, which also disables the editor.
     Dim mg As Microgrid = If(mgs.Count = 1, mgs.First, Nothing)
