@@ -6,13 +6,13 @@ Imports MDT
 Imports MDT.GUI
 
 Public Class MdtGuiTests
-    Private Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-    Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
+    Friend Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+    Friend Shared Function M(o As Object, n As String) As Object ' a designer control of a form
         Dim t As Type = o.GetType()
         Do Until t.GetProperty(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
         Return t.GetProperty(n, F Or BindingFlags.DeclaredOnly).GetValue(o)
     End Function
-    Private Shared Sub Handle(o As Object, n As String, ParamArray args As Object()) ' a handler of a form
+    Friend Shared Sub Handle(o As Object, n As String, ParamArray args As Object()) ' a handler of a form
         Dim t As Type = o.GetType()
         Do Until t.GetMethod(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
         Try
@@ -21,7 +21,7 @@ Public Class MdtGuiTests
             Throw ex.InnerException
         End Try
     End Sub
-    Private Shared Function Entry(wg As WizardGrid, form As String) As WizardTreeEntry
+    Friend Shared Function Entry(wg As WizardGrid, form As String) As WizardTreeEntry
         Return wg.Entries.First(Function(en) If(en.Content, "").StartsWith("MDT.GUI." & form & ";"))
     End Function
 
@@ -117,7 +117,7 @@ Public Class MdtGuiTests
         End Using
     End Sub
 
-    Private Shared Sub OnMainWindow(body As Action(Of frmMDT)) ' a GUI test's body, on a thread of its own, with the main window
+    Friend Shared Sub OnMainWindow(body As Action(Of frmMDT)) ' a GUI test's body, on a thread of its own, with the main window
         Dim failure As Exception = Nothing
         Dim th As New Threading.Thread(Sub()
             Dim main As New frmMDT() : main.Show() : Application.DoEvents()

@@ -1,0 +1,42 @@
+Imports System.Windows.Forms
+Imports C1.Win.C1FlexGrid
+Imports Common.Wizard.GUI
+Imports MDT
+Imports MDT.GUI
+Imports Tests.VB.MdtGuiTests
+
+Public Class MdtSiteAndMetricsTests
+    Private Shared Function Page(Of T As Form)(main As frmMDT) As T ' a new model with one microgrid, on the input page of form T
+        Handle(main, "OnFileNew", EventArgs.Empty)
+        Handle(main, "cmsItemAddMicrogrid_Click", Nothing, EventArgs.Empty)
+        Dim wg = DirectCast(M(main, "wgInput"), WizardGrid)
+        wg.CurrentEntry = Entry(wg, GetType(T).Name) : Application.DoEvents()
+        Return Application.OpenForms.OfType(Of T)().Single()
+    End Function
+
+    ' Missions page: typing on the Mission Functions new-row line adds a mission function.
+    <Fact> Public Sub MissionFunctionCanBeAdded()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            Dim grid = DirectCast(M(M(Page(Of frmMissions)(main), "ucMissionEdit"), "gridMissionFuncs"), C1FlexGrid)
+            grid.StartEditing(grid.Rows.Count - 1, grid.Cols("StringID").Index)
+            grid.FinishEditing()
+            Assert.Single(Driver.INSTANCE.Site.MissionFunctions)
+        End Sub)
+    End Sub
+
+    ' Metrics page: after a click in a cell of the microgrid's row, a double-clicked available metric joins its metrics.
+    <Fact> Public Sub MetricDoubleClickedAfterACellClickJoinsTheMicrogrid()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            Dim frm = Page(Of frmMGConstraints)(main)
+            Dim mgs = DirectCast(M(frm, "gridMicrogrids"), C1FlexGrid)
+            mgs.Select(mgs.Rows.Fixed, mgs.Cols("Notes").Index) : Application.DoEvents()
+            Dim mg = DirectCast(mgs.Rows(mgs.Rows.Fixed).DataSource, Microgrid), before = mg.Constraints.Count
+            Dim avail = DirectCast(M(M(frm, "ucEditMGCons"), "gridAvailCostMetrics"), C1FlexGrid)
+            Dim cell = avail.GetCellRect(avail.Rows.Fixed, avail.Cols.Fixed)
+            Handle(M(frm, "ucEditMGCons"), "mgProtoGrid_MouseDoubleClick", avail, New MouseEventArgs(MouseButtons.Left, 2, cell.X + 2, cell.Y + 2, 0))
+            Assert.Equal(before + 1, mg.Constraints.Count)
+        End Sub)
+    End Sub
+End Class
