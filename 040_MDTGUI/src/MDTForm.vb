@@ -784,9 +784,9 @@ Public Class MDTForm
   Private Sub myChngSaver_SavedChanges(ByVal sender As Object, ByVal e As SingleValueEventArgs(Of Log)) Handles myChngSaver.ChangesSaved
       ' Only a save without errors resets the detector and clears the cancel stack. Clearing it
       ' means a later close with DialogResult.Ignore no longer rolls back work that was already
-      ' saved.
+      ' saved. The specifications wizard's utilities have no detector (see MyChangeDetector).
       If Not e.Value.HasErrors Then
-          MyChangeDetector.Reset()
+          MyChangeDetector?.Reset()
           UndoOnCancelStack.Clear()
           ' Makes the form re-evaluate its save items after the successful save.
           Me.NeedsSaveCheck = True

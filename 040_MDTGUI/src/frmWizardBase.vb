@@ -130,6 +130,10 @@ Partial Public Class frmWizardBase
         Me.tsbFileNew.Visible = False
         Me.tsbFileOpen.Visible = False
         Me.tsbFilePrint.Visible = False
+        ' Under Mono the top tool strip panel keeps the height of one row, which hid the toolbar
+        ' (its Save, Undo and Redo) in the second row; the panel is given the height of its rows.
+        tspTop.AutoSize = False
+        tspTop.Height = tspTop.Controls.Cast(Of Control)().Max(Function(c) c.Bottom)
 
         nbMain.ShowOptionsMenu = False
         nbMain.Panels.Remove(nbpProgMon)
