@@ -461,10 +461,11 @@ Partial Public Module UtilFuncs
 
         End Function
         ''' <summary>
-        ''' An empty sequence sums to 0.
+        ''' An empty sequence sums to 0. An asset with no baseline specification yet (one just dropped
+        ''' from the diagram's palette) adds nothing, as in the bus's fixed generation.
         ''' </summary>
         Private Function ComputeFixedProperty(items As IEnumerable(Of ISpecifiedBase), ByVal propGet As Func(Of Specification, Double)) As Double
-            Return (From line In items Select propGet(line.BaseBaselineSpecification)).Sum()
+            Return (From line In items Where line.BaseBaselineSpecification IsNot Nothing Select propGet(line.BaseBaselineSpecification)).Sum()
         End Function
         Private Function ComputeFixedLineProperty(items As IEnumerable(Of Line), ByVal propGet As Func(Of Specification, Double)) As Double
             Return (From line In items Select propGet(line.BaselineSpecification)).Sum()

@@ -189,14 +189,14 @@ Partial Public Class ucDiagram
         If myMicrogrid Is Nothing OrElse IsResultsDiagram OrElse e.Button <> MouseButtons.Left Then Return
         ' The drop side must look for the same "DropFeeder" format name to recognise this payload.
         ' DoDragDrop blocks until the drag ends, so repeated MouseMove events do not start a
-        ' second drag.
-        tsbInsertFeeder.DoDragDrop(New DataObject("DropFeeder", New FeederDragDropMarker()), DragDropEffects.All)
+        ' second drag. It starts from the button's tool strip, as in PerformDragDrop.
+        tsbInsertFeeder.GetCurrentParent().DoDragDrop(New DataObject("DropFeeder", New FeederDragDropMarker()), DragDropEffects.All)
     End Sub
 
     Private Sub tsbInsertLBSystem_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles tsbInsertLBSystem.MouseMove
         If myMicrogrid Is Nothing OrElse IsResultsDiagram OrElse e.Button <> MouseButtons.Left Then Return
         ' The format name "DropLoadGenBusSystem" is the key the drop side must match.
-        tsbInsertLBSystem.DoDragDrop(New DataObject("DropLoadGenBusSystem", New LoadGenBusDragDropMarker()), DragDropEffects.All)
+        tsbInsertLBSystem.GetCurrentParent().DoDragDrop(New DataObject("DropLoadGenBusSystem", New LoadGenBusDragDropMarker()), DragDropEffects.All)
     End Sub
 
 #Region "Highlighting of Microgrid Assets"

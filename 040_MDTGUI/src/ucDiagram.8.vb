@@ -124,8 +124,9 @@ Partial Public Class ucDiagram
         Dim namesWereReset = myMicrogrid.ResetDefaultPathCache(True).First
         ' DoDragDrop blocks until the drop completes or is cancelled. The cache clearing below
         ' therefore happens after the drop target has used it. The drop target must accept the
-        ' "DropNode" data format and the Copy or Link effect.
-        forItem.DoDragDrop(New DataObject("DropNode", dropRep), DragDropEffects.Copy Or DragDropEffects.Link)
+        ' "DropNode" data format and the Copy or Link effect. The drag starts from the button's tool
+        ' strip: Mono's ToolStripItem.DoDragDrop starts none and returns at once.
+        forItem.GetCurrentParent().DoDragDrop(New DataObject("DropNode", dropRep), DragDropEffects.Copy Or DragDropEffects.Link)
         If namesWereReset Then myMicrogrid.ClearDefaultPathCache()
     End Sub
 
