@@ -7,7 +7,7 @@ Imports MDT.GUI
 
 Public Class MdtGuiTests
     Private Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
-    Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
+    Friend Shared Function M(o As Object, n As String) As Object ' a designer control of a form
         Dim t As Type = o.GetType()
         Do Until t.GetProperty(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
         Return t.GetProperty(n, F Or BindingFlags.DeclaredOnly).GetValue(o)
@@ -21,7 +21,7 @@ Public Class MdtGuiTests
             Throw ex.InnerException
         End Try
     End Sub
-    Private Shared Function Entry(wg As WizardGrid, form As String) As WizardTreeEntry
+    Friend Shared Function Entry(wg As WizardGrid, form As String) As WizardTreeEntry
         Return wg.Entries.First(Function(en) If(en.Content, "").StartsWith("MDT.GUI." & form & ";"))
     End Function
 

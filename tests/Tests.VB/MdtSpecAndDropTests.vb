@@ -1,0 +1,37 @@
+Imports System.Windows.Forms
+Imports Common.Wizard.GUI
+Imports MDT
+Imports MDT.GUI
+Imports T = Tests.VB.MdtGuiTests
+
+Public Class MdtSpecAndDropTests
+    ' Edit > All Specifications, as OnEditSpecs builds it: a new spec, saved from the wizard's toolbar with a spec
+    ' form open (whose after-save handler runs with the wizard's detector-less utilities), reaches the database.
+    <Fact> Public Sub SpecWizardSavesANewSpecToTheDatabase()
+        Dim dir = SpecDbServer.InitializeModelDB()
+        Dim name = "DG saved " & Guid.NewGuid().ToString("N")
+        Using wiz As New frmSpecWizardMain(New SubformUtilities(New Common.Undoing.UndoStack(), New frmMDT.SpecDBOnlySaver(), Nothing, Nothing, Nothing))
+            wiz.Show() : Application.DoEvents()
+            Dim wg = DirectCast(T.M(wiz, "wgInput"), WizardGrid)
+            wg.CurrentEntry = T.Entry(wg, "frmDieselGenSpecs") : Application.DoEvents()
+            Driver.INSTANCE.DieselGeneratorSpecifications.Add(New DieselGeneratorSpec(name))
+            DirectCast(T.M(wiz, "tsbFileSave"), ToolStripButton).PerformClick()
+            DirectCast(T.M(wiz, "btnFinish"), Button).PerformClick()
+        End Using
+        Using conn As New SqlClient.SqlConnection("Data Source=127.0.0.1,14330;AttachDbFilename=" & IO.Path.Combine(dir, "SpecificationDB.mdf") & ";User ID=mdt;Password=mdt"),
+              cmd As New SqlClient.SqlCommand("SELECT COUNT(*) FROM DieselGeneratorSpecs WHERE StringID = @n", conn)
+            conn.Open() : cmd.Parameters.AddWithValue("@n", name)
+            Assert.Equal(1, CInt(cmd.ExecuteScalar()))
+        End Using
+    End Sub
+
+    ' A generator dropped from the diagram's palette has no spec yet; its microgrid's fixed weight still reads.
+    <Fact> Public Sub PaletteGeneratorOnABusKeepsTheFixedWeight()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
+        bus.DieselGenerators.Add(New DieselGeneratorDropRep("Diesel Generator").MakeItem(bus))
+        Assert.Equal(0.0, mg.FixedWeight)
+    End Sub
+End Class
