@@ -688,7 +688,8 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 			Dim ctor As System.Reflection.ConstructorInfo = GetType(DropRepT).GetConstructor(Type.EmptyTypes)
 			If ctor IsNot Nothing Then
 				Dim data As DropRepT = CType(ctor.Invoke({}), DropRepT)
-				forItem.DoDragDrop(New DataObject("DropNode", data), DragDropEffects.Copy Or DragDropEffects.Link)
+				' From the button's tool strip: Mono's ToolStripItem.DoDragDrop starts no drag.
+				forItem.GetCurrentParent().DoDragDrop(New DataObject("DropNode", data), DragDropEffects.Copy Or DragDropEffects.Link)
 			End If
 		End If
 	End Sub
