@@ -84,6 +84,6 @@ Public NotInheritable Class MathExt
     ''' <summary>Least common multiple of <paramref name="a"/> and <paramref name="b"/> (600 and 900 give 1800; 0 if either is 0).</summary>
     Public Shared Function LCM(a As Long, b As Long) As Long
         If a = 0 OrElse b = 0 Then Return 0
-        Return Math.Abs(a \ GCF(a, b) * b)
+        Return Math.Abs((a \ GCF(a, b)) * b)
     End Function
 End Class
