@@ -773,6 +773,7 @@ Partial Public Class frmPRMSettings
         Handles mySettings.ChangedSimulationYears
 
         MyBase.entity_ChangedProp_ForAll(Of PRMSettings)(sender, args)
+        RevertBoundTextField(txtApproxOuts, NameOf(txtApproxOuts.Text)) ' the outage estimate counts the years
 
     End Sub
 
@@ -780,6 +781,7 @@ Partial Public Class frmPRMSettings
         Handles mySettings.ChangeSimulationYearsCanceled
 
         entity_ChangePropCanceled(sender, args)
+        RevertBoundTextField(txtSimYrs) ' the box shows the kept number again
 
     End Sub
 
