@@ -23,6 +23,9 @@ Public Class frmParameterStudy
     Protected Overrides Sub OnLoad(e As EventArgs)
         MyBase.OnLoad(e)
         ShowToolBar = True
+        ' Mono's ToolStripPanel sizes itself to its rows (tsSolver's row under tsMain's) while the form
+        ' gave it the height of the visible strips, cutting off the Run button: the rows' height stays.
+        tspTop.AutoSize = False
         tsbFileSave.Visible = False
         tsbHelp.Visible = False
         tssFileItems.Visible = False

@@ -12,8 +12,8 @@ Partial Public Class ucMissionDiagram
 
 		RemoveSiteHandlers()
 
-		_mfNotesBinder.Close()
-		_missNotesBinder.Close()
+		_mfNotesBinder?.Close() ' made in OnLoad, which a never-shown control has not run
+		_missNotesBinder?.Close()
 
 		gridMissions.RebindGrid(EMPTY_MISS_SRC, EMPTY_MISS_SRC, Sub(s, evt) list_SortApplied(s, evt))
 		gridMissionFuncs.RebindGrid(EMPTY_MISS_FUNC_SRC, EMPTY_MISS_FUNC_SRC, Sub(s, evt) list_SortApplied(s, evt))

@@ -162,6 +162,7 @@ Public Class ucResponseValuesChart
         ' Application.Idle is a process-wide event, so the idle check runs for as long as this
         ' handler stays attached.
         AddHandler Application.Idle, AddressOf application_Idle
+        If myViewMgr IsNot Nothing Then OnViewManagerChanged(Nothing) ' a manager given before this control was shown
     End Sub
 
     ''' <summary>
@@ -171,6 +172,7 @@ Public Class ucResponseValuesChart
     ''' </summary>
     Protected Overrides Sub OnViewManagerChanged(ByVal prevMgr As DRANONO.ResultViewManager)
         MyBase.OnViewManagerChanged(prevMgr)
+        If _respValSelectorY1 Is Nothing Then Return ' not loaded yet (a hidden tab): OnLoad comes back here
         InitVarTechnologyOption()
         InitSpecSiteUpgradeConfigMap()
         InitRealizationSiteUpgradeConfigMap()
