@@ -59,9 +59,9 @@ Public Class ExponentialInputControl
   ''' <remarks>Defaults to <c>false</c>, in which case the control binds to the <see cref="Exponential.Lambda">"rate parameter"</see>.</remarks>
   Public Property ControlMean As Boolean
     Get
-      ' The mode is read from the current binding and has no separate field, so it relies on
-      ' txtLambda always having a "Text" binding.
-      Return Me.txtLambda.DataBindings("Text").PropertyName = "Mean"
+      ' The mode is read from the current binding's data member (its PropertyName is the box's
+      ' "Text") and has no separate field, so it relies on txtLambda always having a "Text" binding.
+      Return Me.txtLambda.DataBindings("Text").BindingMemberInfo.BindingField = "Mean"
     End Get
     Set(value As Boolean)
       Dim cur As Boolean = Me.ControlMean, curLambdaLabel As String = Me.labLambda.Text
