@@ -555,10 +555,13 @@ namespace C1.Win.C1Chart
             }
         }
 
-        /// <summary>The annotation text of a value.</summary>
-        internal string Format(double v)
+        /// <summary>The annotation text of a value; a percent axis without a format string of its own
+        /// shows as many decimals as its annotation step needs.</summary>
+        internal string Format(double v, double step = 0)
         {
             string fmt = AnnoFormatString;
+            if (fmt == "P0" && string.IsNullOrEmpty(_annoString) && step > 0)
+                fmt = "P" + Math.Max(0, (int)Math.Ceiling(-Math.Log10(step * 100) - 1e-9));
             bool isDate = _anno == FormatEnum.DateShort || _anno == FormatEnum.DateLong || _anno == FormatEnum.FullDateTime || _anno == FormatEnum.DateManual;
             try
             {

@@ -588,7 +588,7 @@ namespace C1.Win.C1Chart
             for (double v = start; v <= max + step * 1e-9; v += step)
             {
                 double r = Math.Abs(v) < step * 1e-9 ? 0 : v;
-                list.Add(new KeyValuePair<double, string>(r, ax.Format(r)));
+                list.Add(new KeyValuePair<double, string>(r, ax.Format(r, step)));
             }
             return list;
         }
