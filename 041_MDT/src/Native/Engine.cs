@@ -9,6 +9,10 @@
 // outage lasts. Parts are assumed restored, tanks refilled and batteries recharged by the
 // utility between outages. Each part gathers its statistics into its native block
 // (Native/PRM.cs), which the evaluator reads through Module1.
+// It balances power and energy only and computes no power flow: the PRM settings' "DC/AC
+// Powerflow Calculations" choices change nothing here, the voltage, loss and delta-V statistics
+// (read in PRMEvaluator's LoadPowerflowStatistics and LoadVoltageStatistics) stay empty, and the
+// results show no power-flow section.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
