@@ -390,6 +390,13 @@ namespace C1.Win.C1FlexGrid
             return base.IsInputKey(keyData);
         }
 
+        /// <summary>A typed character is the grid's (it starts an edit), not a mnemonic of the form's
+        /// buttons or tool strips.</summary>
+        protected override bool IsInputChar(char charCode)
+        {
+            return !char.IsControl(charCode) || base.IsInputChar(charCode);
+        }
+
         protected override void OnKeyDown(KeyEventArgs e)
         {
             base.OnKeyDown(e);
