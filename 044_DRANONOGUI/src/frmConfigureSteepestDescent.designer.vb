@@ -51,10 +51,10 @@ Partial Class frmConfigureSteepestDescent
         CType(Me.SteepestDescentModelOptimizerBindingSource, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
-        'splitMain.Panel2
+        'tpAlgorithm
         '
-        Me.splitMain.Panel2.Controls.Add(Me.txtAlgName)
-        Me.splitMain.Panel2.Controls.Add(Me.labAlgName)
+        Me.tpAlgorithm.Controls.Add(Me.txtAlgName)
+        Me.tpAlgorithm.Controls.Add(Me.labAlgName)
         '
         'tpResponseGroups
         '
@@ -130,6 +130,7 @@ Partial Class frmConfigureSteepestDescent
         '
         Me.txtAlgName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.txtAlgName.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.SteepestDescentModelOptimizerBindingSource, "StringID", True))
         Me.txtAlgName.Location = New System.Drawing.Point(109, 12)
         Me.txtAlgName.Name = "txtAlgName"
         Me.txtAlgName.Size = New System.Drawing.Size(484, 20)
