@@ -128,7 +128,7 @@ Partial Class frmConfigureStackelEnum
         'splitRespFuncs
         '
         Me.splitRespFuncs.Size = New System.Drawing.Size(770, 617)
-        Me.splitRespFuncs.SplitterDistance = 88
+        Me.splitRespFuncs.SplitterDistance = 249
         '
         'btnMoveOutOfGroup
         '

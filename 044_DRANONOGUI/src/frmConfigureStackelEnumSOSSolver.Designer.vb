@@ -51,7 +51,7 @@ Partial Class frmConfigureStackelEnumSOSSolver
         '
         'txtRandSeed
         '
-        Me.txtRandSeed.Size = New System.Drawing.Size(0, 20)
+        Me.txtRandSeed.Size = New System.Drawing.Size(716, 20)
         '
         'StackelbergEnumerativeSolverBindingSource
         '
