@@ -138,7 +138,7 @@ Partial Public NotInheritable Class Driver
         ' The lists are reset before adding, so the taboo tags afterwards are exactly those in the
         ' archive. An absent key extracts as Nothing and adds nothing.
         ResetLoggingTabooLists()
-        Dim tabooTags = ExtractObject(Of System.Collections.Generic.ICollection(Of String))(from, TABOO_TAGS_TAG, Nothing, errLog)
+        Dim tabooTags = ExtractObject(Of System.Collections.Generic.ICollection(Of String))(from, TABOO_TAGS_TAG, Nothing, Nothing)
         If tabooTags IsNot Nothing Then
             For Each tabooTag In tabooTags
                 LogEntryRegistry.AddTabooTag(tabooTag)
@@ -146,7 +146,7 @@ Partial Public NotInheritable Class Driver
         End If
         ' This extraction type must match the Dictionary(Of Type, List(Of String)) written by
         ' SaveInputData.
-        Dim tabooTypeTags = ExtractObject(Of Dictionary(Of Type, List(Of String)))(from, TABOO_TYPE_TAGS_TAG, Nothing, errLog)
+        Dim tabooTypeTags = ExtractObject(Of Dictionary(Of Type, List(Of String)))(from, TABOO_TYPE_TAGS_TAG, Nothing, Nothing)
         If tabooTypeTags IsNot Nothing Then
             For Each kvp In tabooTypeTags
                 For Each typeTag In kvp.Value

@@ -62,9 +62,11 @@ Partial Public NotInheritable Class Driver
             ' later rejected as a duplicate.
             sc.SetCanceled()
 
-            'If sites (not microgrids) - compare GUID ids and report differences 
+            'If sites (not microgrids) - compare GUID ids and report differences; a run's site is
+            'the analysis copy GetCurrentRunInfo makes (its technology options and dependencies
+            'loaded from the components), so the current site is compared in that form
             If inp_SOS.GetType() Is GetType(Site) AndAlso
-                   Not inp_SOS.NonGUIDEquals(Me.Site()) Then
+                   Not inp_SOS.NonGUIDEquals(GetCurrentRunInfo(AnalysisTypeEnum.ISLANDED).SystemOfSystems) Then
 
                 ' A mismatch is not fatal. The run info still goes through the duplicate check
                 ' below and can be added.

@@ -801,13 +801,13 @@ Public Class QuadQuadQuadNormalizer
 
         Dim typeName = GetTypeName(Of QuadQuadQuadNormalizer)(Me, "Name")
         ' The new empty dictionaries are the fallback for archives written without this table,
-        ' since Serialize skips empty ones.
+        ' since Serialize skips empty ones; an absent table is no fault, so nothing is logged.
         _paramMgr.TypePacks = from.ExtractObject(Of Dictionary(Of Type, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack))))("TypePacks",
             New Dictionary(Of Type, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack)))(),
-            errLog:=errLog, nodeName:=typeName)
+            errLog:=Nothing, nodeName:=typeName)
         _paramMgr.RespFuncPacks = from.ExtractObject(Of Dictionary(Of Guid, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack))))("RespFuncPacks",
             New Dictionary(Of Guid, Dictionary(Of StiffnessLevel, Dictionary(Of ValueBeyondObjective, ParameterPack)))(),
-            errLog:=errLog, nodeName:=typeName)
+            errLog:=Nothing, nodeName:=typeName)
 
         Return MyBase.Deserialize(typeTag, from, forVersion, errLog)
     End Function

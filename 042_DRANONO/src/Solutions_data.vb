@@ -189,7 +189,7 @@ Public Class SolverRunInfo : Inherits Entity
     ' needs it as context.
     into.AddChild(mySOS, typeTag, mySOS.StringID, errLog)
     into.AddChild(mySolver, typeTag, mySolver.StringID, errLog)
-    ' Only a non-empty error log is archived.
+    ' Only a non-empty error log is archived; Deserialize keeps its empty one, unlogged, when none is found.
     If _errLog IsNot Nothing AndAlso Not _errLog.IsEmpty Then
       into.AddObject("ErrorLog", _errLog)
     End If
@@ -207,7 +207,7 @@ Public Class SolverRunInfo : Inherits Entity
     Dim solverNode = from.FirstChildOfType(GetType(SolverInterface))
     mySolver = solverNode.Deserialize(Of SolverInterface)(typeTag, errLog, mySOS).First
     mySolver.ResolveAllReferences()
-    _errLog = ExtractObject(Of Log)(from, "ErrorLog", _errLog, errLog)
+    _errLog = ExtractObject(Of Log)(from, "ErrorLog", _errLog, Nothing)
     Return errLog
   End Function
 
