@@ -9,6 +9,7 @@ Public Class ResultsReloadTests
         SpecDbServer.InitializeModelDB()
         Dim d As Driver = Driver.INSTANCE
         d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        d.ResultViewManagers.Clear() : d.SolverRunInfos.Clear() ' earlier tests' runs
         Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
         MdtModelTests.Build(d, pump, pumpLine)
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))
