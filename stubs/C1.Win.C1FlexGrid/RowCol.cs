@@ -111,12 +111,14 @@ namespace C1.Win.C1FlexGrid
         public int Top => _grid?.RowTop(_index) ?? 0;
         public int Bottom => Top + HeightDisplay;
 
-        /// <summary>The text in the row header (the first fixed column).</summary>
+        /// <summary>The text in the row header (the first fixed column); a grid with no fixed column keeps it
+        /// aside, out of the row's data.</summary>
         public string Caption
         {
-            get => _grid != null && _grid.Cols.Count > 0 ? _grid.GetData(_index, 0)?.ToString() : null;
-            set { if (_grid != null && _grid.Cols.Count > 0) _grid.SetData(_index, 0, value); }
+            get => _grid != null && _grid.Cols.Fixed > 0 ? _grid.GetData(_index, 0)?.ToString() : _caption;
+            set { if (_grid != null && _grid.Cols.Fixed > 0) _grid.SetData(_index, 0, value); else _caption = value; }
         }
+        private string _caption;
 
         public object this[int col]
         {
