@@ -86,6 +86,8 @@ namespace C1.Win.C1SplitContainer
                         else if (p.SizeRatio > 0 && p.KeepRelativeSize && !p.SizeRequested) size = (int)Math.Round(total * p.SizeRatio / 100.0);
                         else size = horiz ? p.RequestedWidth : p.RequestedHeight;
                         if (p.SizeRequested && p.SizeRatio > 0 && total > 0 && IsHandleCreated) { p.SizeRatioCore = 100.0 * size / total; p.SizeRequested = false; }
+                        // A designed size with no ratio is kept relative to the container as designed.
+                        if (p.SizeRequested && p.SizeRatio <= 0 && p.KeepRelativeSize && total > 0 && !IsHandleCreated) { p.SizeRatioCore = 100.0 * size / total; p.SizeRequested = false; }
                         int min = horiz ? p.MinWidth : p.MinHeight;
                         if (!p.Collapsed) size = Math.Max(size, min);
                         size = Math.Max(0, Math.Min(size, total));
