@@ -161,15 +161,15 @@ Public Class ucQuadQuadQuadNormInput
             Dim rf As ResponseFunction = GetResponseFunction(ofRow)
             If Not rf Is Nothing Then
                 LoadData(gridByInst, ofRow, _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium), _
                         .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High), _
                         .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High), _
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low), _
                         .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium), _
-                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low))
+                        .Parameters(rf, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High))
             End If
         End With
     End Sub
@@ -233,22 +233,22 @@ Public Class ucQuadQuadQuadNormInput
             Dim t As Type = Me.GetType(ofRow)
             If Not t Is Nothing Then
                 LoadData(gridByType, ofRow,
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium),
                         .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Low),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Soft, ResponseFunction.ValueBeyondObjective.High),
                         .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Low),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.High),
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low),
                         .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Medium),
-                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.Low))
+                        .Parameters(t, ResponseFunction.StiffnessLevel.Hard, ResponseFunction.ValueBeyondObjective.High))
             End If
         End With
     End Sub
 
     ''' <summary>
     ''' Each pack fills a block of four columns in A, B, C, G order. Both callers pass the packs
-    ''' as Low, Medium, High stiffness, each with MustKeep, MayDiscard, MustDiscard.
+    ''' as Soft, Medium, Hard stiffness, each with Low, Medium, High value beyond objective.
     ''' FindStiffnessAndVBO has to map columns back in that same order.
     ''' </summary>
     Private Shared Sub LoadData(ByVal inGrid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal ofRow As Integer,
