@@ -87,6 +87,14 @@ Public Class frmTMOMain
     End Function
 
     ''' <summary>
+    ''' This form inputs the solver of the application's system of systems, so its checks (the
+    ''' main panel's count) take in the system's own, as the run's usability check does.
+    ''' </summary>
+    Public Overrides Function CrossCheckSOSAndSolver(Optional ByVal errLog As Log = Nothing) As Log
+        Return myApp.ValidateSOS(MyBase.CrossCheckSOSAndSolver(errLog))
+    End Function
+
+    ''' <summary>
     ''' Edits the application's system of systems in the wizard. Its edits join this form's undo
     ''' stack only when the wizard closes with OK.
     ''' </summary>

@@ -1,0 +1,36 @@
+Imports System.Windows.Forms
+Imports Common.Logging
+Imports DRANONO
+Imports DRANONO.GUI
+
+Public Class DranonoChecksTests
+    <Fact> Public Sub MainPanelCountsTheSystemsOwnErrors()
+        DranonoGuiTests.OnStaThread(Sub()
+            Dim sos As SystemOfSystems = TMODriver.INSTANCE.SystemOfSystems, mdl As New Model(sos, "Checked")
+            sos.Models.Add(mdl)
+            mdl.NecessitationSuboptionDependencies.Add(New NecessitationModelSuboptionDependency(mdl, "No Target"))
+            Dim main As New frmTMOMain() : main.Show() : Application.DoEvents()
+            Dim errs = main.CheckAllInput().Entries(LogCategories.Error)
+            sos.Models.Remove(mdl)
+            Dim answer As New Timer With {.Interval = 200} ' closes as the user does, answering Yes to closing unsaved
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList().ForEach(Sub(x) x.DialogResult = DialogResult.Yes)
+            answer.Start() : main.Close() : answer.Stop()
+            Assert.Contains(errs, Function(en) en.Message.Contains("""No Target"" of model ""Checked"" has no target suboption"))
+        End Sub)
+    End Sub
+
+    <Fact> Public Sub TypedLowValueLandsInItsLowColumn()
+        Dim sos As New SystemOfSystems(), norm As New QuadQuadQuadNormalizer()
+        Using f As New Form() ' closing it disposes the control
+            Dim uc = Common.Reflection.UtilFuncs.CreateObjectInstance(Of ucConfigureNormalizer)(NormalizerControlManager.ControlType(GetType(QuadQuadQuadNormalizer), sos), norm, sos)
+            f.Controls.Add(uc) : f.Show() : Application.DoEvents()
+            Dim g = DirectCast(DranonoGuiTests.M(uc, "gridByType"), C1.Win.C1FlexGrid.C1FlexGrid)
+            Dim r As Integer = Enumerable.Range(g.Rows.Fixed, g.Rows.Count - g.Rows.Fixed).First(Function(i) CStr(g(i, g.Cols.Fixed)).Contains("Cost"))
+            Dim softLowA As Integer = g.Cols.Fixed + 1 ' the captions run Soft, Medium, Hard, each Low, Medium, High, each A, B, C, G
+            g.StartEditing(r, softLowA) : g.Editor.Text = "3.5" : g.FinishEditing()
+            Assert.Equal(3.5, CDbl(g(r, softLowA)))
+            Assert.NotEqual(3.5, CDbl(g(r, softLowA + 8))) ' Soft, High, A
+            f.Close()
+        End Using
+    End Sub
+End Class
