@@ -419,6 +419,14 @@ Partial Public Class frmTMOBase
     Me.CloseFile()
   End Sub
 
+  ''' <summary>
+  ''' Handles File > New: as a close, it asks about unsaved changes and then leaves the empty
+  ''' system of systems and no solver, as at the start.
+  ''' </summary>
+  Protected Overrides Sub OnFileNew(e As EventArgs)
+    Me.CloseFile()
+  End Sub
+
 
   ''' <summary>
   ''' Handles when the window is closed.

@@ -256,7 +256,7 @@ Partial Public Class frmTMOBase
 
 #Region "VIEW"
 
-    Protected Friend WithEvents itemViewErrors As New ToolStripMenuItem("Errors & Messages")
+    Protected Friend WithEvents itemViewErrors As New ToolStripMenuItem("Errors && Messages")
     Protected Friend WithEvents itemViewTasks As New ToolStripMenuItem("Tasks")
 
 #End Region

@@ -49,6 +49,12 @@ Public Class frmTMOMain
         tsMenuFile.DropDownItems.Insert(tsMenuFile.DropDownItems.IndexOf(tssAbovePrint), itemFileImport)
         tsMenuFile.DropDownItems.Insert(tsMenuFile.DropDownItems.IndexOf(tssAbovePrint), itemFileExport)
         tsMenuView.DropDownItems.AddRange(New ToolStripItem() {itemViewErrors, itemViewTasks, itemViewLogMsgReg})
+        ' Their handlers run on CheckStateChanged; both tabs are shown at the start.
+        For Each item In {itemViewErrors, itemViewTasks}
+            item.CheckOnClick = True : item.Checked = True
+        Next
+        ' Mono's system renderer draws no check mark for a checked menu item; it is drawn here.
+        AddHandler msMain.Renderer.RenderItemCheck, Sub(s, e) ControlPaint.DrawMenuGlyph(e.Graphics, e.ImageRectangle, MenuGlyph.Checkmark)
         tsMenuResults.DropDownItems.AddRange(New ToolStripItem() {itemResultsLoadPrev, itemResultsSaveSelected, itemResultsRemoveSelected, itemResultsClear})
         msMain.Items.Insert(msMain.Items.IndexOf(tsMenuWindows), tsMenuResults)
         tsMenuTools.DropDownItems.Insert(0, New ToolStripMenuItem("Run", Nothing, Sub(s, e) tsbRun.PerformClick()))
