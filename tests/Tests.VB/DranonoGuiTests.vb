@@ -7,7 +7,7 @@ Imports DRANONO.GUI
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class DranonoGuiTests
-    Private Shared Function M(o As Object, n As String) As Object ' a designer control of a form
+    Friend Shared Function M(o As Object, n As String) As Object ' a designer control of a form
         Dim t As Type = o.GetType() : Const F As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
         Do Until t.GetProperty(n, F Or BindingFlags.DeclaredOnly) IsNot Nothing : t = t.BaseType : Loop
         Return t.GetProperty(n, F Or BindingFlags.DeclaredOnly).GetValue(o)
