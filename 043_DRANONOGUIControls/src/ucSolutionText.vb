@@ -53,11 +53,14 @@ Public Class ucSolutionText
 
     Protected Overridable Function CalculateTextWdth() As Integer
         Dim availableSize As Size = New Size(Int32.MaxValue, Int32.MaxValue)
-        Dim usableWidthPixels As Integer = rtbMain.Width
+        ' The text box's inside, less its vertical scrollbar (Mono draws it inside the client
+        ' area), so a value padded out to the last column is not hidden under it.
+        Dim usableWidthPixels As Integer = rtbMain.ClientSize.Width - SystemInformation.VerticalScrollBarWidth
         ' Ten characters of the fixed-width font are measured and divided by ten to get one
         ' column's width (Mono's MeasureText drops trailing spaces, so spaces would measure near
-        ' nothing). For example, 70 px gives 7 px per column, so an 896 px panel gets 128 columns.
-        Dim colWidthPixels As Integer = CInt(TextRenderer.MeasureText("0000000000", rtbMain.Font, availableSize, TextFormatFlags.NoPadding).Width / 10)
+        ' nothing). For example, 70 px gives 7 px per column, so an 876 px text area gets 125
+        ' columns. The width stays fractional, so a column is never taken narrower than drawn.
+        Dim colWidthPixels As Double = TextRenderer.MeasureText("0000000000", rtbMain.Font, availableSize, TextFormatFlags.NoPadding).Width / 10
         Dim cwidth As Integer = CInt(Int(usableWidthPixels / colWidthPixels))
         ' Narrow panels still get at least 100 columns. Word wrap is off, so longer lines scroll
         ' sideways.
