@@ -1,9 +1,11 @@
 Imports System.Reflection
 
-' The splash, About box and title read the product, title and version; the version is also the one
-' written into saved files and read back by the loaders, which take files from before 1.2.2245 for
-' older layouts (TMODriver.LoadOutput). 1.2.2810 is the newest file layout the loaders know (Response).
+' The main window's title reads the title and version (frmMain.ManageFormTitle), the splash and
+' About box the product name, from which it drops the "Technology Management Optimization -"
+' prefix, and the version. 1.2.2810.0 is the newest version the code marks (Response.Deserialize);
+' files are saved as this version, so loads pick the newest serializers (TMODriver's dispatchers)
+' and take files from before 1.2.2245 for older layouts (TMODriver.LoadOutput).
 <Assembly: AssemblyTitle("DRANONO")>
-<Assembly: AssemblyProduct("DRANONO")>
+<Assembly: AssemblyProduct("Technology Management Optimization - DRANONO")>
 <Assembly: AssemblyVersion("1.2.2810.0")>
 <Assembly: AssemblyFileVersion("1.2.2810.0")>
