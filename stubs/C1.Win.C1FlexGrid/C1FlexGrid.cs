@@ -119,6 +119,7 @@ namespace C1.Win.C1FlexGrid
         {
             if (_row >= _rows.Count) _row = _rows.Count - 1;
             if (_rowSel >= _rows.Count) _rowSel = _rows.Count - 1;
+            if (_rows.Count <= _rows.Fixed) _row = _rowSel = -1; // no scrollable row left: no cursor, never one in a header row
             if (_col >= _cols.Count) _col = _cols.Count - 1;
             if (_colSel >= _cols.Count) _colSel = _cols.Count - 1;
             if (_row < _rows.Fixed && _rows.Count > _rows.Fixed && _row >= 0) _row = _rowSel = _rows.Fixed;
