@@ -193,7 +193,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>The value of a cell: the bound item's property for bound columns, the column
-        /// caption for the header row, the value stored (or given by GetUnboundValue) otherwise.</summary>
+        /// caption for the header row, the value GetUnboundValue gives for an unbound column of a bound row, the value stored otherwise.</summary>
         public object GetData(int row, int col)
         {
             if (row < 0 || col < 0 || row >= _rows.Count || col >= _cols.Count) return null;
@@ -208,7 +208,7 @@ namespace C1.Win.C1FlexGrid
             r.Data.TryGetValue(c, out var v);
             if (r.BoundItem != null && row >= _rows.Fixed && col >= _cols.Fixed && GetUnboundValue != null)
             {
-                var e = new UnboundValueEventArgs(row, col, v);
+                var e = new UnboundValueEventArgs(row, col, null); // as the real grid: the handler gives the value or the cell is empty
                 GetUnboundValue(this, e);
                 v = e.Value;
             }
