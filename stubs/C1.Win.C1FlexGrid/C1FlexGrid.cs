@@ -119,6 +119,7 @@ namespace C1.Win.C1FlexGrid
         {
             if (_row >= _rows.Count) _row = _rows.Count - 1;
             if (_rowSel >= _rows.Count) _rowSel = _rows.Count - 1;
+            if (_rows.Count <= _rows.Fixed) _row = _rowSel = -1; // no scrollable row left: no cursor, never one in a header row
             if (_col >= _cols.Count) _col = _cols.Count - 1;
             if (_colSel >= _cols.Count) _colSel = _cols.Count - 1;
             if (_row < _rows.Fixed && _rows.Count > _rows.Fixed && _row >= 0) _row = _rowSel = _rows.Fixed;
@@ -192,7 +193,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>The value of a cell: the bound item's property for bound columns, the column
-        /// caption for the header row, the value stored (or given by GetUnboundValue) otherwise.</summary>
+        /// caption for the header row, the value GetUnboundValue gives for an unbound column of a bound row, the value stored otherwise.</summary>
         public object GetData(int row, int col)
         {
             if (row < 0 || col < 0 || row >= _rows.Count || col >= _cols.Count) return null;
@@ -207,7 +208,7 @@ namespace C1.Win.C1FlexGrid
             r.Data.TryGetValue(c, out var v);
             if (r.BoundItem != null && row >= _rows.Fixed && col >= _cols.Fixed && GetUnboundValue != null)
             {
-                var e = new UnboundValueEventArgs(row, col, v);
+                var e = new UnboundValueEventArgs(row, col, null); // as the real grid: the handler gives the value or the cell is empty
                 GetUnboundValue(this, e);
                 v = e.Value;
             }
