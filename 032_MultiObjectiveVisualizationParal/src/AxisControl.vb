@@ -310,6 +310,13 @@ Friend Class AxisControl
 
     Private Sub myAxis_PropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs) Handles myAxis.PropertyChanged
 
+        ' Mono's CurrencyManager hands an item's change on to its bindings only while it edits the
+        ' item, so the bindings of the changed property read it here (the caption, the slider's format).
+        For Each bc As ControlBindingsCollection In {DataBindings, tssData.DataBindings}
+            For Each b As Binding In bc
+                If b.BindingMemberInfo.BindingField = e.PropertyName Then b.ReadValue()
+            Next
+        Next
         If e.PropertyName = "HeaderPushed" Then
             Invalidate(GetLabelRectangle())
         ElseIf e.PropertyName = "AllowSliding" Then

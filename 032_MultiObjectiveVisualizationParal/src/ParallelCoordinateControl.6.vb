@@ -352,6 +352,11 @@ Partial Public Class ParallelCoordinateControl
     End If
   End Sub
 
+  Private Sub panMain_Resize(sender As Object, e As EventArgs) Handles panMain.Resize
+    ' Mono's scrolling panel counts its children's extent in the area its anchors follow, so a
+    ' shrinking panel left the axes and the lower grid at their old height: they're laid out here.
+    If _bools(Bools.Loaded) Then RepositionAll()
+  End Sub
 
 #Region "Min/Max Axes & Axis Ranges"
 

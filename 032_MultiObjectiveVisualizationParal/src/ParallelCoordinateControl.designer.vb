@@ -314,8 +314,7 @@ Partial Public Class ParallelCoordinateControl
         '
         'panAxes
         '
-        Me.panAxes.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
-            Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.panAxes.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.panAxes.BackgroundImageLayout = System.Windows.Forms.ImageLayout.None
         Me.panAxes.Location = New System.Drawing.Point(0, 40)
         Me.panAxes.Margin = New System.Windows.Forms.Padding(0)
@@ -330,7 +329,7 @@ Partial Public Class ParallelCoordinateControl
         Me.gridLower.AllowUserToDeleteRows = False
         Me.gridLower.AllowUserToResizeColumns = False
         Me.gridLower.AllowUserToResizeRows = False
-        Me.gridLower.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.gridLower.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.gridLower.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.gridLower.ColumnHeadersVisible = False
         Me.gridLower.Location = New System.Drawing.Point(0, 391)
