@@ -471,9 +471,10 @@ Public Class Axis
                 _botLine = l
             End If
         Next
-        ' With no lines, the loop leaves lo = Double.MaxValue and hi = Double.MinValue, which
-        ' would fail the lower <= upper check. The default 0 to 1 range is used instead.
-        If Owner.Lines.Count = 0 Then : lo = 0 : hi = 1 : End If
+        ' With no lines, or only NaN values (which no comparison passes), the loop leaves lo =
+        ' Double.MaxValue and hi = Double.MinValue, which would fail the lower <= upper check. The
+        ' default 0 to 1 range is used instead.
+        If lo > hi Then : lo = 0 : hi = 1 : End If
         SetLowerUpperBottomTop(lo, hi, lo, hi)
     End Sub
 

@@ -32,4 +32,17 @@ Public Class ParallelCoordinatesTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AutoScaledAxisOverNaNValuesOpens() ' a response group whose fitness is NaN for every solution
+        Using f As New Form With {.Size = New Size(400, 300)}
+            Dim pcc As New ParallelCoordinateControl With {.Dock = DockStyle.Fill}
+            f.Controls.Add(pcc) : f.Show()
+            Dim ax As Axis = pcc.Axes.Add() : ax.AutoScale = True
+            For i As Integer = 1 To 2 : pcc.Lines.Add().Vertices(0) = Double.NaN : Next
+            Application.DoEvents()
+            Assert.True(ax.LowerBound <= ax.UpperBound)
+            f.Close()
+        End Using
+    End Sub
 End Class
