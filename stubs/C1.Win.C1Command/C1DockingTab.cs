@@ -546,9 +546,52 @@ namespace C1.Win.C1Command
         internal void FitAutoHiding(C1DockingTab tab)
         {
             if (Dock != DockStyle.Top && Dock != DockStyle.Bottom) return;
-            if (tab.Collapsed) { if (_fullExtent == 0) _fullExtent = Height; Height = tab.CollapsedExtent; }
+            if (tab.Collapsed) { if (_fullExtent == 0) _fullExtent = Height; Height = tab.CollapsedExtent + Padding.Vertical; }
             else if (_fullExtent > 0) { Height = _fullExtent; _fullExtent = 0; }
             Parent?.PerformLayout();
+        }
+
+        // The inner edge of a dock on a side of the form is its splitter: dragging it resizes the dock.
+        private const int SplitterWidth = 4;
+        private int _dragFrom = -1, _dragExtent;
+        private bool Vertical => Dock == DockStyle.Top || Dock == DockStyle.Bottom;
+
+        protected override void OnDockChanged(EventArgs e)
+        {
+            base.OnDockChanged(e);
+            int w = SplitterWidth;
+            Padding = new Padding(Dock == DockStyle.Right ? w : 0, Dock == DockStyle.Bottom ? w : 0, Dock == DockStyle.Left ? w : 0, Dock == DockStyle.Top ? w : 0);
+        }
+
+        private bool OnSplitter(Point p) =>
+            (Dock == DockStyle.Bottom && p.Y < SplitterWidth) || (Dock == DockStyle.Top && p.Y >= Height - SplitterWidth) ||
+            (Dock == DockStyle.Right && p.X < SplitterWidth) || (Dock == DockStyle.Left && p.X >= Width - SplitterWidth);
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (e.Button != MouseButtons.Left || !OnSplitter(e.Location)) return;
+            _dragFrom = Vertical ? MousePosition.Y : MousePosition.X;
+            _dragExtent = Vertical ? Height : Width;
+            Capture = true;
+        }
+
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            if (_dragFrom < 0) { Cursor = OnSplitter(e.Location) ? (Vertical ? Cursors.HSplit : Cursors.VSplit) : Cursors.Default; return; }
+            int moved = (Vertical ? MousePosition.Y : MousePosition.X) - _dragFrom;
+            if (Dock == DockStyle.Bottom || Dock == DockStyle.Right) moved = -moved;
+            int room = Parent == null ? int.MaxValue : (Vertical ? Parent.ClientSize.Height : Parent.ClientSize.Width) - 40;
+            int extent = Math.Max(SplitterWidth + 20, Math.Min(room, _dragExtent + moved));
+            if (Vertical) Height = extent; else Width = extent;
+        }
+
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            _dragFrom = -1;
+            Capture = false;
         }
 
         /// <summary>A single docking tab fills the dock.</summary>
