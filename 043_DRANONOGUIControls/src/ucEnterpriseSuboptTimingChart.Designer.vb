@@ -68,7 +68,7 @@ Partial Class ucEnterpriseSuboptTimingChart
         'ucEnterpriseSuboptTimingChart
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.Controls.Add(Me.chrtData)
         Me.Name = "ucEnterpriseSuboptTimingChart"
         Me.Controls.SetChildIndex(Me.ccdStructure, 0)
