@@ -286,6 +286,11 @@ Public Class ucSolutionComparePanel
 
     Protected Overrides Sub OnLoad(e As EventArgs)
         MyBase.OnLoad(e)
+        ' The diagram's tool strips are hidden (ShowMainToolstrip, ShowHighlightToolstrip), so their
+        ' panels are too: Mono's ToolStripPanel sizes itself to its rows, hidden strips included, and
+        ' the diagram's dock layout back to its visible strips, without end.
+        ucDg.tscDiagram.TopToolStripPanelVisible = False
+        ucDg.tscDiagram.LeftToolStripPanelVisible = False
     End Sub
 
     Private Sub ReloadConfigNumCombo()

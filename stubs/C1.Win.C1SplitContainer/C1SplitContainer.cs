@@ -73,12 +73,12 @@ namespace C1.Win.C1SplitContainer
                 for (int i = 0; i < visible.Count; i++)
                 {
                     var p = visible[i];
-                    bool last = i == visible.Count - 1 || p.Dock == PanelDockStyle.Fill;
+                    bool last = i == visible.Count - 1;
                     Rectangle slot;
                     if (last) slot = area;
                     else
                     {
-                        bool horiz = p.Dock == PanelDockStyle.Left || p.Dock == PanelDockStyle.Right;
+                        bool horiz = Horizontal(p);
                         int total = (horiz ? area.Width : area.Height) - _splitterWidth;
                         int head = HasHeader(p) ? _headerHeight : 0;
                         int size;
@@ -97,6 +97,7 @@ namespace C1.Win.C1SplitContainer
                                 split = new Rectangle(area.X + size, area.Y, _splitterWidth, area.Height);
                                 area = Rectangle.FromLTRB(split.Right, area.Y, area.Right, area.Bottom); break;
                             case PanelDockStyle.Right:
+                            case PanelDockStyle.Fill:
                                 slot = new Rectangle(area.Right - size, area.Y, size, area.Height);
                                 split = new Rectangle(slot.X - _splitterWidth, area.Y, _splitterWidth, area.Height);
                                 area = Rectangle.FromLTRB(area.X, area.Y, split.X, area.Bottom); break;
@@ -165,7 +166,8 @@ namespace C1.Win.C1SplitContainer
             foreach (C1SplitterPanel p in _panels) if (p.SplitterIndex == i && p.Visible) return p;
             return null;
         }
-        private static bool Horizontal(C1SplitterPanel p) => p.Dock == PanelDockStyle.Left || p.Dock == PanelDockStyle.Right;
+        // A Fill panel ahead of the last one (which fills the rest) stands at its right, as the designers place it.
+        private static bool Horizontal(C1SplitterPanel p) => p.Dock == PanelDockStyle.Left || p.Dock == PanelDockStyle.Right || p.Dock == PanelDockStyle.Fill;
 
         protected override void OnMouseMove(MouseEventArgs e)
         {
@@ -195,7 +197,7 @@ namespace C1.Win.C1SplitContainer
         {
             int pos = Horizontal(p) ? e.X : e.Y;
             int delta = pos - _dragStart;
-            if (p.Dock == PanelDockStyle.Right || p.Dock == PanelDockStyle.Bottom) delta = -delta;
+            if (p.Dock == PanelDockStyle.Right || p.Dock == PanelDockStyle.Fill || p.Dock == PanelDockStyle.Bottom) delta = -delta;
             if (delta == 0) return;
             _dragStart = pos;
             int cur = (Horizontal(p) ? p.Width : p.Height) + delta;
@@ -304,7 +306,7 @@ namespace C1.Win.C1SplitContainer
         public new int Width
         {
             get => base.Width;
-            set { RequestedWidth = value; SizeRequested |= _dock == PanelDockStyle.Left || _dock == PanelDockStyle.Right; if (Owner == null) base.Width = value; Relayout(); }
+            set { RequestedWidth = value; SizeRequested |= _dock == PanelDockStyle.Left || _dock == PanelDockStyle.Right || _dock == PanelDockStyle.Fill; if (Owner == null) base.Width = value; Relayout(); }
         }
         /// <summary>Height of the panel with its header; for a panel docked top or bottom, the height it asks for.</summary>
         public new int Height
