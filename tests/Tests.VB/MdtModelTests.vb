@@ -4,7 +4,7 @@ Imports Common.Serialization
 Public Class MdtModelTests
     ' One microgrid: a bus with a load section, a diesel generator and the line between bus and load; a water
     ' pump hangs on the bus through a line of its own.
-    Private Shared Function Build(d As Driver, ByRef pump As WaterPump, ByRef pumpLine As Line) As Microgrid
+    Friend Shared Function Build(d As Driver, ByRef pump As WaterPump, ByRef pumpLine As Line) As Microgrid
         Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
         Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
         Dim yrs = Common.Time.TimeAccumulation.Units.Years

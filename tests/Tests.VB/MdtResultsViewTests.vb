@@ -1,0 +1,40 @@
+Imports System.Windows.Forms
+Imports C1.Win.C1FlexGrid
+Imports MDT
+Imports MDT.GUI
+Imports Tests.VB.MdtGuiTests
+
+Public Class MdtResultsViewTests
+    ' A parameter study's results form hands its view manager to the response values chart in its own OnLoad,
+    ' while the chart's tab is hidden: the chart takes it unloaded and fills its grid once it is shown.
+    <Fact> Public Sub ResponseValuesChartTakesAManagerBeforeItIsShown()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        d.Site.Microgrids.Clear()
+        Dim mg = MdtModelTests.Build(d, Nothing, Nothing), dg = mg.Busses(0).DieselGenerators(0)
+        Dim cable As New LineSpec("Cable") : d.LineSpecifications.Add(cable)
+        For Each ln In mg.Lines : ln.Specifications.Add(cable) : Next
+        Dim spec As New DieselGeneratorSpec("DG 150 kW") With {.Capacity = 150} : d.DieselGeneratorSpecifications.Add(spec)
+        dg.Specifications.Add(spec)
+        d.ParameterStudyConfiguration = New ParameterStudyConfig() ' the generator's study of its two sizes
+        For Each s In dg.Specifications : d.ParameterStudyConfiguration.AddSpecification(dg, s) : Next
+        d.ParameterStudySolver = New ParameterStudySolver(d.Site, d.ParameterStudyConfiguration) ' as the main window's Run sets it up
+        d.ParameterStudySolver.CopyResponseGroups(d.Solver)
+        d.ParameterStudySolver.Evaluator = DirectCast(d.Solver.Evaluator.Clone(False), DRANONO.Evaluator)
+        d.ParameterStudySolver.FitnessAssessor = DirectCast(d.Solver.FitnessAssessor.Clone(False), DRANONO.FitnessAssessor)
+        Dim ri As DRANONO.SolverRunInfo = d.GetCurrentRunInfo(Driver.AnalysisTypeEnum.PARAMETER_STUDY)
+        ri.Solver.Evaluator = New MDT.PRM.Evaluator(TryCast(ri.Solver.Evaluator, DRANONO.SOSEvaluator), False)
+        Assert.False(ri.Solver.Setup(Nothing).HasErrors)
+        While Not ri.Solver.IsFinishedStepping : ri.Solver.Run(Nothing) : End While
+        ri.Solver.TakeDown(Nothing)
+        Dim vm As New DRANONO.ResultViewManager : vm.SolverRunInfos.Add(ri)
+
+        Using host As New Form, chart As New ucResponseValuesChart With {.Dock = DockStyle.Fill}
+            chart.ViewManager = vm
+            host.Controls.Add(chart) : host.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(chart, "gridSpecs"), C1FlexGrid)
+            Assert.Equal(2, grid.Rows.Cast(Of Row)().Count(Function(r) TypeOf r.DataSource Is DieselGeneratorSpec))
+        End Using
+    End Sub
+End Class
