@@ -430,7 +430,7 @@ Public Class ucPropertiesGrid
     Private Function FindChildNode(ns As C1.Win.C1FlexGrid.Node(), data As String) As (C1.Win.C1FlexGrid.Node, C1.Win.C1FlexGrid.Node)
         Dim lastN As C1.Win.C1FlexGrid.Node = Nothing
         For Each n As C1.Win.C1FlexGrid.Node In ns
-            If data.Equals(n.Data) Then Return (n, lastN)
+            If data.Equals(TryCast(n.Row.UserData, PropertyEntry)?.Name) Then Return (n, lastN) ' the name the row's path is made of
             lastN = n
         Next
         Return (Nothing, lastN)
