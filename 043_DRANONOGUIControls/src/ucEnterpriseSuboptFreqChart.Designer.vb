@@ -77,7 +77,7 @@ Partial Class ucEnterpriseSuboptFreqChart
         'ucEnterpriseSuboptFreqChart
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.Controls.Add(Me.chrtData)
         Me.Name = "ucEnterpriseSuboptFreqChart"
         Me.Controls.SetChildIndex(Me.ccdStructure, 0)
