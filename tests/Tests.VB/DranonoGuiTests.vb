@@ -140,4 +140,16 @@ Public Class DranonoGuiTests
             Assert.InRange(cols, 100, 300) ' values are padded to this column; a monospace column is several pixels
         End Using
     End Sub
+
+    <Fact> Public Sub SOSSuboptionEditorStepsToTheNextSuboption()
+        Dim sos As New SystemOfSystems(), opt As New SOSTechnologyOption(sos, "Comms") : sos.TechnologyOptions.Add(opt)
+        opt.SOSSuboptions.Add(New SOSTechnologySuboption(opt, "Radio")) : opt.SOSSuboptions.Add(New SOSTechnologySuboption(opt, "Satellite"))
+        Using f As New frmEditSOSTechnologySuboption(opt.SOSSuboptions(1), New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), New TMOForm.NullChangeSaver()))
+            f.Show() : Application.DoEvents() ' Edit Suboption on the options page opens it so; it threw on its lookups
+            DirectCast(M(f, "btnNextSubopt"), Button).PerformClick()
+            Assert.Equal("Satellite", DirectCast(M(f, "txtName"), TextBox).Text)
+            Assert.False(DirectCast(M(f, "btnNextSubopt"), Button).Enabled)
+            f.Close()
+        End Using
+    End Sub
 End Class
