@@ -20,6 +20,11 @@ Partial Public Class frmPRMSettings
         _propDescs(gridStartupSettings) = SCS_PROP_DESC
         _propDescs(gridMicrogridSettings) = MCS_PROP_DESC
 
+        ' The combos list the raw enum values (Format shows their names), none selected, so no
+        ' setting is written before the bindings read it.
+        comboPFType.Items.AddRange([Enum].GetValues(GetType(PRMSettings.PowerflowTypeEnum)).Cast(Of Object).ToArray())
+        comboPFPrec.Items.AddRange([Enum].GetValues(GetType(PRMSettings.PowerflowPrecisionEnum)).Cast(Of Object).ToArray())
+        comboMGController.Items.AddRange([Enum].GetValues(GetType(MicrogridControllerSettings.ControllerTypeEnum)).Cast(Of Object).ToArray())
         PRMSettingsBindingSource.DataSource = mySettings
         C1Common.FlexGrid.UtilFuncs.RebindGrid(Of Microgrid, Model, Microgrid)(gridMicrogrids, mySite.Microgrids, EMPTY_MG_SRC,
                                                                              AddressOf list_SortApplied(Of Microgrid))
