@@ -23,10 +23,10 @@ Public Class SharedUpgradeConfiguration
         ' EMPTY_UPGS still hold and no list is allocated.
         If copy._upgrades Is EMPTY_UPGS Then
             _upgrades = EMPTY_UPGS
-        Else : Dim copyUpg As IReadOnlyDictionary(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption)) = copy._upgrades
+        Else : Dim copyUpg As Common.Collections.IReadOnlyDictionary(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption)) = copy._upgrades
             ' The copy gets its own list, ordered like AddUpgrade orders it, so later adds to
             ' either configuration do not show up in the other.
-            _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(copyUpg, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            _upgrades = New Common.Collections.SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(copyUpg, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(SystemOfSystems.SelectedTechnologyOptions, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
         End If
     End Sub
 
@@ -250,7 +250,7 @@ Public Class SharedUpgradeConfiguration
             ' another list can still resolve it.
             If Not optList.TryGetItem(realOptID, realOpt) Then Continue For
             '...then, resolve and set each of the suboptions
-            If (_upgrades Is EMPTY_UPGS) Then _upgrades = New SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(optList, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
+            If (_upgrades Is EMPTY_UPGS) Then _upgrades = New Common.Collections.SortedList(Of SOSTechnologyOption, IReadOnlyDateRangeMap(Of SOSTechnologySuboption))(SystemOfSystems.SelectedTechnologyOptions.Count, New Common.Collections.SpecificOrderComparer(Of SOSTechnologyOption)(optList, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE))
             ' Suboption IDs are mapped through the option's own ResolveID, so they are looked
             ' up among that option's suboptions.
             _upgrades.Add(realOpt, ResolveSuboptionReferences(realOpt.SOSSuboptions, it.Second, AddressOf realOpt.ResolveID))
