@@ -378,6 +378,9 @@ Public Class StackelbergEnumerativeModelSolver
         If Not node Is Nothing Then Evaluator = node.Deserialize(Of Evaluator)(typeTag, errLog, {myModel}).First
         node = from.FirstChildOfType(GetType(FitnessAssessor), False)
         If Not node Is Nothing Then FitnessAssessor = node.Deserialize(Of FitnessAssessor)(typeTag, errLog, {myModel}).First
+        ' The recorded steps belong to the system of systems, so they are read against mySOS.
+        node = from.FirstChildOfType(GetType(NewIterationDataSet), True)
+        If Not node Is Nothing Then _solutions = node.Deserialize(Of NewIterationDataSet)(typeTag, errLog, mySOS).First
         Return errLog
     End Function
 

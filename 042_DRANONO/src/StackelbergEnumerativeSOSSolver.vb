@@ -140,6 +140,22 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 
     End Sub
 
+    Public Overrides Function Deserialize(typeTag As Object, from As IInputArchiveNode, forVersion As Version, Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
+
+        ' The evaluator, fitness assessor and recorded steps that SolverInterface.Serialize
+        ' writes are read back, so a loaded run shows its iterations.
+        errLog = MyBase.Deserialize(typeTag, from, forVersion, errLog)
+        Dim evalerNode = from.FirstChildOfType(GetType(Evaluator))
+        If evalerNode IsNot Nothing Then Me.Evaluator = evalerNode.Deserialize(Of Evaluator)(typeTag, errLog, mySOS).First
+        Dim ftnsNode = from.FirstChildOfType(GetType(FitnessAssessor))
+        If ftnsNode IsNot Nothing Then Me.FitnessAssessor = ftnsNode.Deserialize(Of FitnessAssessor)(typeTag, errLog, mySOS).First
+        Dim solnsNode = from.FirstChildOfType(GetType(NewIterationDataSet), True)
+        If solnsNode IsNot Nothing Then _solutions = solnsNode.Deserialize(Of NewIterationDataSet)(typeTag, errLog, mySOS).First
+
+        Return errLog
+
+    End Function
+
     Public Overrides Property Evaluator As Evaluator
         Get
             Return SOSEvaluator
