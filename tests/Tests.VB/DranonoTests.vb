@@ -89,4 +89,28 @@ Public Class DranonoTests
         Dim fitness = solver.AllData.Iterations.Select(Function(i) solver.AllData.DataItems(i).Last.UserData).Cast(Of Double).ToList()
         Assert.True(fitness.Count > 1 AndAlso fitness.Last > fitness.First, String.Join(", ", fitness))
     End Sub
+
+    <Fact>
+    Public Sub SavedStackelbergRunsLoadBackTheirIterations()
+        ' Results > Save Selected, then Load Previous, of Stackelberg enumerative runs (saved as the GUI's version).
+        Dim m As Model = Nothing, sos = Build(True, m).SystemOfSystems, app As TMODriver = TMODriver.INSTANCE
+        For Each stk As StackelbergEnumerativeSolver In {New StackelbergEnumerativeSOSSolver(sos), New StackelbergEnumerativeModelSolver(m)}
+            stk.RandomSeed = 3
+            Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : stk.ResponseFunctionGroups.Add(g)
+            Dim ri As New SolverRunInfo(stk), log As Log = stk.Setup(Nothing)
+            While Not stk.IsFinishedStepping : stk.Run(log) : End While
+            stk.TakeDown(log)
+            Dim vm As New ResultViewManager() : vm.SolverRunInfos.Add(ri)
+            app.OutputDataToSave.Clear() : app.OutputDataToSave.Add(vm)
+            Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".tbf")
+            Dim binT = GetType(TMODriver).GetNestedType("BinaryDispatcher", Reflection.BindingFlags.NonPublic)
+            Assert.False(DirectCast(Activator.CreateInstance(binT, path), Common.Serialization.ISerializer).Save("OUTPUT", app, GetType(GUI.frmTMOMain).Assembly.GetName().Version).HasErrors)
+            log = DirectCast(Activator.CreateInstance(binT, path), Common.Serialization.ISerializer).Load("OUTPUT", app, Nothing)
+            IO.File.Delete(path)
+            Assert.False(log.HasErrors, log.ToString())
+            Dim loaded = app.SolverRunInfos(ri.GUID).Solver.AllData
+            Assert.True(stk.AllData.Count > 1 AndAlso stk.AllData.Iterations.SequenceEqual(loaded.Iterations) AndAlso stk.AllData.Count = loaded.Count, stk.TypeName)
+        Next
+        app.ResultViewManagers.Clear() : app.SolverRunInfos.Clear() : app.OutputDataToSave.Clear() ' the loaded runs
+    End Sub
 End Class
