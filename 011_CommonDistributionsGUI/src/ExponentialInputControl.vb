@@ -69,7 +69,10 @@ Public Class ExponentialInputControl
       If cur = value Then Return
 
       ' WinForms refuses a second binding on the same control property, so the old one must be
-      ' removed before adding the new one.
+      ' removed before adding the new one. Mono leaves a removed binding's Validating handler on
+      ' the box, and one that was already bound (the box shown) would still write its property,
+      ' so the old binding is first told never to write.
+      Me.txtLambda.DataBindings("Text").DataSourceUpdateMode = DataSourceUpdateMode.Never
       Me.txtLambda.DataBindings.Clear()
       Dim newProp As String = If(value, "Mean", "Lambda"), newTip As String = If(value,
                                                                                  "The mean is location shifted.  If the location value is non-zero, then the true (unshifted) mean is the value shown minus the location.",
