@@ -327,10 +327,14 @@ Partial Public MustInherit Class ResponseFunction
 
     Protected Sub SetUseSingleValueResponse(value As Boolean, undos As IUndoPack, Optional installDefaults As Boolean = True)
         If value = _useSingleValueResponse Then Return
+        ' The default data goes in once the flag is set and before the Changed event, whose handlers
+        ' (the response data editor's single value grid) show a row only for data that exists.
         UndoManager.ExecuteUndoablePropertyChange(Of ResponseFunction, Boolean)(Me, "UseSingleValueResponse", _useSingleValueResponse, value,
+            Sub(v As Boolean)
+                If installDefaults AndAlso v AndAlso _singValRespData Is Nothing Then InstallDefaultSingleValueResponseData(undos)
+            End Sub,
             ChangingUseSingleValueResponseEvent, AfterChangingUseSingleValueResponseEvent, ChangedUseSingleValueResponseEvent, ChangeUseSingleValueResponseCanceledEvent,
             Sub(s As String) Me.RaisePropertyChanged(s), USE_SING_VAL_RESP_PROP, "Use single value response change", String.Empty, undos)
-        If installDefaults AndAlso _useSingleValueResponse AndAlso _singValRespData Is Nothing Then InstallDefaultSingleValueResponseData(undos)
     End Sub
 
 #End Region
