@@ -41,14 +41,16 @@ Public Class BasicStringIdentified
 
 #Region " Properties "
     ''' <summary>
-    ''' Gets or sets the StringID. Setting it raises the events but records no undo.
+    ''' Gets or sets the StringID. Setting it raises the events and records the undo step in the
+    ''' pack the changed event hands on (a new one, as Entity.Notes gives), so a listener that
+    ''' pushes that pack can undo the change.
     ''' </summary>
     Public Overridable Overloads Property StringID() As String Implements IStringIdentified.StringID
         Get
             Return _stringID
         End Get
         Set(ByVal value As String)
-            StringID(Nothing) = value
+            StringID(New UndoPack("")) = value
         End Set
     End Property
 

@@ -56,17 +56,19 @@ Public Class DranonoGuiTests
             End Using
         End Sub)
     End Sub
-    <Fact> Public Sub MainFormAddsModelThroughSOSWizard()
+    <Fact> Public Sub MainFormAddsModelThroughSOSWizardAndUndoesItsEdits()
         Dim failure As Exception = Nothing
         Dim th As New Threading.Thread(Sub()
             Try
                 Dim main As New frmTMOMain() : main.Show() : Application.DoEvents()
-                Dim sos As SystemOfSystems = TMODriver.INSTANCE.SystemOfSystems, before As Integer = sos.Models.Count
+                Dim sos As SystemOfSystems = TMODriver.INSTANCE.SystemOfSystems, before As Integer = sos.Models.Count, name As String = sos.StringID
                 Dim tmr As New System.Windows.Forms.Timer With {.Interval = 200} ' drives the modal wizard
                 AddHandler tmr.Tick, Sub()
                     Dim wiz = Application.OpenForms.OfType(Of frmSOSWizardMain)().FirstOrDefault()
                     If wiz Is Nothing Then Return
                     tmr.Stop()
+                    Dim txt = DirectCast(M(wiz.MdiChildren.OfType(Of frmEditSOS)().Single(), "txtSOSName"), TextBox) ' renamed on the first page
+                    txt.Text = "Column" : txt.DataBindings("Text").WriteValue()
                     Dim wg = DirectCast(M(wiz, "wgInput"), Common.Wizard.GUI.WizardGrid)
                     wg.CurrentEntry = wg.Entries.First(Function(en) If(en.Content, "").StartsWith("DRANONO.GUI.frmEditSOSModels;"))
                     Application.DoEvents()
@@ -76,6 +78,10 @@ Public Class DranonoGuiTests
                 tmr.Start()
                 DirectCast(M(main, "btnEditSOS"), Button).PerformClick() ' returns when the wizard closes
                 Assert.Equal(before + 1, sos.Models.Count)
+                ' Edit > Undo reverts the wizard's edits one by one (the rename's step was an empty pack) and Redo puts them back.
+                Assert.True(main.UndoStack.Undo()) : Assert.Equal(before, sos.Models.Count)
+                Assert.True(main.UndoStack.Undo()) : Assert.Equal(name, sos.StringID)
+                Assert.True(main.UndoStack.TryRedoAll()) : Assert.Equal("Column", sos.StringID) : Assert.Equal(before + 1, sos.Models.Count)
                 ' Closed as the user closes it (so it leaves Application.Idle), answering Yes to closing without saving.
                 Dim answer As New System.Windows.Forms.Timer With {.Interval = 200}
                 AddHandler answer.Tick, Sub()
