@@ -522,21 +522,26 @@ Public Class ucPropertiesGrid
     ''' </summary>
     Protected Sub RebuildPropGrid(ByVal topObj As PropertyEntry)
         gridProps.BeginUpdate()
-        With gridProps.Rows
-            'First reset the grid by removing all added rows
-            .Count = .Fixed
-            'Now try adding new
-            If topObj Is Nothing Then Return
-            Dim pls As IList(Of Pair(Of PropertyEntry, Integer)) = topObj.ArrangeByCategory()
-            If pls.Count = 0 Then Return
-            Dim r As Integer = .Fixed
-            .Count += pls.Count
-            For Each cPair In pls
-                AddEntryToRow(cPair.First, r, cPair.Second)
-                r += 1
-            Next
-        End With
-        gridProps.EndUpdate()
+        Try
+            With gridProps.Rows
+                'First reset the grid by removing all added rows
+                .Count = .Fixed
+                'Now try adding new
+                If topObj Is Nothing Then Return
+                Dim pls As IList(Of Pair(Of PropertyEntry, Integer)) = topObj.ArrangeByCategory()
+                If pls.Count = 0 Then Return
+                Dim r As Integer = .Fixed
+                .Count += pls.Count
+                For Each cPair In pls
+                    AddEntryToRow(cPair.First, r, cPair.Second)
+                    r += 1
+                Next
+            End With
+        Finally
+            ' Returning on an empty entry still ends the update, so the grid lays out and draws
+            ' the rows of the next selection.
+            gridProps.EndUpdate()
+        End Try
         ' The filter runs on the new rows after EndUpdate, and row styles are set after the
         ' filter.
         If Not String.IsNullOrEmpty(tsTxtPropFilter.Text) Then
