@@ -37,4 +37,22 @@ Public Class MdtResultsViewTests
             Assert.Equal(2, grid.Rows.Cast(Of Row)().Count(Function(r) TypeOf r.DataSource Is DieselGeneratorSpec))
         End Using
     End Sub
+
+    ' A diagram's properties grid first shows its empty default (no microgrid yet, as a results form's diagram
+    ' loads) and then a microgrid: the grid ends its update on the empty one, so it draws the microgrid's rows.
+    <Fact> Public Sub DiagramPropertiesGridDrawsAfterAnEmptySelection()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Using host As New Form, diagram As New ucDiagram With {.Dock = DockStyle.Fill}
+            host.Controls.Add(diagram) : host.Show() : Application.DoEvents()
+            Dim pg = M(diagram, "pgProperties"), grid = DirectCast(M(pg, "gridProps"), C1FlexGrid)
+            Handle(pg, "application_Idle", Nothing, EventArgs.Empty) ' the idle pass that rebuilds the grid
+            Assert.Equal(grid.Rows.Fixed, grid.Rows.Count)
+            diagram.Initialize(mg) : Handle(pg, "application_Idle", Nothing, EventArgs.Empty)
+            Assert.True(grid.Rows.Count > grid.Rows.Fixed)
+            Assert.True(grid.Redraw)
+        End Using
+    End Sub
 End Class
