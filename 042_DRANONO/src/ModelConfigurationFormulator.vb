@@ -175,6 +175,7 @@ Public Class ModelConfigurationFormulator
             If Not shOpt.IsSingleUpdate Then Continue For
             Dim sopt As SOSTechnologyOption = shOpt.Parent
             Dim upgMap As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = shConfig.GetUpgradeMap(sopt)
+            If upgMap Is Nothing Then upgMap = AddBaselineUpgrade(shConfig, sopt)
             ' Each system-of-systems suboption is converted to this model's own suboption;
             ' entries are appended in the order the upgrade map enumerates them.
             Dim optMap As New DateRangeMap(Of ModelTechnologySuboption)(upgMap.Count, True)
@@ -192,6 +193,7 @@ Public Class ModelConfigurationFormulator
             If shOpt.IsSingleUpdate Then Continue For
             Dim sopt As SOSTechnologyOption = shOpt.Parent
             Dim upgMap As IReadOnlyDateRangeMap(Of SOSTechnologySuboption) = shConfig.GetUpgradeMap(sopt)
+            If upgMap Is Nothing Then upgMap = AddBaselineUpgrade(shConfig, sopt)
             Dim optMap As New DateRangeMap(Of ModelTechnologySuboption)(upgMap.Count, True)
             For Each upg As KeyValuePair(Of DateRange, SOSTechnologySuboption) In upgMap
                 optMap.AddLastNoConflict(upg.Key, forModel.GetSharedTechnologySuboption(upg.Value), False)
@@ -199,6 +201,18 @@ Public Class ModelConfigurationFormulator
             ret.AddUpgrade(shOpt, optMap)
         Next
     End Sub
+
+    ''' <summary>
+    ''' A model solver's configuration holds no roadmaps of the system's options (they are no variables of
+    ''' the model): a shared option of the model keeps its maintained baseline over the whole timeframe, as
+    ''' a baseline choice does in <see cref="SOSConfigurationFormulator"/>, and the shared configuration holds it.
+    ''' </summary>
+    Private Shared Function AddBaselineUpgrade(ByVal shConfig As SharedUpgradeConfiguration, ByVal sopt As SOSTechnologyOption) As IReadOnlyDateRangeMap(Of SOSTechnologySuboption)
+        Dim upgMap As New DateRangeMap(Of SOSTechnologySuboption)(1, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        upgMap.AddNoConflict(shConfig.SystemOfSystems.DateRange, sopt.MaintainBaselineSuboption, False)
+        shConfig.AddUpgrade(sopt, upgMap)
+        Return upgMap
+    End Function
 
     ''' <summary>
     ''' Loads the given number of single update roadmaps, extracting the appropriate variables using the given index formatter at an initial value of the index; upon return,
