@@ -458,9 +458,9 @@ Public Class StackelbergEnumerativeModelSolver
     Protected Overridable Function BuildUpgradeConfiguration(upgList As IReadOnlyList(Of Double)) As SOSUpgradeConfiguration
         Dim foo As SOSUpgradeConfiguration = New SOSUpgradeConfiguration(mySOS)
         Dim lstEx As New ListExtractor(upgList)
-        Dim desMap As DesignSpace = GetDesignSpace()
-        ' bounds gives the range this model occupies within the design space's variables.
-        Dim bounds As Pair(Of Integer, Integer) = desMap.Bounds(myModel)
+        ' The list holds this model's own variables alone, from 0 (Setup counts their choices in the
+        ' model's map), not the range the model occupies among the whole design space's variables.
+        Dim bounds As Pair(Of Integer, Integer) = MakePair(0, upgList.Count - 1)
         Dim cfg As ModelUpgradeConfiguration = ModelConfigurationFormulator.GetUpgradeConfiguration(lstEx, bounds.First, bounds.Second, myModel, foo.SharedUpgrades, GetDesignSpaceMap(), Nothing)
         foo(myModel) = cfg
         Return foo
