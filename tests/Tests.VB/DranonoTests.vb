@@ -89,4 +89,17 @@ Public Class DranonoTests
         Dim fitness = solver.AllData.Iterations.Select(Function(i) solver.AllData.DataItems(i).Last.UserData).Cast(Of Double).ToList()
         Assert.True(fitness.Count > 1 AndAlso fitness.Last > fitness.First, String.Join(", ", fitness))
     End Sub
+    <Fact>
+    Public Sub ModelSolverKeepsASharedOptionAtItsBaseline()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim sos As SystemOfSystems = m.SystemOfSystems, wheels As New SOSTechnologyOption(sos, "Wheels") : sos.TechnologyOptions.Add(wheels)
+        wheels.SOSSuboptions.Add(New SOSTechnologySuboption(wheels, "Tracks")) : m.AddSharedTechnologyOption(wheels)
+        ' The system's option takes the design space's first variables; the solver's list holds the model's own.
+        Dim solver As New StackelbergEnumerativeModelSolver(m) With {.RandomSeed = 3}
+        Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : solver.ResponseFunctionGroups.Add(g)
+        Dim log As Log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+        Assert.False(log.HasErrors, String.Join(vbLf, log.Entries(LogCategories.Error)))
+        Dim shOpt = m.GetSharedTechnologyOption(wheels), cfg = solver.AllData.HighestIterationData(0).Configurations.First().ModelUpgradeConfig(m)
+        Assert.Equal({shOpt.MaintainBaselineSuboption}, cfg.GetUpgradeMap(shOpt).Select(Function(x) x.Value).ToArray())
+    End Sub
 End Class
