@@ -441,11 +441,12 @@ Public Class ParameterStudySolver
     End Sub
 
     ''' <summary>
-    ''' Replaces the specification list of each selected entity with its selections. Every
-    ''' selected entity's GUID must exist in masterList.
+    ''' Replaces the specification list of each selected entity of masterList with its
+    ''' selections; selected entities of other microgrids are left to their own lists.
     ''' </summary>
     Private Shared Sub CopyEntitySpecs(Of SpecT As Specification, EntityT As {Common.Identified.IUniquelyIdentified, ISpecified(Of SpecT)})(selList As Common.Collections.IDictionary(Of EntityT, Common.Collections.IList(Of SpecT)), masterList As Common.Collections.IReadOnlyKeyedCollection(Of Guid, EntityT))
         For Each sel As KeyValuePair(Of EntityT, Common.Collections.IList(Of SpecT)) In selList
+            If Not masterList.ContainsKey(sel.Key.GUID) Then Continue For
             Dim entity As EntityT = masterList(sel.Key.GUID)
             entity.Specifications.Clear()
             Common.Collections.UtilFuncs.CopyTo(Of SpecT, Common.Databinding.IKeyedCollectionWithUndo(Of Guid, SpecT))(sel.Value, entity.Specifications)
@@ -454,11 +455,12 @@ Public Class ParameterStudySolver
 
     ''' <summary>
     ''' Bus entities are found in two steps: first the bus by GUID, then the entity on that bus
-    ''' by GUID.
+    ''' by GUID. Entities on busses of other microgrids are skipped.
     ''' </summary>
     Private Shared Sub CopyBusEntitySpecs(Of SpecT As Specification, EntityT As {IBusEntity, ISpecified(Of SpecT)})(selList As Common.Collections.IDictionary(Of EntityT, Common.Collections.IList(Of SpecT)), busList As Common.Collections.IReadOnlyKeyedCollection(Of Guid, Bus), getMeth As Func(Of Bus, Guid, EntityT))
         For Each sel As KeyValuePair(Of EntityT, Common.Collections.IList(Of SpecT)) In selList
             Dim entity As EntityT = sel.Key
+            If Not busList.ContainsKey(entity.Bus.GUID) Then Continue For
             Dim entBus As Bus = busList(entity.Bus.GUID)
             entity = getMeth(entBus, entity.GUID)
             entity.Specifications.Clear()
