@@ -74,9 +74,9 @@ Public Class ucResponseValueSelector
             _siteUpgradeConfig = upgradeConfig
 
             If Not _siteUpgradeConfig Is Nothing Then
-                ' Only the first model upgrade configuration in the dictionary supplies the
-                ' constraint list. Any others do not add rows.
-                Dim modelUpgradeConfig = _siteUpgradeConfig.ModelUpgradeConfigs.Values.FirstOrDefault
+                ' Only the studied microgrid's model upgrade configuration (the one whose model
+                ' holds technology options) supplies the constraint list. Any others do not add rows.
+                Dim modelUpgradeConfig = _siteUpgradeConfig.ModelUpgradeConfigs.Values.FirstOrDefault(Function(c) c.Model.LocalTechnologyOptions.Count > 0)
                 If Not modelUpgradeConfig Is Nothing Then
                     ' Dropping back to the fixed rows clears every previously built metric row.
                     ' The tree is then rebuilt from the top, so earlier row objects are not

@@ -388,8 +388,9 @@ Public Class ucResponseValuesChart
         End If
     End Function
     ''' <summary>
-    ''' Only the first solver run is scanned. The varied option is taken from the first suboption
-    ''' whose usability probability is 1 at its time provider's start date.
+    ''' Only the first solver run is scanned. The varied option is taken from the microgrid whose
+    ''' model holds technology options (the one studied), from the first suboption whose
+    ''' usability probability is 1 at its time provider's start date.
     ''' </summary>
     Private Sub InitVarTechnologyOption()
 
@@ -397,7 +398,7 @@ Public Class ucResponseValuesChart
         For Each iterationDataList In currentIterationDataSet.AllData
             For Each iterationData As DRANONO.IterationData In iterationDataList
                 For Each maxUpgradeConfigList As SiteUpgradeConfiguration In iterationData.Configurations
-                    Dim maxModel As DRANONO.Model = maxUpgradeConfigList.ModelUpgradeConfigs.Values.FirstOrDefault().Model
+                    Dim maxModel As DRANONO.Model = maxUpgradeConfigList.ModelUpgradeConfigs.Keys.FirstOrDefault(Function(m) m.LocalTechnologyOptions.Count > 0)
                     Dim techOptionColl As Common.Databinding.IKeyedCollectionWithUndo(Of Guid, DRANONO.ModelTechnologyOption) = maxModel.LocalTechnologyOptions
                     For Each techOption As DRANONO.ModelTechnologyOption In techOptionColl
                         For Each baseOption As DRANONO.TechnologySuboption In techOption.Suboptions
@@ -556,10 +557,10 @@ Public Class ucResponseValuesChart
                     Dim maxUpgradeConfig As SiteUpgradeConfiguration = maxUpgradeConfigList
                     Dim maxModelUpgradeConfig As DRANONO.ModelUpgradeConfiguration = maxUpgradeConfig.ModelUpgradeConfigs.Values.FirstOrDefault()
 
-                    Dim newRealization As MicrogridRealization = maxUpgradeConfig.RealizedSite.MicrogridRealizations(0)
                     ' Entity is read through reflection on the base type of the option's runtime
                     ' type.
                     Dim varTechOptionEntity As Object = _varTechOption.GetType().BaseType.GetProperty("Entity").GetValue(_varTechOption)
+                    Dim newRealization As MicrogridRealization = maxUpgradeConfig.RealizedSite(DirectCast(varTechOptionEntity, IMicrogridEntity).Microgrid)
                     Dim spec As Specification = Nothing
 
                     If TypeOf (varTechOptionEntity) Is DieselTank Then
@@ -743,7 +744,7 @@ Public Class ucResponseValuesChart
                     ByVal siteUpgradeConfig As SiteUpgradeConfiguration, ByVal yValues As IList(Of Double))
 
         Dim rl As SiteRealization = siteUpgradeConfig.RealizedSite
-        Dim ml As MicrogridRealization = rl.MicrogridRealizations(0)
+        Dim ml As MicrogridRealization = rl(DirectCast(DirectCast(_varTechOption, DRANONO.ModelTechnologyOption).Model, Microgrid))
         Dim ps As PowerUtilityStatistics = rl.PowerUtilityStatistics
 
         Select Case rv.Type
@@ -761,7 +762,7 @@ Public Class ucResponseValuesChart
                 ' GridStatistics is Nothing.
                 Dim casted As ucResponseValueSelector.IndexResponseValue = TryCast(rv, ucResponseValueSelector.IndexResponseValue)
                 If casted IsNot Nothing Then
-                    Dim upgradeConfig As DRANONO.ModelUpgradeConfiguration = upgradeConfigs.Values.First()
+                    Dim upgradeConfig As DRANONO.ModelUpgradeConfiguration = upgradeConfigs(DirectCast(_varTechOption, DRANONO.ModelTechnologyOption).Model)
                     Dim respConstraint As DRANONO.Constraint = upgradeConfig.Constraints(casted.Index)
                     Dim val As Double = upgradeConfig.Response(respConstraint).SingularValue
                     ' Percent constraints are scaled to fractions to suit the percentage axis
