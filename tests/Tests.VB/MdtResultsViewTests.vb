@@ -17,9 +17,49 @@ Public Class MdtResultsViewTests
         For Each ln In mg.Lines : ln.Specifications.Add(cable) : Next
         Dim spec As New DieselGeneratorSpec("DG 150 kW") With {.Capacity = 150} : d.DieselGeneratorSpecifications.Add(spec)
         dg.Specifications.Add(spec)
-        d.ParameterStudyConfiguration = New ParameterStudyConfig() ' the generator's study of its two sizes
+        Dim vm = RunStudy(d, dg) ' the generator's study of its two sizes
+
+        Using host As New Form, chart As New ucResponseValuesChart With {.Dock = DockStyle.Fill}
+            chart.ViewManager = vm
+            host.Controls.Add(chart) : host.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(chart, "gridSpecs"), C1FlexGrid)
+            Assert.Equal(2, grid.Rows.Cast(Of Row)().Count(Function(r) TypeOf r.DataSource Is DieselGeneratorSpec))
+        End Using
+    End Sub
+
+    ' A study of the second of two microgrids (the first pasted as the second): the solver's copy of the site
+    ' takes the selections into the studied microgrid alone, and the chart finds the varied generator there
+    ' and plots that microgrid's purchase cost for each size.
+    <Fact> Public Sub StudyOfTheSecondMicrogridRunsAndIsCharted()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        d.Site.Microgrids.Clear()
+        Dim mg1 = MdtModelTests.Build(d, Nothing, Nothing)
+        Dim cable As New LineSpec("Cable") : d.LineSpecifications.Add(cable)
+        For Each ln In mg1.Lines : ln.Specifications.Add(cable) : Next
+        Dim mg2 = DirectCast(mg1.Clone(d.Site), Microgrid) : mg2.StringID = "MG2" : d.Site.Microgrids.Add(mg2)
+        Dim dg = mg2.Busses(0).DieselGenerators(0)
+        Dim spec As New DieselGeneratorSpec("DG 150 kW") With {.Capacity = 150, .Cost = 7} : d.DieselGeneratorSpecifications.Add(spec)
+        dg.Specifications.Add(spec)
+        Dim vm = RunStudy(d, dg)
+
+        Using host As New Form, chart As New ucResponseValuesChart With {.Dock = DockStyle.Fill}
+            chart.ViewManager = vm
+            host.Controls.Add(chart) : host.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(chart, "gridSpecs"), C1FlexGrid)
+            Assert.Equal(2, grid.Rows.Cast(Of Row)().Count(Function(r) TypeOf r.DataSource Is DieselGeneratorSpec))
+            Dim costs = DirectCast(M(chart, "chrtRespVals"), C1.Win.C1Chart.C1Chart).ChartGroups.Group0.ChartData.SeriesList(0)
+            Assert.Equal("Purchase Cost", costs.Label)
+            Assert.Equal({0.0, 7.0}, {CDbl(costs.Y(0)), CDbl(costs.Y(1))})
+        End Using
+    End Sub
+
+    ' The study of the generator's sizes, set up as the main window's Run sets it up, and run to its end.
+    Private Shared Function RunStudy(d As Driver, dg As DieselGenerator) As DRANONO.ResultViewManager
+        d.ParameterStudyConfiguration = New ParameterStudyConfig()
         For Each s In dg.Specifications : d.ParameterStudyConfiguration.AddSpecification(dg, s) : Next
-        d.ParameterStudySolver = New ParameterStudySolver(d.Site, d.ParameterStudyConfiguration) ' as the main window's Run sets it up
+        d.ParameterStudySolver = New ParameterStudySolver(d.Site, d.ParameterStudyConfiguration)
         d.ParameterStudySolver.CopyResponseGroups(d.Solver)
         d.ParameterStudySolver.Evaluator = DirectCast(d.Solver.Evaluator.Clone(False), DRANONO.Evaluator)
         d.ParameterStudySolver.FitnessAssessor = DirectCast(d.Solver.FitnessAssessor.Clone(False), DRANONO.FitnessAssessor)
@@ -29,12 +69,6 @@ Public Class MdtResultsViewTests
         While Not ri.Solver.IsFinishedStepping : ri.Solver.Run(Nothing) : End While
         ri.Solver.TakeDown(Nothing)
         Dim vm As New DRANONO.ResultViewManager : vm.SolverRunInfos.Add(ri)
-
-        Using host As New Form, chart As New ucResponseValuesChart With {.Dock = DockStyle.Fill}
-            chart.ViewManager = vm
-            host.Controls.Add(chart) : host.Show() : Application.DoEvents()
-            Dim grid = DirectCast(M(chart, "gridSpecs"), C1FlexGrid)
-            Assert.Equal(2, grid.Rows.Cast(Of Row)().Count(Function(r) TypeOf r.DataSource Is DieselGeneratorSpec))
-        End Using
-    End Sub
+        Return vm
+    End Function
 End Class
