@@ -1959,8 +1959,10 @@ Public MustInherit Class JEGAMOOptimizer
 		' the starting point of the enumeration and the baseline the result is compared
 		' against.
 		Dim curSpace = GetDesignSpace()
-		Dim upgList As IList(Of Double) = _
-			SOSConfigurationFormulator.GetUpgradeList(fromSol, curSpace, Nothing)
+		' A model solver's configuration holds its own model alone, so its list is the seed
+		' design's own variables (which fromSol was built from).
+		Dim upgList As IList(Of Double) = If(TypeOf Me Is IModelSolver, New List(Of Double)(BuildIndexList(seedDes)),
+			SOSConfigurationFormulator.GetUpgradeList(fromSol, curSpace, Nothing))
 
 		' Do an lexicographic ordering and check if it differs from the old.
 

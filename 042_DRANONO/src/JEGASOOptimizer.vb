@@ -80,7 +80,9 @@ Public MustInherit Class JEGASOOptimizer
 
     ' DO THE LOCAL SEARCH AND ADD THE BEST POINT IF IT IS BETTER
     Dim des As DesignSpace = GetDesignSpace()
-    Dim initial As Common.Collections.IList(Of Double) = SOSConfigurationFormulator.GetUpgradeList(fromSol, des, Nothing)
+    ' A model solver's configuration holds its own model alone, so its list is the seed design's
+    ' own variables (which fromSol was built from), laid out over the whole design space.
+    Dim initial As Common.Collections.IList(Of Double) = If(TypeOf Me Is IModelSolver, New Common.Collections.List(Of Double)(BuildIndexList(seedDes)), SOSConfigurationFormulator.GetUpgradeList(fromSol, des, Nothing))
     Dim locres As Common.Util.Pair(Of Common.Collections.List(Of Double), SOSUpgradeConfiguration) = _
         PerformLexicographicEnumeration(initial, fromSol, spaceMap, ResponseSetExtractor, Date.MinValue)
     ' An unchanged upgrade list means the enumeration found nothing better, so nothing is

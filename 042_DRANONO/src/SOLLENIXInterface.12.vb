@@ -679,8 +679,9 @@ Partial Public MustInherit Class SOLLENIXInterface
         ' Enumerate first the options then the sequences.  Both blocks
         ' are repeated identically.
         '
-        ' Count the variables as we go
-        Dim vNum = 0
+        ' Count the variables as we go, from where the map's variables stand in the design space
+        ' (a model's follow the system's and the models' before it; a map of no variables has -1).
+        Dim vNum = Math.Max(GetDesignSpace().Bounds(DirectCast(dsMap.TimeframeProvider, Common.Identified.IUniquelyIdentified)).First, 0)
         ' vNum runs on from the single-choice block into the multi-choice block. The design
         ' vector must therefore hold all single-choice variables first, then the multi-choice
         ' ones, in the order of these two maps.
