@@ -741,11 +741,10 @@ Partial Public MustInherit Class SOLLENIXInterface
 
                 FitnessAssessor.AssessFitness(config, rfGroups, Nothing)
 
-                ' With the base QualityCompare this is Double.CompareTo on the two Overall
-                ' Fitness values. Only a result of exactly 1 replaces the incumbent, which
-                ' happens when bestSOS's fitness compares greater than the candidate's. A tie
-                ' gives 0 and keeps the incumbent, so among equal designs the first one found
-                ' wins.
+                ' With the base QualityCompare this compares the two Overall Fitness values.
+                ' Only a result of exactly 1 replaces the incumbent, which happens when the
+                ' candidate's fitness is greater than bestSOS's. A tie gives 0 and keeps the
+                ' incumbent, so among equal designs the first one found wins.
                 Dim c = QualityCompare(bestSOS, config)
 
                 ' If c == 1, then the current config is worse than 
@@ -871,9 +870,10 @@ Partial Public MustInherit Class SOLLENIXInterface
     ''' The second configuration to compare.
     ''' </param>
     ''' <returns>
-    ''' -1 if config1 is less desirable than config2,
+    ''' -1 if config1 is more desirable than config2,
     '''  0 if they are "equal",
-    '''  1 if config1 is more desirable than config2.
+    '''  1 if config1 is less desirable than config2 (as the domination compare of the
+    ''' multi-objective optimizers gives it, and as the enumeration reads it).
     ''' </returns>
     Protected Overridable Function QualityCompare( _
         ByVal config1 As SOSUpgradeConfiguration, _
@@ -884,7 +884,8 @@ Partial Public MustInherit Class SOLLENIXInterface
         ' compares.
         Dim f1 As Double = config1("Overall Fitness")
         Dim f2 As Double = config2("Overall Fitness")
-        Return f1.CompareTo(f2)
+        ' Overall Fitness is maximized, so the higher one is the more desirable.
+        Return f2.CompareTo(f1)
     End Function
 
     ''' <summary>
