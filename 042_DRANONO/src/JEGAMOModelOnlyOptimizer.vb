@@ -241,7 +241,7 @@ Public Class JEGAMOModelOnlyOptimizer
                        ok = False
                    Else
                        For j As Integer = 0 To rfgs.Count - 1
-                           des.SetObjective(CUInt(j), upgrd(rfgs(j).StringID))
+                           des.SetObjective(CUInt(j), upgrd(rfgs(j).GetTypeAndIDString()))
                        Next
                        SOLLENIXInterface.RecordConValues(Me.myModel, des, modUpgrd, 0, _hardConCt)
                    End If
