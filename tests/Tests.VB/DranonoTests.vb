@@ -91,6 +91,35 @@ Public Class DranonoTests
     End Sub
 
     <Fact>
+    Public Sub ModelOptimizersLocalSearchFindsTheModelsBestChoice()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim sos As SystemOfSystems = m.SystemOfSystems, radar = m.LocalTechnologyOptions(0), wheels As New SOSTechnologyOption(sos, "Wheels")
+        radar.IsSingleUpdate = True : sos.TechnologyOptions.Add(wheels)
+        wheels.SOSSuboptions.Add(New SOSTechnologySuboption(wheels, "Tracks")) : m.AddSharedTechnologyOption(wheels)
+        sos.Models.Add(New Model(m, sos, False) With {.StringID = "Site 2"})
+        ' The system's option takes the design's first variables, and a design's configuration holds the solved model alone;
+        ' the local search from any design tries each choice of the model's one variable and keeps the best.
+        Dim solver As New JEGASOModelOnlyOptimizer(m) With {.PopulationSize = 2, .MaxGenerations = 1, .RandomSeed = 7, .LocalSearchProbability = 1, .LocalSearchStartIteration = 0}
+        Dim g As New ResponseFunctionGroup("Probability") : g.ResponseFunctions.Add(m.ProbabilityConstraint) : solver.ResponseFunctionGroups.Add(g)
+        Dim log As Log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+        Assert.False(log.HasErrors, String.Join(vbLf, log.Entries(LogCategories.Error)))
+        Dim best = solver.AllData.HighestIterationData(0).Configurations.First().ModelUpgradeConfig(m)
+        Assert.Equal({"B"}, best.GetUpgradeMap(radar).Select(Function(x) x.Value.StringID).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ModelOnlyOptimizerRecordsABatchEvaluatedRun()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim solver As New JEGAMOModelOnlyOptimizer(m) With {.PopulationSize = 12, .MaxGenerations = 2, .RandomSeed = 7}
+        solver.Evaluator.IsBatchEvaluator = True
+        For Each rf As ResponseFunction In {m.CostConstraint, m.ProbabilityConstraint}
+            Dim g As New ResponseFunctionGroup(rf.StringID) : g.ResponseFunctions.Add(rf) : solver.ResponseFunctionGroups.Add(g)
+        Next
+        Dim log As Log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+        Assert.NotEmpty(solver.AllData.HighestIterationData(0).Configurations)
+    End Sub
+
+    <Fact>
     Public Sub SavedStackelbergRunsLoadBackTheirIterations()
         ' Results > Save Selected, then Load Previous, of Stackelberg enumerative runs (saved as the GUI's version).
         Dim m As Model = Nothing, sos = Build(True, m).SystemOfSystems, app As TMODriver = TMODriver.INSTANCE
