@@ -24,7 +24,7 @@ Public Class DistributionEditorTests
     End Sub
 
     <Fact>
-    Public Sub ExponentialEditorRefusesANegativeMeanOnceAndReverts()
+    Public Sub ExponentialEditorRefusesANegativeMeanOnceAndRevertsAlsoAfterACurveSwitch()
         Dim dist As New Exponential(0.5, 0.0), refused = 0, ed As New MDT.GUI.ucEditDistribution()
         AddHandler dist.ChangeLambdaCanceled, Sub(d, a) refused += 1
         Dim mm = GetType(Common.Distributions.GUI.DistributionInputControl).GetField("MMPropChangeCanceled", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
@@ -34,24 +34,12 @@ Public Class DistributionEditorTests
         ed.Show() : Application.DoEvents()
         Dim box = FindBox(ed, "txtLambda")
         box.Focus() : box.Text = "-7" : FindBox(ed, "txtLocation").Focus() : Application.DoEvents()
-        mm.WillShow = True
         Assert.Equal((1, "2", 0.5), (refused, box.Text, dist.Lambda))
-        ed.Close()
-    End Sub
-
-    <Fact>
-    Public Sub ExponentialEditorRefusesANegativeMeanOnceAfterACurveSwitch()
-        Dim dist As New Exponential(0.5, 0.0), refused = 0, ed As New MDT.GUI.ucEditDistribution()
-        AddHandler dist.ChangeLambdaCanceled, Sub(d, a) refused += 1
-        Dim mm = GetType(Common.Distributions.GUI.DistributionInputControl).GetField("MMPropChangeCanceled", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        mm.WillShow = False
-        ed.Distribution = dist : ed.AllowedDistributions = MDT.FailureMode.MTTR_DISTS
-        ed.Show() : Application.DoEvents()
         ed.CurveType = MDT.GUI.ucEditDistribution.CurveTypeEnum.CDF : Application.DoEvents() ' the new box is rebound from Lambda to Mean while shown
-        Dim box = FindBox(ed, "txtLambda")
+        box = FindBox(ed, "txtLambda")
         box.Focus() : box.Text = "-7" : FindBox(ed, "txtLocation").Focus() : Application.DoEvents()
         mm.WillShow = True
-        Assert.Equal((1, "2", 0.5), (refused, box.Text, dist.Lambda))
+        Assert.Equal((2, "2", 0.5), (refused, box.Text, dist.Lambda))
         ed.Close()
     End Sub
 
