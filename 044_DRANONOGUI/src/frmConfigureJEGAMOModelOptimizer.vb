@@ -28,6 +28,8 @@ Partial Public Class frmConfigureJEGAMOModelOptimizer
         ' The designer binds to the Model type only. This binds the actual instance so
         ' txtModName shows its StringID.
         Me.ModelBindingSource.DataSource = Me.myModel
+        ' The design space summary, as the other optimizers' forms give it.
+        Me.rtbDesSpace.Text = Me.mySOLLENIXInterface.GetDesignSpace().Summarize()
 
         ' put our new tab for configuring the model last.
         With Me.tcAlgorithmMain
