@@ -259,7 +259,7 @@ namespace C1.Win.C1FlexGrid
         #region Geometry and hit testing
 
         /// <summary>The cell's rectangle in client coordinates (scrolled into view first when show is True).</summary>
-        public Rectangle GetCellRect(int row, int col) => GetCellRect(row, col, true);
+        public Rectangle GetCellRect(int row, int col) => GetCellRect(row, col, false);
         public Rectangle GetCellRect(int row, int col, bool show)
         {
             if (row < 0 || col < 0 || row >= _rows.Count || col >= _cols.Count) return Rectangle.Empty;
