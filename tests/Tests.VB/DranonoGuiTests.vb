@@ -147,6 +147,19 @@ Public Class DranonoGuiTests
         End Using
     End Sub
 
+    ' Data Extraction hosts each solution's annotation box over its cell: painting the grid hides a box whose row is
+    ' below the view and leaves the grid where it was (it scrolled to each box's cell in turn, painting without end).
+    <Fact> Public Sub HostedBoxBelowTheViewLeavesTheGridUnscrolled()
+        Using f As New Form With {.Height = 200}, grid As New C1.Win.C1FlexGrid.C1FlexGrid With {.Dock = DockStyle.Fill}
+            grid.Rows.Count = 50 : grid.Cols.Count = 3
+            Dim box As New TextBox(), hcm As New C1Common.FlexGrid.HostedControlManager(Of TextBox)(grid, box, 40, 1, 1, 1, -1)
+            f.Controls.Add(grid) : f.Show() : grid.Refresh() : Application.DoEvents()
+            Assert.Equal(Drawing.Point.Empty, grid.ScrollPosition)
+            Assert.False(box.Visible)
+            f.Close()
+        End Using
+    End Sub
+
     <Fact> Public Sub SOSSuboptionEditorStepsToTheNextSuboption()
         Dim sos As New SystemOfSystems(), opt As New SOSTechnologyOption(sos, "Comms") : sos.TechnologyOptions.Add(opt)
         opt.SOSSuboptions.Add(New SOSTechnologySuboption(opt, "Radio")) : opt.SOSSuboptions.Add(New SOSTechnologySuboption(opt, "Satellite"))
