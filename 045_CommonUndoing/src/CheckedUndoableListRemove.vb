@@ -1,8 +1,8 @@
 ''' <summary>
 ''' A list removal that checks the list before changing it. Redo removes Item, found at Index or,
-''' if the list has moved on, wherever it now is; Undo puts Item back at Index. When the item is
-''' gone or Index no longer fits, the step fails (returns False) instead of throwing or removing
-''' some other item.
+''' if the list has moved on, wherever it now is; when Item is already gone (the redo of the
+''' removal it cascaded from took it again), Redo leaves the list as it is and succeeds. Undo puts
+''' Item back at Index; when Index no longer fits, Undo fails (returns False) instead of throwing.
 ''' </summary>
 Public Class CheckedUndoableListRemove(Of T)
   Inherits UndoableListRemove(Of T)
@@ -18,7 +18,7 @@ Public Class CheckedUndoableListRemove(Of T)
       If at < 0 OrElse at >= List.Count OrElse Not Object.Equals(List(at), Item) Then
         at = List.IndexOf(Item)
       End If
-      If at < 0 Then Return False
+      If at < 0 Then Return OnSuccessfulRedo()
       Dim previousCount As Integer = List.Count
       List.RemoveAt(at)
       Return previousCount > List.Count AndAlso OnSuccessfulRedo()
