@@ -163,6 +163,20 @@ Public Class MdtGuiTests
         End Sub)
     End Sub
 
+    ' A microgrid deleted from the listing: Undo, Redo and Undo again each take their step (the redo's cascaded removals count as done).
+    <Fact> Public Sub ListingDeleteUndoesAgainAfterItsRedo()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            Dim grid = NewListingGrid(main)
+            Dim mgs = Driver.INSTANCE.Site.Microgrids, mg As Microgrid = mgs(0), n As Integer = mgs.Count
+            grid.Select(grid.Rows.Fixed, grid.Cols("StringID").Index)
+            Handle(Application.OpenForms.OfType(Of frmMGListing)().Single(), "gridMicrogrids_KeyDown", grid, New KeyEventArgs(Keys.Delete))
+            Assert.Equal(n - 1, mgs.Count)
+            Assert.True(main.UndoStack.Undo()) : Assert.True(main.UndoStack.Redo()) : Assert.DoesNotContain(mg, mgs)
+            Assert.True(main.UndoStack.Undo()) : Assert.Contains(mg, mgs) : Assert.Equal(n, mgs.Count)
+        End Sub)
+    End Sub
+
     <Fact> Public Sub TitleNamesTheOpenChildOnce()
         SpecDbServer.InitializeModelDB()
         OnMainWindow(Sub(main)
