@@ -1105,7 +1105,7 @@ Public MustInherit Class SuboptionDependency
                     ' time range it is treated as not upgraded.
                     If dr.Lower >= tmProvider.StartDate AndAlso dr.Lower < tmProvider.EndDate Then
                         Dim upgMap As IReadOnlyDateRangeMap(Of TechnologySuboption) = Me.GetUpgrades(sosConfig, subOpt)
-                        upgradeOfTerm = upgMap(dr)
+                        If upgMap IsNot Nothing Then upgradeOfTerm = upgMap(dr)
                     End If
                     Dim termUsesUpgrades As Boolean = (upgradeOfTerm IsNot Nothing AndAlso upgradeOfTerm.IsSameTechnology(subOpt))
                     ' mustBePresent = True follows the same rule as ViolationType.Missing, and
