@@ -108,6 +108,28 @@ Public Class DranonoTests
     End Sub
 
     <Fact>
+    Public Sub ModelOptimizerJudgesADependencyOnASharedSuboptionOutsideItsModel()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim sos As SystemOfSystems = m.SystemOfSystems, radar = m.LocalTechnologyOptions(0), armor As New SOSTechnologyOption(sos, "Armor")
+        radar.IsSingleUpdate = True : sos.TechnologyOptions.Add(armor)
+        Dim plating As New SOSTechnologySuboption(armor, "Plating") : armor.SOSSuboptions.Add(plating)
+        Dim other As New Model(sos, "Site 2") : sos.Models.Add(other) : other.AddSharedTechnologyOption(armor)
+        ' B needs Plating, whose option is the other model's only: a design of this model alone holds no upgrade of it.
+        Dim dep As New NecessitationModelSuboptionDependency(m, "B needs Plating") With {.TargetSuboption = radar.ModelSuboptions(2)}
+        Dim term As New SuboptionDependencyTerm(dep) : term.Suboptions.Add(plating) : dep.SuboptionTerms.Add(term)
+        m.NecessitationSuboptionDependencies.Add(dep)
+        Dim solver As New SteepestDescentModelOptimizer(m)
+        Dim g As New ResponseFunctionGroup("Probability") : g.ResponseFunctions.Add(m.ProbabilityConstraint) : solver.ResponseFunctionGroups.Add(g)
+        Dim log As Log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+        Assert.False(log.HasErrors, String.Join(vbLf, log.Entries(LogCategories.Error)))
+        ' The climb ends on B, and each period that has B and no Plating breaks the dependency once.
+        Dim best = solver.AllData.HighestIterationData(0).Configurations.First().ModelUpgradeConfig(m)
+        Dim upg = best.GetUpgradeMap(radar), resp = best.Response(dep).PeriodValues
+        Assert.Contains(upg, Function(x) x.Value.StringID = "B")
+        Assert.All(m.EnumerateTimeframeRanges(), Sub(dr) Assert.Equal(If(upg(dr).StringID = "B", 1.0, 0.0), resp(dr)))
+    End Sub
+
+    <Fact>
     Public Sub ModelOnlyOptimizerRecordsABatchEvaluatedRun()
         Dim m As Model = Nothing : Build(True, m)
         Dim solver As New JEGAMOModelOnlyOptimizer(m) With {.PopulationSize = 12, .MaxGenerations = 2, .RandomSeed = 7}
