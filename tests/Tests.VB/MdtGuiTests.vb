@@ -163,6 +163,18 @@ Public Class MdtGuiTests
         End Sub)
     End Sub
 
+    ' The spinning reserve cell shows the percent its setter reads, so typing the shown text back keeps the value.
+    <Fact> Public Sub ListingShowsSpinningReserveAsThePercentItReads()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            Dim grid = NewListingGrid(main), r As Integer = grid.Rows.Fixed, c As Integer = grid.Cols("SpinningReserveCol").Index
+            grid(r, c) = "25"
+            Assert.Equal("25 %", grid.GetDataDisplay(r, c))
+            grid(r, c) = grid.GetDataDisplay(r, c)
+            Assert.Equal(0.25, Driver.INSTANCE.Site.Microgrids(0).SpinningReserve, 9)
+        End Sub)
+    End Sub
+
     ' A microgrid deleted from the listing: Undo, Redo and Undo again each take their step (the redo's cascaded removals count as done).
     <Fact> Public Sub ListingDeleteUndoesAgainAfterItsRedo()
         SpecDbServer.InitializeModelDB()
