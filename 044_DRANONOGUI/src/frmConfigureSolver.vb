@@ -1062,6 +1062,9 @@ Public Class frmConfigureSolver
         gridUnusedRespFuncs.BeginUpdate()
 
         Try
+            For Each rfGp As ResponseFunctionGroup In rfGps
+                mySolver.ResponseFunctionGroups.Remove(rfGp, undoPack)
+            Next
         Finally
             gridGroupFuncs.EndUpdate()
             gridUnusedRespFuncs.EndUpdate()
