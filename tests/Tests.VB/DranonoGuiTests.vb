@@ -43,6 +43,26 @@ Public Class DranonoGuiTests
             solver.ResponseFunctionGroups.Add(New ResponseFunctionGroup("After")) ' reaches no closed form
         End Sub)
     End Sub
+    ' Response Groups tab: Remove takes the selected groups from the solver as one step of the form's undo stack.
+    <Fact> Public Sub RemoveGroupTakesTheSelectedGroupsAsOneUndoStep()
+        OnStaThread(Sub()
+            Dim sos As New SystemOfSystems() : sos.Models.Add(New Model(sos, "Alpha"))
+            Dim solver As New SOLLENIXFlatMOSOSOptimizer(sos), g1 As New ResponseFunctionGroup("G1"), us As New Common.Undoing.UndoStack()
+            solver.ResponseFunctionGroups.Add(g1) : solver.ResponseFunctionGroups.Add(New ResponseFunctionGroup("G2"))
+            g1.ResponseFunctions.Add(sos.Constraints(0))
+            Using f As New frmConfigureJEGAMOSOSOptimizer(sos, solver, Nothing, New TMOForm.Utilities(us, New TMOForm.NullChangeDetector(), New TMOForm.NullChangeSaver()))
+                f.Show() : DirectCast(M(f, "tcAlgorithmMain"), TabControl).SelectedTab = DirectCast(M(f, "tpResponseGroups"), TabPage)
+                Dim grid = DirectCast(M(f, "gridRFGroups"), C1.Win.C1FlexGrid.C1FlexGrid)
+                grid.Rows(1).Selected = True : grid.Rows(2).Selected = True
+                DirectCast(M(f, "btnRemRFGroup"), Button).PerformClick()
+                Assert.Empty(solver.ResponseFunctionGroups)
+                Assert.True(us.Undo())
+                Assert.Equal(2, solver.ResponseFunctionGroups.Count)
+                Assert.Same(sos.Constraints(0), g1.ResponseFunctions(0))
+                f.Close()
+            End Using
+        End Sub)
+    End Sub
     <Fact> Public Sub SteepestDescentSettingsOpenAsTheMainFormMakesThem()
         OnStaThread(Sub()
             Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Alpha") : sos.Models.Add(mdl)
