@@ -118,6 +118,7 @@ Partial Public Class ucModelScheduleEditor
             runCopy.StringID = "Manual Solutions"
             Dim sNum = Me._manualSolver.CurrentStep
             Me._currSol = New ResultViewManager.SolutionInfo(configCopy, runCopy, sNum)
+            Me._shConfig = Me._currSol.Solution.SharedUpgrades
 
             Dim upgConfig = Me._currSol.Solution.ModelUpgradeConfig(myModel)
 
@@ -778,8 +779,8 @@ Partial Public Class ucModelScheduleEditor
 
     Private Sub btnEvaluate_Click(sender As Object, e As EventArgs) Handles btnEvaluate.Click
         ''Set resulting data to whatever was currently 
-        ''finalized
-        Dim soc As SOSUpgradeConfiguration = Me._currSol.Solution
+        ''finalized; a clone is recorded, so later edits leave the recorded solutions as they were
+        Dim soc As SOSUpgradeConfiguration = CType(Me._currSol.Solution.Clone(False), SOSUpgradeConfiguration)
         ' The evaluation number is reset to -1 before the configuration is passed to the manual
         ' solver.
         soc.EvaluationNumber = -1

@@ -43,6 +43,35 @@ Public Class DranonoGuiTests
             solver.ResponseFunctionGroups.Add(New ResponseFunctionGroup("After")) ' reaches no closed form
         End Sub)
     End Sub
+    ' Edit Manually of a model solver's solution, on a model with a shared option, as the view manager opens it: Reset
+    ' rebuilds the shared roadmaps (the session had no shared configuration before its first change), and each Evaluate &
+    ' Record is kept in the set that closing the window records.
+    <Fact> Public Sub ManualEditOfAModelSolutionResetsAndRecordsEachEvaluation()
+        OnStaThread(Sub()
+            Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Jeep") : sos.Models.Add(mdl)
+            Dim radio As New ModelTechnologyOption(mdl, "Radio") : mdl.LocalTechnologyOptions.Add(radio)
+            radio.ModelSuboptions.Add(New ModelTechnologySuboption(radio, mdl, "HF"))
+            Dim wheels As New SOSTechnologyOption(sos, "Wheels") : sos.TechnologyOptions.Add(wheels)
+            wheels.SOSSuboptions.Add(New SOSTechnologySuboption(wheels, "Tracks")) : mdl.AddSharedTechnologyOption(wheels)
+            Dim solver As New JEGASOModelOnlyOptimizer(mdl) With {.PopulationSize = 2, .MaxGenerations = 1, .RandomSeed = 7}
+            Dim g As New ResponseFunctionGroup("Probability") : g.ResponseFunctions.Add(mdl.ProbabilityConstraint) : solver.ResponseFunctionGroups.Add(g)
+            Dim ri As New SolverRunInfo(solver), log = solver.Setup(Nothing) : solver.Run(log) : solver.TakeDown(log)
+            Dim vm As New ResultViewManager() : vm.SolverRunInfos.Add(ri)
+            Dim proxy As New ManualEditingPlotProxy("Edit", vm) With {.DesignSpace = solver.GetDesignSpace(),
+                .InitialConfiguration = New ResultViewManager.SolutionInfo(solver.AllData.HighestIterationData(0).Configurations.First(), ri, 0)}
+            Dim f = proxy.ShowChart(Nothing), ed = M(f, "ucSchedEditor")
+            DirectCast(M(ed, "btnReset"), Button).PerformClick()
+            DirectCast(M(ed, "btnEvaluate"), Button).PerformClick() : DirectCast(M(ed, "btnEvaluate"), Button).PerformClick()
+            Dim answer As New System.Windows.Forms.Timer With {.Interval = 200} ' OK to the set's name prompt
+            AddHandler answer.Tick, Sub()
+                For Each dlg In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
+                    dlg.DialogResult = DialogResult.OK
+                Next
+            End Sub
+            answer.Start() : f.Close() : answer.Stop()
+            Assert.Equal(2, vm.SolverRunInfos.Last().Solver.AllData.HighestIterationData(0).Configurations.Count)
+        End Sub)
+    End Sub
     <Fact> Public Sub SteepestDescentSettingsOpenAsTheMainFormMakesThem()
         OnStaThread(Sub()
             Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Alpha") : sos.Models.Add(mdl)
