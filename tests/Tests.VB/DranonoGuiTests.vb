@@ -83,11 +83,7 @@ Public Class DranonoGuiTests
             DirectCast(M(ed, "btnReset"), Button).PerformClick()
             DirectCast(M(ed, "btnEvaluate"), Button).PerformClick() : DirectCast(M(ed, "btnEvaluate"), Button).PerformClick()
             Dim answer As New System.Windows.Forms.Timer With {.Interval = 200} ' OK to the set's name prompt
-            AddHandler answer.Tick, Sub()
-                For Each dlg In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToArray()
-                    dlg.DialogResult = DialogResult.OK
-                Next
-            End Sub
+            AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList().ForEach(Sub(x) x.DialogResult = DialogResult.OK)
             answer.Start() : f.Close() : answer.Stop()
             Assert.Equal(2, vm.SolverRunInfos.Last().Solver.AllData.HighestIterationData(0).Configurations.Count)
         End Sub)
