@@ -90,11 +90,6 @@ Partial Public Class ucEditMGDesignOptions
 			' rebound from it.
 			AddMicrogridHandlers()
 			RebindOptionGrid()
-			' The old microgrid's View/Edit buttons come off the grid before the new one's go on.
-			For i As Integer = gridDesOpts.Controls.Count - 1 To 0 Step -1
-				Dim hc As HostedControlManager(Of Button) = TryCast(gridDesOpts.Controls(i).Tag, HostedControlManager(Of Button))
-				If hc IsNot Nothing Then hc.Detach()
-			Next
 			LoadViewRealizationButtons()
 
 

@@ -366,6 +366,11 @@ Partial Public Class ucEditMGDesignOptions
     End Sub
 
     Private Sub LoadViewRealizationButtons()
+        ' The buttons on the grid come off before one goes on each option row, since a hosted button keeps its row.
+        For i As Integer = gridDesOpts.Controls.Count - 1 To 0 Step -1
+            Dim hc As HostedControlManager(Of Button) = TryCast(gridDesOpts.Controls(i).Tag, HostedControlManager(Of Button))
+            If hc IsNot Nothing Then hc.Detach()
+        Next
         With gridDesOpts.Rows
             For i As Integer = .Fixed To .Count - 1
                 If .Item(i).DataSource IsNot Nothing Then

@@ -188,7 +188,7 @@ Partial Public Class ucEditMGDesignOptions
 
         Me.UndoStack.Push(args.UndoPack)
         'Set view realization button, if applicable
-        Me.LoadViewRealizationButton(Me.gridDesOpts.Rows.Fixed + args.Index)
+        Me.LoadViewRealizationButtons()
     End Sub
 
     ''' <summary>
