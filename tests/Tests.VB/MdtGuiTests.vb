@@ -189,6 +189,24 @@ Public Class MdtGuiTests
         End Sub)
     End Sub
 
+    ' Design options: after the middle one is removed and the removal undone, each option row holds one View/Edit button.
+    <Fact> Public Sub DesignOptionButtonsFollowTheirRowsAfterUndo()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            NewListingGrid(main)
+            Dim mg As Microgrid = Driver.INSTANCE.Site.Microgrids(0), wg = DirectCast(M(main, "wgInput"), WizardGrid)
+            wg.CurrentEntry = Entry(wg, "frmMGDesignOptions") : Application.DoEvents()
+            Dim uc = M(Application.OpenForms.OfType(Of frmMGDesignOptions)().Single(), "ucEditDesOpts"), grid = DirectCast(M(uc, "gridDesOpts"), C1FlexGrid)
+            For Each n In {"A", "B", "C"} : mg.DesignOptions.Add(New MicrogridDesignOption(mg, n)) : Next
+            grid.Select(grid.Rows.Fixed + 1, grid.Cols("StringID").Index) ' the middle option is deleted
+            Handle(uc, "gridDesOpts_KeyDown", grid, New KeyEventArgs(Keys.Delete))
+            Assert.Equal(2, mg.DesignOptions.Count)
+            Assert.True(main.UndoStack.Undo())
+            Dim rows = grid.Controls.OfType(Of Button)().Select(Function(b) DirectCast(b.Tag, C1Common.FlexGrid.HostedControlManager(Of Button)).RowIndex)
+            Assert.Equal(Enumerable.Range(grid.Rows.Fixed, 3), rows.OrderBy(Function(r) r))
+        End Sub)
+    End Sub
+
     <Fact> Public Sub TitleNamesTheOpenChildOnce()
         SpecDbServer.InitializeModelDB()
         OnMainWindow(Sub(main)
