@@ -412,9 +412,17 @@ namespace Common.Distributions
 
 		public override void OnDeserialization(object sender)
 		{
-			// The handler fields are not serialized, so after deserialization they are empty and
-			// the forwarding from the specific events to the generic parameter events has to be
-			// wired again.
+			// The handler fields are not serialized. The serialization constructor may already
+			// have wired the forwarding from the specific events to the generic parameter events,
+			// so each handler is detached before it is attached, leaving it attached once.
+			ChangingLocation -= me_ChangingLocation;
+			AfterChangingLocation -= me_AfterChangingLocation;
+			ChangedLocation -= me_ChangedLocation;
+			ChangeLocationCanceled -= me_ChangeLocationCanceled;
+			ChangingScale -= me_ChangingScale;
+			AfterChangingScale -= me_AfterChangingScale;
+			ChangedScale -= me_ChangedScale;
+			ChangeScaleCanceled -= me_ChangeScaleCanceled;
 			ChangingLocation += me_ChangingLocation;
 			AfterChangingLocation += me_AfterChangingLocation;
 			ChangedLocation += me_ChangedLocation;
