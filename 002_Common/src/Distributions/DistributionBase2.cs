@@ -484,9 +484,10 @@ namespace Common.Distributions
                 // was ever attached.
                 if ( d0 != null )
                 {
-                    // The generator state is handed to the native delete, and _bvg still holds the
-                    // pointer afterwards.
+                    // The generator state is handed to the native delete, and _bvg is cleared
+                    // afterwards.
                     a = (Module1.DeleteDistributionState(d0 , 1u));
+                    _bvg = null;
                 }
                 else
                 {
