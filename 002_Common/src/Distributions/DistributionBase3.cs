@@ -623,10 +623,9 @@ namespace Common.Distributions
 			/// </summary>
 			private unsafe void FreeVariateSource()
 			{
-				// The null check skips the native delete when no source is held. _bvg is not
-				// cleared afterwards, so a second Dispose would reach the delete again with the
-				// same pointer.
-				if (_bvg != null) { Module1.DeleteRandomStream(_bvg, 1u); }
+				// The null check skips the native delete when no source is held. _bvg is
+				// cleared afterwards, so a second Dispose finds no source to delete.
+				if (_bvg != null) { Module1.DeleteRandomStream(_bvg, 1u); _bvg = null; }
 				// This keeps the generator reachable until the native delete has returned.
 				GC.KeepAlive(this);
 			}
