@@ -600,6 +600,7 @@ namespace Common.Distributions
                 if (a != null)
                 {
                     b = global::Module1.DeleteNormalState(a, 1u);
+                    _generator = null;
                 }
                 else
                 {
