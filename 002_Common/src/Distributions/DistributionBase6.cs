@@ -291,10 +291,11 @@ namespace Common.Distributions {
 			/// </summary>
 			private unsafe void ReleaseGenerator() { 
 				// The null check skips the delete when there is no native state. The pointer is
-				// not cleared afterwards, so a second Dispose would pass the same pointer to the
-				// delete call again.
-				if (this._bvg != null)
+				// cleared afterwards, so a second Dispose does not delete it again.
+				if (this._bvg != null) {
 					Module1.DeleteGammaState(this._bvg, 1u);
+					this._bvg = null;
+				}
 				System.GC.KeepAlive(this);
 			}
 			/// <summary>
