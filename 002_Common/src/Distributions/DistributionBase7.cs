@@ -274,7 +274,10 @@ namespace Common.Distributions
             unsafe void DisposeHandles()
             {
                 if (_bvg != null)
+                {
                     Module1.DeleteUniformState(_bvg, 1u);
+                    _bvg = null;
+                }
             }
 
             protected virtual void Dispose(bool disposing)
