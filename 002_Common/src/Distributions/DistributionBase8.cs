@@ -721,10 +721,13 @@ namespace Common.Distributions
       private double _location;
       private unsafe void disposeInternal()
       {
-        // Nothing is freed when no native generator is held. The pointer is not cleared after
+        // Nothing is freed when no native generator is held. The pointer is cleared after
         // freeing.
         boost.random.VariateGenerator* bx = this._bvg;  if (bx != null)
+        {
           Module1.DeleteTriangularState(bx, 1u);
+          this._bvg = null;
+        }
         // Keeps this object reachable until the native call returns, so a finalizer cannot run
         // while _bvg is in use.
         GC.KeepAlive(this);
