@@ -818,9 +818,13 @@ namespace Common.Distributions
     /// <param name="sender"></param>
     public virtual void OnDeserialization(object sender)
     {
+      ChangingFixedValue -= me_ChangingFixedValue;
       ChangingFixedValue += me_ChangingFixedValue;
+      AfterChangingFixedValue -= me_AfterChangingFixedValue;
       AfterChangingFixedValue += me_AfterChangingFixedValue;
+      ChangedFixedValue -= me_ChangedFixedValue;
       ChangedFixedValue += me_ChangedFixedValue;
+      ChangeFixedValueCanceled -= me_ChangeFixedValueCanceled;
       ChangeFixedValueCanceled += me_ChangeFixedValueCanceled;
     }
 
