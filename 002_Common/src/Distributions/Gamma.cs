@@ -599,8 +599,16 @@ namespace Common.Distributions
 
         override public void OnDeserialization(object sender)
         {
-            // This subscribes the same handlers the serialization constructor already added. If
-            // both run on one object, each parameter event is forwarded twice.
+            // This removes any handlers the serialization constructor already added before
+            // subscribing them, so each parameter event is forwarded once.
+            ChangingShape -= me_ChangingShape;
+            AfterChangingShape -= me_AfterChangingShape;
+            ChangedShape -= me_ChangedShape;
+            ChangeShapeCanceled -= me_ChangeShapeCanceled;
+            ChangingScale -= me_ChangingScale;
+            AfterChangingScale -= me_AfterChangingScale;
+            ChangedScale -= me_ChangedScale;
+            ChangeScaleCanceled -= me_ChangeScaleCanceled;
             ChangingShape += me_ChangingShape;
             AfterChangingShape += me_AfterChangingShape;
             ChangedShape += me_ChangedShape;
