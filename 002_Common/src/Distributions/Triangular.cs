@@ -338,6 +338,18 @@ namespace Common.Distributions
         /// events.
         /// </summary>
         public override void OnDeserialization(object sender) {
+            this.ChangingLower -= me_ChangingLower;
+            this.AfterChangingLower -= me_AfterChangingLower;
+            this.ChangedLower -= me_ChangedLower;
+            this.ChangeLowerCanceled -= me_ChangeLowerCanceled;
+            this.ChangingMode -= me_ChangingMode;
+            this.AfterChangingMode -= me_AfterChangingMode;
+            this.ChangedMode -= me_ChangedMode;
+            this.ChangeModeCanceled -= me_ChangeModeCanceled;
+            this.ChangingUpper -= me_ChangingUpper;
+            this.AfterChangingUpper -= me_AfterChangingUpper;
+            this.ChangedUpper -= me_ChangedUpper;
+            this.ChangeUpperCanceled -= me_ChangeUpperCanceled;
             this.ChangingLower += me_ChangingLower;
             this.AfterChangingLower += me_AfterChangingLower;
             this.ChangedLower += me_ChangedLower;
