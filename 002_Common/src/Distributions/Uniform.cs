@@ -551,15 +551,15 @@ namespace Common.Distributions
       public override void OnDeserialization(object sender) {
          // After loading, the per-bound events are wired again so that each change is forwarded to
          // the general parameter events. The deserializing constructor already adds these
-         // handlers, so if both run for one instance each handler is attached twice.
-         ChangingLower += me_ChangingLower;
-         AfterChangingLower += me_AfterChangingLower;
-         ChangedLower += me_ChangedLower;
-         ChangeLowerCanceled += me_ChangeLowerCanceled;
-         ChangingUpper += me_ChangingUpper;
-         AfterChangingUpper += me_AfterChangingUpper;
-         ChangedUpper += me_ChangedUpper;
-         ChangeUpperCanceled += me_ChangeUpperCanceled;
+         // handlers, so each one is removed first and stays attached only once.
+         ChangingLower -= me_ChangingLower; ChangingLower += me_ChangingLower;
+         AfterChangingLower -= me_AfterChangingLower; AfterChangingLower += me_AfterChangingLower;
+         ChangedLower -= me_ChangedLower; ChangedLower += me_ChangedLower;
+         ChangeLowerCanceled -= me_ChangeLowerCanceled; ChangeLowerCanceled += me_ChangeLowerCanceled;
+         ChangingUpper -= me_ChangingUpper; ChangingUpper += me_ChangingUpper;
+         AfterChangingUpper -= me_AfterChangingUpper; AfterChangingUpper += me_AfterChangingUpper;
+         ChangedUpper -= me_ChangedUpper; ChangedUpper += me_ChangedUpper;
+         ChangeUpperCanceled -= me_ChangeUpperCanceled; ChangeUpperCanceled += me_ChangeUpperCanceled;
       }
 
       protected unsafe override void Reset(boost.math.DistributionImpl* impl)
