@@ -255,9 +255,13 @@ namespace Common
             /// </summary>
             public override void OnDeserialization(global::System.Object sender)
             {
+                this.ChangingSuccessFraction -= new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>(me_ChangingSuccessFraction);
                 this.ChangingSuccessFraction += new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>(me_ChangingSuccessFraction);
+                this.AfterChangingSuccessFraction -= new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>(me_AfterChangingSuccessFraction);
                 this.AfterChangingSuccessFraction += new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>(me_AfterChangingSuccessFraction);
+                this.ChangedSuccessFraction -= new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double>>(me_ChangedSuccessFraction);
                 this.ChangedSuccessFraction += new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double>>(me_ChangedSuccessFraction);
+                this.ChangeSuccessFractionCanceled -= new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double>>(me_ChangeSuccessFractionCanceled);
                 this.ChangeSuccessFractionCanceled += new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double>>(me_ChangeSuccessFractionCanceled);
             }
             [return: global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.U1)]
