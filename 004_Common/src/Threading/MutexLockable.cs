@@ -39,7 +39,9 @@ namespace Common.Threading {
 		public void AcquireLock(int milliSec = -1) {
 			// A mutex belongs to the thread that took it, so ReleaseLock must be called from that
 			// same thread.
-			_ = _valueLock.WaitOne(milliSec,false);
+			if (!_valueLock.WaitOne(milliSec,false)) {
+				throw new System.TimeoutException("The lock was not acquired within the given time.");
+			}
 		}
 
 
