@@ -25,7 +25,7 @@ namespace Common.Threading {
 		///<summary>Simple property for locking the value</summary>
 		public T Value {
 			// Reads go through a read lock, so many readers can run at once while a writer waits.
-			get { return UtilFuncs.SimpleThreadingGet(_valueLock, _value); }
+			get { _valueLock.EnterReadLock(); try { return _value; } finally { _valueLock.ExitReadLock(); } }
 			set { UtilFuncs.SimpleThreadingSet(_valueLock, ref _value, value); }
 		}
 
@@ -36,11 +36,11 @@ namespace Common.Threading {
 		public void AcquireReaderLock(int milliSec = -1) {
 			// With recursion allowed, the same thread can take the read lock again, and it must
 			// exit once for each entry.
-			_ = _valueLock.TryEnterReadLock(milliSec);
+			if (!_valueLock.TryEnterReadLock(milliSec)) { throw new TimeoutException("Timed out waiting for the reader lock."); }
 		}
 		///<summary>Acquires a reader lock in the amount time specified</summary>
 		///<param name="waitTime">The ammount of milliseconds to wait for tryentry</param>
-		public void AcquireReaderLock(System.TimeSpan waitTime) => AcquireReaderLock(waitTime.Milliseconds);
+		public void AcquireReaderLock(System.TimeSpan waitTime) => AcquireReaderLock((int)waitTime.TotalMilliseconds);
 		///<summary>Exits a reader lock </summary>
 		public void ExitReadLock() => _valueLock.ExitReadLock();
 
@@ -49,11 +49,11 @@ namespace Common.Threading {
 		///<summary>Acquires a writer lock in the amount time specified</summary>
 		///<param name="milliSec">The ammount of milliseconds to wait for tryentry(-1 waits forever)</param>
 		public void AcquireWriterLock(int milliSec = -1) {
-			_ = _valueLock.TryEnterWriteLock(milliSec);
+			if (!_valueLock.TryEnterWriteLock(milliSec)) { throw new TimeoutException("Timed out waiting for the writer lock."); }
 		}
 		///<summary>Acquires a writer lock in the amount time specified</summary>
 		///<param name="waitTime">The ammount of milliseconds to wait for tryentry</param>
-		public void AcquireWriterLock(System.TimeSpan waitTime) => AcquireWriterLock(waitTime.Milliseconds);
+		public void AcquireWriterLock(System.TimeSpan waitTime) => AcquireWriterLock((int)waitTime.TotalMilliseconds);
 		///<summary>Exits a writer lock </summary>
 		public void ReleaseWriterLock() => _valueLock.ExitWriteLock();
 
