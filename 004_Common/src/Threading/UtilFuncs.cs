@@ -23,7 +23,12 @@ namespace Common.Threading {
 		public static void ReadLockAll(int milliSecs, params ReaderWriterLockSlim[] rwLocks) {
 			// Locks are entered in array order. Passing the same order from every caller keeps two
 			// threads from each holding a lock the other needs.
-			foreach (ReaderWriterLockSlim rwl in rwLocks) { rwl.TryEnterReadLock(milliSecs); }
+			for (int i = 0; i < rwLocks.Length; i++) {
+				if (!rwLocks[i].TryEnterReadLock(milliSecs)) {
+					for (int j = i - 1; j >= 0; j--) { rwLocks[j].ExitReadLock(); }
+					throw new System.TimeoutException("A read lock could not be entered in the given time.");
+				}
+			}
 		}
 		///<summary>Helper function that performs a reader lock on a variable group</summary>
 		public static void ReadLockAll(params ReaderWriterLockSlim[] rwLocks) => ReadLockAll(-1, rwLocks);
@@ -38,7 +43,13 @@ namespace Common.Threading {
 		///<summary>Helper function that performs a reader lock on a group</summary>
 		public static bool ReadLockAll<T>(int milliSecs, params ReadWriteLockable<T>[] rwLocks) {
 			bool retVal = new bool();
-			foreach (ReadWriteLockable<T> rwl in rwLocks) { rwl.AcquireReaderLock(milliSecs); }
+			for (int i = 0; i < rwLocks.Length; i++) {
+				try { rwLocks[i].AcquireReaderLock(milliSecs); }
+				catch (System.TimeoutException) {
+					for (int j = i - 1; j >= 0; j--) { rwLocks[j].ExitReadLock(); }
+					throw;
+				}
+			}
 			return retVal;
 		}
 		///<summary>Helper function that performs a reader lock on a group</summary>
