@@ -27,10 +27,11 @@ namespace Common.Reflection
             {
                 try
                 {
-                    // GetInterface matches by simple name, so an interface in another namespace
-                    // with the same name counts as a match; generic interfaces match only if
-                    // ofType.Name carries the arity suffix.
-                    return isType.GetInterface(ofType.Name) != null;
+                    // An open generic interface matches any implemented construction of it;
+                    // otherwise the interface must be assignable from isType.
+                    return ofType.IsGenericTypeDefinition
+                        ? Array.Exists(isType.GetInterfaces(), i => i.IsGenericType && i.GetGenericTypeDefinition() == ofType)
+                        : ofType.IsInterface && ofType.IsAssignableFrom(isType);
                 }
                 catch (System.Reflection.AmbiguousMatchException)
                 {
