@@ -140,20 +140,22 @@ internal class BarArea : IHitArea
 		else
 		{
 			// In the tapered part the distance is the smallest of three sample points along the
-			// slanted edge: the corner, its midpoint and its top end, which only approximates the
+			// slanted edge: its outer end, its midpoint and its inner end, which only approximates the
 			// true distance.
+			double outerY = _reversed ? innerHeight : 0;
+			double innerY = _reversed ? 0 : innerHeight;
 			if (pt.X < position.X + innerWidth)
 				return Math.Min(
 					Math.Min(
-						Math.Sqrt(Math.Pow(position.X - pt.X, 2) + Math.Pow(pt.Y - position.Y, 2)),
+						Math.Sqrt(Math.Pow(position.X - pt.X, 2) + Math.Pow(pt.Y - outerY - position.Y, 2)),
 						Math.Sqrt(Math.Pow(pt.X - innerWidth / 2 - position.X, 2) + Math.Pow(pt.Y - innerHeight / 2 - position.Y, 2))),
-						Math.Sqrt(Math.Pow(pt.X - innerWidth - position.X, 2) + Math.Pow(pt.Y - innerHeight - position.Y, 2)));
+						Math.Sqrt(Math.Pow(pt.X - innerWidth - position.X, 2) + Math.Pow(pt.Y - innerY - position.Y, 2)));
 
 			return Math.Min(
 				Math.Min(
-					Math.Sqrt(Math.Pow(pt.X - width - position.X, 2) + Math.Pow(pt.Y - position.Y, 2)),
+					Math.Sqrt(Math.Pow(pt.X - width - position.X, 2) + Math.Pow(pt.Y - outerY - position.Y, 2)),
 					Math.Sqrt(Math.Pow(pt.X - width + innerWidth / 2 - position.X, 2) + Math.Pow(pt.Y - innerHeight / 2 - position.Y, 2))),
-					Math.Sqrt(Math.Pow(pt.X - width + innerWidth - position.X, 2) + Math.Pow(pt.Y - innerHeight - position.Y, 2)));
+					Math.Sqrt(Math.Pow(pt.X - width + innerWidth - position.X, 2) + Math.Pow(pt.Y - innerY - position.Y, 2)));
 		}
 
 		// NaN is reached only above the tapered part within the column strip, which Contains would
