@@ -3177,7 +3177,7 @@ namespace C1.Chart
                 {
                     rangeMin = 1;
                 }
-                if (rangeMax < rangeMin)
+                if (rangeMax <= rangeMin)
                 {
                     rangeMax = rangeMin + 1;
                 }
@@ -3318,8 +3318,8 @@ namespace C1.Chart
             {
                 dates.Add(dt3);
                 // A fractional unit step is rounded, so 1.4 months steps by 1. A step that rounds
-                // to 0 would not advance.
-                dt3 = this.AdvanceTimeUnit(unit, dt3, (int)Math.Round(step), ref index);
+                // to 0 advances by one unit.
+                dt3 = this.AdvanceTimeUnit(unit, dt3, Math.Max(1, (int)Math.Round(step)), ref index);
             }
         }
 
@@ -4121,8 +4121,8 @@ namespace C1.Chart
                                     var yObj = DataUtils.GetValue(item, yPart) as string;
                                     if (yObj != null)
                                     {
-                                        // Duplicate x values make Dictionary.Add throw.
-                                        boundLabels.Add(System.Convert.ToDouble(xObj), yObj);
+                                        // A later item with the same x value replaces the earlier label.
+                                        boundLabels[System.Convert.ToDouble(xObj)] = yObj;
                                     }
                                 }
                             }
