@@ -266,7 +266,7 @@ namespace C1.Chart
 
             // disable indices if there are grouped axes
             if (!string.IsNullOrEmpty(_chart.AxisX.GroupNames) || !string.IsNullOrEmpty(_chart.AxisY.GroupNames))
-                SetUpIndicesLabelsForXValues(false);
+                SetUpIndicesLabelsForXValues(true);
 
             // This is the data extent in plot coordinates. For example, X 0..10 and Y 5..25 give
             // Left 0, Top 5, Width 10, Height 20. For rotated charts the rectangle is transposed
