@@ -131,7 +131,7 @@ namespace C1.Chart
                 double[] xs = null;
                 if (isRotated)
                 {
-                    if (series.AxisX == null)
+                    if (series.AxisY == null)
                     {
                         xs = getSeriesVals(series, 1);
                     }
@@ -157,6 +157,9 @@ namespace C1.Chart
                                 _minX = x;
                             if (double.IsNaN(_maxX) || _maxX < x)
                                 _maxX = x;
+                            if (x > 0)
+                                if (double.IsNaN(_minXp) || _minXp > x)
+                                    _minXp = x;
                             if (j > 0)
                             {
                                 var deltaX = Math.Abs(x - xs[j - 1]);
