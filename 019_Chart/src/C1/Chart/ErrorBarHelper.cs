@@ -44,14 +44,14 @@ namespace C1.Chart
 				{
 					_plusErrorValues = GetErrorValues(valueType);
 				}
-				return _plusErrorValues[index];
+				return _plusErrorValues == null ? double.NaN : _plusErrorValues[index];
 			}
 
 			if (_minusErrorValues == null)
 			{
 				_minusErrorValues = GetErrorValues(valueType);
 			}
-			return _minusErrorValues[index];
+			return _minusErrorValues == null ? double.NaN : _minusErrorValues[index];
 		}
 
 		private double GetMean()
@@ -136,8 +136,8 @@ namespace C1.Chart
 
 					// The computed error values are used directly as data bounds, so they are
 					// absolute positions and not offsets.
-					var minEY = plusErrorValues.Where(s => DataUtils.IsValid(s)).Min();
-					var maxEY = plusErrorValues.Where(s => DataUtils.IsValid(s)).Max();
+					var minEY = plusErrorValues.Where(s => DataUtils.IsValid(s)).DefaultIfEmpty(double.NaN).Min();
+					var maxEY = plusErrorValues.Where(s => DataUtils.IsValid(s)).DefaultIfEmpty(double.NaN).Max();
 					if (minEY < minY)
 					{
 						minY = minEY;
@@ -154,8 +154,8 @@ namespace C1.Chart
 				var minusErrorValues = GetErrorValues(ErrorValueType.Minus);
 				if (minusErrorValues != null && minusErrorValues.Length != 0)
 				{
-					var minEY = minusErrorValues.Where(s => DataUtils.IsValid(s)).Min();
-					var maxEY = minusErrorValues.Where(s => DataUtils.IsValid(s)).Max();
+					var minEY = minusErrorValues.Where(s => DataUtils.IsValid(s)).DefaultIfEmpty(double.NaN).Min();
+					var maxEY = minusErrorValues.Where(s => DataUtils.IsValid(s)).DefaultIfEmpty(double.NaN).Max();
 					if (minEY < minY)
 					{
 						minY = minEY;
@@ -228,8 +228,7 @@ namespace C1.Chart
 				{
 					double mean = values.Where(s => DataUtils.IsValid(s)).Average();
 					double sd = GetStandardDeviation(values);
-					// Entries for invalid values keep their default of 0 here, not NaN as in the
-					// other modes.
+					// Entries for invalid values are set to NaN, as in the other modes.
 					errorValues = new double[values.Length];
 					for (int i = 0; i < values.Length; i++)
 					{
@@ -238,6 +237,10 @@ namespace C1.Chart
 							// Every valid point gets the same bound. For mean 4 and deviation 2
 							// that is 6 for Plus and 2 for Minus.
 							errorValues[i] = mean + sd * factory;
+						}
+						else
+						{
+							errorValues[i] = double.NaN;
 						}
 					}
 				}
@@ -270,8 +273,8 @@ namespace C1.Chart
 					}
 				}
 			}
-			// Null when there are no values or the mode produces nothing; GetErrorValue then fails
-			// on indexing.
+			// Null when there are no values or the mode produces nothing; GetErrorValue then
+			// returns NaN.
 			return errorValues;
 		}
 
