@@ -122,7 +122,7 @@ namespace C1.Chart
                             double sum = DataUtils.GetAbsSum(values);
                             // A zero sum would divide by zero, so the keyword then resolves
                             // through the fallbacks instead.
-                            if (_ht.PointIndex >= values.Length || sum == 0)
+                            if (_ht.PointIndex < 0 || _ht.PointIndex >= values.Length || sum == 0)
                                 break;
 
                             v = 100.0 * values[_ht.PointIndex] / sum;
@@ -149,7 +149,7 @@ namespace C1.Chart
 
                                 double[] values = pie.GetValues();
                                 double sum = pie.GetSum();
-                                if (_ht.PointIndex >= values.Count() || sum == 0)
+                                if (_ht.PointIndex < 0 || _ht.PointIndex >= values.Count() || sum == 0)
                                     break;
 
                                 v = 100.0 * values[_ht.PointIndex] / sum;
