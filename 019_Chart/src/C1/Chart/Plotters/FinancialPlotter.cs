@@ -231,8 +231,8 @@ namespace C1.Chart.Plotters
             }
             else
             {
-                // Only indexes valid in both the highs and the X values are drawn. The lows, opens
-                // and closes are indexed without such a check in GetItem.
+                // Only indexes valid in both the highs and the X values are drawn. Lows, opens
+                // and closes shorter than that come back as NaN from GetItem.
                 len = Math.Min(len, xVals.Length);
             }
 
@@ -477,8 +477,12 @@ namespace C1.Chart.Plotters
         /// </summary>
         private void DrawSymbol(IRenderEngine engine, ISeries series, IAxis axisX, IAxis axisY, int currentIndex, int i, double symSize, FinItem item, bool isCandle)
         {
-            double cx = axisX.Convert(item.X);
-            double cy = (axisY.Convert(item.High) + axisY.Convert(item.Low)) * 0.5;
+            bool rotated = Chart.IsRotated();
+            IAxis ax = rotated ? axisY : axisX, ay = rotated ? axisX : axisY;
+            double px = ax.Convert(item.X);
+            double py = (ay.Convert(item.High) + ay.Convert(item.Low)) * 0.5;
+            double cx = rotated ? py : px;
+            double cy = rotated ? px : py;
             if (series.OnSymbolRendering(engine, i, cx, cy))
             {
                 DrawSymbol(engine, axisX, axisY, currentIndex, i, symSize, item, isCandle);
@@ -544,9 +548,9 @@ namespace C1.Chart.Plotters
             {
                 X = x,
                 High = _heights[i],
-                Low = _lows != null ? _lows[i] : double.NaN,
-                Open = _opens != null ? _opens[i] : double.NaN,
-                Close = _closes != null ? _closes[i] : double.NaN
+                Low = _lows != null && i < _lows.Length ? _lows[i] : double.NaN,
+                Open = _opens != null && i < _opens.Length ? _opens[i] : double.NaN,
+                Close = _closes != null && i < _closes.Length ? _closes[i] : double.NaN
             };
         }
 
