@@ -85,7 +85,7 @@ namespace C1.Chart.Plotters
         _origin = double.IsNaN(chart.AxisY.Origin) ? 0 : chart.AxisY.Origin;
         // On a logarithmic axis the origin is left out of the range, since pulling the range down
         // to 0 or below is not usable there.
-        if (double.IsNaN(chart.AxisY.LogBase))
+        if (double.IsNaN(chart.AxisX.LogBase))
         {
           if (_origin > maxY)
           {
@@ -175,10 +175,10 @@ namespace C1.Chart.Plotters
       if (type != ChartType.RangedHistogram)
       {
         var happ = histSer.HistogramAppearance;
-        // OR-ing with the flag and comparing gives true only when happ has no bits outside
-        // Histogram, so a combined value enables neither part.
-        histAppearance = (happ | HistogramAppearance.Histogram) == HistogramAppearance.Histogram;
-        freqPolygon = (happ | HistogramAppearance.FrequencyPolygon) == HistogramAppearance.FrequencyPolygon;
+        // Masking with each flag enables every part that happ contains, so a combined value
+        // enables both parts.
+        histAppearance = (happ & HistogramAppearance.Histogram) == HistogramAppearance.Histogram;
+        freqPolygon = (happ & HistogramAppearance.FrequencyPolygon) == HistogramAppearance.FrequencyPolygon;
       }
       var distrSer = type == ChartType.RangedHistogram ? (IDistributionSeries)series : (IDistributionSeries)histSer;
       var vals = GetValues(series, 1, _calculatedBinWidth);
@@ -433,8 +433,8 @@ namespace C1.Chart.Plotters
           double xx = xvals == null ? i : xvals[i];
           double yy = yvals[i];
 
-          X.Add(axisX.Convert(xx + barWidth / 2));
-          Y.Add(axisY.Convert(yy));
+          X.Add(axisX.Convert(yy));
+          Y.Add(axisY.Convert(xx + barWidth / 2));
 
           // get individual bar origin, used for stacked
           x0 = axisX.Convert(GetSymbolOrigin(series, origin, i, len));
@@ -541,8 +541,8 @@ namespace C1.Chart.Plotters
         engine.SetStrokeThickness(style2.StrokeThickness);
         for (int i = 0; i < len; i++)
         {
-          // xvals must be non-null here; if a series has no X values, this line throws.
-          var point = new DataPoint(index, i, xvals[i], yvals[i]);
+          // When a series has no X values, the bin index is used as X.
+          var point = new DataPoint(index, i, xvals == null ? i : xvals[i], yvals[i]);
           var ha = new CircleArea(new _Point(X[i], Y[i]), 0.5 * style.StrokeThickness);
           ha.Tag = point;
           HitTester.Add(ha, index);
