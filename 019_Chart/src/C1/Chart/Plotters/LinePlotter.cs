@@ -180,7 +180,8 @@ namespace C1.Chart.Plotters
 
       List<double> xpts = new List<double>();
       List<double> ypts = new List<double>();
-      // The negative flags are kept only when an alternate style and symbols could use them.
+      // The negative flags are kept only when an alternate style and symbols could use them, one
+      // for each entry of xpts.
       List<bool> neg = altStyle != null && symbols ? new List<bool>() : null;
       // Holds the positions in xpts where points were dropped under interpolation; it maps symbol
       // indices back to data indices.
@@ -218,6 +219,7 @@ namespace C1.Chart.Plotters
           {
             xpts.Add(double.NaN);
             ypts.Add(double.NaN);
+            neg?.Add(false);
           }
           else
           {
@@ -319,6 +321,7 @@ namespace C1.Chart.Plotters
           {
             xpts.Add(double.NaN);
             ypts.Add(double.NaN);
+            neg?.Add(false);
           }
           else
           {
@@ -366,6 +369,7 @@ namespace C1.Chart.Plotters
               // run.
               xpts.Add(xpts[0]);
               ypts.Add(ypts[0]);
+              neg?.Add(neg[0]);
             }
             DrawLines(engine, xx, yy);
             HitTester.Add(new LinesArea(xx, yy), index);
@@ -378,6 +382,7 @@ namespace C1.Chart.Plotters
             // Radar lines repeat the first point so the polygon closes.
             xpts.Add(xpts[0]);
             ypts.Add(ypts[0]);
+            neg?.Add(neg[0]);
           }
           DrawLines(engine, xpts, ypts);
           HitTester.Add(new LinesArea(xpts, ypts), index);
@@ -436,9 +441,8 @@ namespace C1.Chart.Plotters
           if (ok2)
           {
             bool selected = selSymStyle != null && selIndex == indexSel;
-            // neg is indexed by data index, but it only holds valid points, so this depends on how
-            // indices line up after gaps.
-            bool neg1 = neg != null && neg[indexSel];
+            // neg runs parallel to xpts, so it is indexed by symbol index and not by data index.
+            bool neg1 = neg != null && neg[i];
             if (selected)
             {
               engine.SetFill(selSymStyle.Fill);
