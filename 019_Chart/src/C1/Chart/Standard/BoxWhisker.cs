@@ -66,7 +66,7 @@ namespace C1.Chart.Standard
                         {
                             try
                             {
-                                x = rowView[BindingX];
+                                x = rowView[xBinding];
                             }
                             catch
                             {
