@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
+using System.Globalization;
 
 namespace C1.Chart.Standard
 {
@@ -200,9 +201,9 @@ namespace C1.Chart.Standard
         object IBrushConverter.ConvertBack(string str)
         {
             int rgba;
-            // int.TryParse with default settings reads decimal digits with an optional sign. Any
-            // other text gives null.
-            if (int.TryParse(str, out rgba))
+            // int.TryParse reads hex digits, matching the output of Convert. Any other text gives
+            // null.
+            if (int.TryParse(str, NumberStyles.HexNumber, CultureInfo.InvariantCulture, out rgba))
             {
                 return rgba;
             }
