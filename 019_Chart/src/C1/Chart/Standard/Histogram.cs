@@ -39,14 +39,15 @@ namespace C1.Chart.Standard
 			double[] vx = base.GetValues(1);
 			// The calculator is rerun on each GetValues call, so asking for dim 0 and then dim 1
 			// bins the same data twice.
+			_histogram.CumulativeMode = CumulativeMode;
 			HistCalc(vx, vx);
 
 			// Dim 0 gives the bar heights and dim 1 the bin positions; any other dimension yields
 			// null.
 			if (dim == 0)
 			{
-				// This reads the calculator's own CumulativeMode, not this series' CumulativeMode
-				// property, which is never copied into it here.
+				// This reads the calculator's own CumulativeMode, which is copied from this series'
+				// CumulativeMode property before the calculation above.
 				return !_histogram.CumulativeMode
 					? _histogram.YVals : _histogram.CumulativeValues;
 			}
