@@ -321,6 +321,7 @@ namespace C1.Chart
                     value = item.Value;
                 }
 
+                item.ParentItem = null;
                 if (_parentList.Count > 0)
                 {
                     item.ParentItem = _parentList[_parentList.Count - 1];
@@ -393,10 +394,17 @@ namespace C1.Chart
             }
             set
             {
-                // Setting the items processes the new tree again without calling Reset, so the
-                // value lists and the index dictionary keep their earlier entries.
+                // Setting the items clears the lists and indexes without calling Reset, so the
+                // assigned list itself is kept intact.
                 _currentItems = value;
+                _rootIndex = _itemIndex = 0;
+                _sctors = 1;
+                _valuesList.Clear();
+                _namesList.Clear();
                 _legendLabelsList.Clear();
+                _indexItemsDic.Clear();
+                _parentList.Clear();
+                _selectedSlices.Clear();
                 _sum = ProcessTreeItem(_currentItems, 1);
             }
         }
