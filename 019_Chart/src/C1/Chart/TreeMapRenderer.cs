@@ -129,8 +129,8 @@ namespace C1.Chart
 
 		internal object GetOriginalItemAt(int index)
 		{
-			// Index 0 returns null, just like an out-of-range index.
-			if (index > 0 && index < _processedItems.Count)
+			// An out-of-range index returns null.
+			if (index >= 0 && index < _processedItems.Count)
 				return (_processedItems)[index].OriginalItem;
 
 			return null;
