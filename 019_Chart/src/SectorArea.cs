@@ -71,7 +71,7 @@ internal class SectorArea : IHitArea
 			// get angle in degrees
 			var angle = Math.Atan2(dy, dx) * 180 / Math.PI;
 			// check angle
-			var da = MathUtils.ClampAngle(middleAngle) - MathUtils.ClampAngle(angle);
+			var da = MathUtils.ClampAngle(middleAngle - angle);
 			if (fullCircle || Math.Abs(da) <= halfSweep)
 			{
 				return true;
@@ -97,7 +97,7 @@ internal class SectorArea : IHitArea
 		// get angle in degrees
 		var angle = Math.Atan2(dy, dx) * 180 / Math.PI;
 		// check angle
-		var da = MathUtils.ClampAngle(middleAngle) - MathUtils.ClampAngle(angle);
+		var da = MathUtils.ClampAngle(middleAngle - angle);
 		if (fullCircle || Math.Abs(da) <= halfSweep)
 		{
 			// Inside the angular range but outside, so the distance runs to the arc.
@@ -211,7 +211,7 @@ internal class AnnularSectorArea : SectorArea
 		// get angle in degrees
 		var angle = Math.Atan2(dy, dx) * 180 / Math.PI;
 		// check angle
-		var da = MathUtils.ClampAngle(middleAngle) - MathUtils.ClampAngle(angle);
+		var da = MathUtils.ClampAngle(middleAngle - angle);
 		if (fullCircle || Math.Abs(da) <= halfSweep)
 		{
 			// check distance
