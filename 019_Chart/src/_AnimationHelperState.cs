@@ -170,8 +170,8 @@ internal class AnimationTracker
 	public int FindChangeIndex(ISeries serie)
 	{
 		// Returns the index of a single inserted item, the old count when items were only
-		// appended, or -1. For example, old [a, b, c] and new [a, x, b, c] give 1. Reading
-		// newlist[i + 1] requires newlist to be longer than oldlist.
+		// appended, or -1. For example, old [a, b, c] and new [a, x, b, c] give 1, and a shorter
+		// new list gives -1.
 		int index = -1;
 		AnimationSeriesState state = this.GetSnapshot(serie);
 		if (state != null)
@@ -186,7 +186,7 @@ internal class AnimationTracker
 				{
 					if (index != -1)
 					{
-						if (object_equals(oldlist[i], newlist[i + 1]))
+						if (i + 1 < newlist.Count && object_equals(oldlist[i], newlist[i + 1]))
 						{
 							continue;
 						}
@@ -196,6 +196,11 @@ internal class AnimationTracker
 							beyond = true;
 							break;
 						}
+					}
+					else if (i >= newlist.Count)
+					{
+						beyond = true;
+						break;
 					}
 					else if (!object_equals(oldlist[i], newlist[i]))
 					{
