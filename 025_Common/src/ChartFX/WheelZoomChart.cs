@@ -59,6 +59,10 @@ namespace Common.ChartFX
             // Guarantees at least one unit of movement per notch so small values still zoom.
             if (Math.Abs(newMin - sMin) < 1.0)
             {
+                if (newMin > sMin)
+                {
+                    return sMin + 1;
+                }
                 return Math.Max(sMin - 1, aMin);
             }
             return newMin;
