@@ -33,13 +33,17 @@ namespace Common.Units.Managed
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator ==(Int64Quantity lhs, Int64Quantity rhs)
     {
-      // Both operands are dereferenced, so null on either side throws rather than comparing false.
+      // A null operand compares equal only to another null; otherwise both native objects are compared.
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return ReferenceEquals(lhs, rhs);
       units.NativeInt64* rhsPtr = rhs.manifest_np();
       return Module1.ux(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(Int64Quantity lhs, Int64Quantity rhs)
     {
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return !ReferenceEquals(lhs, rhs);
       units.NativeInt64* rhsPtr = rhs.manifest_np();
       return Module1.ux(lhs.manifest_np(), rhsPtr) == false;
     }
