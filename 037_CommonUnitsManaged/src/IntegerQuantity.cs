@@ -34,14 +34,18 @@ namespace Common.Units.Managed
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator ==(IntegerQuantity lhs, IntegerQuantity rhs)
     {
-      // Dereferences both operands, so a null on either side throws rather than comparing as
+      // A null on either side compares by reference, so two nulls are equal and one null is
       // unequal.
+      if ((object)lhs == null || (object)rhs == null)
+        return (object)lhs == (object)rhs;
       units.NativeInt32* rhsPtr = rhs.manifest_np();
       return Module1.um(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(IntegerQuantity lhs, IntegerQuantity rhs)
     {
+      if ((object)lhs == null || (object)rhs == null)
+        return (object)lhs != (object)rhs;
       units.NativeInt32* rhsPtr = rhs.manifest_np();
       return Module1.um(lhs.manifest_np(), rhsPtr) == false;
     }
