@@ -101,6 +101,7 @@ namespace msclr.interop
             // Covers the null-string case, where no buffer was allocated.
             if (_ip != IntPtr.Zero)
                 Marshal.FreeHGlobal(_ip);
+            _ip = IntPtr.Zero;
 
             GC.KeepAlive((object)this);
             return;
@@ -433,14 +434,15 @@ namespace Common.Units.Managed
         private unsafe void DestroyNative()
         {
             {
-                // Releases only when the constructor obtained a block. _guts is not cleared
-                // afterwards, so the wrapper must not be used after Dispose.
+                // Releases only when the constructor obtained a block. _guts is cleared
+                // afterwards, but the wrapper must still not be used after Dispose.
                 std.ak* guts = _guts;
 
                 if (guts != null)
                 {
                     Module1.xo(guts);
                     Module1.delete((void*)guts, 16);
+                    _guts = null;
                 }
 
                 GC.KeepAlive((object)this);
@@ -797,6 +799,7 @@ namespace Common.Units.Managed
                 {
                     Module1.xr(guts);
                     Module1.delete((void*)guts, 16);
+                    _guts = null;
                 }
 
                 GC.KeepAlive((object)this);
