@@ -41,7 +41,13 @@ namespace MDT.PRM
 				{
 					site = null;
 				}
+				NativeLayouts.NativeSiteStruct* previous = _nSite;
 				_nSite = site;
+				if (previous != null)
+				{
+					Module1.aeam(previous);
+					Module1.delete(previous, 16uL);
+				}
 				// Keeps this object alive until _nSite is assigned, so finalization cannot run
 				// destruct while the new site is being set.
 				GC.KeepAlive(this);
