@@ -301,6 +301,7 @@ namespace MDT.PRM
 
         // The 32 here must match the allocation size of the folder object.
         Module1.delete(s, 32uL);
+        _folder = null;
       }
 
       // Keeps the instance alive until the native release has finished, so finalization cannot
