@@ -135,9 +135,9 @@ namespace MDT.PRM
 			var realSite = Module1.AsSiteUpgradeConfiguration( upgConfig ).RealizedSite;
 			MissionStatistics ms = realSite.get_MissionStatistics( Mission );
 
-			// Starting from double.MinValue lets any real maximum replace it. If DropData is
-			// empty, the response stays double.MinValue.
-			double mooMax = double.MinValue;
+			// Starting from zero lets any non-negative duration replace it. If DropData is
+			// empty, the response is zero hours.
+			double mooMax = 0.0;
 			// Only the Max of each entry's statistics counts, and the double in First is not read.
 			// For example, maxima of 2.5, 7 and 4 give 7.
 			foreach ( Pair<double, MinMaxMeanStat> moo in ms.DropData )
