@@ -47,6 +47,7 @@ namespace MDT.PRM
     public PythonScriptMaker(SiteUpgradeConfiguration siteConfig, WNTRSettings wntrSets)
     {
       _siteConfig = siteConfig;
+      _wntrSets = wntrSets;
       // IntPtr.Zero marks that no script file handle is held yet.
       _scriptFile = IntPtr.Zero;
       // Keys are compared through UniquelyIdentifiedComparer rather than the keys' own Equals. The
