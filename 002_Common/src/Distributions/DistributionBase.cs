@@ -534,6 +534,7 @@ namespace Common.Distributions
                 if ( generator!=null)
                 {
                     deleted = Module1.DeleteRandomEngine( generator, 1u );
+                    _bvg = null;
                 }
                 else
                 {
