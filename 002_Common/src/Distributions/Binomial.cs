@@ -277,8 +277,17 @@ namespace Common.Distributions
 
 		public override void OnDeserialization(object sender)
 		{
-			// The events are not serialized, so a deserialized object starts with no subscribers.
-			// This wires each property event to the generic parameter events of the base class.
+			// The events are not serialized. The serialization constructor has already wired each
+			// property event to the generic parameter events of the base class, so each handler is
+			// removed before it is added and stays attached once.
+			ChangingSuccessFraction -= me_ChangingSuccessFraction;
+			AfterChangingSuccessFraction -= me_AfterChangingSuccessFraction;
+			ChangedSuccessFraction -= me_ChangedSuccessFraction;
+			ChangeSuccessFractionCanceled -= me_ChangeSuccessFractionCanceled;
+			ChangingTrials -= me_ChangingTrials;
+			AfterChangingTrials -= me_AfterChangingTrials;
+			ChangedTrials -= me_ChangedTrials;
+			ChangeTrialsCanceled -= me_ChangeTrialsCanceled;
 			ChangingSuccessFraction += me_ChangingSuccessFraction;
 			AfterChangingSuccessFraction += me_AfterChangingSuccessFraction;
 			ChangedSuccessFraction += me_ChangedSuccessFraction;
