@@ -32,13 +32,17 @@ namespace Common.Units.Managed
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator ==(UInt16Quantity lhs, UInt16Quantity rhs)
     {
-      // Null on either side throws, because both are dereferenced.
+      // A null operand compares equal only to another null.
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return ReferenceEquals(lhs, rhs);
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
       return Module1.vj(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UInt16Quantity lhs, UInt16Quantity rhs)
     {
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return !ReferenceEquals(lhs, rhs);
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
       return Module1.vj(lhs.manifest_np(), rhsPtr) == false;
     }
