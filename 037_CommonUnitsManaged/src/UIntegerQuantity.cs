@@ -32,13 +32,17 @@ namespace Common.Units.Managed
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator ==(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
-      // Both operands are dereferenced, so null on either side throws.
+      // A null operand compares equal only to another null.
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return ReferenceEquals(lhs, rhs);
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
       return Module1.vu(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
+      if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+        return !ReferenceEquals(lhs, rhs);
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
       return Module1.vu(lhs.manifest_np(), rhsPtr) == false;
     }
