@@ -988,14 +988,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so q == null or null == q throws
-        /// NullReferenceException instead of giving a result. ReferenceEquals, as used in the base
-        /// class, compares with null without reaching native code.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(FloatQuantity lhs, FloatQuantity rhs)
         {
-            // rhs is read first, so a null rhs throws before lhs is touched.
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.am* rhsGuts = rhs.manifest_np();
 
             return Module1.te(lhs.manifest_np(), rhsGuts);
@@ -1004,6 +1003,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(FloatQuantity lhs, FloatQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.am* rhsGuts = rhs.manifest_np();
 
             return !Module1.te(lhs.manifest_np(), rhsGuts);
@@ -1212,12 +1213,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so comparing with null through == or != throws
-        /// NullReferenceException.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(DoubleQuantity lhs, DoubleQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.an* rhsGuts = rhs.manifest_np();
 
             return Module1.tq(lhs.manifest_np(), rhsGuts);
@@ -1226,6 +1228,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(DoubleQuantity lhs, DoubleQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.an* rhsGuts = rhs.manifest_np();
 
             return !Module1.tq(lhs.manifest_np(), rhsGuts);
@@ -1434,12 +1438,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so comparing with null through == or != throws
-        /// NullReferenceException.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(Int16Quantity lhs, Int16Quantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.ao* rhsGuts = rhs.manifest_np();
 
             return Module1.ub(lhs.manifest_np(), rhsGuts);
@@ -1448,6 +1453,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(Int16Quantity lhs, Int16Quantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.ao* rhsGuts = rhs.manifest_np();
 
             return !Module1.ub(lhs.manifest_np(), rhsGuts);
