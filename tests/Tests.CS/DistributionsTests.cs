@@ -1,4 +1,6 @@
 using System;
+using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
 using Common.Distributions;
 using Common.Random;
 using Xunit;
@@ -50,6 +52,27 @@ namespace Tests.CS
             logged.StandardDeviation = -2.0;
             Assert.True(logged.CheckDistribution().HasErrors);
             Assert.False(logged.IsUsable);
+        }
+
+        [Fact]
+        public void ADeserializedDistributionReportsAParameterChangeOnce()
+        {
+            var ms = new MemoryStream();
+            new BinaryFormatter().Serialize(ms, new Gamma(2.0, 3.0));
+            ms.Position = 0;
+            var g = (Gamma)new BinaryFormatter().Deserialize(ms);
+            int changes = 0;
+            g.ChangedParameter += (s, a) => changes++;
+            g.Shape = 4.0;
+            Assert.Equal(1, changes);
+        }
+
+        [Fact]
+        public void AVariateGeneratorCanBeDisposedTwice()
+        {
+            var g = (IDisposable)new Normal(10.0, 2.0).VariateGenerator(new MersenneTwister19937(1));
+            g.Dispose();
+            g.Dispose();
         }
     }
 }
