@@ -18,5 +18,21 @@ namespace Tests.CS
             a.ReduceUnits();
             Assert.True(a.Unit.Equals(m.Pow(2)));
         }
+
+        [Fact]
+        public void QuantityComparedWithNullIsUnequal()
+        {
+            var q = new IntegerQuantity(3, UnitManager.Meter());
+            Assert.False(q == null);
+            Assert.True(q != null);
+        }
+
+        [Fact]
+        public void UnitDisposedTwiceReleasesItsNativeBlockOnce()
+        {
+            Unit area = UnitManager.Meter().Pow(2);
+            area.Dispose();
+            area.Dispose();
+        }
     }
 }
