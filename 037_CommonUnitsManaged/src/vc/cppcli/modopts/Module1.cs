@@ -101,6 +101,7 @@ namespace msclr.interop
             // Covers the null-string case, where no buffer was allocated.
             if (_ip != IntPtr.Zero)
                 Marshal.FreeHGlobal(_ip);
+            _ip = IntPtr.Zero;
 
             GC.KeepAlive((object)this);
             return;
@@ -433,14 +434,15 @@ namespace Common.Units.Managed
         private unsafe void DestroyNative()
         {
             {
-                // Releases only when the constructor obtained a block. _guts is not cleared
-                // afterwards, so the wrapper must not be used after Dispose.
+                // Releases only when the constructor obtained a block. _guts is cleared
+                // afterwards, but the wrapper must still not be used after Dispose.
                 std.ak* guts = _guts;
 
                 if (guts != null)
                 {
                     Module1.xo(guts);
                     Module1.delete((void*)guts, 16);
+                    _guts = null;
                 }
 
                 GC.KeepAlive((object)this);
@@ -797,6 +799,7 @@ namespace Common.Units.Managed
                 {
                     Module1.xr(guts);
                     Module1.delete((void*)guts, 16);
+                    _guts = null;
                 }
 
                 GC.KeepAlive((object)this);
@@ -985,14 +988,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so q == null or null == q throws
-        /// NullReferenceException instead of giving a result. ReferenceEquals, as used in the base
-        /// class, compares with null without reaching native code.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(FloatQuantity lhs, FloatQuantity rhs)
         {
-            // rhs is read first, so a null rhs throws before lhs is touched.
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.am* rhsGuts = rhs.manifest_np();
 
             return Module1.te(lhs.manifest_np(), rhsGuts);
@@ -1001,6 +1003,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(FloatQuantity lhs, FloatQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.am* rhsGuts = rhs.manifest_np();
 
             return !Module1.te(lhs.manifest_np(), rhsGuts);
@@ -1209,12 +1213,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so comparing with null through == or != throws
-        /// NullReferenceException.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(DoubleQuantity lhs, DoubleQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.an* rhsGuts = rhs.manifest_np();
 
             return Module1.tq(lhs.manifest_np(), rhsGuts);
@@ -1223,6 +1228,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(DoubleQuantity lhs, DoubleQuantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.an* rhsGuts = rhs.manifest_np();
 
             return !Module1.tq(lhs.manifest_np(), rhsGuts);
@@ -1431,12 +1438,13 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Neither operand is checked for null, so comparing with null through == or != throws
-        /// NullReferenceException.
+        /// A null operand compares equal only to another null, without reaching native code.
         /// </summary>
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator ==(Int16Quantity lhs, Int16Quantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return ReferenceEquals(lhs, rhs);
             units.ao* rhsGuts = rhs.manifest_np();
 
             return Module1.ub(lhs.manifest_np(), rhsGuts);
@@ -1445,6 +1453,8 @@ namespace Common.Units.Managed
         [return: MarshalAs(UnmanagedType.U1)]
         public static unsafe bool operator !=(Int16Quantity lhs, Int16Quantity rhs)
         {
+            if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
+                return !ReferenceEquals(lhs, rhs);
             units.ao* rhsGuts = rhs.manifest_np();
 
             return !Module1.ub(lhs.manifest_np(), rhsGuts);
