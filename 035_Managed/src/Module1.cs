@@ -7,7 +7,7 @@ internal partial class Module1 {
 
     [System.Runtime.InteropServices.DllImport("msvcp140.dll", EntryPoint = "?pubsync@?$basic_streambuf@DU?$char_traits@D@std@@@std@@QEAAHXZ", SetLastError = true, CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl)]
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged)]
-    internal static extern unsafe int SyncStreamBuffer(std.ey* p0);
+    internal static extern unsafe int SyncStreamBuffer(std.basic_streambuf* p0);
 
     /// <summary>
     /// Writes one tab-separated row. Variables come first with no trailing tab, then each objective
@@ -80,7 +80,7 @@ internal partial class Module1 {
     }
 
     [System.Security.SecuritySafeCritical]
-    internal static unsafe SOLLENIX.FrontEnd.Managed.MEvaluator GetEvaluator(aaf* slot) {
+    internal static unsafe SOLLENIX.FrontEnd.Managed.MEvaluator GetEvaluator(EvaluatorHandle* slot) {
         // The slot holds a GCHandle's IntPtr as a 64-bit value. FromIntPtr throws
         // InvalidOperationException on a zero slot, so this must not run after the slot is freed.
         System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)slot));
@@ -89,7 +89,7 @@ internal partial class Module1 {
 
     [System.Diagnostics.DebuggerStepThrough]
     [System.Security.SecurityCritical]
-    internal static unsafe void FreeEvaluatorHandle(aaf* slot) {
+    internal static unsafe void FreeEvaluatorHandle(EvaluatorHandle* slot) {
         // Zeroing after Free marks the slot empty. Any later get or free through it then throws
         // instead of using a released handle.
         System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)slot));
@@ -98,7 +98,7 @@ internal partial class Module1 {
     }
 
     [System.Runtime.CompilerServices.SpecialName]
-    internal static unsafe aaf* AssignEvaluatorHandle(aaf* slot, aaf* source) {
+    internal static unsafe EvaluatorHandle* AssignEvaluatorHandle(EvaluatorHandle* slot, EvaluatorHandle* source) {
         // A new handle is allocated for the same target, so each slot owns its own handle. Freeing
         // one slot leaves the other valid.
         System.Runtime.InteropServices.GCHandle sourceHandle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)source));
@@ -107,7 +107,7 @@ internal partial class Module1 {
         return slot;
     }
 
-    internal static unsafe aaf* AssignEvaluatorHandle(aaf* slot, SOLLENIX.FrontEnd.Managed.MEvaluator evaluator) {
+    internal static unsafe EvaluatorHandle* AssignEvaluatorHandle(EvaluatorHandle* slot, SOLLENIX.FrontEnd.Managed.MEvaluator evaluator) {
         // A normal handle keeps the evaluator alive while native code holds only the slot. It does
         // not pin the object.
         System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)evaluator);
@@ -165,7 +165,7 @@ internal partial class Module1 {
     }
 
     internal static unsafe int SyncHijacker(SOLLENIX.FrontEnd.Managed.StreamHijacker* hijacker) {
-        return SyncStreamBuffer((std.ey*)hijacker);
+        return SyncStreamBuffer((std.basic_streambuf*)hijacker);
     }
 
     [System.Security.SecuritySafeCritical]

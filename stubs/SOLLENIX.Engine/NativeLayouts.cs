@@ -8,11 +8,11 @@ namespace SOLLENIX.Engine.StandardLibrary
     /// <summary>A native stream buffer (of the C++ namespace std); its first slot holds a handle
     /// to its owner. It is not declared in a namespace named std, because Visual Basic files that
     /// alias "Std" would clash with one; the front end reaches it through a "std" using alias.</summary>
-    public struct ey { public long Slot; }
+    public struct basic_streambuf { public long Slot; }
 }
 
 /// <summary>A slot holding a handle to a managed evaluator.</summary>
-public struct aaf { public long Slot; }
+public struct EvaluatorHandle { public long Slot; }
 
 /// <summary>A slot holding a handle to a managed delegate.</summary>
 public struct TieBlock { public long Slot; }
@@ -45,13 +45,13 @@ namespace SOLLENIX.FrontEnd.Managed
     public struct BaseEvaluator
     {
         public SOLLENIX.Algorithms.GeneticAlgorithmEvaluator Base;
-        public aaf Evaluator;
+        public EvaluatorHandle Evaluator;
     }
 
     /// <summary>The native stream buffer that sends a standard stream to a managed writer.</summary>
     public struct StreamHijacker
     {
-        public SOLLENIX.Engine.StandardLibrary.ey Buffer;
+        public SOLLENIX.Engine.StandardLibrary.basic_streambuf Buffer;
         public HijackerHandle Owner;
         public HijackerReleaseHandle Writer;
     }
