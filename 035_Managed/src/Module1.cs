@@ -65,7 +65,7 @@ internal partial class Module1 {
 
     internal static unsafe void ReleaseDesignHandle(SOLLENIX.Utilities.Design* des) {
         // Only an allocated handle is freed; an unallocated one is left untouched.
-        System.Runtime.InteropServices.GCHandle handle = bjz(des);
+        System.Runtime.InteropServices.GCHandle handle = GetDesignTagHandle(des);
         if (handle.IsAllocated) {
             handle.Free();
         }
