@@ -55,12 +55,12 @@ Public Class RangeComparer(Of T As IComparable(Of T))
 			Return SortDirModifier
 		End If
 
-		Dim llJ As Integer = _comparer.Compare(xL, yL)
-		Dim uJu As Integer = _comparer.Compare(xU, yU)
+		Dim lowerCmp As Integer = _comparer.Compare(xL, yL)
+		Dim upperCmp As Integer = _comparer.Compare(xU, yU)
 
 		' Only nested or equal ranges compare as equal. [1,5] vs [2,3] gives 0. A partial overlap
 		' like [1,5] vs [3,8] throws, and so do ranges that only touch, like [1,3] vs [3,5].
-		If (llJ <= 0 AndAlso uJu >= 0) OrElse (llJ >= 0 AndAlso uJu <= 0) Then
+		If (lowerCmp <= 0 AndAlso upperCmp >= 0) OrElse (lowerCmp >= 0 AndAlso upperCmp <= 0) Then
 			Return 0
 		Else
 			Throw New Exception("Overlapping ranges detected in range comparer x=" & x.ToString & ", y=" & y.ToString & ".")
