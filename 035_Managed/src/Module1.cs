@@ -110,7 +110,7 @@ internal partial class Module1 {
     internal static unsafe EvaluatorHandle* AssignEvaluatorHandle(EvaluatorHandle* slot, SOLLENIX.FrontEnd.Managed.MEvaluator evaluator) {
         // A normal handle keeps the evaluator alive while native code holds only the slot. It does
         // not pin the object.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)evaluator);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(evaluator);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
@@ -159,7 +159,7 @@ internal partial class Module1 {
 
     internal static unsafe TieBlock* AssignTie(TieBlock* tie, Delegate target) {
         // This handle keeps the delegate reachable while only native code refers to it.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)target);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(target);
         *(long*)tie = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return tie;
     }
@@ -192,7 +192,7 @@ internal partial class Module1 {
 
     internal static unsafe HijackerHandle* AssignHijackerHandle(HijackerHandle* slot, SOLLENIX.FrontEnd.Managed.MStreamHijacker hijacker) {
         // This handle keeps the managed hijacker alive behind the native slot.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)hijacker);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(hijacker);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
@@ -227,7 +227,7 @@ internal partial class Module1 {
 
     internal static unsafe HijackerReleaseHandle* AssignWriterHandle(HijackerReleaseHandle* slot, System.IO.TextWriter writer) {
         // This handle keeps the writer alive until FreeWriterHandle releases it.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)writer);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(writer);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
