@@ -811,7 +811,7 @@ Public Class CurveChooserControl
         xValueContinuous(pointIdx) = max
         ' Unlike the loop, a throw here is not caught. It leaves RebuildChart, so
         ' NeedsChartRebuild stays True and the rebuild is tried again on the next idle.
-        Dim realSample As Double = myCurve.Sample(CDbl(max))
+        Dim realSample As Double = myCurve.Sample(max)
         yValueContinuous(pointIdx) = realSample
         If realSample > maxSamp Then
             maxSamp = realSample

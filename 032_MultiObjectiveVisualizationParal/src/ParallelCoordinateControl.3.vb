@@ -825,8 +825,8 @@ Partial Public Class ParallelCoordinateControl
     Public Sub ResetAxisBoundsToFilterLocations(ByVal ax As Axis)
         ' The names are crossed here. u holds Bottom and l holds Top, so the new lower bound
         ' becomes Bottom and the new upper bound becomes Top.
-        Dim u As Double = DirectCast(ax, Axis).Bottom
-        Dim l As Double = DirectCast(ax, Axis).Top
+        Dim u As Double = ax.Bottom
+        Dim l As Double = ax.Top
         If u <> ax.LowerBound OrElse l <> ax.UpperBound Then
             ax.SetLowerUpper(u, l)
         End If
@@ -900,7 +900,7 @@ Partial Public Class ParallelCoordinateControl
         Dim u, l As Double
         u = Double.MinValue
         l = Double.MaxValue
-        Dim index As Integer = DirectCast(ax, Axis).Index
+        Dim index As Integer = ax.Index
         For Each vl As Line In Me.Lines
             l = Math.Min(l, vl.Vertices(index))
             u = Math.Max(u, vl.Vertices(index))

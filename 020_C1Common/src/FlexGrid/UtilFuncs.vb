@@ -1797,8 +1797,8 @@ Partial Public Module UtilFuncs
 
     ' With emptySource assigned in between, toSource is set against a different current source,
     ' even when it is the grid's present DataSource.
-    If emptySource IsNot Nothing Then DirectCast(grid, C1FlexGrid).DataSource = emptySource
-    DirectCast(grid, C1FlexGrid).DataSource = toSource
+    If emptySource IsNot Nothing Then grid.DataSource = emptySource
+    grid.DataSource = toSource
 
     ' The listener is bound only after the new DataSource is in place, because SortBindGrid reads
     ' it from the grid. When toSource is emptySource, including both being Nothing, no binding is
@@ -1812,7 +1812,7 @@ Partial Public Module UtilFuncs
   ''' <param name="lstner">An ISortable(Of T)'s SortApplied event handler to begin scrutinizing for a sort application event.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
   Public Sub SortBindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
-    Dim bindToMe = TryCast(DirectCast(grid, C1FlexGrid).DataSource, ISortable(Of T))
+    Dim bindToMe = TryCast(grid.DataSource, ISortable(Of T))
     ' A DataSource that is not an ISortable(Of T) is skipped without error. Adding the same
     ' listener twice makes it run twice, so every bind needs a matching unbind.
     If bindToMe IsNot Nothing Then AddHandler bindToMe.SortApplied, lstner
@@ -1824,7 +1824,7 @@ Partial Public Module UtilFuncs
   ''' <param name="lstner">An ISortable(Of T)'s SortApplied event handler to stop scrutinizing for a sort application event.</param>
   ''' <remarks>Only C1.Win.C1FlexGrid instances can be used for grid.</remarks>
   Public Sub SortUnbindGrid(Of T)(grid As C1FlexGrid, lstner As ISortable(Of T).EventHandler(Of ISortable(Of T), EventArgs))
-    Dim bindToMe = TryCast(DirectCast(grid, C1FlexGrid).DataSource, ISortable(Of T))
+    Dim bindToMe = TryCast(grid.DataSource, ISortable(Of T))
     ' Removing a listener that is not attached has no effect.
     If bindToMe IsNot Nothing Then RemoveHandler bindToMe.SortApplied, lstner
   End Sub
