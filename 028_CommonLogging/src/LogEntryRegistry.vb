@@ -239,7 +239,7 @@ Public Class LogEntryRegistry(Of IIDT, TagT)
         If tagMap Is Nothing Then Return Nothing
         Dim ret As TagT = Nothing
         If Not tagMap.TryGetValue(iid, ret) Then Return Nothing
-        Return CType(ret, TagT)
+        Return ret
 
     End Function
 
