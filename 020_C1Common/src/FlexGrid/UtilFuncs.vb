@@ -584,15 +584,14 @@ Partial Public Module UtilFuncs
   ''' then do NOT use this method.  ApplicationError will be raised if sender is not
   ''' a C1FlexGrid.</remarks>
   Public Sub ManageRowIndices(sender As Object, e As GridChangedEventArgs)
-    ' The GridChangedTypeEnum codes are compared by number as given. The first pair renumbers from
-    ' e.r1 to the last row, and the next code renumbers between e.r1 and e.r2 in whichever order
-    ' they arrive. The last pair renumbers every data row; other change types leave the captions
-    ' alone.
-    If e.GridChangedType = CType(14, GridChangedTypeEnum) OrElse e.GridChangedType = CType(15, GridChangedTypeEnum) Then
+    ' The first pair renumbers from e.r1 to the last row, and the next code renumbers between e.r1
+    ' and e.r2 in whichever order they arrive. The last pair renumbers every data row; other change
+    ' types leave the captions alone.
+    If e.GridChangedType = GridChangedTypeEnum.RowAdded OrElse e.GridChangedType = GridChangedTypeEnum.RowRemoved Then
       ManageRowIndices(sender, e.r1)
-    ElseIf e.GridChangedType = CType(13, GridChangedTypeEnum) Then
+    ElseIf e.GridChangedType = GridChangedTypeEnum.RowMoved Then
       ManageRowIndices(sender, Math.Min(e.r1, e.r2), Math.Max(e.r1, e.r2))
-    ElseIf e.GridChangedType = CType(1, GridChangedTypeEnum) OrElse e.GridChangedType = CType(2, GridChangedTypeEnum) Then
+    ElseIf e.GridChangedType = GridChangedTypeEnum.GridChanged OrElse e.GridChangedType = GridChangedTypeEnum.LayoutChanged Then
       ManageRowIndices(sender)
     End If
   End Sub
@@ -1520,11 +1519,10 @@ Partial Public Module UtilFuncs
     End Sub
     ''' <summary>Handles added/removed rows and added columns.</summary>
     Private Sub myGrid_GridChanged(sender As Object, e As GridChangedEventArgs) Handles myGrid.GridChanged
-      ' The GridChangedTypeEnum codes are compared by number as given. The first two codes
-      ' reformat every column in scope.
-      If e.GridChangedType = CType(14, GridChangedTypeEnum) OrElse e.GridChangedType = CType(15, GridChangedTypeEnum) Then
+      ' The first two codes reformat every column in scope.
+      If e.GridChangedType = GridChangedTypeEnum.RowAdded OrElse e.GridChangedType = GridChangedTypeEnum.RowRemoved Then
         FormatAllColumns()
-      ElseIf e.GridChangedType = CType(18, GridChangedTypeEnum) AndAlso _colsToFormat.Count <= 0 AndAlso e.c1 >= 0 Then
+      ElseIf e.GridChangedType = GridChangedTypeEnum.ColAdded AndAlso _colsToFormat.Count <= 0 AndAlso e.c1 >= 0 Then
         ' This branch runs only when no explicit column set is registered and e.c1 is a real
         ' column index. Only that one column is formatted, and only if it holds Doubles.
         Dim col As Column = myGrid.Cols.Item(e.c1)
