@@ -823,12 +823,10 @@ Partial Public Class ParallelCoordinateControl
     ''' then nothing happens.
     ''' </summary>
     Public Sub ResetAxisBoundsToFilterLocations(ByVal ax As Axis)
-        ' The names are crossed here. u holds Bottom and l holds Top, so the new lower bound
-        ' becomes Bottom and the new upper bound becomes Top.
-        Dim u As Double = ax.Bottom
-        Dim l As Double = ax.Top
-        If u <> ax.LowerBound OrElse l <> ax.UpperBound Then
-            ax.SetLowerUpper(u, l)
+        Dim newLower As Double = ax.Bottom
+        Dim newUpper As Double = ax.Top
+        If newLower <> ax.LowerBound OrElse newUpper <> ax.UpperBound Then
+            ax.SetLowerUpper(newLower, newUpper)
         End If
     End Sub
 
