@@ -681,7 +681,7 @@ Partial Public Class ParallelCoordinateControl
         Next
 
         For k As Integer = 1 To Me.VisibleLines.Count - 1
-            l1 = DirectCast(Me.VisibleLines.Item(k), Line)
+            l1 = Me.VisibleLines.Item(k)
             For i As Integer = 0 To Me.Axes.Count - 1
                 minV(i) = Math.Min(minV(i), l1.Vertices(i))
                 maxV(i) = Math.Max(maxV(i), l1.Vertices(i))
@@ -856,7 +856,7 @@ Partial Public Class ParallelCoordinateControl
         Next
 
         For k As Integer = 1 To Me.Lines.Count - 1
-            l1 = DirectCast(Me.Lines.Item(k), Line)
+            l1 = Me.Lines.Item(k)
             For i As Integer = 0 To Me.Axes.Count - 1
                 minV(i) = Math.Min(minV(i), l1.Vertices(i))
                 maxV(i) = Math.Max(maxV(i), l1.Vertices(i))
