@@ -3,11 +3,11 @@ using System;
 internal partial class Module1 {
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged | System.Runtime.CompilerServices.MethodImplOptions.PreserveSig)]
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
-    internal static extern unsafe bool EvaluateWithGeneticEvaluator(SOLLENIX.Algorithms.GeneticAlgorithmEvaluator* p0, SOLLENIX.Utilities.Design* p1);
+    internal static extern unsafe bool EvaluateWithGeneticEvaluator(SOLLENIX.Algorithms.GeneticAlgorithmEvaluator* evaluator, SOLLENIX.Utilities.Design* des);
 
     [System.Runtime.InteropServices.DllImport("msvcp140.dll", EntryPoint = "?pubsync@?$basic_streambuf@DU?$char_traits@D@std@@@std@@QEAAHXZ", SetLastError = true, CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl)]
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged)]
-    internal static extern unsafe int SyncStreamBuffer(std.basic_streambuf* p0);
+    internal static extern unsafe int SyncStreamBuffer(std.basic_streambuf* buffer);
 
     /// <summary>
     /// Writes one tab-separated row. Variables come first with no trailing tab, then each objective
