@@ -681,7 +681,7 @@ Partial Public Class ParallelCoordinateControl
         Next
 
         For k As Integer = 1 To Me.VisibleLines.Count - 1
-            l1 = DirectCast(Me.VisibleLines.Item(k), Line)
+            l1 = Me.VisibleLines.Item(k)
             For i As Integer = 0 To Me.Axes.Count - 1
                 minV(i) = Math.Min(minV(i), l1.Vertices(i))
                 maxV(i) = Math.Max(maxV(i), l1.Vertices(i))
@@ -823,12 +823,10 @@ Partial Public Class ParallelCoordinateControl
     ''' then nothing happens.
     ''' </summary>
     Public Sub ResetAxisBoundsToFilterLocations(ByVal ax As Axis)
-        ' The names are crossed here. u holds Bottom and l holds Top, so the new lower bound
-        ' becomes Bottom and the new upper bound becomes Top.
-        Dim u As Double = DirectCast(ax, Axis).Bottom
-        Dim l As Double = DirectCast(ax, Axis).Top
-        If u <> ax.LowerBound OrElse l <> ax.UpperBound Then
-            ax.SetLowerUpper(u, l)
+        Dim newLower As Double = ax.Bottom
+        Dim newUpper As Double = ax.Top
+        If newLower <> ax.LowerBound OrElse newUpper <> ax.UpperBound Then
+            ax.SetLowerUpper(newLower, newUpper)
         End If
     End Sub
 
@@ -858,7 +856,7 @@ Partial Public Class ParallelCoordinateControl
         Next
 
         For k As Integer = 1 To Me.Lines.Count - 1
-            l1 = DirectCast(Me.Lines.Item(k), Line)
+            l1 = Me.Lines.Item(k)
             For i As Integer = 0 To Me.Axes.Count - 1
                 minV(i) = Math.Min(minV(i), l1.Vertices(i))
                 maxV(i) = Math.Max(maxV(i), l1.Vertices(i))
@@ -900,7 +898,7 @@ Partial Public Class ParallelCoordinateControl
         Dim u, l As Double
         u = Double.MinValue
         l = Double.MaxValue
-        Dim index As Integer = DirectCast(ax, Axis).Index
+        Dim index As Integer = ax.Index
         For Each vl As Line In Me.Lines
             l = Math.Min(l, vl.Vertices(index))
             u = Math.Max(u, vl.Vertices(index))

@@ -3,11 +3,11 @@ using System;
 internal partial class Module1 {
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged | System.Runtime.CompilerServices.MethodImplOptions.PreserveSig)]
     [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
-    internal static extern unsafe bool EvaluateWithGeneticEvaluator(SOLLENIX.Algorithms.GeneticAlgorithmEvaluator* p0, SOLLENIX.Utilities.Design* p1);
+    internal static extern unsafe bool EvaluateWithGeneticEvaluator(SOLLENIX.Algorithms.GeneticAlgorithmEvaluator* evaluator, SOLLENIX.Utilities.Design* des);
 
     [System.Runtime.InteropServices.DllImport("msvcp140.dll", EntryPoint = "?pubsync@?$basic_streambuf@DU?$char_traits@D@std@@@std@@QEAAHXZ", SetLastError = true, CallingConvention = System.Runtime.InteropServices.CallingConvention.Cdecl)]
     [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Unmanaged)]
-    internal static extern unsafe int SyncStreamBuffer(std.ey* p0);
+    internal static extern unsafe int SyncStreamBuffer(std.basic_streambuf* buffer);
 
     /// <summary>
     /// Writes one tab-separated row. Variables come first with no trailing tab, then each objective
@@ -65,7 +65,7 @@ internal partial class Module1 {
 
     internal static unsafe void ReleaseDesignHandle(SOLLENIX.Utilities.Design* des) {
         // Only an allocated handle is freed; an unallocated one is left untouched.
-        System.Runtime.InteropServices.GCHandle handle = bjz(des);
+        System.Runtime.InteropServices.GCHandle handle = GetDesignTagHandle(des);
         if (handle.IsAllocated) {
             handle.Free();
         }
@@ -80,7 +80,7 @@ internal partial class Module1 {
     }
 
     [System.Security.SecuritySafeCritical]
-    internal static unsafe SOLLENIX.FrontEnd.Managed.MEvaluator GetEvaluator(aaf* slot) {
+    internal static unsafe SOLLENIX.FrontEnd.Managed.MEvaluator GetEvaluator(EvaluatorHandle* slot) {
         // The slot holds a GCHandle's IntPtr as a 64-bit value. FromIntPtr throws
         // InvalidOperationException on a zero slot, so this must not run after the slot is freed.
         System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)slot));
@@ -89,7 +89,7 @@ internal partial class Module1 {
 
     [System.Diagnostics.DebuggerStepThrough]
     [System.Security.SecurityCritical]
-    internal static unsafe void FreeEvaluatorHandle(aaf* slot) {
+    internal static unsafe void FreeEvaluatorHandle(EvaluatorHandle* slot) {
         // Zeroing after Free marks the slot empty. Any later get or free through it then throws
         // instead of using a released handle.
         System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)slot));
@@ -98,7 +98,7 @@ internal partial class Module1 {
     }
 
     [System.Runtime.CompilerServices.SpecialName]
-    internal static unsafe aaf* AssignEvaluatorHandle(aaf* slot, aaf* source) {
+    internal static unsafe EvaluatorHandle* AssignEvaluatorHandle(EvaluatorHandle* slot, EvaluatorHandle* source) {
         // A new handle is allocated for the same target, so each slot owns its own handle. Freeing
         // one slot leaves the other valid.
         System.Runtime.InteropServices.GCHandle sourceHandle = System.Runtime.InteropServices.GCHandle.FromIntPtr(new IntPtr(*(long*)source));
@@ -107,10 +107,10 @@ internal partial class Module1 {
         return slot;
     }
 
-    internal static unsafe aaf* AssignEvaluatorHandle(aaf* slot, SOLLENIX.FrontEnd.Managed.MEvaluator evaluator) {
+    internal static unsafe EvaluatorHandle* AssignEvaluatorHandle(EvaluatorHandle* slot, SOLLENIX.FrontEnd.Managed.MEvaluator evaluator) {
         // A normal handle keeps the evaluator alive while native code holds only the slot. It does
         // not pin the object.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)evaluator);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(evaluator);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
@@ -159,13 +159,13 @@ internal partial class Module1 {
 
     internal static unsafe TieBlock* AssignTie(TieBlock* tie, Delegate target) {
         // This handle keeps the delegate reachable while only native code refers to it.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)target);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(target);
         *(long*)tie = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return tie;
     }
 
     internal static unsafe int SyncHijacker(SOLLENIX.FrontEnd.Managed.StreamHijacker* hijacker) {
-        return SyncStreamBuffer((std.ey*)hijacker);
+        return SyncStreamBuffer((std.basic_streambuf*)hijacker);
     }
 
     [System.Security.SecuritySafeCritical]
@@ -192,7 +192,7 @@ internal partial class Module1 {
 
     internal static unsafe HijackerHandle* AssignHijackerHandle(HijackerHandle* slot, SOLLENIX.FrontEnd.Managed.MStreamHijacker hijacker) {
         // This handle keeps the managed hijacker alive behind the native slot.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)hijacker);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(hijacker);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
@@ -227,7 +227,7 @@ internal partial class Module1 {
 
     internal static unsafe HijackerReleaseHandle* AssignWriterHandle(HijackerReleaseHandle* slot, System.IO.TextWriter writer) {
         // This handle keeps the writer alive until FreeWriterHandle releases it.
-        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc((object)writer);
+        System.Runtime.InteropServices.GCHandle handle = System.Runtime.InteropServices.GCHandle.Alloc(writer);
         *(long*)slot = (long)System.Runtime.InteropServices.GCHandle.ToIntPtr(handle);
         return slot;
     }
