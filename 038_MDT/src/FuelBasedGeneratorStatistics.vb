@@ -156,12 +156,12 @@ Public Class FuelBasedGeneratorStatistics : Inherits ResourcedGeneratorStatistic
             ' example, a mean energy of 1200 with a mean fuel use of 100 gives 12.
             Dim avgR As Double = If(avgFU > 0, eFU / avgFU, 0)
 
-            pe.AddSubProperty("Min", CDbl(minFU), "Fuel Used", , fUseStyle)
-            pe.AddSubProperty("Max", CDbl(maxFU), "Fuel Used", , fUseStyle)
-            pe.AddSubProperty("Average", CDbl(avgFU), "Fuel Used", , fUseStyle)
-            pe.AddSubProperty("Standard Deviation", CDbl(stdevFU), "Fuel Used", , fUseStyle)
-            pe.AddSubProperty("Variance", CDbl(varianceFU), "Fuel Used", , fUseStyle)
-            pe.AddSubProperty("Energy Rate", CDbl(avgR), "Fuel Used", , fUseRateStyle)
+            pe.AddSubProperty("Min", minFU, "Fuel Used", , fUseStyle)
+            pe.AddSubProperty("Max", maxFU, "Fuel Used", , fUseStyle)
+            pe.AddSubProperty("Average", avgFU, "Fuel Used", , fUseStyle)
+            pe.AddSubProperty("Standard Deviation", stdevFU, "Fuel Used", , fUseStyle)
+            pe.AddSubProperty("Variance", varianceFU, "Fuel Used", , fUseStyle)
+            pe.AddSubProperty("Energy Rate", avgR, "Fuel Used", , fUseRateStyle)
 
             Dim startsStats As MinMaxMeanStat = Me.Starts
             Dim minS As Double = startsStats.Min

@@ -882,7 +882,7 @@ Public Class INPImporter
                 ' direction at the time of import.
                 ' WNTR stores the closer node to the "from" reservoir/tank in node 1 in its WaterPump link class instance so put 
                 ' node 1 (n1) as the water source node.
-                pump.Location = New PointF((CSng((loc1.X + loc2.X) / 2)), (CSng((loc1.Y + loc2.Y) / 2)))
+                pump.Location = New PointF(((loc1.X + loc2.X) / 2), ((loc1.Y + loc2.Y) / 2))
 
                 ' Repair the links.  Can ignore replacing n1 and n2 in the loadConfig variable since nothing is listed there yet.
                 If IsConnectedToTemporaryWaterJunctions(n1, n2) Then
@@ -1099,8 +1099,8 @@ Public Class INPImporter
 
                 Dim loc1 As PointF = n1.Location
                 Dim loc2 As PointF = n2.Location
-                Dim x As Single = (CSng((loc1.X + loc2.X) / 2))
-                Dim y As Single = (CSng((loc1.Y + loc2.Y) / 2))
+                Dim x As Single = ((loc1.X + loc2.X) / 2)
+                Dim y As Single = ((loc1.Y + loc2.Y) / 2)
 
                 valve.Location = New PointF(x, y)
 

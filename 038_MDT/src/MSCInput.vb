@@ -920,7 +920,7 @@ Public Class MSCInput
                         'for iMonths from 0 to 1, jHours from 0 to 2: > run 1
                         'for iMonths from 0 to 1, jHours from 0 to 2 again: > run 2
                         'for iMonths from 0 to 2, jHours from 0 to 2 again: > run 3
-                        Dim location As Integer = CInt((mo - 1) * 24 * 7) + ((emp.DayType - 1) * 24) + ho - 1
+                        Dim location As Integer = (mo - 1) * 24 * 7 + ((emp.DayType - 1) * 24) + ho - 1
                         table(location)(3) = extractor.Invoke(emp)
 
                         ho = GetNextHour(ho)

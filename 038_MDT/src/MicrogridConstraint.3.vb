@@ -91,7 +91,7 @@ Public MustInherit Class MicrogridConstraint
 	Public Overridable Overloads Sub LoadPropertyEntries(pe As PropertyEntry, Optional sr As SiteRealization = Nothing) _
 			Implements ISitePropertyProvider.LoadPropertyEntries
 		' When there is no microgrid, CStr of Nothing passes Nothing as the value.
-		pe.AddSubProperty("Microgrid", CStr(Microgrid?.StringID), "Location", String.Empty)
+		pe.AddSubProperty("Microgrid", Microgrid?.StringID, "Location", String.Empty)
 	End Sub
 #End Region
 

@@ -175,14 +175,14 @@ Public Class MissionFunction : Inherits SiteEntity
     If exprNode IsNot Nothing Then
       ' Operator nodes store their type name and M, which is 0 unless the node is m-of-n. The GUID
       ' is left empty because only leaves refer to load sections.
-      Return(MakePair(CType(from, ITreeNode(Of Object)), into.AddChild(New MissionNodeData With {.NodeType = exprNode.TypeName, .M = M(exprNode), .GUID = Guid.Empty})))
+      Return(MakePair(from, into.AddChild(New MissionNodeData With {.NodeType = exprNode.TypeName, .M = M(exprNode), .GUID = Guid.Empty})))
     End If
 
 		Dim toRet As Pair(Of ITreeNode(Of Object), ITreeNode(Of MissionNodeData))
 		Dim loadSec As ILoadSection = TryCast(from.Value, ILoadSection)
     If loadSec IsNot Nothing Then
       ' Leaves store the load section GUID so they can be found again by ID in any site.
-      toRet = MakePair(CType(from, ITreeNode(Of Object)), into.AddChild(New MissionNodeData With {.NodeType = loadSec.TypeName, .M = 0, .GUID = loadSec.GUID}))
+      toRet = MakePair(from, into.AddChild(New MissionNodeData With {.NodeType = loadSec.TypeName, .M = 0, .GUID = loadSec.GUID}))
     Else
       toRet = Nothing
     End If

@@ -162,9 +162,9 @@ Partial Public Class SwitchSpec
     ValidateLog(errLog)
 
     If Me.IsNull Then Return errLog
-    If _impedance.Real < 0 OrElse _impedance.Imaginary < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_IMPEDANCE, errLog, Me, Driver.LogEntryRegistry, CStr(FirstCharUpper(GetTypeAndIDString())))
+    If _impedance.Real < 0 OrElse _impedance.Imaginary < 0 Then LOGENTMGR.AddEntryIf(ERRS.NEGATIVE_IMPEDANCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
     ' Complex equality needs both parts equal, so only 0+0i matches.
-    If _impedance = Complex.Zero Then LOGENTMGR.AddEntryIf(ERRS.ZERO_IMPEDANCE, errLog, Me, Driver.LogEntryRegistry, CStr(FirstCharUpper(GetTypeAndIDString())))
+    If _impedance = Complex.Zero Then LOGENTMGR.AddEntryIf(ERRS.ZERO_IMPEDANCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
 
     Return errLog
   End Function

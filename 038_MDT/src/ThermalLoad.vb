@@ -486,7 +486,7 @@ Public Class ThermalLoad
   Public Overridable Sub Install(into As Site, Optional undos As IUndoPack = Nothing)  Implements ISiteEntity.Install
     ' The "Thermal Load" text is passed along with the site and undo pack to the shared install
     ' routine.
-    InstallMicrogridEntity(CType(Me, ThermalLoad), into, "Thermal Load", undos)
+    InstallMicrogridEntity(Me, into, "Thermal Load", undos)
   End Sub
 
 #End Region 'IMicrogridComponent

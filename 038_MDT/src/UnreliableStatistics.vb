@@ -189,7 +189,7 @@ Public Class UnreliableStatistics
             ' VB "/" on two ULongs gives a Double, so the ratio keeps its fraction. Several
             ' failures can fall in one DBT, so the ratio is capped at 1: for example, 3 failures
             ' over 2 DBTs gives 1.5, which is shown as 100%.
-            report.Append(HTML.Bold("Likelihood of any Failure during DBT: ", inHTML)).Append(Math.Min(CType(numFailures / totNumberOfDbts, Double), 1).ToString("0.##%")).Append(newLine)
+            report.Append(HTML.Bold("Likelihood of any Failure during DBT: ", inHTML)).Append(Math.Min(numFailures / totNumberOfDbts, 1).ToString("0.##%")).Append(newLine)
             If inHTML Then report.Append("</html>")
 
             Return report.ToString

@@ -291,12 +291,12 @@ Partial Public Module UtilFuncs
         ' shift the center for the remaining nodes.
         Dim nodeLoc = aboutNode.Location
 
-        Dim radius = CDbl(radiusInc)
+        Dim radius = radiusInc
         Dim angle = 0.0R
         ' This uses floating division, so the result equals 2π/numItemsPerRing even for odd
         ' counts: 8 gives π/4 and 8 items, and 7 gives 2π/7 and 7 items. numItemsPerRing must be
         ' greater than zero.
-        Dim angleInc = PI / CDbl(numItemsPerRing / 2)
+        Dim angleInc = PI / (numItemsPerRing / 2)
         Dim itemsPerRing = 2 * PI / angleInc
         Dim numItemsInRing = 0
 

@@ -1410,7 +1410,7 @@ Public Class WaterPumpSpec
         ' Voltage goes through the public setter and so through the voltage events. _type and
         ' _powSet below are written straight to the fields with no events or undo records. No
         ' flow-vs-head points come from the row, so the list starts empty.
-        Me.Voltage = New Numerics.Complex(CDbl(specRow.VoltageReal), CDbl(specRow.VoltageReactive))
+        Me.Voltage = New Numerics.Complex(specRow.VoltageReal, specRow.VoltageReactive)
         'Set the unit system
         Me.UnitSystem = Specification.FindUnitSystem(specRow.UnitSystem)
         ' Set pump type information.

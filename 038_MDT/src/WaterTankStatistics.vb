@@ -268,7 +268,7 @@ Public Class WMean
         Get
             ' This returns the stored WeightedMean as is. It is not recomputed as WeightedSum /
             ' SumOfWeights.
-            Return CDbl(WeightedMean)
+            Return WeightedMean
         End Get
     End Property
 
