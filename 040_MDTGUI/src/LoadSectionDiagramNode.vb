@@ -488,11 +488,11 @@ Public Class LoadSectionDiagramNode
         Dim pUndoPack As IUndoPack = Nothing
         If evt.Effect = DragDropEffects.Copy Then
             pUndoPack = MDTGoNode.MakeReplacementUndoPack(myLS, droppable)
-            Dim resTs As (IMicrogridEntity, IUndoPack) = DoReplaceBusAssetWithOther(myLS, Function(b As Bus) CType(droppable.MakeItem(b), UninterruptiblePowerSupply), CType(myLS, BusNodeEntity).Bus.LoadSections, CType(myLS, BusNodeEntity).Bus.UninterruptiblePowerSupplies, pUndoPack)
+            Dim resTs As (IMicrogridEntity, IUndoPack) = DoReplaceBusAssetWithOther(myLS, Function(b As Bus) droppable.MakeItem(b), CType(myLS, BusNodeEntity).Bus.LoadSections, CType(myLS, BusNodeEntity).Bus.UninterruptiblePowerSupplies, pUndoPack)
             toReturn = (resTs.Item1, Nothing, resTs.Item2)
         Else
             pUndoPack = MDTGoNode.MakeReplacementUndoPack(droppable, myLS)
-            toReturn = DoDropOnOtherBusEntity(onto, myLS, Function(b As Bus) CType(droppable.MakeItem(b), UninterruptiblePowerSupply), Function(b, i, u) b.UninterruptiblePowerSupplies.Add(i, u), pUndoPack)
+            toReturn = DoDropOnOtherBusEntity(onto, myLS, Function(b As Bus) droppable.MakeItem(b), Function(b, i, u) b.UninterruptiblePowerSupplies.Add(i, u), pUndoPack)
         End If
         ' Runs for both replacement and move so that the new UPS's load assignment is recorded in
         ' the same undo pack.

@@ -31,7 +31,7 @@ Public Class frmSplash
 
     Private Sub frmSplash_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         ' Keys.Escape equals the ESC character code 27.
-        If e.KeyChar() = CChar(ChrW(Keys.Escape)) Then
+        If e.KeyChar() = ChrW(Keys.Escape) Then
             Close()
         End If
     End Sub

@@ -392,7 +392,7 @@ Partial Public Class frmWaterPipes
         Me(False, True, True, True) = True
         ' Only completed additions push an undo pack. Cancelled ones show the reasons and push
         ' nothing.
-        UndoStack.Push(CType(args, ModifiedListWithUndoEventArgs(Of WaterPipe)).UndoPack)
+        UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myWaterNet_AddWaterPipeCanceled(sender As WaterNetwork, args As ModifyListCanceledEventArgs(Of WaterPipe)) Handles myWaterNet.AddWaterPipeCanceled
         ' The cancellation reasons are shown in the "Addition Failed" dialog.
@@ -403,7 +403,7 @@ Partial Public Class frmWaterPipes
         RemovePipeHandlers(args.Item)
         Me(False, True, True, True) = True
         ' Removals are undoable from this window's stack, just like additions.
-        UndoStack.Push(CType(args, ModifiedListWithUndoEventArgs(Of WaterPipe)).UndoPack)
+        UndoStack.Push(args.UndoPack)
     End Sub
     Private Sub myWaterNet_RemoveWaterPipeCanceled(sender As WaterNetwork, args As ModifyListCanceledEventArgs(Of WaterPipe)) Handles myWaterNet.RemoveWaterPipeCanceled
         Me.DisplayCancellationReasons(args, MMRemoveFailed, True)

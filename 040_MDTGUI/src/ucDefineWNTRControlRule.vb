@@ -597,7 +597,7 @@ Public Class ucDefineWNTRControlRule
                         If cond.Attribute.EnumerationValues.IsNullOrEmpty Then
                             grid.Cols.Item(e.Col).DataMap = Nothing
                         Else
-                            Dim Map = CType(C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(cond.Attribute.ValueType, "Name"), Dictionary(Of Object, String))
+                            Dim Map = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(cond.Attribute.ValueType, "Name")
                             grid.Cols.Item(e.Col).DataMap = Map
                         End If
                     End If

@@ -65,8 +65,8 @@ Partial Public Class ucDiagram
         Dim dstPort = DirectCast(link.ToPort, GoPort)
         ' The ports' UserFlags are read as port indexes 0 to 7 on each node, and the offsets
         ' are counted from them.
-        Dim srcPortUserFlags = DirectCast(srcPort, GoPort).UserFlags
-        Dim dstPortUserFlags = DirectCast(dstPort, GoPort).UserFlags
+        Dim srcPortUserFlags = srcPort.UserFlags
+        Dim dstPortUserFlags = dstPort.UserFlags
 
         For Each lnk In multipleLinks
 

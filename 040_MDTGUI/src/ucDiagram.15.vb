@@ -270,7 +270,7 @@ Partial Public Class ucDiagram
         End If
 
         ' Connect the new layer to the source Bus (with the switch in the middle, if present).
-        MakeLine(myMicrogrid, toBus, If(newSwitch, CType(endNode, IMicrogridNode)), undos)
+        MakeLine(myMicrogrid, toBus, If(newSwitch, endNode), undos)
         If newSwitch IsNot Nothing Then MakeLine(myMicrogrid, newSwitch, endNode, undos)
 
         Return newSwitch

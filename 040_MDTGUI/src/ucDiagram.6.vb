@@ -422,7 +422,7 @@ Partial Public Class ucDiagram
         ManageCommandDock()
         ResetPropertyTabsLayout()
         ' Path resistance columns are shown for every powerflow type except fast decoupled.
-        ShowPathResistanceColumns = (CType(myPRMSets.PowerflowType, PRMSettings.PowerflowTypeEnum) <> PRMSettings.PowerflowTypeEnum.DC)
+        ShowPathResistanceColumns = (myPRMSets.PowerflowType <> PRMSettings.PowerflowTypeEnum.DC)
         ccdControls.Controls.Add(cdtOverview)
         ccdControls.Controls.Clear()
         cdtpOverview.Visible = True
@@ -568,7 +568,7 @@ Partial Public Class ucDiagram
 
     Private ReadOnly Property HasPowerflowResults As Boolean
         Get
-            Dim sri = TryCast(FindCurrentSRI(), SolverRunInfo)
+            Dim sri = FindCurrentSRI()
             ' True only when a run info is found and its settings compute powerflow.
             If sri Is Nothing OrElse Not sri.PRMSettings.WillComputePowerflow Then Return False Else Return True
         End Get

@@ -55,9 +55,9 @@ Public Class ucGeneratorData
 			xvals(i) = i + 1
 			yvals(i) = data(i)
             If data(i) > maxYValue Then _
-                maxYValue = CType(data(i), Double)
+                maxYValue = data(i)
             If data(i) < minYValue Then _
-                minYValue = CType(data(i), Double)
+                minYValue = data(i)
         Next
         'update scrollbar size;
         With chartData.ChartArea.AxisX.ScrollBar
@@ -179,7 +179,7 @@ Public Class ucGeneratorData
 
 	Private Sub tbPeakMonth_Scroll(sender As Object, e As EventArgs) Handles tbPeakMonth.Scroll
 
-		Dim newPhase As Integer = -CInt(tbPeakMonth.Value)
+		Dim newPhase As Integer = -tbPeakMonth.Value
         If newPhase = DataConfig.YearlyPhase Then Exit Sub
 
 		DataConfig.YearlyPhase = newPhase
@@ -212,7 +212,7 @@ Public Class ucGeneratorData
     End Sub
 
     Private Sub tbPeakTOD_Scroll(sender As Object, e As EventArgs) Handles tbPeakTOD.Scroll
-		Dim newVal = -CInt(tbPeakTOD.Value)
+		Dim newVal = -tbPeakTOD.Value
 		If newVal = DataConfig.DailyPhase Then Exit Sub
 
         DataConfig.DailyPhase = newVal

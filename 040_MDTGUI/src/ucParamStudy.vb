@@ -331,7 +331,7 @@ Partial Public Class ucParamStudy
             Dim vs As VariableSelection = GetBoundRowItem(Of VariableSelection)(gridVars, row)
             If vs IsNot Nothing Then
                 ' Finish editing
-                Dim spec As Specification = DirectCast(_currentSpecEditor.SelectedSpec, Specification)
+                Dim spec As Specification = _currentSpecEditor.SelectedSpec
                 ' Editing is ended before the selection is assigned, so the row repaints from the
                 ' new value.
                 gridVars.FinishEditing()

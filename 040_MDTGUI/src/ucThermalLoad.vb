@@ -327,8 +327,8 @@ Public Class ucThermalLoad
             ' Keeps only one interval's worth of the generated year. Day intervals use
             ' perResolution*Interval, and any other non-month unit is counted as weeks. For
             ' example, an hourly period with a 7-day interval keeps 24*7 = 168 values.
-            Dim addTo As Integer = CInt(If(ownIntUnits = TimeAccumulation.Units.Days, perResolution * ownInt,
-                                           perResolution * 7 * ownInt))
+            Dim addTo As Integer = If(ownIntUnits = TimeAccumulation.Units.Days, perResolution * ownInt,
+                                           perResolution * 7 * ownInt)
             Dim dat1(addTo) As Double
             Array.Copy(dataGenerated, 0, dat1, 0, addTo)
             dataGenerated = dat1
