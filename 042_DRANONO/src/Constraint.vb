@@ -353,7 +353,7 @@ Public MustInherit Class Constraint
     'Iterate over roadmaps of each option
     Dim CurDate As Date = myTimeProvider.StartDate
     For Each OptRMLoc In roadmaps
-      Dim PrevOpt As TechOptT = CType(OptRMLoc.Key, TechOptT)
+      Dim PrevOpt As TechOptT = OptRMLoc.Key
       ' Each option's roadmap is walked separately from that option's baseline suboption. Unlike
       ' GetRelevantEffects, every segment contributes here.
       Dim BaseSO As TechnologySuboption = PrevOpt.BaselineSuboption
@@ -379,7 +379,7 @@ Public MustInherit Class Constraint
         ' Works like GetRelevantEffects: a change within one technology group adds no salvage
         ' and no implementation cost, and only sustainment continues.
         Dim DiffSoGroup As Boolean = ThisSo IsNot BaseSO AndAlso (doSalvage OrElse doImplementation) AndAlso
-                                     Not BaseSO.IsSameTechnology(CType(ThisSo, TechnologySuboption))
+                                     Not BaseSO.IsSameTechnology(ThisSo)
 
         'Changes in all cases of an effect end the effect of salvage on the previous effect matrix
         If doSalvage AndAlso DiffSoGroup AndAlso Not PrevEff Is Nothing Then

@@ -172,7 +172,7 @@ Public MustInherit Class Cutset
 #Region "Clone Construction"
    Protected Sub New(ByVal copy As Cutset, Optional ByVal copyUID As Boolean = False)
       ' The clone stays attached to the same function as the source.
-      Me.New(copy, CType(copy.Function, [Function]), copyUID)
+      Me.New(copy, copy.Function, copyUID)
    End Sub
 
    Protected Sub New(ByVal copy As Cutset, ByVal forFunc As [Function], Optional ByVal copyUID As Boolean = False)

@@ -596,9 +596,8 @@ Partial Public Class DirectEvaluationHelper
 	End Function
 	'ISerializable overload
 	Public Overridable Overloads Function Equals(ByVal other As Object, ByVal idMap As GUIDMapManager) As Boolean
-		' idMap is not used. The cast to Object selects the single-argument overload, so this
-		' does not call itself.
-		Return Equals(CType(other, Object))
+		' idMap is not used.
+		Return Equals(other)
 	End Function
 
 End Class

@@ -1487,7 +1487,7 @@ ErrorHandler:
                 ' from the exponential tail.
                 If P <= 1 Then
                     X = Z * P ^ (1 / Alpha)
-                    W = CSng(Rnd())
+                    W = Rnd()
                     If W <= (2 - X) / (2 + X) Then Exit Do
                     If W <= Math.Exp(-X) Then Exit Do
                 Else
@@ -2475,14 +2475,14 @@ ErrorHandler:
                 Next
                 MeanValue = Sampling / NumSamples
             Case eDistType.seExponential
-                MeanValue = CSng(1 / mfPars(1))
+                MeanValue = 1 / mfPars(1)
             Case eDistType.seGamma
                 'Pars 1 is shape parameter alpha or lambda, parameter 2 is scale parameter beta
-                MeanValue = CSng(mfPars(1) / mfPars(2))
+                MeanValue = mfPars(1) / mfPars(2)
             Case eDistType.seUniform
-                MeanValue = CSng((mfPars(1) + mfPars(2)) / 2)
+                MeanValue = (mfPars(1) + mfPars(2)) / 2
             Case eDistType.seTriangular
-                MeanValue = CSng((mfPars(1) + mfPars(2) + mfPars(3)) / 3)
+                MeanValue = (mfPars(1) + mfPars(2) + mfPars(3)) / 3
             Case eDistType.seNormal
                 MeanValue = mfPars(1)
             Case eDistType.seLogNormal

@@ -338,7 +338,7 @@ Public Class IndirectEvaluationHelper
 
   Public Overridable Overloads Function Equals(other As Object, idMap As GUIDMapManager) As Boolean
     ' idMap is ignored; this is the same as the plain Equals.
-    Return Me.Equals(CObj(other))
+    Return Me.Equals(other)
   End Function
 
   Public Overridable Function NonGUIDEquals(other As IndirectEvaluationHelper) As Boolean

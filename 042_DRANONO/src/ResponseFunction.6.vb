@@ -194,7 +194,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of cumulative limit stiffness for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & atDateRg.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.CumulativeLimitStiffness(atDateRg).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.CumulativeLimitStiffness(atDateRg).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.CumulativeLimitStiffness(atDateRg, undo) = value
@@ -230,7 +230,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of cumulative limit stiffness for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & dr.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.CumulativeLimitStiffness(dr).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.CumulativeLimitStiffness(dr).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.CumulativeLimitStiffness(dr, undo) = value
@@ -285,7 +285,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of period limit stiffness for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & atDateRg.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.PeriodLimitStiffness(atDateRg).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.PeriodLimitStiffness(atDateRg).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.PeriodLimitStiffness(atDateRg, undo) = value
@@ -321,7 +321,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of period limit stiffness for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & dr.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.PeriodLimitStiffness(dr).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.PeriodLimitStiffness(dr).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.PeriodLimitStiffness(dr, undo) = value
@@ -417,7 +417,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of cumulative value beyond objective for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & atDateRg.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.CumulativeValueBeyondObjective(atDateRg).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.CumulativeValueBeyondObjective(atDateRg).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.CumulativeValueBeyondObjective(atDateRg, undo) = value
@@ -453,7 +453,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of cumulative value beyond objective for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & dr.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.CumulativeValueBeyondObjective(dr).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.CumulativeValueBeyondObjective(dr).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.CumulativeValueBeyondObjective(dr, undo) = value
@@ -506,7 +506,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of period value beyond objective for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & atDateRg.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.PeriodValueBeyondObjective(atDateRg).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.PeriodValueBeyondObjective(atDateRg).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.PeriodValueBeyondObjective(atDateRg, undo) = value
@@ -542,7 +542,7 @@ Partial Public MustInherit Class ResponseFunction
             Dim txt = "Change of period value beyond objective for " & Me.GetTypeAndIDString &
                 " of " & ownerName &
                 " in the range " & dr.ToString(Me._dtDisplayFormat) &
-                " from " & CStr(Me.PeriodValueBeyondObjective(dr).ToString) & " to " & CStr(value.ToString)
+                " from " & Me.PeriodValueBeyondObjective(dr).ToString & " to " & value.ToString
 
             Dim undo As New C.Undoing.UndoPack(txt)
             Me.PeriodValueBeyondObjective(dr, undo) = value

@@ -855,11 +855,11 @@ Public MustInherit Class ResponseSet
     Protected Property LimitViolCacheVal(ByVal hardOnly As Boolean, ByVal includeSubsets As Boolean) As Boolean?
         Get
             Dim offset As Integer = (If(hardOnly, 1, 0) + If(includeSubsets, 2, 0))
-            Dim val As Byte = CByte(_hasViols And BG_MASKS(offset))
+            Dim val As Byte = _hasViols And BG_MASKS(offset)
             If val = 0 Then Return Nothing
             ' Shifting the masked bits back down gives 1 or 2. Example at offset 3: stored 64
             ' gives 64 >> 6 = 1, which is True; stored 128 gives 2, which is False.
-            Return CByte(val >> ((offset + offset) And 7)) = 1
+            Return (val >> ((offset + offset) And 7)) = 1
         End Get
         Set(ByVal value As Boolean?)
             ' Nothing clears the slot back to "not cached". Example of storing False at offset
@@ -868,7 +868,7 @@ Public MustInherit Class ResponseSet
             Dim offset As Integer = (If(hardOnly, 1, 0) + If(includeSubsets, 2, 0))
             ' The "And 7" keeps the shift inside a byte. For offsets 0..3 it gives shifts of
             ' 0, 2, 4 and 6, which match BG_MASKS.
-            _hasViols = CByte((_hasViols And (Not BG_MASKS(offset))) Or (newVal << ((offset + offset) And 7)))
+            _hasViols = (_hasViols And (Not BG_MASKS(offset))) Or (newVal << ((offset + offset) And 7))
         End Set
     End Property
 

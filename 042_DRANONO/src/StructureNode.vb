@@ -882,7 +882,7 @@ Public MustInherit Class StructureNode
   End Operator
 
   Public Overrides Function Equals(obj As Object) As Boolean
-    If (DirectCast(obj, Object) Is Me) Then Return True
+    If (obj Is Me) Then Return True
 
     Dim tmp As StructureNode = TryCast(obj, StructureNode)
     If (tmp Is Nothing) Then Return False
