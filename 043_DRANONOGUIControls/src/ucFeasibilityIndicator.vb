@@ -199,7 +199,7 @@ Partial Public Class ucFeasibilityIndicator
       If hard.HasValue Then
         ' Filter by hardness only when a value is given. Nothing counts hard and non-hard limits
         ' alike.
-        If CBool(rd.IsHard) <> hard Then
+        If rd.IsHard <> hard Then
           Continue For
         End If
       End If
@@ -234,7 +234,7 @@ Partial Public Class ucFeasibilityIndicator
       Dim rd As ResponseData = de1.Value
 
       If hard.HasValue Then
-        If CBool(rd.IsHard) <> hard Then
+        If rd.IsHard <> hard Then
           Continue For
         End If
       End If
@@ -270,7 +270,7 @@ Partial Public Class ucFeasibilityIndicator
     Dim rd As ResponseData = respFunc.SingleValueResponseData
 
     If hard.HasValue Then
-      If CBool(rd.IsHard) <> hard Then
+      If rd.IsHard <> hard Then
         Return MakePair(Of Double, Integer)(0, 0)
       End If
     End If

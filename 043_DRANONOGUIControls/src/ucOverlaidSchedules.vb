@@ -145,7 +145,7 @@ Partial Public Class ucOverlaidSchedules
         Dim ixEnt As Integer = .IndexOf(Me._entSchedPage)
         ' With exactly two tabs, the enterprise page sits at index 0, so Xor 1 selects the single
         ' schedule tab at index 1 instead.
-        If ixEnt >= 0 Then Me.cdtMain.SelectedIndex = ixEnt Xor CInt(&H1)
+        If ixEnt >= 0 Then Me.cdtMain.SelectedIndex = ixEnt Xor &H1
       End If
     End With
   End Sub

@@ -67,7 +67,7 @@ Public Class ucSuboptTimingChart
                 Dim map = ump.GetBaseUpgradeMap(searchOpt)
                 ' Only a change counts as implementing. If the previous timeframe already held an
                 ' equal suboption, this configuration did not newly implement it.
-                If CType(map.Item(_prevDr), TechnologySuboption).NonGUIDEquals(Suboption) Then
+                If map.Item(_prevDr).NonGUIDEquals(Suboption) Then
                     Return Not trueIfPresent
                 End If
 
@@ -747,7 +747,7 @@ Public Class ucSuboptTimingChart
             For Each config In kvp.Value
                 Dim ump = FindExtractor(searchOpt).UpgradeMapProvider(config)
                 Dim map = ump.GetBaseUpgradeMap(searchOpt)
-                Dim curSubOpt = CType(map.Item(dr), TechnologySuboption)
+                Dim curSubOpt = map.Item(dr)
 
                 If Not useIsImplOnly Then
                     If curSubOpt.NonGUIDEquals(subOpt) Then

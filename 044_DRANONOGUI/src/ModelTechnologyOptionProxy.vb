@@ -86,8 +86,8 @@ Dim resultM As Nullable(Of Boolean) = Nothing
 
 For Each ent In Entities
 If Not resultM.HasValue Then
- resultM = CBool(CType(ent, TechnologyOption).IsSelected)
-ElseIf resultM <> CBool(CType(ent, TechnologyOption).IsSelected) Then
+ resultM = CType(ent, TechnologyOption).IsSelected
+ElseIf resultM <> CType(ent, TechnologyOption).IsSelected Then
  Return True
 End If
 Next ent
@@ -100,8 +100,8 @@ Dim resultM As Nullable(Of Boolean) = Nothing
 
 For Each ent In Entities
 If Not resultM.HasValue Then
- resultM = CBool(CType(ent, TechnologyOption).IsSingleUpdate)
-ElseIf resultM <> CBool(CType(ent, TechnologyOption).IsSingleUpdate) Then
+ resultM = CType(ent, TechnologyOption).IsSingleUpdate
+ElseIf resultM <> CType(ent, TechnologyOption).IsSingleUpdate Then
  Return True
 End If
 Next ent

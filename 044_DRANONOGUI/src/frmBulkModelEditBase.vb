@@ -1023,7 +1023,7 @@ Partial Public Class frmBulkModelEditBase
         If row < fromGrid.Rows.Fixed OrElse row >= fromGrid.Rows.Count Then
             Return Nothing
         Else
-            Return DirectCast(fromGrid.GetBoundRowItem(Of ProxyT)(row), ProxyT)
+            Return fromGrid.GetBoundRowItem(Of ProxyT)(row)
         End If
     End Function
 

@@ -1314,7 +1314,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
             ' The field starts as Nothing, and concatenating Nothing with "|" gives "|", so the
             ' list begins with a separator. In C1FlexGrid a ComboList that starts with "|" lets
             ' the user type values that are not in the list.
-            REL_IMPS_COMBO_STR = REL_IMPS_COMBO_STR & "|" & (CType(rel / 10, Double)).ToString
+            REL_IMPS_COMBO_STR = REL_IMPS_COMBO_STR & "|" & (rel / 10).ToString
         Next
         For Each entry In [Enum].GetValues(GetType(ResponseFunction.ValueBeyondObjective))
             VBO_COMBO_STR &= entry.ToString & "|"

@@ -939,7 +939,7 @@ Public Class frmEditSOSConstraints
             ' said No and that is the only logged reason, the failure box is skipped so the user
             ' is not told about their own choice. This literal must stay identical to the one
             ' passed to CancelWithReason in mySOS_RemovingConstraint.
-            If cancelLog.Count = 1 Then noShow = CBool(cancelLog.First().Message <> "User canceled")
+            If cancelLog.Count = 1 Then noShow = (cancelLog.First().Message <> "User canceled")
             ' The flag is cleared on every canceled removal, so it never carries over to a later
             ' removal that failed for another reason.
             _iUserCanceled = False

@@ -803,7 +803,7 @@ Public Class frmEditSOSModelConstraints
         DisplayCancellationReasons(args, True)
 
         'reload our own proxies
-        If (CType(Me(USR_DEF_TAG), HashSet(Of String)).Contains("EvaluationMode")) Then
+        If (Me(USR_DEF_TAG).Contains("EvaluationMode")) Then
             NeedsProxyReload(USR_DEF_TAG) = True
         End If
 
@@ -821,7 +821,7 @@ Public Class frmEditSOSModelConstraints
 
     Protected Overridable Sub userDefConProxy_ChangedEvaluationMode(ByVal sender As ResponseFunctionProxy(Of ModelConstraint), ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of Boolean))
         'reload our own proxies
-        If (CType(Me(USR_DEF_TAG), HashSet(Of String)).Contains("EvaluationMode")) Then
+        If (Me(USR_DEF_TAG).Contains("EvaluationMode")) Then
             NeedsProxyReload(USR_DEF_TAG) = True
         End If
 

@@ -182,7 +182,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
       dropped.ResolveAllReferences()
       ' The new name starts from the source's name and is checked against the collection the copy
       ' is about to join.
-      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of NecessitationSOSSuboptionDependency)(DirectCast(dropped.StringID, String), 1, mySOS.NecessitationSuboptionDependencies, True, False)
+      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of NecessitationSOSSuboptionDependency)(dropped.StringID, 1, mySOS.NecessitationSuboptionDependencies, True, False)
     End If
 
     ' Finally add the dropped dependency to the model.
@@ -227,7 +227,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
       Next
       ' The temp name only has to be unique among the target dependency's own terms. Terms in
       ' other dependencies are not checked.
-      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of SuboptionDependencyTerm)(DirectCast(dropped.StringID, String), 1,
+      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of SuboptionDependencyTerm)(dropped.StringID, 1,
                                                 dropOn.SuboptionTerms, True, False)
     End If
 
@@ -314,7 +314,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
       dropped = DirectCast(dropped.Clone(mySOS, False), ObviationSOSSuboptionDependency)
       ' References are resolved on the clone before it is renamed and added to the model.
       dropped.ResolveAllReferences()
-      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of ObviationSOSSuboptionDependency)(DirectCast(dropped.StringID, String), 1, mySOS.ObviationSuboptionDependencies, True, False)
+      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of ObviationSOSSuboptionDependency)(dropped.StringID, 1, mySOS.ObviationSuboptionDependencies, True, False)
     End If
 
     ' Finally add the dropped dependency to the model.
@@ -357,7 +357,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
         dropped.ResolveSuboptionReferences(Of SOSTechnologySuboption)(opt.SOSSuboptions, Nothing)
       Next
       ' The temp name only has to be unique among the selected obviation dependency's own terms.
-      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of SuboptionDependencyTerm)(DirectCast(dropped.StringID, String), 1,
+      dropped.StringID = Common.Identified.UtilFuncs.GenerateTempName(Of SuboptionDependencyTerm)(dropped.StringID, 1,
                                                 dropOn.SuboptionTerms, True, False)
     End If
 

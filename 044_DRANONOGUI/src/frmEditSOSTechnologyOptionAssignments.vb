@@ -530,7 +530,7 @@ Partial Public Class frmEditSOSTechnologyOptionAssignments
         With Me._hiliteDataStyle
             ' Light green marks checked cells; the Boolean data type draws a checkbox, centred in
             ' the cell.
-            .BackColor = Color.FromArgb(CInt(220), CInt(255), CInt(220))
+            .BackColor = Color.FromArgb(220, 255, 220)
             .DataType = GetType(Boolean)
             .ImageAlign = ImageAlignEnum.CenterCenter
         End With

@@ -268,7 +268,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     Private Function ManageNextSuboptButton() As Boolean
         Dim subopts As IReadOnlyList(Of SOSTechnologySuboption) = myOption.SOSSuboptions
 
-        Dim index As Integer = CType(subopts, Common.Collections.IReadOnlyList(Of SOSTechnologySuboption)).IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        Dim index As Integer = subopts.IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
 
         ' Each navigation button has a second copy on the form, and both copies are kept in the
         ' same state.
@@ -288,7 +288,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     Private Function ManageNextSuboptBtnTooltip() As String
         Dim subopts As IReadOnlyList(Of SOSTechnologySuboption) = myOption.SOSSuboptions
 
-        Dim index As Integer = CType(subopts, Common.Collections.IReadOnlyList(Of SOSTechnologySuboption)).IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        Dim index As Integer = subopts.IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
 
         ' This fallback text stays when the current suboption is already the last one.
         Dim tooltip As String = "Move to next suboption of " + myOption.StringID + " (Ctrl+N)"
@@ -306,7 +306,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     Private Function ManagePrevSuboptBtnTooltip() As String
         Dim subopts As IReadOnlyList(Of SOSTechnologySuboption) = myOption.SOSSuboptions
 
-        Dim index As Integer = CType(subopts, Common.Collections.IReadOnlyList(Of SOSTechnologySuboption)).IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        Dim index As Integer = subopts.IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
 
         Dim tooltip As String = "Move to previous suboption of " + myOption.StringID + " (Ctrl+P)"
 
@@ -375,7 +375,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     Private Sub btnPrevSubopt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrevSubopt.Click, btnPrevSubopt2.Click
         Dim subopts As IReadOnlyList(Of SOSTechnologySuboption) = myOption.SOSSuboptions
 
-        Dim index As Integer = CType(subopts, Common.Collections.IReadOnlyList(Of SOSTechnologySuboption)).IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        Dim index As Integer = subopts.IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
 
 
         If index > 0 Then SetSuboption(subopts(index - 1))
@@ -384,7 +384,7 @@ Partial Public Class frmEditSOSTechnologySuboption
     Private Sub btnNextSubopt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnNextSubopt.Click, btnNextSubopt2.Click
         Dim subopts As IReadOnlyList(Of SOSTechnologySuboption) = myOption.SOSSuboptions
 
-        Dim index As Integer = CType(subopts, Common.Collections.IReadOnlyList(Of SOSTechnologySuboption)).IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
+        Dim index As Integer = subopts.IndexOf(mySuboption, UniquelyIdentifiedComparer(Of SOSTechnologySuboption).INSTANCE)
 
 
         If index < subopts.Count - 1 Then SetSuboption(subopts(index + 1))
