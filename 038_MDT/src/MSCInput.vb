@@ -170,7 +170,7 @@ Public Class MSCInput
 
         Dim row As DataRow = Nothing
         For i As Integer = 1 To 12
-            For j As Integer = 1 To 24
+            For j As Integer = 1 To ConstantsLibrary.NUM_HOURS_PER_DAY
                 row = table.NewRow()
                 row(0) = i
                 row(1) = j
@@ -231,7 +231,7 @@ Public Class MSCInput
 
         Dim row As DataRow = Nothing
         For i As Integer = 1 To 12
-            For j As Integer = 1 To 24
+            For j As Integer = 1 To ConstantsLibrary.NUM_HOURS_PER_DAY
                 row = table.NewRow()
                 row(0) = i
                 row(1) = j
@@ -299,7 +299,7 @@ Public Class MSCInput
         If startHour < endHour Then
             numHours = endHour - startHour
         Else
-            numHours = (24 - startHour) + endHour
+            numHours = (ConstantsLibrary.NUM_HOURS_PER_DAY - startHour) + endHour
         End If
 
         For i As Integer = 0 To numMonths - 1
@@ -401,11 +401,11 @@ Public Class MSCInput
                             ' February (offset 744), with d two days after the month's first
                             ' day and an h of value 1, gives 744 + 48 + 0 = 792. Each later
                             ' occurrence adds 168.
-                            Dim datetim As Integer = Me.GetMonthOffset(m) + slotMonth.Item(d) * 24 + h - 1 'base 0
+                            Dim datetim As Integer = Me.GetMonthOffset(m) + slotMonth.Item(d) * ConstantsLibrary.NUM_HOURS_PER_DAY + h - 1 'base 0
                             Dim total As Double = 0
                             For o As Integer = 1 To iDaysInMonth
                                 total = total + data.Item(datetim)
-                                datetim = datetim + (7 * ConstantsLibrary.NUM_HOURS_PER_DAY)
+                                datetim = datetim + (ConstantsLibrary.NUM_DAYS_PER_WEEK * ConstantsLibrary.NUM_HOURS_PER_DAY)
                             Next
                             ' Divides by the count from GetNumDaysInMonth, which knows only
                             ' months of 28, 30 and 31 days. With a leap DIM_YEAR, February has
@@ -444,7 +444,7 @@ Public Class MSCInput
             sum = sum + Date.DaysInMonth(DIM_YEAR, j)
             j = GetNextMonth(j)
         Next
-        Dim result As Integer = (sum Mod 7) + 1
+        Dim result As Integer = (sum Mod ConstantsLibrary.NUM_DAYS_PER_WEEK) + 1
         Return CType(result, DayTypeEnum) 'if sum is 364, result is 1 (sunday)
     End Function
 
@@ -461,7 +461,7 @@ Public Class MSCInput
             j = GetNextMonth(j)
         Next
 
-        Return sum * 24
+        Return sum * ConstantsLibrary.NUM_HOURS_PER_DAY
     End Function
 
     ''' <summary>
@@ -910,7 +910,7 @@ Public Class MSCInput
                 ' loop includes both ends. Any other range gives 24, including an overnight
                 ' one, and fills the whole day with the start hour written twice. Unlike
                 ' SetDemandTableValue, an overnight range is not cut to the wrapped span.
-                Dim maxHourConstraint As Byte = If(startHour < endHour, endHour - startHour, 24)
+                Dim maxHourConstraint As Byte = If(startHour < endHour, endHour - startHour, ConstantsLibrary.NUM_HOURS_PER_DAY)
 
                 'For run 1 to rate one month, 1 day of week,  2 hours of day
                 'for run 2 to rate one month, 7 days of week, 2 hours of day.
@@ -920,7 +920,7 @@ Public Class MSCInput
                         'for iMonths from 0 to 1, jHours from 0 to 2: > run 1
                         'for iMonths from 0 to 1, jHours from 0 to 2 again: > run 2
                         'for iMonths from 0 to 2, jHours from 0 to 2 again: > run 3
-                        Dim location As Integer = (mo - 1) * 24 * 7 + ((emp.DayType - 1) * 24) + ho - 1
+                        Dim location As Integer = (mo - 1) * ConstantsLibrary.NUM_HOURS_PER_DAY * ConstantsLibrary.NUM_DAYS_PER_WEEK + ((emp.DayType - 1) * ConstantsLibrary.NUM_HOURS_PER_DAY) + ho - 1
                         table(location)(3) = extractor.Invoke(emp)
 
                         ho = GetNextHour(ho)
@@ -1282,7 +1282,7 @@ Public Class MSCInput
 
             Dim row As DataRow = Nothing
             For i As Integer = 1 To 12
-                For j As Integer = 1 To 24
+                For j As Integer = 1 To ConstantsLibrary.NUM_HOURS_PER_DAY
                     row = table.NewRow()
                     row(0) = i
                     row(1) = j
@@ -1301,7 +1301,7 @@ Public Class MSCInput
                     Dim total As Double = 0
                     For iDays As Integer = 1 To daysInMonth
                         total = total + data(datetimHour)
-                        datetimHour = datetimHour + 24
+                        datetimHour = datetimHour + ConstantsLibrary.NUM_HOURS_PER_DAY
                         ' datetim gains daysInMonth per hour, so after all 24 hours it equals
                         ' monthStart + 24 * daysInMonth, the first hour of the next month.
                         datetim = datetim + 1
