@@ -292,14 +292,14 @@ Public Class frmChoosePrevDB
         Dim ver1_1103 As New Version(1, 2, 1103, 0) 'heat recovery
         Dim ver1_1377 As New Version(1, 2, 1377, 0) 'hydro
         Dim ver1_1419 As New Version(1, 2, 1419, 0) 'line/xfmr/switch sp changes plus bat/gen vg changes.
-        Dim ver1_1450 As New Version(1, 2, 1450, 0) 'Fix #311
-        Dim ver1_1790 As New Version(1, 4, 1790, 0) 'Fix #307 - water components table and pump head info
-        Dim ver1_1835 As New Version(1, 4, 1835, 0) 'Fix #332 - pump head vs flow info
-        Dim ver1_1842 As New Version(1, 4, 1842, 0) 'Fix #333 - tank volume vs level info and shape column
-        Dim ver1_4_1860 As New Version(1, 4, 1860, 0) 'Fix #335 - Valves - diameter, pressure, tcvloss
-        Dim ver1_1929 As New Version(1, 4, 1929, 0) 'Fix Issue #299 Add UnitSystem
-        Dim ver1_2149 As New Version(1, 4, 2149, 0) 'Fix #37 - Add propane fuel type
-        Dim ver1_2799 As New Version(1, 4, 2799, 0) 'Combustion Efficiency Model (Fix Issue #361)
+        Dim ver1_1450 As New Version(1, 2, 1450, 0)
+        Dim ver1_1790 As New Version(1, 4, 1790, 0) 'water components table and pump head info
+        Dim ver1_1835 As New Version(1, 4, 1835, 0) 'pump head vs flow info
+        Dim ver1_1842 As New Version(1, 4, 1842, 0) 'tank volume vs level info and shape column
+        Dim ver1_4_1860 As New Version(1, 4, 1860, 0) 'Valves - diameter, pressure, tcvloss
+        Dim ver1_1929 As New Version(1, 4, 1929, 0) 'Add UnitSystem
+        Dim ver1_2149 As New Version(1, 4, 2149, 0) 'Add propane fuel type
+        Dim ver1_2799 As New Version(1, 4, 2799, 0) 'Combustion Efficiency Model
 
         Dim mngrVer = My.Application.Info.Version
         Try

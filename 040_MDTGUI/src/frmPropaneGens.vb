@@ -176,7 +176,7 @@ Public Class frmPropaneGens
     ''' <summary>
     ''' Set in RemovingPropaneGenerator, used and reset in RemovedPropaneGenerator.
     ''' </summary>
-    Private _dangleList As HashSet(Of IEntity) 'Fix for #24 
+    Private _dangleList As HashSet(Of IEntity)
 
     Private _initSel As PropaneGenerator = Nothing
 
@@ -245,7 +245,6 @@ Public Class frmPropaneGens
         MyBase.AddBusHandlers()
         If myBus Is Nothing Then Return
 
-        'Fix for #1739
         ExecuteForEach(myBus.PropaneGenerators, Sub(b) AddPropaneGeneratorHandlers(b), 500)
     End Sub
     Protected Overrides Sub RemoveBusHandlers()
@@ -338,7 +337,6 @@ Public Class frmPropaneGens
         'Either the form or the unit will be invalid now which will set the object's bindings as dirty.
         NeedsChecks(False, True, True, True) = True
 
-        'Fix for #1689
         UndoStack.Push(args.UndoPack)
 
     End Sub
@@ -364,10 +362,8 @@ Public Class frmPropaneGens
         'Either the form or the unit will be invalid now which will set the object's bindings as dirty.
         NeedsChecks(False, True, True, True) = True
 
-        'Fix for #24
         UtilFuncs.PromptForAssetRemoval(args.Item, args.UndoPack, _dangleList, MMDanglingAssets)
 
-        'Fix for #1689
         If Not UndoStack.Push(args.UndoPack) Then
             NeedsErrorCheck(True) = True
         End If

@@ -1,7 +1,6 @@
 <Common.Util.TypeName("mean downtime model reliability measure")>
 Public Class MeanDowntimeModelReliabilityMeasure
     Inherits ModelReliabilityMeasure
-    'TT #938, 978, 1220 JULY 20, 2021
     'This measure is not scaleable
 
 
@@ -16,7 +15,6 @@ Public Class MeanDowntimeModelReliabilityMeasure
 #End Region
 
 #Region "Properties"
-    'TT#1203 - Move response function properties to Base
     Public Overrides ReadOnly Property TypeName As String
         Get
             Return Common.Util.UtilFuncs.GetTypeName(Me, "Name")
@@ -35,7 +33,7 @@ Public Class MeanDowntimeModelReliabilityMeasure
     ''' </summary>
     Public Overrides ReadOnly Property Baseline As Double
         Get
-            'TT#1100 - Provide Constant Baselines for certain response functions instead of using Objective. 
+            'Provide Constant Baselines for certain response functions instead of using Objective. 
             Return 0.0
         End Get
     End Property
@@ -111,9 +109,7 @@ Public Class MeanDowntimeModelReliabilityMeasure
     Public Overrides Function Deserialize(ByVal typeTag As Object, ByVal from As Common.Serialization.IInputArchiveNode, ByVal forAppVersion As System.Version, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
-        'TT#1141 - Sensitivity Comparison for Model Function measures is incorrect.
-
-        'TT 1856 Only used to change the units for this project and VSTS bucket 9
+        'Only used to change the units for this project
         If Me.Units <> UNITS_FIXED Then
             errLog.AddEntry(Common.Logging.LogCategories.warning, "The loaded units for the " & TypeName & " was """ & Me.Units & """.  The units are now required to be """ & UNITS_FIXED & """ and so have been reset.", Nothing)
             Me.ResetUnits(UNITS_FIXED)
@@ -136,7 +132,7 @@ Public Class MeanDowntimeModelReliabilityMeasure
             Me.ResetUsePeriodResponses(True)
         End If
 
-        'TT #1384 - Sensitivity of Reliability Measures should not have Single Value Response true/false
+        'Sensitivity of Reliability Measures should not have Single Value Response true/false
         If UseSingleValueResponse Then
             errLog.AddEntry(Common.Logging.LogCategories.warning, "The loaded flag for use of the single value response for the " & TypeName & " was true.  This flag is required to be false and so has been reset.", Nothing)
             Me.ResetUseSingleValueResponse(False)
@@ -150,18 +146,18 @@ Public Class MeanDowntimeModelReliabilityMeasure
 
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifyingValueEventArgs(Of EvaluationModeEnum)) Handles MyBase.ChangingEvaluationMode
 
-        'TT #2444 - Change Non-Scalable second value errors into 1 warning message
-        'TT 2411 - Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
+        'Change Non-Scalable second value errors into 1 warning message
+        'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
         If (args.NewValue = EvaluationModeEnum.Internal AndAlso Me.UseCumulativeResponses) OrElse (Me.UseSingleValueResponse <> Nothing) Then
             args.Log.AddEntry(Common.Logging.LogCategories.warning, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
             Exit Sub
         End If
     End Sub
 
-    'TT 2411 - Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
+    'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
     Private Sub me_ChangedEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of EvaluationModeEnum)) Handles MyBase.ChangedEvaluationMode
         If args.NewValue = EvaluationModeEnum.Internal Then
-            'TT#1033 Check UseCumulativeResponses & UseSingleValueResponse.  If true, log a warning & corrective action.
+            'Check UseCumulativeResponses & UseSingleValueResponse.  If true, log a warning & corrective action.
             Me.SetUseCumulativeResponses(False, args.UndoPack, False)
             Me.SetUseSingleValueResponse(False, args.UndoPack, False)
         End If
@@ -189,7 +185,6 @@ Public Class MeanDowntimeModelReliabilityMeasure
         ' Zero is accepted; only negative limit or objective values are rejected, e.g. Limit
         ' -0.5 is cancelled and Limit 0 passes.
         If args.NewValue.Limit < 0 OrElse args.NewValue.Objective < 0 Then
-            'TT#1141 - Sensitivity Comparison for Model Function measures is incorrect
             args.CancelWithReason("Mean Downtime limit and objective values must be greater than or equal to 0.", Common.Logging.LogCategories.error)
             Exit Sub
         End If
@@ -239,7 +234,6 @@ End Class
 Public Class MeanAnnualDowntimeModelReliabilityMeasure
     Inherits ModelReliabilityMeasure
 
-    'TT #938, 978, 1220 JULY 20, 2021
     'This measure is not scaleable
 
 
@@ -258,7 +252,6 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
 #End Region
 
 #Region "Properties"
-    'TT#1203 - Move response function properties to Base
     Public Overrides ReadOnly Property TypeName As String
         Get
             Return Common.Util.UtilFuncs.GetTypeName(Me, "Name")
@@ -273,7 +266,7 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
 
     Public Overrides ReadOnly Property Baseline As Double
         Get
-            'TT#1100 - Provide Constant Baselines for certain response functions instead of using Objective. 
+            'Provide Constant Baselines for certain response functions instead of using Objective. 
             Return 0.0
         End Get
     End Property
@@ -342,9 +335,7 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
         errLog = MyBase.Deserialize(typeTag, from, forAppVersion, errLog)
 
 
-        'TT#1141 - Sensitivity Comparison for Model Function measures is incorrect.
-
-        'TT 1856 Only used to change the units for this project and VSTS bucket 9
+        'Only used to change the units for this project
         If Me.Units <> UNITS_FIXED Then
             errLog.AddEntry(Common.Logging.LogCategories.warning, "The loaded units for the " & TypeName & " was """ & Me.Units & """.  The units are now required to be """ & UNITS_FIXED & """ and so have been reset.", Nothing)
             Me.ResetUnits(UNITS_FIXED)
@@ -365,7 +356,7 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
             Me.ResetUsePeriodResponses(True)
         End If
 
-        'TT #1384 - Sensitivity of Reliability Measures should not have Single Value Response true/false
+        'Sensitivity of Reliability Measures should not have Single Value Response true/false
         If UseSingleValueResponse Then
             errLog.AddEntry(Common.Logging.LogCategories.warning, "The loaded flag for use of the single value response for the " & TypeName & " was true.  This flag is required to be false and so has been reset.", Nothing)
             Me.ResetUseSingleValueResponse(False)
@@ -378,18 +369,18 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
 
 #Region "Event Handlers"
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifyingValueEventArgs(Of EvaluationModeEnum)) Handles MyBase.ChangingEvaluationMode
-        'TT #2444 - Change Non-Scalable second value errors into 1 warning message
-        'TT 2411 - Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
+        'Change Non-Scalable second value errors into 1 warning message
+        'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
         If (args.NewValue = EvaluationModeEnum.Internal AndAlso Me.UseCumulativeResponses) OrElse (Me.UseSingleValueResponse <> Nothing) Then
             args.Log.AddEntry(Common.Logging.LogCategories.warning, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Annual Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
             Exit Sub
         End If
     End Sub
 
-    'TT 2411 - Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
+    'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
     Private Sub me_ChangedEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifiedValueWithUndoEventArgs(Of EvaluationModeEnum)) Handles MyBase.ChangedEvaluationMode
         If args.NewValue = EvaluationModeEnum.Internal Then
-            'TT#1033 Check UseCumulativeResponses & UseSingleValueResponse.  If true, log a warning & corrective action.
+            'Check UseCumulativeResponses & UseSingleValueResponse.  If true, log a warning & corrective action.
             Me.SetUseCumulativeResponses(False, args.UndoPack, False)
             Me.SetUseSingleValueResponse(False, args.UndoPack, False)
         End If
@@ -410,7 +401,6 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
         ' Zero is allowed; negative limit or objective values are cancelled. A Nothing entry
         ' is always allowed.
         If args.NewValue.Limit < 0 OrElse args.NewValue.Objective < 0 Then
-            'TT#1141 - Sensitivity Comparison for Model Function measures is incorrect
             args.CancelWithReason("Annual Downtime limit and objective values must be greater than or equal to 0.", Common.Logging.LogCategories.error)
             Exit Sub
         End If

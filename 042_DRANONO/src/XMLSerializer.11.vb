@@ -34,7 +34,7 @@ Partial Public Class XMLSerializer
 
     Dim reqEvaluator As IInputArchiveNode = Nothing
 
-    ''## #30251 Need to find the requested Evaluator first
+    ''## Need to find the requested Evaluator first
     Dim reqEvaluatorNodes As IReadOnlyCollection(Of IInputArchiveNode) = reader.ChildrenOfType(GetType(FitnessAssessor))
     ' More than one assessor is logged as an error but does not stop the save. Only the first
     ' listed node is written.
@@ -269,7 +269,7 @@ Partial Public Class XMLSerializer
 
     Dim reqEvaluator As IInputArchiveNode = Nothing
 
-    ''## #30251 Need to find the requested Evaluator first
+    ''## Need to find the requested Evaluator first
     Dim reqEvaluatorNodes As IReadOnlyCollection(Of IInputArchiveNode) = reader.ChildrenOfType(GetType(Evaluator))
     If Not reqEvaluatorNodes.Count <= 1 Then
       errLog.AddEntry(LogCategories.Error, "There must be at most one evaluator in a solver node. Saving only the first listed evaluator.")

@@ -187,7 +187,7 @@ Public Class frmEditModelFunctionPerfMeasures
         RegisterGridForTrimOnPaste(gridPerfMeas)
 
 
-		'Following is a fix for issue #1850 (Workaround for C1 bug in extended combo box in Flex Grid)
+		'Workaround for C1 bug in extended combo box in Flex Grid
 		gridPerfMeas.Cols("ImprovementType").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of ImprovementType)("Name")
 		gridPerfMeas.Cols("EvaluationMode").ComboList = EVAL_MODE_COMBO_STR
 

@@ -231,7 +231,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
                                                 dropOn.SuboptionTerms, True, False)
     End If
 
-    ' req #2315 - Do not check whether all terms share the same target suboption.
+    ' Do not check whether all terms share the same target suboption.
     ' Do not force the SOS to be the current suboption's SOS. This would happen
     ' if the user were to load a prev, partial uncert model with two Strategies
     ' in addition to current one.
@@ -361,7 +361,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
                                                 dropOn.SuboptionTerms, True, False)
     End If
 
-    ' req #2315 - Do not check whether all terms share the same target suboption.
+    ' Do not check whether all terms share the same target suboption.
     ' Do not force the SOS to be the current suboption's SOS. This would happen
     ' if the user were to load a prev, partial uncert model with two Strategies
     ' in addition to current one.
