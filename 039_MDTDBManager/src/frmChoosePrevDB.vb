@@ -184,10 +184,10 @@ Public Class frmChoosePrevDB
     End Function
 
     Private Sub gridPrevDBs_SelChange(sender As Object, e As EventArgs) Handles gridPrevDBs.SelChange
-        Dim foo = gridPrevDBs.Rows(gridPrevDBs.Row).DataSource
+        Dim rowSource = gridPrevDBs.Rows(gridPrevDBs.Row).DataSource
         ' Keeps the selection in step with the grid. It becomes Nothing when the row is not an
         ' entry.
-        _selEntry = TryCast(foo, PreviousDBEntry)
+        _selEntry = TryCast(rowSource, PreviousDBEntry)
     End Sub
 
     Private Sub btnAccept_Click(sender As Object, e As EventArgs) Handles btnAccept.Click

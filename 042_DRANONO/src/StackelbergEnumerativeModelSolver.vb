@@ -66,8 +66,8 @@ Public Class StackelbergEnumerativeModelSolver
     Public Overloads Overrides Function Clone(ByVal forSOS As SystemOfSystems, Optional copyUID As Boolean = False) As ISOSEntity
         ' The clone is bound to the model in the target system with the same identity, not to
         ' this solver's model object.
-        Dim foo As Model = forSOS.Models(forSOS.ResolveID(myModel.GUID))
-        Return New StackelbergEnumerativeModelSolver(Me, foo, copyUID)
+        Dim targetModel As Model = forSOS.Models(forSOS.ResolveID(myModel.GUID))
+        Return New StackelbergEnumerativeModelSolver(Me, targetModel, copyUID)
     End Function
 
     ''' <summary>
@@ -320,21 +320,21 @@ Public Class StackelbergEnumerativeModelSolver
 
     Public Overrides Function Equals(obj As Object) As Boolean
         If obj Is Me Then Return True
-        Dim foo As StackelbergEnumerativeModelSolver = TryCast(obj, StackelbergEnumerativeModelSolver)
-        Return Not foo Is Nothing AndAlso Me = foo
+        Dim otherSolver As StackelbergEnumerativeModelSolver = TryCast(obj, StackelbergEnumerativeModelSolver)
+        Return Not otherSolver Is Nothing AndAlso Me = otherSolver
     End Function
 
     Public Overrides Function Equals(other As IEntity, idMap As GUIDMapManager) As Boolean
-        Dim foo As StackelbergEnumerativeModelSolver = TryCast(other, StackelbergEnumerativeModelSolver)
+        Dim otherSolver As StackelbergEnumerativeModelSolver = TryCast(other, StackelbergEnumerativeModelSolver)
         ' Only the type is checked here. Every other field is compared by the base class.
-        Return Not foo Is Nothing AndAlso MyBase.Equals(other, idMap)
+        Return Not otherSolver Is Nothing AndAlso MyBase.Equals(other, idMap)
     End Function
 
 
     Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
         If other Is Me Then Return True
-        Dim foo As StackelbergEnumerativeModelSolver = TryCast(other, StackelbergEnumerativeModelSolver)
-        Return Not foo Is Nothing AndAlso MyBase.NonGUIDEquals(other)
+        Dim otherSolver As StackelbergEnumerativeModelSolver = TryCast(other, StackelbergEnumerativeModelSolver)
+        Return Not otherSolver Is Nothing AndAlso MyBase.NonGUIDEquals(other)
     End Function
 
     Public Shared Operator =(o1 As StackelbergEnumerativeModelSolver, o2 As StackelbergEnumerativeModelSolver) As Boolean
@@ -459,14 +459,14 @@ Public Class StackelbergEnumerativeModelSolver
         _solutions.Add(itData)
     End Sub
     Protected Overridable Function BuildUpgradeConfiguration(upgList As IReadOnlyList(Of Double)) As SOSUpgradeConfiguration
-        Dim foo As SOSUpgradeConfiguration = New SOSUpgradeConfiguration(mySOS)
+        Dim upgConfig As SOSUpgradeConfiguration = New SOSUpgradeConfiguration(mySOS)
         Dim lstEx As New ListExtractor(upgList)
         ' The list holds this model's own variables alone, from 0 (Setup counts their choices in the
         ' model's map), not the range the model occupies among the whole design space's variables.
         Dim bounds As Pair(Of Integer, Integer) = MakePair(0, upgList.Count - 1)
-        Dim cfg As ModelUpgradeConfiguration = ModelConfigurationFormulator.GetUpgradeConfiguration(lstEx, bounds.First, bounds.Second, myModel, foo.SharedUpgrades, GetDesignSpaceMap(), Nothing)
-        foo(myModel) = cfg
-        Return foo
+        Dim cfg As ModelUpgradeConfiguration = ModelConfigurationFormulator.GetUpgradeConfiguration(lstEx, bounds.First, bounds.Second, myModel, upgConfig.SharedUpgrades, GetDesignSpaceMap(), Nothing)
+        upgConfig(myModel) = cfg
+        Return upgConfig
     End Function
 #Region "IModelEntity"
 
