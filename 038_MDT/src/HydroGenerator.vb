@@ -454,7 +454,7 @@ Public Class HydroGenerator
 
 #End Region 'Event Handlers
 
-#Region "Resolick"
+#Region "ResolveData"
 
     ''' <summary>
     ''' Set by Deserialize and the copy constructor, and cleared once the resource resolves.
@@ -467,7 +467,7 @@ Public Class HydroGenerator
 
     End Class 'ResolveData
 
-#End Region 'Resolick
+#End Region 'ResolveData
 
 #Region "Construction"
 
