@@ -222,7 +222,7 @@ Imports System.Text.Json.Serialization
     <Serializable()>
     Public Class Sum
         Private _Sum As Double
-        Public Property cfj As Double
+        Public Property Value As Double
             Get
                 Return Me._Sum
             End Get
@@ -235,11 +235,11 @@ Imports System.Text.Json.Serialization
         ''' decPrec is passed through unchanged to UtilFuncs.ConvertValue.
         ''' </summary>
         Public Overridable Sub ConvertSumValue(ByVal fromUnit As Unit, ByVal toUnit As Unit, ByVal Optional decPrec As Integer = -1)
-            cfj = UtilFuncs.ConvertValue(cfj, fromUnit, toUnit, decPrec)
+            Value = UtilFuncs.ConvertValue(Value, fromUnit, toUnit, decPrec)
         End Sub
 
         Public Sub New(ByVal Sum As Double)
-            cfj = Sum
+            Value = Sum
         End Sub
 
 
