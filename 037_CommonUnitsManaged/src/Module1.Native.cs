@@ -334,31 +334,31 @@ internal static unsafe partial class Module1
     internal static void wq(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- FloatQuantity ----
-    internal static float* yu(units.am* q) { return &q->value; }
-    internal static bool te(units.am* l, units.am* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void tf(units.am* l, units.am* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void tg(units.am* l, units.am* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void th(units.am* l, units.am* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void ti(units.am* l, units.am* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void xf(units.am* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xe(units.am* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static float* yu(units.NativeFloat* q) { return &q->value; }
+    internal static bool te(units.NativeFloat* l, units.NativeFloat* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void tf(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void tg(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void th(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void ti(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void xf(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xe(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- DoubleQuantity ----
-    internal static double* yr(units.an* q) { return &q->value; }
-    internal static bool tq(units.an* l, units.an* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void tr(units.an* l, units.an* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void ts(units.an* l, units.an* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void tt(units.an* l, units.an* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void tu(units.an* l, units.an* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void xd(units.an* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xc(units.an* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static double* yr(units.NativeDouble* q) { return &q->value; }
+    internal static bool tq(units.NativeDouble* l, units.NativeDouble* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void tr(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void ts(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void tt(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void tu(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void xd(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xc(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- Int16Quantity ----
-    internal static short* yo(units.ao* q) { return &q->value; }
-    internal static bool ub(units.ao* l, units.ao* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void uc(units.ao* l, units.ao* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void ud(units.ao* l, units.ao* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void ue(units.ao* l, units.ao* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
-    internal static void uf(units.ao* l, units.ao* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
-    internal static void xb(units.ao* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xa(units.ao* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}
+    internal static short* yo(units.NativeInt16* q) { return &q->value; }
+    internal static bool ub(units.NativeInt16* l, units.NativeInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static void uc(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void ud(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void ue(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
+    internal static void uf(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
+    internal static void xb(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void xa(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}

@@ -844,10 +844,10 @@ namespace Common.Units.Managed
     [Serializable]
     public partial class FloatQuantityBase : IEquatable<FloatQuantityBase>, IDisposable
     {
-        private unsafe units.am* _guts;
+        private unsafe units.NativeFloat* _guts;
         private Unit _uWrap;
 
-        public unsafe units.am* manifest()
+        public unsafe units.NativeFloat* manifest()
         {
             return _guts;
         }
@@ -888,7 +888,7 @@ namespace Common.Units.Managed
             // rhs is not checked for null, so a null rhs throws, unlike Equals, which returns
             // false.
             bool result;
-            units.am* rhsGuts = rhs._guts;
+            units.NativeFloat* rhsGuts = rhs._guts;
             result = Module1.te(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
@@ -916,7 +916,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                units.am* guts = _guts;
+                units.NativeFloat* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
                 if (Module1.te(other._guts, guts))
                 {
@@ -934,7 +934,7 @@ namespace Common.Units.Managed
             return Equals(other as FloatQuantityBase);
         }
 
-        protected unsafe units.am* manifest_np()
+        protected unsafe units.NativeFloat* manifest_np()
         {
             return _guts;
         }
@@ -995,7 +995,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             return Module1.te(lhs.manifest_np(), rhsGuts);
         }
@@ -1005,7 +1005,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             return !Module1.te(lhs.manifest_np(), rhsGuts);
         }
@@ -1018,7 +1018,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_MultiplicationAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             Module1.tf(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1027,7 +1027,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_DivisionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             Module1.tg(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1036,7 +1036,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_AdditionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             Module1.th(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1045,7 +1045,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_SubtractionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
+            units.NativeFloat* rhsGuts = rhs.manifest_np();
 
             Module1.ti(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1078,10 +1078,10 @@ namespace Common.Units.Managed
     [Serializable]
     public partial class DoubleQuantityBase : IEquatable<DoubleQuantityBase>, IDisposable
     {
-        private unsafe units.an* _guts;
+        private unsafe units.NativeDouble* _guts;
         private Unit _uWrap;
 
-        public unsafe units.an* manifest()
+        public unsafe units.NativeDouble* manifest()
         {
             return _guts;
         }
@@ -1116,7 +1116,7 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.an* rhsGuts = rhs._guts;
+            units.NativeDouble* rhsGuts = rhs._guts;
             result = Module1.tq(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
@@ -1143,7 +1143,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                units.an* guts = _guts;
+                units.NativeDouble* guts = _guts;
                 if (Module1.tq(other._guts, guts))
                 {
                     result = true;
@@ -1160,7 +1160,7 @@ namespace Common.Units.Managed
             return Equals(other as DoubleQuantityBase);
         }
 
-        protected unsafe units.an* manifest_np()
+        protected unsafe units.NativeDouble* manifest_np()
         {
             return _guts;
         }
@@ -1220,7 +1220,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             return Module1.tq(lhs.manifest_np(), rhsGuts);
         }
@@ -1230,7 +1230,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             return !Module1.tq(lhs.manifest_np(), rhsGuts);
         }
@@ -1242,7 +1242,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_MultiplicationAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             Module1.tr(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1251,7 +1251,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_DivisionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             Module1.ts(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1260,7 +1260,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_AdditionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             Module1.tt(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1269,7 +1269,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_SubtractionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
+            units.NativeDouble* rhsGuts = rhs.manifest_np();
 
             Module1.tu(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1302,10 +1302,10 @@ namespace Common.Units.Managed
     [Serializable]
     public partial class Int16QuantityBase : IEquatable<Int16QuantityBase>, IDisposable
     {
-        private unsafe units.ao* _guts;
+        private unsafe units.NativeInt16* _guts;
         private Unit _uWrap;
 
-        public unsafe units.ao* manifest()
+        public unsafe units.NativeInt16* manifest()
         {
             return _guts;
         }
@@ -1343,7 +1343,7 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.ao* rhsGuts = rhs._guts;
+            units.NativeInt16* rhsGuts = rhs._guts;
             result = Module1.ub(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
@@ -1368,7 +1368,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                units.ao* guts = _guts;
+                units.NativeInt16* guts = _guts;
                 if (Module1.ub(other._guts, guts))
                 {
                     result = true;
@@ -1385,7 +1385,7 @@ namespace Common.Units.Managed
             return Equals(other as Int16QuantityBase);
         }
 
-        protected unsafe units.ao* manifest_np()
+        protected unsafe units.NativeInt16* manifest_np()
         {
             return _guts;
         }
@@ -1445,7 +1445,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             return Module1.ub(lhs.manifest_np(), rhsGuts);
         }
@@ -1455,7 +1455,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             return !Module1.ub(lhs.manifest_np(), rhsGuts);
         }
@@ -1467,7 +1467,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_MultiplicationAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             Module1.uc(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1476,7 +1476,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_DivisionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             Module1.ud(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1485,7 +1485,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_AdditionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             Module1.ue(lhs.manifest_np(), rhsGuts);
             return lhs;
@@ -1494,7 +1494,7 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_SubtractionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
+            units.NativeInt16* rhsGuts = rhs.manifest_np();
 
             Module1.uf(lhs.manifest_np(), rhsGuts);
             return lhs;

@@ -190,7 +190,7 @@ namespace Common.Units.Managed
     public unsafe FloatQuantityBase(float value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.am*)Module1.NativeNew((ulong)sizeof(units.am));
+      _guts = (units.NativeFloat*)Module1.NativeNew((ulong)sizeof(units.NativeFloat));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
@@ -211,7 +211,7 @@ namespace Common.Units.Managed
     {
       if (_guts == null) return;
       Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.am));
+      Module1.delete(_guts, (ulong)sizeof(units.NativeFloat));
       _guts = null;
     }
   }
@@ -225,7 +225,7 @@ namespace Common.Units.Managed
     public unsafe DoubleQuantityBase(double value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.an*)Module1.NativeNew((ulong)sizeof(units.an));
+      _guts = (units.NativeDouble*)Module1.NativeNew((ulong)sizeof(units.NativeDouble));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
@@ -246,7 +246,7 @@ namespace Common.Units.Managed
     {
       if (_guts == null) return;
       Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.an));
+      Module1.delete(_guts, (ulong)sizeof(units.NativeDouble));
       _guts = null;
     }
   }
@@ -260,7 +260,7 @@ namespace Common.Units.Managed
     public unsafe Int16QuantityBase(short value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.ao*)Module1.NativeNew((ulong)sizeof(units.ao));
+      _guts = (units.NativeInt16*)Module1.NativeNew((ulong)sizeof(units.NativeInt16));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
@@ -281,7 +281,7 @@ namespace Common.Units.Managed
     {
       if (_guts == null) return;
       Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.ao));
+      Module1.delete(_guts, (ulong)sizeof(units.NativeInt16));
       _guts = null;
     }
   }

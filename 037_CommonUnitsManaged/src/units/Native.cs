@@ -62,9 +62,9 @@ namespace Common.Units.Managed.units
   /// <summary>Native unsigned 64-bit quantity.</summary>
   public struct NativeUInt64 { internal ulong value; internal std.al unit; }
   /// <summary>Native float quantity.</summary>
-  public struct am { internal float value; internal std.al unit; }
+  public struct NativeFloat { internal float value; internal std.al unit; }
   /// <summary>Native double quantity.</summary>
-  public struct an { internal double value; internal std.al unit; }
+  public struct NativeDouble { internal double value; internal std.al unit; }
   /// <summary>Native signed 16-bit quantity.</summary>
-  public struct ao { internal short value; internal std.al unit; }
+  public struct NativeInt16 { internal short value; internal std.al unit; }
 }
