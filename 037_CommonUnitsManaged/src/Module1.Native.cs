@@ -23,12 +23,12 @@ internal static unsafe partial class Module1
 
   private static Node Target(IntPtr handle) { return (Node)GCHandle.FromIntPtr(handle).Target; }
 
-  internal static Node DimensionNode(std.ak* p) { return Target(p->ptr->node); }
+  internal static Node DimensionNode(std.DimensionPtr* p) { return Target(p->ptr->node); }
 
-  internal static Node UnitNode(std.al* p) { return Target(p->ptr->node); }
+  internal static Node UnitNode(std.UnitPtr* p) { return Target(p->ptr->node); }
 
   /// <summary>Points an empty handle at a new shared block holding the node.</summary>
-  private static std.ak* Share(std.ak* p, Node n)
+  private static std.DimensionPtr* Share(std.DimensionPtr* p, Node n)
   {
     p->ptr = (NativeDimension*)NativeNew((ulong)sizeof(NativeDimension));
     p->ptr->node = GCHandle.ToIntPtr(GCHandle.Alloc(n));
@@ -37,7 +37,7 @@ internal static unsafe partial class Module1
     return p;
   }
 
-  private static std.al* Share(std.al* p, Node n)
+  private static std.UnitPtr* Share(std.UnitPtr* p, Node n)
   {
     p->ptr = (NativeUnit*)NativeNew((ulong)sizeof(NativeUnit));
     p->ptr->node = GCHandle.ToIntPtr(GCHandle.Alloc(n));
@@ -47,7 +47,7 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>Copy-constructs a dimension handle into mem; both share one block.</summary>
-  internal static std.ak* aah(std.ak* mem, std.ak* from)
+  internal static std.DimensionPtr* aah(std.DimensionPtr* mem, std.DimensionPtr* from)
   {
     mem->ptr = from->ptr;
     mem->reserved = IntPtr.Zero;
@@ -55,7 +55,7 @@ internal static unsafe partial class Module1
     return mem;
   }
 
-  internal static std.al* ahy(std.al* mem, std.al* from)
+  internal static std.UnitPtr* ahy(std.UnitPtr* mem, std.UnitPtr* from)
   {
     mem->ptr = from->ptr;
     mem->reserved = IntPtr.Zero;
@@ -64,7 +64,7 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>Destroys a dimension handle; the last one frees the block.</summary>
-  internal static void xo(std.ak* p)
+  internal static void xo(std.DimensionPtr* p)
   {
     NativeDimension* b = p->ptr;
     p->ptr = null;
@@ -75,7 +75,7 @@ internal static unsafe partial class Module1
     }
   }
 
-  internal static void xr(std.al* p)
+  internal static void xr(std.UnitPtr* p)
   {
     NativeUnit* b = p->ptr;
     p->ptr = null;
@@ -87,9 +87,9 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>The pointee of a handle (shared_ptr::operator->).</summary>
-  internal static NativeDimension* tc(std.ak* p) { return p->ptr; }
+  internal static NativeDimension* tc(std.DimensionPtr* p) { return p->ptr; }
 
-  internal static NativeUnit* tb(std.al* p) { return p->ptr; }
+  internal static NativeUnit* tb(std.UnitPtr* p) { return p->ptr; }
 
   private static Node Of(NativeDimension* d) { return Target(d->node); }
 
@@ -99,30 +99,30 @@ internal static unsafe partial class Module1
   // them at once, before the next call can reuse the slot.
   [ThreadStatic] private static IntPtr t_dimension, t_unit, t_text;
 
-  internal static std.ak* ReturnDimension(Node n)
+  internal static std.DimensionPtr* ReturnDimension(Node n)
   {
-    if (t_dimension == IntPtr.Zero) { t_dimension = (IntPtr)NativeNew((ulong)sizeof(std.ak)); ((std.ak*)t_dimension)->ptr = null; }
-    var p = (std.ak*)t_dimension;
+    if (t_dimension == IntPtr.Zero) { t_dimension = (IntPtr)NativeNew((ulong)sizeof(std.DimensionPtr)); ((std.DimensionPtr*)t_dimension)->ptr = null; }
+    var p = (std.DimensionPtr*)t_dimension;
     xo(p);
     return Share(p, n);
   }
 
-  internal static std.al* ReturnUnit(Node n)
+  internal static std.UnitPtr* ReturnUnit(Node n)
   {
-    if (t_unit == IntPtr.Zero) { t_unit = (IntPtr)NativeNew((ulong)sizeof(std.al)); ((std.al*)t_unit)->ptr = null; }
-    var p = (std.al*)t_unit;
+    if (t_unit == IntPtr.Zero) { t_unit = (IntPtr)NativeNew((ulong)sizeof(std.UnitPtr)); ((std.UnitPtr*)t_unit)->ptr = null; }
+    var p = (std.UnitPtr*)t_unit;
     xr(p);
     return Share(p, n);
   }
 
-  private static std.az* ReturnText(string s)
+  private static std.wstring* ReturnText(string s)
   {
     if (t_text == IntPtr.Zero)
     {
-      t_text = (IntPtr)NativeNew((ulong)sizeof(std.az));
-      *(std.az*)t_text = default(std.az);
+      t_text = (IntPtr)NativeNew((ulong)sizeof(std.wstring));
+      *(std.wstring*)t_text = default(std.wstring);
     }
-    var t = (std.az*)t_text;
+    var t = (std.wstring*)t_text;
     ulong need = (ulong)s.Length + 1;
     if (t->capacity < need)
     {
@@ -138,145 +138,145 @@ internal static unsafe partial class Module1
 
   // ---------- text (std::wstring) ----------
 
-  internal static char* xu(std.az* s) { return s->data; }
+  internal static char* xu(std.wstring* s) { return s->data; }
 
-  internal static ulong xt(std.az* s) { return s->size; }
+  internal static ulong xt(std.wstring* s) { return s->size; }
 
   internal static string pl(char* data, ulong size) { return new string(data, 0, checked((int)size)); }
 
   // ---------- dimensions ----------
 
-  private static readonly IntPtr s_dimensionless = (IntPtr)Share((std.ak*)NativeNew((ulong)sizeof(std.ak)), Node.Dimensionless);
+  private static readonly IntPtr s_dimensionless = (IntPtr)Share((std.DimensionPtr*)NativeNew((ulong)sizeof(std.DimensionPtr)), Node.Dimensionless);
 
-  internal static std.ak* sv() { return (std.ak*)s_dimensionless; }
+  internal static std.DimensionPtr* sv() { return (std.DimensionPtr*)s_dimensionless; }
 
-  internal static std.az* ss(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+  internal static std.wstring* ss(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
 
-  internal static std.ak* st(NativeDimension* d) { return ReturnDimension(Algebra.Flatten(Of(d))); }
+  internal static std.DimensionPtr* st(NativeDimension* d) { return ReturnDimension(Algebra.Flatten(Of(d))); }
 
-  internal static std.ak* su(NativeDimension* d) { return ReturnDimension(Algebra.Reduce(Of(d))); }
+  internal static std.DimensionPtr* su(NativeDimension* d) { return ReturnDimension(Algebra.Reduce(Of(d))); }
 
-  internal static std.az* sw(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+  internal static std.wstring* sw(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
 
   internal static bool sx(NativeDimension* d) { return !Of(d).IsCompound; }
 
   internal static bool sy(NativeDimension* d) { return Of(d).IsCompound; }
 
   /// <summary>IsSame: both measure the same base dimensions (Pipe Diameter and Length, say).</summary>
-  internal static bool sz(NativeDimension* d, std.ak* other) { return Algebra.Same(Of(d), DimensionNode(other)); }
+  internal static bool sz(NativeDimension* d, std.DimensionPtr* other) { return Algebra.Same(Of(d), DimensionNode(other)); }
 
-  internal static bool sq(std.ak* a, std.ak* b) { return Algebra.Equal(DimensionNode(a), DimensionNode(b)); }
+  internal static bool sq(std.DimensionPtr* a, std.DimensionPtr* b) { return Algebra.Equal(DimensionNode(a), DimensionNode(b)); }
 
-  internal static bool sr(std.ak* a, std.ak* b) { return !sq(a, b); }
+  internal static bool sr(std.DimensionPtr* a, std.DimensionPtr* b) { return !sq(a, b); }
 
-  internal static std.ak* DimensionNew(string name, std.ak* definition)
+  internal static std.DimensionPtr* DimensionNew(string name, std.DimensionPtr* definition)
   {
     return ReturnDimension(new Node(false, name, name, name, null, definition == null ? null : DimensionNode(definition)));
   }
 
-  internal static std.ak* DimensionProduct(std.ak* a, std.ak* b, bool divide)
+  internal static std.DimensionPtr* DimensionProduct(std.DimensionPtr* a, std.DimensionPtr* b, bool divide)
   {
     return ReturnDimension(divide ? Algebra.Divide(DimensionNode(a), DimensionNode(b)) : Algebra.Multiply(DimensionNode(a), DimensionNode(b)));
   }
 
-  internal static std.ak* DimensionPow(NativeDimension* d, int num, uint den)
+  internal static std.DimensionPtr* DimensionPow(NativeDimension* d, int num, uint den)
   {
     return ReturnDimension(Algebra.Pow(Of(d), new Ratio(num, den)));
   }
 
-  internal static std.az* DimensionText(NativeDimension* d, bool html)
+  internal static std.wstring* DimensionText(NativeDimension* d, bool html)
   {
     return ReturnText(Algebra.Text(Of(d), html ? TextStyle.Html : TextStyle.Name));
   }
 
-  internal static int DimensionHash(std.ak* d) { return Algebra.Hash(DimensionNode(d)); }
+  internal static int DimensionHash(std.DimensionPtr* d) { return Algebra.Hash(DimensionNode(d)); }
 
   // ---------- units ----------
 
-  private static readonly IntPtr s_unitless = (IntPtr)Share((std.al*)NativeNew((ulong)sizeof(std.al)), Node.Unitless);
+  private static readonly IntPtr s_unitless = (IntPtr)Share((std.UnitPtr*)NativeNew((ulong)sizeof(std.UnitPtr)), Node.Unitless);
 
-  internal static std.al* ze() { return (std.al*)s_unitless; }
+  internal static std.UnitPtr* ze() { return (std.UnitPtr*)s_unitless; }
 
-  internal static std.az* sg(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Name)); }
+  internal static std.wstring* sg(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Name)); }
 
-  internal static std.az* sh(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+  internal static std.wstring* sh(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
 
-  internal static std.az* si(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Plural)); }
+  internal static std.wstring* si(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Plural)); }
 
-  internal static std.ak* sj(NativeUnit* u) { return ReturnDimension(Algebra.DimensionOf(Of(u))); }
+  internal static std.DimensionPtr* sj(NativeUnit* u) { return ReturnDimension(Algebra.DimensionOf(Of(u))); }
 
-  internal static std.al* sk(NativeUnit* u) { return ReturnUnit(Algebra.Flatten(Of(u))); }
+  internal static std.UnitPtr* sk(NativeUnit* u) { return ReturnUnit(Algebra.Flatten(Of(u))); }
 
-  internal static std.al* sl(NativeUnit* u) { return ReturnUnit(Algebra.Reduce(Of(u))); }
+  internal static std.UnitPtr* sl(NativeUnit* u) { return ReturnUnit(Algebra.Reduce(Of(u))); }
 
-  internal static std.az* sm(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+  internal static std.wstring* sm(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
 
   internal static bool sn(NativeUnit* u) { return !Of(u).IsCompound; }
 
   internal static bool so(NativeUnit* u) { return Of(u).IsCompound; }
 
   /// <summary>IsSame: both expand to the same atomic units (m·m and m^2).</summary>
-  internal static bool sp(NativeUnit* u, std.al* other) { return Algebra.Same(Of(u), UnitNode(other)); }
+  internal static bool sp(NativeUnit* u, std.UnitPtr* other) { return Algebra.Same(Of(u), UnitNode(other)); }
 
-  internal static bool sq(std.al* a, std.al* b) { return Algebra.Equal(UnitNode(a), UnitNode(b)); }
+  internal static bool sq(std.UnitPtr* a, std.UnitPtr* b) { return Algebra.Equal(UnitNode(a), UnitNode(b)); }
 
-  internal static bool sr(std.al* a, std.al* b) { return !sq(a, b); }
+  internal static bool sr(std.UnitPtr* a, std.UnitPtr* b) { return !sq(a, b); }
 
   internal static ulong zf(NativeUnit* u) { Node n = Of(u); return n.IsCompound ? (ulong)n.Terms.Length : 0; }
 
   internal static ulong zg(NativeUnit* u) { return (ulong)Algebra.CountAll(Of(u)); }
 
   /// <summary>A named unit measuring a dimension.</summary>
-  internal static std.al* UnitNew(string name, string abbreviation, string plural, std.ak* dimension)
+  internal static std.UnitPtr* UnitNew(string name, string abbreviation, string plural, std.DimensionPtr* dimension)
   {
     return ReturnUnit(new Node(true, name, abbreviation, plural, DimensionNode(dimension), null));
   }
 
   /// <summary>A named unit measuring the dimension of another unit.</summary>
-  internal static std.al* UnitLike(string name, string abbreviation, string plural, std.al* like)
+  internal static std.UnitPtr* UnitLike(string name, string abbreviation, string plural, std.UnitPtr* like)
   {
     return ReturnUnit(new Node(true, name, abbreviation, plural, Algebra.DimensionOf(UnitNode(like)), null));
   }
 
-  internal static std.al* UnitProduct(std.al* a, std.al* b, bool divide)
+  internal static std.UnitPtr* UnitProduct(std.UnitPtr* a, std.UnitPtr* b, bool divide)
   {
     return ReturnUnit(divide ? Algebra.Divide(UnitNode(a), UnitNode(b)) : Algebra.Multiply(UnitNode(a), UnitNode(b)));
   }
 
-  internal static std.al* UnitPow(NativeUnit* u, int num, uint den)
+  internal static std.UnitPtr* UnitPow(NativeUnit* u, int num, uint den)
   {
     return ReturnUnit(Algebra.Pow(Of(u), new Ratio(num, den)));
   }
 
-  internal static std.az* UnitText(NativeUnit* u, bool html)
+  internal static std.wstring* UnitText(NativeUnit* u, bool html)
   {
     return ReturnText(Algebra.Text(Of(u), html ? TextStyle.Html : TextStyle.Abbreviation));
   }
 
-  internal static int UnitHash(std.al* u) { return Algebra.Hash(UnitNode(u)); }
+  internal static int UnitHash(std.UnitPtr* u) { return Algebra.Hash(UnitNode(u)); }
 
   // ---------- quantities ----------
 
   /// <summary>Gives a quantity's unit slot a block of its own holding the unit's node.</summary>
-  internal static void InitUnitSlot(std.al* slot, std.al* unit) { Share(slot, UnitNode(unit)); }
+  internal static void InitUnitSlot(std.UnitPtr* slot, std.UnitPtr* unit) { Share(slot, UnitNode(unit)); }
 
-  private static void SetUnitNode(std.al* slot, Node n)
+  private static void SetUnitNode(std.UnitPtr* slot, Node n)
   {
     GCHandle h = GCHandle.FromIntPtr(slot->ptr->node);
     h.Target = n;
   }
 
-  private static bool SameUnits(std.al* l, std.al* r) { return Algebra.Same(UnitNode(l), UnitNode(r)); }
+  private static bool SameUnits(std.UnitPtr* l, std.UnitPtr* r) { return Algebra.Same(UnitNode(l), UnitNode(r)); }
 
   /// <summary>The left unit becomes left·right (or left/right), unreduced; ReduceUnits combines it.</summary>
-  private static void MultiplyUnits(std.al* l, std.al* r, bool divide)
+  private static void MultiplyUnits(std.UnitPtr* l, std.UnitPtr* r, bool divide)
   {
     Node a = UnitNode(l), b = UnitNode(r);
     SetUnitNode(l, divide ? Algebra.Divide(a, b) : Algebra.Multiply(a, b));
   }
 
   /// <summary>Sums and differences need equal units; the library keeps no conversion factors.</summary>
-  private static void RequireSameUnits(std.al* l, std.al* r, string what)
+  private static void RequireSameUnits(std.UnitPtr* l, std.UnitPtr* r, string what)
   {
     if (!SameUnits(l, r))
       throw new InvalidOperationException("Cannot " + what + " quantities in " + Algebra.Text(UnitNode(l), TextStyle.Abbreviation) +

@@ -203,7 +203,7 @@ namespace Common.Units.Managed
         /// Hands out the raw pointer with no copy and no KeepAlive. It stays valid only while this
         /// wrapper is reachable and not disposed.
         /// </summary>
-        public unsafe std.ak* manifest()
+        public unsafe std.DimensionPtr* manifest()
         {
             return _guts;
         }
@@ -214,7 +214,7 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* name;
+                    std.wstring* name;
                     string result;
                     {
                         name = Module1.ss(Module1.tc(_guts));
@@ -259,7 +259,7 @@ namespace Common.Units.Managed
 
         public override unsafe string ToString()
         {
-            std.az* text;
+            std.wstring* text;
             string result;
             {
                 text = Module1.sw(Module1.tc(_guts));
@@ -299,7 +299,7 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Equality(std.ak* other)
+        public unsafe bool op_Equality(std.DimensionPtr* other)
         {
             bool result;
             {
@@ -318,7 +318,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                std.ak* otherGuts = other._guts;
+                std.DimensionPtr* otherGuts = other._guts;
                 if (Module1.sq(_guts, otherGuts))
                 {
                     result = true;
@@ -331,7 +331,7 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Inequality(std.ak* other)
+        public unsafe bool op_Inequality(std.DimensionPtr* other)
         {
             bool result;
             {
@@ -350,7 +350,7 @@ namespace Common.Units.Managed
                 return true;
 
             bool result;
-            std.ak* otherGuts = other._guts;
+            std.DimensionPtr* otherGuts = other._guts;
             result = Module1.sr(_guts, otherGuts);
             GC.KeepAlive((object)this);
             return result;
@@ -366,7 +366,7 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.ak* otherGuts = other._guts;
+                    std.DimensionPtr* otherGuts = other._guts;
                     result = Module1.sz(Module1.tc(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
@@ -389,7 +389,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals((object)other, (object)null))
             {
                 // Here other's pointer goes first and this one second, the reverse of op_Equality.
-                std.ak* guts = _guts;
+                std.DimensionPtr* guts = _guts;
                 if (Module1.sq(other._guts, guts))
                 {
                     result = true;
@@ -407,13 +407,13 @@ namespace Common.Units.Managed
             return Equals(other as Dimension);
         }
 
-        public unsafe Dimension(std.ak* d)
+        public unsafe Dimension(std.DimensionPtr* d)
         {
             unsafe
             {
-                std.ak* guts;
+                std.DimensionPtr* guts;
                 // The 16 here must match the size passed to delete in DestroyNative.
-                std.ak* memory = (std.ak*)Module1.NativeNew(16);
+                std.DimensionPtr* memory = (std.DimensionPtr*)Module1.NativeNew(16);
 
                 // On a null block, _guts stays null. Only DestroyNative checks for that; every
                 // other member passes _guts on to native code as it is.
@@ -436,7 +436,7 @@ namespace Common.Units.Managed
             {
                 // Releases only when the constructor obtained a block. _guts is cleared
                 // afterwards, but the wrapper must still not be used after Dispose.
-                std.ak* guts = _guts;
+                std.DimensionPtr* guts = _guts;
 
                 if (guts != null)
                 {
@@ -476,7 +476,7 @@ namespace Common.Units.Managed
             GC.KeepAlive((object)this);
         }
 
-        private unsafe std.ak* _guts;
+        private unsafe std.DimensionPtr* _guts;
         /// <summary>
         /// This single shared instance is made during type initialization. Disposing it releases
         /// the native storage seen by every user of Dimensionless.
@@ -490,7 +490,7 @@ namespace Common.Units.Managed
         /// <summary>
         /// Raw pointer, not a copy; it is valid only while this Unit is reachable and not disposed.
         /// </summary>
-        public unsafe std.al* manifest()
+        public unsafe std.UnitPtr* manifest()
         {
             return _guts;
         }
@@ -501,7 +501,7 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* name;
+                    std.wstring* name;
                     string result;
                     {
                         name = Module1.sg(Module1.tb(_guts));
@@ -519,7 +519,7 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* abbreviation;
+                    std.wstring* abbreviation;
                     string result;
                     {
                         abbreviation = Module1.sh(Module1.tb(_guts));
@@ -537,7 +537,7 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* pluralName;
+                    std.wstring* pluralName;
                     string result;
                     {
                         pluralName = Module1.si(Module1.tb(_guts));
@@ -602,7 +602,7 @@ namespace Common.Units.Managed
 
         public override unsafe string ToString()
         {
-            std.az* text;
+            std.wstring* text;
             string result;
             {
                 text = Module1.sm(Module1.tb(_guts));
@@ -665,7 +665,7 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Equality(std.al* other)
+        public unsafe bool op_Equality(std.UnitPtr* other)
         {
             bool result;
             {
@@ -682,7 +682,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                std.al* otherGuts = other._guts;
+                std.UnitPtr* otherGuts = other._guts;
                 if (Module1.sq(_guts, otherGuts))
                 {
                     result = true;
@@ -695,7 +695,7 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Inequality(std.al* other)
+        public unsafe bool op_Inequality(std.UnitPtr* other)
         {
             bool result;
             {
@@ -714,7 +714,7 @@ namespace Common.Units.Managed
                 return true;
 
             bool result;
-            std.al* otherGuts = other._guts;
+            std.UnitPtr* otherGuts = other._guts;
             result = Module1.sr(_guts, otherGuts);
             GC.KeepAlive((object)this);
             return result;
@@ -730,7 +730,7 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.al* otherGuts = other._guts;
+                    std.UnitPtr* otherGuts = other._guts;
                     result = Module1.sp(Module1.tb(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
@@ -749,7 +749,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals((object)other, (object)null))
             {
-                std.al* guts = _guts;
+                std.UnitPtr* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
                 if (Module1.sq(other._guts, guts))
                 {
@@ -767,13 +767,13 @@ namespace Common.Units.Managed
             return Equals(other as Unit);
         }
 
-        public unsafe Unit(std.al* u)
+        public unsafe Unit(std.UnitPtr* u)
         {
             unsafe
             {
-                std.al* guts;
+                std.UnitPtr* guts;
                 // The 16 must match the size passed to delete in DestroyNative.
-                std.al* memory = (std.al*)Module1.NativeNew(16);
+                std.UnitPtr* memory = (std.UnitPtr*)Module1.NativeNew(16);
 
                 // A null block leaves _guts null; only DestroyNative checks for it.
                 if (memory != null)
@@ -793,7 +793,7 @@ namespace Common.Units.Managed
         private unsafe void DestroyNative()
         {
             {
-                std.al* guts = _guts;
+                std.UnitPtr* guts = _guts;
 
                 if (guts != null)
                 {
@@ -833,7 +833,7 @@ namespace Common.Units.Managed
         /// Protected and writable, so derived types can read or replace the pointer. Whatever it
         /// holds is what DestroyNative deletes with size 16.
         /// </summary>
-        protected unsafe std.al* _guts;
+        protected unsafe std.UnitPtr* _guts;
         /// <summary>
         /// Shared instance made at type initialization; disposing it affects every user of
         /// Unitless.

@@ -63,7 +63,7 @@ namespace Common.Units.Managed
     /// <summary>Writes the unit's abbreviated text ("ft^3/s"), with HTML superscripts when inHTML is set.</summary>
     public unsafe TextWriter StreamOut(TextWriter writer, bool inHTML)
     {
-      std.az* text = Module1.UnitText(Module1.tb(_guts), inHTML);
+      std.wstring* text = Module1.UnitText(Module1.tb(_guts), inHTML);
       writer.Write(Module1.pl(Module1.xu(text), Module1.xt(text)));
       GC.KeepAlive(this);
       return writer;
