@@ -18,7 +18,7 @@ namespace Common.Units.Managed
 
     public unsafe Dimension Pow(int num, uint den = 1)
     {
-      Dimension result = new Dimension(Module1.DimensionPow(Module1.tc(_guts), num, den));
+      Dimension result = new Dimension(Module1.DimensionPow(Module1.NativeDimensionOf(_guts), num, den));
       GC.KeepAlive(this);
       return result;
     }
@@ -47,7 +47,7 @@ namespace Common.Units.Managed
     /// <summary>Writes the dimension's text, with HTML superscripts for powers when inHTML is set.</summary>
     public unsafe TextWriter StreamOut(TextWriter writer, bool inHTML)
     {
-      std.wstring* text = Module1.DimensionText(Module1.tc(_guts), inHTML);
+      std.wstring* text = Module1.DimensionText(Module1.NativeDimensionOf(_guts), inHTML);
       writer.Write(Module1.pl(Module1.xu(text), Module1.xt(text)));
       GC.KeepAlive(this);
       return writer;

@@ -17,7 +17,7 @@ internal static unsafe partial class Module1
   internal static void delete(void* p, ulong size) { if (p != null) Marshal.FreeHGlobal((IntPtr)p); }
 
   /// <summary>Frees a block that marshalling handed out (UnmanagedPointerOwner).</summary>
-  internal static void zi(void* p) { if (p != null) Marshal.FreeHGlobal((IntPtr)p); }
+  internal static void FreeMarshalled(void* p) { if (p != null) Marshal.FreeHGlobal((IntPtr)p); }
 
   // ---------- shared handles (std::shared_ptr) ----------
 
@@ -47,7 +47,7 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>Copy-constructs a dimension handle into mem; both share one block.</summary>
-  internal static std.DimensionPtr* aah(std.DimensionPtr* mem, std.DimensionPtr* from)
+  internal static std.DimensionPtr* CopyDimensionPtr(std.DimensionPtr* mem, std.DimensionPtr* from)
   {
     mem->ptr = from->ptr;
     mem->reserved = IntPtr.Zero;
@@ -55,7 +55,7 @@ internal static unsafe partial class Module1
     return mem;
   }
 
-  internal static std.UnitPtr* ahy(std.UnitPtr* mem, std.UnitPtr* from)
+  internal static std.UnitPtr* CopyUnitPtr(std.UnitPtr* mem, std.UnitPtr* from)
   {
     mem->ptr = from->ptr;
     mem->reserved = IntPtr.Zero;
@@ -64,7 +64,7 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>Destroys a dimension handle; the last one frees the block.</summary>
-  internal static void xo(std.DimensionPtr* p)
+  internal static void ReleaseDimensionPtr(std.DimensionPtr* p)
   {
     NativeDimension* b = p->ptr;
     p->ptr = null;
@@ -75,7 +75,7 @@ internal static unsafe partial class Module1
     }
   }
 
-  internal static void xr(std.UnitPtr* p)
+  internal static void ReleaseUnitPtr(std.UnitPtr* p)
   {
     NativeUnit* b = p->ptr;
     p->ptr = null;
@@ -87,9 +87,9 @@ internal static unsafe partial class Module1
   }
 
   /// <summary>The pointee of a handle (shared_ptr::operator->).</summary>
-  internal static NativeDimension* tc(std.DimensionPtr* p) { return p->ptr; }
+  internal static NativeDimension* NativeDimensionOf(std.DimensionPtr* p) { return p->ptr; }
 
-  internal static NativeUnit* tb(std.UnitPtr* p) { return p->ptr; }
+  internal static NativeUnit* NativeUnitOf(std.UnitPtr* p) { return p->ptr; }
 
   private static Node Of(NativeDimension* d) { return Target(d->node); }
 
@@ -103,7 +103,7 @@ internal static unsafe partial class Module1
   {
     if (t_dimension == IntPtr.Zero) { t_dimension = (IntPtr)NativeNew((ulong)sizeof(std.DimensionPtr)); ((std.DimensionPtr*)t_dimension)->ptr = null; }
     var p = (std.DimensionPtr*)t_dimension;
-    xo(p);
+    ReleaseDimensionPtr(p);
     return Share(p, n);
   }
 
@@ -111,7 +111,7 @@ internal static unsafe partial class Module1
   {
     if (t_unit == IntPtr.Zero) { t_unit = (IntPtr)NativeNew((ulong)sizeof(std.UnitPtr)); ((std.UnitPtr*)t_unit)->ptr = null; }
     var p = (std.UnitPtr*)t_unit;
-    xr(p);
+    ReleaseUnitPtr(p);
     return Share(p, n);
   }
 

@@ -25,7 +25,7 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.zi((void*)_ptr);
+                Module1.FreeMarshalled((void*)_ptr);
                 GC.KeepAlive((object)this);
             }
         }
@@ -34,7 +34,7 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.zi((void*)_ptr);
+                Module1.FreeMarshalled((void*)_ptr);
                 GC.KeepAlive((object)this);
             }
         }
@@ -217,7 +217,7 @@ namespace Common.Units.Managed
                     std.wstring* name;
                     string result;
                     {
-                        name = Module1.ss(Module1.tc(_guts));
+                        name = Module1.ss(Module1.NativeDimensionOf(_guts));
                         result = Module1.pl(Module1.xu(name), Module1.xt(name));
                         // KeepAlive keeps this reachable for as long as _guts is in use by the
                         // native calls above.
@@ -241,7 +241,7 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.st(Module1.tc(_guts)));
+                result = new Dimension(Module1.st(Module1.NativeDimensionOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -251,7 +251,7 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.su(Module1.tc(_guts)));
+                result = new Dimension(Module1.su(Module1.NativeDimensionOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -262,7 +262,7 @@ namespace Common.Units.Managed
             std.wstring* text;
             string result;
             {
-                text = Module1.sw(Module1.tc(_guts));
+                text = Module1.sw(Module1.NativeDimensionOf(_guts));
                 result = Module1.pl(Module1.xu(text), Module1.xt(text));
                 GC.KeepAlive((object)this);
                 return result;
@@ -276,7 +276,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sx(Module1.tc(_guts));
+                    result = Module1.sx(Module1.NativeDimensionOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -290,7 +290,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sy(Module1.tc(_guts));
+                    result = Module1.sy(Module1.NativeDimensionOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -367,7 +367,7 @@ namespace Common.Units.Managed
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
                     std.DimensionPtr* otherGuts = other._guts;
-                    result = Module1.sz(Module1.tc(_guts), otherGuts);
+                    result = Module1.sz(Module1.NativeDimensionOf(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -419,7 +419,7 @@ namespace Common.Units.Managed
                 // other member passes _guts on to native code as it is.
                 if (memory != null)
                 {
-                    guts = Module1.aah(memory, d);
+                    guts = Module1.CopyDimensionPtr(memory, d);
                 }
                 else
                 {
@@ -440,7 +440,7 @@ namespace Common.Units.Managed
 
                 if (guts != null)
                 {
-                    Module1.xo(guts);
+                    Module1.ReleaseDimensionPtr(guts);
                     Module1.delete((void*)guts, 16);
                     _guts = null;
                 }
@@ -504,7 +504,7 @@ namespace Common.Units.Managed
                     std.wstring* name;
                     string result;
                     {
-                        name = Module1.sg(Module1.tb(_guts));
+                        name = Module1.sg(Module1.NativeUnitOf(_guts));
                         result = Module1.pl(Module1.xu(name), Module1.xt(name));
                         GC.KeepAlive((object)this);
                         return result;
@@ -522,7 +522,7 @@ namespace Common.Units.Managed
                     std.wstring* abbreviation;
                     string result;
                     {
-                        abbreviation = Module1.sh(Module1.tb(_guts));
+                        abbreviation = Module1.sh(Module1.NativeUnitOf(_guts));
                         result = Module1.pl(Module1.xu(abbreviation), Module1.xt(abbreviation));
                         GC.KeepAlive((object)this);
                         return result;
@@ -540,7 +540,7 @@ namespace Common.Units.Managed
                     std.wstring* pluralName;
                     string result;
                     {
-                        pluralName = Module1.si(Module1.tb(_guts));
+                        pluralName = Module1.si(Module1.NativeUnitOf(_guts));
                         result = Module1.pl(Module1.xu(pluralName), Module1.xt(pluralName));
                         GC.KeepAlive((object)this);
                         return result;
@@ -561,7 +561,7 @@ namespace Common.Units.Managed
                 {
                     Dimension result;
                     {
-                        result = new Dimension(Module1.sj(Module1.tb(_guts)));
+                        result = new Dimension(Module1.sj(Module1.NativeUnitOf(_guts)));
                         GC.KeepAlive((object)this);
                         return result;
                     }
@@ -584,7 +584,7 @@ namespace Common.Units.Managed
             Unit result;
             {
                 // New wrapper with its own 16-byte block; the caller owns and disposes it.
-                result = new Unit(Module1.sk(Module1.tb(_guts)));
+                result = new Unit(Module1.sk(Module1.NativeUnitOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -594,7 +594,7 @@ namespace Common.Units.Managed
         {
             Unit result;
             {
-                result = new Unit(Module1.sl(Module1.tb(_guts)));
+                result = new Unit(Module1.sl(Module1.NativeUnitOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -605,7 +605,7 @@ namespace Common.Units.Managed
             std.wstring* text;
             string result;
             {
-                text = Module1.sm(Module1.tb(_guts));
+                text = Module1.sm(Module1.NativeUnitOf(_guts));
                 result = Module1.pl(Module1.xu(text), Module1.xt(text));
                 GC.KeepAlive((object)this);
                 return result;
@@ -616,7 +616,7 @@ namespace Common.Units.Managed
         {
             uint result;
             {
-                result = (uint)Module1.zf(Module1.tb(_guts));
+                result = (uint)Module1.zf(Module1.NativeUnitOf(_guts));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -628,7 +628,7 @@ namespace Common.Units.Managed
             {
                 uint result;
                 {
-                    result = (uint)Module1.zg(Module1.tb(_guts));
+                    result = (uint)Module1.zg(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -642,7 +642,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sn(Module1.tb(_guts));
+                    result = Module1.sn(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -656,7 +656,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.so(Module1.tb(_guts));
+                    result = Module1.so(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -731,7 +731,7 @@ namespace Common.Units.Managed
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
                     std.UnitPtr* otherGuts = other._guts;
-                    result = Module1.sp(Module1.tb(_guts), otherGuts);
+                    result = Module1.sp(Module1.NativeUnitOf(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -778,7 +778,7 @@ namespace Common.Units.Managed
                 // A null block leaves _guts null; only DestroyNative checks for it.
                 if (memory != null)
                 {
-                    guts = Module1.ahy(memory, u);
+                    guts = Module1.CopyUnitPtr(memory, u);
                 }
                 else
                 {
@@ -797,7 +797,7 @@ namespace Common.Units.Managed
 
                 if (guts != null)
                 {
-                    Module1.xr(guts);
+                    Module1.ReleaseUnitPtr(guts);
                     Module1.delete((void*)guts, 16);
                     _guts = null;
                 }

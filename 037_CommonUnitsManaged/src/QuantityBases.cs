@@ -35,7 +35,7 @@ namespace Common.Units.Managed
     private unsafe void adt()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeInt64));
       _guts = null;
     }
@@ -70,7 +70,7 @@ namespace Common.Units.Managed
     private unsafe void ads()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeInt32));
       _guts = null;
     }
@@ -105,7 +105,7 @@ namespace Common.Units.Managed
     private unsafe void adu()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt16));
       _guts = null;
     }
@@ -140,7 +140,7 @@ namespace Common.Units.Managed
     private unsafe void adv()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt32));
       _guts = null;
     }
@@ -175,7 +175,7 @@ namespace Common.Units.Managed
     private unsafe void adw()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt64));
       _guts = null;
     }
@@ -210,7 +210,7 @@ namespace Common.Units.Managed
     private unsafe void adp()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeFloat));
       _guts = null;
     }
@@ -245,7 +245,7 @@ namespace Common.Units.Managed
     private unsafe void adq()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeDouble));
       _guts = null;
     }
@@ -280,7 +280,7 @@ namespace Common.Units.Managed
     private unsafe void adr()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeInt16));
       _guts = null;
     }

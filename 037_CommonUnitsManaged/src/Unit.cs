@@ -33,7 +33,7 @@ namespace Common.Units.Managed
 
     public unsafe Unit Pow(int num, uint den = 1)
     {
-      Unit result = new Unit(Module1.UnitPow(Module1.tb(_guts), num, den));
+      Unit result = new Unit(Module1.UnitPow(Module1.NativeUnitOf(_guts), num, den));
       GC.KeepAlive(this);
       return result;
     }
@@ -63,7 +63,7 @@ namespace Common.Units.Managed
     /// <summary>Writes the unit's abbreviated text ("ft^3/s"), with HTML superscripts when inHTML is set.</summary>
     public unsafe TextWriter StreamOut(TextWriter writer, bool inHTML)
     {
-      std.wstring* text = Module1.UnitText(Module1.tb(_guts), inHTML);
+      std.wstring* text = Module1.UnitText(Module1.NativeUnitOf(_guts), inHTML);
       writer.Write(Module1.pl(Module1.xu(text), Module1.xt(text)));
       GC.KeepAlive(this);
       return writer;
