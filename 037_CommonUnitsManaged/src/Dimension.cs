@@ -48,7 +48,7 @@ namespace Common.Units.Managed
     public unsafe TextWriter StreamOut(TextWriter writer, bool inHTML)
     {
       std.wstring* text = Module1.DimensionText(Module1.NativeDimensionOf(_guts), inHTML);
-      writer.Write(Module1.pl(Module1.xu(text), Module1.xt(text)));
+      writer.Write(Module1.NewString(Module1.TextChars(text), Module1.TextLength(text)));
       GC.KeepAlive(this);
       return writer;
     }

@@ -138,11 +138,11 @@ internal static unsafe partial class Module1
 
   // ---------- text (std::wstring) ----------
 
-  internal static char* xu(std.wstring* s) { return s->data; }
+  internal static char* TextChars(std.wstring* s) { return s->data; }
 
-  internal static ulong xt(std.wstring* s) { return s->size; }
+  internal static ulong TextLength(std.wstring* s) { return s->size; }
 
-  internal static string pl(char* data, ulong size) { return new string(data, 0, checked((int)size)); }
+  internal static string NewString(char* data, ulong size) { return new string(data, 0, checked((int)size)); }
 
   // ---------- dimensions ----------
 

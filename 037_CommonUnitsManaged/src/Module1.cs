@@ -218,7 +218,7 @@ namespace Common.Units.Managed
                     string result;
                     {
                         name = Module1.ss(Module1.NativeDimensionOf(_guts));
-                        result = Module1.pl(Module1.xu(name), Module1.xt(name));
+                        result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         // KeepAlive keeps this reachable for as long as _guts is in use by the
                         // native calls above.
                         GC.KeepAlive((object)this);
@@ -263,7 +263,7 @@ namespace Common.Units.Managed
             string result;
             {
                 text = Module1.sw(Module1.NativeDimensionOf(_guts));
-                result = Module1.pl(Module1.xu(text), Module1.xt(text));
+                result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -505,7 +505,7 @@ namespace Common.Units.Managed
                     string result;
                     {
                         name = Module1.sg(Module1.NativeUnitOf(_guts));
-                        result = Module1.pl(Module1.xu(name), Module1.xt(name));
+                        result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         GC.KeepAlive((object)this);
                         return result;
                     }
@@ -523,7 +523,7 @@ namespace Common.Units.Managed
                     string result;
                     {
                         abbreviation = Module1.sh(Module1.NativeUnitOf(_guts));
-                        result = Module1.pl(Module1.xu(abbreviation), Module1.xt(abbreviation));
+                        result = Module1.NewString(Module1.TextChars(abbreviation), Module1.TextLength(abbreviation));
                         GC.KeepAlive((object)this);
                         return result;
                     }
@@ -541,7 +541,7 @@ namespace Common.Units.Managed
                     string result;
                     {
                         pluralName = Module1.si(Module1.NativeUnitOf(_guts));
-                        result = Module1.pl(Module1.xu(pluralName), Module1.xt(pluralName));
+                        result = Module1.NewString(Module1.TextChars(pluralName), Module1.TextLength(pluralName));
                         GC.KeepAlive((object)this);
                         return result;
                     }
@@ -606,7 +606,7 @@ namespace Common.Units.Managed
             string result;
             {
                 text = Module1.sm(Module1.NativeUnitOf(_guts));
-                result = Module1.pl(Module1.xu(text), Module1.xt(text));
+                result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
                 GC.KeepAlive((object)this);
                 return result;
             }
