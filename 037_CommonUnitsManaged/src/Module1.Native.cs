@@ -148,26 +148,26 @@ internal static unsafe partial class Module1
 
   private static readonly IntPtr s_dimensionless = (IntPtr)Share((std.DimensionPtr*)NativeNew((ulong)sizeof(std.DimensionPtr)), Node.Dimensionless);
 
-  internal static std.DimensionPtr* sv() { return (std.DimensionPtr*)s_dimensionless; }
+  internal static std.DimensionPtr* Dimensionless() { return (std.DimensionPtr*)s_dimensionless; }
 
-  internal static std.wstring* ss(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+  internal static std.wstring* DimensionName(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
 
-  internal static std.DimensionPtr* st(NativeDimension* d) { return ReturnDimension(Algebra.Flatten(Of(d))); }
+  internal static std.DimensionPtr* DimensionFlatten(NativeDimension* d) { return ReturnDimension(Algebra.Flatten(Of(d))); }
 
-  internal static std.DimensionPtr* su(NativeDimension* d) { return ReturnDimension(Algebra.Reduce(Of(d))); }
+  internal static std.DimensionPtr* DimensionReduce(NativeDimension* d) { return ReturnDimension(Algebra.Reduce(Of(d))); }
 
-  internal static std.wstring* sw(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
+  internal static std.wstring* DimensionToString(NativeDimension* d) { return ReturnText(Algebra.Text(Of(d), TextStyle.Name)); }
 
-  internal static bool sx(NativeDimension* d) { return !Of(d).IsCompound; }
+  internal static bool DimensionIsAtomic(NativeDimension* d) { return !Of(d).IsCompound; }
 
-  internal static bool sy(NativeDimension* d) { return Of(d).IsCompound; }
+  internal static bool DimensionIsCompound(NativeDimension* d) { return Of(d).IsCompound; }
 
   /// <summary>IsSame: both measure the same base dimensions (Pipe Diameter and Length, say).</summary>
-  internal static bool sz(NativeDimension* d, std.DimensionPtr* other) { return Algebra.Same(Of(d), DimensionNode(other)); }
+  internal static bool DimensionIsSame(NativeDimension* d, std.DimensionPtr* other) { return Algebra.Same(Of(d), DimensionNode(other)); }
 
-  internal static bool sq(std.DimensionPtr* a, std.DimensionPtr* b) { return Algebra.Equal(DimensionNode(a), DimensionNode(b)); }
+  internal static bool DimensionEqual(std.DimensionPtr* a, std.DimensionPtr* b) { return Algebra.Equal(DimensionNode(a), DimensionNode(b)); }
 
-  internal static bool sr(std.DimensionPtr* a, std.DimensionPtr* b) { return !sq(a, b); }
+  internal static bool DimensionNotEqual(std.DimensionPtr* a, std.DimensionPtr* b) { return !DimensionEqual(a, b); }
 
   internal static std.DimensionPtr* DimensionNew(string name, std.DimensionPtr* definition)
   {

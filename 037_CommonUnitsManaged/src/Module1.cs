@@ -217,7 +217,7 @@ namespace Common.Units.Managed
                     std.wstring* name;
                     string result;
                     {
-                        name = Module1.ss(Module1.NativeDimensionOf(_guts));
+                        name = Module1.DimensionName(Module1.NativeDimensionOf(_guts));
                         result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         // KeepAlive keeps this reachable for as long as _guts is in use by the
                         // native calls above.
@@ -241,7 +241,7 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.st(Module1.NativeDimensionOf(_guts)));
+                result = new Dimension(Module1.DimensionFlatten(Module1.NativeDimensionOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -251,7 +251,7 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.su(Module1.NativeDimensionOf(_guts)));
+                result = new Dimension(Module1.DimensionReduce(Module1.NativeDimensionOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -262,7 +262,7 @@ namespace Common.Units.Managed
             std.wstring* text;
             string result;
             {
-                text = Module1.sw(Module1.NativeDimensionOf(_guts));
+                text = Module1.DimensionToString(Module1.NativeDimensionOf(_guts));
                 result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
                 GC.KeepAlive((object)this);
                 return result;
@@ -276,7 +276,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sx(Module1.NativeDimensionOf(_guts));
+                    result = Module1.DimensionIsAtomic(Module1.NativeDimensionOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -290,7 +290,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sy(Module1.NativeDimensionOf(_guts));
+                    result = Module1.DimensionIsCompound(Module1.NativeDimensionOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -303,7 +303,7 @@ namespace Common.Units.Managed
         {
             bool result;
             {
-                result = Module1.sq(_guts, other);
+                result = Module1.DimensionEqual(_guts, other);
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -319,7 +319,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals((object)other, (object)null))
             {
                 std.DimensionPtr* otherGuts = other._guts;
-                if (Module1.sq(_guts, otherGuts))
+                if (Module1.DimensionEqual(_guts, otherGuts))
                 {
                     result = true;
                 }
@@ -335,7 +335,7 @@ namespace Common.Units.Managed
         {
             bool result;
             {
-                result = Module1.sr(_guts, other);
+                result = Module1.DimensionNotEqual(_guts, other);
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -351,7 +351,7 @@ namespace Common.Units.Managed
 
             bool result;
             std.DimensionPtr* otherGuts = other._guts;
-            result = Module1.sr(_guts, otherGuts);
+            result = Module1.DimensionNotEqual(_guts, otherGuts);
             GC.KeepAlive((object)this);
             return result;
         }
@@ -367,7 +367,7 @@ namespace Common.Units.Managed
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
                     std.DimensionPtr* otherGuts = other._guts;
-                    result = Module1.sz(Module1.NativeDimensionOf(_guts), otherGuts);
+                    result = Module1.DimensionIsSame(Module1.NativeDimensionOf(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -390,7 +390,7 @@ namespace Common.Units.Managed
             {
                 // Here other's pointer goes first and this one second, the reverse of op_Equality.
                 std.DimensionPtr* guts = _guts;
-                if (Module1.sq(other._guts, guts))
+                if (Module1.DimensionEqual(other._guts, guts))
                 {
                     result = true;
                 }
@@ -481,7 +481,7 @@ namespace Common.Units.Managed
         /// This single shared instance is made during type initialization. Disposing it releases
         /// the native storage seen by every user of Dimensionless.
         /// </summary>
-        public static unsafe Dimension Dimensionless = new Dimension(Module1.sv());
+        public static unsafe Dimension Dimensionless = new Dimension(Module1.Dimensionless());
     }
 
     [Serializable]
