@@ -195,36 +195,36 @@ internal static unsafe partial class Module1
 
   private static readonly IntPtr s_unitless = (IntPtr)Share((std.UnitPtr*)NativeNew((ulong)sizeof(std.UnitPtr)), Node.Unitless);
 
-  internal static std.UnitPtr* ze() { return (std.UnitPtr*)s_unitless; }
+  internal static std.UnitPtr* Unitless() { return (std.UnitPtr*)s_unitless; }
 
-  internal static std.wstring* sg(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Name)); }
+  internal static std.wstring* UnitName(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Name)); }
 
-  internal static std.wstring* sh(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+  internal static std.wstring* UnitAbbreviation(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
 
-  internal static std.wstring* si(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Plural)); }
+  internal static std.wstring* UnitPluralName(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Plural)); }
 
-  internal static std.DimensionPtr* sj(NativeUnit* u) { return ReturnDimension(Algebra.DimensionOf(Of(u))); }
+  internal static std.DimensionPtr* UnitDimension(NativeUnit* u) { return ReturnDimension(Algebra.DimensionOf(Of(u))); }
 
-  internal static std.UnitPtr* sk(NativeUnit* u) { return ReturnUnit(Algebra.Flatten(Of(u))); }
+  internal static std.UnitPtr* UnitFlatten(NativeUnit* u) { return ReturnUnit(Algebra.Flatten(Of(u))); }
 
-  internal static std.UnitPtr* sl(NativeUnit* u) { return ReturnUnit(Algebra.Reduce(Of(u))); }
+  internal static std.UnitPtr* UnitReduce(NativeUnit* u) { return ReturnUnit(Algebra.Reduce(Of(u))); }
 
-  internal static std.wstring* sm(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
+  internal static std.wstring* UnitToString(NativeUnit* u) { return ReturnText(Algebra.Text(Of(u), TextStyle.Abbreviation)); }
 
-  internal static bool sn(NativeUnit* u) { return !Of(u).IsCompound; }
+  internal static bool UnitIsAtomic(NativeUnit* u) { return !Of(u).IsCompound; }
 
-  internal static bool so(NativeUnit* u) { return Of(u).IsCompound; }
+  internal static bool UnitIsCompound(NativeUnit* u) { return Of(u).IsCompound; }
 
   /// <summary>IsSame: both expand to the same atomic units (m·m and m^2).</summary>
-  internal static bool sp(NativeUnit* u, std.UnitPtr* other) { return Algebra.Same(Of(u), UnitNode(other)); }
+  internal static bool UnitIsSame(NativeUnit* u, std.UnitPtr* other) { return Algebra.Same(Of(u), UnitNode(other)); }
 
-  internal static bool sq(std.UnitPtr* a, std.UnitPtr* b) { return Algebra.Equal(UnitNode(a), UnitNode(b)); }
+  internal static bool UnitEqual(std.UnitPtr* a, std.UnitPtr* b) { return Algebra.Equal(UnitNode(a), UnitNode(b)); }
 
-  internal static bool sr(std.UnitPtr* a, std.UnitPtr* b) { return !sq(a, b); }
+  internal static bool UnitNotEqual(std.UnitPtr* a, std.UnitPtr* b) { return !UnitEqual(a, b); }
 
-  internal static ulong zf(NativeUnit* u) { Node n = Of(u); return n.IsCompound ? (ulong)n.Terms.Length : 0; }
+  internal static ulong UnitDirectSubUnitCount(NativeUnit* u) { Node n = Of(u); return n.IsCompound ? (ulong)n.Terms.Length : 0; }
 
-  internal static ulong zg(NativeUnit* u) { return (ulong)Algebra.CountAll(Of(u)); }
+  internal static ulong UnitTotalSubUnitCount(NativeUnit* u) { return (ulong)Algebra.CountAll(Of(u)); }
 
   /// <summary>A named unit measuring a dimension.</summary>
   internal static std.UnitPtr* UnitNew(string name, string abbreviation, string plural, std.DimensionPtr* dimension)

@@ -504,7 +504,7 @@ namespace Common.Units.Managed
                     std.wstring* name;
                     string result;
                     {
-                        name = Module1.sg(Module1.NativeUnitOf(_guts));
+                        name = Module1.UnitName(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         GC.KeepAlive((object)this);
                         return result;
@@ -522,7 +522,7 @@ namespace Common.Units.Managed
                     std.wstring* abbreviation;
                     string result;
                     {
-                        abbreviation = Module1.sh(Module1.NativeUnitOf(_guts));
+                        abbreviation = Module1.UnitAbbreviation(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(abbreviation), Module1.TextLength(abbreviation));
                         GC.KeepAlive((object)this);
                         return result;
@@ -540,7 +540,7 @@ namespace Common.Units.Managed
                     std.wstring* pluralName;
                     string result;
                     {
-                        pluralName = Module1.si(Module1.NativeUnitOf(_guts));
+                        pluralName = Module1.UnitPluralName(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(pluralName), Module1.TextLength(pluralName));
                         GC.KeepAlive((object)this);
                         return result;
@@ -561,7 +561,7 @@ namespace Common.Units.Managed
                 {
                     Dimension result;
                     {
-                        result = new Dimension(Module1.sj(Module1.NativeUnitOf(_guts)));
+                        result = new Dimension(Module1.UnitDimension(Module1.NativeUnitOf(_guts)));
                         GC.KeepAlive((object)this);
                         return result;
                     }
@@ -584,7 +584,7 @@ namespace Common.Units.Managed
             Unit result;
             {
                 // New wrapper with its own 16-byte block; the caller owns and disposes it.
-                result = new Unit(Module1.sk(Module1.NativeUnitOf(_guts)));
+                result = new Unit(Module1.UnitFlatten(Module1.NativeUnitOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -594,7 +594,7 @@ namespace Common.Units.Managed
         {
             Unit result;
             {
-                result = new Unit(Module1.sl(Module1.NativeUnitOf(_guts)));
+                result = new Unit(Module1.UnitReduce(Module1.NativeUnitOf(_guts)));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -605,7 +605,7 @@ namespace Common.Units.Managed
             std.wstring* text;
             string result;
             {
-                text = Module1.sm(Module1.NativeUnitOf(_guts));
+                text = Module1.UnitToString(Module1.NativeUnitOf(_guts));
                 result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
                 GC.KeepAlive((object)this);
                 return result;
@@ -616,7 +616,7 @@ namespace Common.Units.Managed
         {
             uint result;
             {
-                result = (uint)Module1.zf(Module1.NativeUnitOf(_guts));
+                result = (uint)Module1.UnitDirectSubUnitCount(Module1.NativeUnitOf(_guts));
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -628,7 +628,7 @@ namespace Common.Units.Managed
             {
                 uint result;
                 {
-                    result = (uint)Module1.zg(Module1.NativeUnitOf(_guts));
+                    result = (uint)Module1.UnitTotalSubUnitCount(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -642,7 +642,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sn(Module1.NativeUnitOf(_guts));
+                    result = Module1.UnitIsAtomic(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -656,7 +656,7 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.so(Module1.NativeUnitOf(_guts));
+                    result = Module1.UnitIsCompound(Module1.NativeUnitOf(_guts));
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -669,7 +669,7 @@ namespace Common.Units.Managed
         {
             bool result;
             {
-                result = Module1.sq(_guts, other);
+                result = Module1.UnitEqual(_guts, other);
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -683,7 +683,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals((object)other, (object)null))
             {
                 std.UnitPtr* otherGuts = other._guts;
-                if (Module1.sq(_guts, otherGuts))
+                if (Module1.UnitEqual(_guts, otherGuts))
                 {
                     result = true;
                 }
@@ -699,7 +699,7 @@ namespace Common.Units.Managed
         {
             bool result;
             {
-                result = Module1.sr(_guts, other);
+                result = Module1.UnitNotEqual(_guts, other);
                 GC.KeepAlive((object)this);
                 return result;
             }
@@ -715,7 +715,7 @@ namespace Common.Units.Managed
 
             bool result;
             std.UnitPtr* otherGuts = other._guts;
-            result = Module1.sr(_guts, otherGuts);
+            result = Module1.UnitNotEqual(_guts, otherGuts);
             GC.KeepAlive((object)this);
             return result;
         }
@@ -731,7 +731,7 @@ namespace Common.Units.Managed
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
                     std.UnitPtr* otherGuts = other._guts;
-                    result = Module1.sp(Module1.NativeUnitOf(_guts), otherGuts);
+                    result = Module1.UnitIsSame(Module1.NativeUnitOf(_guts), otherGuts);
                     GC.KeepAlive((object)this);
                     return result;
                 }
@@ -751,7 +751,7 @@ namespace Common.Units.Managed
             {
                 std.UnitPtr* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.sq(other._guts, guts))
+                if (Module1.UnitEqual(other._guts, guts))
                 {
                     result = true;
                 }
@@ -838,7 +838,7 @@ namespace Common.Units.Managed
         /// Shared instance made at type initialization; disposing it affects every user of
         /// Unitless.
         /// </summary>
-        public static unsafe Unit Unitless = new Unit(Module1.ze());
+        public static unsafe Unit Unitless = new Unit(Module1.Unitless());
     }
 
     [Serializable]
