@@ -37,7 +37,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      return Module1.ux(lhs.manifest_np(), rhsPtr);
+      return Module1.Int64Equal(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(Int64Quantity lhs, Int64Quantity rhs)
@@ -45,7 +45,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      return Module1.ux(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.Int64Equal(lhs.manifest_np(), rhsPtr) == false;
     }
     /// <summary>
     /// Changes the left operand in place and returns it; aliases of it see the result.

@@ -18,10 +18,10 @@ namespace Common.Units.Managed
         /// Reads the 64-bit value from native memory; KeepAlive keeps the wrapper reachable during
         /// the read.
         /// </summary>
-        public  unsafe long Value  { get { long tmp = (*Module1.yi(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe long Value  { get { long tmp = (*Module1.Int64Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(Int64QuantityBase rhs) { bool tmp = Module1.ux(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(Int64QuantityBase rhs) { bool tmp = Module1.Int64Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats the number with valFmt, then adds a space and the unit text, for example "12 m".
@@ -39,7 +39,7 @@ namespace Common.Units.Managed
     {
       // Null gives false with no native call; otherwise native equality decides.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.ux(other._guts,_guts);
+        Module1.Int64Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }

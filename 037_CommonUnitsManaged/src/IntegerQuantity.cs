@@ -39,7 +39,7 @@ namespace Common.Units.Managed
       if ((object)lhs == null || (object)rhs == null)
         return (object)lhs == (object)rhs;
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      return Module1.um(lhs.manifest_np(), rhsPtr);
+      return Module1.Int32Equal(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(IntegerQuantity lhs, IntegerQuantity rhs)
@@ -47,7 +47,7 @@ namespace Common.Units.Managed
       if ((object)lhs == null || (object)rhs == null)
         return (object)lhs != (object)rhs;
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      return Module1.um(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.Int32Equal(lhs.manifest_np(), rhsPtr) == false;
     }
     /// <summary>
     /// The left operand is changed in place and returned, so any other reference to it sees the new

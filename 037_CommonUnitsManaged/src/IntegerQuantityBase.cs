@@ -18,10 +18,10 @@ namespace Common.Units.Managed
         /// Reads the value through native memory; KeepAlive stops the wrapper being collected
         /// during the read.
         /// </summary>
-        public  unsafe int Value  { get { int tmp = (*Module1.yl(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe int Value  { get { int tmp = (*Module1.Int32Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(IntegerQuantityBase rhs) { bool tmp = Module1.um(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(IntegerQuantityBase rhs) { bool tmp = Module1.Int32Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats only the number with valFmt, then appends a space and the unit's own text, for
@@ -41,7 +41,7 @@ namespace Common.Units.Managed
       // A null argument gives false without a native call; otherwise the native comparison
       // decides.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.um(other._guts,_guts);
+        Module1.Int32Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }

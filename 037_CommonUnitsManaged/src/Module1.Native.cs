@@ -284,8 +284,8 @@ internal static unsafe partial class Module1
   }
 
     // ---- Int64Quantity ----
-    internal static long* yi(units.NativeInt64* q) { return &q->value; }
-    internal static bool ux(units.NativeInt64* l, units.NativeInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static long* Int64Value(units.NativeInt64* q) { return &q->value; }
+    internal static bool Int64Equal(units.NativeInt64* l, units.NativeInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void uy(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void uz(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void va(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -294,8 +294,8 @@ internal static unsafe partial class Module1
     internal static void ww(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- IntegerQuantity ----
-    internal static int* yl(units.NativeInt32* q) { return &q->value; }
-    internal static bool um(units.NativeInt32* l, units.NativeInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static int* Int32Value(units.NativeInt32* q) { return &q->value; }
+    internal static bool Int32Equal(units.NativeInt32* l, units.NativeInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void un(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void uo(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void up(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -304,8 +304,8 @@ internal static unsafe partial class Module1
     internal static void wy(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt16Quantity ----
-    internal static ushort* yf(units.NativeUInt16* q) { return &q->value; }
-    internal static bool vj(units.NativeUInt16* l, units.NativeUInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static ushort* UInt16Value(units.NativeUInt16* q) { return &q->value; }
+    internal static bool UInt16Equal(units.NativeUInt16* l, units.NativeUInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void vk(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void vl(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void vm(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (ushort)(l->value + r->value); }
@@ -314,8 +314,8 @@ internal static unsafe partial class Module1
     internal static void wu(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UIntegerQuantity ----
-    internal static uint* yc(units.NativeUInt32* q) { return &q->value; }
-    internal static bool vu(units.NativeUInt32* l, units.NativeUInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static uint* UInt32Value(units.NativeUInt32* q) { return &q->value; }
+    internal static bool UInt32Equal(units.NativeUInt32* l, units.NativeUInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void vv(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void vw(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void vx(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -324,8 +324,8 @@ internal static unsafe partial class Module1
     internal static void ws(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt64Quantity ----
-    internal static ulong* xz(units.NativeUInt64* q) { return &q->value; }
-    internal static bool wf(units.NativeUInt64* l, units.NativeUInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static ulong* UInt64Value(units.NativeUInt64* q) { return &q->value; }
+    internal static bool UInt64Equal(units.NativeUInt64* l, units.NativeUInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void wg(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void wh(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void wi(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -334,8 +334,8 @@ internal static unsafe partial class Module1
     internal static void wq(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- FloatQuantity ----
-    internal static float* yu(units.NativeFloat* q) { return &q->value; }
-    internal static bool te(units.NativeFloat* l, units.NativeFloat* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static float* FloatValue(units.NativeFloat* q) { return &q->value; }
+    internal static bool FloatEqual(units.NativeFloat* l, units.NativeFloat* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void tf(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void tg(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void th(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -344,8 +344,8 @@ internal static unsafe partial class Module1
     internal static void xe(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- DoubleQuantity ----
-    internal static double* yr(units.NativeDouble* q) { return &q->value; }
-    internal static bool tq(units.NativeDouble* l, units.NativeDouble* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static double* DoubleValue(units.NativeDouble* q) { return &q->value; }
+    internal static bool DoubleEqual(units.NativeDouble* l, units.NativeDouble* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void tr(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void ts(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void tt(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
@@ -354,8 +354,8 @@ internal static unsafe partial class Module1
     internal static void xc(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- Int16Quantity ----
-    internal static short* yo(units.NativeInt16* q) { return &q->value; }
-    internal static bool ub(units.NativeInt16* l, units.NativeInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
+    internal static short* Int16Value(units.NativeInt16* q) { return &q->value; }
+    internal static bool Int16Equal(units.NativeInt16* l, units.NativeInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
     internal static void uc(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
     internal static void ud(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void ue(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }

@@ -873,7 +873,7 @@ namespace Common.Units.Managed
                     float value;
                     {
                         // Read through the native pointer on every get, not cached.
-                        value = *(Module1.yu(_guts));
+                        value = *(Module1.FloatValue(_guts));
                         GC.KeepAlive((object)this);
                         return value;
                     }
@@ -889,7 +889,7 @@ namespace Common.Units.Managed
             // false.
             bool result;
             units.NativeFloat* rhsGuts = rhs._guts;
-            result = Module1.te(_guts, rhsGuts);
+            result = Module1.FloatEqual(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
         }
@@ -918,7 +918,7 @@ namespace Common.Units.Managed
             {
                 units.NativeFloat* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.te(other._guts, guts))
+                if (Module1.FloatEqual(other._guts, guts))
                 {
                     result = true;
                 }
@@ -997,7 +997,7 @@ namespace Common.Units.Managed
                 return ReferenceEquals(lhs, rhs);
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            return Module1.te(lhs.manifest_np(), rhsGuts);
+            return Module1.FloatEqual(lhs.manifest_np(), rhsGuts);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1007,7 +1007,7 @@ namespace Common.Units.Managed
                 return !ReferenceEquals(lhs, rhs);
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            return !Module1.te(lhs.manifest_np(), rhsGuts);
+            return !Module1.FloatEqual(lhs.manifest_np(), rhsGuts);
         }
 
         /// <summary>
@@ -1102,7 +1102,7 @@ namespace Common.Units.Managed
                 {
                     double value;
                     {
-                        value = *(Module1.yr(_guts));
+                        value = *(Module1.DoubleValue(_guts));
                         GC.KeepAlive((object)this);
                         return value;
                     }
@@ -1117,7 +1117,7 @@ namespace Common.Units.Managed
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
             units.NativeDouble* rhsGuts = rhs._guts;
-            result = Module1.tq(_guts, rhsGuts);
+            result = Module1.DoubleEqual(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
         }
@@ -1144,7 +1144,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals((object)other, (object)null))
             {
                 units.NativeDouble* guts = _guts;
-                if (Module1.tq(other._guts, guts))
+                if (Module1.DoubleEqual(other._guts, guts))
                 {
                     result = true;
                 }
@@ -1222,7 +1222,7 @@ namespace Common.Units.Managed
                 return ReferenceEquals(lhs, rhs);
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            return Module1.tq(lhs.manifest_np(), rhsGuts);
+            return Module1.DoubleEqual(lhs.manifest_np(), rhsGuts);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1232,7 +1232,7 @@ namespace Common.Units.Managed
                 return !ReferenceEquals(lhs, rhs);
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            return !Module1.tq(lhs.manifest_np(), rhsGuts);
+            return !Module1.DoubleEqual(lhs.manifest_np(), rhsGuts);
         }
 
         /// <summary>
@@ -1329,7 +1329,7 @@ namespace Common.Units.Managed
                 {
                     short value;
                     {
-                        value = *(Module1.yo(_guts));
+                        value = *(Module1.Int16Value(_guts));
                         GC.KeepAlive((object)this);
                         return value;
                     }
@@ -1344,7 +1344,7 @@ namespace Common.Units.Managed
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
             units.NativeInt16* rhsGuts = rhs._guts;
-            result = Module1.ub(_guts, rhsGuts);
+            result = Module1.Int16Equal(_guts, rhsGuts);
             GC.KeepAlive((object)this);
             return result;
         }
@@ -1369,7 +1369,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals((object)other, (object)null))
             {
                 units.NativeInt16* guts = _guts;
-                if (Module1.ub(other._guts, guts))
+                if (Module1.Int16Equal(other._guts, guts))
                 {
                     result = true;
                 }
@@ -1447,7 +1447,7 @@ namespace Common.Units.Managed
                 return ReferenceEquals(lhs, rhs);
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            return Module1.ub(lhs.manifest_np(), rhsGuts);
+            return Module1.Int16Equal(lhs.manifest_np(), rhsGuts);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1457,7 +1457,7 @@ namespace Common.Units.Managed
                 return !ReferenceEquals(lhs, rhs);
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            return !Module1.ub(lhs.manifest_np(), rhsGuts);
+            return !Module1.Int16Equal(lhs.manifest_np(), rhsGuts);
         }
 
         /// <summary>

@@ -36,7 +36,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      return Module1.vj(lhs.manifest_np(), rhsPtr);
+      return Module1.UInt16Equal(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UInt16Quantity lhs, UInt16Quantity rhs)
@@ -44,7 +44,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      return Module1.vj(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.UInt16Equal(lhs.manifest_np(), rhsPtr) == false;
     }
     /// <summary>
     /// Changes the left operand in place and returns it; aliases see the result.

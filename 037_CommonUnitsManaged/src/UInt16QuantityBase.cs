@@ -17,10 +17,10 @@ namespace Common.Units.Managed
         /// <summary>
         /// Reads through native memory; KeepAlive stops collection during the read.
         /// </summary>
-        public  unsafe ushort Value  { get { ushort tmp = (*Module1.yf(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe ushort Value  { get { ushort tmp = (*Module1.UInt16Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(UInt16QuantityBase rhs) { bool tmp = Module1.vj(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(UInt16QuantityBase rhs) { bool tmp = Module1.UInt16Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats the number with valFmt and appends a space and the unit, for example "7 s".
@@ -38,7 +38,7 @@ namespace Common.Units.Managed
     {
       // Null returns false without a native call.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.vj(other._guts,_guts);
+        Module1.UInt16Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }

@@ -36,7 +36,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      return Module1.wf(lhs.manifest_np(), rhsPtr);
+      return Module1.UInt64Equal(lhs.manifest_np(), rhsPtr);
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UInt64Quantity lhs, UInt64Quantity rhs)
@@ -44,7 +44,7 @@ namespace Common.Units.Managed
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      return Module1.wf(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.UInt64Equal(lhs.manifest_np(), rhsPtr) == false;
     }
     /// <summary>
     /// The left operand is changed in place and returned; aliases see the change.

@@ -17,10 +17,10 @@ namespace Common.Units.Managed
         /// <summary>
         /// Reads native memory; KeepAlive keeps the wrapper reachable during the read.
         /// </summary>
-        public  unsafe ulong Value  { get { ulong tmp = (*Module1.xz(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe ulong Value  { get { ulong tmp = (*Module1.UInt64Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(UInt64QuantityBase rhs) { bool tmp = Module1.wf(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(UInt64QuantityBase rhs) { bool tmp = Module1.UInt64Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats the number with valFmt and adds a space and the unit, for example "9 m".
@@ -38,7 +38,7 @@ namespace Common.Units.Managed
     {
       // Null returns false with no native call.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.wf(other._guts,_guts);
+        Module1.UInt64Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }

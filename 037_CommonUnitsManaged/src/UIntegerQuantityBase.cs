@@ -17,10 +17,10 @@ namespace Common.Units.Managed
         /// <summary>
         /// Reads native memory; KeepAlive keeps the wrapper reachable during the read.
         /// </summary>
-        public  unsafe uint Value  { get { uint tmp = (*Module1.yc(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe uint Value  { get { uint tmp = (*Module1.UInt32Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(UIntegerQuantityBase rhs) { bool tmp = Module1.vu(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(UIntegerQuantityBase rhs) { bool tmp = Module1.UInt32Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats the number with valFmt and appends a space and the unit, for example "5 kg".
@@ -38,7 +38,7 @@ namespace Common.Units.Managed
     {
       // Null returns false with no native call.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.vu(other._guts,_guts);
+        Module1.UInt32Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }
