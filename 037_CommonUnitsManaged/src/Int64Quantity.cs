@@ -54,28 +54,28 @@ namespace Common.Units.Managed
     public static unsafe Int64Quantity op_MultiplicationAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.uy(lhs.manifest_np(), rhsPtr);
+      Module1.Int64MultiplyAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_DivisionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.uz(lhs.manifest_np(), rhsPtr);
+      Module1.Int64DivideAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_AdditionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.va(lhs.manifest_np(), rhsPtr);
+      Module1.Int64AddAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_SubtractionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
       units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.vb(lhs.manifest_np(), rhsPtr);
+      Module1.Int64SubtractAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
 

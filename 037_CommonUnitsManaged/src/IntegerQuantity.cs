@@ -57,28 +57,28 @@ namespace Common.Units.Managed
     public static unsafe IntegerQuantity op_MultiplicationAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.un(lhs.manifest_np(), rhsPtr);
+      Module1.Int32MultiplyAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_DivisionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.uo(lhs.manifest_np(), rhsPtr);
+      Module1.Int32DivideAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_AdditionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.up(lhs.manifest_np(), rhsPtr);
+      Module1.Int32AddAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_SubtractionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
       units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.uq(lhs.manifest_np(), rhsPtr);
+      Module1.Int32SubtractAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
 

@@ -286,79 +286,79 @@ internal static unsafe partial class Module1
     // ---- Int64Quantity ----
     internal static long* Int64Value(units.NativeInt64* q) { return &q->value; }
     internal static bool Int64Equal(units.NativeInt64* l, units.NativeInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void uy(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void uz(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void va(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void vb(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void Int64MultiplyAssign(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void Int64DivideAssign(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void Int64AddAssign(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void Int64SubtractAssign(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void wx(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void ww(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- IntegerQuantity ----
     internal static int* Int32Value(units.NativeInt32* q) { return &q->value; }
     internal static bool Int32Equal(units.NativeInt32* l, units.NativeInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void un(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void uo(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void up(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void uq(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void Int32MultiplyAssign(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void Int32DivideAssign(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void Int32AddAssign(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void Int32SubtractAssign(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void wz(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void wy(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt16Quantity ----
     internal static ushort* UInt16Value(units.NativeUInt16* q) { return &q->value; }
     internal static bool UInt16Equal(units.NativeUInt16* l, units.NativeUInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void vk(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void vl(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void vm(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (ushort)(l->value + r->value); }
-    internal static void vn(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (ushort)(l->value - r->value); }
+    internal static void UInt16MultiplyAssign(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void UInt16DivideAssign(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void UInt16AddAssign(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (ushort)(l->value + r->value); }
+    internal static void UInt16SubtractAssign(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (ushort)(l->value - r->value); }
     internal static void wv(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void wu(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UIntegerQuantity ----
     internal static uint* UInt32Value(units.NativeUInt32* q) { return &q->value; }
     internal static bool UInt32Equal(units.NativeUInt32* l, units.NativeUInt32* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void vv(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void vw(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void vx(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void vy(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void UInt32MultiplyAssign(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void UInt32DivideAssign(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void UInt32AddAssign(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void UInt32SubtractAssign(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void wt(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void ws(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt64Quantity ----
     internal static ulong* UInt64Value(units.NativeUInt64* q) { return &q->value; }
     internal static bool UInt64Equal(units.NativeUInt64* l, units.NativeUInt64* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void wg(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void wh(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void wi(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void wj(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void UInt64MultiplyAssign(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void UInt64DivideAssign(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void UInt64AddAssign(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void UInt64SubtractAssign(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void wr(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void wq(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- FloatQuantity ----
     internal static float* FloatValue(units.NativeFloat* q) { return &q->value; }
     internal static bool FloatEqual(units.NativeFloat* l, units.NativeFloat* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void tf(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void tg(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void th(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void ti(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void FloatMultiplyAssign(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void FloatDivideAssign(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void FloatAddAssign(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void FloatSubtractAssign(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void xf(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void xe(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- DoubleQuantity ----
     internal static double* DoubleValue(units.NativeDouble* q) { return &q->value; }
     internal static bool DoubleEqual(units.NativeDouble* l, units.NativeDouble* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void tr(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void ts(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void tt(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
-    internal static void tu(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
+    internal static void DoubleMultiplyAssign(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value * r->value; MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void DoubleDivideAssign(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void DoubleAddAssign(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
+    internal static void DoubleSubtractAssign(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
     internal static void xd(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void xc(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- Int16Quantity ----
     internal static short* Int16Value(units.NativeInt16* q) { return &q->value; }
     internal static bool Int16Equal(units.NativeInt16* l, units.NativeInt16* r) { return l->value == r->value && SameUnits(&l->unit, &r->unit); }
-    internal static void uc(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
-    internal static void ud(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
-    internal static void ue(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
-    internal static void uf(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
+    internal static void Int16MultiplyAssign(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value * r->value); MultiplyUnits(&l->unit, &r->unit, false); }
+    internal static void Int16DivideAssign(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
+    internal static void Int16AddAssign(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
+    internal static void Int16SubtractAssign(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
     internal static void xb(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
     internal static void xa(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}

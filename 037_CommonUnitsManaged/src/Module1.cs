@@ -1020,7 +1020,7 @@ namespace Common.Units.Managed
         {
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            Module1.tf(lhs.manifest_np(), rhsGuts);
+            Module1.FloatMultiplyAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1029,7 +1029,7 @@ namespace Common.Units.Managed
         {
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            Module1.tg(lhs.manifest_np(), rhsGuts);
+            Module1.FloatDivideAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1038,7 +1038,7 @@ namespace Common.Units.Managed
         {
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            Module1.th(lhs.manifest_np(), rhsGuts);
+            Module1.FloatAddAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1047,7 +1047,7 @@ namespace Common.Units.Managed
         {
             units.NativeFloat* rhsGuts = rhs.manifest_np();
 
-            Module1.ti(lhs.manifest_np(), rhsGuts);
+            Module1.FloatSubtractAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1244,7 +1244,7 @@ namespace Common.Units.Managed
         {
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            Module1.tr(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleMultiplyAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1253,7 +1253,7 @@ namespace Common.Units.Managed
         {
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            Module1.ts(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleDivideAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1262,7 +1262,7 @@ namespace Common.Units.Managed
         {
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            Module1.tt(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleAddAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1271,7 +1271,7 @@ namespace Common.Units.Managed
         {
             units.NativeDouble* rhsGuts = rhs.manifest_np();
 
-            Module1.tu(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleSubtractAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1469,7 +1469,7 @@ namespace Common.Units.Managed
         {
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            Module1.uc(lhs.manifest_np(), rhsGuts);
+            Module1.Int16MultiplyAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1478,7 +1478,7 @@ namespace Common.Units.Managed
         {
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            Module1.ud(lhs.manifest_np(), rhsGuts);
+            Module1.Int16DivideAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1487,7 +1487,7 @@ namespace Common.Units.Managed
         {
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            Module1.ue(lhs.manifest_np(), rhsGuts);
+            Module1.Int16AddAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 
@@ -1496,7 +1496,7 @@ namespace Common.Units.Managed
         {
             units.NativeInt16* rhsGuts = rhs.manifest_np();
 
-            Module1.uf(lhs.manifest_np(), rhsGuts);
+            Module1.Int16SubtractAssign(lhs.manifest_np(), rhsGuts);
             return lhs;
         }
 

@@ -53,21 +53,21 @@ namespace Common.Units.Managed
     public static unsafe UInt16Quantity op_MultiplicationAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.vk(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16MultiplyAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt16Quantity op_DivisionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.vl(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16DivideAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt16Quantity op_AdditionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.vm(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16AddAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     /// <summary>
@@ -77,7 +77,7 @@ namespace Common.Units.Managed
     public static unsafe UInt16Quantity op_SubtractionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
       units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.vn(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16SubtractAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
 

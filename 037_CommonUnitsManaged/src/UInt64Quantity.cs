@@ -53,21 +53,21 @@ namespace Common.Units.Managed
     public static unsafe UInt64Quantity op_MultiplicationAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.wg(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64MultiplyAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt64Quantity op_DivisionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.wh(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64DivideAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt64Quantity op_AdditionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.wi(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64AddAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     /// <summary>
@@ -77,7 +77,7 @@ namespace Common.Units.Managed
     public static unsafe UInt64Quantity op_SubtractionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
       units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.wj(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64SubtractAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
 

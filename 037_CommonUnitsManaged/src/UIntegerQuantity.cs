@@ -53,21 +53,21 @@ namespace Common.Units.Managed
     public static unsafe UIntegerQuantity op_MultiplicationAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.vv(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32MultiplyAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UIntegerQuantity op_DivisionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.vw(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32DivideAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     [SpecialName]
     public static unsafe UIntegerQuantity op_AdditionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.vx(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32AddAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
     /// <summary>
@@ -77,7 +77,7 @@ namespace Common.Units.Managed
     public static unsafe UIntegerQuantity op_SubtractionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
       units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.vy(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32SubtractAssign(lhs.manifest_np(), rhsPtr);
       return lhs;
     }
 
