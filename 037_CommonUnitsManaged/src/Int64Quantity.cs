@@ -16,7 +16,7 @@ namespace Common.Units.Managed
     /// </summary>
     public unsafe Int64Quantity ReduceUnits()
     {
-      Module1.wx(manifest_np());
+      Module1.Int64ReduceUnits(manifest_np());
       // Keeps the wrapper alive until the native call returns, so its native object is not
       // released early.
       GC.KeepAlive(this);
@@ -25,7 +25,7 @@ namespace Common.Units.Managed
 
     public unsafe Int64Quantity FlattenUnits()
     {
-      Module1.ww(manifest_np());
+      Module1.Int64FlattenUnits(manifest_np());
       GC.KeepAlive(this);
       return this;
     }

@@ -17,7 +17,7 @@ namespace Common.Units.Managed
     /// </summary>
     public unsafe IntegerQuantity ReduceUnits()
     {
-      Module1.wz(manifest_np());
+      Module1.Int32ReduceUnits(manifest_np());
       // Keeps this wrapper reachable until the native call returns, so finalization cannot release
       // the native object mid-call.
       GC.KeepAlive(this);
@@ -26,7 +26,7 @@ namespace Common.Units.Managed
 
     public unsafe IntegerQuantity FlattenUnits()
     {
-      Module1.wy(manifest_np());
+      Module1.Int32FlattenUnits(manifest_np());
       GC.KeepAlive(this);
       return this;
     }

@@ -290,8 +290,8 @@ internal static unsafe partial class Module1
     internal static void Int64DivideAssign(units.NativeInt64* l, units.NativeInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void Int64AddAssign(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void Int64SubtractAssign(units.NativeInt64* l, units.NativeInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void wx(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void ww(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void Int64ReduceUnits(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void Int64FlattenUnits(units.NativeInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- IntegerQuantity ----
     internal static int* Int32Value(units.NativeInt32* q) { return &q->value; }
@@ -300,8 +300,8 @@ internal static unsafe partial class Module1
     internal static void Int32DivideAssign(units.NativeInt32* l, units.NativeInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void Int32AddAssign(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void Int32SubtractAssign(units.NativeInt32* l, units.NativeInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void wz(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void wy(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void Int32ReduceUnits(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void Int32FlattenUnits(units.NativeInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt16Quantity ----
     internal static ushort* UInt16Value(units.NativeUInt16* q) { return &q->value; }
@@ -310,8 +310,8 @@ internal static unsafe partial class Module1
     internal static void UInt16DivideAssign(units.NativeUInt16* l, units.NativeUInt16* r) { l->value = (ushort)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void UInt16AddAssign(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (ushort)(l->value + r->value); }
     internal static void UInt16SubtractAssign(units.NativeUInt16* l, units.NativeUInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (ushort)(l->value - r->value); }
-    internal static void wv(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void wu(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void UInt16ReduceUnits(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void UInt16FlattenUnits(units.NativeUInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UIntegerQuantity ----
     internal static uint* UInt32Value(units.NativeUInt32* q) { return &q->value; }
@@ -320,8 +320,8 @@ internal static unsafe partial class Module1
     internal static void UInt32DivideAssign(units.NativeUInt32* l, units.NativeUInt32* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void UInt32AddAssign(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void UInt32SubtractAssign(units.NativeUInt32* l, units.NativeUInt32* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void wt(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void ws(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void UInt32ReduceUnits(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void UInt32FlattenUnits(units.NativeUInt32* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- UInt64Quantity ----
     internal static ulong* UInt64Value(units.NativeUInt64* q) { return &q->value; }
@@ -330,8 +330,8 @@ internal static unsafe partial class Module1
     internal static void UInt64DivideAssign(units.NativeUInt64* l, units.NativeUInt64* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void UInt64AddAssign(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void UInt64SubtractAssign(units.NativeUInt64* l, units.NativeUInt64* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void wr(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void wq(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void UInt64ReduceUnits(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void UInt64FlattenUnits(units.NativeUInt64* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- FloatQuantity ----
     internal static float* FloatValue(units.NativeFloat* q) { return &q->value; }
@@ -340,8 +340,8 @@ internal static unsafe partial class Module1
     internal static void FloatDivideAssign(units.NativeFloat* l, units.NativeFloat* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void FloatAddAssign(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void FloatSubtractAssign(units.NativeFloat* l, units.NativeFloat* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void xf(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xe(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void FloatReduceUnits(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void FloatFlattenUnits(units.NativeFloat* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- DoubleQuantity ----
     internal static double* DoubleValue(units.NativeDouble* q) { return &q->value; }
@@ -350,8 +350,8 @@ internal static unsafe partial class Module1
     internal static void DoubleDivideAssign(units.NativeDouble* l, units.NativeDouble* r) { l->value = l->value / r->value; MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void DoubleAddAssign(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = l->value + r->value; }
     internal static void DoubleSubtractAssign(units.NativeDouble* l, units.NativeDouble* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = l->value - r->value; }
-    internal static void xd(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xc(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
+    internal static void DoubleReduceUnits(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void DoubleFlattenUnits(units.NativeDouble* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }
 
     // ---- Int16Quantity ----
     internal static short* Int16Value(units.NativeInt16* q) { return &q->value; }
@@ -360,5 +360,5 @@ internal static unsafe partial class Module1
     internal static void Int16DivideAssign(units.NativeInt16* l, units.NativeInt16* r) { l->value = (short)(l->value / r->value); MultiplyUnits(&l->unit, &r->unit, true); }
     internal static void Int16AddAssign(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "add"); l->value = (short)(l->value + r->value); }
     internal static void Int16SubtractAssign(units.NativeInt16* l, units.NativeInt16* r) { RequireSameUnits(&l->unit, &r->unit, "subtract"); l->value = (short)(l->value - r->value); }
-    internal static void xb(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
-    internal static void xa(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}
+    internal static void Int16ReduceUnits(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Reduce(UnitNode(&q->unit))); }
+    internal static void Int16FlattenUnits(units.NativeInt16* q) { SetUnitNode(&q->unit, Algebra.Flatten(UnitNode(&q->unit))); }}

@@ -975,14 +975,14 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe FloatQuantity ReduceUnits()
         {
-            Module1.xf(manifest_np());
+            Module1.FloatReduceUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }
 
         public unsafe FloatQuantity FlattenUnits()
         {
-            Module1.xe(manifest_np());
+            Module1.FloatFlattenUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }
@@ -1200,14 +1200,14 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe DoubleQuantity ReduceUnits()
         {
-            Module1.xd(manifest_np());
+            Module1.DoubleReduceUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }
 
         public unsafe DoubleQuantity FlattenUnits()
         {
-            Module1.xc(manifest_np());
+            Module1.DoubleFlattenUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }
@@ -1425,14 +1425,14 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe Int16Quantity ReduceUnits()
         {
-            Module1.xb(manifest_np());
+            Module1.Int16ReduceUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }
 
         public unsafe Int16Quantity FlattenUnits()
         {
-            Module1.xa(manifest_np());
+            Module1.Int16FlattenUnits(manifest_np());
             GC.KeepAlive((object)this);
             return this;
         }

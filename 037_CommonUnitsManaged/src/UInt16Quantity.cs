@@ -16,7 +16,7 @@ namespace Common.Units.Managed
     /// </summary>
     public unsafe UInt16Quantity ReduceUnits()
     {
-      Module1.wv(manifest_np());
+      Module1.UInt16ReduceUnits(manifest_np());
       // Keeps the wrapper reachable until the native call returns.
       GC.KeepAlive(this);
       return this;
@@ -24,7 +24,7 @@ namespace Common.Units.Managed
 
     public unsafe UInt16Quantity FlattenUnits()
     {
-      Module1.wu(manifest_np());
+      Module1.UInt16FlattenUnits(manifest_np());
       GC.KeepAlive(this);
       return this;
     }

@@ -16,7 +16,7 @@ namespace Common.Units.Managed
     /// </summary>
     public unsafe UInt64Quantity ReduceUnits()
     {
-      Module1.wr(manifest_np());
+      Module1.UInt64ReduceUnits(manifest_np());
       // Keeps the wrapper alive until the native call has finished with its pointer.
       GC.KeepAlive(this);
       return this;
@@ -24,7 +24,7 @@ namespace Common.Units.Managed
 
     public unsafe UInt64Quantity FlattenUnits()
     {
-      Module1.wq(manifest_np());
+      Module1.UInt64FlattenUnits(manifest_np());
       GC.KeepAlive(this);
       return this;
     }

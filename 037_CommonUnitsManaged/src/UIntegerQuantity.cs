@@ -16,7 +16,7 @@ namespace Common.Units.Managed
     /// </summary>
     public unsafe UIntegerQuantity ReduceUnits()
     {
-      Module1.wt(manifest_np());
+      Module1.UInt32ReduceUnits(manifest_np());
       // Keeps the wrapper alive so the native pointer stays valid during the call.
       GC.KeepAlive(this);
       return this;
@@ -24,7 +24,7 @@ namespace Common.Units.Managed
 
     public unsafe UIntegerQuantity FlattenUnits()
     {
-      Module1.ws(manifest_np());
+      Module1.UInt32FlattenUnits(manifest_np());
       GC.KeepAlive(this);
       return this;
     }
