@@ -62,7 +62,7 @@ namespace Common.Units.Managed
     /// </summary>
     protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
-      if( disposing ) adt();
+      if( disposing ) DestroyNative();
     }
 
     public void Dispose()

@@ -65,7 +65,7 @@ namespace Common.Units.Managed
     /// </summary>
     protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
-      if( disposing ) ads();
+      if( disposing ) DestroyNative();
     }
 
     public void Dispose()

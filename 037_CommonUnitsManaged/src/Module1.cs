@@ -944,7 +944,7 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adp(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
         protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
         {
@@ -952,7 +952,7 @@ namespace Common.Units.Managed
             {
                 // destructor
                 {
-                    adp();
+                    DestroyNative();
                     return;
                 }
             }
@@ -1170,7 +1170,7 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adq(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
         protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
         {
@@ -1178,7 +1178,7 @@ namespace Common.Units.Managed
             {
                 // destructor
                 {
-                    adq();
+                    DestroyNative();
                     return;
                 }
             }
@@ -1395,7 +1395,7 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adr(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
         protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
         {
@@ -1403,7 +1403,7 @@ namespace Common.Units.Managed
             {
                 // destructor
                 {
-                    adr();
+                    DestroyNative();
                     return;
                 }
             }

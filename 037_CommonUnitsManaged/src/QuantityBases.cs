@@ -32,7 +32,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adt()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -67,7 +67,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void ads()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -102,7 +102,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adu()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -137,7 +137,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adv()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -172,7 +172,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adw()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -207,7 +207,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adp()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -242,7 +242,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adq()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);
@@ -277,7 +277,7 @@ namespace Common.Units.Managed
       return Value.GetHashCode();
     }
 
-    private unsafe void adr()
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
       Module1.ReleaseUnitPtr(&_guts->unit);

@@ -61,7 +61,7 @@ namespace Common.Units.Managed
     /// </summary>
     protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
-      if( disposing ) adw();
+      if( disposing ) DestroyNative();
     }
 
     public void Dispose()
