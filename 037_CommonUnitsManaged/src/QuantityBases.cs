@@ -22,16 +22,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -57,16 +57,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -92,16 +92,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -127,16 +127,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -162,16 +162,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -197,16 +197,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -232,16 +232,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
@@ -267,16 +267,16 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
     private unsafe void DestroyNative()
     {
       if (_guts == null) return;
