@@ -28,8 +28,8 @@ namespace Common.Units.Managed
     /// </summary>
     public virtual string ToString(string valFmt)
     {
-      long valTa = (this).Value;Unit unit=(this)._uWrap;
-      string tmp = valTa.ToString(valFmt) + " " + unit.ToString();
+      long value = (this).Value;Unit unit=(this)._uWrap;
+      string tmp = value.ToString(valFmt) + " " + unit.ToString();
       GC.KeepAlive(this);
       return tmp;
     }

@@ -29,8 +29,8 @@ namespace Common.Units.Managed
     /// </summary>
     public virtual string ToString(string valFmt)
     {
-      int valTa = (this).Value;Unit unit=(this)._uWrap;
-      string tmp = valTa.ToString(valFmt) + " " + unit.ToString();
+      int value = (this).Value;Unit unit=(this)._uWrap;
+      string tmp = value.ToString(valFmt) + " " + unit.ToString();
       GC.KeepAlive(this);
       return tmp;
     }

@@ -44,9 +44,9 @@ namespace msclr.interop
         /// when finalizing.
         /// </summary>
         [HandleProcessCorruptedStateExceptions]
-        protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -112,9 +112,9 @@ namespace msclr.interop
         /// memory.
         /// </summary>
         [HandleProcessCorruptedStateExceptions]
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -171,9 +171,9 @@ namespace msclr.interop
         /// Nothing happens on the finalizer path. The listed objects are managed and may already
         /// have been finalized.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -454,9 +454,9 @@ namespace Common.Units.Managed
         /// Native storage is released only on the disposing path. Dispose(false) does nothing, so a
         /// Dimension that is never disposed keeps its native block.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -810,9 +810,9 @@ namespace Common.Units.Managed
         /// <summary>
         /// Releases native storage only when disposing; Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -946,9 +946,9 @@ namespace Common.Units.Managed
         /// <summary>
         /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -1172,9 +1172,9 @@ namespace Common.Units.Managed
         /// <summary>
         /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -1397,9 +1397,9 @@ namespace Common.Units.Managed
         /// <summary>
         /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
