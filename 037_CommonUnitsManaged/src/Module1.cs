@@ -25,8 +25,8 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.FreeMarshalled((void*)_ptr);
-                GC.KeepAlive((object)this);
+                Module1.FreeMarshalled(_ptr);
+                GC.KeepAlive(this);
             }
         }
 
@@ -34,8 +34,8 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.FreeMarshalled((void*)_ptr);
-                GC.KeepAlive((object)this);
+                Module1.FreeMarshalled(_ptr);
+                GC.KeepAlive(this);
             }
         }
 
@@ -68,8 +68,8 @@ namespace msclr.interop
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         private unsafe sbyte* _ptr;
@@ -91,7 +91,7 @@ namespace msclr.interop
                 _ip = _mbstr;
                 *_to_object = (char*)_ip.ToPointer();
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -103,7 +103,7 @@ namespace msclr.interop
                 Marshal.FreeHGlobal(_ip);
             _ip = IntPtr.Zero;
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return;
         }
 
@@ -134,8 +134,8 @@ namespace msclr.interop
             // SuppressFinalize comes after Dispose(true), so if freeing throws, the finalizer path
             // is still pending.
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         private IntPtr _ip;
@@ -162,7 +162,7 @@ namespace msclr.interop
                     }
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -186,8 +186,8 @@ namespace msclr.interop
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         internal readonly LinkedList<object> _clean_up_list = new LinkedList<object>();
@@ -221,7 +221,7 @@ namespace Common.Units.Managed
                         result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         // KeepAlive keeps this reachable for as long as _guts is in use by the
                         // native calls above.
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -242,7 +242,7 @@ namespace Common.Units.Managed
             Dimension result;
             {
                 result = new Dimension(Module1.DimensionFlatten(Module1.NativeDimensionOf(_guts)));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -252,7 +252,7 @@ namespace Common.Units.Managed
             Dimension result;
             {
                 result = new Dimension(Module1.DimensionReduce(Module1.NativeDimensionOf(_guts)));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -264,7 +264,7 @@ namespace Common.Units.Managed
             {
                 text = Module1.DimensionToString(Module1.NativeDimensionOf(_guts));
                 result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -277,7 +277,7 @@ namespace Common.Units.Managed
                 bool result;
                 {
                     result = Module1.DimensionIsAtomic(Module1.NativeDimensionOf(_guts));
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -291,7 +291,7 @@ namespace Common.Units.Managed
                 bool result;
                 {
                     result = Module1.DimensionIsCompound(Module1.NativeDimensionOf(_guts));
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -304,7 +304,7 @@ namespace Common.Units.Managed
             bool result;
             {
                 result = Module1.DimensionEqual(_guts, other);
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -316,7 +316,7 @@ namespace Common.Units.Managed
             // A null other gives false without a native call, so op_Equality and op_Inequality
             // stay opposite for null.
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 std.DimensionPtr* otherGuts = other._guts;
                 if (Module1.DimensionEqual(_guts, otherGuts))
@@ -325,7 +325,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -336,7 +336,7 @@ namespace Common.Units.Managed
             bool result;
             {
                 result = Module1.DimensionNotEqual(_guts, other);
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -346,13 +346,13 @@ namespace Common.Units.Managed
         public unsafe bool op_Inequality(Dimension other)
         {
             // A null other gives true, mirroring op_Equality's false.
-            if (ReferenceEquals((object)other, (object)null))
+            if (ReferenceEquals(other, null))
                 return true;
 
             bool result;
             std.DimensionPtr* otherGuts = other._guts;
             result = Module1.DimensionNotEqual(_guts, otherGuts);
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -368,7 +368,7 @@ namespace Common.Units.Managed
                     // NullReferenceException.
                     std.DimensionPtr* otherGuts = other._guts;
                     result = Module1.DimensionIsSame(Module1.NativeDimensionOf(_guts), otherGuts);
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -386,7 +386,7 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Dimension other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 // Here other's pointer goes first and this one second, the reverse of op_Equality.
                 std.DimensionPtr* guts = _guts;
@@ -396,7 +396,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -441,11 +441,11 @@ namespace Common.Units.Managed
                 if (guts != null)
                 {
                     Module1.ReleaseDimensionPtr(guts);
-                    Module1.delete((void*)guts, 16);
+                    Module1.delete(guts, 16);
                     _guts = null;
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -472,8 +472,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         private unsafe std.DimensionPtr* _guts;
@@ -506,7 +506,7 @@ namespace Common.Units.Managed
                     {
                         name = Module1.UnitName(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -524,7 +524,7 @@ namespace Common.Units.Managed
                     {
                         abbreviation = Module1.UnitAbbreviation(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(abbreviation), Module1.TextLength(abbreviation));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -542,7 +542,7 @@ namespace Common.Units.Managed
                     {
                         pluralName = Module1.UnitPluralName(Module1.NativeUnitOf(_guts));
                         result = Module1.NewString(Module1.TextChars(pluralName), Module1.TextLength(pluralName));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -562,7 +562,7 @@ namespace Common.Units.Managed
                     Dimension result;
                     {
                         result = new Dimension(Module1.UnitDimension(Module1.NativeUnitOf(_guts)));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -585,7 +585,7 @@ namespace Common.Units.Managed
             {
                 // New wrapper with its own 16-byte block; the caller owns and disposes it.
                 result = new Unit(Module1.UnitFlatten(Module1.NativeUnitOf(_guts)));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -595,7 +595,7 @@ namespace Common.Units.Managed
             Unit result;
             {
                 result = new Unit(Module1.UnitReduce(Module1.NativeUnitOf(_guts)));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -607,7 +607,7 @@ namespace Common.Units.Managed
             {
                 text = Module1.UnitToString(Module1.NativeUnitOf(_guts));
                 result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -617,7 +617,7 @@ namespace Common.Units.Managed
             uint result;
             {
                 result = (uint)Module1.UnitDirectSubUnitCount(Module1.NativeUnitOf(_guts));
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -629,7 +629,7 @@ namespace Common.Units.Managed
                 uint result;
                 {
                     result = (uint)Module1.UnitTotalSubUnitCount(Module1.NativeUnitOf(_guts));
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -643,7 +643,7 @@ namespace Common.Units.Managed
                 bool result;
                 {
                     result = Module1.UnitIsAtomic(Module1.NativeUnitOf(_guts));
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -657,7 +657,7 @@ namespace Common.Units.Managed
                 bool result;
                 {
                     result = Module1.UnitIsCompound(Module1.NativeUnitOf(_guts));
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -670,7 +670,7 @@ namespace Common.Units.Managed
             bool result;
             {
                 result = Module1.UnitEqual(_guts, other);
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -680,7 +680,7 @@ namespace Common.Units.Managed
         public unsafe bool op_Equality(Unit other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 std.UnitPtr* otherGuts = other._guts;
                 if (Module1.UnitEqual(_guts, otherGuts))
@@ -689,7 +689,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -700,7 +700,7 @@ namespace Common.Units.Managed
             bool result;
             {
                 result = Module1.UnitNotEqual(_guts, other);
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -710,13 +710,13 @@ namespace Common.Units.Managed
         public unsafe bool op_Inequality(Unit other)
         {
             // A null other gives true without a native call, opposite to op_Equality's false.
-            if (ReferenceEquals((object)other, (object)null))
+            if (ReferenceEquals(other, null))
                 return true;
 
             bool result;
             std.UnitPtr* otherGuts = other._guts;
             result = Module1.UnitNotEqual(_guts, otherGuts);
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -732,7 +732,7 @@ namespace Common.Units.Managed
                     // NullReferenceException.
                     std.UnitPtr* otherGuts = other._guts;
                     result = Module1.UnitIsSame(Module1.NativeUnitOf(_guts), otherGuts);
-                    GC.KeepAlive((object)this);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -747,7 +747,7 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Unit other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 std.UnitPtr* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
@@ -757,7 +757,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -798,11 +798,11 @@ namespace Common.Units.Managed
                 if (guts != null)
                 {
                     Module1.ReleaseUnitPtr(guts);
-                    Module1.delete((void*)guts, 16);
+                    Module1.delete(guts, 16);
                     _guts = null;
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -825,8 +825,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         /// <summary>
@@ -874,7 +874,7 @@ namespace Common.Units.Managed
                     {
                         // Read through the native pointer on every get, not cached.
                         value = *(Module1.FloatValue(_guts));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -890,7 +890,7 @@ namespace Common.Units.Managed
             bool result;
             units.NativeFloat* rhsGuts = rhs._guts;
             result = Module1.FloatEqual(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -905,7 +905,7 @@ namespace Common.Units.Managed
                 // gives "2.50" under a culture with a point and "2,50" under one with a comma,
                 // followed by one space and the unit's text. A null _uWrap throws here.
                 result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -914,7 +914,7 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(FloatQuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 units.NativeFloat* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
@@ -924,7 +924,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -961,8 +961,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -976,14 +976,14 @@ namespace Common.Units.Managed
         public unsafe FloatQuantity ReduceUnits()
         {
             Module1.FloatReduceUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe FloatQuantity FlattenUnits()
         {
             Module1.FloatFlattenUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
@@ -1103,7 +1103,7 @@ namespace Common.Units.Managed
                     double value;
                     {
                         value = *(Module1.DoubleValue(_guts));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -1118,7 +1118,7 @@ namespace Common.Units.Managed
             bool result;
             units.NativeDouble* rhsGuts = rhs._guts;
             result = Module1.DoubleEqual(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1132,7 +1132,7 @@ namespace Common.Units.Managed
                 // double.ToString(string) uses the current culture, so the decimal separator
                 // varies. A space and the unit's text follow.
                 result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -1141,7 +1141,7 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(DoubleQuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 units.NativeDouble* guts = _guts;
                 if (Module1.DoubleEqual(other._guts, guts))
@@ -1150,7 +1150,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1187,8 +1187,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -1201,14 +1201,14 @@ namespace Common.Units.Managed
         public unsafe DoubleQuantity ReduceUnits()
         {
             Module1.DoubleReduceUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe DoubleQuantity FlattenUnits()
         {
             Module1.DoubleFlattenUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
@@ -1330,7 +1330,7 @@ namespace Common.Units.Managed
                     short value;
                     {
                         value = *(Module1.Int16Value(_guts));
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -1345,7 +1345,7 @@ namespace Common.Units.Managed
             bool result;
             units.NativeInt16* rhsGuts = rhs._guts;
             result = Module1.Int16Equal(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1357,7 +1357,7 @@ namespace Common.Units.Managed
                 Unit unit = _uWrap;
                 string separator = " ";
                 result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -1366,7 +1366,7 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Int16QuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 units.NativeInt16* guts = _guts;
                 if (Module1.Int16Equal(other._guts, guts))
@@ -1375,7 +1375,7 @@ namespace Common.Units.Managed
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1412,8 +1412,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -1426,14 +1426,14 @@ namespace Common.Units.Managed
         public unsafe Int16Quantity ReduceUnits()
         {
             Module1.Int16ReduceUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe Int16Quantity FlattenUnits()
         {
             Module1.Int16FlattenUnits(manifest_np());
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return this;
         }
 
