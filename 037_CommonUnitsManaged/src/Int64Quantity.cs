@@ -36,16 +36,14 @@ namespace Common.Units.Managed
       // A null operand compares equal only to another null; otherwise both native objects are compared.
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      return Module1.Int64Equal(lhs.manifest_np(), rhsPtr);
+      return Module1.Int64Equal(lhs.manifest_np(), rhs.manifest_np());
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(Int64Quantity lhs, Int64Quantity rhs)
     {
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      return Module1.Int64Equal(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.Int64Equal(lhs.manifest_np(), rhs.manifest_np()) == false;
     }
     /// <summary>
     /// Changes the left operand in place and returns it; aliases of it see the result.
@@ -53,29 +51,25 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe Int64Quantity op_MultiplicationAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.Int64MultiplyAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int64MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_DivisionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.Int64DivideAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int64DivideAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_AdditionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.Int64AddAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int64AddAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe Int64Quantity op_SubtractionAssignment(Int64Quantity lhs, Int64Quantity rhs)
     {
-      units.NativeInt64* rhsPtr = rhs.manifest_np();
-      Module1.Int64SubtractAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int64SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
 

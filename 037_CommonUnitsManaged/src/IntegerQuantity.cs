@@ -38,16 +38,14 @@ namespace Common.Units.Managed
       // unequal.
       if ((object)lhs == null || (object)rhs == null)
         return (object)lhs == (object)rhs;
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      return Module1.Int32Equal(lhs.manifest_np(), rhsPtr);
+      return Module1.Int32Equal(lhs.manifest_np(), rhs.manifest_np());
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(IntegerQuantity lhs, IntegerQuantity rhs)
     {
       if ((object)lhs == null || (object)rhs == null)
         return (object)lhs != (object)rhs;
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      return Module1.Int32Equal(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.Int32Equal(lhs.manifest_np(), rhs.manifest_np()) == false;
     }
     /// <summary>
     /// The left operand is changed in place and returned, so any other reference to it sees the new
@@ -56,29 +54,25 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe IntegerQuantity op_MultiplicationAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.Int32MultiplyAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int32MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_DivisionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.Int32DivideAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int32DivideAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_AdditionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.Int32AddAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int32AddAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe IntegerQuantity op_SubtractionAssignment(IntegerQuantity lhs, IntegerQuantity rhs)
     {
-      units.NativeInt32* rhsPtr = rhs.manifest_np();
-      Module1.Int32SubtractAssign(lhs.manifest_np(), rhsPtr);
+      Module1.Int32SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
 

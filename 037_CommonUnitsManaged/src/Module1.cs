@@ -318,8 +318,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                std.DimensionPtr* otherGuts = other._guts;
-                if (Module1.DimensionEqual(_guts, otherGuts))
+                if (Module1.DimensionEqual(_guts, other._guts))
                 {
                     result = true;
                 }
@@ -350,8 +349,7 @@ namespace Common.Units.Managed
                 return true;
 
             bool result;
-            std.DimensionPtr* otherGuts = other._guts;
-            result = Module1.DimensionNotEqual(_guts, otherGuts);
+            result = Module1.DimensionNotEqual(_guts, other._guts);
             GC.KeepAlive(this);
             return result;
         }
@@ -366,8 +364,7 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.DimensionPtr* otherGuts = other._guts;
-                    result = Module1.DimensionIsSame(Module1.NativeDimensionOf(_guts), otherGuts);
+                    result = Module1.DimensionIsSame(Module1.NativeDimensionOf(_guts), other._guts);
                     GC.KeepAlive(this);
                     return result;
                 }
@@ -389,8 +386,7 @@ namespace Common.Units.Managed
             if (!ReferenceEquals(other, null))
             {
                 // Here other's pointer goes first and this one second, the reverse of op_Equality.
-                std.DimensionPtr* guts = _guts;
-                if (Module1.DimensionEqual(other._guts, guts))
+                if (Module1.DimensionEqual(other._guts, _guts))
                 {
                     result = true;
                 }
@@ -682,8 +678,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                std.UnitPtr* otherGuts = other._guts;
-                if (Module1.UnitEqual(_guts, otherGuts))
+                if (Module1.UnitEqual(_guts, other._guts))
                 {
                     result = true;
                 }
@@ -714,8 +709,7 @@ namespace Common.Units.Managed
                 return true;
 
             bool result;
-            std.UnitPtr* otherGuts = other._guts;
-            result = Module1.UnitNotEqual(_guts, otherGuts);
+            result = Module1.UnitNotEqual(_guts, other._guts);
             GC.KeepAlive(this);
             return result;
         }
@@ -730,8 +724,7 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.UnitPtr* otherGuts = other._guts;
-                    result = Module1.UnitIsSame(Module1.NativeUnitOf(_guts), otherGuts);
+                    result = Module1.UnitIsSame(Module1.NativeUnitOf(_guts), other._guts);
                     GC.KeepAlive(this);
                     return result;
                 }
@@ -749,9 +742,8 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                std.UnitPtr* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.UnitEqual(other._guts, guts))
+                if (Module1.UnitEqual(other._guts, _guts))
                 {
                     result = true;
                 }
@@ -888,8 +880,7 @@ namespace Common.Units.Managed
             // rhs is not checked for null, so a null rhs throws, unlike Equals, which returns
             // false.
             bool result;
-            units.NativeFloat* rhsGuts = rhs._guts;
-            result = Module1.FloatEqual(_guts, rhsGuts);
+            result = Module1.FloatEqual(_guts, rhs._guts);
             GC.KeepAlive(this);
             return result;
         }
@@ -916,9 +907,8 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                units.NativeFloat* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.FloatEqual(other._guts, guts))
+                if (Module1.FloatEqual(other._guts, _guts))
                 {
                     result = true;
                 }
@@ -995,9 +985,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            return Module1.FloatEqual(lhs.manifest_np(), rhsGuts);
+            return Module1.FloatEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1005,9 +993,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            return !Module1.FloatEqual(lhs.manifest_np(), rhsGuts);
+            return !Module1.FloatEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1018,36 +1004,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_MultiplicationAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            Module1.FloatMultiplyAssign(lhs.manifest_np(), rhsGuts);
+            Module1.FloatMultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_DivisionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            Module1.FloatDivideAssign(lhs.manifest_np(), rhsGuts);
+            Module1.FloatDivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_AdditionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            Module1.FloatAddAssign(lhs.manifest_np(), rhsGuts);
+            Module1.FloatAddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_SubtractionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.NativeFloat* rhsGuts = rhs.manifest_np();
-
-            Module1.FloatSubtractAssign(lhs.manifest_np(), rhsGuts);
+            Module1.FloatSubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
@@ -1116,8 +1094,7 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.NativeDouble* rhsGuts = rhs._guts;
-            result = Module1.DoubleEqual(_guts, rhsGuts);
+            result = Module1.DoubleEqual(_guts, rhs._guts);
             GC.KeepAlive(this);
             return result;
         }
@@ -1143,8 +1120,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                units.NativeDouble* guts = _guts;
-                if (Module1.DoubleEqual(other._guts, guts))
+                if (Module1.DoubleEqual(other._guts, _guts))
                 {
                     result = true;
                 }
@@ -1220,9 +1196,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            return Module1.DoubleEqual(lhs.manifest_np(), rhsGuts);
+            return Module1.DoubleEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1230,9 +1204,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            return !Module1.DoubleEqual(lhs.manifest_np(), rhsGuts);
+            return !Module1.DoubleEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1242,36 +1214,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_MultiplicationAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            Module1.DoubleMultiplyAssign(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleMultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_DivisionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            Module1.DoubleDivideAssign(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleDivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_AdditionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            Module1.DoubleAddAssign(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleAddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_SubtractionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.NativeDouble* rhsGuts = rhs.manifest_np();
-
-            Module1.DoubleSubtractAssign(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleSubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
@@ -1343,8 +1307,7 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.NativeInt16* rhsGuts = rhs._guts;
-            result = Module1.Int16Equal(_guts, rhsGuts);
+            result = Module1.Int16Equal(_guts, rhs._guts);
             GC.KeepAlive(this);
             return result;
         }
@@ -1368,8 +1331,7 @@ namespace Common.Units.Managed
             bool result = false;
             if (!ReferenceEquals(other, null))
             {
-                units.NativeInt16* guts = _guts;
-                if (Module1.Int16Equal(other._guts, guts))
+                if (Module1.Int16Equal(other._guts, _guts))
                 {
                     result = true;
                 }
@@ -1445,9 +1407,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            return Module1.Int16Equal(lhs.manifest_np(), rhsGuts);
+            return Module1.Int16Equal(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1455,9 +1415,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            return !Module1.Int16Equal(lhs.manifest_np(), rhsGuts);
+            return !Module1.Int16Equal(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1467,36 +1425,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_MultiplicationAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            Module1.Int16MultiplyAssign(lhs.manifest_np(), rhsGuts);
+            Module1.Int16MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_DivisionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            Module1.Int16DivideAssign(lhs.manifest_np(), rhsGuts);
+            Module1.Int16DivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_AdditionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            Module1.Int16AddAssign(lhs.manifest_np(), rhsGuts);
+            Module1.Int16AddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_SubtractionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.NativeInt16* rhsGuts = rhs.manifest_np();
-
-            Module1.Int16SubtractAssign(lhs.manifest_np(), rhsGuts);
+            Module1.Int16SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 

@@ -35,16 +35,14 @@ namespace Common.Units.Managed
       // A null operand compares equal only to another null.
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      return Module1.UInt16Equal(lhs.manifest_np(), rhsPtr);
+      return Module1.UInt16Equal(lhs.manifest_np(), rhs.manifest_np());
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UInt16Quantity lhs, UInt16Quantity rhs)
     {
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      return Module1.UInt16Equal(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.UInt16Equal(lhs.manifest_np(), rhs.manifest_np()) == false;
     }
     /// <summary>
     /// Changes the left operand in place and returns it; aliases see the result.
@@ -52,22 +50,19 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UInt16Quantity op_MultiplicationAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.UInt16MultiplyAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt16Quantity op_DivisionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.UInt16DivideAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16DivideAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt16Quantity op_AdditionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.UInt16AddAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16AddAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     /// <summary>
@@ -76,8 +71,7 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UInt16Quantity op_SubtractionAssignment(UInt16Quantity lhs, UInt16Quantity rhs)
     {
-      units.NativeUInt16* rhsPtr = rhs.manifest_np();
-      Module1.UInt16SubtractAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt16SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
 

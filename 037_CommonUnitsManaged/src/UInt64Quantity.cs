@@ -35,16 +35,14 @@ namespace Common.Units.Managed
       // A null operand compares equal only to another null.
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      return Module1.UInt64Equal(lhs.manifest_np(), rhsPtr);
+      return Module1.UInt64Equal(lhs.manifest_np(), rhs.manifest_np());
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UInt64Quantity lhs, UInt64Quantity rhs)
     {
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      return Module1.UInt64Equal(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.UInt64Equal(lhs.manifest_np(), rhs.manifest_np()) == false;
     }
     /// <summary>
     /// The left operand is changed in place and returned; aliases see the change.
@@ -52,22 +50,19 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UInt64Quantity op_MultiplicationAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.UInt64MultiplyAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt64Quantity op_DivisionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.UInt64DivideAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64DivideAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UInt64Quantity op_AdditionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.UInt64AddAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64AddAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     /// <summary>
@@ -76,8 +71,7 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UInt64Quantity op_SubtractionAssignment(UInt64Quantity lhs, UInt64Quantity rhs)
     {
-      units.NativeUInt64* rhsPtr = rhs.manifest_np();
-      Module1.UInt64SubtractAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt64SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
 

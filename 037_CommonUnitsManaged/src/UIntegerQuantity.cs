@@ -35,16 +35,14 @@ namespace Common.Units.Managed
       // A null operand compares equal only to another null.
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return ReferenceEquals(lhs, rhs);
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      return Module1.UInt32Equal(lhs.manifest_np(), rhsPtr);
+      return Module1.UInt32Equal(lhs.manifest_np(), rhs.manifest_np());
     }
     [return: MarshalAs(UnmanagedType.U1)]
     public static unsafe bool operator !=(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
       if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
         return !ReferenceEquals(lhs, rhs);
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      return Module1.UInt32Equal(lhs.manifest_np(), rhsPtr) == false;
+      return Module1.UInt32Equal(lhs.manifest_np(), rhs.manifest_np()) == false;
     }
     /// <summary>
     /// Changes the left operand in place and returns it; other references see the change.
@@ -52,22 +50,19 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UIntegerQuantity op_MultiplicationAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.UInt32MultiplyAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UIntegerQuantity op_DivisionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.UInt32DivideAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32DivideAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     [SpecialName]
     public static unsafe UIntegerQuantity op_AdditionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.UInt32AddAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32AddAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
     /// <summary>
@@ -76,8 +71,7 @@ namespace Common.Units.Managed
     [SpecialName]
     public static unsafe UIntegerQuantity op_SubtractionAssignment(UIntegerQuantity lhs, UIntegerQuantity rhs)
     {
-      units.NativeUInt32* rhsPtr = rhs.manifest_np();
-      Module1.UInt32SubtractAssign(lhs.manifest_np(), rhsPtr);
+      Module1.UInt32SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
       return lhs;
     }
 
