@@ -891,11 +891,10 @@ namespace Common.Units.Managed
             {
                 float value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
                 // float.ToString(string) uses the current culture. For example, 2.5 with "F2"
                 // gives "2.50" under a culture with a point and "2,50" under one with a comma,
                 // followed by one space and the unit's text. A null _uWrap throws here.
-                result = value.ToString(valFmt) + separator + unit.ToString();
+                result = value.ToString(valFmt) + " " + unit.ToString();
                 GC.KeepAlive(this);
                 return result;
             }
@@ -1105,10 +1104,9 @@ namespace Common.Units.Managed
             {
                 double value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
                 // double.ToString(string) uses the current culture, so the decimal separator
                 // varies. A space and the unit's text follow.
-                result = value.ToString(valFmt) + separator + unit.ToString();
+                result = value.ToString(valFmt) + " " + unit.ToString();
                 GC.KeepAlive(this);
                 return result;
             }
@@ -1318,8 +1316,7 @@ namespace Common.Units.Managed
             {
                 short value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
-                result = value.ToString(valFmt) + separator + unit.ToString();
+                result = value.ToString(valFmt) + " " + unit.ToString();
                 GC.KeepAlive(this);
                 return result;
             }
