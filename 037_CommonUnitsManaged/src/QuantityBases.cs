@@ -22,20 +22,20 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adt()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeInt64));
       _guts = null;
     }
@@ -57,20 +57,20 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void ads()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeInt32));
       _guts = null;
     }
@@ -92,20 +92,20 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adu()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt16));
       _guts = null;
     }
@@ -127,20 +127,20 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adv()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt32));
       _guts = null;
     }
@@ -162,20 +162,20 @@ namespace Common.Units.Managed
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adw()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
+      Module1.ReleaseUnitPtr(&_guts->unit);
       Module1.delete(_guts, (ulong)sizeof(units.NativeUInt64));
       _guts = null;
     }
@@ -190,28 +190,28 @@ namespace Common.Units.Managed
     public unsafe FloatQuantityBase(float value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.am*)Module1.NativeNew((ulong)sizeof(units.am));
+      _guts = (units.NativeFloat*)Module1.NativeNew((ulong)sizeof(units.NativeFloat));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adp()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.am));
+      Module1.ReleaseUnitPtr(&_guts->unit);
+      Module1.delete(_guts, (ulong)sizeof(units.NativeFloat));
       _guts = null;
     }
   }
@@ -225,28 +225,28 @@ namespace Common.Units.Managed
     public unsafe DoubleQuantityBase(double value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.an*)Module1.NativeNew((ulong)sizeof(units.an));
+      _guts = (units.NativeDouble*)Module1.NativeNew((ulong)sizeof(units.NativeDouble));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adq()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.an));
+      Module1.ReleaseUnitPtr(&_guts->unit);
+      Module1.delete(_guts, (ulong)sizeof(units.NativeDouble));
       _guts = null;
     }
   }
@@ -260,28 +260,28 @@ namespace Common.Units.Managed
     public unsafe Int16QuantityBase(short value, Unit unit)
     {
       if (ReferenceEquals(unit, null)) throw new ArgumentNullException("unit");
-      _guts = (units.ao*)Module1.NativeNew((ulong)sizeof(units.ao));
+      _guts = (units.NativeInt16*)Module1.NativeNew((ulong)sizeof(units.NativeInt16));
       _guts->value = value;
       Module1.InitUnitSlot(&_guts->unit, unit.manifest());
       GC.KeepAlive(unit);
       _uWrap = new Unit(&_guts->unit);
     }
 
-    /// <summary>
-    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
-    /// keeps its own hold, so a reference to it stays usable.
-    /// </summary>
     /// <summary>Quantities equal under Equals have equal values, so the value alone gives the hash.</summary>
     public override int GetHashCode()
     {
       return Value.GetHashCode();
     }
 
-    private unsafe void adr()
+    /// <summary>
+    /// Frees the native value and drops this quantity's hold on its unit slot; the Unit wrapper
+    /// keeps its own hold, so a reference to it stays usable.
+    /// </summary>
+    private unsafe void DestroyNative()
     {
       if (_guts == null) return;
-      Module1.xr(&_guts->unit);
-      Module1.delete(_guts, (ulong)sizeof(units.ao));
+      Module1.ReleaseUnitPtr(&_guts->unit);
+      Module1.delete(_guts, (ulong)sizeof(units.NativeInt16));
       _guts = null;
     }
   }

@@ -17,18 +17,18 @@ namespace Common.Units.Managed
         /// <summary>
         /// Reads through native memory; KeepAlive stops collection during the read.
         /// </summary>
-        public  unsafe ushort Value  { get { ushort tmp = (*Module1.yf(_guts)); GC.KeepAlive(this); return tmp; } }
+        public  unsafe ushort Value  { get { ushort tmp = (*Module1.UInt16Value(_guts)); GC.KeepAlive(this); return tmp; } }
     [SpecialName]
     [return: MarshalAs(UnmanagedType.U1)]
-    public  unsafe bool op_Equality(UInt16QuantityBase rhs) { bool tmp = Module1.vj(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
+    public  unsafe bool op_Equality(UInt16QuantityBase rhs) { bool tmp = Module1.UInt16Equal(_guts,rhs._guts); GC.KeepAlive(this); return tmp; }
     
     /// <summary>
     /// Formats the number with valFmt and appends a space and the unit, for example "7 s".
     /// </summary>
     public virtual string ToString(string valFmt)
     {
-      ushort valTa = (this).Value;Unit unit=(this)._uWrap;
-      string tmp = valTa.ToString(valFmt) + " " + unit.ToString();
+      ushort value = (this).Value;Unit unit=(this)._uWrap;
+      string tmp = value.ToString(valFmt) + " " + unit.ToString();
       GC.KeepAlive(this);
       return tmp;
     }
@@ -38,7 +38,7 @@ namespace Common.Units.Managed
     {
       // Null returns false without a native call.
       bool tmp = (ReferenceEquals(other,null) == false) &&
-        Module1.vj(other._guts,_guts);
+        Module1.UInt16Equal(other._guts,_guts);
       GC.KeepAlive(this);
       return tmp;
     }
@@ -61,7 +61,7 @@ namespace Common.Units.Managed
     /// </summary>
     protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
     {
-      if( disposing ) adu();
+      if( disposing ) DestroyNative();
     }
 
     public void Dispose()

@@ -25,8 +25,8 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.zi((void*)_ptr);
-                GC.KeepAlive((object)this);
+                Module1.FreeMarshalled(_ptr);
+                GC.KeepAlive(this);
             }
         }
 
@@ -34,8 +34,8 @@ namespace msclr.interop
         {
             unsafe
             {
-                Module1.zi((void*)_ptr);
-                GC.KeepAlive((object)this);
+                Module1.FreeMarshalled(_ptr);
+                GC.KeepAlive(this);
             }
         }
 
@@ -44,9 +44,9 @@ namespace msclr.interop
         /// when finalizing.
         /// </summary>
         [HandleProcessCorruptedStateExceptions]
-        protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual unsafe void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -68,8 +68,8 @@ namespace msclr.interop
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         private unsafe sbyte* _ptr;
@@ -91,7 +91,7 @@ namespace msclr.interop
                 _ip = _mbstr;
                 *_to_object = (char*)_ip.ToPointer();
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -103,7 +103,7 @@ namespace msclr.interop
                 Marshal.FreeHGlobal(_ip);
             _ip = IntPtr.Zero;
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return;
         }
 
@@ -112,9 +112,9 @@ namespace msclr.interop
         /// memory.
         /// </summary>
         [HandleProcessCorruptedStateExceptions]
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -134,8 +134,8 @@ namespace msclr.interop
             // SuppressFinalize comes after Dispose(true), so if freeing throws, the finalizer path
             // is still pending.
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         private IntPtr _ip;
@@ -162,7 +162,7 @@ namespace msclr.interop
                     }
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -171,9 +171,9 @@ namespace msclr.interop
         /// Nothing happens on the finalizer path. The listed objects are managed and may already
         /// have been finalized.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -186,8 +186,8 @@ namespace msclr.interop
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         internal readonly LinkedList<object> _clean_up_list = new LinkedList<object>();
@@ -203,7 +203,7 @@ namespace Common.Units.Managed
         /// Hands out the raw pointer with no copy and no KeepAlive. It stays valid only while this
         /// wrapper is reachable and not disposed.
         /// </summary>
-        public unsafe std.ak* manifest()
+        public unsafe std.DimensionPtr* manifest()
         {
             return _guts;
         }
@@ -214,14 +214,14 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* name;
+                    std.wstring* name;
                     string result;
                     {
-                        name = Module1.ss(Module1.tc(_guts));
-                        result = Module1.pl(Module1.xu(name), Module1.xt(name));
+                        name = Module1.DimensionName(Module1.NativeDimensionOf(_guts));
+                        result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
                         // KeepAlive keeps this reachable for as long as _guts is in use by the
                         // native calls above.
-                        GC.KeepAlive((object)this);
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -241,8 +241,8 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.st(Module1.tc(_guts)));
-                GC.KeepAlive((object)this);
+                result = new Dimension(Module1.DimensionFlatten(Module1.NativeDimensionOf(_guts)));
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -251,20 +251,20 @@ namespace Common.Units.Managed
         {
             Dimension result;
             {
-                result = new Dimension(Module1.su(Module1.tc(_guts)));
-                GC.KeepAlive((object)this);
+                result = new Dimension(Module1.DimensionReduce(Module1.NativeDimensionOf(_guts)));
+                GC.KeepAlive(this);
                 return result;
             }
         }
 
         public override unsafe string ToString()
         {
-            std.az* text;
+            std.wstring* text;
             string result;
             {
-                text = Module1.sw(Module1.tc(_guts));
-                result = Module1.pl(Module1.xu(text), Module1.xt(text));
-                GC.KeepAlive((object)this);
+                text = Module1.DimensionToString(Module1.NativeDimensionOf(_guts));
+                result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -276,8 +276,8 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sx(Module1.tc(_guts));
-                    GC.KeepAlive((object)this);
+                    result = Module1.DimensionIsAtomic(Module1.NativeDimensionOf(_guts));
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -290,8 +290,8 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sy(Module1.tc(_guts));
-                    GC.KeepAlive((object)this);
+                    result = Module1.DimensionIsCompound(Module1.NativeDimensionOf(_guts));
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -299,12 +299,12 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Equality(std.ak* other)
+        public unsafe bool op_Equality(std.DimensionPtr* other)
         {
             bool result;
             {
-                result = Module1.sq(_guts, other);
-                GC.KeepAlive((object)this);
+                result = Module1.DimensionEqual(_guts, other);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -316,27 +316,26 @@ namespace Common.Units.Managed
             // A null other gives false without a native call, so op_Equality and op_Inequality
             // stay opposite for null.
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                std.ak* otherGuts = other._guts;
-                if (Module1.sq(_guts, otherGuts))
+                if (Module1.DimensionEqual(_guts, other._guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Inequality(std.ak* other)
+        public unsafe bool op_Inequality(std.DimensionPtr* other)
         {
             bool result;
             {
-                result = Module1.sr(_guts, other);
-                GC.KeepAlive((object)this);
+                result = Module1.DimensionNotEqual(_guts, other);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -346,13 +345,12 @@ namespace Common.Units.Managed
         public unsafe bool op_Inequality(Dimension other)
         {
             // A null other gives true, mirroring op_Equality's false.
-            if (ReferenceEquals((object)other, (object)null))
+            if (ReferenceEquals(other, null))
                 return true;
 
             bool result;
-            std.ak* otherGuts = other._guts;
-            result = Module1.sr(_guts, otherGuts);
-            GC.KeepAlive((object)this);
+            result = Module1.DimensionNotEqual(_guts, other._guts);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -366,9 +364,8 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.ak* otherGuts = other._guts;
-                    result = Module1.sz(Module1.tc(_guts), otherGuts);
-                    GC.KeepAlive((object)this);
+                    result = Module1.DimensionIsSame(Module1.NativeDimensionOf(_guts), other._guts);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -386,17 +383,16 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Dimension other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
                 // Here other's pointer goes first and this one second, the reverse of op_Equality.
-                std.ak* guts = _guts;
-                if (Module1.sq(other._guts, guts))
+                if (Module1.DimensionEqual(other._guts, _guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -407,19 +403,19 @@ namespace Common.Units.Managed
             return Equals(other as Dimension);
         }
 
-        public unsafe Dimension(std.ak* d)
+        public unsafe Dimension(std.DimensionPtr* d)
         {
             unsafe
             {
-                std.ak* guts;
+                std.DimensionPtr* guts;
                 // The 16 here must match the size passed to delete in DestroyNative.
-                std.ak* memory = (std.ak*)Module1.NativeNew(16);
+                std.DimensionPtr* memory = (std.DimensionPtr*)Module1.NativeNew(16);
 
                 // On a null block, _guts stays null. Only DestroyNative checks for that; every
                 // other member passes _guts on to native code as it is.
                 if (memory != null)
                 {
-                    guts = Module1.aah(memory, d);
+                    guts = Module1.CopyDimensionPtr(memory, d);
                 }
                 else
                 {
@@ -436,16 +432,16 @@ namespace Common.Units.Managed
             {
                 // Releases only when the constructor obtained a block. _guts is cleared
                 // afterwards, but the wrapper must still not be used after Dispose.
-                std.ak* guts = _guts;
+                std.DimensionPtr* guts = _guts;
 
                 if (guts != null)
                 {
-                    Module1.xo(guts);
-                    Module1.delete((void*)guts, 16);
+                    Module1.ReleaseDimensionPtr(guts);
+                    Module1.delete(guts, 16);
                     _guts = null;
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -454,9 +450,9 @@ namespace Common.Units.Managed
         /// Native storage is released only on the disposing path. Dispose(false) does nothing, so a
         /// Dimension that is never disposed keeps its native block.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -472,16 +468,16 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
-        private unsafe std.ak* _guts;
+        private unsafe std.DimensionPtr* _guts;
         /// <summary>
         /// This single shared instance is made during type initialization. Disposing it releases
         /// the native storage seen by every user of Dimensionless.
         /// </summary>
-        public static unsafe Dimension Dimensionless = new Dimension(Module1.sv());
+        public static unsafe Dimension Dimensionless = new Dimension(Module1.Dimensionless());
     }
 
     [Serializable]
@@ -490,7 +486,7 @@ namespace Common.Units.Managed
         /// <summary>
         /// Raw pointer, not a copy; it is valid only while this Unit is reachable and not disposed.
         /// </summary>
-        public unsafe std.al* manifest()
+        public unsafe std.UnitPtr* manifest()
         {
             return _guts;
         }
@@ -501,12 +497,12 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* name;
+                    std.wstring* name;
                     string result;
                     {
-                        name = Module1.sg(Module1.tb(_guts));
-                        result = Module1.pl(Module1.xu(name), Module1.xt(name));
-                        GC.KeepAlive((object)this);
+                        name = Module1.UnitName(Module1.NativeUnitOf(_guts));
+                        result = Module1.NewString(Module1.TextChars(name), Module1.TextLength(name));
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -519,12 +515,12 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* abbreviation;
+                    std.wstring* abbreviation;
                     string result;
                     {
-                        abbreviation = Module1.sh(Module1.tb(_guts));
-                        result = Module1.pl(Module1.xu(abbreviation), Module1.xt(abbreviation));
-                        GC.KeepAlive((object)this);
+                        abbreviation = Module1.UnitAbbreviation(Module1.NativeUnitOf(_guts));
+                        result = Module1.NewString(Module1.TextChars(abbreviation), Module1.TextLength(abbreviation));
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -537,12 +533,12 @@ namespace Common.Units.Managed
             {
                 unsafe
                 {
-                    std.az* pluralName;
+                    std.wstring* pluralName;
                     string result;
                     {
-                        pluralName = Module1.si(Module1.tb(_guts));
-                        result = Module1.pl(Module1.xu(pluralName), Module1.xt(pluralName));
-                        GC.KeepAlive((object)this);
+                        pluralName = Module1.UnitPluralName(Module1.NativeUnitOf(_guts));
+                        result = Module1.NewString(Module1.TextChars(pluralName), Module1.TextLength(pluralName));
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -561,8 +557,8 @@ namespace Common.Units.Managed
                 {
                     Dimension result;
                     {
-                        result = new Dimension(Module1.sj(Module1.tb(_guts)));
-                        GC.KeepAlive((object)this);
+                        result = new Dimension(Module1.UnitDimension(Module1.NativeUnitOf(_guts)));
+                        GC.KeepAlive(this);
                         return result;
                     }
                 }
@@ -584,8 +580,8 @@ namespace Common.Units.Managed
             Unit result;
             {
                 // New wrapper with its own 16-byte block; the caller owns and disposes it.
-                result = new Unit(Module1.sk(Module1.tb(_guts)));
-                GC.KeepAlive((object)this);
+                result = new Unit(Module1.UnitFlatten(Module1.NativeUnitOf(_guts)));
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -594,20 +590,20 @@ namespace Common.Units.Managed
         {
             Unit result;
             {
-                result = new Unit(Module1.sl(Module1.tb(_guts)));
-                GC.KeepAlive((object)this);
+                result = new Unit(Module1.UnitReduce(Module1.NativeUnitOf(_guts)));
+                GC.KeepAlive(this);
                 return result;
             }
         }
 
         public override unsafe string ToString()
         {
-            std.az* text;
+            std.wstring* text;
             string result;
             {
-                text = Module1.sm(Module1.tb(_guts));
-                result = Module1.pl(Module1.xu(text), Module1.xt(text));
-                GC.KeepAlive((object)this);
+                text = Module1.UnitToString(Module1.NativeUnitOf(_guts));
+                result = Module1.NewString(Module1.TextChars(text), Module1.TextLength(text));
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -616,8 +612,8 @@ namespace Common.Units.Managed
         {
             uint result;
             {
-                result = (uint)Module1.zf(Module1.tb(_guts));
-                GC.KeepAlive((object)this);
+                result = (uint)Module1.UnitDirectSubUnitCount(Module1.NativeUnitOf(_guts));
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -628,8 +624,8 @@ namespace Common.Units.Managed
             {
                 uint result;
                 {
-                    result = (uint)Module1.zg(Module1.tb(_guts));
-                    GC.KeepAlive((object)this);
+                    result = (uint)Module1.UnitTotalSubUnitCount(Module1.NativeUnitOf(_guts));
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -642,8 +638,8 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.sn(Module1.tb(_guts));
-                    GC.KeepAlive((object)this);
+                    result = Module1.UnitIsAtomic(Module1.NativeUnitOf(_guts));
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -656,8 +652,8 @@ namespace Common.Units.Managed
             {
                 bool result;
                 {
-                    result = Module1.so(Module1.tb(_guts));
-                    GC.KeepAlive((object)this);
+                    result = Module1.UnitIsCompound(Module1.NativeUnitOf(_guts));
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -665,12 +661,12 @@ namespace Common.Units.Managed
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Equality(std.al* other)
+        public unsafe bool op_Equality(std.UnitPtr* other)
         {
             bool result;
             {
-                result = Module1.sq(_guts, other);
-                GC.KeepAlive((object)this);
+                result = Module1.UnitEqual(_guts, other);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -680,27 +676,26 @@ namespace Common.Units.Managed
         public unsafe bool op_Equality(Unit other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                std.al* otherGuts = other._guts;
-                if (Module1.sq(_guts, otherGuts))
+                if (Module1.UnitEqual(_guts, other._guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
         [SpecialName]
         [return: MarshalAs(UnmanagedType.U1)]
-        public unsafe bool op_Inequality(std.al* other)
+        public unsafe bool op_Inequality(std.UnitPtr* other)
         {
             bool result;
             {
-                result = Module1.sr(_guts, other);
-                GC.KeepAlive((object)this);
+                result = Module1.UnitNotEqual(_guts, other);
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -710,13 +705,12 @@ namespace Common.Units.Managed
         public unsafe bool op_Inequality(Unit other)
         {
             // A null other gives true without a native call, opposite to op_Equality's false.
-            if (ReferenceEquals((object)other, (object)null))
+            if (ReferenceEquals(other, null))
                 return true;
 
             bool result;
-            std.al* otherGuts = other._guts;
-            result = Module1.sr(_guts, otherGuts);
-            GC.KeepAlive((object)this);
+            result = Module1.UnitNotEqual(_guts, other._guts);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -730,9 +724,8 @@ namespace Common.Units.Managed
                 {
                     // other must not be null; reading other._guts on null throws
                     // NullReferenceException.
-                    std.al* otherGuts = other._guts;
-                    result = Module1.sp(Module1.tb(_guts), otherGuts);
-                    GC.KeepAlive((object)this);
+                    result = Module1.UnitIsSame(Module1.NativeUnitOf(_guts), other._guts);
+                    GC.KeepAlive(this);
                     return result;
                 }
             }
@@ -747,17 +740,16 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Unit other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                std.al* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.sq(other._guts, guts))
+                if (Module1.UnitEqual(other._guts, _guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -767,18 +759,18 @@ namespace Common.Units.Managed
             return Equals(other as Unit);
         }
 
-        public unsafe Unit(std.al* u)
+        public unsafe Unit(std.UnitPtr* u)
         {
             unsafe
             {
-                std.al* guts;
+                std.UnitPtr* guts;
                 // The 16 must match the size passed to delete in DestroyNative.
-                std.al* memory = (std.al*)Module1.NativeNew(16);
+                std.UnitPtr* memory = (std.UnitPtr*)Module1.NativeNew(16);
 
                 // A null block leaves _guts null; only DestroyNative checks for it.
                 if (memory != null)
                 {
-                    guts = Module1.ahy(memory, u);
+                    guts = Module1.CopyUnitPtr(memory, u);
                 }
                 else
                 {
@@ -793,16 +785,16 @@ namespace Common.Units.Managed
         private unsafe void DestroyNative()
         {
             {
-                std.al* guts = _guts;
+                std.UnitPtr* guts = _guts;
 
                 if (guts != null)
                 {
-                    Module1.xr(guts);
-                    Module1.delete((void*)guts, 16);
+                    Module1.ReleaseUnitPtr(guts);
+                    Module1.delete(guts, 16);
                     _guts = null;
                 }
 
-                GC.KeepAlive((object)this);
+                GC.KeepAlive(this);
                 return;
             }
         }
@@ -810,9 +802,9 @@ namespace Common.Units.Managed
         /// <summary>
         /// Releases native storage only when disposing; Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
@@ -825,29 +817,29 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
 
         /// <summary>
         /// Protected and writable, so derived types can read or replace the pointer. Whatever it
         /// holds is what DestroyNative deletes with size 16.
         /// </summary>
-        protected unsafe std.al* _guts;
+        protected unsafe std.UnitPtr* _guts;
         /// <summary>
         /// Shared instance made at type initialization; disposing it affects every user of
         /// Unitless.
         /// </summary>
-        public static unsafe Unit Unitless = new Unit(Module1.ze());
+        public static unsafe Unit Unitless = new Unit(Module1.Unitless());
     }
 
     [Serializable]
     public partial class FloatQuantityBase : IEquatable<FloatQuantityBase>, IDisposable
     {
-        private unsafe units.am* _guts;
+        private unsafe units.NativeFloat* _guts;
         private Unit _uWrap;
 
-        public unsafe units.am* manifest()
+        public unsafe units.NativeFloat* manifest()
         {
             return _guts;
         }
@@ -873,8 +865,8 @@ namespace Common.Units.Managed
                     float value;
                     {
                         // Read through the native pointer on every get, not cached.
-                        value = *(Module1.yu(_guts));
-                        GC.KeepAlive((object)this);
+                        value = *(Module1.FloatValue(_guts));
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -888,9 +880,8 @@ namespace Common.Units.Managed
             // rhs is not checked for null, so a null rhs throws, unlike Equals, which returns
             // false.
             bool result;
-            units.am* rhsGuts = rhs._guts;
-            result = Module1.te(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            result = Module1.FloatEqual(_guts, rhs._guts);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -900,12 +891,11 @@ namespace Common.Units.Managed
             {
                 float value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
                 // float.ToString(string) uses the current culture. For example, 2.5 with "F2"
                 // gives "2.50" under a culture with a point and "2,50" under one with a comma,
                 // followed by one space and the unit's text. A null _uWrap throws here.
-                result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                result = value.ToString(valFmt) + " " + unit.ToString();
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -914,17 +904,16 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(FloatQuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                units.am* guts = _guts;
                 // other's pointer goes first here, the reverse of op_Equality.
-                if (Module1.te(other._guts, guts))
+                if (Module1.FloatEqual(other._guts, _guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -934,7 +923,7 @@ namespace Common.Units.Managed
             return Equals(other as FloatQuantityBase);
         }
 
-        protected unsafe units.am* manifest_np()
+        protected unsafe units.NativeFloat* manifest_np()
         {
             return _guts;
         }
@@ -944,15 +933,15 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adp(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
-                    adp();
+                    DestroyNative();
                     return;
                 }
             }
@@ -961,8 +950,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -975,15 +964,15 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe FloatQuantity ReduceUnits()
         {
-            Module1.xf(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.FloatReduceUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe FloatQuantity FlattenUnits()
         {
-            Module1.xe(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.FloatFlattenUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
@@ -995,9 +984,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.am* rhsGuts = rhs.manifest_np();
-
-            return Module1.te(lhs.manifest_np(), rhsGuts);
+            return Module1.FloatEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1005,9 +992,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.am* rhsGuts = rhs.manifest_np();
-
-            return !Module1.te(lhs.manifest_np(), rhsGuts);
+            return !Module1.FloatEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1018,36 +1003,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe FloatQuantity op_MultiplicationAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
-
-            Module1.tf(lhs.manifest_np(), rhsGuts);
+            Module1.FloatMultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_DivisionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
-
-            Module1.tg(lhs.manifest_np(), rhsGuts);
+            Module1.FloatDivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_AdditionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
-
-            Module1.th(lhs.manifest_np(), rhsGuts);
+            Module1.FloatAddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe FloatQuantity op_SubtractionAssignment(FloatQuantity lhs, FloatQuantity rhs)
         {
-            units.am* rhsGuts = rhs.manifest_np();
-
-            Module1.ti(lhs.manifest_np(), rhsGuts);
+            Module1.FloatSubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
@@ -1078,10 +1055,10 @@ namespace Common.Units.Managed
     [Serializable]
     public partial class DoubleQuantityBase : IEquatable<DoubleQuantityBase>, IDisposable
     {
-        private unsafe units.an* _guts;
+        private unsafe units.NativeDouble* _guts;
         private Unit _uWrap;
 
-        public unsafe units.an* manifest()
+        public unsafe units.NativeDouble* manifest()
         {
             return _guts;
         }
@@ -1102,8 +1079,8 @@ namespace Common.Units.Managed
                 {
                     double value;
                     {
-                        value = *(Module1.yr(_guts));
-                        GC.KeepAlive((object)this);
+                        value = *(Module1.DoubleValue(_guts));
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -1116,9 +1093,8 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.an* rhsGuts = rhs._guts;
-            result = Module1.tq(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            result = Module1.DoubleEqual(_guts, rhs._guts);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1128,11 +1104,10 @@ namespace Common.Units.Managed
             {
                 double value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
                 // double.ToString(string) uses the current culture, so the decimal separator
                 // varies. A space and the unit's text follow.
-                result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                result = value.ToString(valFmt) + " " + unit.ToString();
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -1141,16 +1116,15 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(DoubleQuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                units.an* guts = _guts;
-                if (Module1.tq(other._guts, guts))
+                if (Module1.DoubleEqual(other._guts, _guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1160,7 +1134,7 @@ namespace Common.Units.Managed
             return Equals(other as DoubleQuantityBase);
         }
 
-        protected unsafe units.an* manifest_np()
+        protected unsafe units.NativeDouble* manifest_np()
         {
             return _guts;
         }
@@ -1170,15 +1144,15 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adq(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
-                    adq();
+                    DestroyNative();
                     return;
                 }
             }
@@ -1187,8 +1161,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -1200,15 +1174,15 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe DoubleQuantity ReduceUnits()
         {
-            Module1.xd(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.DoubleReduceUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe DoubleQuantity FlattenUnits()
         {
-            Module1.xc(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.DoubleFlattenUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
@@ -1220,9 +1194,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.an* rhsGuts = rhs.manifest_np();
-
-            return Module1.tq(lhs.manifest_np(), rhsGuts);
+            return Module1.DoubleEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1230,9 +1202,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.an* rhsGuts = rhs.manifest_np();
-
-            return !Module1.tq(lhs.manifest_np(), rhsGuts);
+            return !Module1.DoubleEqual(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1242,36 +1212,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe DoubleQuantity op_MultiplicationAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
-
-            Module1.tr(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleMultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_DivisionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
-
-            Module1.ts(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleDivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_AdditionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
-
-            Module1.tt(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleAddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe DoubleQuantity op_SubtractionAssignment(DoubleQuantity lhs, DoubleQuantity rhs)
         {
-            units.an* rhsGuts = rhs.manifest_np();
-
-            Module1.tu(lhs.manifest_np(), rhsGuts);
+            Module1.DoubleSubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
@@ -1302,10 +1264,10 @@ namespace Common.Units.Managed
     [Serializable]
     public partial class Int16QuantityBase : IEquatable<Int16QuantityBase>, IDisposable
     {
-        private unsafe units.ao* _guts;
+        private unsafe units.NativeInt16* _guts;
         private Unit _uWrap;
 
-        public unsafe units.ao* manifest()
+        public unsafe units.NativeInt16* manifest()
         {
             return _guts;
         }
@@ -1329,8 +1291,8 @@ namespace Common.Units.Managed
                 {
                     short value;
                     {
-                        value = *(Module1.yo(_guts));
-                        GC.KeepAlive((object)this);
+                        value = *(Module1.Int16Value(_guts));
+                        GC.KeepAlive(this);
                         return value;
                     }
                 }
@@ -1343,9 +1305,8 @@ namespace Common.Units.Managed
         {
             // rhs is not checked for null, so a null rhs throws, unlike Equals.
             bool result;
-            units.ao* rhsGuts = rhs._guts;
-            result = Module1.ub(_guts, rhsGuts);
-            GC.KeepAlive((object)this);
+            result = Module1.Int16Equal(_guts, rhs._guts);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1355,9 +1316,8 @@ namespace Common.Units.Managed
             {
                 short value = Value;
                 Unit unit = _uWrap;
-                string separator = " ";
-                result = value.ToString(valFmt) + separator + unit.ToString();
-                GC.KeepAlive((object)this);
+                result = value.ToString(valFmt) + " " + unit.ToString();
+                GC.KeepAlive(this);
                 return result;
             }
         }
@@ -1366,16 +1326,15 @@ namespace Common.Units.Managed
         public virtual unsafe bool Equals(Int16QuantityBase other)
         {
             bool result = false;
-            if (!ReferenceEquals((object)other, (object)null))
+            if (!ReferenceEquals(other, null))
             {
-                units.ao* guts = _guts;
-                if (Module1.ub(other._guts, guts))
+                if (Module1.Int16Equal(other._guts, _guts))
                 {
                     result = true;
                 }
             }
 
-            GC.KeepAlive((object)this);
+            GC.KeepAlive(this);
             return result;
         }
 
@@ -1385,7 +1344,7 @@ namespace Common.Units.Managed
             return Equals(other as Int16QuantityBase);
         }
 
-        protected unsafe units.ao* manifest_np()
+        protected unsafe units.NativeInt16* manifest_np()
         {
             return _guts;
         }
@@ -1395,15 +1354,15 @@ namespace Common.Units.Managed
         }
 
         /// <summary>
-        /// Only the disposing path calls adr(); Dispose(false) does nothing.
+        /// Only the disposing path calls DestroyNative(); Dispose(false) does nothing.
         /// </summary>
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
-            if (A_0)
+            if (disposing)
             {
                 // destructor
                 {
-                    adr();
+                    DestroyNative();
                     return;
                 }
             }
@@ -1412,8 +1371,8 @@ namespace Common.Units.Managed
         public void Dispose()
         {
             Dispose(true);
-            GC.SuppressFinalize((object)this);
-            GC.KeepAlive((object)this);
+            GC.SuppressFinalize(this);
+            GC.KeepAlive(this);
         }
     }
 
@@ -1425,15 +1384,15 @@ namespace Common.Units.Managed
         /// </summary>
         public unsafe Int16Quantity ReduceUnits()
         {
-            Module1.xb(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.Int16ReduceUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
         public unsafe Int16Quantity FlattenUnits()
         {
-            Module1.xa(manifest_np());
-            GC.KeepAlive((object)this);
+            Module1.Int16FlattenUnits(manifest_np());
+            GC.KeepAlive(this);
             return this;
         }
 
@@ -1445,9 +1404,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return ReferenceEquals(lhs, rhs);
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            return Module1.ub(lhs.manifest_np(), rhsGuts);
+            return Module1.Int16Equal(lhs.manifest_np(), rhs.manifest_np());
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -1455,9 +1412,7 @@ namespace Common.Units.Managed
         {
             if (ReferenceEquals(lhs, null) || ReferenceEquals(rhs, null))
                 return !ReferenceEquals(lhs, rhs);
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            return !Module1.ub(lhs.manifest_np(), rhsGuts);
+            return !Module1.Int16Equal(lhs.manifest_np(), rhs.manifest_np());
         }
 
         /// <summary>
@@ -1467,36 +1422,28 @@ namespace Common.Units.Managed
         [SpecialName]
         public static unsafe Int16Quantity op_MultiplicationAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            Module1.uc(lhs.manifest_np(), rhsGuts);
+            Module1.Int16MultiplyAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_DivisionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            Module1.ud(lhs.manifest_np(), rhsGuts);
+            Module1.Int16DivideAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_AdditionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            Module1.ue(lhs.manifest_np(), rhsGuts);
+            Module1.Int16AddAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
         [SpecialName]
         public static unsafe Int16Quantity op_SubtractionAssignment(Int16Quantity lhs, Int16Quantity rhs)
         {
-            units.ao* rhsGuts = rhs.manifest_np();
-
-            Module1.uf(lhs.manifest_np(), rhsGuts);
+            Module1.Int16SubtractAssign(lhs.manifest_np(), rhs.manifest_np());
             return lhs;
         }
 
