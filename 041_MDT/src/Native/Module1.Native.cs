@@ -205,7 +205,7 @@ internal static unsafe partial class Module1
     /// Copy-constructs the site handle at buffer from source (an empty handle for null) and
     /// returns buffer.
     /// </summary>
-    internal static NativeSiteStruct* xcr(NativeSiteStruct* buffer, NativeSiteStruct* source)
+    internal static NativeSiteStruct* CopySiteHandle(NativeSiteStruct* buffer, NativeSiteStruct* source)
     {
         if (source == null)
         {
@@ -221,7 +221,7 @@ internal static unsafe partial class Module1
     }
 
     /// <summary>Destroys a site handle: drops its holder and empties it.</summary>
-    internal static void aeam(NativeSiteStruct* site)
+    internal static void DestroySiteHandle(NativeSiteStruct* site)
     {
         global::PRM.SharedBlock* rep = site->_Rep;
         site->_Rep = null;
@@ -255,7 +255,7 @@ internal static unsafe partial class Module1
     internal static void FreeSolution(global::PRM.hispeed_solution_t* solution)
     {
         if (solution == null) return;
-        aeam(&solution->microgrid_solutions);
+        DestroySiteHandle(&solution->microgrid_solutions);
         delete(solution, (ulong)sizeof(global::PRM.hispeed_solution_t));
     }
 

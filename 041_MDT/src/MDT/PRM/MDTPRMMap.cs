@@ -29,13 +29,13 @@ namespace MDT.PRM
 			set
 			{
 				NativeLayouts.NativeSiteStruct* site;
-				// The setter does not store value itself. _nSite takes what Module1.xcr returns
+				// The setter does not store value itself. _nSite takes what Module1.CopySiteHandle returns
 				// for a freshly allocated 16-byte block. If that allocation yields null, _nSite
 				// becomes null and destruct skips the native release.
 				NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 				if (buffer != null)
 				{
-					site = Module1.xcr(buffer, value);
+					site = Module1.CopySiteHandle(buffer, value);
 				}
 				else
 				{
@@ -45,7 +45,7 @@ namespace MDT.PRM
 				_nSite = site;
 				if (previous != null)
 				{
-					Module1.aeam(previous);
+					Module1.DestroySiteHandle(previous);
 					Module1.delete(previous, 16uL);
 				}
 				// Keeps this object alive until _nSite is assigned, so finalization cannot run
@@ -1013,9 +1013,9 @@ namespace MDT.PRM
 			NativeLayouts.NativeSiteStruct* site = _nSite;
 			if (site != null)
 			{
-				// Module1.aeam runs while the site's 16-byte block is still allocated. Moving it
+				// Module1.DestroySiteHandle runs while the site's 16-byte block is still allocated. Moving it
 				// after delete would make it work on freed memory.
-				Module1.aeam(site);
+				Module1.DestroySiteHandle(site);
 				// This size must match the 16 bytes requested from Module1.@new in both
 				// constructors and in the NativeSite setter.
 				Module1.delete(site, 16uL);
@@ -1052,11 +1052,11 @@ namespace MDT.PRM
 		{
 			NativeLayouts.NativeSiteStruct* site;
 			// This is the same 16-byte allocation as the NativeSite setter. A null buffer leaves
-			// _nSite null instead of reaching Module1.xcr.
+			// _nSite null instead of reaching Module1.CopySiteHandle.
 			NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 			if (buffer != null)
 			{
-				site = Module1.xcr(buffer, nSite);
+				site = Module1.CopySiteHandle(buffer, nSite);
 			}
 			else
 			{
@@ -1073,9 +1073,9 @@ namespace MDT.PRM
 			NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 			if (buffer != null)
 			{
-				// Unlike the other constructor, Module1.xcr receives null here instead of a
+				// Unlike the other constructor, Module1.CopySiteHandle receives null here instead of a
 				// caller's site.
-				site = Module1.xcr(buffer, null);
+				site = Module1.CopySiteHandle(buffer, null);
 			}
 			else
 			{

@@ -66,7 +66,7 @@ namespace MDT.PRM.Utilities
         {
             // Every part handle has the layout of a site handle: object pointer, count block.
             _value = (T*)Module1.@new((ulong)sizeof(T));
-            Module1.xcr((NativeLayouts.NativeSiteStruct*)_value, (NativeLayouts.NativeSiteStruct*)value);
+            Module1.CopySiteHandle((NativeLayouts.NativeSiteStruct*)_value, (NativeLayouts.NativeSiteStruct*)value);
         }
 
         /// <summary>The held handle (null once released).</summary>
@@ -78,7 +78,7 @@ namespace MDT.PRM.Utilities
             _value = null;
             if (v != null)
             {
-                Module1.aeam((NativeLayouts.NativeSiteStruct*)v);
+                Module1.DestroySiteHandle((NativeLayouts.NativeSiteStruct*)v);
                 Module1.delete(v, (ulong)sizeof(T));
             }
         }
