@@ -230,23 +230,23 @@ internal static unsafe partial class Module1
     }
 
     // Whether a part's handle holds an engine object (a null pointer or empty handle does not).
-    internal static bool adzw(NativeGridStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebo(NativeBusStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecu(NativeLineStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedb(NativeSwitchStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecs(NativeTransformerStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aenc(NativePathStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedf(NativeBatteryStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecq(NativeUpsStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecx(NativeInverterStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebl(NativeLoadSectionStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aeah(NativeThermalLoadStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecb(NativeDieselGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedd(NativeDieselTankStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebz(NativeNaturalGasGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aeba(NativeSolarGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebi(NativeWindGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebe(NativeHydroGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeGridStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeBusStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeLineStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeSwitchStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeTransformerStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativePathStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeBatteryStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeUpsStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeInverterStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeLoadSectionStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeThermalLoadStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeDieselGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeDieselTankStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeNaturalGasGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeSolarGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeWindGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeHydroGeneratorStruct* p) { return p != null && p->_Rep != null; }
 
     /// <summary>
     /// Frees a solution: drops its hold on the simulated site (the last holder frees the site

@@ -261,7 +261,7 @@ namespace MDT.PRM
 
 		/// <summary>
 		/// This returns the live path dictionary, not a copy. It is null before the first path is
-		/// set and again after destruct. Entries added through it skip the Module1.aenc check that
+		/// set and again after destruct. Entries added through it skip the Module1.HoldsEngineObject check that
 		/// SetPath applies.
 		/// </summary>
 		internal Dictionary<Path, Utilities.PathHandle> PathMap
@@ -555,14 +555,14 @@ namespace MDT.PRM
 		}
 
 		/// <summary>
-		/// When Module1.adzw rejects value, the key is removed instead of mapped. A map that was
+		/// When Module1.HoldsEngineObject rejects value, the key is removed instead of mapped. A map that was
 		/// never created stays null rather than being created just to remove from it. On acceptance
 		/// the indexer overwrites any earlier handle for the key, so setting the same part twice
 		/// never throws.
 		/// </summary>
 		private unsafe static void SetGrid(Microgrid key, NativeLayouts.NativeGridStruct* value, ref Dictionary<Microgrid, Utilities.GridHandle> map)
 		{
-			if (!Module1.adzw(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -582,7 +582,7 @@ namespace MDT.PRM
 		/// </summary>
 		private unsafe static void SetNode(Node key, NativeLayouts.NativeBusStruct* value, ref Dictionary<Node, Utilities.BusHandle> map)
 		{
-			if (!Module1.aebo(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -598,7 +598,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetLine(Line key, NativeLayouts.NativeLineStruct* value, ref Dictionary<Line, Utilities.LineHandle> map)
 		{
-			if (!Module1.aecu(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -614,7 +614,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetSwitch(Switch key, NativeLayouts.NativeSwitchStruct* value, ref Dictionary<Switch, Utilities.SwitchHandle> map)
 		{
-			if (!Module1.aedb(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -630,7 +630,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetTransformer(Transformer key, NativeLayouts.NativeTransformerStruct* value, ref Dictionary<Transformer, Utilities.TransformerHandle> map)
 		{
-			if (!Module1.aecs(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -646,7 +646,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetPath(Path key, NativeLayouts.NativePathStruct* value, ref Dictionary<Path, Utilities.PathHandle> map)
 		{
-			if (!Module1.aenc(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -662,7 +662,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetBattery(Battery key, NativeLayouts.NativeBatteryStruct* value, ref Dictionary<Battery, Utilities.BatteryHandle> map)
 		{
-			if (!Module1.aedf(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -678,7 +678,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetUps(UninterruptiblePowerSupply key, NativeLayouts.NativeUpsStruct* value, ref Dictionary<UninterruptiblePowerSupply, Utilities.UpsHandle> map)
 		{
-			if (!Module1.aecq(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -694,7 +694,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetInverter(Inverter key, NativeLayouts.NativeInverterStruct* value, ref Dictionary<Inverter, Utilities.InverterHandle> map)
 		{
-			if (!Module1.aecx(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -710,7 +710,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetLoadSection(LoadSection key, NativeLayouts.NativeLoadSectionStruct* value, ref Dictionary<LoadSection, Utilities.LoadSectionHandle> map)
 		{
-			if (!Module1.aebl(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -726,7 +726,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetThermalLoad(ThermalLoad key, NativeLayouts.NativeThermalLoadStruct* value, ref Dictionary<ThermalLoad, Utilities.ThermalLoadHandle> map)
 		{
-			if (!Module1.aeah(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -742,7 +742,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetDieselGenerator(DieselGenerator key, NativeLayouts.NativeDieselGeneratorStruct* value, ref Dictionary<DieselGenerator, Utilities.DieselGeneratorHandle> map)
 		{
-			if (!Module1.aecb(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -758,7 +758,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetDieselTank(DieselTank key, NativeLayouts.NativeDieselTankStruct* value, ref Dictionary<DieselTank, Utilities.DieselTankHandle> map)
 		{
-			if (!Module1.aedd(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -774,7 +774,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetNaturalGasGenerator(NaturalGasGenerator key, NativeLayouts.NativeNaturalGasGeneratorStruct* value, ref Dictionary<NaturalGasGenerator, Utilities.NaturalGasGeneratorHandle> map)
 		{
-			if (!Module1.aebz(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -790,7 +790,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetSolarGenerator(SolarGenerator key, NativeLayouts.NativeSolarGeneratorStruct* value, ref Dictionary<SolarGenerator, Utilities.SolarGeneratorHandle> map)
 		{
-			if (!Module1.aeba(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -806,7 +806,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetWindGenerator(WindGenerator key, NativeLayouts.NativeWindGeneratorStruct* value, ref Dictionary<WindGenerator, Utilities.WindGeneratorHandle> map)
 		{
-			if (!Module1.aebi(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -822,7 +822,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetHydroGenerator(HydroGenerator key, NativeLayouts.NativeHydroGeneratorStruct* value, ref Dictionary<HydroGenerator, Utilities.HydroGeneratorHandle> map)
 		{
-			if (!Module1.aebe(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
