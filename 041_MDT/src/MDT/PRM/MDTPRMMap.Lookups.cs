@@ -9,119 +9,119 @@ namespace MDT.PRM
 	/// </summary>
 	public partial class MDTPRMMap
 	{
-		private unsafe static NativeLayouts.NativeGridStruct* afhe(Microgrid key, Dictionary<Microgrid, Utilities.GridHandle> map)
+		private unsafe static NativeLayouts.NativeGridStruct* FindNativeGrid(Microgrid key, Dictionary<Microgrid, Utilities.GridHandle> map)
 		{
 			Utilities.GridHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeBusStruct* afhf(Node key, Dictionary<Node, Utilities.BusHandle> map)
+		private unsafe static NativeLayouts.NativeBusStruct* FindNativeBus(Node key, Dictionary<Node, Utilities.BusHandle> map)
 		{
 			Utilities.BusHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeLineStruct* afhg(Line key, Dictionary<Line, Utilities.LineHandle> map)
+		private unsafe static NativeLayouts.NativeLineStruct* FindNativeLine(Line key, Dictionary<Line, Utilities.LineHandle> map)
 		{
 			Utilities.LineHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeSwitchStruct* afhh(Switch key, Dictionary<Switch, Utilities.SwitchHandle> map)
+		private unsafe static NativeLayouts.NativeSwitchStruct* FindNativeSwitch(Switch key, Dictionary<Switch, Utilities.SwitchHandle> map)
 		{
 			Utilities.SwitchHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeTransformerStruct* afhi(Transformer key, Dictionary<Transformer, Utilities.TransformerHandle> map)
+		private unsafe static NativeLayouts.NativeTransformerStruct* FindNativeTransformer(Transformer key, Dictionary<Transformer, Utilities.TransformerHandle> map)
 		{
 			Utilities.TransformerHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativePathStruct* afhj(Path key, Dictionary<Path, Utilities.PathHandle> map)
+		private unsafe static NativeLayouts.NativePathStruct* FindNativePath(Path key, Dictionary<Path, Utilities.PathHandle> map)
 		{
 			Utilities.PathHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeBatteryStruct* afhk(Battery key, Dictionary<Battery, Utilities.BatteryHandle> map)
+		private unsafe static NativeLayouts.NativeBatteryStruct* FindNativeBattery(Battery key, Dictionary<Battery, Utilities.BatteryHandle> map)
 		{
 			Utilities.BatteryHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeUpsStruct* afhl(UninterruptiblePowerSupply key, Dictionary<UninterruptiblePowerSupply, Utilities.UpsHandle> map)
+		private unsafe static NativeLayouts.NativeUpsStruct* FindNativeUps(UninterruptiblePowerSupply key, Dictionary<UninterruptiblePowerSupply, Utilities.UpsHandle> map)
 		{
 			Utilities.UpsHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeInverterStruct* afhm(Inverter key, Dictionary<Inverter, Utilities.InverterHandle> map)
+		private unsafe static NativeLayouts.NativeInverterStruct* FindNativeInverter(Inverter key, Dictionary<Inverter, Utilities.InverterHandle> map)
 		{
 			Utilities.InverterHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeLoadSectionStruct* afhn(LoadSection key, Dictionary<LoadSection, Utilities.LoadSectionHandle> map)
+		private unsafe static NativeLayouts.NativeLoadSectionStruct* FindNativeLoadSection(LoadSection key, Dictionary<LoadSection, Utilities.LoadSectionHandle> map)
 		{
 			Utilities.LoadSectionHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeThermalLoadStruct* afho(ThermalLoad key, Dictionary<ThermalLoad, Utilities.ThermalLoadHandle> map)
+		private unsafe static NativeLayouts.NativeThermalLoadStruct* FindNativeThermalLoad(ThermalLoad key, Dictionary<ThermalLoad, Utilities.ThermalLoadHandle> map)
 		{
 			Utilities.ThermalLoadHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeDieselGeneratorStruct* afhp(DieselGenerator key, Dictionary<DieselGenerator, Utilities.DieselGeneratorHandle> map)
+		private unsafe static NativeLayouts.NativeDieselGeneratorStruct* FindNativeDieselGenerator(DieselGenerator key, Dictionary<DieselGenerator, Utilities.DieselGeneratorHandle> map)
 		{
 			Utilities.DieselGeneratorHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeDieselTankStruct* afhq(DieselTank key, Dictionary<DieselTank, Utilities.DieselTankHandle> map)
+		private unsafe static NativeLayouts.NativeDieselTankStruct* FindNativeDieselTank(DieselTank key, Dictionary<DieselTank, Utilities.DieselTankHandle> map)
 		{
 			Utilities.DieselTankHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeNaturalGasGeneratorStruct* afhr(NaturalGasGenerator key, Dictionary<NaturalGasGenerator, Utilities.NaturalGasGeneratorHandle> map)
+		private unsafe static NativeLayouts.NativeNaturalGasGeneratorStruct* FindNativeNaturalGasGenerator(NaturalGasGenerator key, Dictionary<NaturalGasGenerator, Utilities.NaturalGasGeneratorHandle> map)
 		{
 			Utilities.NaturalGasGeneratorHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeSolarGeneratorStruct* afhs(SolarGenerator key, Dictionary<SolarGenerator, Utilities.SolarGeneratorHandle> map)
+		private unsafe static NativeLayouts.NativeSolarGeneratorStruct* FindNativeSolarGenerator(SolarGenerator key, Dictionary<SolarGenerator, Utilities.SolarGeneratorHandle> map)
 		{
 			Utilities.SolarGeneratorHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeWindGeneratorStruct* afht(WindGenerator key, Dictionary<WindGenerator, Utilities.WindGeneratorHandle> map)
+		private unsafe static NativeLayouts.NativeWindGeneratorStruct* FindNativeWindGenerator(WindGenerator key, Dictionary<WindGenerator, Utilities.WindGeneratorHandle> map)
 		{
 			Utilities.WindGeneratorHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;
 			return handle.Value;
 		}
 
-		private unsafe static NativeLayouts.NativeHydroGeneratorStruct* afhu(HydroGenerator key, Dictionary<HydroGenerator, Utilities.HydroGeneratorHandle> map)
+		private unsafe static NativeLayouts.NativeHydroGeneratorStruct* FindNativeHydroGenerator(HydroGenerator key, Dictionary<HydroGenerator, Utilities.HydroGeneratorHandle> map)
 		{
 			Utilities.HydroGeneratorHandle handle;
 			if (map == null || (object)key == null || !map.TryGetValue(key, out handle)) return null;

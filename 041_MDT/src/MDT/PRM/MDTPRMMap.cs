@@ -76,7 +76,7 @@ namespace MDT.PRM
 		/// </summary>
 		public unsafe NativeLayouts.NativeGridStruct* get_NativeGrid(Microgrid mappedTo)
 		{
-			return afhe(mappedTo, _gMap);
+			return FindNativeGrid(mappedTo, _gMap);
 		}
 
 		public unsafe void set_NativeGrid(Microgrid mappedTo, NativeLayouts.NativeGridStruct* ng)
@@ -86,7 +86,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeBusStruct* get_NativeBus(Bus mappedTo)
 		{
-			return afhf(mappedTo, _nMap);
+			return FindNativeBus(mappedTo, _nMap);
 		}
 
 		public unsafe void set_NativeBus(Bus mappedTo, NativeLayouts.NativeBusStruct* nb)
@@ -101,7 +101,7 @@ namespace MDT.PRM
 		/// </summary>
 		public unsafe NativeLayouts.NativeBusStruct* get_NativeNode(Node mappedTo)
 		{
-			return afhf(mappedTo, _nMap);
+			return FindNativeBus(mappedTo, _nMap);
 		}
 
 		public unsafe void set_NativeNode(Node mappedTo, NativeLayouts.NativeBusStruct* nb)
@@ -111,7 +111,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeLineStruct* get_NativeLine(Line mappedTo)
 		{
-			return afhg(mappedTo, _lMap);
+			return FindNativeLine(mappedTo, _lMap);
 		}
 
 		public unsafe void set_NativeLine(Line mappedTo, NativeLayouts.NativeLineStruct* nl)
@@ -121,7 +121,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeSwitchStruct* get_NativeSwitch(Switch mappedTo)
 		{
-			return afhh(mappedTo, _swMap);
+			return FindNativeSwitch(mappedTo, _swMap);
 		}
 
 		public unsafe void set_NativeSwitch(Switch mappedTo, NativeLayouts.NativeSwitchStruct* nsw)
@@ -131,7 +131,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeTransformerStruct* get_NativeTransformer(Transformer mappedTo)
 		{
-			return afhi(mappedTo, _tMap);
+			return FindNativeTransformer(mappedTo, _tMap);
 		}
 
 		public unsafe void set_NativeTransformer(Transformer mappedTo, NativeLayouts.NativeTransformerStruct* nt)
@@ -141,7 +141,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativePathStruct* get_NativePath(Path mappedTo)
 		{
-			return afhj(mappedTo, _pMap);
+			return FindNativePath(mappedTo, _pMap);
 		}
 
 		public unsafe void set_NativePath(Path mappedTo, NativeLayouts.NativePathStruct* np)
@@ -151,7 +151,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeBatteryStruct* get_NativeBattery(Battery mappedTo)
 		{
-			return afhk(mappedTo, _bMap);
+			return FindNativeBattery(mappedTo, _bMap);
 		}
 
 		public unsafe void set_NativeBattery(Battery mappedTo, NativeLayouts.NativeBatteryStruct* nb)
@@ -161,7 +161,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeUpsStruct* get_NativeUPS(UninterruptiblePowerSupply mappedTo)
 		{
-			return afhl(mappedTo, _uMap);
+			return FindNativeUps(mappedTo, _uMap);
 		}
 
 		public unsafe void set_NativeUPS(UninterruptiblePowerSupply mappedTo, NativeLayouts.NativeUpsStruct* nb)
@@ -171,7 +171,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeInverterStruct* get_NativeInverter(Inverter mappedTo)
 		{
-			return afhm(mappedTo, _iMap);
+			return FindNativeInverter(mappedTo, _iMap);
 		}
 
 		public unsafe void set_NativeInverter(Inverter mappedTo, NativeLayouts.NativeInverterStruct* nb)
@@ -181,7 +181,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeLoadSectionStruct* get_NativeLoadSection(LoadSection mappedTo)
 		{
-			return afhn(mappedTo, _lsMap);
+			return FindNativeLoadSection(mappedTo, _lsMap);
 		}
 
 		public unsafe void set_NativeLoadSection(LoadSection mappedTo, NativeLayouts.NativeLoadSectionStruct* nls)
@@ -191,7 +191,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeThermalLoadStruct* get_NativeThermalLoad(ThermalLoad mappedTo)
 		{
-			return afho(mappedTo, _tlMap);
+			return FindNativeThermalLoad(mappedTo, _tlMap);
 		}
 
 		public unsafe void set_NativeThermalLoad(ThermalLoad mappedTo, NativeLayouts.NativeThermalLoadStruct* nls)
@@ -201,7 +201,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeDieselGeneratorStruct* get_NativeDieselGenerator(DieselGenerator mappedTo)
 		{
-			return afhp(mappedTo, _dMap);
+			return FindNativeDieselGenerator(mappedTo, _dMap);
 		}
 
 		public unsafe void set_NativeDieselGenerator(DieselGenerator mappedTo, NativeLayouts.NativeDieselGeneratorStruct* ngen)
@@ -211,7 +211,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeDieselTankStruct* get_NativeDieselTank(DieselTank mappedTo)
 		{
-			return afhq(mappedTo, _dtMap);
+			return FindNativeDieselTank(mappedTo, _dtMap);
 		}
 
 		public unsafe void set_NativeDieselTank(DieselTank mappedTo, NativeLayouts.NativeDieselTankStruct* ngen)
@@ -221,7 +221,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeNaturalGasGeneratorStruct* get_NativeNaturalGasGenerator(NaturalGasGenerator mappedTo)
 		{
-			return afhr(mappedTo, _ngMap);
+			return FindNativeNaturalGasGenerator(mappedTo, _ngMap);
 		}
 
 		public unsafe void set_NativeNaturalGasGenerator(NaturalGasGenerator mappedTo, NativeLayouts.NativeNaturalGasGeneratorStruct* ngen)
@@ -231,7 +231,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeSolarGeneratorStruct* get_NativeSolarGenerator(SolarGenerator mappedTo)
 		{
-			return afhs(mappedTo, _sMap);
+			return FindNativeSolarGenerator(mappedTo, _sMap);
 		}
 
 		public unsafe void set_NativeSolarGenerator(SolarGenerator mappedTo, NativeLayouts.NativeSolarGeneratorStruct* ngen)
@@ -241,7 +241,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeWindGeneratorStruct* get_NativeWindGenerator(WindGenerator mappedTo)
 		{
-			return afht(mappedTo, _wMap);
+			return FindNativeWindGenerator(mappedTo, _wMap);
 		}
 
 		public unsafe void set_NativeWindGenerator(WindGenerator mappedTo, NativeLayouts.NativeWindGeneratorStruct* ngen)
@@ -251,7 +251,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeHydroGeneratorStruct* get_NativeHydroGenerator(HydroGenerator mappedTo)
 		{
-			return afhu(mappedTo, _hMap);
+			return FindNativeHydroGenerator(mappedTo, _hMap);
 		}
 
 		public unsafe void set_NativeHydroGenerator(HydroGenerator mappedTo, NativeLayouts.NativeHydroGeneratorStruct* ngen)
