@@ -113,7 +113,7 @@ internal static unsafe partial class Module1
     }
 
     /// <summary>The gcroot destructor of a custom distribution: releases the distribution.</summary>
-    internal static void ouc(aes* root)
+    internal static void DestroyGcroot(gcroot* root)
     {
         FreeSlot(&root->handle);
     }

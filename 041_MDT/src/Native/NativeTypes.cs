@@ -36,7 +36,7 @@ internal static class PlacementTagsB { [StructLayout(LayoutKind.Sequential, Size
 /// when it holds nothing.
 /// </summary>
 [StructLayout(LayoutKind.Sequential)]
-internal struct aes { public long handle; }
+internal struct gcroot { public long handle; }
 
 namespace msclr.interop.details
 {

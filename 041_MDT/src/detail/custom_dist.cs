@@ -15,7 +15,7 @@ namespace detail
         {
             // Reinterprets the struct pointer for the native destroy call, so the struct layout
             // must not change.
-            Module1.ouc((aes*)dist);
+            Module1.DestroyGcroot((gcroot*)dist);
         }
     }
 }
