@@ -265,7 +265,7 @@ internal static unsafe partial class Module1
     /// Destroys a path: frees the heap buffer of a long text (capacity of 8 wide chars or more)
     /// and leaves an empty text.
     /// </summary>
-    internal static void nsl(MDT.PRM.std.hm* path)
+    internal static void DestroyPath(MDT.PRM.std.path* path)
     {
         CharStorage* s = &path->_Text;
         if (s->_Myres >= 8UL) delete((void*)(*(long*)s), (s->_Myres + 1UL) * 2UL);

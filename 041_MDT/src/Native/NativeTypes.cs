@@ -52,9 +52,9 @@ namespace MDT.PRM.std
     /// named std, which would clash with the Visual Basic callers' "Imports Std = System".
     /// </summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal struct hm { public NativeLayouts.CharStorage _Text; }
+    internal struct path { public NativeLayouts.CharStorage _Text; }
 
     /// <summary>A std::ofstream: the GCHandle slot of the managed writer it writes through.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal struct vn { public long writer; }
+    internal struct ofstream { public long writer; }
 }

@@ -16,7 +16,7 @@ namespace MDT.PRM
         /// Writes a probability density as one bracketed line of the main file: each value of
         /// the collection scaled by iMult. Nothing is written while no main file is open.
         /// </summary>
-        private unsafe void assign_pdf(IListWithUndo<double> col, uint iMult, std.vn* file)
+        private unsafe void assign_pdf(IListWithUndo<double> col, uint iMult, std.ofstream* file)
         {
             if (file == null || col == null) return;
             TextWriter writer = Module1.SlotTarget(file->writer) as TextWriter;

@@ -35,12 +35,12 @@ namespace MDT.PRM
     /// <summary>
     /// The folder that holds the main.dss
     /// </summary>
-    private unsafe std.hm* _folder;
+    private unsafe std.path* _folder;
 
     /// <summary>
     /// The main file stream
     /// </summary>
-    private unsafe std.vn* _mainFile;
+    private unsafe std.ofstream* _mainFile;
 
     /// <summary>
     /// Map of objects to names
@@ -231,7 +231,7 @@ namespace MDT.PRM
     /// </summary>
     /// <param name="str">The string</param>
     /// <returns>The null-terminated version</returns>
-    private unsafe static std.hm* nstr(std.hm* str)
+    private unsafe static std.path* nstr(std.path* str)
     {
       // Hands back the same pointer. No terminator is added or checked here.
       return str;
@@ -297,7 +297,7 @@ namespace MDT.PRM
       if (s != null)
       {
         // Runs before delete, so the native object is torn down while its memory is still valid.
-        Module1.nsl(s);
+        Module1.DestroyPath(s);
 
         // The 32 here must match the allocation size of the folder object.
         Module1.delete(s, 32uL);
