@@ -151,46 +151,46 @@ internal partial class Module1
         return handle;
     }
 
-    internal static unsafe void DestroyWt(NativeLayouts.ValueBuffer* value)
+    internal static unsafe void DestroyValueBuffer(NativeLayouts.ValueBuffer* value)
     {
     }
 
-    internal static unsafe void DestroyWu(NativeLayouts.BufferHandle* value)
+    internal static unsafe void DestroyBufferHandle(NativeLayouts.BufferHandle* value)
     {
     }
 
-    internal static unsafe void DestroyWx(NativeLayouts.PointerWrapper* value)
+    internal static unsafe void DestroyPointerWrapper(NativeLayouts.PointerWrapper* value)
     {
     }
 
-    internal static unsafe void DestroyWy(NativeLayouts.PointerWrapperAlt* value)
+    internal static unsafe void DestroyPointerWrapperAlt(NativeLayouts.PointerWrapperAlt* value)
     {
     }
 
-    internal static unsafe NativeLayouts.CharStorage* CastUdToXd(NativeLayouts.SizeHolder* source)
+    internal static unsafe NativeLayouts.CharStorage* CastSizeHolderToCharStorage(NativeLayouts.SizeHolder* source)
     {
         return (NativeLayouts.CharStorage*)source;
     }
 
-    internal static unsafe void DestroyWxBxty(NativeLayouts.PointerWrapper.PointerWrapperBase* value)
+    internal static unsafe void DestroyPointerWrapperBase(NativeLayouts.PointerWrapper.PointerWrapperBase* value)
     {
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* CastUcToXe(NativeLayouts.SizeHolderAlt* source)
-    {
-        return (NativeLayouts.SByteStorage*)source;
-    }
-
-    internal static unsafe NativeLayouts.SByteStorage* CastUcToXeAlt(NativeLayouts.SizeHolderAlt* source)
+    internal static unsafe NativeLayouts.SByteStorage* CastSizeHolderAltToSByteStorage(NativeLayouts.SizeHolderAlt* source)
     {
         return (NativeLayouts.SByteStorage*)source;
     }
 
-    internal static unsafe void DestroyWyBxty(NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* value)
+    internal static unsafe NativeLayouts.SByteStorage* CastSizeHolderAltToSByteStorageAlt(NativeLayouts.SizeHolderAlt* source)
+    {
+        return (NativeLayouts.SByteStorage*)source;
+    }
+
+    internal static unsafe void DestroyPointerWrapperAltBase(NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* value)
     {
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* AssignXe(NativeLayouts.SByteStorage* target, NativeLayouts.SByteStorage* _Al)
+    internal static unsafe NativeLayouts.SByteStorage* AssignSByteStorage(NativeLayouts.SByteStorage* target, NativeLayouts.SByteStorage* _Al)
     {
         return target;
     }
@@ -203,36 +203,36 @@ internal partial class Module1
         return *_Left >= *_Right ? _Left : _Right;
     }
 
-    internal static unsafe NativeLayouts.CharStorage* CastWtToXd(NativeLayouts.ValueBuffer* source)
+    internal static unsafe NativeLayouts.CharStorage* CastValueBufferToCharStorage(NativeLayouts.ValueBuffer* source)
     {
         return (NativeLayouts.CharStorage*)source;
     }
 
-    internal static unsafe NativeLayouts.CharStorage* CastUdToXdAlt(NativeLayouts.SizeHolder* source)
+    internal static unsafe NativeLayouts.CharStorage* CastSizeHolderToCharStorageAlt(NativeLayouts.SizeHolder* source)
     {
         return (NativeLayouts.CharStorage*)source;
     }
 
-    internal static unsafe void CopyUd(NativeLayouts.SizeHolder* target, NativeLayouts.SizeHolder* _Right)
+    internal static unsafe void CopySizeHolder(NativeLayouts.SizeHolder* target, NativeLayouts.SizeHolder* _Right)
     {
     }
 
-    internal static unsafe NativeLayouts.CharStorage* AssignXd(NativeLayouts.CharStorage* target, NativeLayouts.CharStorage* _Al)
+    internal static unsafe NativeLayouts.CharStorage* AssignCharStorage(NativeLayouts.CharStorage* target, NativeLayouts.CharStorage* _Al)
     {
         return target;
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* CastWuToXe(NativeLayouts.BufferHandle* source)
+    internal static unsafe NativeLayouts.SByteStorage* CastBufferHandleToSByteStorage(NativeLayouts.BufferHandle* source)
     {
         return (NativeLayouts.SByteStorage*)source;
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* CastWuToXeAlt(NativeLayouts.BufferHandle* source)
+    internal static unsafe NativeLayouts.SByteStorage* CastBufferHandleToSByteStorageAlt(NativeLayouts.BufferHandle* source)
     {
         return (NativeLayouts.SByteStorage*)source;
     }
 
-    internal static unsafe void CopyUc(NativeLayouts.SizeHolderAlt* target, NativeLayouts.SizeHolderAlt* _Right)
+    internal static unsafe void CopySizeHolderAlt(NativeLayouts.SizeHolderAlt* target, NativeLayouts.SizeHolderAlt* _Right)
     {
     }
 
@@ -240,12 +240,12 @@ internal partial class Module1
     /// Largest element count reported for this storage; it matches the char-count limit checked in
     /// AllocateCharBuffer.
     /// </summary>
-    internal static unsafe ulong MaxSizeUc(NativeLayouts.SizeHolderAlt* source)
+    internal static unsafe ulong MaxSizeOfSizeHolderAlt(NativeLayouts.SizeHolderAlt* source)
     {
         return 9223372036854775807UL;
     }
 
-    internal static unsafe sbyte* AllocateXeBuffer(NativeLayouts.SByteStorage* storage, ulong _Count)
+    internal static unsafe sbyte* AllocateSByteBuffer(NativeLayouts.SByteStorage* storage, ulong _Count)
     {
         void* buffer;
         if (_Count >= 4096UL)
@@ -267,15 +267,15 @@ internal partial class Module1
         *_Left = *_Right;
     }
 
-    internal static unsafe NativeLayouts.CharStorage* CastWtToXdAlt(NativeLayouts.ValueBuffer* source)
+    internal static unsafe NativeLayouts.CharStorage* CastValueBufferToCharStorageAlt(NativeLayouts.ValueBuffer* source)
     {
         return (NativeLayouts.CharStorage*)source;
     }
 
     /// <summary>
-    /// One less than MaxSizeUc, so the reported size limit here is 9223372036854775806.
+    /// One less than MaxSizeOfSizeHolderAlt, so the reported size limit here is 9223372036854775806.
     /// </summary>
-    internal static unsafe ulong MaxSizeUd(NativeLayouts.SizeHolder* source)
+    internal static unsafe ulong MaxSizeOfSizeHolder(NativeLayouts.SizeHolder* source)
     {
         return 9223372036854775806UL;
     }
@@ -292,7 +292,7 @@ internal partial class Module1
         ulong bytes = _Count * 2UL;
         void* buffer;
         // The 4096-byte threshold is checked on the byte count, not on the char count, so the
-        // split matches AllocateXeBuffer and AllocateBytesOrNull.
+        // split matches AllocateSByteBuffer and AllocateBytesOrNull.
         if (bytes >= 4096UL)
             buffer = AllocateLargeBlock(bytes);
         else if (bytes != 0UL)
@@ -302,12 +302,12 @@ internal partial class Module1
         return (char*)buffer;
     }
 
-    internal static unsafe ulong MaxSizeXe(NativeLayouts.SByteStorage* storage)
+    internal static unsafe ulong MaxSizeOfSByteStorage(NativeLayouts.SByteStorage* storage)
     {
         return ulong.MaxValue;
     }
 
-    internal static unsafe ulong MaxSizeXd(NativeLayouts.CharStorage* storage)
+    internal static unsafe ulong MaxSizeOfCharStorage(NativeLayouts.CharStorage* storage)
     {
         return 9223372036854775807UL;
     }
@@ -372,12 +372,12 @@ internal partial class Module1
         return *_Right >= *_Left ? _Left : _Right;
     }
 
-    internal static unsafe NativeLayouts.CharStorage* ForwardXd(NativeLayouts.CharStorage* _Arg)
+    internal static unsafe NativeLayouts.CharStorage* ForwardCharStorage(NativeLayouts.CharStorage* _Arg)
     {
         return _Arg;
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* ForwardXe(NativeLayouts.SByteStorage* _Arg)
+    internal static unsafe NativeLayouts.SByteStorage* ForwardSByteStorage(NativeLayouts.SByteStorage* _Arg)
     {
         return _Arg;
     }
@@ -415,7 +415,7 @@ internal partial class Module1
         *_Obj = *value;
     }
 
-    internal static unsafe NativeLayouts.PointerWrapper* ForwardWx(NativeLayouts.PointerWrapper* _Val)
+    internal static unsafe NativeLayouts.PointerWrapper* ForwardPointerWrapper(NativeLayouts.PointerWrapper* _Val)
     {
         return _Val;
     }
@@ -425,17 +425,17 @@ internal partial class Module1
         *_Obj = *value;
     }
 
-    internal static unsafe NativeLayouts.PointerWrapper* ForwardWxAlt(NativeLayouts.PointerWrapper* _Val)
+    internal static unsafe NativeLayouts.PointerWrapper* ForwardPointerWrapper2(NativeLayouts.PointerWrapper* _Val)
     {
         return _Val;
     }
 
-    internal static unsafe NativeLayouts.PointerWrapperAlt* ForwardWy(NativeLayouts.PointerWrapperAlt* _Val)
+    internal static unsafe NativeLayouts.PointerWrapperAlt* ForwardPointerWrapperAlt(NativeLayouts.PointerWrapperAlt* _Val)
     {
         return _Val;
     }
 
-    internal static unsafe NativeLayouts.PointerWrapperAlt* ForwardWyAlt(NativeLayouts.PointerWrapperAlt* _Val)
+    internal static unsafe NativeLayouts.PointerWrapperAlt* ForwardPointerWrapperAlt2(NativeLayouts.PointerWrapperAlt* _Val)
     {
         return _Val;
     }
@@ -468,24 +468,24 @@ internal partial class Module1
     /// <summary>
     /// Zeroes the first 8 bytes of the base, clearing its pointer-sized field to null.
     /// </summary>
-    internal static unsafe NativeLayouts.PointerWrapper.PointerWrapperBase* ZeroWxBxty(NativeLayouts.PointerWrapper.PointerWrapperBase* value)
+    internal static unsafe NativeLayouts.PointerWrapper.PointerWrapperBase* ZeroPointerWrapperBase(NativeLayouts.PointerWrapper.PointerWrapperBase* value)
     {
         *(long*)value = 0L;
         return value;
     }
 
-    internal static unsafe NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* ZeroWyBxty(NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* value)
+    internal static unsafe NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* ZeroPointerWrapperAltBase(NativeLayouts.PointerWrapperAlt.PointerWrapperAltBase* value)
     {
         *(long*)value = 0L;
         return value;
     }
 
-    internal static unsafe NativeLayouts.CharStorage* ForwardXdAlt(NativeLayouts.CharStorage* _Arg)
+    internal static unsafe NativeLayouts.CharStorage* ForwardCharStorageAlt(NativeLayouts.CharStorage* _Arg)
     {
         return _Arg;
     }
 
-    internal static unsafe NativeLayouts.SByteStorage* ForwardXeAlt(NativeLayouts.SByteStorage* _Arg)
+    internal static unsafe NativeLayouts.SByteStorage* ForwardSByteStorageAlt(NativeLayouts.SByteStorage* _Arg)
     {
         return _Arg;
     }
