@@ -8,198 +8,198 @@ internal partial class Module1 {
     internal static unsafe void* DeleteLayout086Size64(NativeLayouts.Layout086Size64* a, uint A_0) {
         DestructLayout086Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout033Size64(NativeLayouts.Layout033Size64* a, uint A_0) {
         DestructLayout033Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout133Size64(NativeLayouts.Layout133Size64* a, uint A_0) {
         DestructLayout133Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout058Size64(NativeLayouts.Layout058Size64* a, uint A_0) {
         DestructLayout058Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout085Size64(NativeLayouts.Layout085Size64* a, uint A_0) {
         DestructLayout085Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord103(NativeLayouts.NativeRecord103* a, uint A_0) {
         DestructNativeRecord103(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord017(NativeLayouts.NativeRecord017* a, uint A_0) {
         DestructNativeRecord017(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord024(NativeLayouts.NativeRecord024* a, uint A_0) {
         DestructNativeRecord024(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout074Size64(NativeLayouts.Layout074Size64* a, uint A_0) {
         DestructLayout074Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout049Size64(NativeLayouts.Layout049Size64* a, uint A_0) {
         DestructLayout049Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord105(NativeLayouts.NativeRecord105* a, uint A_0) {
         DestructNativeRecord105(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout060Size64(NativeLayouts.Layout060Size64* a, uint A_0) {
         DestructLayout060Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout048Size64(NativeLayouts.Layout048Size64* a, uint A_0) {
         DestructLayout048Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord039(NativeLayouts.NativeRecord039* a, uint A_0) {
         DestructNativeRecord039(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord021(NativeLayouts.NativeRecord021* a, uint A_0) {
         DestructNativeRecord021(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout010Size64(NativeLayouts.Layout010Size64* a, uint A_0) {
         DestructLayout010Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout103Size64(NativeLayouts.Layout103Size64* a, uint A_0) {
         DestructLayout103Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord058(NativeLayouts.NativeRecord058* a, uint A_0) {
         DestructNativeRecord058(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout104Size64(NativeLayouts.Layout104Size64* a, uint A_0) {
         DestructLayout104Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord007(NativeLayouts.NativeRecord007* a, uint A_0) {
         DestructNativeRecord007(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout008Size64(NativeLayouts.Layout008Size64* a, uint A_0) {
         DestructLayout008Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout082Size64(NativeLayouts.Layout082Size64* a, uint A_0) {
         DestructLayout082Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord117(NativeLayouts.NativeRecord117* a, uint A_0) {
         DestructNativeRecord117(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord052(NativeLayouts.NativeRecord052* a, uint A_0) {
         DestructNativeRecord052(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout096Size64(NativeLayouts.Layout096Size64* a, uint A_0) {
         DestructLayout096Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord046(NativeLayouts.NativeRecord046* a, uint A_0) {
         DestructNativeRecord046(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteNativeRecord055(NativeLayouts.NativeRecord055* a, uint A_0) {
         DestructNativeRecord055(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe void* DeleteLayout027Size64(NativeLayouts.Layout027Size64* a, uint A_0) {
         DestructLayout027Size64(a);
         if ((A_0 & 1u) != 0u) {
-            delete((void*)a, 64ul);
+            delete(a, 64ul);
         }
-        return (void*)a;
+        return a;
     }
     internal static unsafe double ReadFixedValue(MDT.PRM.Utilities.@fixed* a, NativeLayouts.FixedTag* A_0, double A_1) {
         // Only the first 8 bytes of the fixed value are read, as a double. A_0 and A_1 are
@@ -840,14 +840,14 @@ internal partial class Module1 {
     internal static DRANONO.IModelEntity CloneSilentWatchConstraint(MDT.PRM.SilentWatchConstraint toClone, DRANONO.Model forModel, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool copyUID) {
         // Both null and non-Microgrid models are rejected with ApplicationError. The clone is
         // built only against a Microgrid.
-        if (object.ReferenceEquals((object)forModel, (object)null)) {
-            throw new Common.Exceptions.ApplicationError(string.Concat($"Attempt to clone {((Common.Entities.Entity)toClone).GetTypeAndIDString()} for a null model."));
+        if (object.ReferenceEquals(forModel, null)) {
+            throw new Common.Exceptions.ApplicationError(string.Concat($"Attempt to clone {toClone.GetTypeAndIDString()} for a null model."));
         }
         MDT.Microgrid a = (object)forModel as MDT.Microgrid;
         // forModel is known to be non-null here, so a null result means it is some other model
         // type. Its type and ID are named in the message.
-        if (object.ReferenceEquals((object)a, (object)null)) {
-            throw new Common.Exceptions.ApplicationError(string.Concat(string.Concat($"Attempt to clone {((Common.Entities.Entity)toClone).GetTypeAndIDString()} without providing a Microgrid model.  Received a ", ((Common.Entities.Entity)forModel).GetTypeAndIDString())));
+        if (object.ReferenceEquals(a, null)) {
+            throw new Common.Exceptions.ApplicationError(string.Concat(string.Concat($"Attempt to clone {toClone.GetTypeAndIDString()} without providing a Microgrid model.  Received a ", forModel.GetTypeAndIDString())));
         }
         return new MDT.PRM.SilentWatchConstraint(toClone, a, copyUID);
     }
@@ -857,7 +857,7 @@ internal partial class Module1 {
         // returned.
         Common.Logging.UtilFuncs.ValidateLog(ref errLog);
         object[] a;
-        System.Collections.IEnumerator b = ((System.Collections.Generic.IEnumerable<DRANONO.ModelConstraint>)((DRANONO.Model)((MDT.MicrogridConstraint)sender).Microgrid).Constraints).GetEnumerator();
+        System.Collections.IEnumerator b = sender.Microgrid.Constraints.GetEnumerator();
         System.IDisposable d;
         try {
             while (b.MoveNext()) {
@@ -865,21 +865,21 @@ internal partial class Module1 {
                 object i = b.Current;
                 // The constraint being checked is also in the Microgrid's list, so it is skipped
                 // by reference to avoid reporting itself.
-                if (object.ReferenceEquals(i, (object)sender)) {
+                if (object.ReferenceEquals(i, sender)) {
                     continue;
                 }
                 f = i as MDT.PRM.SilentWatchConstraint;
-                if (object.ReferenceEquals((object)f, (object)null)) {
+                if (object.ReferenceEquals(f, null)) {
                     continue;
                 }
                 // One entry is logged for each other silent-watch constraint found. With three in
                 // a Microgrid, each check adds two entries. AddEntryIf decides whether an entry is
                 // actually written.
                 a = new object[3];
-                a[0] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)sender).GetTypeAndIDString());
-                a[1] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)((MDT.MicrogridConstraint)sender).Microgrid).GetTypeAndIDString());
-                a[2] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)f).GetTypeAndIDString());
-                LOGENTMGR.AddEntryIf<string>(errTag, errLog, (object)sender, (Common.Logging.LogEntryRegistry<int, string>)MDT.Driver.LogEntryRegistry, a);
+                a[0] = Common.Util.UtilFuncs.FirstCharUpper(sender.GetTypeAndIDString());
+                a[1] = Common.Util.UtilFuncs.FirstCharUpper(sender.Microgrid.GetTypeAndIDString());
+                a[2] = Common.Util.UtilFuncs.FirstCharUpper(f.GetTypeAndIDString());
+                LOGENTMGR.AddEntryIf<string>(errTag, errLog, sender, MDT.Driver.LogEntryRegistry, a);
             }
         } finally {
             // The enumerator is disposed in finally, so it is released even when logging throws.
@@ -894,14 +894,14 @@ internal partial class Module1 {
     internal static Common.Logging.Log CheckSilentWatchImprovementType(Common.Logging.Log errLog, MDT.PRM.SilentWatchConstraint sender, int errTag, DRANONO.ImprovementType badImpType, Common.Logging.LogEntryManager<int> LOGENTMGR) {
         // The general improvement-type check runs first and may replace errLog. The specific
         // badImpType test then logs into that result.
-        errLog = ((DRANONO.ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
-        if (((DRANONO.ResponseFunction)sender).ImprovementType == badImpType) {
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
+        if (sender.ImprovementType == badImpType) {
             object[] a = new object[3];
-            a[0] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)sender).GetTypeAndIDString());
-            a[1] = Common.Util.UtilFuncs.FirstCharUpper(((Common.Entities.Entity)((MDT.MicrogridConstraint)sender).Microgrid).GetTypeAndIDString());
+            a[0] = Common.Util.UtilFuncs.FirstCharUpper(sender.GetTypeAndIDString());
+            a[1] = Common.Util.UtilFuncs.FirstCharUpper(sender.Microgrid.GetTypeAndIDString());
             // The third argument is the enum's display name, not the raw value.
-            a[2] = Common.Util.UtilFuncs.GetEnumDisplayValue<DRANONO.ImprovementType>(((DRANONO.ResponseFunction)sender).ImprovementType, "Name");
-            LOGENTMGR.AddEntryIf<string>(errTag, errLog, (object)sender, (Common.Logging.LogEntryRegistry<int, string>)MDT.Driver.LogEntryRegistry, a);
+            a[2] = Common.Util.UtilFuncs.GetEnumDisplayValue<DRANONO.ImprovementType>(sender.ImprovementType, "Name");
+            LOGENTMGR.AddEntryIf<string>(errTag, errLog, sender, MDT.Driver.LogEntryRegistry, a);
         }
         return errLog;
     }

@@ -46,7 +46,7 @@ internal partial class Module1
     {
         // The general response-function check runs first and may replace the log, so the entry
         // below must be added to the returned log and not to the one passed in.
-        errLog = ((ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         // Only the single value badImpType is rejected here; any other improvement type passes
         // this check.
         if( sender.ImprovementType == badImpType )
@@ -116,7 +116,7 @@ internal partial class Module1
     // CheckImprovementType : Log
     internal static Log ReportBadNaturalGasFuelImprovementType(Log errLog, NaturalGasFuelConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR )
     {
-        errLog = ((ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         // Same rule as for efficiency constraints: only the value passed as badImpType is
         // reported.
         if( sender.ImprovementType == badImpType )
@@ -181,7 +181,7 @@ internal partial class Module1
     // CheckImprovementType : Log
     internal static Log ReportBadNaturalGasUtilizationImprovementType(Log errLog, NaturalGasUtilizationConstraint sender, int errTag, ImprovementType badImpType, LogEntryManager<int> LOGENTMGR )
     {
-        errLog = ((ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         if( sender.ImprovementType == badImpType )
         {
             LOGENTMGR.AddEntryIf<string>( errTag, errLog, sender, Driver.LogEntryRegistry,
@@ -247,7 +247,7 @@ internal partial class Module1
     {
         // The result of the base check must be kept, as it may be a different log object from
         // errLog.
-        errLog = ((ResponseFunction)sender).TestImprovementType(sender.ImprovementType, errLog);
+        errLog = sender.TestImprovementType(sender.ImprovementType, errLog);
         if( sender.ImprovementType == badImpType )
         {
             LOGENTMGR.AddEntryIf<string>( errTag, errLog, sender, Driver.LogEntryRegistry,

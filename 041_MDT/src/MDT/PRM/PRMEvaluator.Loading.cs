@@ -38,7 +38,7 @@ namespace MDT.PRM
         /// <summary>Copies an integer-binned table into a histogram (bins in ascending order).</summary>
         private static unsafe void LoadIntegerValueHistogram(global::PRM.EntryTable* table, HistogramStat into)
         {
-            if (table == null || (object)into == null) return;
+            if (table == null || into == null) return;
             NativeLayouts.EntryVector* v = &table->table;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.VectorEntry* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(e->first, e->second);
@@ -47,7 +47,7 @@ namespace MDT.PRM
         /// <summary>Copies a fuel-level histogram (bins are whole percents) into a histogram.</summary>
         private static unsafe void LoadIntegerValueHistogram(global::PRM.DieselTankStatistics.Histogram* table, HistogramStat into)
         {
-            if (table == null || (object)into == null) return;
+            if (table == null || into == null) return;
             NativeLayouts.HandleVector* v = &table->bins;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.NativeHandle* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(Math.Round(e->first), e->second);
@@ -56,7 +56,7 @@ namespace MDT.PRM
         /// <summary>Copies a real-binned table into a histogram (bins in ascending order).</summary>
         private static unsafe void LoadRealValueHistogram(global::PRM.HandleTable* table, HistogramStat into)
         {
-            if (table == null || (object)into == null) return;
+            if (table == null || into == null) return;
             NativeLayouts.HandleVector* v = &table->table;
             into.ReserveBins((int)(v->_Mylast - v->_Myfirst));
             for (NativeLayouts.NativeHandle* e = v->_Myfirst; e != v->_Mylast; e++) into.AddDataPoint(e->first, e->second);
@@ -142,7 +142,7 @@ namespace MDT.PRM
         {
             SimSite sim = Module1.SharedTarget(nativeMGSln->_Rep) as SimSite;
             PowerUtilityStatistics pus = new PowerUtilityStatistics();
-            if ((object)sim != null)
+            if (sim != null)
             {
                 LoadUnreliableStatistics(sim.UtilityStats, pus);
                 Put(pus.SetOperatingDurationStatistics, &sim.UtilityStats->operational.acc.full);
@@ -154,7 +154,7 @@ namespace MDT.PRM
                 }
             }
             site.PowerUtilityStatistics = pus;
-            if ((object)sim != null) LoadMissionStatistics(sim, site);
+            if (sim != null) LoadMissionStatistics(sim, site);
         }
 
         /// <summary>
@@ -205,7 +205,7 @@ namespace MDT.PRM
         private static unsafe void LoadSiteThermalLoadStatistics(NativeLayouts.NativeSiteStruct* nativeMGSln, SiteStatistics siteStat)
         {
             SimSite sim = Module1.SharedTarget(nativeMGSln->_Rep) as SimSite;
-            if ((object)sim == null) return;
+            if (sim == null) return;
             global::PRM.ThermalLoadStatistics* t = sim.ThermalStats;
             ThermalLoadStatistics thermal = new ThermalLoadStatistics();
             Put(thermal.SetTotalLoadServedStatistics, &t->served.acc);
@@ -311,7 +311,7 @@ namespace MDT.PRM
                     LoadDieselTankStatistics((global::PRM.DieselTankStatistics*)nt->_Ptr, ts);
                     mgr.set_DieselTankStatistics(dt, ts);
                 }
-                if ((object)grid != null)
+                if (grid != null)
                     foreach (SimTank tank in grid.Tanks)
                     {
                         PropaneTank pt = tank.Source as PropaneTank;
@@ -346,7 +346,7 @@ namespace MDT.PRM
                     LoadUnreliableStatistics(&n->unreliable, ss);
                     LoadOperableStatistics(0m, totalSimTime, &n->operable, ss);
                     SimPart part = Module1.SharedTarget(ns->_Rep) as SimPart;
-                    if ((object)part != null) LoadOutageAttributions(sMap, part, ss);
+                    if (part != null) LoadOutageAttributions(sMap, part, ss);
                     mgr.set_SwitchStatistics(sw, ss);
                 }
             }
@@ -362,7 +362,7 @@ namespace MDT.PRM
                 FuelBasedGeneratorStatistics fs = new FuelBasedGeneratorStatistics(true, true);
                 LoadDieselGeneratorStatistics(sMap, br.GetDieselGeneratorSpecification(dg), totalSimTime, (global::PRM.DieselGeneratorStatistics*)n->_Ptr, fs);
                 SimPart part = Module1.SharedTarget(n->_Rep) as SimPart;
-                if ((object)part != null) LoadOutageAttributions(sMap, part, fs);
+                if (part != null) LoadOutageAttributions(sMap, part, fs);
                 br.set_DieselGeneratorStatistics(dg, fs);
             }
             foreach (NaturalGasGenerator ngg in br.NaturalGasGenerators)
@@ -372,10 +372,10 @@ namespace MDT.PRM
                 FuelBasedGeneratorStatistics fs = new FuelBasedGeneratorStatistics(true, true);
                 LoadNaturalGasGeneratorStatistics(sMap, br.GetNaturalGasGeneratorSpecification(ngg), totalSimTime, (global::PRM.NaturalGasGeneratorStatistics*)n->_Ptr, fs);
                 SimPart part = Module1.SharedTarget(n->_Rep) as SimPart;
-                if ((object)part != null) LoadOutageAttributions(sMap, part, fs);
+                if (part != null) LoadOutageAttributions(sMap, part, fs);
                 br.set_NaturalGasGeneratorStatistics(ngg, fs);
             }
-            if ((object)grid != null)
+            if (grid != null)
                 foreach (SimGenerator gen in grid.Generators)
                 {
                     PropaneGenerator pg = gen.Source as PropaneGenerator;
@@ -455,7 +455,7 @@ namespace MDT.PRM
             LoadOperableStatistics(0m, 0.0, &nativeStat->operable, managedStat);
             LoadCapacityLimitedStatistics(&nativeStat->capacity, managedStat);
             LoadPowerflowStatistics(&nativeStat->path.flow, managedStat);
-            if ((object)part != null) LoadOutageAttributions(sMap, part, managedStat);
+            if (part != null) LoadOutageAttributions(sMap, part, managedStat);
         }
     }
 }

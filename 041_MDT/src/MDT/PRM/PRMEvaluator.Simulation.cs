@@ -201,7 +201,7 @@ namespace MDT.PRM
                         for (int band = 0; band < 2; band++)
                         {
                             Utilities.CachedSeries series = band == 0 ? bands.First : bands.Second;
-                            if ((object)series == null || series.Count == 0) continue;
+                            if (series == null || series.Count == 0) continue;
                             SimLoad load = new SimLoad();
                             load.Source = ls;
                             load.Tier = band == 0 ? used[0].Priority : used[used.Count - 1].Priority;
@@ -365,7 +365,7 @@ namespace MDT.PRM
         /// </summary>
         private static bool IsTrue(Common.Collections.ITreeNode<object> node, Func<object, bool> served)
         {
-            if ((object)node == null) return true;
+            if (node == null) return true;
             if (node is AndNode)
             {
                 foreach (Common.Collections.ITreeNode<object> child in node.ChildNodes)
@@ -381,7 +381,7 @@ namespace MDT.PRM
             if (node is NotNode)
                 return node.ChildNodes.Count == 0 || !IsTrue(node.ChildNodes[0], served);
             MofNNode mOfN = node as MofNNode;
-            if ((object)mOfN != null)
+            if (mOfN != null)
             {
                 int count = 0;
                 foreach (Common.Collections.ITreeNode<object> child in node.ChildNodes)
@@ -437,7 +437,7 @@ namespace MDT.PRM
         {
             FailureProcess process = new FailureProcess(fm, fm.MTBF, fm.MTTR);
             SimPart part = Module1.SharedTarget(nUnrel->_Rep) as SimPart;
-            if ((object)part != null) part.Failures.Add(process);
+            if (part != null) part.Failures.Add(process);
             return process.Native;
         }
 
@@ -494,14 +494,14 @@ namespace MDT.PRM
 
         private static double[] ToArray(IEnumerable<double> values)
         {
-            return (object)values == null ? new double[0] : new List<double>(values).ToArray();
+            return values == null ? new double[0] : new List<double>(values).ToArray();
         }
 
         private static double MeanOrOne(IEnumerable<double> values)
         {
             double sum = 0.0;
             int n = 0;
-            if ((object)values != null) foreach (double v in values) { sum += v; n++; }
+            if (values != null) foreach (double v in values) { sum += v; n++; }
             return n == 0 || sum <= 0.0 ? 1.0 : sum / n;
         }
 
@@ -515,7 +515,7 @@ namespace MDT.PRM
         private static double[] HourlyProfile(ILoadContainer container, LoadTier tier)
         {
             double[] hours = new double[8760];
-            if ((object)container == null) return hours;
+            if (container == null) return hours;
             double period = container.get_PeriodInUnits(Common.Time.TimeAccumulation.Units.Hours);
             double interval = container.get_IntervalInUnits(Common.Time.TimeAccumulation.Units.Hours);
             if (period <= 0.0) period = 1.0;
@@ -524,7 +524,7 @@ namespace MDT.PRM
             {
                 if ((object)tier != null && !data.get_HasLoadOfType(tier)) continue;
                 IList<double> list = data.LoadDataList;
-                if ((object)list == null || list.Count == 0) continue;
+                if (list == null || list.Count == 0) continue;
                 for (int h = 0; h < hours.Length; h++)
                 {
                     int idx = (int)Math.Floor((h % interval) / period);
@@ -662,7 +662,7 @@ namespace MDT.PRM
             if ((object)resource == null) return new double[0];
             double[] hours = HourlyProfile(resource, null);
             IList<double> data = resource.ResourceData;
-            if ((object)data != null && data.Count > 0)
+            if (data != null && data.Count > 0)
             {
                 double period = resource.get_PeriodInUnits(Common.Time.TimeAccumulation.Units.Hours);
                 double interval = resource.get_IntervalInUnits(Common.Time.TimeAccumulation.Units.Hours);

@@ -461,7 +461,7 @@ namespace MDT.PRM
             // defaults.
             if (Module1.get_num_operating(nativeStat) != 0 || Module1.get_num_not_operating(nativeStat) != 0)
             {
-                decimal z = (decimal)zero;
+                decimal z = zero;
                 // Cost is set only for positive opex and a positive run length. This keeps the
                 // division below from ever seeing zero. With zero or negative opex, no operational
                 // cost is recorded and the managed object keeps whatever it already held.
