@@ -113,7 +113,7 @@ internal static unsafe partial class Module1
     }
 
     /// <summary>The gcroot destructor of a custom distribution: releases the distribution.</summary>
-    internal static void ouc(aes* root)
+    internal static void DestroyGcroot(gcroot* root)
     {
         FreeSlot(&root->handle);
     }
@@ -205,7 +205,7 @@ internal static unsafe partial class Module1
     /// Copy-constructs the site handle at buffer from source (an empty handle for null) and
     /// returns buffer.
     /// </summary>
-    internal static NativeSiteStruct* xcr(NativeSiteStruct* buffer, NativeSiteStruct* source)
+    internal static NativeSiteStruct* CopySiteHandle(NativeSiteStruct* buffer, NativeSiteStruct* source)
     {
         if (source == null)
         {
@@ -221,7 +221,7 @@ internal static unsafe partial class Module1
     }
 
     /// <summary>Destroys a site handle: drops its holder and empties it.</summary>
-    internal static void aeam(NativeSiteStruct* site)
+    internal static void DestroySiteHandle(NativeSiteStruct* site)
     {
         global::PRM.SharedBlock* rep = site->_Rep;
         site->_Rep = null;
@@ -230,23 +230,23 @@ internal static unsafe partial class Module1
     }
 
     // Whether a part's handle holds an engine object (a null pointer or empty handle does not).
-    internal static bool adzw(NativeGridStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebo(NativeBusStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecu(NativeLineStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedb(NativeSwitchStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecs(NativeTransformerStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aenc(NativePathStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedf(NativeBatteryStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecq(NativeUpsStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecx(NativeInverterStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebl(NativeLoadSectionStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aeah(NativeThermalLoadStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aecb(NativeDieselGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aedd(NativeDieselTankStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebz(NativeNaturalGasGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aeba(NativeSolarGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebi(NativeWindGeneratorStruct* p) { return p != null && p->_Rep != null; }
-    internal static bool aebe(NativeHydroGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeGridStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeBusStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeLineStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeSwitchStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeTransformerStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativePathStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeBatteryStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeUpsStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeInverterStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeLoadSectionStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeThermalLoadStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeDieselGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeDieselTankStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeNaturalGasGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeSolarGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeWindGeneratorStruct* p) { return p != null && p->_Rep != null; }
+    internal static bool HoldsEngineObject(NativeHydroGeneratorStruct* p) { return p != null && p->_Rep != null; }
 
     /// <summary>
     /// Frees a solution: drops its hold on the simulated site (the last holder frees the site
@@ -255,7 +255,7 @@ internal static unsafe partial class Module1
     internal static void FreeSolution(global::PRM.hispeed_solution_t* solution)
     {
         if (solution == null) return;
-        aeam(&solution->microgrid_solutions);
+        DestroySiteHandle(&solution->microgrid_solutions);
         delete(solution, (ulong)sizeof(global::PRM.hispeed_solution_t));
     }
 
@@ -265,7 +265,7 @@ internal static unsafe partial class Module1
     /// Destroys a path: frees the heap buffer of a long text (capacity of 8 wide chars or more)
     /// and leaves an empty text.
     /// </summary>
-    internal static void nsl(MDT.PRM.std.hm* path)
+    internal static void DestroyPath(MDT.PRM.std.path* path)
     {
         CharStorage* s = &path->_Text;
         if (s->_Myres >= 8UL) delete((void*)(*(long*)s), (s->_Myres + 1UL) * 2UL);

@@ -36,7 +36,7 @@ internal static class PlacementTagsB { [StructLayout(LayoutKind.Sequential, Size
 /// when it holds nothing.
 /// </summary>
 [StructLayout(LayoutKind.Sequential)]
-internal struct aes { public long handle; }
+internal struct gcroot { public long handle; }
 
 namespace msclr.interop.details
 {
@@ -52,9 +52,9 @@ namespace MDT.PRM.std
     /// named std, which would clash with the Visual Basic callers' "Imports Std = System".
     /// </summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal struct hm { public NativeLayouts.CharStorage _Text; }
+    internal struct path { public NativeLayouts.CharStorage _Text; }
 
     /// <summary>A std::ofstream: the GCHandle slot of the managed writer it writes through.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    internal struct vn { public long writer; }
+    internal struct ofstream { public long writer; }
 }

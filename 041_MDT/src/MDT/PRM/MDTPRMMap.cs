@@ -29,13 +29,13 @@ namespace MDT.PRM
 			set
 			{
 				NativeLayouts.NativeSiteStruct* site;
-				// The setter does not store value itself. _nSite takes what Module1.xcr returns
+				// The setter does not store value itself. _nSite takes what Module1.CopySiteHandle returns
 				// for a freshly allocated 16-byte block. If that allocation yields null, _nSite
 				// becomes null and destruct skips the native release.
 				NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 				if (buffer != null)
 				{
-					site = Module1.xcr(buffer, value);
+					site = Module1.CopySiteHandle(buffer, value);
 				}
 				else
 				{
@@ -45,7 +45,7 @@ namespace MDT.PRM
 				_nSite = site;
 				if (previous != null)
 				{
-					Module1.aeam(previous);
+					Module1.DestroySiteHandle(previous);
 					Module1.delete(previous, 16uL);
 				}
 				// Keeps this object alive until _nSite is assigned, so finalization cannot run
@@ -76,7 +76,7 @@ namespace MDT.PRM
 		/// </summary>
 		public unsafe NativeLayouts.NativeGridStruct* get_NativeGrid(Microgrid mappedTo)
 		{
-			return afhe(mappedTo, _gMap);
+			return FindNativeGrid(mappedTo, _gMap);
 		}
 
 		public unsafe void set_NativeGrid(Microgrid mappedTo, NativeLayouts.NativeGridStruct* ng)
@@ -86,7 +86,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeBusStruct* get_NativeBus(Bus mappedTo)
 		{
-			return afhf(mappedTo, _nMap);
+			return FindNativeBus(mappedTo, _nMap);
 		}
 
 		public unsafe void set_NativeBus(Bus mappedTo, NativeLayouts.NativeBusStruct* nb)
@@ -101,7 +101,7 @@ namespace MDT.PRM
 		/// </summary>
 		public unsafe NativeLayouts.NativeBusStruct* get_NativeNode(Node mappedTo)
 		{
-			return afhf(mappedTo, _nMap);
+			return FindNativeBus(mappedTo, _nMap);
 		}
 
 		public unsafe void set_NativeNode(Node mappedTo, NativeLayouts.NativeBusStruct* nb)
@@ -111,7 +111,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeLineStruct* get_NativeLine(Line mappedTo)
 		{
-			return afhg(mappedTo, _lMap);
+			return FindNativeLine(mappedTo, _lMap);
 		}
 
 		public unsafe void set_NativeLine(Line mappedTo, NativeLayouts.NativeLineStruct* nl)
@@ -121,7 +121,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeSwitchStruct* get_NativeSwitch(Switch mappedTo)
 		{
-			return afhh(mappedTo, _swMap);
+			return FindNativeSwitch(mappedTo, _swMap);
 		}
 
 		public unsafe void set_NativeSwitch(Switch mappedTo, NativeLayouts.NativeSwitchStruct* nsw)
@@ -131,7 +131,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeTransformerStruct* get_NativeTransformer(Transformer mappedTo)
 		{
-			return afhi(mappedTo, _tMap);
+			return FindNativeTransformer(mappedTo, _tMap);
 		}
 
 		public unsafe void set_NativeTransformer(Transformer mappedTo, NativeLayouts.NativeTransformerStruct* nt)
@@ -141,7 +141,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativePathStruct* get_NativePath(Path mappedTo)
 		{
-			return afhj(mappedTo, _pMap);
+			return FindNativePath(mappedTo, _pMap);
 		}
 
 		public unsafe void set_NativePath(Path mappedTo, NativeLayouts.NativePathStruct* np)
@@ -151,7 +151,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeBatteryStruct* get_NativeBattery(Battery mappedTo)
 		{
-			return afhk(mappedTo, _bMap);
+			return FindNativeBattery(mappedTo, _bMap);
 		}
 
 		public unsafe void set_NativeBattery(Battery mappedTo, NativeLayouts.NativeBatteryStruct* nb)
@@ -161,7 +161,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeUpsStruct* get_NativeUPS(UninterruptiblePowerSupply mappedTo)
 		{
-			return afhl(mappedTo, _uMap);
+			return FindNativeUps(mappedTo, _uMap);
 		}
 
 		public unsafe void set_NativeUPS(UninterruptiblePowerSupply mappedTo, NativeLayouts.NativeUpsStruct* nb)
@@ -171,7 +171,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeInverterStruct* get_NativeInverter(Inverter mappedTo)
 		{
-			return afhm(mappedTo, _iMap);
+			return FindNativeInverter(mappedTo, _iMap);
 		}
 
 		public unsafe void set_NativeInverter(Inverter mappedTo, NativeLayouts.NativeInverterStruct* nb)
@@ -181,7 +181,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeLoadSectionStruct* get_NativeLoadSection(LoadSection mappedTo)
 		{
-			return afhn(mappedTo, _lsMap);
+			return FindNativeLoadSection(mappedTo, _lsMap);
 		}
 
 		public unsafe void set_NativeLoadSection(LoadSection mappedTo, NativeLayouts.NativeLoadSectionStruct* nls)
@@ -191,7 +191,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeThermalLoadStruct* get_NativeThermalLoad(ThermalLoad mappedTo)
 		{
-			return afho(mappedTo, _tlMap);
+			return FindNativeThermalLoad(mappedTo, _tlMap);
 		}
 
 		public unsafe void set_NativeThermalLoad(ThermalLoad mappedTo, NativeLayouts.NativeThermalLoadStruct* nls)
@@ -201,7 +201,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeDieselGeneratorStruct* get_NativeDieselGenerator(DieselGenerator mappedTo)
 		{
-			return afhp(mappedTo, _dMap);
+			return FindNativeDieselGenerator(mappedTo, _dMap);
 		}
 
 		public unsafe void set_NativeDieselGenerator(DieselGenerator mappedTo, NativeLayouts.NativeDieselGeneratorStruct* ngen)
@@ -211,7 +211,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeDieselTankStruct* get_NativeDieselTank(DieselTank mappedTo)
 		{
-			return afhq(mappedTo, _dtMap);
+			return FindNativeDieselTank(mappedTo, _dtMap);
 		}
 
 		public unsafe void set_NativeDieselTank(DieselTank mappedTo, NativeLayouts.NativeDieselTankStruct* ngen)
@@ -221,7 +221,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeNaturalGasGeneratorStruct* get_NativeNaturalGasGenerator(NaturalGasGenerator mappedTo)
 		{
-			return afhr(mappedTo, _ngMap);
+			return FindNativeNaturalGasGenerator(mappedTo, _ngMap);
 		}
 
 		public unsafe void set_NativeNaturalGasGenerator(NaturalGasGenerator mappedTo, NativeLayouts.NativeNaturalGasGeneratorStruct* ngen)
@@ -231,7 +231,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeSolarGeneratorStruct* get_NativeSolarGenerator(SolarGenerator mappedTo)
 		{
-			return afhs(mappedTo, _sMap);
+			return FindNativeSolarGenerator(mappedTo, _sMap);
 		}
 
 		public unsafe void set_NativeSolarGenerator(SolarGenerator mappedTo, NativeLayouts.NativeSolarGeneratorStruct* ngen)
@@ -241,7 +241,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeWindGeneratorStruct* get_NativeWindGenerator(WindGenerator mappedTo)
 		{
-			return afht(mappedTo, _wMap);
+			return FindNativeWindGenerator(mappedTo, _wMap);
 		}
 
 		public unsafe void set_NativeWindGenerator(WindGenerator mappedTo, NativeLayouts.NativeWindGeneratorStruct* ngen)
@@ -251,7 +251,7 @@ namespace MDT.PRM
 
 		public unsafe NativeLayouts.NativeHydroGeneratorStruct* get_NativeHydroGenerator(HydroGenerator mappedTo)
 		{
-			return afhu(mappedTo, _hMap);
+			return FindNativeHydroGenerator(mappedTo, _hMap);
 		}
 
 		public unsafe void set_NativeHydroGenerator(HydroGenerator mappedTo, NativeLayouts.NativeHydroGeneratorStruct* ngen)
@@ -261,7 +261,7 @@ namespace MDT.PRM
 
 		/// <summary>
 		/// This returns the live path dictionary, not a copy. It is null before the first path is
-		/// set and again after destruct. Entries added through it skip the Module1.aenc check that
+		/// set and again after destruct. Entries added through it skip the Module1.HoldsEngineObject check that
 		/// SetPath applies.
 		/// </summary>
 		internal Dictionary<Path, Utilities.PathHandle> PathMap
@@ -555,14 +555,14 @@ namespace MDT.PRM
 		}
 
 		/// <summary>
-		/// When Module1.adzw rejects value, the key is removed instead of mapped. A map that was
+		/// When Module1.HoldsEngineObject rejects value, the key is removed instead of mapped. A map that was
 		/// never created stays null rather than being created just to remove from it. On acceptance
 		/// the indexer overwrites any earlier handle for the key, so setting the same part twice
 		/// never throws.
 		/// </summary>
 		private unsafe static void SetGrid(Microgrid key, NativeLayouts.NativeGridStruct* value, ref Dictionary<Microgrid, Utilities.GridHandle> map)
 		{
-			if (!Module1.adzw(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -582,7 +582,7 @@ namespace MDT.PRM
 		/// </summary>
 		private unsafe static void SetNode(Node key, NativeLayouts.NativeBusStruct* value, ref Dictionary<Node, Utilities.BusHandle> map)
 		{
-			if (!Module1.aebo(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -598,7 +598,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetLine(Line key, NativeLayouts.NativeLineStruct* value, ref Dictionary<Line, Utilities.LineHandle> map)
 		{
-			if (!Module1.aecu(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -614,7 +614,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetSwitch(Switch key, NativeLayouts.NativeSwitchStruct* value, ref Dictionary<Switch, Utilities.SwitchHandle> map)
 		{
-			if (!Module1.aedb(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -630,7 +630,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetTransformer(Transformer key, NativeLayouts.NativeTransformerStruct* value, ref Dictionary<Transformer, Utilities.TransformerHandle> map)
 		{
-			if (!Module1.aecs(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -646,7 +646,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetPath(Path key, NativeLayouts.NativePathStruct* value, ref Dictionary<Path, Utilities.PathHandle> map)
 		{
-			if (!Module1.aenc(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -662,7 +662,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetBattery(Battery key, NativeLayouts.NativeBatteryStruct* value, ref Dictionary<Battery, Utilities.BatteryHandle> map)
 		{
-			if (!Module1.aedf(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -678,7 +678,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetUps(UninterruptiblePowerSupply key, NativeLayouts.NativeUpsStruct* value, ref Dictionary<UninterruptiblePowerSupply, Utilities.UpsHandle> map)
 		{
-			if (!Module1.aecq(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -694,7 +694,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetInverter(Inverter key, NativeLayouts.NativeInverterStruct* value, ref Dictionary<Inverter, Utilities.InverterHandle> map)
 		{
-			if (!Module1.aecx(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -710,7 +710,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetLoadSection(LoadSection key, NativeLayouts.NativeLoadSectionStruct* value, ref Dictionary<LoadSection, Utilities.LoadSectionHandle> map)
 		{
-			if (!Module1.aebl(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -726,7 +726,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetThermalLoad(ThermalLoad key, NativeLayouts.NativeThermalLoadStruct* value, ref Dictionary<ThermalLoad, Utilities.ThermalLoadHandle> map)
 		{
-			if (!Module1.aeah(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -742,7 +742,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetDieselGenerator(DieselGenerator key, NativeLayouts.NativeDieselGeneratorStruct* value, ref Dictionary<DieselGenerator, Utilities.DieselGeneratorHandle> map)
 		{
-			if (!Module1.aecb(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -758,7 +758,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetDieselTank(DieselTank key, NativeLayouts.NativeDieselTankStruct* value, ref Dictionary<DieselTank, Utilities.DieselTankHandle> map)
 		{
-			if (!Module1.aedd(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -774,7 +774,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetNaturalGasGenerator(NaturalGasGenerator key, NativeLayouts.NativeNaturalGasGeneratorStruct* value, ref Dictionary<NaturalGasGenerator, Utilities.NaturalGasGeneratorHandle> map)
 		{
-			if (!Module1.aebz(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -790,7 +790,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetSolarGenerator(SolarGenerator key, NativeLayouts.NativeSolarGeneratorStruct* value, ref Dictionary<SolarGenerator, Utilities.SolarGeneratorHandle> map)
 		{
-			if (!Module1.aeba(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -806,7 +806,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetWindGenerator(WindGenerator key, NativeLayouts.NativeWindGeneratorStruct* value, ref Dictionary<WindGenerator, Utilities.WindGeneratorHandle> map)
 		{
-			if (!Module1.aebi(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -822,7 +822,7 @@ namespace MDT.PRM
 
 		private unsafe static void SetHydroGenerator(HydroGenerator key, NativeLayouts.NativeHydroGeneratorStruct* value, ref Dictionary<HydroGenerator, Utilities.HydroGeneratorHandle> map)
 		{
-			if (!Module1.aebe(value))
+			if (!Module1.HoldsEngineObject(value))
 			{
 				if (map != null)
 				{
@@ -1013,9 +1013,9 @@ namespace MDT.PRM
 			NativeLayouts.NativeSiteStruct* site = _nSite;
 			if (site != null)
 			{
-				// Module1.aeam runs while the site's 16-byte block is still allocated. Moving it
+				// Module1.DestroySiteHandle runs while the site's 16-byte block is still allocated. Moving it
 				// after delete would make it work on freed memory.
-				Module1.aeam(site);
+				Module1.DestroySiteHandle(site);
 				// This size must match the 16 bytes requested from Module1.@new in both
 				// constructors and in the NativeSite setter.
 				Module1.delete(site, 16uL);
@@ -1052,11 +1052,11 @@ namespace MDT.PRM
 		{
 			NativeLayouts.NativeSiteStruct* site;
 			// This is the same 16-byte allocation as the NativeSite setter. A null buffer leaves
-			// _nSite null instead of reaching Module1.xcr.
+			// _nSite null instead of reaching Module1.CopySiteHandle.
 			NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 			if (buffer != null)
 			{
-				site = Module1.xcr(buffer, nSite);
+				site = Module1.CopySiteHandle(buffer, nSite);
 			}
 			else
 			{
@@ -1073,9 +1073,9 @@ namespace MDT.PRM
 			NativeLayouts.NativeSiteStruct* buffer = (NativeLayouts.NativeSiteStruct*)Module1.@new(16uL);
 			if (buffer != null)
 			{
-				// Unlike the other constructor, Module1.xcr receives null here instead of a
+				// Unlike the other constructor, Module1.CopySiteHandle receives null here instead of a
 				// caller's site.
-				site = Module1.xcr(buffer, null);
+				site = Module1.CopySiteHandle(buffer, null);
 			}
 			else
 			{
