@@ -20,17 +20,9 @@ internal static class ChartOptionReader
 	}
 
 	/// <summary>
-	/// Same as <see cref="GetOption{T}"/>.
-	/// </summary>
-	public static T a<T>(IChart chart, string name, T defaultValue = default(T))
-	{
-		return GetOption<T>(chart, name, defaultValue);
-	}
-
-	/// <summary>
 	/// The room a horizontal axis needs left of the plot: half its widest label.
 	/// </summary>
-	public static double b(IAxis axis)
+	public static double LeftOverhang(IAxis axis)
 	{
 		return ShowsLabels(axis) ? 0.5 * axis.AnnoSize.Width : 0;
 	}
@@ -38,7 +30,7 @@ internal static class ChartOptionReader
 	/// <summary>
 	/// The room a horizontal axis needs right of the plot: half its widest label.
 	/// </summary>
-	public static double c(IAxis axis)
+	public static double RightOverhang(IAxis axis)
 	{
 		return ShowsLabels(axis) ? 0.5 * axis.AnnoSize.Width : 0;
 	}
@@ -46,7 +38,7 @@ internal static class ChartOptionReader
 	/// <summary>
 	/// The room a vertical axis needs above the plot: half its tallest label.
 	/// </summary>
-	public static double d(IAxis axis)
+	public static double TopOverhang(IAxis axis)
 	{
 		return ShowsLabels(axis) ? 0.5 * axis.AnnoSize.Height : 0;
 	}
@@ -54,7 +46,7 @@ internal static class ChartOptionReader
 	/// <summary>
 	/// The room a vertical axis needs below the plot: half its tallest label.
 	/// </summary>
-	public static double e(IAxis axis)
+	public static double BottomOverhang(IAxis axis)
 	{
 		return ShowsLabels(axis) ? 0.5 * axis.AnnoSize.Height : 0;
 	}
@@ -62,7 +54,7 @@ internal static class ChartOptionReader
 	/// <summary>
 	/// Gets whether the axis shows a label at its minimum, where it meets the other axis.
 	/// </summary>
-	public static bool f(IAxis axis)
+	public static bool ShowsLabelAtMin(IAxis axis)
 	{
 		if (!ShowsLabels(axis))
 			return false;
@@ -107,7 +99,7 @@ internal static class ChartOptionReader
 /// <summary>
 /// Date steps and formats of date axes.
 /// </summary>
-internal static class ab
+internal static class DateAxisSteps
 {
 	private static readonly TimeSpan[] Steps =
 	{
@@ -123,7 +115,7 @@ internal static class ab
 	/// <summary>
 	/// Gets the default label format for a date range given as OLE Automation values.
 	/// </summary>
-	public static string f(double max, double min)
+	public static string GetDefaultFormat(double max, double min)
 	{
 		double days = Math.Abs(max - min);
 		if (double.IsNaN(days))
@@ -145,7 +137,7 @@ internal static class ab
 	/// Gets the smallest round step (seconds, minutes, hours, days, weeks, months or whole years)
 	/// not below the span. A format that shows no time of day gives steps of a day at least.
 	/// </summary>
-	public static TimeSpan d(TimeSpan span, string format)
+	public static TimeSpan GetRoundStep(TimeSpan span, string format)
 	{
 		bool dateOnly = !string.IsNullOrEmpty(format) && format.IndexOfAny(new[] { 'h', 'H', 'm', 's', 't', 'f' }) < 0
 			&& format != "g" && format != "G" && format != "T" && format != "t";
@@ -164,7 +156,7 @@ internal static class ab
 	/// Rounds an OLE Automation date down or up to a multiple of the step in days; NaN when it
 	/// cannot be rounded.
 	/// </summary>
-	public static double h(double value, double stepDays, bool up)
+	public static double RoundToStep(double value, double stepDays, bool up)
 	{
 		if (double.IsNaN(value) || double.IsInfinity(value) || !(stepDays > 0) || double.IsInfinity(stepDays))
 			return double.NaN;

@@ -3185,7 +3185,7 @@ namespace C1.Chart
 
             if (isDate)
             {
-                dateFormat = global::ab.f(rangeMax, rangeMin);
+                dateFormat = DateAxisSteps.GetDefaultFormat(rangeMax, rangeMin);
             }
 
             // custom labels
@@ -3356,15 +3356,15 @@ namespace C1.Chart
             }
             // Automatic steps are chosen by a helper from the target span and the format. An
             // explicit major unit is read in days.
-            var span2 = useValue ? global::ab.d(timeSpan, format) : TimeSpan.FromDays(this.sourceAxis.MajorUnit);
+            var span2 = useValue ? DateAxisSteps.GetRoundStep(timeSpan, format) : TimeSpan.FromDays(this.sourceAxis.MajorUnit);
             long stepTicks = span2.Ticks;
             // The helper's rounded limits replace the range ends only when they are valid numbers.
-            double roundedMin = global::ab.h(imin, span2.TotalDays, false);
+            double roundedMin = DateAxisSteps.RoundToStep(imin, span2.TotalDays, false);
             if (!double.IsNaN(roundedMin))
             {
                 imin = roundedMin;
             }
-            double roundedMax = global::ab.h(imax, span2.TotalDays, true);
+            double roundedMax = DateAxisSteps.RoundToStep(imax, span2.TotalDays, true);
             if (!double.IsNaN(roundedMax))
             {
                 imax = roundedMax;
@@ -3792,7 +3792,7 @@ namespace C1.Chart
                 // bottom. Only then can the two labels meet at the corner.
                 if (nearSide && ((axisX.Position == Position.Bottom) || (axisX.Position == Position.Auto)))
                 {
-                    result = ChartOptionReader.f(axisX);
+                    result = ChartOptionReader.ShowsLabelAtMin(axisX);
                 }
             }
             else
@@ -3800,7 +3800,7 @@ namespace C1.Chart
                 IAxis axisY = this.sourceAxis.Chart.AxisY;
                 if (!nearSide && ((axisY.Position == Position.Left) || (axisY.Position == Position.Auto)))
                 {
-                    result = ChartOptionReader.f(axisY);
+                    result = ChartOptionReader.ShowsLabelAtMin(axisY);
                 }
             }
             return result;
@@ -3897,7 +3897,7 @@ namespace C1.Chart
                 }
                 else if (sourceAxis.Chart.ChartType == C1.Chart.ChartType.Histogram)
                 {
-                    binWidth = ChartOptionReader.a<double>(sourceAxis.Chart, "HistogramBinWidth", double.NaN);
+                    binWidth = ChartOptionReader.GetOption<double>(sourceAxis.Chart, "HistogramBinWidth", double.NaN);
                 }
             }
             return binWidth;

@@ -844,8 +844,8 @@ namespace C1.Chart
                         pos = Position.Bottom;
                     if (pos == Position.Bottom)
                     {
-                        normalLeft = System.Math.Max(normalLeft, ChartOptionReader.b(axis));
-                        normalRight = System.Math.Min(normalRight, width - ChartOptionReader.c(axis));
+                        normalLeft = System.Math.Max(normalLeft, ChartOptionReader.LeftOverhang(axis));
+                        normalRight = System.Math.Min(normalRight, width - ChartOptionReader.RightOverhang(axis));
                         if (hasOrigin)
                         {
                             // With an origin, only the part of the axis that overflows the bottom
@@ -862,8 +862,8 @@ namespace C1.Chart
                     }
                     else if (pos == Position.Top)
                     {
-                        normalLeft = System.Math.Max(normalLeft, ChartOptionReader.b(axis));
-                        normalRight = System.Math.Min(normalRight, width - ChartOptionReader.c(axis));
+                        normalLeft = System.Math.Max(normalLeft, ChartOptionReader.LeftOverhang(axis));
+                        normalRight = System.Math.Min(normalRight, width - ChartOptionReader.RightOverhang(axis));
                         if (hasOrigin)
                         {
                             var top = GetYForValue1(o, doubleTop, doubleBottom);
@@ -887,8 +887,8 @@ namespace C1.Chart
                         pos = Position.Left;
                     if (pos == Position.Left)
                     {
-                        normalTop = System.Math.Max(normalTop, ChartOptionReader.d(axis));
-                        normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.e(axis));
+                        normalTop = System.Math.Max(normalTop, ChartOptionReader.TopOverhang(axis));
+                        normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.BottomOverhang(axis));
                         if (hasOrigin)
                         {
                             var left = GetXForValue1(o, doubleLeft, doubleRight);
@@ -901,8 +901,8 @@ namespace C1.Chart
                     }
                     else if (pos == Position.Right)
                     {
-                        normalTop = System.Math.Max(normalTop, ChartOptionReader.d(axis));
-                        normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.e(axis));
+                        normalTop = System.Math.Max(normalTop, ChartOptionReader.TopOverhang(axis));
+                        normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.BottomOverhang(axis));
                         if (hasOrigin)
                         {
                             var left = GetXForValue1(o, doubleLeft, doubleRight);
