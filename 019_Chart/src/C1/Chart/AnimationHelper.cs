@@ -192,27 +192,27 @@ namespace C1.Chart
 		}
 
 		// Loads
-		private double[] loadVals(double[] a, AxisType b, ISeries c)
+		private double[] loadVals(double[] vals, AxisType atype, ISeries ser)
 		{
 			if (this.PositionLoad == 1.0)
 			{
-				return a;
+				return vals;
 			}
 
-			a = this.validateValues(a, b, c);
-			if (a == null || a.Length == 0)
+			vals = this.validateValues(vals, atype, ser);
+			if (vals == null || vals.Length == 0)
 			{
-				return a;
+				return vals;
 			}
 
-			int length = a.Length;
+			int length = vals.Length;
 			double[] array = new double[length];
 
 			// Points start from the axis minimum. The series' own axis is used before the chart's.
-			double num = c.AxisX != null ? c.AxisX.GetMin() : this._chart.AxisX.GetMin();
-			double num2 = c.AxisY != null ? c.AxisY.GetMin() : this._chart.AxisY.GetMin();
+			double minX = ser.AxisX != null ? ser.AxisX.GetMin() : this._chart.AxisX.GetMin();
+			double minY = ser.AxisY != null ? ser.AxisY.GetMin() : this._chart.AxisY.GetMin();
 			AnimationLoadOptions animationLoadOptions = this.LoadOptions;
-			double num3 = this.validatePositionBySeries(this.PositionLoad, c, animationLoadOptions);
+			double seriesPosition = this.validatePositionBySeries(this.PositionLoad, ser, animationLoadOptions);
 			// With Points and the Default direction, the line is drawn point by point. Point 0
 			// stays put, and each later point grows out of its predecessor. Using segment i - 1 of
 			// length - 1 makes the last point complete exactly at position 1.
@@ -220,21 +220,21 @@ namespace C1.Chart
 			{
 				for (int i = 0; i < length; i++)
 				{
-					if (i == 0 || double.IsNaN(a[i]))
+					if (i == 0 || double.IsNaN(vals[i]))
 					{
-						array[i] = a[i];
+						array[i] = vals[i];
 					}
 					else
 					{
-						double pos = this.validatePositionByPoints(num3, i - 1, length - 1, animationLoadOptions);
-						AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Load, b, c, i, (b == AxisType.X) ? num : num2, a[i], pos);
+						double pos = this.validatePositionByPoints(seriesPosition, i - 1, length - 1, animationLoadOptions);
+						AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Load, atype, ser, i, (atype == AxisType.X) ? minX : minY, vals[i], pos);
 						OnAnimationTransform(_chart, e);
 
 						if (!e.Cancel)
 						{
 							// Interpolates from the previous point without easing. NaN at position
 							// 0 hides the point until its segment starts.
-							array[i] = this.calculatePoint(a[i - 1], a[i], b, e.Position);
+							array[i] = this.calculatePoint(vals[i - 1], vals[i], atype, e.Position);
 						}
 						else
 						{
@@ -247,19 +247,19 @@ namespace C1.Chart
 			{
 				for (int i = 0; i < length; i++)
 				{
-					if (double.IsNaN(a[i]))
+					if (double.IsNaN(vals[i]))
 					{
 						array[i] = double.NaN;
 					}
 					else
 					{
-						double pos = this.validatePositionByPoints(num3, i, length, animationLoadOptions);
-						AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Load, b, c, i, (b == AxisType.X) ? num : num2, a[i], pos);
+						double pos = this.validatePositionByPoints(seriesPosition, i, length, animationLoadOptions);
+						AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Load, atype, ser, i, (atype == AxisType.X) ? minX : minY, vals[i], pos);
 						OnAnimationTransform(_chart, e);
 
 						if (!e.Cancel)
 						{
-							array[i] = this.transformPoint(a[i], b, e.Start, e.Position, animationLoadOptions, animationLoadOptions.Direction);
+							array[i] = this.transformPoint(vals[i], atype, e.Start, e.Position, animationLoadOptions, animationLoadOptions.Direction);
 						}
 						else
 						{
@@ -343,10 +343,10 @@ namespace C1.Chart
 			int length = vals.Length;
 			double[] array = new double[length];
 
-			double num = ser.AxisX != null ? ser.AxisX.GetMin() : this._chart.AxisX.GetMin();
-			double num2 = ser.AxisY != null ? ser.AxisY.GetMin() : this._chart.AxisY.GetMin();
+			double minX = ser.AxisX != null ? ser.AxisX.GetMin() : this._chart.AxisX.GetMin();
+			double minY = ser.AxisY != null ? ser.AxisY.GetMin() : this._chart.AxisY.GetMin();
 			AnimationOptions effectiveOptions = this.UpdateOptions;
-			double num3 = this.validatePositionBySeries(this.PositionUpdate, ser, effectiveOptions);
+			double seriesPosition = this.validatePositionBySeries(this.PositionUpdate, ser, effectiveOptions);
 			// For a removed or hidden series, Y values fall toward the chart's Y-axis minimum as
 			// the eased position rises. For example, value 10, minimum 0 and eased 0.25 give 7.5.
 			if (this.isNotVisible(ser) && atype == AxisType.Y)
@@ -359,10 +359,10 @@ namespace C1.Chart
 					}
 					else
 					{
-						double pos = this.validatePositionByPoints(num3, i, length, effectiveOptions);
+						double pos = this.validatePositionByPoints(seriesPosition, i, length, effectiveOptions);
 						double num4 = vals[i];
-						num2 = _chart.AxisY.GetMin();
-						array[i] = num2 + (num4 - num2) * (1.0 - this.finalPerformance(pos, effectiveOptions.Easing));
+						minY = _chart.AxisY.GetMin();
+						array[i] = minY + (num4 - minY) * (1.0 - this.applyEasing(pos, effectiveOptions.Easing));
 					}
 				}
 
@@ -380,10 +380,10 @@ namespace C1.Chart
 					}
 					else
 					{
-						double pos = this.validatePositionByPoints(num3, i, length, effectiveOptions);
+						double pos = this.validatePositionByPoints(seriesPosition, i, length, effectiveOptions);
 						double num4 = vals[i];
-						num2 = _chart.AxisY.GetMin();
-						array[i] = num2 + (num4 - num2) * (this.finalPerformance(pos, effectiveOptions.Easing));
+						minY = _chart.AxisY.GetMin();
+						array[i] = minY + (num4 - minY) * (this.applyEasing(pos, effectiveOptions.Easing));
 					}
 				}
 				return array;
@@ -391,8 +391,8 @@ namespace C1.Chart
 
 			double[] newValues = ser.GetValues(0);
 			// Exactly one point was added before the old end, so it is treated as an insertion. X
-			// values slide in from both sides and the new Y scales up from zero, using num3
-			// without easing.
+			// values slide in from both sides and the new Y scales up from zero, using
+			// seriesPosition without easing.
 			if (newValues.Length - previousValues.Length == 1)
 			{
 				int pos = _state.FindChangeIndex(ser);
@@ -405,13 +405,13 @@ namespace C1.Chart
 							if (i < pos)
 							{
 								// Points before the insertion start shifted left, by more the
-								// nearer they are to it. For example, pos 4, i 2 and num3 0 give a
-								// shift of -0.25.
-								array[i] = vals[i] - 0.5 * (num3 - 1.0) * i / pos;
+								// nearer they are to it. For example, pos 4, i 2 and
+								// seriesPosition 0 give a shift of -0.25.
+								array[i] = vals[i] - 0.5 * (seriesPosition - 1.0) * i / pos;
 							}
 							else if (i > pos)
 							{
-								array[i] = vals[i] + 0.5 * (num3 - 1.0) * (length - i) / (length - pos);
+								array[i] = vals[i] + 0.5 * (seriesPosition - 1.0) * (length - i) / (length - pos);
 							}
 							else
 							{
@@ -425,7 +425,7 @@ namespace C1.Chart
 						{
 							if (i == pos)
 							{
-								array[i] = vals[i] * num3;
+								array[i] = vals[i] * seriesPosition;
 							}
 							else
 							{
@@ -463,10 +463,10 @@ namespace C1.Chart
 				else
 				{
 					// Staggering uses the index among the changed points only.
-					double pos = this.validatePositionByPoints(num3, i, list.Count, effectiveOptions);
+					double pos = this.validatePositionByPoints(seriesPosition, i, list.Count, effectiveOptions);
 					// Y starts from the previous value, or from the Y-axis minimum for a new
 					// point. X starts from the X-axis minimum.
-					AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Update, atype, ser, originalIndex, (atype == AxisType.Y) ? ((originalIndex < previousValues.Length) ? previousValues[originalIndex] : num2) : num, vals[originalIndex], pos);
+					AnimationTransformEventArgs e = new AnimationTransformEventArgs(AnimationState.Update, atype, ser, originalIndex, (atype == AxisType.Y) ? ((originalIndex < previousValues.Length) ? previousValues[originalIndex] : minY) : minX, vals[originalIndex], pos);
 					OnAnimationTransform(_chart, e);
 
 					if (!e.Cancel)
@@ -505,11 +505,11 @@ namespace C1.Chart
 			}
 			else if (atype == AxisType.X && direction != AnimationDirection.Y)
 			{
-				val = start + (val - start) * finalPerformance(pos, o.Easing);
+				val = start + (val - start) * applyEasing(pos, o.Easing);
 			}
 			else if (atype == AxisType.Y && direction != AnimationDirection.Default)
 			{
-				val = start + (val - start) * finalPerformance(pos, o.Easing);
+				val = start + (val - start) * applyEasing(pos, o.Easing);
 			}
 
 			return val;
@@ -572,7 +572,7 @@ namespace C1.Chart
 		{
 		}
 
-		private double finalPerformance(double t, Easing easing)
+		private double applyEasing(double t, Easing easing)
 		{
 			return EasingFunctions.Apply(t, easing);
 		}

@@ -163,7 +163,7 @@ namespace C1.Chart
 			return position;
 		}
 
-		private double finalPerformance(double t, Easing easing)
+		private double applyEasing(double t, Easing easing)
 		{
 			return EasingFunctions.Apply(t, easing);
 		}
@@ -194,7 +194,7 @@ namespace C1.Chart
 				if (this._chart.GetValues() != null)
 				{
 					double position = this.validatePositionByPoints(PositionLoad, slice.PointIndex, this._chart.GetValues().Length, LoadOptions);
-					position = this.finalPerformance(position, LoadOptions.Easing);
+					position = this.applyEasing(position, LoadOptions.Easing);
 					// The attribute flags combine. Each selected attribute is scaled by the eased
 					// position.
 					if ((LoadOptions.Attributes & SliceAttribute.Radius) != 0)
@@ -236,7 +236,7 @@ namespace C1.Chart
 				for (int i = 0; i < min; i++)
 				{
 					double position = this.validatePositionByPoints(PositionUpdate, i, min, UpdateOptions);
-					position = this.finalPerformance(position, UpdateOptions.Easing);
+					position = this.applyEasing(position, UpdateOptions.Easing);
 					double p = (i < _oldValues.Length ? _oldValues[i] : 0) / total_;
 					double p_ = (i < values.Length ? values[i] : 0) / total;
 					output[i] = p_ + (1.0 - position) * (p - p_);
