@@ -360,9 +360,8 @@ namespace C1.Chart
 					else
 					{
 						double pos = this.validatePositionByPoints(seriesPosition, i, length, effectiveOptions);
-						double num4 = vals[i];
 						minY = _chart.AxisY.GetMin();
-						array[i] = minY + (num4 - minY) * (1.0 - this.applyEasing(pos, effectiveOptions.Easing));
+						array[i] = minY + (vals[i] - minY) * (1.0 - this.applyEasing(pos, effectiveOptions.Easing));
 					}
 				}
 
@@ -381,9 +380,8 @@ namespace C1.Chart
 					else
 					{
 						double pos = this.validatePositionByPoints(seriesPosition, i, length, effectiveOptions);
-						double num4 = vals[i];
 						minY = _chart.AxisY.GetMin();
-						array[i] = minY + (num4 - minY) * (this.applyEasing(pos, effectiveOptions.Easing));
+						array[i] = minY + (vals[i] - minY) * (this.applyEasing(pos, effectiveOptions.Easing));
 					}
 				}
 				return array;
