@@ -186,7 +186,7 @@ internal class AnimationTracker
 				{
 					if (index != -1)
 					{
-						if (i + 1 < newlist.Count && object_equals(oldlist[i], newlist[i + 1]))
+						if (i + 1 < newlist.Count && ItemsEqual(oldlist[i], newlist[i + 1]))
 						{
 							continue;
 						}
@@ -202,7 +202,7 @@ internal class AnimationTracker
 						beyond = true;
 						break;
 					}
-					else if (!object_equals(oldlist[i], newlist[i]))
+					else if (!ItemsEqual(oldlist[i], newlist[i]))
 					{
 						index = i;
 					}
@@ -218,7 +218,7 @@ internal class AnimationTracker
 		return index;
 	}
 
-	private bool object_equals(object op1, object op2)
+	private bool ItemsEqual(object op1, object op2)
 	{
 		// Compares with the items' own Equals.
 		return op1.Equals(op2);
