@@ -62,8 +62,8 @@ namespace C1.Chart
         var theta = area.MiddleAngle;
 
         var theta0 = 0.0;
-        var border_1 = 1;
-        var border_2 = 1;
+        var halign = 1;
+        var valign = 1;
 
         if (position == PieLabelPosition.Center)
         {
@@ -101,13 +101,13 @@ namespace C1.Chart
         var pos = new _Point(area.Origin.X + e * Math.Cos(theta), area.Origin.Y + e * Math.Sin(theta));
         if (dataLabel.Border && (position != PieLabelPosition.Center))
         {
-          if (border_1 == 0)
+          if (halign == 0)
             pos.X += border;
-          else if (border_1 == 2)
+          else if (halign == 2)
             pos.X -= border;
-          if (border_2 == 0)
+          if (valign == 0)
             pos.Y += border;
-          else if (border_2 == 2)
+          else if (valign == 2)
             pos.Y -= border;
         }
 
@@ -151,7 +151,7 @@ namespace C1.Chart
                 }
                 else if (position == PieLabelPosition.Inside || position == PieLabelPosition.Center)
                 {
-                  s = _Trim(engine, s, dataLabel.Overlapping, pos, area, border_2);
+                  s = _Trim(engine, s, dataLabel.Overlapping, pos, area, valign);
                 }
 
                 // A label that Hide removes or Trim empties is dropped without drawing or raising
@@ -189,7 +189,7 @@ namespace C1.Chart
                 if (position == PieLabelPosition.Circular)
                   engine.RenderCircularText(s, pos, area.Origin, theta0, r, textStyle, dataLabelBorderStyle);
                 else
-                  engine.RenderRotatedText(s, pos, border_1, border_2, pos, theta0, textStyle, dataLabelBorderStyle);
+                  engine.RenderRotatedText(s, pos, halign, valign, pos, theta0, textStyle, dataLabelBorderStyle);
 
                 _chart.OnLabelRendered(engine, s,
                   area.Origin.X,
@@ -364,13 +364,13 @@ namespace C1.Chart
       return s;
     }
 
-    string _Trim(IRenderEngine2 engine, string s, PieLabelOverlapping overlapping, _Point anchor, SectorArea area, int border_2)
+    string _Trim(IRenderEngine2 engine, string s, PieLabelOverlapping overlapping, _Point anchor, SectorArea area, int valign)
     {
       var sz = engine.MeasureString(s);
       var items = new List<double>();
 
-      // With border_2 at 1 this adds nothing; 0 or 2 move the test line by half the text height.
-      anchor.Y += (1 - border_2) * 0.5 * sz.Height;
+      // With valign at 1 this adds nothing; 0 or 2 move the test line by half the text height.
+      anchor.Y += (1 - valign) * 0.5 * sz.Height;
 
       var angle1 = (area.MiddleAngle - area.HalfSweep) * (Math.PI / 180);
       var angle2 = (area.MiddleAngle + area.HalfSweep) * (Math.PI / 180);
