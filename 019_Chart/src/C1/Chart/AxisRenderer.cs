@@ -1149,18 +1149,18 @@ namespace C1.Chart
             }
         }
 
-        private void RenderAxisLine(IRenderEngine a, _Style s0, bool hsw, bool rev, double offset = 0)
+        private void RenderAxisLine(IRenderEngine engine, _Style s0, bool hsw, bool rev, double offset = 0)
         {
-            a.SetStroke(s0.Stroke);
-            a.SetStrokeThickness(s0.StrokeThickness);
-            a.SetStrokePattern(s0.StrokePattern);
+            engine.SetStroke(s0.Stroke);
+            engine.SetStrokeThickness(s0.StrokeThickness);
+            engine.SetStrokePattern(s0.StrokePattern);
 
             // draw the axis line
             if (hsw)
             {
                 if (rev)
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Right - offset, axisBounds.Top, axisBounds.Right - offset, axisBounds.Bottom);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Right - offset, axisBounds.Top, axisBounds.Right - offset, axisBounds.Bottom);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         // Vertical titles are centred in the title band and rotated 90 degrees on
@@ -1169,36 +1169,36 @@ namespace C1.Chart
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
                         ang = double.IsNaN(ang) ? 90.0 : ang;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, 1, 1, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
                         }
                     }
                 }
                 else
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left + offset, axisBounds.Top, axisBounds.Left + offset, axisBounds.Bottom);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left + offset, axisBounds.Top, axisBounds.Left + offset, axisBounds.Bottom);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         _Point p = new _Point(axisBounds.Right - titleSize.Height * 0.5, axisBounds.Top + 0.5 * axisBounds.Height);
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
                         ang = double.IsNaN(ang) ? -90.0 : ang;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, 1, 1, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
                         }
                     }
                 }
@@ -1207,50 +1207,50 @@ namespace C1.Chart
             {
                 if (rev)
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left, axisBounds.Top + offset, axisBounds.Right, axisBounds.Top + offset);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left, axisBounds.Top + offset, axisBounds.Right, axisBounds.Top + offset);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         // A horizontal title with no set angle is anchored to the outer edge. A
                         // set angle centres it in the measured title band.
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), 1, 2, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), 1, 2, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Bottom - 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
                         }
                     }
                 }
                 else
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left, axisBounds.Bottom - offset, axisBounds.Right, axisBounds.Bottom - offset);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left, axisBounds.Bottom - offset, axisBounds.Right, axisBounds.Bottom - offset);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), 1, 0, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), 1, 0, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Top + 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
                         }
                     }
                 }
             }
         }
         
-        private void DrawAxisGroupItems(IRenderEngine a)
+        private void DrawAxisGroupItems(IRenderEngine engine)
         {
             var axis = sourceAxis;
             object brush = null;
@@ -1263,11 +1263,11 @@ namespace C1.Chart
                 if (strokeGroup != null)
                 {
                     strokeGroup = strokeGroup.Combine(s1);
-                    a.SetFill(strokeGroup.Stroke);
-                    a.SetStroke(strokeGroup.Stroke);
-                    a.SetFont(strokeGroup.Font);
-                    a.SetStrokeThickness(strokeGroup.StrokeThickness);
-                    a.SetStrokePattern(strokeGroup.StrokePattern);
+                    engine.SetFill(strokeGroup.Stroke);
+                    engine.SetStroke(strokeGroup.Stroke);
+                    engine.SetFont(strokeGroup.Font);
+                    engine.SetStrokeThickness(strokeGroup.StrokeThickness);
+                    engine.SetStrokePattern(strokeGroup.StrokePattern);
                     brush = strokeGroup.Stroke;
                 }
             }
@@ -1329,7 +1329,7 @@ namespace C1.Chart
                 }
                 else
                 {
-                    this.DrawIndicatorForClipping(a, axis, lineOffset, height, flippedSign.Value, brush);
+                    this.DrawIndicatorForClipping(engine, axis, lineOffset, height, flippedSign.Value, brush);
                 }
 
                 // Use the indicator for group dropping so that the first items from nested lower level groups are not cut off
@@ -1376,33 +1376,33 @@ namespace C1.Chart
                     switch (axis.GroupSeparator)
                     {
                         case AxisGroupSeparator.None:
-                            DrawAxisLabel(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                            DrawAxisLabel(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             break;
 
                         case AxisGroupSeparator.Vertical:
                             if (axis.Chart.IsRotated() || isBar)
                             {
-                                DrawAxisLabelLineVertical(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                                DrawAxisLabelLineVertical(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             }
                             else
                             {
-                                DrawAxisLabelLine(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                                DrawAxisLabelLine(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             }
                             break;
 
                         case AxisGroupSeparator.Horizontal:
                             if (axis.Chart.IsRotated() || isBar)
                             {
-                                DrawAxisLabelLine(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                                DrawAxisLabelLine(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             }
                             else
                             {
-                                DrawAxisLabelLineVertical(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                                DrawAxisLabelLineVertical(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             }
                             break;
 
                         case AxisGroupSeparator.Grid:
-                            DrawAxisLabelGrid(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                            DrawAxisLabelGrid(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             break;
                     }
                 }
