@@ -852,7 +852,7 @@ namespace C1.Chart
                             // edge is reserved. For example, Y 0..100, origin 50 and height 400
                             // give top 200. With hSize 30 the axis ends at 230, which is at most
                             // 400, so nothing is reserved.
-                            var top = GetYForValue1(o, doubleTop, doubleBottom);
+                            var top = GetYForValue(o, doubleTop, doubleBottom);
                             doubleBottom -= System.Math.Max(0, top + hSize - doubleBottom);
                         }
                         else
@@ -866,7 +866,7 @@ namespace C1.Chart
                         normalRight = System.Math.Min(normalRight, width - ChartOptionReader.RightOverhang(axis));
                         if (hasOrigin)
                         {
-                            var top = GetYForValue1(o, doubleTop, doubleBottom);
+                            var top = GetYForValue(o, doubleTop, doubleBottom);
                             doubleTop += System.Math.Max(0, doubleTop - (top - hSize));
                         }
                         else
@@ -891,7 +891,7 @@ namespace C1.Chart
                         normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.BottomOverhang(axis));
                         if (hasOrigin)
                         {
-                            var left = GetXForValue1(o, doubleLeft, doubleRight);
+                            var left = GetXForValue(o, doubleLeft, doubleRight);
                             doubleLeft += System.Math.Max(0, doubleLeft - (left - hSize));
                         }
                         else
@@ -905,7 +905,7 @@ namespace C1.Chart
                         normalBottom = System.Math.Min(normalBottom, height - ChartOptionReader.BottomOverhang(axis));
                         if (hasOrigin)
                         {
-                            var left = GetXForValue1(o, doubleLeft, doubleRight);
+                            var left = GetXForValue(o, doubleLeft, doubleRight);
                             doubleRight -= System.Math.Max(0, left + hSize - doubleRight);
                         }
                         else
@@ -1011,7 +1011,7 @@ namespace C1.Chart
                     {
                         // An axis with an origin is placed at the pixel of its origin value inside
                         // the final plot rectangle.
-                        double top = GetYForValue1(o, _plotRect.Top, _plotRect.Bottom);
+                        double top = GetYForValue(o, _plotRect.Top, _plotRect.Bottom);
                         if (pos == Position.Bottom)
                         {
                             r = new _Rect(normalLeft, top, width, axis.DesiredSize.Height);
@@ -1052,7 +1052,7 @@ namespace C1.Chart
                     }
                     else
                     {
-                        double left = GetXForValue1(o, _plotRect.Left, _plotRect.Right);
+                        double left = GetXForValue(o, _plotRect.Left, _plotRect.Right);
                         if (pos == Position.Left)
                         {
                             r = new _Rect(left - axis.DesiredSize.Height, normalTop, height, axis.DesiredSize.Height);
@@ -1558,7 +1558,7 @@ namespace C1.Chart
         /// This maps a value linearly into [minPos, maxPos] using AxisX limits. For example, with
         /// limits 0..100, value 25 and range 0..400 the result is 100, or 300 when reversed.
         /// </summary>
-        private double GetXForValue1(double val, double minPos, double maxPos)
+        private double GetXForValue(double val, double minPos, double maxPos)
         {
             var axisX = _chart.AxisX;
             if (axisX.Reversed)
@@ -1569,7 +1569,7 @@ namespace C1.Chart
         /// Y grows downward on screen, so an unreversed Y axis maps its minimum to maxPos. For
         /// example, with limits 0..100, value 25 and range 0..400 the result is 300.
         /// </summary>
-        private double GetYForValue1(double val, double minPos, double maxPos)
+        private double GetYForValue(double val, double minPos, double maxPos)
         {
             var axisY = _chart.AxisY;
             if (axisY.Reversed)
