@@ -1281,12 +1281,12 @@ namespace C1.Chart
             // Under Grid or a separator along the axis, the first level is drawn here with the
             // rest. Otherwise the first level is skipped, because Render already drew it as tick
             // labels. The offset and starting index then follow from that choice.
-            int num = (axis.Chart.IsRotated() || isBar ||
+            int firstLevel = (axis.Chart.IsRotated() || isBar ||
                        axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Vertical) && (!axis.Chart.IsRotated() && !isBar ||
                        axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Horizontal)
                 ? 1
                 : 0;
-            var _meta_pair0s = AxisGroupedLabels.Skip(num);
+            var levels = AxisGroupedLabels.Skip(firstLevel);
             int lineOffset = (axis.Chart.IsRotated() || isBar ||
                               axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Vertical) && (!axis.Chart.IsRotated() && !isBar ||
                               axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Horizontal)
@@ -1301,7 +1301,7 @@ namespace C1.Chart
             var groupVisibilityLevel = axis.GroupVisibilityLevel;
             int visLevelCounter = 0;
             // main rendering loop
-            foreach (var labelMetaPair in _meta_pair0s)
+            foreach (var labelMetaPair in levels)
             {
                 var height = levelHeights[groupIndex];
                 visLevelCounter++;
@@ -1314,7 +1314,7 @@ namespace C1.Chart
                 }
                 else if (groupVisibilityLevel < 0)
                 {
-                    int count = _meta_pair0s.Count();
+                    int count = levels.Count();
                     if (visLevelCounter < count && visLevelCounter <= -groupVisibilityLevel)
                     {
                         flippedSign = visLevelCounter == -groupVisibilityLevel;
@@ -3941,16 +3941,16 @@ namespace C1.Chart
             {
                 // This is how many labels fit along the axis at the widest label size. At least 1
                 // is returned, and at most 10 when limit is set.
-                double num = Math.Floor(d2 / d);
-                if (num <= 0)
+                double count = Math.Floor(d2 / d);
+                if (count <= 0)
                 {
-                    num = 1;
+                    count = 1;
                 }
                 if (!limit)
                 {
-                    return num;
+                    return count;
                 }
-                return Math.Min(num, 10);
+                return Math.Min(count, 10);
             }
             // Before any label has been measured, 10 labels are assumed.
             return 10;
@@ -3967,25 +3967,25 @@ namespace C1.Chart
             // and the floor is 2. Since 250 / 100 = 2.5 < 3, it becomes -2 + 1 = -1. Since 250 /
             // 0.1 = 2500 is not below 3, it stays -1.
             var x = Math.Log10(value);
-            double num;
+            double exponent;
             if (x >= 0d)
             {
-                num = Math.Floor(x);
+                exponent = Math.Floor(x);
             }
             else
             {
-                num = Math.Ceiling(x);
+                exponent = Math.Ceiling(x);
             }
 
-            if (value / Math.Pow(10d, num) < 3d)
+            if (value / Math.Pow(10d, exponent) < 3d)
             {
-                num = -num + 1;
-                if (value / Math.Pow(10d, num) < 3.0)
+                exponent = -exponent + 1;
+                if (value / Math.Pow(10d, exponent) < 3.0)
                 {
-                    num += 1;
+                    exponent += 1;
                 }
             }
-            return num;
+            return exponent;
         }
 
         private double NiceStep(double value, double exponent, bool round)
@@ -3998,42 +3998,42 @@ namespace C1.Chart
             {
                 value = -value;
             }
-            var num = value / Math.Pow(10.0, exponent);
-            var num2 = 10.0;
+            var fraction = value / Math.Pow(10.0, exponent);
+            var nice = 10.0;
             if (round)
             {
                 // In rounding mode the thresholds sit between the choices, so 1.4 rounds down to
                 // 1. Otherwise values are rounded up to 1, 2, 5 or 10.
-                if (num < 1.5)
+                if (fraction < 1.5)
                 {
-                    num2 = 1.0;
+                    nice = 1.0;
                 }
-                else if (num < 3.0)
+                else if (fraction < 3.0)
                 {
-                    num2 = 2.0;
+                    nice = 2.0;
                 }
-                else if (num < 4.5)
+                else if (fraction < 4.5)
                 {
-                    num2 = 4.0;
+                    nice = 4.0;
                 }
-                else if (num < 7.0)
+                else if (fraction < 7.0)
                 {
-                    num2 = 5.0;
+                    nice = 5.0;
                 }
             }
-            else if (num <= 1.0)
+            else if (fraction <= 1.0)
             {
-                num2 = 1.0;
+                nice = 1.0;
             }
-            else if (num <= 2.0)
+            else if (fraction <= 2.0)
             {
-                num2 = 2.0;
+                nice = 2.0;
             }
-            else if (num <= 5.0)
+            else if (fraction <= 5.0)
             {
-                num2 = 5.0;
+                nice = 5.0;
             }
-            return num2 * Math.Pow(10.0, exponent);
+            return nice * Math.Pow(10.0, exponent);
         }
 
         private bool IsPolarAngular()
