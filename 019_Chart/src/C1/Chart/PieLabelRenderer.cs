@@ -90,7 +90,7 @@ namespace C1.Chart
         }
 
         // Angles above are in degrees; Cos and Sin below need radians.
-        theta *= Math.PI / 180;
+        theta *= MathUtils.Deg2Rad;
 
         var e = r;
         if (position == PieLabelPosition.Outside)
@@ -350,7 +350,7 @@ namespace C1.Chart
 
       // Available length is the arc at the middle radius across HalfSweep. For r 50 and HalfSweep
       // 30, arc = 50 * 0.5236, about 26.2.
-      var arc = r * area.HalfSweep * (Math.PI / 180);
+      var arc = r * area.HalfSweep * MathUtils.Deg2Rad;
 
       if (overlapping == PieLabelOverlapping.Hide)
       {
@@ -372,8 +372,8 @@ namespace C1.Chart
       // With valign at 1 this adds nothing; 0 or 2 move the test line by half the text height.
       anchor.Y += (1 - valign) * 0.5 * sz.Height;
 
-      var angle1 = (area.MiddleAngle - area.HalfSweep) * (Math.PI / 180);
-      var angle2 = (area.MiddleAngle + area.HalfSweep) * (Math.PI / 180);
+      var angle1 = (area.MiddleAngle - area.HalfSweep) * MathUtils.Deg2Rad;
+      var angle2 = (area.MiddleAngle + area.HalfSweep) * MathUtils.Deg2Rad;
 
       var x0 = area.Origin.X;
       var y0 = area.Origin.Y;

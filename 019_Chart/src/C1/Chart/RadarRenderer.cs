@@ -134,7 +134,7 @@ namespace C1.Chart
             // Categories use range+1 slots, so the last category does not wrap onto the first. For
             // example, X 0..4 gives 5 steps of 72 degrees.
             double angle = (IsPolar
-                ? value * (Math.PI / 180)
+                ? value * MathUtils.Deg2Rad
                 : (2 * Math.PI) * (value - xAxis.GetMin()) / (xAxis.GetMax() - xAxis.GetMin() + 1));
 
             if (chart.Reversed)
@@ -142,7 +142,7 @@ namespace C1.Chart
                 angle = -angle;
             }
             // Angle 0 points up, and StartAngle turns the chart clockwise in screen coordinates.
-            angle -= (Math.PI / 2) - chart.StartAngle * (Math.PI / 180);
+            angle -= (Math.PI / 2) - chart.StartAngle * MathUtils.Deg2Rad;
 
             return angle;
         }
