@@ -956,27 +956,27 @@ namespace C1.Chart
                                     {
                                         if (a == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, a, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, a, null);
                                         }
                                     }
                                     else if (a < 0)
                                     {
                                         if (a == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, a, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, a, null);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 2, ha, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Far, ha, fullstr);
                                     }
                                 }
                             }
@@ -994,27 +994,27 @@ namespace C1.Chart
                                     {
                                         if (a == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, a, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, a, null);
                                         }
                                     }
                                     else if (a < 0)
                                     {
                                         if (a == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, a, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, a, null);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 0, ha, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Near, ha, fullstr);
                                     }
                                 }
                             }
@@ -1057,7 +1057,7 @@ namespace C1.Chart
                                     }
                                     else
                                     {
-                                        isLabelAvailable = this.DrawMeasuredLabel(engine, t, str, p, ha, 0, fullstr);
+                                        isLabelAvailable = this.DrawMeasuredLabel(engine, t, str, p, ha, ContentAlignment.Near, fullstr);
                                     }
                                 }
 
@@ -1083,7 +1083,7 @@ namespace C1.Chart
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, ha, 2, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ha, ContentAlignment.Far, fullstr);
                                     }
                                 }
 
@@ -1173,11 +1173,11 @@ namespace C1.Chart
                         engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(engine, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
@@ -1194,11 +1194,11 @@ namespace C1.Chart
                         engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(engine, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
@@ -1218,12 +1218,12 @@ namespace C1.Chart
                         // set angle centres it in the measured title band.
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), 1, 2, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), ContentAlignment.Center, ContentAlignment.Far, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Bottom - 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
@@ -1238,12 +1238,12 @@ namespace C1.Chart
                         engine.SetFont(s1.Font);
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), 1, 0, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), ContentAlignment.Center, ContentAlignment.Near, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Top + 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
@@ -1687,7 +1687,7 @@ namespace C1.Chart
                     }
                     left = axisRect.Right - headerOffset;
                     top = axisRect.Top;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), 2, 2, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), ContentAlignment.Far, ContentAlignment.Far, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1702,7 +1702,7 @@ namespace C1.Chart
                     }
                     left = axisRect.Left + headerOffset;
                     top = axisRect.Top;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), 0, 2, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), ContentAlignment.Near, ContentAlignment.Far, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1713,7 +1713,7 @@ namespace C1.Chart
                 case Position.Bottom:
                     left = axisRect.Left;
                     top = axisRect.Top + headerOffset;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top + 0.5 * headerMaxSize), 2, 1, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top + 0.5 * headerMaxSize), ContentAlignment.Far, ContentAlignment.Center, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1724,7 +1724,7 @@ namespace C1.Chart
                 case Position.Top:
                     left = axisRect.Left;
                     top = axisRect.Bottom - headerOffset;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top - 0.5 * headerMaxSize), 2, 1, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top - 0.5 * headerMaxSize), ContentAlignment.Far, ContentAlignment.Center, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1825,25 +1825,25 @@ namespace C1.Chart
                     {
                         // The label is centred across the band thickness: the band start plus half
                         // the unused thickness.
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Right:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Top:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Bottom:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -1915,7 +1915,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1932,7 +1932,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1949,7 +1949,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1966,7 +1966,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2031,7 +2031,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2040,7 +2040,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2049,7 +2049,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2058,7 +2058,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2132,7 +2132,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, null);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2150,7 +2150,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, null);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2168,7 +2168,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, null);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2186,7 +2186,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, null);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
             }
@@ -2261,7 +2261,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2279,7 +2279,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2297,7 +2297,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2315,7 +2315,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2518,11 +2518,11 @@ namespace C1.Chart
                                         if (ang == 90)
                                         {
                                             p.X += 4; // Avoid instrusion into the graph
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else if (ang < 0)
@@ -2530,16 +2530,16 @@ namespace C1.Chart
                                         if (ang == -90)
                                         {
                                             p.X += 4; // Avoid instrusion into the graph
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 2, ha);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Far, ha);
                                     }
                                 }
                             }
@@ -2557,27 +2557,27 @@ namespace C1.Chart
                                     {
                                         if (ang == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else if (ang < 0)
                                     {
                                         if (ang == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 0, ha);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Near, ha);
                                     }
                                 }
                             }
@@ -2767,14 +2767,14 @@ namespace C1.Chart
                 int align = nearSide ? 2 : 0;
                 if (angle > 0)
                 {
-                    RenderUtils.RenderRotatedText(engine, text, point, align, 1, point, angle);
+                    RenderUtils.RenderRotatedText(engine, text, point, align, ContentAlignment.Center, point, angle);
                     return visible;
                 }
                 if (angle < 0)
                 {
                     // Negative angles mirror the alignment so the text still ends at the anchor
                     // point.
-                    RenderUtils.RenderRotatedText(engine, text, point, 2 - align, 1, point, angle);
+                    RenderUtils.RenderRotatedText(engine, text, point, 2 - align, ContentAlignment.Center, point, angle);
                 }
             }
             return visible;

@@ -254,7 +254,7 @@ namespace C1.Chart
 					}
 					else
 					{
-						rcRendered = RenderUtils.RenderText(engine, sLabelText, p, 0, 0, style, borderStyle);
+						rcRendered = RenderUtils.RenderText(engine, sLabelText, p, ContentAlignment.Near, ContentAlignment.Near, style, borderStyle);
 					}
 				}
 
@@ -284,9 +284,9 @@ namespace C1.Chart
 					_pt.Y -= 0.5 * _rect.Height * Math.Abs(Math.Sin(angle * Math.PI / 180.0));
 
 				if (angle > 0)
-					RenderUtils.RenderRotatedText(engine, sText, _pt, 0, 1, _pt, angle, style, shadowstyle);
+					RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Near, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				else if (angle < 0)
-					RenderUtils.RenderRotatedText(engine, sText, _pt, 2, 1, _pt, angle, style, shadowstyle);
+					RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Far, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 			}
 			else if (label.Position == LabelPosition.Bottom)
 			{
@@ -295,9 +295,9 @@ namespace C1.Chart
 					_pt.Y += 0.5 * _rect.Height * Math.Abs(Math.Sin(angle * Math.PI / 180.0));
 
 				if (angle > 0)
-					RenderUtils.RenderRotatedText(engine, sText, _pt, 2, 1, _pt, angle, style, shadowstyle);
+					RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Far, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				else if (angle < 0)
-					RenderUtils.RenderRotatedText(engine, sText, _pt, 0, 1, _pt, angle, style, shadowstyle);
+					RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Near, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 			}
 			else if (label.Position == LabelPosition.Left)
 			{
@@ -307,16 +307,16 @@ namespace C1.Chart
 				if (angle > 0)
 				{
 					if (angle == 90)
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 1, 2, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Center, ContentAlignment.Far, _pt, angle, style, shadowstyle);
 					else
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 2, 1, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Far, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				}
 				else if (angle < 0)
 				{
 					if (angle == -90)
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 1, 0, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Center, ContentAlignment.Near, _pt, angle, style, shadowstyle);
 					else
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 2, 1, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Far, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				}
 			}
 			else if (label.Position == LabelPosition.Right)
@@ -326,23 +326,23 @@ namespace C1.Chart
 				if (angle > 0)
 				{
 					if (angle == 90)
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 1, 0, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Center, ContentAlignment.Near, _pt, angle, style, shadowstyle);
 					else
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 0, 1, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Near, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				}
 				else if (angle < 0)
 				{
 					if (angle == -90)
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 1, 2, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Center, ContentAlignment.Far, _pt, angle, style, shadowstyle);
 					else
-						RenderUtils.RenderRotatedText(engine, sText, _pt, 0, 1, _pt, angle, style, shadowstyle);
+						RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Near, ContentAlignment.Center, _pt, angle, style, shadowstyle);
 				}
 			}
 			else
 			{
 				_pt.X += 0.5 * _rect.Width;
 				_pt.Y += 0.5 * _rect.Height;
-				RenderUtils.RenderRotatedText(engine, sText, _pt, 1, 1, _pt, label.Angle, style, shadowstyle);
+				RenderUtils.RenderRotatedText(engine, sText, _pt, ContentAlignment.Center, ContentAlignment.Center, _pt, label.Angle, style, shadowstyle);
 			}
 		}
 

@@ -350,7 +350,7 @@ namespace C1.Chart
 				engine.SetFont(titleStyle.Font);
 				engine.SetFill(titleStyle.Stroke);
 				_Size titleSize = engine.MeasureString(legendTitle);
-				RenderUtils.RenderText(engine, legendTitle, new _Point(rect.Left + 0.5 * rect.Width, rect.Top + 0.2 * titleSize.Height), 1, 0, null, null, null, false);
+				RenderUtils.RenderText(engine, legendTitle, new _Point(rect.Left + 0.5 * rect.Width, rect.Top + 0.2 * titleSize.Height), ContentAlignment.Center, ContentAlignment.Near, null, null, null, false);
 				titleSize.Height *= 1.3;
 				rect.Top += titleSize.Height;
 				rect.Height -= titleSize.Height;
@@ -483,7 +483,7 @@ namespace C1.Chart
 				// header is skipped, so every later index stays correct.
 				if (_groupCount >= itemsScrolled)
 				{
-					RenderUtils.RenderText(engine, groupName, new _Point(rect.Left + (0.5 * rect.Width), rect.Top), 1, 0, null, null, null, false);
+					RenderUtils.RenderText(engine, groupName, new _Point(rect.Left + (0.5 * rect.Width), rect.Top), ContentAlignment.Center, ContentAlignment.Near, null, null, null, false);
 					prevPt.Y += size.Height * 1.1;
 				}
 
@@ -974,7 +974,7 @@ namespace C1.Chart
 			{
 				engine.SetFill(legendStroke);
 				if (_legend.TextWrapping == TextWrapping.NoWrap || _legend.ItemMaxWidth == 0)
-					RenderUtils.RenderText(engine, itemName, new _Point(layout.Left + symbWidth + 2 * left, yc), 0, 1, null, null, null, false);
+					RenderUtils.RenderText(engine, itemName, new _Point(layout.Left + symbWidth + 2 * left, yc), ContentAlignment.Near, ContentAlignment.Center, null, null, null, false);
 				else
 				{
 					// The text box starts half a measured line below the top of the entry;
@@ -983,7 +983,7 @@ namespace C1.Chart
 					_Rect txtLayout = new _Rect(layout.Left + symbWidth + 2 * left, layout.Top + size.Height * 0.5, _legend.ItemMaxWidth, layout.Height);
 					if (_legend.TextWrapping == TextWrapping.Truncate)
 						txtLayout.Height = engine.MeasureString("0").Height;
-					RenderUtils.RenderText(engine, itemName, txtLayout, 0, 1, null, null, null, _legend.TextWrapping);
+					RenderUtils.RenderText(engine, itemName, txtLayout, ContentAlignment.Near, ContentAlignment.Center, null, null, null, _legend.TextWrapping);
 				}
 			}
 		}

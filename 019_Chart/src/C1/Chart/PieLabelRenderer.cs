@@ -62,8 +62,8 @@ namespace C1.Chart
         var theta = area.MiddleAngle;
 
         var theta0 = 0.0;
-        var halign = 1;
-        var valign = 1;
+        var halign = ContentAlignment.Center;
+        var valign = ContentAlignment.Center;
 
         if (position == PieLabelPosition.Center)
         {
@@ -101,13 +101,13 @@ namespace C1.Chart
         var pos = new _Point(area.Origin.X + e * Math.Cos(theta), area.Origin.Y + e * Math.Sin(theta));
         if (dataLabel.Border && (position != PieLabelPosition.Center))
         {
-          if (halign == 0)
+          if (halign == ContentAlignment.Near)
             pos.X += border;
-          else if (halign == 2)
+          else if (halign == ContentAlignment.Far)
             pos.X -= border;
-          if (valign == 0)
+          if (valign == ContentAlignment.Near)
             pos.Y += border;
-          else if (valign == 2)
+          else if (valign == ContentAlignment.Far)
             pos.Y -= border;
         }
 
@@ -234,7 +234,7 @@ namespace C1.Chart
             }
 
             // draw text
-            engine.RenderRotatedText(label.Content, center, 1, 1, label.LabelPoint, 0, textStyle, dataLabelBorderStyle);
+            engine.RenderRotatedText(label.Content, center, ContentAlignment.Center, ContentAlignment.Center, label.LabelPoint, 0, textStyle, dataLabelBorderStyle);
           }
         }
       }

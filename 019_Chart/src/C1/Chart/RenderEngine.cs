@@ -151,7 +151,7 @@ namespace C1.Chart
 				return;
 			if (r <= 0)
 			{
-				RenderUtils.RenderRotatedText(engine, text, pos, 1, 1, pos, 0, style, borderStyle);
+				RenderUtils.RenderRotatedText(engine, text, pos, ContentAlignment.Center, ContentAlignment.Center, pos, 0, style, borderStyle);
 				return;
 			}
 			if (style != null)

@@ -141,7 +141,7 @@ namespace C1.Chart.Annotation
           // still clears the point it sits above.
           start.Y -= 0.5 * size.Height * Math.Abs(Math.Sin(angle * Math.PI / 180));
         }
-        RenderUtils.RenderRotatedText(engine, text, start, 0, 1,start, angle);
+        RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Near, ContentAlignment.Center,start, angle);
         SetRotatedTextScene(0, 1, start, textSize, anno);
       }
       else if (position == AnnotationPosition.Bottom)
@@ -155,7 +155,7 @@ namespace C1.Chart.Annotation
           // it sits below.
           start.Y += 0.5 * size.Height * Math.Abs(Math.Sin(angle * Math.PI / 180));
         }
-        RenderUtils.RenderRotatedText(engine, text, start, 2, 1, start, angle);
+        RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Far, ContentAlignment.Center, start, angle);
         SetRotatedTextScene(2, 1, start, textSize, anno);
       }
       else if (position == AnnotationPosition.Left)
@@ -166,12 +166,12 @@ namespace C1.Chart.Annotation
         // of the point.
         if(angle == 90)
         {
-          RenderUtils.RenderRotatedText(engine, text, start, 1, 2, start, angle);
+          RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Center, ContentAlignment.Far, start, angle);
           SetRotatedTextScene(1, 2, start, textSize, anno);
         }
         else
         {
-          RenderUtils.RenderRotatedText(engine, text, start, 2, 1, start, angle);
+          RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Far, ContentAlignment.Center, start, angle);
           SetRotatedTextScene(2, 1, start, textSize, anno);
         }
       }
@@ -180,12 +180,12 @@ namespace C1.Chart.Annotation
         start.Y += 0.5 * size.Height;
         if (angle == 90)
         {
-          RenderUtils.RenderRotatedText(engine, text, start, 1, 0, start, angle);
+          RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Center, ContentAlignment.Near, start, angle);
           SetRotatedTextScene(1, 0, start, textSize, anno);
         }
         else
         {
-          RenderUtils.RenderRotatedText(engine, text, start, 0, 1, start, angle);
+          RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Near, ContentAlignment.Center, start, angle);
           SetRotatedTextScene(0, 1, start, textSize, anno);
         }
       }
@@ -194,7 +194,7 @@ namespace C1.Chart.Annotation
         start.X += 0.5 * size.Width;
         start.Y += 0.5 * size.Height;
 
-        RenderUtils.RenderRotatedText(engine, text, start, 1, 1, start, angle);
+        RenderUtils.RenderRotatedText(engine, text, start, ContentAlignment.Center, ContentAlignment.Center, start, angle);
         SetRotatedTextScene(1, 1, start, textSize, anno);
       }
     }
