@@ -81,11 +81,11 @@ namespace C1.Chart
                 case "x":
                     // Without a format the axis label text is used; with one the raw X is
                     // formatted, so "{x:N2}" can apply to a number.
-                    v = string.IsNullOrEmpty(format) ? _ht.XLabel : (object)_ht.X;
+                    v = string.IsNullOrEmpty(format) ? _ht.XLabel : _ht.X;
                     break;
                 case "value":
                 case "y":
-                    v = string.IsNullOrEmpty(format) ? _ht.YLabel : (object)_ht.Y;
+                    v = string.IsNullOrEmpty(format) ? _ht.YLabel : _ht.Y;
                     break;
                 case "seriesName":
                     if (_ht.Series == null)
@@ -107,7 +107,7 @@ namespace C1.Chart
                         v = names[_ht.PointIndex];
                     }
                     else
-                        v = string.IsNullOrEmpty(format) ? _ht.XLabel : (object)_ht.X;
+                        v = string.IsNullOrEmpty(format) ? _ht.XLabel : _ht.X;
                     break;
                 // "p" is the percentage of the point in its own pie; with 2 and 3 and 5 in one
                 // group, point 1 gives 100 * 3 / 10 = 30.

@@ -733,7 +733,7 @@ namespace C1.Chart.Plotters
         {
           // For adapted series, the normal curve uses AltStyle or else the default style, and
           // returns null when the option is off.
-          return hseries.ShowNormalCurve ? ((IStyleProvider)srs).GetStyle("AltStyle") ?? ((IStyleProvider)srs).GetStyle(null) : (_Style)null;
+          return hseries.ShowNormalCurve ? ((IStyleProvider)srs).GetStyle("AltStyle") ?? ((IStyleProvider)srs).GetStyle(null) : null;
         }
         if (s == "FrequencyPolygon")
         {

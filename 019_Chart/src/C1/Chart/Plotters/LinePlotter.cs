@@ -401,7 +401,7 @@ namespace C1.Chart.Plotters
         engine.SetFill(symFill);
         // When the line used the palette color for both stroke and fill, and the symbol has no
         // stroke of its own, symbols are drawn without an outline.
-        engine.SetStroke(fill == stroke && symStroke == null ? (object)null : symStroke);
+        engine.SetStroke(fill == stroke && symStroke == null ? null : symStroke);
         engine.SetStrokeThickness(symStyle.StrokeThickness);
         int len = Math.Min(xpts.Count, ypts.Count);
         // A small tolerance keeps symbols lying exactly on the border from being dropped by
@@ -432,7 +432,7 @@ namespace C1.Chart.Plotters
             }
           }
           engine.SetFill(symFill);
-          engine.SetStroke(fill == stroke && symStroke == null ? (object)null : symStroke);
+          engine.SetStroke(fill == stroke && symStroke == null ? null : symStroke);
           engine.SetStrokeThickness(symStyle.StrokeThickness);
           if (!IsValid(x, y, rect))
           {

@@ -66,8 +66,8 @@ namespace C1.Chart.Standard
             // Colors are stored as boxed ARGB ints and an unset color stays null. StrokeThickness
             // is copied as is, and the Font reference is shared, not copied.
             var a = new _Style();
-            a.Fill = Fill == null ? null : (object)(int)Fill.Value.ToArgb();
-            a.Stroke = Stroke == null ? null : (object)(int)Stroke.Value.ToArgb();
+            a.Fill = Fill == null ? null : (object)Fill.Value.ToArgb();
+            a.Stroke = Stroke == null ? null : (object)Stroke.Value.ToArgb();
             a.StrokeThickness = StrokeThickness;
             a.Font = Font;
             return a;

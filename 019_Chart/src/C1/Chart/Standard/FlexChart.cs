@@ -340,7 +340,7 @@ namespace C1.Chart.Standard
                             PropertyInfo pi = o.GetType().GetProperty(ext);
                             if (pi != null)
                             {
-                                val = pi.GetValue(o, null) as object;
+                                val = pi.GetValue(o, null);
                             }
                             else
                             {
