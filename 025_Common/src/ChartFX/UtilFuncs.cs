@@ -113,19 +113,19 @@ namespace Common.ChartFX
 
         public static AxisFormat DetermineFormat(Axis ax, double cutoffMag = 1000.0, bool install = true)
         {
-            AxisFormat myRange = AxisFormat.Number;
+            AxisFormat format = AxisFormat.Number;
             // Scientific when either end exceeds the cutoff in magnitude, e.g. Min -1500 with
             // cutoff 1000.
             if (Math.Abs(ax.Min) > cutoffMag || Math.Abs(ax.Max) > cutoffMag)
             {
-                myRange = AxisFormat.Scientific;
+                format = AxisFormat.Scientific;
             }
 
             if (install)
             {
-                ax.LabelsFormat.Format = myRange;
+                ax.LabelsFormat.Format = format;
             }
-            return myRange;
+            return format;
         }
     }
 }

@@ -23,12 +23,12 @@ namespace Common.ChartFX
             }
             if (e.Delta != 0)
             {
-                AxisX _AxisX = base.AxisX;
+                AxisX axisX = base.AxisX;
                 double sMin = -1;
                 double sMax = -1;
-                _AxisX.GetScrollView(out sMin, out sMax);
-                double aMin = _AxisX.Min;
-                double aMax = _AxisX.Max;
+                axisX.GetScrollView(out sMin, out sMax);
+                double aMin = axisX.Min;
+                double aMax = axisX.Max;
                 double scaleFactor = 1.1;
                 if (e.Delta < 0)
                 {
@@ -39,7 +39,7 @@ namespace Common.ChartFX
                 var newMin = EnsureMin(sMin, aMin, scaleFactor);
                 var newMax = EnsureMax(sMax, aMax, scaleFactor);
 
-                _AxisX.SetScrollView(newMin, newMax);
+                axisX.SetScrollView(newMin, newMax);
             }
         }
 
