@@ -26,7 +26,7 @@ namespace Common.ChartFX
                 if (hi + dMargin == lo - dMargin)
                 {
                     dMargin = Math.Floor(Math.Log10(Math.Abs(hi)));
-                    dMargin = 1.0 * Math.Pow(10.0, dMargin);
+                    dMargin = Math.Pow(10.0, dMargin);
                 }
                 var nHi = Math.Round(hi + dMargin, 13);
                 var nLo = Math.Round(lo - dMargin, 13);
@@ -36,7 +36,7 @@ namespace Common.ChartFX
                 // no visible width, so widen by a matching power of ten.
                 if (s - u > 13)
                 {
-                    var uw = 1.0 * Math.Pow(10.0, (u + (s - u - 13)));
+                    var uw = Math.Pow(10.0, (u + (s - u - 13)));
                     nHi += uw;
                     nLo -= uw;
                     dMargin = uw / 5.0;
