@@ -4,14 +4,14 @@
 /// </summary>
 internal static class ReflectionExtensions
 {
-    public static void SetPropertyValue(this object obj1, string name, object Value)
+    public static void SetPropertyValue(this object obj, string name, object value)
     {
         try
         {
-            var prop = obj1.GetType()
+            var prop = obj.GetType()
                .GetProperty(name);
 
-            prop?.SetValue(obj1, Value);
+            prop?.SetValue(obj, value);
         }
         catch {
 
@@ -22,14 +22,14 @@ internal static class ReflectionExtensions
     /// <summary>
     /// Only a property whose type is exactly T is matched.
     /// </summary>
-    public static void SetTypedProperty<T>(this object obj1, string name, T Value)
+    public static void SetTypedProperty<T>(this object obj, string name, T value)
     {
         try
         {
-            var prop = obj1.GetType()
+            var prop = obj.GetType()
                    .GetProperty(name, typeof(T));
 
-            prop?.SetValue(obj1, Value);
+            prop?.SetValue(obj, value);
         }
         catch
         {
@@ -40,15 +40,15 @@ internal static class ReflectionExtensions
     /// <summary>
     /// Returns default(T) when the property is missing, unreadable or not castable to T.
     /// </summary>
-    public static T GetPropertyValue<T>(this object obj1, string name)
+    public static T GetPropertyValue<T>(this object obj, string name)
     {
         try
         {
-            var prop = obj1.GetType()
+            var prop = obj.GetType()
             .GetProperty(name);
             if (prop != null)
             {
-                return (T)prop.GetValue(obj1);
+                return (T)prop.GetValue(obj);
             }
         }
         catch {

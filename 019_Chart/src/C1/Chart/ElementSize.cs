@@ -30,8 +30,8 @@ namespace C1.Chart
             if (!(obj is ElementSize))
                 return false;
 
-            ElementSize obj1 = (ElementSize)obj;
-            return this == obj1;
+            ElementSize size = (ElementSize)obj;
+            return this == size;
         }
 
         /// <summary>
