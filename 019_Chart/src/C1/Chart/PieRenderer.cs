@@ -627,10 +627,10 @@ namespace C1.Chart
             if (selSlice != null)
             {
                 // render selected slice on top
-                var clr1 = _chart.GetColor(selSlice.SliceIndex);
+                var color = _chart.GetColor(selSlice.SliceIndex);
 
-                engine.SetFill(clr1);
-                engine.SetStroke(clr1);
+                engine.SetFill(color);
+                engine.SetStroke(color);
 
                 // try get the template
                 var style = ((IStyleProvider)_chart).GetStyle("Selected");
@@ -861,10 +861,10 @@ namespace C1.Chart
         /// <returns></returns>
         protected object AddTransparency(object fill)
         {
-            var chart1 = _chart as IMetricProvider;
+            var metrics = _chart as IMetricProvider;
             // A CustomPalette metric of 1 keeps the user's colours unchanged. Every other case
             // draws the fill at 70% opacity.
-            if (chart1 != null && chart1.GetMetric("CustomPalette") == 1)
+            if (metrics != null && metrics.GetMetric("CustomPalette") == 1)
                 return fill;
 
             // default

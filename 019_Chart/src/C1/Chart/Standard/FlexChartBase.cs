@@ -331,8 +331,8 @@ namespace C1.Chart.Standard
 		void C1.Util.IRenderingElement.Render(C1.Util.IRendering engine, double x, double y, double w, double h)
 		{
 			// The external rendering engine is wrapped so it can use this chart's own render path.
-			RenderAdapter engine2 = new RenderAdapter(engine);
-			this.Render(engine2, x, y, w, h);
+			RenderAdapter adapter = new RenderAdapter(engine);
+			this.Render(adapter, x, y, w, h);
 		}
 
 		(string fontName, double fontSize, int fontStyle) IFontConverter.Convert(object f)
