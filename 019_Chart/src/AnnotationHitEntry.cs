@@ -115,24 +115,24 @@ internal class AnnotationHitEntry
     return Bounds.Left-minDist <= pt.X && Bounds.Left + Bounds.Width+ minDist >= pt.X && Bounds.Top - minDist <= pt.Y && Bounds.Top + Bounds.Height + minDist >= pt.Y;
   }
   /// <summary>
-  /// Even-odd ray casting: each edge crossed to the left of the point toggles inside; ex_km is not
-  /// used.
+  /// Even-odd ray casting: each edge crossed to the left of the point toggles inside; minDist is
+  /// not used.
   /// </summary>
-  static bool IsPointInPolygon(_Point[] spJWD, _Point p, int ex_km = 0)
+  static bool IsPointInPolygon(_Point[] polygon, _Point p, int minDist = 0)
   {
     bool inside = false;
-    int len = spJWD.Length, len1 = len - 1;
+    int len = polygon.Length, prev = len - 1;
     for (int i = 0; i < len; i++)
     {
-      if ((spJWD[i].Y < p.Y && spJWD[len1].Y >= p.Y)
-        || (spJWD[len1].Y < p.Y && spJWD[i].Y >= p.Y))
+      if ((polygon[i].Y < p.Y && polygon[prev].Y >= p.Y)
+        || (polygon[prev].Y < p.Y && polygon[i].Y >= p.Y))
       {
-        if (spJWD[i].X + (p.Y - spJWD[i].Y) / (spJWD[len1].Y - spJWD[i].Y) * (spJWD[len1].X - spJWD[i].X) < p.X)
+        if (polygon[i].X + (p.Y - polygon[i].Y) / (polygon[prev].Y - polygon[i].Y) * (polygon[prev].X - polygon[i].X) < p.X)
         {
           inside = !inside;
         }
       }
-      len1 = i;
+      prev = i;
     }
     return inside;
   }

@@ -175,14 +175,14 @@ internal class EasingFunctions
 
 	static double Swing(double t)
 	{
-		var z_0 = 1.70158;
+		var overshoot = 1.70158;
 		// A back in-out curve, with the overshoot multiplied by 1.525 in each half.
 		if ((t /= .5) < 1)
 		{
-			return .5 * (t * t * (((z_0 *= (1.525)) + 1) * t - z_0));
+			return .5 * (t * t * (((overshoot *= (1.525)) + 1) * t - overshoot));
 		}
 
-		return .5 * ((t -= 2) * t * (((z_0 *= (1.525)) + 1) * t + z_0) + 2);
+		return .5 * ((t -= 2) * t * (((overshoot *= (1.525)) + 1) * t + overshoot) + 2);
 	}
 
 	static double B1 = 0.36363636363636365;
