@@ -676,10 +676,10 @@ namespace C1.Chart
 
         public void Layout(_Rect axisRect, _Rect plotRect)
         {
-            var hsw = this.IsVertical();
+            var vertical = this.IsVertical();
 
             plotBounds = plotRect;
-            if (hsw)
+            if (vertical)
             {
                 // Vertical axes keep width and height swapped in axisBounds. Code that reads
                 // axisBounds for a Y axis has to allow for this.
@@ -724,12 +724,12 @@ namespace C1.Chart
                 return;
             }
 
-            var a = labelAngle;
-            if (a > 90) a = 90;
-            else if (a < -90) a = -90;
+            var angle = labelAngle;
+            if (angle > 90) angle = 90;
+            else if (angle < -90) angle = -90;
 
-            var hsw = this.IsVertical();
-            var o = this.IsNearSide();
+            var vertical = this.IsVertical();
+            var nearSide = this.IsNearSide();
 
             var min = sourceAxis.GetMin();
             var max = sourceAxis.GetMax();
@@ -742,14 +742,13 @@ namespace C1.Chart
             autoMajorUnit = double.NaN;
             if (!double.IsNaN(range))
             {
-                // This holds the major tick step despite its name. It is stored as autoMajorUnit.
-                var actualMinorUnit = this.CalculateMajorUnit();
-                if (actualMinorUnit == 0)
+                var majorUnit = this.CalculateMajorUnit();
+                if (majorUnit == 0)
                 {
-                    actualMinorUnit = this.NiceNumber(range) * 0.1;
+                    majorUnit = this.NiceNumber(range) * 0.1;
                 }
-                autoMajorUnit = actualMinorUnit;
-                var count = (int)(Math.Floor(range / actualMinorUnit) + 1d);
+                autoMajorUnit = majorUnit;
+                var count = (int)(Math.Floor(range / majorUnit) + 1d);
                 var ticks = new List<double>();
                 var labels = new List<string>();
                 labelBounds.Clear();
@@ -767,10 +766,10 @@ namespace C1.Chart
                 {
                     // This finds the first multiple of the step at or above min. For example, min
                     // 3.5 with step 2 gives 2, which becomes 4.
-                    LowerVisibleEdgeOfAxisM = Math.Floor(min / actualMinorUnit) * actualMinorUnit;
+                    LowerVisibleEdgeOfAxisM = Math.Floor(min / majorUnit) * majorUnit;
                     if (LowerVisibleEdgeOfAxisM < min)
                     {
-                        LowerVisibleEdgeOfAxisM = LowerVisibleEdgeOfAxisM + actualMinorUnit;
+                        LowerVisibleEdgeOfAxisM = LowerVisibleEdgeOfAxisM + majorUnit;
                     }
                 }
 
@@ -830,7 +829,7 @@ namespace C1.Chart
                 }
                 else if (double.IsNaN(sourceAxis.LogBase))
                 {
-                    this.GenerateLinearLabels(LowerVisibleEdgeOfAxisM, count, actualMinorUnit, ticks, labels);
+                    this.GenerateLinearLabels(LowerVisibleEdgeOfAxisM, count, majorUnit, ticks, labels);
                 }
                 else
                 {
@@ -859,7 +858,7 @@ namespace C1.Chart
                 // Inside gives -length to 0, and Cross gives -length/2 to length/2.
                 var t1 = 0.5 * (dir - 1) * _tl;
                 var t2 = 0.5 * (1 + dir) * _tl;
-                var ha = this.GetLabelAlignment(hsw);
+                var ha = this.GetLabelAlignment(vertical);
                 var majorGridStyle = ((IStyleProvider)sourceAxis).GetStyle("MajorGrid");
                 // Chart-level style conversion can change the grid style before it is used.
                 if (sourceAxis.Chart is IStyleConverter)
@@ -909,12 +908,12 @@ namespace C1.Chart
                         var vf = sourceAxis.ItemsSource as IFormatValue;
                         fullstr = vf != null ? vf.Format(t) : "";
                         bool showgrid = sourceAxis.MajorGrid;
-                        if (hsw)
+                        if (vertical)
                         {
                             var yc = Convert(t);
                             // The Y label at the origin is hidden when the X axis also labels that
                             // corner.
-                            if (yc == axisBounds.Bottom && this.IsCrossingLabel(hsw, o))
+                            if (yc == axisBounds.Bottom && this.IsCrossingLabel(vertical, nearSide))
                             {
                                 labelVisibility = false;
                             }
@@ -940,7 +939,7 @@ namespace C1.Chart
                             engine.SetStroke(s1.Stroke);
                             engine.SetStrokeThickness(s1.StrokeThickness);
 
-                            if (o)
+                            if (nearSide)
                             {
                                 if (tm != TickMark.None)
                                 {
@@ -952,26 +951,26 @@ namespace C1.Chart
                                     // Labels move outward by one label width for each staggered
                                     // row, plus the caller's offset.
                                     var p = new _Point(axisBounds.Right - t2 - 4 - layer * AnnoSize.Width - offset, yc);
-                                    if (a > 0)
+                                    if (angle > 0)
                                     {
-                                        if (a == 90)
+                                        if (angle == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
-                                    else if (a < 0)
+                                    else if (angle < 0)
                                     {
-                                        if (a == -90)
+                                        if (angle == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
                                     else
@@ -990,26 +989,26 @@ namespace C1.Chart
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(axisBounds.Left + t2 + 4 + layer * AnnoSize.Width + offset, yc);
-                                    if (a > 0)
+                                    if (angle > 0)
                                     {
-                                        if (a == 90)
+                                        if (angle == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
-                                    else if (a < 0)
+                                    else if (angle < 0)
                                     {
-                                        if (a == -90)
+                                        if (angle == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
                                     else
@@ -1026,7 +1025,7 @@ namespace C1.Chart
                             {
                                 showgrid = labelVisibility = false;
                             }
-                            if (xc == axisBounds.Left && this.IsCrossingLabel(hsw, o))
+                            if (xc == axisBounds.Left && this.IsCrossingLabel(vertical, nearSide))
                             {
                                 labelVisibility = false;
                             }
@@ -1044,16 +1043,16 @@ namespace C1.Chart
                             engine.SetStroke(s1.Stroke);
                             engine.SetStrokeThickness(s1.StrokeThickness);
 
-                            if (o)
+                            if (nearSide)
                             {
                                 bool isLabelAvailable = false;
                                 if (labelVisibility)
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(xc, axisBounds.Top + t2 + layer * AnnoSize.Height + offset);
-                                    if (a != 0)
+                                    if (angle != 0)
                                     {
-                                        isLabelAvailable = this.RenderRotatedLabel(engine, str, p, a, o);
+                                        isLabelAvailable = this.RenderRotatedLabel(engine, str, p, angle, nearSide);
                                     }
                                     else
                                     {
@@ -1077,9 +1076,9 @@ namespace C1.Chart
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(xc, axisBounds.Bottom - t2 - layer * AnnoSize.Height - offset);
-                                    if (a != 0)
+                                    if (angle != 0)
                                     {
-                                        this.RenderRotatedLabel(engine, str, p, a, o);
+                                        this.RenderRotatedLabel(engine, str, p, angle, nearSide);
                                     }
                                     else
                                     {
@@ -1101,7 +1100,7 @@ namespace C1.Chart
                 }
 
                 // Minor ticks use the major list to avoid drawing over major positions.
-                this.RenderMinorTicks(engine, ticks, hsw, o);
+                this.RenderMinorTicks(engine, ticks, vertical, nearSide);
 
 
                 // Grouped labels take precedence over a group provider.
@@ -1115,7 +1114,7 @@ namespace C1.Chart
                 }
             }
 
-            this.RenderAxisLine(engine, s0, hsw, o, offset);
+            this.RenderAxisLine(engine, s0, vertical, nearSide, offset);
             if (custom != null)
             {
                 custom.OnRendered(engine);
@@ -1149,16 +1148,16 @@ namespace C1.Chart
             }
         }
 
-        private void RenderAxisLine(IRenderEngine engine, _Style s0, bool hsw, bool rev, double offset = 0)
+        private void RenderAxisLine(IRenderEngine engine, _Style s0, bool vertical, bool nearSide, double offset = 0)
         {
             engine.SetStroke(s0.Stroke);
             engine.SetStrokeThickness(s0.StrokeThickness);
             engine.SetStrokePattern(s0.StrokePattern);
 
             // draw the axis line
-            if (hsw)
+            if (vertical)
             {
-                if (rev)
+                if (nearSide)
                 {
                     if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Right - offset, axisBounds.Top, axisBounds.Right - offset, axisBounds.Bottom);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
@@ -1205,7 +1204,7 @@ namespace C1.Chart
             }
             else
             {
-                if (rev)
+                if (nearSide)
                 {
                     if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left, axisBounds.Top + offset, axisBounds.Right, axisBounds.Top + offset);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
