@@ -600,7 +600,7 @@ namespace C1.Chart.Plotters
     /// </summary>
     private void DrawDensity(IRenderEngine engine, _Rect rect, bool rotated = false)
     {
-      double width = 0, left = 0, height = 0, top = 0;
+      double width = 0, baseline = 0, height = 0, start = 0;
       // Scales the peak to 2.5 / sqrt(2π), about 1.0 times the rect height, so it matches the
       // tallest bar.
       var scale = 2.5 / (Math.Sqrt(2 * Math.PI));
@@ -608,30 +608,28 @@ namespace C1.Chart.Plotters
       {
         height = rect.Width * scale;
         width = rect.Height;
-        left = rect.Left;
-        top = rect.Top;
+        baseline = rect.Left;
+        start = rect.Top;
       }
       else
       {
         height = rect.Height * scale;
         width = rect.Width;
-        // Despite the names, in this branch left holds the baseline (the bottom), and top holds
-        // the start on the X axis.
-        left = rect.Bottom;
-        top = rect.Left;
+        baseline = rect.Bottom;
+        start = rect.Left;
       }
-      var right = top + width;
+      var end = start + width;
       // One sample per pixel; curves narrower than 2 pixels are not drawn.
       var pointCount = (int)Math.Floor(width);
       if (pointCount > 1)
       {
         var lines = new double[pointCount];
         var values = new double[pointCount];
-        lines[0] = top;
-        values[0] = left;
+        lines[0] = start;
+        values[0] = baseline;
 
-        lines[pointCount - 1] = --right;
-        values[pointCount - 1] = left;
+        lines[pointCount - 1] = --end;
+        values[pointCount - 1] = baseline;
 
         // With delta = 8 / width, stepping from -4 covers the whole curve. For a width of 100,
         // delta is 0.08.
@@ -642,7 +640,7 @@ namespace C1.Chart.Plotters
         var p = pointCount - 2;
         // The curve fills in from both ends toward the middle, writing mirrored values because the
         // bell is symmetric.
-        while (right > top)
+        while (end > start)
         {
           bell += delta;
           var t = height * Math.Exp(-0.5 * bell * bell);
@@ -651,10 +649,10 @@ namespace C1.Chart.Plotters
             // In rotated mode the curve extends the other way, away from the baseline.
             t = -t;
           }
-          fit = left - t;
-          lines[k] = ++top;
+          fit = baseline - t;
+          lines[k] = ++start;
           values[k] = fit;
-          lines[p] = --right;
+          lines[p] = --end;
           values[p] = fit;
           ++k;
           --p;
