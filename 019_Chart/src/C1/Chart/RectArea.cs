@@ -45,10 +45,10 @@ namespace C1.Chart
 		}
 
 		/// <summary>
-		/// Despite the name this returns a true distance, or a single-axis distance when the option
-		/// limits it.
+		/// Returns the distance between the points, or a single-axis distance when the option limits
+		/// it.
 		/// </summary>
-		private double SqrDist(_Point p1, _Point p2, MeasureOption option)
+		private double PointDistance(_Point p1, _Point p2, MeasureOption option)
 		{
 			var dx = p2.X - p1.X;
 			var dy = p2.Y - p1.Y;
@@ -88,11 +88,11 @@ namespace C1.Chart
 			{
 				if (pt.Y < r.Top)
 				{
-					return SqrDist(pt, new _Point(r.Left, r.Top), measureOption);
+					return PointDistance(pt, new _Point(r.Left, r.Top), measureOption);
 				}
 				if (pt.Y > r.Bottom)
 				{
-					return SqrDist(pt, new _Point(r.Left, r.Bottom), measureOption);
+					return PointDistance(pt, new _Point(r.Left, r.Bottom), measureOption);
 				}
 				// Measuring Y only, a point within the vertical band counts as a hit even if it
 				// lies to the side.
@@ -105,11 +105,11 @@ namespace C1.Chart
 			{
 				if (pt.Y < r.Top)
 				{
-					return SqrDist(pt, new _Point(r.Right, r.Top), measureOption);
+					return PointDistance(pt, new _Point(r.Right, r.Top), measureOption);
 				}
 				if (pt.Y > r.Bottom)
 				{
-					return SqrDist(pt, new _Point(r.Right, r.Bottom), measureOption);
+					return PointDistance(pt, new _Point(r.Right, r.Bottom), measureOption);
 				}
 				if (measureOption == MeasureOption.Y)
 					return 0;
