@@ -26,7 +26,7 @@ namespace Common.ChartFX
                 if (hi + dMargin == lo - dMargin)
                 {
                     dMargin = Math.Floor(Math.Log10(Math.Abs(hi)));
-                    dMargin = 1.0 * Math.Pow(10.0, dMargin);
+                    dMargin = Math.Pow(10.0, dMargin);
                 }
                 var nHi = Math.Round(hi + dMargin, 13);
                 var nLo = Math.Round(lo - dMargin, 13);
@@ -36,7 +36,7 @@ namespace Common.ChartFX
                 // no visible width, so widen by a matching power of ten.
                 if (s - u > 13)
                 {
-                    var uw = 1.0 * Math.Pow(10.0, (u + (s - u - 13)));
+                    var uw = Math.Pow(10.0, (u + (s - u - 13)));
                     nHi += uw;
                     nLo -= uw;
                     dMargin = uw / 5.0;
@@ -113,19 +113,19 @@ namespace Common.ChartFX
 
         public static AxisFormat DetermineFormat(Axis ax, double cutoffMag = 1000.0, bool install = true)
         {
-            AxisFormat myRange = AxisFormat.Number;
+            AxisFormat format = AxisFormat.Number;
             // Scientific when either end exceeds the cutoff in magnitude, e.g. Min -1500 with
             // cutoff 1000.
             if (Math.Abs(ax.Min) > cutoffMag || Math.Abs(ax.Max) > cutoffMag)
             {
-                myRange = AxisFormat.Scientific;
+                format = AxisFormat.Scientific;
             }
 
             if (install)
             {
-                ax.LabelsFormat.Format = myRange;
+                ax.LabelsFormat.Format = format;
             }
-            return myRange;
+            return format;
         }
     }
 }

@@ -676,10 +676,10 @@ namespace C1.Chart
 
         public void Layout(_Rect axisRect, _Rect plotRect)
         {
-            var hsw = this.IsVertical();
+            var vertical = this.IsVertical();
 
             plotBounds = plotRect;
-            if (hsw)
+            if (vertical)
             {
                 // Vertical axes keep width and height swapped in axisBounds. Code that reads
                 // axisBounds for a Y axis has to allow for this.
@@ -724,12 +724,12 @@ namespace C1.Chart
                 return;
             }
 
-            var a = labelAngle;
-            if (a > 90) a = 90;
-            else if (a < -90) a = -90;
+            var angle = labelAngle;
+            if (angle > 90) angle = 90;
+            else if (angle < -90) angle = -90;
 
-            var hsw = this.IsVertical();
-            var o = this.IsNearSide();
+            var vertical = this.IsVertical();
+            var nearSide = this.IsNearSide();
 
             var min = sourceAxis.GetMin();
             var max = sourceAxis.GetMax();
@@ -742,14 +742,13 @@ namespace C1.Chart
             autoMajorUnit = double.NaN;
             if (!double.IsNaN(range))
             {
-                // This holds the major tick step despite its name. It is stored as autoMajorUnit.
-                var actualMinorUnit = this.CalculateMajorUnit();
-                if (actualMinorUnit == 0)
+                var majorUnit = this.CalculateMajorUnit();
+                if (majorUnit == 0)
                 {
-                    actualMinorUnit = this.NiceNumber(range) * 0.1;
+                    majorUnit = this.NiceNumber(range) * 0.1;
                 }
-                autoMajorUnit = actualMinorUnit;
-                var count = (int)(Math.Floor(range / actualMinorUnit) + 1d);
+                autoMajorUnit = majorUnit;
+                var count = (int)(Math.Floor(range / majorUnit) + 1d);
                 var ticks = new List<double>();
                 var labels = new List<string>();
                 labelBounds.Clear();
@@ -767,10 +766,10 @@ namespace C1.Chart
                 {
                     // This finds the first multiple of the step at or above min. For example, min
                     // 3.5 with step 2 gives 2, which becomes 4.
-                    LowerVisibleEdgeOfAxisM = Math.Floor(min / actualMinorUnit) * actualMinorUnit;
+                    LowerVisibleEdgeOfAxisM = Math.Floor(min / majorUnit) * majorUnit;
                     if (LowerVisibleEdgeOfAxisM < min)
                     {
-                        LowerVisibleEdgeOfAxisM = LowerVisibleEdgeOfAxisM + actualMinorUnit;
+                        LowerVisibleEdgeOfAxisM = LowerVisibleEdgeOfAxisM + majorUnit;
                     }
                 }
 
@@ -830,7 +829,7 @@ namespace C1.Chart
                 }
                 else if (double.IsNaN(sourceAxis.LogBase))
                 {
-                    this.GenerateLinearLabels(LowerVisibleEdgeOfAxisM, count, actualMinorUnit, ticks, labels);
+                    this.GenerateLinearLabels(LowerVisibleEdgeOfAxisM, count, majorUnit, ticks, labels);
                 }
                 else
                 {
@@ -859,7 +858,7 @@ namespace C1.Chart
                 // Inside gives -length to 0, and Cross gives -length/2 to length/2.
                 var t1 = 0.5 * (dir - 1) * _tl;
                 var t2 = 0.5 * (1 + dir) * _tl;
-                var ha = this.GetLabelAlignment(hsw);
+                var ha = this.GetLabelAlignment(vertical);
                 var majorGridStyle = ((IStyleProvider)sourceAxis).GetStyle("MajorGrid");
                 // Chart-level style conversion can change the grid style before it is used.
                 if (sourceAxis.Chart is IStyleConverter)
@@ -909,12 +908,12 @@ namespace C1.Chart
                         var vf = sourceAxis.ItemsSource as IFormatValue;
                         fullstr = vf != null ? vf.Format(t) : "";
                         bool showgrid = sourceAxis.MajorGrid;
-                        if (hsw)
+                        if (vertical)
                         {
                             var yc = Convert(t);
                             // The Y label at the origin is hidden when the X axis also labels that
                             // corner.
-                            if (yc == axisBounds.Bottom && this.IsCrossingLabel(hsw, o))
+                            if (yc == axisBounds.Bottom && this.IsCrossingLabel(vertical, nearSide))
                             {
                                 labelVisibility = false;
                             }
@@ -940,7 +939,7 @@ namespace C1.Chart
                             engine.SetStroke(s1.Stroke);
                             engine.SetStrokeThickness(s1.StrokeThickness);
 
-                            if (o)
+                            if (nearSide)
                             {
                                 if (tm != TickMark.None)
                                 {
@@ -952,31 +951,31 @@ namespace C1.Chart
                                     // Labels move outward by one label width for each staggered
                                     // row, plus the caller's offset.
                                     var p = new _Point(axisBounds.Right - t2 - 4 - layer * AnnoSize.Width - offset, yc);
-                                    if (a > 0)
+                                    if (angle > 0)
                                     {
-                                        if (a == 90)
+                                        if (angle == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
-                                    else if (a < 0)
+                                    else if (angle < 0)
                                     {
-                                        if (a == -90)
+                                        if (angle == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 2, ha, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Far, ha, fullstr);
                                     }
                                 }
                             }
@@ -990,31 +989,31 @@ namespace C1.Chart
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(axisBounds.Left + t2 + 4 + layer * AnnoSize.Width + offset, yc);
-                                    if (a > 0)
+                                    if (angle > 0)
                                     {
-                                        if (a == 90)
+                                        if (angle == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
-                                    else if (a < 0)
+                                    else if (angle < 0)
                                     {
-                                        if (a == -90)
+                                        if (angle == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, angle, null);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, a, null);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, angle, null);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 0, ha, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Near, ha, fullstr);
                                     }
                                 }
                             }
@@ -1026,7 +1025,7 @@ namespace C1.Chart
                             {
                                 showgrid = labelVisibility = false;
                             }
-                            if (xc == axisBounds.Left && this.IsCrossingLabel(hsw, o))
+                            if (xc == axisBounds.Left && this.IsCrossingLabel(vertical, nearSide))
                             {
                                 labelVisibility = false;
                             }
@@ -1044,20 +1043,20 @@ namespace C1.Chart
                             engine.SetStroke(s1.Stroke);
                             engine.SetStrokeThickness(s1.StrokeThickness);
 
-                            if (o)
+                            if (nearSide)
                             {
                                 bool isLabelAvailable = false;
                                 if (labelVisibility)
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(xc, axisBounds.Top + t2 + layer * AnnoSize.Height + offset);
-                                    if (a != 0)
+                                    if (angle != 0)
                                     {
-                                        isLabelAvailable = this.RenderRotatedLabel(engine, str, p, a, o);
+                                        isLabelAvailable = this.RenderRotatedLabel(engine, str, p, angle, nearSide);
                                     }
                                     else
                                     {
-                                        isLabelAvailable = this.DrawMeasuredLabel(engine, t, str, p, ha, 0, fullstr);
+                                        isLabelAvailable = this.DrawMeasuredLabel(engine, t, str, p, ha, ContentAlignment.Near, fullstr);
                                     }
                                 }
 
@@ -1077,13 +1076,13 @@ namespace C1.Chart
                                 {
                                     engine.SetFill(s0.Stroke);
                                     var p = new _Point(xc, axisBounds.Bottom - t2 - layer * AnnoSize.Height - offset);
-                                    if (a != 0)
+                                    if (angle != 0)
                                     {
-                                        this.RenderRotatedLabel(engine, str, p, a, o);
+                                        this.RenderRotatedLabel(engine, str, p, angle, nearSide);
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, ha, 2, fullstr);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ha, ContentAlignment.Far, fullstr);
                                     }
                                 }
 
@@ -1101,7 +1100,7 @@ namespace C1.Chart
                 }
 
                 // Minor ticks use the major list to avoid drawing over major positions.
-                this.RenderMinorTicks(engine, ticks, hsw, o);
+                this.RenderMinorTicks(engine, ticks, vertical, nearSide);
 
 
                 // Grouped labels take precedence over a group provider.
@@ -1115,7 +1114,7 @@ namespace C1.Chart
                 }
             }
 
-            this.RenderAxisLine(engine, s0, hsw, o, offset);
+            this.RenderAxisLine(engine, s0, vertical, nearSide, offset);
             if (custom != null)
             {
                 custom.OnRendered(engine);
@@ -1149,18 +1148,18 @@ namespace C1.Chart
             }
         }
 
-        private void RenderAxisLine(IRenderEngine a, _Style s0, bool hsw, bool rev, double offset = 0)
+        private void RenderAxisLine(IRenderEngine engine, _Style s0, bool vertical, bool nearSide, double offset = 0)
         {
-            a.SetStroke(s0.Stroke);
-            a.SetStrokeThickness(s0.StrokeThickness);
-            a.SetStrokePattern(s0.StrokePattern);
+            engine.SetStroke(s0.Stroke);
+            engine.SetStrokeThickness(s0.StrokeThickness);
+            engine.SetStrokePattern(s0.StrokePattern);
 
             // draw the axis line
-            if (hsw)
+            if (vertical)
             {
-                if (rev)
+                if (nearSide)
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Right - offset, axisBounds.Top, axisBounds.Right - offset, axisBounds.Bottom);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Right - offset, axisBounds.Top, axisBounds.Right - offset, axisBounds.Bottom);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         // Vertical titles are centred in the title band and rotated 90 degrees on
@@ -1169,88 +1168,88 @@ namespace C1.Chart
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
                         ang = double.IsNaN(ang) ? 90.0 : ang;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
                 else
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left + offset, axisBounds.Top, axisBounds.Left + offset, axisBounds.Bottom);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left + offset, axisBounds.Top, axisBounds.Left + offset, axisBounds.Bottom);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         _Point p = new _Point(axisBounds.Right - titleSize.Height * 0.5, axisBounds.Top + 0.5 * axisBounds.Height);
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
                         ang = double.IsNaN(ang) ? -90.0 : ang;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, p, 1, 1, true);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, true);
                         }
                         else
                         {
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
             }
             else
             {
-                if (rev)
+                if (nearSide)
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left, axisBounds.Top + offset, axisBounds.Right, axisBounds.Top + offset);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left, axisBounds.Top + offset, axisBounds.Right, axisBounds.Top + offset);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         // A horizontal title with no set angle is anchored to the outer edge. A
                         // set angle centres it in the measured title band.
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), 1, 2, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Bottom), ContentAlignment.Center, ContentAlignment.Far, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Bottom - 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
                 else
                 {
-                    if (sourceAxis.AxisLine) a.DrawLine(axisBounds.Left, axisBounds.Bottom - offset, axisBounds.Right, axisBounds.Bottom - offset);
+                    if (sourceAxis.AxisLine) engine.DrawLine(axisBounds.Left, axisBounds.Bottom - offset, axisBounds.Right, axisBounds.Bottom - offset);
                     if (!string.IsNullOrEmpty(sourceAxis.Title))
                     {
                         var s1 = ((IStyleProvider)sourceAxis).GetStyle("Title");
                         var ang = ActualTitleAngle;
-                        a.SetFill(s1.Stroke);
-                        a.SetFont(s1.Font);
+                        engine.SetFill(s1.Stroke);
+                        engine.SetFont(s1.Font);
                         if (double.IsNaN(ang) || s1.VerticalText)
                         {
-                            RenderUtils.RenderText(a, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), 1, 0, s1.VerticalText);
+                            RenderUtils.RenderText(engine, sourceAxis.Title, new _Point(axisBounds.Left + 0.5 * axisBounds.Width, axisBounds.Top), ContentAlignment.Center, ContentAlignment.Near, s1.VerticalText);
                         }
                         else
                         {
                             _Point p = new _Point(axisBounds.Left + axisBounds.Width * 0.5, axisBounds.Top + 0.5 * titleSize.Height);
-                            RenderUtils.RenderRotatedText(a, sourceAxis.Title, p, 1, 1, p, ang);
+                            RenderUtils.RenderRotatedText(engine, sourceAxis.Title, p, ContentAlignment.Center, ContentAlignment.Center, p, ang);
                         }
                     }
                 }
             }
         }
         
-        private void DrawAxisGroupItems(IRenderEngine a)
+        private void DrawAxisGroupItems(IRenderEngine engine)
         {
             var axis = sourceAxis;
             object brush = null;
@@ -1263,11 +1262,11 @@ namespace C1.Chart
                 if (strokeGroup != null)
                 {
                     strokeGroup = strokeGroup.Combine(s1);
-                    a.SetFill(strokeGroup.Stroke);
-                    a.SetStroke(strokeGroup.Stroke);
-                    a.SetFont(strokeGroup.Font);
-                    a.SetStrokeThickness(strokeGroup.StrokeThickness);
-                    a.SetStrokePattern(strokeGroup.StrokePattern);
+                    engine.SetFill(strokeGroup.Stroke);
+                    engine.SetStroke(strokeGroup.Stroke);
+                    engine.SetFont(strokeGroup.Font);
+                    engine.SetStrokeThickness(strokeGroup.StrokeThickness);
+                    engine.SetStrokePattern(strokeGroup.StrokePattern);
                     brush = strokeGroup.Stroke;
                 }
             }
@@ -1281,12 +1280,12 @@ namespace C1.Chart
             // Under Grid or a separator along the axis, the first level is drawn here with the
             // rest. Otherwise the first level is skipped, because Render already drew it as tick
             // labels. The offset and starting index then follow from that choice.
-            int num = (axis.Chart.IsRotated() || isBar ||
+            int firstLevel = (axis.Chart.IsRotated() || isBar ||
                        axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Vertical) && (!axis.Chart.IsRotated() && !isBar ||
                        axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Horizontal)
                 ? 1
                 : 0;
-            var _meta_pair0s = AxisGroupedLabels.Skip(num);
+            var levels = AxisGroupedLabels.Skip(firstLevel);
             int lineOffset = (axis.Chart.IsRotated() || isBar ||
                               axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Vertical) && (!axis.Chart.IsRotated() && !isBar ||
                               axis.GroupSeparator != AxisGroupSeparator.Grid && axis.GroupSeparator != AxisGroupSeparator.Horizontal)
@@ -1301,7 +1300,7 @@ namespace C1.Chart
             var groupVisibilityLevel = axis.GroupVisibilityLevel;
             int visLevelCounter = 0;
             // main rendering loop
-            foreach (var labelMetaPair in _meta_pair0s)
+            foreach (var labelMetaPair in levels)
             {
                 var height = levelHeights[groupIndex];
                 visLevelCounter++;
@@ -1314,7 +1313,7 @@ namespace C1.Chart
                 }
                 else if (groupVisibilityLevel < 0)
                 {
-                    int count = _meta_pair0s.Count();
+                    int count = levels.Count();
                     if (visLevelCounter < count && visLevelCounter <= -groupVisibilityLevel)
                     {
                         flippedSign = visLevelCounter == -groupVisibilityLevel;
@@ -1329,7 +1328,7 @@ namespace C1.Chart
                 }
                 else
                 {
-                    this.DrawIndicatorForClipping(a, axis, lineOffset, height, flippedSign.Value, brush);
+                    this.DrawIndicatorForClipping(engine, axis, lineOffset, height, flippedSign.Value, brush);
                 }
 
                 // Use the indicator for group dropping so that the first items from nested lower level groups are not cut off
@@ -1376,33 +1375,33 @@ namespace C1.Chart
                     switch (axis.GroupSeparator)
                     {
                         case AxisGroupSeparator.None:
-                            DrawAxisLabel(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                            DrawAxisLabel(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             break;
 
                         case AxisGroupSeparator.Vertical:
                             if (axis.Chart.IsRotated() || isBar)
                             {
-                                DrawAxisLabelLineVertical(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                                DrawAxisLabelLineVertical(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             }
                             else
                             {
-                                DrawAxisLabelLine(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                                DrawAxisLabelLine(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             }
                             break;
 
                         case AxisGroupSeparator.Horizontal:
                             if (axis.Chart.IsRotated() || isBar)
                             {
-                                DrawAxisLabelLine(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                                DrawAxisLabelLine(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             }
                             else
                             {
-                                DrawAxisLabelLineVertical(a, axis, lineOffset, height, min, max, metaPair, axis.Labels);
+                                DrawAxisLabelLineVertical(engine, axis, lineOffset, height, min, max, metaPair, axis.Labels);
                             }
                             break;
 
                         case AxisGroupSeparator.Grid:
-                            DrawAxisLabelGrid(a, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
+                            DrawAxisLabelGrid(engine, axis, lineOffset, height, min, max, metaPair, isFirst, isLast, axis.Labels && groupIndex != 0);
                             break;
                     }
                 }
@@ -1687,7 +1686,7 @@ namespace C1.Chart
                     }
                     left = axisRect.Right - headerOffset;
                     top = axisRect.Top;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), 2, 2, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), ContentAlignment.Far, ContentAlignment.Far, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1702,7 +1701,7 @@ namespace C1.Chart
                     }
                     left = axisRect.Left + headerOffset;
                     top = axisRect.Top;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), 0, 2, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top), ContentAlignment.Near, ContentAlignment.Far, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1713,7 +1712,7 @@ namespace C1.Chart
                 case Position.Bottom:
                     left = axisRect.Left;
                     top = axisRect.Top + headerOffset;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top + 0.5 * headerMaxSize), 2, 1, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top + 0.5 * headerMaxSize), ContentAlignment.Far, ContentAlignment.Center, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1724,7 +1723,7 @@ namespace C1.Chart
                 case Position.Top:
                     left = axisRect.Left;
                     top = axisRect.Bottom - headerOffset;
-                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top - 0.5 * headerMaxSize), 2, 1, null, null, null, false);
+                    bounds = RenderUtils.RenderText(engine, headerText, new _Point(left, top - 0.5 * headerMaxSize), ContentAlignment.Far, ContentAlignment.Center, null, null, null, false);
 
                     if (isRendered)
                     {
@@ -1825,25 +1824,25 @@ namespace C1.Chart
                     {
                         // The label is centred across the band thickness: the band start plus half
                         // the unused thickness.
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Right:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Top:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
                 case Position.Bottom:
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -1915,7 +1914,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1932,7 +1931,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - labelSize.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1949,7 +1948,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -1966,7 +1965,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - labelSize.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2031,7 +2030,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2040,7 +2039,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2049,7 +2048,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2058,7 +2057,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2132,7 +2131,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, null);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2150,7 +2149,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, null);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2168,7 +2167,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, null);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
 
@@ -2186,7 +2185,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, null);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, null);
                     }
                     break;
             }
@@ -2261,7 +2260,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Right - offset - height + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2279,7 +2278,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(axisBounds.Left + offset + (height - size.Width) / 2, labelPos), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2297,7 +2296,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Bottom - offset - height + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
 
@@ -2315,7 +2314,7 @@ namespace C1.Chart
 
                     if (isLabelAvailable)
                     {
-                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), 0, 0, labelMetaPair.FullName);
+                        this.DrawMeasuredLabel(engine, labelPos, labelMetaPair.Name, new _Point(labelPos, axisBounds.Top + offset + (height - size.Height) / 2), ContentAlignment.Near, ContentAlignment.Near, labelMetaPair.FullName);
                     }
                     break;
             }
@@ -2518,11 +2517,11 @@ namespace C1.Chart
                                         if (ang == 90)
                                         {
                                             p.X += 4; // Avoid instrusion into the graph
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else if (ang < 0)
@@ -2530,16 +2529,16 @@ namespace C1.Chart
                                         if (ang == -90)
                                         {
                                             p.X += 4; // Avoid instrusion into the graph
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 2, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Far, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 2, ha);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Far, ha);
                                     }
                                 }
                             }
@@ -2557,27 +2556,27 @@ namespace C1.Chart
                                     {
                                         if (ang == 90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 0, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Near, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else if (ang < 0)
                                     {
                                         if (ang == -90)
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 1, 2, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Center, ContentAlignment.Far, p, ang);
                                         }
                                         else
                                         {
-                                            RenderUtils.RenderRotatedText(engine, str, p, 0, 1, p, ang);
+                                            RenderUtils.RenderRotatedText(engine, str, p, ContentAlignment.Near, ContentAlignment.Center, p, ang);
                                         }
                                     }
                                     else
                                     {
-                                        this.DrawMeasuredLabel(engine, t, str, p, 0, ha);
+                                        this.DrawMeasuredLabel(engine, t, str, p, ContentAlignment.Near, ha);
                                     }
                                 }
                             }
@@ -2767,14 +2766,14 @@ namespace C1.Chart
                 int align = nearSide ? 2 : 0;
                 if (angle > 0)
                 {
-                    RenderUtils.RenderRotatedText(engine, text, point, align, 1, point, angle);
+                    RenderUtils.RenderRotatedText(engine, text, point, align, ContentAlignment.Center, point, angle);
                     return visible;
                 }
                 if (angle < 0)
                 {
                     // Negative angles mirror the alignment so the text still ends at the anchor
                     // point.
-                    RenderUtils.RenderRotatedText(engine, text, point, 2 - align, 1, point, angle);
+                    RenderUtils.RenderRotatedText(engine, text, point, 2 - align, ContentAlignment.Center, point, angle);
                 }
             }
             return visible;
@@ -3185,7 +3184,7 @@ namespace C1.Chart
 
             if (isDate)
             {
-                dateFormat = global::ab.f(rangeMax, rangeMin);
+                dateFormat = DateAxisSteps.GetDefaultFormat(rangeMax, rangeMin);
             }
 
             // custom labels
@@ -3356,15 +3355,15 @@ namespace C1.Chart
             }
             // Automatic steps are chosen by a helper from the target span and the format. An
             // explicit major unit is read in days.
-            var span2 = useValue ? global::ab.d(timeSpan, format) : TimeSpan.FromDays(this.sourceAxis.MajorUnit);
+            var span2 = useValue ? DateAxisSteps.GetRoundStep(timeSpan, format) : TimeSpan.FromDays(this.sourceAxis.MajorUnit);
             long stepTicks = span2.Ticks;
             // The helper's rounded limits replace the range ends only when they are valid numbers.
-            double roundedMin = global::ab.h(imin, span2.TotalDays, false);
+            double roundedMin = DateAxisSteps.RoundToStep(imin, span2.TotalDays, false);
             if (!double.IsNaN(roundedMin))
             {
                 imin = roundedMin;
             }
-            double roundedMax = global::ab.h(imax, span2.TotalDays, true);
+            double roundedMax = DateAxisSteps.RoundToStep(imax, span2.TotalDays, true);
             if (!double.IsNaN(roundedMax))
             {
                 imax = roundedMax;
@@ -3792,7 +3791,7 @@ namespace C1.Chart
                 // bottom. Only then can the two labels meet at the corner.
                 if (nearSide && ((axisX.Position == Position.Bottom) || (axisX.Position == Position.Auto)))
                 {
-                    result = ChartOptionReader.f(axisX);
+                    result = ChartOptionReader.ShowsLabelAtMin(axisX);
                 }
             }
             else
@@ -3800,7 +3799,7 @@ namespace C1.Chart
                 IAxis axisY = this.sourceAxis.Chart.AxisY;
                 if (!nearSide && ((axisY.Position == Position.Left) || (axisY.Position == Position.Auto)))
                 {
-                    result = ChartOptionReader.f(axisY);
+                    result = ChartOptionReader.ShowsLabelAtMin(axisY);
                 }
             }
             return result;
@@ -3897,7 +3896,7 @@ namespace C1.Chart
                 }
                 else if (sourceAxis.Chart.ChartType == C1.Chart.ChartType.Histogram)
                 {
-                    binWidth = ChartOptionReader.a<double>(sourceAxis.Chart, "HistogramBinWidth", double.NaN);
+                    binWidth = ChartOptionReader.GetOption<double>(sourceAxis.Chart, "HistogramBinWidth", double.NaN);
                 }
             }
             return binWidth;
@@ -3941,16 +3940,16 @@ namespace C1.Chart
             {
                 // This is how many labels fit along the axis at the widest label size. At least 1
                 // is returned, and at most 10 when limit is set.
-                double num = Math.Floor(d2 / d);
-                if (num <= 0)
+                double count = Math.Floor(d2 / d);
+                if (count <= 0)
                 {
-                    num = 1;
+                    count = 1;
                 }
                 if (!limit)
                 {
-                    return num;
+                    return count;
                 }
-                return Math.Min(num, 10);
+                return Math.Min(count, 10);
             }
             // Before any label has been measured, 10 labels are assumed.
             return 10;
@@ -3967,25 +3966,25 @@ namespace C1.Chart
             // and the floor is 2. Since 250 / 100 = 2.5 < 3, it becomes -2 + 1 = -1. Since 250 /
             // 0.1 = 2500 is not below 3, it stays -1.
             var x = Math.Log10(value);
-            double num;
+            double exponent;
             if (x >= 0d)
             {
-                num = Math.Floor(x);
+                exponent = Math.Floor(x);
             }
             else
             {
-                num = Math.Ceiling(x);
+                exponent = Math.Ceiling(x);
             }
 
-            if (value / Math.Pow(10d, num) < 3d)
+            if (value / Math.Pow(10d, exponent) < 3d)
             {
-                num = -num + 1;
-                if (value / Math.Pow(10d, num) < 3.0)
+                exponent = -exponent + 1;
+                if (value / Math.Pow(10d, exponent) < 3.0)
                 {
-                    num += 1;
+                    exponent += 1;
                 }
             }
-            return num;
+            return exponent;
         }
 
         private double NiceStep(double value, double exponent, bool round)
@@ -3998,42 +3997,42 @@ namespace C1.Chart
             {
                 value = -value;
             }
-            var num = value / Math.Pow(10.0, exponent);
-            var num2 = 10.0;
+            var fraction = value / Math.Pow(10.0, exponent);
+            var nice = 10.0;
             if (round)
             {
                 // In rounding mode the thresholds sit between the choices, so 1.4 rounds down to
                 // 1. Otherwise values are rounded up to 1, 2, 5 or 10.
-                if (num < 1.5)
+                if (fraction < 1.5)
                 {
-                    num2 = 1.0;
+                    nice = 1.0;
                 }
-                else if (num < 3.0)
+                else if (fraction < 3.0)
                 {
-                    num2 = 2.0;
+                    nice = 2.0;
                 }
-                else if (num < 4.5)
+                else if (fraction < 4.5)
                 {
-                    num2 = 4.0;
+                    nice = 4.0;
                 }
-                else if (num < 7.0)
+                else if (fraction < 7.0)
                 {
-                    num2 = 5.0;
+                    nice = 5.0;
                 }
             }
-            else if (num <= 1.0)
+            else if (fraction <= 1.0)
             {
-                num2 = 1.0;
+                nice = 1.0;
             }
-            else if (num <= 2.0)
+            else if (fraction <= 2.0)
             {
-                num2 = 2.0;
+                nice = 2.0;
             }
-            else if (num <= 5.0)
+            else if (fraction <= 5.0)
             {
-                num2 = 5.0;
+                nice = 5.0;
             }
-            return num2 * Math.Pow(10.0, exponent);
+            return nice * Math.Pow(10.0, exponent);
         }
 
         private bool IsPolarAngular()

@@ -62,8 +62,8 @@ namespace C1.Chart
         var theta = area.MiddleAngle;
 
         var theta0 = 0.0;
-        var border_1 = 1;
-        var border_2 = 1;
+        var halign = ContentAlignment.Center;
+        var valign = ContentAlignment.Center;
 
         if (position == PieLabelPosition.Center)
         {
@@ -90,7 +90,7 @@ namespace C1.Chart
         }
 
         // Angles above are in degrees; Cos and Sin below need radians.
-        theta *= Math.PI / 180;
+        theta *= MathUtils.Deg2Rad;
 
         var e = r;
         if (position == PieLabelPosition.Outside)
@@ -101,13 +101,13 @@ namespace C1.Chart
         var pos = new _Point(area.Origin.X + e * Math.Cos(theta), area.Origin.Y + e * Math.Sin(theta));
         if (dataLabel.Border && (position != PieLabelPosition.Center))
         {
-          if (border_1 == 0)
+          if (halign == ContentAlignment.Near)
             pos.X += border;
-          else if (border_1 == 2)
+          else if (halign == ContentAlignment.Far)
             pos.X -= border;
-          if (border_2 == 0)
+          if (valign == ContentAlignment.Near)
             pos.Y += border;
-          else if (border_2 == 2)
+          else if (valign == ContentAlignment.Far)
             pos.Y -= border;
         }
 
@@ -151,7 +151,7 @@ namespace C1.Chart
                 }
                 else if (position == PieLabelPosition.Inside || position == PieLabelPosition.Center)
                 {
-                  s = _Trim(engine, s, dataLabel.Overlapping, pos, area, border_2);
+                  s = _Trim(engine, s, dataLabel.Overlapping, pos, area, valign);
                 }
 
                 // A label that Hide removes or Trim empties is dropped without drawing or raising
@@ -189,7 +189,7 @@ namespace C1.Chart
                 if (position == PieLabelPosition.Circular)
                   engine.RenderCircularText(s, pos, area.Origin, theta0, r, textStyle, dataLabelBorderStyle);
                 else
-                  engine.RenderRotatedText(s, pos, border_1, border_2, pos, theta0, textStyle, dataLabelBorderStyle);
+                  engine.RenderRotatedText(s, pos, halign, valign, pos, theta0, textStyle, dataLabelBorderStyle);
 
                 _chart.OnLabelRendered(engine, s,
                   area.Origin.X,
@@ -234,7 +234,7 @@ namespace C1.Chart
             }
 
             // draw text
-            engine.RenderRotatedText(label.Content, center, 1, 1, label.LabelPoint, 0, textStyle, dataLabelBorderStyle);
+            engine.RenderRotatedText(label.Content, center, ContentAlignment.Center, ContentAlignment.Center, label.LabelPoint, 0, textStyle, dataLabelBorderStyle);
           }
         }
       }
@@ -350,7 +350,7 @@ namespace C1.Chart
 
       // Available length is the arc at the middle radius across HalfSweep. For r 50 and HalfSweep
       // 30, arc = 50 * 0.5236, about 26.2.
-      var arc = r * area.HalfSweep * (Math.PI / 180);
+      var arc = r * area.HalfSweep * MathUtils.Deg2Rad;
 
       if (overlapping == PieLabelOverlapping.Hide)
       {
@@ -364,16 +364,16 @@ namespace C1.Chart
       return s;
     }
 
-    string _Trim(IRenderEngine2 engine, string s, PieLabelOverlapping overlapping, _Point anchor, SectorArea area, int border_2)
+    string _Trim(IRenderEngine2 engine, string s, PieLabelOverlapping overlapping, _Point anchor, SectorArea area, int valign)
     {
       var sz = engine.MeasureString(s);
       var items = new List<double>();
 
-      // With border_2 at 1 this adds nothing; 0 or 2 move the test line by half the text height.
-      anchor.Y += (1 - border_2) * 0.5 * sz.Height;
+      // With valign at 1 this adds nothing; 0 or 2 move the test line by half the text height.
+      anchor.Y += (1 - valign) * 0.5 * sz.Height;
 
-      var angle1 = (area.MiddleAngle - area.HalfSweep) * (Math.PI / 180);
-      var angle2 = (area.MiddleAngle + area.HalfSweep) * (Math.PI / 180);
+      var angle1 = (area.MiddleAngle - area.HalfSweep) * MathUtils.Deg2Rad;
+      var angle2 = (area.MiddleAngle + area.HalfSweep) * MathUtils.Deg2Rad;
 
       var x0 = area.Origin.X;
       var y0 = area.Origin.Y;
