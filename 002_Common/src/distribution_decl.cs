@@ -127,7 +127,7 @@ namespace Common
             [global::System.NonSerialized]
             public static global::System.Double DEFAULT_SUCCESS_FRACTION = 0.5;
             [global::System.NonSerialized]
-            private boost.random.RandomEngineImpl* _rngDist;
+            private boost.random.bernoulli_distribution* _rngDist;
             public global::System.Double SuccessFraction
             {
                 get

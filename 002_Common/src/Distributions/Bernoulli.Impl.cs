@@ -58,7 +58,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private boost.random.RandomEngineImpl* RandomDistribution()
+        private boost.random.bernoulli_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewBernoulliRng(SuccessFraction);
             return _rngDist;

@@ -5,7 +5,7 @@ namespace Common.Distributions
 {
     public unsafe partial class Binomial
     {
-        public Binomial(double trials, double successFraction) : base((boost.math.dm*)null)
+        public Binomial(double trials, double successFraction) : base((boost.math.binomial_distribution*)null)
         {
             _rngDist = null;
             Reset(trials, successFraction);
@@ -74,7 +74,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private boost.random.dn* RandomDistribution()
+        private boost.random.binomial_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewBinomialRng(Trials, SuccessFraction);
             return _rngDist;

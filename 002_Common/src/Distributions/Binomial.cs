@@ -23,7 +23,7 @@ namespace Common.Distributions
 		public static double DEFAULT_TRIALS = 1d;
 
 		[global::System.NonSerialized]
-		private boost.random.dn* _rngDist;
+		private boost.random.binomial_distribution* _rngDist;
 
 		[field: global::System.NonSerialized]
 		public event global::Common.Events.UtilFuncs.EventHandler<Binomial, global::Common.Events.ModifyingValueEventArgs<double>> ChangingSuccessFraction;
@@ -298,7 +298,7 @@ namespace Common.Distributions
 			ChangeTrialsCanceled += me_ChangeTrialsCanceled;
 		}
 
-		protected override void Reset(boost.math.dm* impl)
+		protected override void Reset(boost.math.binomial_distribution* impl)
 		{
 			base.Reset(impl);
 			// The cached random distribution was built from the old parameters. It is deleted so

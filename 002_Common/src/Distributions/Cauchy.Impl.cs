@@ -6,7 +6,7 @@ namespace Common.Distributions
 {
     public partial class Cauchy
     {
-        public unsafe Cauchy(double location, double scale) : base((boost.math.NativeDistribution*)null)
+        public unsafe Cauchy(double location, double scale) : base((boost.math.cauchy_distribution*)null)
         {
             _rngDist = null;
             Reset(location, scale);
@@ -76,7 +76,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private unsafe boost.random.NativeRandomEngine* RandomDistribution()
+        private unsafe boost.random.cauchy_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewCauchyRng(Location, Scale);
             return _rngDist;

@@ -53,7 +53,7 @@ namespace Common.Distributions
 		/// shown starts it as null.
 		/// </summary>
 		[NonSerialized]
-		private unsafe NativeRandomEngine* _rngDist;
+		private unsafe boost.random.cauchy_distribution* _rngDist;
 
 		public event EventHandler<Cauchy, ModifyingValueEventArgs<double>> ChangingLocation
 		{
@@ -438,7 +438,7 @@ namespace Common.Distributions
 		/// parameters. The field is then set to null so no later use or release sees a pointer to
 		/// freed memory.
 		/// </summary>
-		protected override unsafe void Reset(NativeDistribution* impl)
+		protected override unsafe void Reset(boost.math.cauchy_distribution* impl)
 		{
 			base.Reset(impl);
 			Module1.delete((void*)_rngDist, 16UL);

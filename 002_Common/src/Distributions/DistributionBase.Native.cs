@@ -50,10 +50,10 @@ namespace Common.Distributions
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double NextVariate(boost.random.RandomEngineImpl* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double NextVariate(boost.random.bernoulli_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.VariateGeneratorImpl g = new boost.random.VariateGeneratorImpl { dist = *rng };
+            boost.random.bernoulli_generator g = new boost.random.bernoulli_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -74,7 +74,7 @@ namespace Common.Distributions
 
         private partial class BoostVariateGenerator
         {
-            internal unsafe BoostVariateGenerator(boost.random.RandomEngineImpl* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe BoostVariateGenerator(boost.random.bernoulli_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewBernoulliGenerator(rng, gen);
                 _location = location;

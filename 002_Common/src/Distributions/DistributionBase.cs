@@ -461,20 +461,20 @@ namespace Common.Distributions
             _boostImpl = impl;
         }
         //
-        protected unsafe Double NextVariate( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen )
+        protected unsafe Double NextVariate( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
             // A location of 0.0 leaves the drawn value unshifted.
             Double res = NextVariate( rng, gen, 0.0 );
             return res;
         }
         //
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen )
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
             IRandomNumberGenerator res = CreateVariateGenerator( rng, gen, 0.0 );
             return res;
         }
         //
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen, Double location )
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen, Double location )
         {
             // The generator keeps the engine pointer and the caller's generator. Callers should
             // dispose it so its native generator is released.
@@ -486,7 +486,7 @@ namespace Common.Distributions
         // Helper class for allowing Boost distributions to handle RNGs generally.
         private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.VariateGeneratorImpl*_bvg;
+            private unsafe boost.random.bernoulli_generator*_bvg;
 
 			private Double _location;
             //
@@ -527,7 +527,7 @@ namespace Common.Distributions
             // Dispose pattern
             private unsafe void ReleaseGenerator( )
             {
-                 boost.random.VariateGeneratorImpl*generator = _bvg;
+                 boost.random.bernoulli_generator*generator = _bvg;
                  void* deleted;
                 // A null generator is skipped, so releasing a generator that was never created
                 // does nothing.

@@ -9,7 +9,7 @@ namespace Common.Distributions
     public abstract partial class DistributionBase2
     {
         /// <summary>The native distribution object behind this one.</summary>
-        protected unsafe boost.math.dm* BoostImpl()
+        protected unsafe boost.math.binomial_distribution* BoostImpl()
         {
             return _boostImpl;
         }
@@ -50,10 +50,10 @@ namespace Common.Distributions
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double SampleBoost(boost.random.dn* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double SampleBoost(boost.random.binomial_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.dp g = new boost.random.dp { dist = *rng };
+            boost.random.binomial_generator g = new boost.random.binomial_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -68,13 +68,13 @@ namespace Common.Distributions
         /// <summary>Frees the native distribution.</summary>
         private unsafe void ReleaseBoostImpl()
         {
-            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.dm));
+            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.binomial_distribution));
             _boostImpl = null;
         }
 
         private partial class LocatedVariateGenerator
         {
-            internal unsafe LocatedVariateGenerator(boost.random.dn* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe LocatedVariateGenerator(boost.random.binomial_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewBinomialGenerator(rng, gen);
                 _location = location;

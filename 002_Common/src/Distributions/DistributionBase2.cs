@@ -52,7 +52,7 @@ namespace Common.Distributions
         /// release it. It is not serialized, so a deserialized instance starts with null.
         /// </summary>
         [NonSerialized]
-        private unsafe boost.math.dm* _boostImpl;
+        private unsafe boost.math.binomial_distribution* _boostImpl;
     
         [NonSerialized]
         private UndoManager _undoManager;
@@ -414,7 +414,7 @@ namespace Common.Distributions
             }
         }
         
-        protected virtual unsafe void Reset(boost.math.dm* impl)
+        protected virtual unsafe void Reset(boost.math.binomial_distribution* impl)
         {
             // The previous native implementation is deleted before the new pointer is stored, so
             // this object owns exactly one implementation at a time. Passing the pointer already
@@ -428,7 +428,7 @@ namespace Common.Distributions
             _units = u;
         }
             
-        protected unsafe DistributionBase2(boost.math.dm* impl)
+        protected unsafe DistributionBase2(boost.math.binomial_distribution* impl)
         {
             _boostImpl = impl;
             // Every instance starts with its own undo manager and with errors set to throw. The
@@ -443,7 +443,7 @@ namespace Common.Distributions
         protected abstract void VerifyUsable();
         private partial class LocatedVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.dp* _bvg;
+            private unsafe boost.random.binomial_generator* _bvg;
             private double _location;
             public unsafe double Next()
             {
@@ -478,7 +478,7 @@ namespace Common.Distributions
             }
             private unsafe void ReleaseGenerator()
             {
-                boost.random.dp* d0 = _bvg;
+                boost.random.binomial_generator* d0 = _bvg;
                 void* a;
                 // A null generator state is skipped, so releasing is harmless when no native state
                 // was ever attached.
@@ -512,21 +512,21 @@ namespace Common.Distributions
             }
         }
         
-        protected unsafe double SampleBoost(boost.random.dn* rng , IRandomNumberGenerator gen)
+        protected unsafe double SampleBoost(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // Sampling without a location is the same as sampling with a location of 0.0.
             double a = SampleBoost(rng , gen , 0.0d);
             return a;
         }
             
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.dn* rng , IRandomNumberGenerator gen)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // A generator created without a location shifts its draws by 0.0.
             IRandomNumberGenerator a = CreateVariateGenerator(rng , gen , 0.0d);
             return a;
         }
             
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.dn* rng , IRandomNumberGenerator gen , double location)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen , double location)
         {
             // The returned generator is disposable and owns native state, so callers should
             // dispose it when they are done drawing.

@@ -9,7 +9,7 @@ namespace Common.Distributions
     public abstract partial class DistributionBase3
     {
         /// <summary>The native distribution object behind this one.</summary>
-        protected unsafe boost.math.NativeDistribution* BoostImpl()
+        protected unsafe boost.math.cauchy_distribution* BoostImpl()
         {
             return _boostImpl;
         }
@@ -50,10 +50,10 @@ namespace Common.Distributions
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double SampleFromNative(boost.random.NativeRandomEngine* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double SampleFromNative(boost.random.cauchy_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.NativeVariateSource g = new boost.random.NativeVariateSource { dist = *rng };
+            boost.random.cauchy_generator g = new boost.random.cauchy_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -68,13 +68,13 @@ namespace Common.Distributions
         /// <summary>Frees the native distribution.</summary>
         private unsafe void ReleaseNativeResources()
         {
-            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.NativeDistribution));
+            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.cauchy_distribution));
             _boostImpl = null;
         }
 
         private partial class BoostVariateGenerator
         {
-            internal unsafe BoostVariateGenerator(boost.random.NativeRandomEngine* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe BoostVariateGenerator(boost.random.cauchy_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewCauchyGenerator(rng, gen);
                 _location = location;

@@ -458,7 +458,7 @@ namespace Common.Distributions
 		/// the previous native implementation is deleted.
 		/// </summary>
 		/// <param name="impl">The new implementation math-library pointer with which to replace the current one.</param>
-		protected virtual unsafe void Reset(boost.math.NativeDistribution* impl) {
+		protected virtual unsafe void Reset(boost.math.cauchy_distribution* impl) {
 			// The current native implementation is deleted before the new pointer is stored. The
 			// object then always owns exactly one implementation. Passing the pointer it already
 			// holds would delete that pointer and then store it again.
@@ -472,7 +472,7 @@ namespace Common.Distributions
 		/// <param name="rng">The native random engine used in generating the variate.</param>
 		/// <param name="gen">The random number generator being used in variate generation.</param>
 		/// <returns>A random value distributed as per this distribution.</returns>
-		protected unsafe double SampleFromNative(boost.random.NativeRandomEngine *rng, IRandomNumberGenerator gen) => SampleFromNative(rng, gen, 0d);
+		protected unsafe double SampleFromNative(boost.random.cauchy_distribution *rng, IRandomNumberGenerator gen) => SampleFromNative(rng, gen, 0d);
 		/// <summary>
 		/// Simple utility function to create a generator that samples from this distribution through the given native generator.
 		/// This variant uses a location of zero.
@@ -480,7 +480,7 @@ namespace Common.Distributions
 		/// <param name="rng">The native random engine used in generating variates.</param>
 		/// <param name="gen">The random number generator being used in variate generation.</param>
 		/// <returns>A generator that is sampling from this distribution.</returns>
-		protected unsafe IRandomNumberGenerator CreateGeneratorNative(boost.random.NativeRandomEngine *rng, IRandomNumberGenerator gen) => CreateGeneratorNative(rng, gen, 0d);
+		protected unsafe IRandomNumberGenerator CreateGeneratorNative(boost.random.cauchy_distribution *rng, IRandomNumberGenerator gen) => CreateGeneratorNative(rng, gen, 0d);
 		/// <summary>
 		/// Simple utility function to create a generator that samples from this distribution through the given native generator.
 		/// This variant takes a location specifically.
@@ -489,7 +489,7 @@ namespace Common.Distributions
 		/// <param name="gen">The random number generator being used in variate generation.</param>
 		/// <param name="location">The offset added to each variate.</param>
 		/// <returns>A generator that is sampling from this distribution.</returns>
-		protected unsafe IRandomNumberGenerator CreateGeneratorNative(boost.random.NativeRandomEngine *rng, IRandomNumberGenerator gen, double location) => new BoostVariateGenerator(rng, gen, location);
+		protected unsafe IRandomNumberGenerator CreateGeneratorNative(boost.random.cauchy_distribution *rng, IRandomNumberGenerator gen, double location) => new BoostVariateGenerator(rng, gen, location);
 
 		#endregion // To Implement in Derived
 
@@ -514,7 +514,7 @@ namespace Common.Distributions
 		/// <summary>
 		/// This object takes ownership of impl. Reset deletes it later.
 		/// </summary>
-		protected unsafe DistributionBase3(boost.math.NativeDistribution* impl) { _boostImpl = impl; _undoManager = new DataManagement.UndoManager(); _currBehavior = IDistribution.ErrorBehavior.Throw; }
+		protected unsafe DistributionBase3(boost.math.cauchy_distribution* impl) { _boostImpl = impl; _undoManager = new DataManagement.UndoManager(); _currBehavior = IDistribution.ErrorBehavior.Throw; }
 
 		/// <summary>
 		/// Standard IDisposable pattern implementation that frees up native resources.
@@ -559,7 +559,7 @@ namespace Common.Distributions
 		/// deserialization.
 		/// </summary>
 		[NonSerialized]
-		private unsafe boost.math.NativeDistribution *_boostImpl;
+		private unsafe boost.math.cauchy_distribution *_boostImpl;
 		/// <summary>
 		/// Undo history is not persisted. A new, empty manager is created in each constructor.
 		/// </summary>
@@ -586,7 +586,7 @@ namespace Common.Distributions
 			/// <summary>
 			/// This generator owns this native variate source and frees it on Dispose.
 			/// </summary>
-			private unsafe boost.random.NativeVariateSource *_bvg;
+			private unsafe boost.random.cauchy_generator *_bvg;
 			/// <summary>
 			/// Each native draw is shifted by this offset. For example, with a location of 5 and a
 			/// raw draw of 1.2, Next returns 6.2. The two-argument factory methods pass 0, which

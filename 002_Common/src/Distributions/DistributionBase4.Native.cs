@@ -49,13 +49,13 @@ namespace Common.Distributions
 
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
-        protected unsafe double NextVariate(boost.random.RandomVariateGenerator* rng, IRandomNumberGenerator gen)
+        protected unsafe double NextVariate(boost.random.exponential_distribution* rng, IRandomNumberGenerator gen)
         {
             return NextVariate(rng, gen, 0.0);
         }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double NextVariate(boost.random.RandomVariateGenerator* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double NextVariate(boost.random.exponential_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
             boost.random.VariateGenerator g = new boost.random.VariateGenerator { first = rng->lambda };
@@ -79,7 +79,7 @@ namespace Common.Distributions
 
         private partial class ShiftedVariateGenerator
         {
-            internal unsafe ShiftedVariateGenerator(boost.random.RandomVariateGenerator* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe ShiftedVariateGenerator(boost.random.exponential_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewExponentialGenerator(rng, gen);
                 _location = location;

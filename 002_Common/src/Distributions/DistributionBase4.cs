@@ -296,7 +296,7 @@ public abstract bool Equals(IDistribution dist);
 /// <summary>
 /// The returned generator adds location to every variate drawn from rng.
 /// </summary>
-protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.RandomVariateGenerator* rng, IRandomNumberGenerator gen, double location )
+protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.exponential_distribution* rng, IRandomNumberGenerator gen, double location )
 {
     return new ShiftedVariateGenerator(rng, gen, location);
 }

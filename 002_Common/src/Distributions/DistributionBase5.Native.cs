@@ -9,7 +9,7 @@ namespace Common.Distributions
     public abstract partial class DistributionBase5
     {
         /// <summary>The native distribution object behind this one.</summary>
-        protected unsafe boost.math.io* BoostImpl()
+        protected unsafe boost.math.gamma_distribution* BoostImpl()
         {
             return _boostImpl;
         }
@@ -53,7 +53,7 @@ namespace Common.Distributions
         protected unsafe double NextGammaVariate(global::gamma_rng* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.ip g = new boost.random.ip { dist = *rng };
+            boost.random.gamma_generator g = new boost.random.gamma_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -68,7 +68,7 @@ namespace Common.Distributions
         /// <summary>Frees the native distribution.</summary>
         private unsafe void DestroyImpl()
         {
-            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.io));
+            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.gamma_distribution));
             _boostImpl = null;
         }
 

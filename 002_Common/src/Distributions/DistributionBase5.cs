@@ -37,7 +37,7 @@ namespace Common.Distributions
 
 
         [NonSerialized]
-        private unsafe global::boost.math.io* _boostImpl;
+        private unsafe global::boost.math.gamma_distribution* _boostImpl;
 
 
         /// <summary>
@@ -468,7 +468,7 @@ namespace Common.Distributions
         /// pointer already held would free it and then keep it, so callers must pass a different
         /// object or null.
         /// </summary>
-        protected virtual unsafe void Reset(boost.math.io* impl)
+        protected virtual unsafe void Reset(boost.math.gamma_distribution* impl)
         {
             // The native object is released here with a size of 16 bytes; any replacement handed
             // to Reset must have been allocated to match that release.
@@ -524,7 +524,7 @@ namespace Common.Distributions
         /// <summary>
         /// Takes ownership of impl. It is released later by Reset or when the instance is disposed.
         /// </summary>
-        protected unsafe DistributionBase5(boost.math.io* impl)
+        protected unsafe DistributionBase5(boost.math.gamma_distribution* impl)
         {
             _boostImpl = impl;
             //The undo manager isn't part of the state that needs to be serialized.
@@ -555,7 +555,7 @@ namespace Common.Distributions
 
         private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.ip* _generator;
+            private unsafe boost.random.gamma_generator* _generator;
             private double _location;
 
             public unsafe double Next()
@@ -593,7 +593,7 @@ namespace Common.Distributions
 
             private unsafe void DestroyGenerator()
             {
-                boost.random.ip* a = _generator;
+                boost.random.gamma_generator* a = _generator;
                 void* b;
                 // A null generator is skipped, so disposing an instance that has no native state
                 // does not fail.

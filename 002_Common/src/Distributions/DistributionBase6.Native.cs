@@ -9,7 +9,7 @@ namespace Common.Distributions
     public abstract partial class DistributionBase6
     {
         /// <summary>The native distribution object behind this one.</summary>
-        protected unsafe boost.math.kb* BoostImpl()
+        protected unsafe boost.math.normal_distribution* BoostImpl()
         {
             return _boostImpl;
         }
@@ -49,16 +49,16 @@ namespace Common.Distributions
 
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
-        protected unsafe double NextVariate(boost.random.jz* rng, IRandomNumberGenerator gen)
+        protected unsafe double NextVariate(boost.random.normal_distribution* rng, IRandomNumberGenerator gen)
         {
             return NextVariate(rng, gen, 0.0);
         }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double NextVariate(boost.random.jz* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double NextVariate(boost.random.normal_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.kg g = new boost.random.kg { dist = *rng };
+            boost.random.normal_generator g = new boost.random.normal_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -73,13 +73,13 @@ namespace Common.Distributions
         /// <summary>Frees the native distribution.</summary>
         private unsafe void DestroyImpl()
         {
-            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.kb));
+            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.normal_distribution));
             _boostImpl = null;
         }
 
         private partial class ShiftedVariateGenerator
         {
-            internal unsafe ShiftedVariateGenerator(boost.random.jz* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe ShiftedVariateGenerator(boost.random.normal_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewNormalGenerator(rng, gen);
                 _location = location;

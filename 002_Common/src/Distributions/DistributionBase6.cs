@@ -18,7 +18,7 @@ namespace Common.Distributions {
 		/// The wrapped native distribution implementation.
 		/// </summary>
 		[NonSerialized()]
-		private unsafe boost.math.kb* _boostImpl;
+		private unsafe boost.math.normal_distribution* _boostImpl;
 		/// <summary>
 		/// The undo manager through which changes to this distribution are made undoable.
 		/// </summary>
@@ -63,7 +63,7 @@ namespace Common.Distributions {
 		/// </summary>
 		/// <param name="impl">The C++ implementation to be wrapped (subsequently, when the distribution is
 		/// disposed the original C++ entity should also be destroyed).</param>
-		protected unsafe DistributionBase6(boost.math.kb* impl) {
+		protected unsafe DistributionBase6(boost.math.normal_distribution* impl) {
 			// This instance takes ownership of impl: Reset deletes the old pointer when a new one
 			// is supplied, and disposal goes through DestroyImpl, so the caller must not free impl
 			// itself.
@@ -203,7 +203,7 @@ namespace Common.Distributions {
 		/// Replaces the wrapped native implementation, deleting the previous one.
 		/// </summary>
 		/// <param name="impl">The new implementation to be wrapped.</param>
-		protected virtual unsafe void Reset(boost.math.kb* impl) {
+		protected virtual unsafe void Reset(boost.math.normal_distribution* impl) {
 			// The old implementation is deleted before the new pointer is stored. Passing the
 			// pointer that is already held would delete it and then keep the freed pointer, and
 			// callers must drop any copies of the old pointer.
@@ -222,7 +222,7 @@ namespace Common.Distributions {
 		/// the provided instance.</param>
 		/// <returns>A random number generator instance that may be used to generate (pseudo) random variates from
 		/// any boost distribution via the normal Misc-Dist framework.</returns>
-		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.jz* rng, Common.Random.IRandomNumberGenerator gen) { 
+		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen) { 
 			// A location of 0.0 leaves the variates unchanged, so this overload returns the raw
 			// output of the wrapped generator.
 			Common.Random.IRandomNumberGenerator retVal = CreateVariateGenerator(rng, gen, 0.0); 
@@ -237,7 +237,7 @@ namespace Common.Distributions {
 		/// <param name="gen">The random number generator being used in the normal Misc-Dist framework.</param>
 		/// <param name="location">The displacement added to each variate.</param>
 		/// <returns>A random number generator instance producing the displaced variates.</returns>
-		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.jz* rng, Common.Random.IRandomNumberGenerator gen, double location) { 
+		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen, double location) { 
 			// The returned generator owns its native state and frees it on Dispose, so callers
 			// should dispose it once they have finished drawing variates.
 			Common.Random.IRandomNumberGenerator retVal = new ShiftedVariateGenerator(rng, gen, location); 
@@ -254,7 +254,7 @@ namespace Common.Distributions {
 			/// The native variate-generator state, freed by ReleaseGenerator when the wrapper is
 			/// disposed.
 			/// </summary>
-			private unsafe boost.random.kg* _bvg;
+			private unsafe boost.random.normal_generator* _bvg;
 			private double _location;
 			/// <summary>
 			/// Gets the next double value from the boost random number generator.

@@ -9,7 +9,7 @@ namespace Common.Distributions
     public abstract partial class DistributionBase7
     {
         /// <summary>The native distribution object behind this one.</summary>
-        protected unsafe boost.math.NativeDistribution2* BoostImpl()
+        protected unsafe boost.math.triangular_distribution* BoostImpl()
         {
             return _boostImpl;
         }
@@ -50,10 +50,10 @@ namespace Common.Distributions
         public virtual Pair<double, double> Range() { return NativeMath().Range(); }
 
         /// <summary>One variate of the random distribution drawn with the generator, shifted by location.</summary>
-        protected unsafe double NextVariate(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe double NextVariate(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
-            boost.random.variate_generator_distribution_base g = new boost.random.variate_generator_distribution_base { dist = *rng };
+            boost.random.triangle_generator g = new boost.random.triangle_generator { dist = *rng };
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
@@ -68,13 +68,13 @@ namespace Common.Distributions
         /// <summary>Frees the native distribution.</summary>
         private unsafe void releaseUnmanaged()
         {
-            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.NativeDistribution2));
+            Module1.delete(_boostImpl, (ulong)sizeof(boost.math.triangular_distribution));
             _boostImpl = null;
         }
 
         private partial class VariateGenerator2
         {
-            internal unsafe VariateGenerator2(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe VariateGenerator2(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewTriangularGenerator(rng, gen);
                 _location = location;

@@ -211,9 +211,9 @@ namespace Common.Distributions
         }
 
         [NonSerialized]
-        private unsafe boost.math.NativeDistribution2* _boostImpl = null;
+        private unsafe boost.math.triangular_distribution* _boostImpl = null;
 
-        protected virtual unsafe void Reset(boost.math.NativeDistribution2* impl)
+        protected virtual unsafe void Reset(boost.math.triangular_distribution* impl)
         {
             // Frees the native distribution owned so far before taking ownership of the new
             // pointer; skipping this would leak the old one. Callers must not delete the pointer
@@ -225,18 +225,18 @@ namespace Common.Distributions
 
         public abstract IRandomNumberGenerator VariateGenerator(IRandomNumberGenerator gen);
 
-        protected unsafe double NextVariate(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen)
+        protected unsafe double NextVariate(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen)
         {
             // Passes a location of 0, so the variate is not shifted.
             return NextVariate(rng, gen, 0);
         }
 
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen)
         {
             return CreateVariateGenerator(rng, gen, 0);
         }
 
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // The location is added to every variate this generator produces.
             return new VariateGenerator2(rng, gen, location);
@@ -244,7 +244,7 @@ namespace Common.Distributions
 
         private partial class VariateGenerator2 : IRandomNumberGenerator, IDisposable
         {
-            unsafe boost.random.variate_generator_distribution_base* _bvg;
+            unsafe boost.random.triangle_generator* _bvg;
             double _location;
 
             public unsafe double Next()
@@ -321,7 +321,7 @@ namespace Common.Distributions
             _currBehavior = IDistribution.ErrorBehavior.Throw;
         }
 
-        protected unsafe DistributionBase7(boost.math.NativeDistribution2* impl)
+        protected unsafe DistributionBase7(boost.math.triangular_distribution* impl)
         {
             // This instance takes ownership of impl and frees it in Reset when it is replaced.
             _boostImpl = impl;

@@ -28,7 +28,7 @@ namespace Common.Distributions
         public static double DEFAULT_LOCATION = 0.0;
 
         [NonSerialized]
-        private boost.random.RandomVariateGenerator* _rngDist;
+        private boost.random.exponential_distribution* _rngDist;
 
         /// <summary>Where the distribution starts; the native distribution starts at zero.</summary>
         private double _location;
@@ -224,7 +224,7 @@ namespace Common.Distributions
         protected override void Reset(boost.math.DistributionImpl* impl)
         {
             base.Reset(impl);
-            Module1.delete(_rngDist, (ulong)sizeof(boost.random.RandomVariateGenerator));
+            Module1.delete(_rngDist, (ulong)sizeof(boost.random.exponential_distribution));
             _rngDist = null;
         }
 
@@ -287,7 +287,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private boost.random.RandomVariateGenerator* RandomDistribution()
+        private boost.random.exponential_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewExponentialRng(Lambda);
             return _rngDist;
@@ -422,7 +422,7 @@ namespace Common.Distributions
             {
                 try
                 {
-                    Module1.delete(_rngDist, (ulong)sizeof(boost.random.RandomVariateGenerator));
+                    Module1.delete(_rngDist, (ulong)sizeof(boost.random.exponential_distribution));
                     _rngDist = null;
                 }
                 finally

@@ -6,7 +6,7 @@ namespace Common.Distributions
 {
     public unsafe partial class Gamma
     {
-        public Gamma(double shape, double scale) : base((boost.math.io*)null)
+        public Gamma(double shape, double scale) : base((boost.math.gamma_distribution*)null)
         {
             _rngDist = null;
             Reset(shape, scale);

@@ -471,7 +471,7 @@ namespace Common.Distributions
 
         #region To-undo helpers
 
-        protected override void Reset(boost.math.io* impl)
+        protected override void Reset(boost.math.gamma_distribution* impl)
         {
             base.Reset(impl);
 

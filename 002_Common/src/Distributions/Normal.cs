@@ -27,7 +27,7 @@ namespace Common.Distributions
         public static double DEFAULT_STANDARD_DEVIATION = 1.0;
 
         [NonSerialized]
-        private boost.random.jz* _rngDist;
+        private boost.random.normal_distribution* _rngDist;
 
         #region Mean events
 
@@ -139,7 +139,7 @@ namespace Common.Distributions
         {
         }
 
-        public Normal(double mean, double standardDeviation) : base((boost.math.kb*)null)
+        public Normal(double mean, double standardDeviation) : base((boost.math.normal_distribution*)null)
         {
             _rngDist = null;
             Reset(mean, standardDeviation);
@@ -202,10 +202,10 @@ namespace Common.Distributions
             }
         }
 
-        protected override void Reset(boost.math.kb* impl)
+        protected override void Reset(boost.math.normal_distribution* impl)
         {
             base.Reset(impl);
-            Module1.delete(_rngDist, (ulong)sizeof(boost.random.jz));
+            Module1.delete(_rngDist, (ulong)sizeof(boost.random.normal_distribution));
             _rngDist = null;
         }
 
@@ -268,7 +268,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private boost.random.jz* RandomDistribution()
+        private boost.random.normal_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewNormalRng(Mean, StandardDeviation);
             return _rngDist;
@@ -378,7 +378,7 @@ namespace Common.Distributions
             {
                 try
                 {
-                    Module1.delete(_rngDist, (ulong)sizeof(boost.random.jz));
+                    Module1.delete(_rngDist, (ulong)sizeof(boost.random.normal_distribution));
                     _rngDist = null;
                 }
                 finally

@@ -5,7 +5,7 @@ namespace Common.Distributions
 {
     public partial class Triangular
     {
-        public unsafe Triangular(double lower, double mode, double upper) : base((boost.math.NativeDistribution2*)null)
+        public unsafe Triangular(double lower, double mode, double upper) : base((boost.math.triangular_distribution*)null)
         {
             this._rngDist = null;
             Reset(lower, mode, upper);
@@ -107,7 +107,7 @@ namespace Common.Distributions
         }
 
         /// <summary>The boost.random distribution that draws the variates, made on first use.</summary>
-        private unsafe boost.random.RandomGenerator* RandomDistribution()
+        private unsafe boost.random.triangle_distribution* RandomDistribution()
         {
             if (_rngDist == null) _rngDist = Module1.NewTriangularRng(Lower, Mode, Upper);
             return _rngDist;

@@ -42,7 +42,7 @@ namespace Common.Distributions
         /// whenever the native distribution is replaced or this object is disposed.
         /// </summary>
         [NonSerialized]
-        private unsafe boost.random.RandomGenerator* _rngDist;
+        private unsafe boost.random.triangle_distribution* _rngDist;
 
         /// <summary>Issued when changing Lower.</summary>
         [field:NonSerialized]
@@ -425,7 +425,7 @@ namespace Common.Distributions
         public Triangular() : this(DEFAULT_LOWER, DEFAULT_MODE, DEFAULT_UPPER) {
         }
 
-        protected override unsafe void Reset(boost.math.NativeDistribution2* impl) {
+        protected override unsafe void Reset(boost.math.triangular_distribution* impl) {
             base.Reset(impl);
             // Any generator built for the previous parameters is freed whenever the native
             // distribution is replaced. The pointer is then cleared, so later code sees that no

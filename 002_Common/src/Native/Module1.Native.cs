@@ -386,18 +386,18 @@ internal static unsafe partial class Module1
         return NativeNew(new DistributionImpl { first = p });
     }
 
-    internal static dm* NewBinomial(double trials, double p)
+    internal static boost.math.binomial_distribution* NewBinomial(double trials, double p)
     {
         double r;
         CheckBinomialParameters(Constructor("binomial_distribution"), trials, p, &r);
-        return NativeNew(new dm { trials = trials, successFraction = p });
+        return NativeNew(new boost.math.binomial_distribution { trials = trials, successFraction = p });
     }
 
-    internal static NativeDistribution* NewCauchy(double location, double scale)
+    internal static boost.math.cauchy_distribution* NewCauchy(double location, double scale)
     {
         double r;
         CheckCauchyParameters(Constructor("cauchy_distribution"), location, scale, &r);
-        return NativeNew(new NativeDistribution { location = location, scale = scale });
+        return NativeNew(new boost.math.cauchy_distribution { location = location, scale = scale });
     }
 
     internal static DistributionImpl* NewExponential(double lambda)
@@ -407,18 +407,18 @@ internal static unsafe partial class Module1
         return NativeNew(new DistributionImpl { first = lambda });
     }
 
-    internal static io* NewGamma(double shape, double scale)
+    internal static gamma_distribution* NewGamma(double shape, double scale)
     {
         double r;
         CheckGammaParameters(Constructor("gamma_distribution"), shape, scale, &r);
-        return NativeNew(new io { shape = shape, scale = scale });
+        return NativeNew(new gamma_distribution { shape = shape, scale = scale });
     }
 
-    internal static kb* NewNormal(double mean, double sd)
+    internal static boost.math.normal_distribution* NewNormal(double mean, double sd)
     {
         double r;
         CheckNormalParameters(Constructor("normal_distribution"), mean, sd, &r);
-        return NativeNew(new kb { mean = mean, sd = sd });
+        return NativeNew(new boost.math.normal_distribution { mean = mean, sd = sd });
     }
 
     internal static boost.math.lognormal_distribution* NewLogNormal(double location, double scale)
@@ -435,11 +435,11 @@ internal static unsafe partial class Module1
         return NativeNew(new boost.math.poisson_distribution { mean = mean });
     }
 
-    internal static NativeDistribution2* NewTriangular(double lower, double mode, double upper)
+    internal static triangular_distribution* NewTriangular(double lower, double mode, double upper)
     {
         double r;
         CheckTriangularParameters(Constructor("triangular_distribution"), lower, mode, upper, &r);
-        return NativeNew(new NativeDistribution2 { lower = lower, mode = mode, upper = upper });
+        return NativeNew(new triangular_distribution { lower = lower, mode = mode, upper = upper });
     }
 
     internal static DistributionImpl* NewUniform(double lower, double upper)
@@ -452,21 +452,21 @@ internal static unsafe partial class Module1
     // ---------- parameter accessors ----------
 
     internal static double GetSuccessFraction(DistributionImpl* d) { return d->first; }
-    internal static double SuccessFractionOf(dm* d) { return d->successFraction; }
-    internal static double TrialsOf(dm* d) { return d->trials; }
-    internal static double CauchyLocation(NativeDistribution* d) { return d->location; }
-    internal static double CauchyScale(NativeDistribution* d) { return d->scale; }
+    internal static double SuccessFractionOf(boost.math.binomial_distribution* d) { return d->successFraction; }
+    internal static double TrialsOf(boost.math.binomial_distribution* d) { return d->trials; }
+    internal static double CauchyLocation(boost.math.cauchy_distribution* d) { return d->location; }
+    internal static double CauchyScale(boost.math.cauchy_distribution* d) { return d->scale; }
     internal static double ExponentialLambda(DistributionImpl* d) { return d->first; }
-    internal static double ShapeOf(io* d) { return d->shape; }
-    internal static double ScaleOf(io* d) { return d->scale; }
-    internal static double NormalMean(kb* d) { return d->mean; }
-    internal static double NormalStandardDeviation(kb* d) { return d->sd; }
+    internal static double ShapeOf(gamma_distribution* d) { return d->shape; }
+    internal static double ScaleOf(gamma_distribution* d) { return d->scale; }
+    internal static double NormalMean(boost.math.normal_distribution* d) { return d->mean; }
+    internal static double NormalStandardDeviation(boost.math.normal_distribution* d) { return d->sd; }
     internal static double LogNormalLocation(boost.math.lognormal_distribution* d) { return d->location; }
     internal static double LogNormalScale(boost.math.lognormal_distribution* d) { return d->scale; }
     internal static double PoissonMean(boost.math.poisson_distribution* d) { return d->mean; }
-    internal static double TriangularLower(NativeDistribution2* d) { return d->lower; }
-    internal static double TriangularMode(NativeDistribution2* d) { return d->mode; }
-    internal static double TriangularUpper(NativeDistribution2* d) { return d->upper; }
+    internal static double TriangularLower(triangular_distribution* d) { return d->lower; }
+    internal static double TriangularMode(triangular_distribution* d) { return d->mode; }
+    internal static double TriangularUpper(triangular_distribution* d) { return d->upper; }
     internal static double GetUniformLower(DistributionImpl* d) { return d->first; }
     internal static double GetUniformUpper(DistributionImpl* d) { return d->second; }
 
@@ -488,7 +488,7 @@ internal static unsafe partial class Module1
         };
     }
 
-    internal static BoostMath BinomialMath(dm* d, IDistribution.ErrorBehavior behavior)
+    internal static BoostMath BinomialMath(boost.math.binomial_distribution* d, IDistribution.ErrorBehavior behavior)
     {
         double n = d->trials, p = d->successFraction;
         int trials = (int)n;
@@ -505,7 +505,7 @@ internal static unsafe partial class Module1
         };
     }
 
-    internal static BoostMath CauchyMath(NativeDistribution* d, IDistribution.ErrorBehavior behavior)
+    internal static BoostMath CauchyMath(boost.math.cauchy_distribution* d, IDistribution.ErrorBehavior behavior)
     {
         double loc = d->location, scale = d->scale;
         return new BoostMath("cauchy_distribution", behavior, (fn, r) => CheckCauchyParameters(fn, loc, scale, r), false, -double.MaxValue, double.MaxValue)
@@ -535,7 +535,7 @@ internal static unsafe partial class Module1
         };
     }
 
-    internal static BoostMath GammaMath(io* d, IDistribution.ErrorBehavior behavior)
+    internal static BoostMath GammaMath(gamma_distribution* d, IDistribution.ErrorBehavior behavior)
     {
         double shape = d->shape, scale = d->scale;
         return new BoostMath("gamma_distribution", behavior, (fn, r) => CheckGammaParameters(fn, shape, scale, r), false, 0, double.MaxValue)
@@ -552,7 +552,7 @@ internal static unsafe partial class Module1
         };
     }
 
-    internal static BoostMath NormalMath(kb* d, IDistribution.ErrorBehavior behavior)
+    internal static BoostMath NormalMath(boost.math.normal_distribution* d, IDistribution.ErrorBehavior behavior)
     {
         double mean = d->mean, sd = d->sd;
         return new BoostMath("normal_distribution", behavior, (fn, r) => CheckNormalParameters(fn, mean, sd, r), false, -double.MaxValue, double.MaxValue)
@@ -602,7 +602,7 @@ internal static unsafe partial class Module1
         };
     }
 
-    internal static BoostMath TriangularMath(NativeDistribution2* d, IDistribution.ErrorBehavior behavior)
+    internal static BoostMath TriangularMath(triangular_distribution* d, IDistribution.ErrorBehavior behavior)
     {
         double a = d->lower, c = d->mode, b = d->upper;
         return new BoostMath("triangular_distribution", behavior, (fn, r) => CheckTriangularParameters(fn, a, c, b, r), false, a, b)
@@ -689,60 +689,60 @@ internal static unsafe partial class Module1
     }
 
     // bernoulli
-    internal static RandomEngineImpl* NewBernoulliRng(double p) { return NativeNew(new RandomEngineImpl { p = p }); }
+    internal static bernoulli_distribution* NewBernoulliRng(double p) { return NativeNew(new bernoulli_distribution { p = p }); }
 
-    internal static VariateGeneratorImpl* NewBernoulliGenerator(RandomEngineImpl* dist, IRandomNumberGenerator gen)
+    internal static bernoulli_generator* NewBernoulliGenerator(bernoulli_distribution* dist, IRandomNumberGenerator gen)
     {
-        VariateGeneratorImpl* g = NativeNew(new VariateGeneratorImpl { dist = *dist });
+        bernoulli_generator* g = NativeNew(new bernoulli_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static bool InvokeVariateGenerator(VariateGeneratorImpl* g)
+    internal static bool InvokeVariateGenerator(bernoulli_generator* g)
     {
         return MN.Bernoulli.Sample(Engine(&g->engine), g->dist.p) == 1;
     }
 
-    internal static void* DeleteRandomEngine(VariateGeneratorImpl* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteRandomEngine(bernoulli_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // binomial
-    internal static dn* NewBinomialRng(double trials, double p) { return NativeNew(new dn { trials = trials, p = p }); }
+    internal static boost.random.binomial_distribution* NewBinomialRng(double trials, double p) { return NativeNew(new boost.random.binomial_distribution { trials = trials, p = p }); }
 
-    internal static dp* NewBinomialGenerator(dn* dist, IRandomNumberGenerator gen)
+    internal static binomial_generator* NewBinomialGenerator(boost.random.binomial_distribution* dist, IRandomNumberGenerator gen)
     {
-        dp* g = NativeNew(new dp { dist = *dist });
+        binomial_generator* g = NativeNew(new binomial_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static double SampleVariate(dp* g)
+    internal static double SampleVariate(binomial_generator* g)
     {
         return MN.Binomial.Sample(Engine(&g->engine), g->dist.p, (int)g->dist.trials);
     }
 
-    internal static void* DeleteDistributionState(dp* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteDistributionState(binomial_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // cauchy
-    internal static NativeRandomEngine* NewCauchyRng(double median, double sigma) { return NativeNew(new NativeRandomEngine { median = median, sigma = sigma }); }
+    internal static boost.random.cauchy_distribution* NewCauchyRng(double median, double sigma) { return NativeNew(new boost.random.cauchy_distribution { median = median, sigma = sigma }); }
 
-    internal static NativeVariateSource* NewCauchyGenerator(NativeRandomEngine* dist, IRandomNumberGenerator gen)
+    internal static cauchy_generator* NewCauchyGenerator(boost.random.cauchy_distribution* dist, IRandomNumberGenerator gen)
     {
-        NativeVariateSource* g = NativeNew(new NativeVariateSource { dist = *dist });
+        cauchy_generator* g = NativeNew(new cauchy_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static double NextVariate(NativeVariateSource* g)
+    internal static double NextVariate(cauchy_generator* g)
     {
         return MN.Cauchy.Sample(Engine(&g->engine), g->dist.median, g->dist.sigma);
     }
 
-    internal static void* DeleteRandomStream(NativeVariateSource* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteRandomStream(cauchy_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // exponential
-    internal static RandomVariateGenerator* NewExponentialRng(double lambda) { return NativeNew(new RandomVariateGenerator { lambda = lambda }); }
+    internal static exponential_distribution* NewExponentialRng(double lambda) { return NativeNew(new exponential_distribution { lambda = lambda }); }
 
-    internal static boost.random.VariateGenerator* NewExponentialGenerator(RandomVariateGenerator* dist, IRandomNumberGenerator gen)
+    internal static boost.random.VariateGenerator* NewExponentialGenerator(exponential_distribution* dist, IRandomNumberGenerator gen)
     {
         boost.random.VariateGenerator* g = NativeNew(new boost.random.VariateGenerator { first = dist->lambda });
         Attach(&g->engine, gen);
@@ -759,36 +759,36 @@ internal static unsafe partial class Module1
     // gamma
     internal static gamma_rng* NewGammaRng(double alpha, double beta) { return NativeNew(new gamma_rng { alpha = alpha, beta = beta }); }
 
-    internal static ip* NewGammaGenerator(gamma_rng* dist, IRandomNumberGenerator gen)
+    internal static gamma_generator* NewGammaGenerator(gamma_rng* dist, IRandomNumberGenerator gen)
     {
-        ip* g = NativeNew(new ip { dist = *dist });
+        gamma_generator* g = NativeNew(new gamma_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static double SampleVariate(ip* g)
+    internal static double SampleVariate(gamma_generator* g)
     {
         return MN.Gamma.Sample(Engine(&g->engine), g->dist.alpha, 1 / g->dist.beta);
     }
 
-    internal static void* DeleteNormalState(ip* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteNormalState(gamma_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // normal
-    internal static jz* NewNormalRng(double mean, double sigma) { return NativeNew(new jz { mean = mean, sigma = sigma }); }
+    internal static boost.random.normal_distribution* NewNormalRng(double mean, double sigma) { return NativeNew(new boost.random.normal_distribution { mean = mean, sigma = sigma }); }
 
-    internal static kg* NewNormalGenerator(jz* dist, IRandomNumberGenerator gen)
+    internal static normal_generator* NewNormalGenerator(boost.random.normal_distribution* dist, IRandomNumberGenerator gen)
     {
-        kg* g = NativeNew(new kg { dist = *dist });
+        normal_generator* g = NativeNew(new normal_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static double NextVariate(kg* g)
+    internal static double NextVariate(normal_generator* g)
     {
         return MN.Normal.Sample(Engine(&g->engine), g->dist.mean, g->dist.sigma);
     }
 
-    internal static void* DeleteGammaState(kg* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteGammaState(normal_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // lognormal
     internal static boost.random.lognormal_distribution* NewLogNormalRng(double m, double s) { return NativeNew(new boost.random.lognormal_distribution { m = m, s = s }); }
@@ -825,21 +825,21 @@ internal static unsafe partial class Module1
     internal static void* DeletePoissonState(poisson_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // triangle
-    internal static RandomGenerator* NewTriangularRng(double a, double b, double c) { return NativeNew(new RandomGenerator { a = a, b = b, c = c }); }
+    internal static triangle_distribution* NewTriangularRng(double a, double b, double c) { return NativeNew(new triangle_distribution { a = a, b = b, c = c }); }
 
-    internal static variate_generator_distribution_base* NewTriangularGenerator(RandomGenerator* dist, IRandomNumberGenerator gen)
+    internal static triangle_generator* NewTriangularGenerator(triangle_distribution* dist, IRandomNumberGenerator gen)
     {
-        variate_generator_distribution_base* g = NativeNew(new variate_generator_distribution_base { dist = *dist });
+        triangle_generator* g = NativeNew(new triangle_generator { dist = *dist });
         Attach(&g->engine, gen);
         return g;
     }
 
-    internal static double rand(variate_generator_distribution_base* g)
+    internal static double rand(triangle_generator* g)
     {
         return MN.Triangular.Sample(Engine(&g->engine), g->dist.a, g->dist.c, g->dist.b);
     }
 
-    internal static void* DeleteUniformState(variate_generator_distribution_base* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteUniformState(triangle_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // uniform_real
     internal static boost.RngDistribution* NewUniformRng(double min, double max) { return NativeNew(new boost.RngDistribution { min = min, max = max }); }

@@ -27,23 +27,23 @@ namespace boost.math
 
     /// <summary>binomial_distribution: number of trials and success fraction.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct dm { public double trials; public double successFraction; }
+    public struct binomial_distribution { public double trials; public double successFraction; }
 
     /// <summary>cauchy_distribution: location and scale.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct NativeDistribution { public double location; public double scale; }
+    public struct cauchy_distribution { public double location; public double scale; }
 
     /// <summary>gamma_distribution: shape and scale.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct io { public double shape; public double scale; }
+    public struct gamma_distribution { public double shape; public double scale; }
 
     /// <summary>normal_distribution: mean and standard deviation.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct kb { public double mean; public double sd; }
+    public struct normal_distribution { public double mean; public double sd; }
 
     /// <summary>triangular_distribution: lower, mode and upper.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct NativeDistribution2 { public double lower; public double mode; public double upper; }
+    public struct triangular_distribution { public double lower; public double mode; public double upper; }
 
     /// <summary>lognormal_distribution: location and scale of the logarithm.</summary>
     [StructLayout(LayoutKind.Sequential)]
@@ -58,31 +58,31 @@ namespace boost.random
 {
     /// <summary>bernoulli_distribution of boost.random: success fraction.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct RandomEngineImpl { public double p; }
+    public struct bernoulli_distribution { public double p; }
 
     /// <summary>variate_generator of an engine and a bernoulli_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct VariateGeneratorImpl { internal rng_engine_wrapper engine; public RandomEngineImpl dist; }
+    public struct bernoulli_generator { internal rng_engine_wrapper engine; public bernoulli_distribution dist; }
 
     /// <summary>binomial_distribution of boost.random: trials and success fraction.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct dn { public double trials; public double p; }
+    public struct binomial_distribution { public double trials; public double p; }
 
     /// <summary>variate_generator of an engine and a binomial_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct dp { internal rng_engine_wrapper engine; public dn dist; }
+    public struct binomial_generator { internal rng_engine_wrapper engine; public binomial_distribution dist; }
 
     /// <summary>cauchy_distribution of boost.random: median and sigma.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct NativeRandomEngine { public double median; public double sigma; }
+    public struct cauchy_distribution { public double median; public double sigma; }
 
     /// <summary>variate_generator of an engine and a cauchy_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct NativeVariateSource { internal rng_engine_wrapper engine; public NativeRandomEngine dist; }
+    public struct cauchy_generator { internal rng_engine_wrapper engine; public cauchy_distribution dist; }
 
     /// <summary>exponential_distribution of boost.random: lambda.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct RandomVariateGenerator { public double lambda; }
+    public struct exponential_distribution { public double lambda; }
 
     /// <summary>
     /// variate_generator of an engine and a one- or two-parameter distribution: exponential
@@ -93,23 +93,23 @@ namespace boost.random
 
     /// <summary>variate_generator of an engine and a gamma_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct ip { internal rng_engine_wrapper engine; public global::gamma_rng dist; }
+    public struct gamma_generator { internal rng_engine_wrapper engine; public global::gamma_rng dist; }
 
     /// <summary>normal_distribution of boost.random: mean and sigma.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct jz { public double mean; public double sigma; }
+    public struct normal_distribution { public double mean; public double sigma; }
 
     /// <summary>variate_generator of an engine and a normal_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct kg { internal rng_engine_wrapper engine; public jz dist; }
+    public struct normal_generator { internal rng_engine_wrapper engine; public normal_distribution dist; }
 
     /// <summary>triangle_distribution of boost.random: a (lower), b (mode) and c (upper).</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct RandomGenerator { public double a; public double b; public double c; }
+    public struct triangle_distribution { public double a; public double b; public double c; }
 
     /// <summary>variate_generator of an engine and a triangle_distribution.</summary>
     [StructLayout(LayoutKind.Sequential)]
-    public struct variate_generator_distribution_base { internal rng_engine_wrapper engine; public RandomGenerator dist; }
+    public struct triangle_generator { internal rng_engine_wrapper engine; public triangle_distribution dist; }
 
     /// <summary>lognormal_distribution of boost.random: m and s of the logarithm.</summary>
     [StructLayout(LayoutKind.Sequential)]
