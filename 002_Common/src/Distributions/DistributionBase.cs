@@ -533,7 +533,7 @@ namespace Common.Distributions
                 // does nothing.
                 if ( generator!=null)
                 {
-                    deleted = Module1.DeleteRandomEngine( generator, 1u );
+                    deleted = Module1.DeleteBernoulliGenerator( generator, 1u );
                     _bvg = null;
                 }
                 else

@@ -486,7 +486,7 @@ namespace Common.Distributions
                 {
                     // The generator state is handed to the native delete, and _bvg is cleared
                     // afterwards.
-                    a = (Module1.DeleteDistributionState(d0 , 1u));
+                    a = (Module1.DeleteBinomialGenerator(d0 , 1u));
                     _bvg = null;
                 }
                 else

@@ -625,7 +625,7 @@ namespace Common.Distributions
 			{
 				// The null check skips the native delete when no source is held. _bvg is
 				// cleared afterwards, so a second Dispose finds no source to delete.
-				if (_bvg != null) { Module1.DeleteRandomStream(_bvg, 1u); _bvg = null; }
+				if (_bvg != null) { Module1.DeleteCauchyGenerator(_bvg, 1u); _bvg = null; }
 				// This keeps the generator reachable until the native delete has returned.
 				GC.KeepAlive(this);
 			}

@@ -362,7 +362,7 @@ private partial class ShiftedVariateGenerator :
         // Read the field once so the null check and the destroy call act on the same pointer.
         var tmp1 =_bvg;
         _bvg = null;
-        if (tmp1 != null) Module1.DestroyVariateGenerator(tmp1, 1u);
+        if (tmp1 != null) Module1.DeleteExponentialGenerator(tmp1, 1u);
         // Keeps this object reachable until the native destroy call has returned, so a finalizer
         // cannot run mid-call.
         GC.KeepAlive(this);

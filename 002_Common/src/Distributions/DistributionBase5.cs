@@ -599,7 +599,7 @@ namespace Common.Distributions
                 // does not fail.
                 if (a != null)
                 {
-                    b = global::Module1.DeleteNormalState(a, 1u);
+                    b = global::Module1.DeleteGammaGenerator(a, 1u);
                     _generator = null;
                 }
                 else

@@ -293,7 +293,7 @@ namespace Common.Distributions {
 				// The null check skips the delete when there is no native state. The pointer is
 				// cleared afterwards, so a second Dispose does not delete it again.
 				if (this._bvg != null) {
-					Module1.DeleteGammaState(this._bvg, 1u);
+					Module1.DeleteNormalGenerator(this._bvg, 1u);
 					this._bvg = null;
 				}
 				System.GC.KeepAlive(this);

@@ -57,7 +57,7 @@ namespace Common.Distributions
             Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
             try
             {
-                return Module1.rand(&g) + location;
+                return Module1.NextVariate(&g) + location;
             }
             finally
             {

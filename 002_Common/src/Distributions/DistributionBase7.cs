@@ -251,7 +251,7 @@ namespace Common.Distributions
             {
                 // The native variate is shifted by the location; with a sample of 1.5 and a
                 // location of 2, Next returns 3.5.
-                return Module1.rand(_bvg) + _location;
+                return Module1.NextVariate(_bvg) + _location;
             }
 
             [System.Runtime.CompilerServices.SpecialName]
@@ -275,7 +275,7 @@ namespace Common.Distributions
             {
                 if (_bvg != null)
                 {
-                    Module1.DeleteUniformState(_bvg, 1u);
+                    Module1.DeleteTriangularGenerator(_bvg, 1u);
                     _bvg = null;
                 }
             }

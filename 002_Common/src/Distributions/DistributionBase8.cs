@@ -725,7 +725,7 @@ namespace Common.Distributions
         // freeing.
         boost.random.VariateGenerator* bx = this._bvg;  if (bx != null)
         {
-          Module1.DeleteTriangularState(bx, 1u);
+          Module1.DeleteUniformGenerator(bx, 1u);
           this._bvg = null;
         }
         // Keeps this object reachable until the native call returns, so a finalizer cannot run

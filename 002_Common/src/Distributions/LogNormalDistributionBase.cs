@@ -325,7 +325,7 @@ namespace Common.Distributions
             {
                 if (isDisposing && _bvg != null)
                 {
-                    Module1.DeleteLogNormalState(_bvg, 1u);
+                    Module1.DeleteLogNormalGenerator(_bvg, 1u);
                     _bvg = null;
                 }
             }

@@ -325,7 +325,7 @@ namespace Common.Distributions
             {
                 if (isDisposing && _bvg != null)
                 {
-                    Module1.DeletePoissonState(_bvg, 1u);
+                    Module1.DeletePoissonGenerator(_bvg, 1u);
                     _bvg = null;
                 }
             }

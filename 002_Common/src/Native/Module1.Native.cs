@@ -703,7 +703,7 @@ internal static unsafe partial class Module1
         return MN.Bernoulli.Sample(Engine(&g->engine), g->dist.p) == 1;
     }
 
-    internal static void* DeleteRandomEngine(bernoulli_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteBernoulliGenerator(bernoulli_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // binomial
     internal static boost.random.binomial_distribution* NewBinomialRng(double trials, double p) { return NativeNew(new boost.random.binomial_distribution { trials = trials, p = p }); }
@@ -720,7 +720,7 @@ internal static unsafe partial class Module1
         return MN.Binomial.Sample(Engine(&g->engine), g->dist.p, (int)g->dist.trials);
     }
 
-    internal static void* DeleteDistributionState(binomial_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteBinomialGenerator(binomial_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // cauchy
     internal static boost.random.cauchy_distribution* NewCauchyRng(double median, double sigma) { return NativeNew(new boost.random.cauchy_distribution { median = median, sigma = sigma }); }
@@ -737,7 +737,7 @@ internal static unsafe partial class Module1
         return MN.Cauchy.Sample(Engine(&g->engine), g->dist.median, g->dist.sigma);
     }
 
-    internal static void* DeleteRandomStream(cauchy_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteCauchyGenerator(cauchy_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // exponential
     internal static exponential_distribution* NewExponentialRng(double lambda) { return NativeNew(new exponential_distribution { lambda = lambda }); }
@@ -754,7 +754,7 @@ internal static unsafe partial class Module1
         return MN.Exponential.Sample(Engine(&g->engine), g->first);
     }
 
-    internal static void* DestroyVariateGenerator(boost.random.VariateGenerator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteExponentialGenerator(boost.random.VariateGenerator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // gamma
     internal static gamma_rng* NewGammaRng(double alpha, double beta) { return NativeNew(new gamma_rng { alpha = alpha, beta = beta }); }
@@ -771,7 +771,7 @@ internal static unsafe partial class Module1
         return MN.Gamma.Sample(Engine(&g->engine), g->dist.alpha, 1 / g->dist.beta);
     }
 
-    internal static void* DeleteNormalState(gamma_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteGammaGenerator(gamma_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // normal
     internal static boost.random.normal_distribution* NewNormalRng(double mean, double sigma) { return NativeNew(new boost.random.normal_distribution { mean = mean, sigma = sigma }); }
@@ -788,7 +788,7 @@ internal static unsafe partial class Module1
         return MN.Normal.Sample(Engine(&g->engine), g->dist.mean, g->dist.sigma);
     }
 
-    internal static void* DeleteGammaState(normal_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteNormalGenerator(normal_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // lognormal
     internal static boost.random.lognormal_distribution* NewLogNormalRng(double m, double s) { return NativeNew(new boost.random.lognormal_distribution { m = m, s = s }); }
@@ -805,7 +805,7 @@ internal static unsafe partial class Module1
         return MN.LogNormal.Sample(Engine(&g->engine), g->dist.m, g->dist.s);
     }
 
-    internal static void* DeleteLogNormalState(lognormal_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteLogNormalGenerator(lognormal_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // poisson
     internal static boost.random.poisson_distribution* NewPoissonRng(double mean) { return NativeNew(new boost.random.poisson_distribution { mean = mean }); }
@@ -822,7 +822,7 @@ internal static unsafe partial class Module1
         return MN.Poisson.Sample(Engine(&g->engine), g->dist.mean);
     }
 
-    internal static void* DeletePoissonState(poisson_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeletePoissonGenerator(poisson_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // triangle
     internal static triangle_distribution* NewTriangularRng(double a, double b, double c) { return NativeNew(new triangle_distribution { a = a, b = b, c = c }); }
@@ -834,12 +834,12 @@ internal static unsafe partial class Module1
         return g;
     }
 
-    internal static double rand(triangle_generator* g)
+    internal static double NextVariate(triangle_generator* g)
     {
         return MN.Triangular.Sample(Engine(&g->engine), g->dist.a, g->dist.c, g->dist.b);
     }
 
-    internal static void* DeleteUniformState(triangle_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteTriangularGenerator(triangle_generator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 
     // uniform_real
     internal static boost.RngDistribution* NewUniformRng(double min, double max) { return NativeNew(new boost.RngDistribution { min = min, max = max }); }
@@ -856,7 +856,7 @@ internal static unsafe partial class Module1
         return MN.ContinuousUniform.Sample(Engine(&g->engine), g->first, g->second);
     }
 
-    internal static void* DeleteTriangularState(boost.random.VariateGenerator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
+    internal static void* DeleteUniformGenerator(boost.random.VariateGenerator* g, uint flags) { return DeleteGenerator(g, &g->engine, flags); }
 }
 
 /// <summary>
