@@ -333,12 +333,12 @@ internal static partial class Module1
         return text.Replace("%1%", valueText);
     }
 
-    internal static unsafe void FreeBinomialWrapper(BinomialRoot* a)
+    internal static unsafe void FreeBinomialHandle(BinomialRoot* a)
     {
         FreeAt(a);
     }
 
-    internal static unsafe void FreeDjHandle(BinomialBaseRoot* a)
+    internal static unsafe void FreeBinomialBaseHandle(BinomialBaseRoot* a)
     {
         FreeAt(a);
     }
@@ -348,7 +348,7 @@ internal static partial class Module1
         return (Binomial)HandleAt(a).Target;
     }
 
-    internal static unsafe DistributionBase2 GetDj(BinomialBaseRoot* a)
+    internal static unsafe DistributionBase2 GetBinomialBase(BinomialBaseRoot* a)
     {
         return (DistributionBase2)HandleAt(a).Target;
     }
@@ -359,7 +359,7 @@ internal static partial class Module1
         return a;
     }
 
-    internal static unsafe BinomialBaseRoot* SetDj(BinomialBaseRoot* a, DistributionBase2 t)
+    internal static unsafe BinomialBaseRoot* SetBinomialBase(BinomialBaseRoot* a, DistributionBase2 t)
     {
         AllocAt(a, t);
         return a;
@@ -495,12 +495,12 @@ internal static partial class Module1
         return CheckLambdaWide(function, lambda, result, pol) && CheckLocationWide(function, location, result, pol);
     }
 
-    internal static unsafe void ReleaseExponentialHandle(ExponentialRoot* a)
+    internal static unsafe void FreeExponentialHandle(ExponentialRoot* a)
     {
         FreeAt(a);
     }
 
-    internal static unsafe void FreeExponentialHandle(ExponentialBaseRoot* a)
+    internal static unsafe void FreeExponentialBaseHandle(ExponentialBaseRoot* a)
     {
         FreeAt(a);
     }
@@ -510,7 +510,7 @@ internal static partial class Module1
         return (Exponential)HandleAt(a).Target;
     }
 
-    internal static unsafe DistributionBase4 GetGammaHandleValue(ExponentialBaseRoot* a)
+    internal static unsafe DistributionBase4 GetExponentialBase(ExponentialBaseRoot* a)
     {
         return (DistributionBase4)HandleAt(a).Target;
     }
@@ -521,7 +521,7 @@ internal static partial class Module1
         return a;
     }
 
-    internal static unsafe ExponentialBaseRoot* SetGammaHandleValue(ExponentialBaseRoot* a, DistributionBase4 t)
+    internal static unsafe ExponentialBaseRoot* SetExponentialBase(ExponentialBaseRoot* a, DistributionBase4 t)
     {
         AllocAt(a, t);
         return a;
@@ -682,7 +682,7 @@ internal static partial class Module1
         FreeAt(a);
     }
 
-    internal static unsafe void FreeBinomialHandle(PoissonBaseRoot* a)
+    internal static unsafe void FreePoissonBaseHandle(PoissonBaseRoot* a)
     {
         FreeAt(a);
     }
@@ -692,7 +692,7 @@ internal static partial class Module1
         return (Poisson)HandleAt(a).Target;
     }
 
-    internal static unsafe PoissonDistributionBase GetPoissonDistribution(PoissonBaseRoot* a)
+    internal static unsafe PoissonDistributionBase GetPoissonBase(PoissonBaseRoot* a)
     {
         return (PoissonDistributionBase)HandleAt(a).Target;
     }
@@ -746,7 +746,7 @@ internal static partial class Module1
         FreeAt(a);
     }
 
-    internal static unsafe void FreeUniformWrapperHandle(UniformBaseRoot* a)
+    internal static unsafe void FreeUniformBaseHandle(UniformBaseRoot* a)
     {
         FreeAt(a);
     }
@@ -756,7 +756,7 @@ internal static partial class Module1
         return (Uniform)HandleAt(a).Target;
     }
 
-    internal static unsafe DistributionBase8 GetUniformWrapper(UniformBaseRoot* a)
+    internal static unsafe DistributionBase8 GetUniformBase(UniformBaseRoot* a)
     {
         return (DistributionBase8)HandleAt(a).Target;
     }
@@ -767,7 +767,7 @@ internal static partial class Module1
         return a;
     }
 
-    internal static unsafe UniformBaseRoot* SetUniformWrapper(UniformBaseRoot* a, DistributionBase8 t)
+    internal static unsafe UniformBaseRoot* SetUniformBase(UniformBaseRoot* a, DistributionBase8 t)
     {
         AllocAt(a, t);
         return a;
