@@ -261,8 +261,7 @@ namespace Common.Distributions
 
 		public override IDistribution Clone()
 		{
-			IDistribution ret = new Cauchy(this);
-			return ret;
+			return new Cauchy(this);
 		}
 
 		public override string TypeName

@@ -307,8 +307,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior res = _currBehavior;
-                return res;
+                return _currBehavior;
             }
             set
             {
@@ -322,27 +321,21 @@ namespace Common.Distributions
         {
             // By default the display range is the full support. Distributions with an unbounded
             // support should override this.
-            Pair<Double,Double> res = Support( );
-            return res;
+            return Support( );
         }
         //
         public virtual IReadOnlyList< Pair<Double,Double> > CriticalPoints( )
         {
             // By default there are no critical points. The shared empty list is returned and must
             // not be modified, because every instance gets the same list.
-            IReadOnlyList< Pair<Double,Double> > res = DistributionBase.EMPTY_CRIT_PTS;
-            return res;
+            return DistributionBase.EMPTY_CRIT_PTS;
         }
         //
         public virtual Log CheckDistribution( )
         {
             // This overload starts a fresh log, so only the problems found in this check are
             // reported.
-            Log res;
-            //
-            res = CheckDistribution( new Log( ) );
-            //
-            return res;
+            return CheckDistribution( new Log( ) );
         }
         //
         private String _units;
@@ -350,8 +343,7 @@ namespace Common.Distributions
         {
             get 
             {
-                String res = _units;
-                return res;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -411,8 +403,7 @@ namespace Common.Distributions
             get
             {
                 // By default distributions are continuous, and discrete ones override this.
-                Boolean res = false;
-                return res;
+                return false;
             }
         }
 		//
@@ -426,8 +417,7 @@ namespace Common.Distributions
 		//
         public override String ToString()
         {
-            String res = TypeName;
-            return res;
+            return TypeName;
         }
 
         // Since only the most-derived class must implement ISerializable, I am probably doing this wrong but
@@ -438,8 +428,7 @@ namespace Common.Distributions
         {
 		    get
             {
-                Common.DataManagement.UndoManager res = _undoManager;
-                return res;
+                return _undoManager;
             }
 		    set
             {
@@ -464,22 +453,19 @@ namespace Common.Distributions
         protected unsafe Double NextVariate( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
             // A location of 0.0 leaves the drawn value unshifted.
-            Double res = NextVariate( rng, gen, 0.0 );
-            return res;
+            return NextVariate( rng, gen, 0.0 );
         }
         //
         protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
-            IRandomNumberGenerator res = CreateVariateGenerator( rng, gen, 0.0 );
-            return res;
+            return CreateVariateGenerator( rng, gen, 0.0 );
         }
         //
         protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen, Double location )
         {
             // The generator keeps the engine pointer and the caller's generator. Callers should
             // dispose it so its native generator is released.
-            IRandomNumberGenerator res = new BoostVariateGenerator( rng, gen, location );
-            return res;
+            return new BoostVariateGenerator( rng, gen, location );
         }
 
         
@@ -494,15 +480,13 @@ namespace Common.Distributions
             {
                 // The generator's result becomes 1 or 0 and is then shifted by _location. For
                 // example, with location 2.5 a true result gives 3.5 and a false result gives 2.5.
-                Double res = (Module1.InvokeVariateGenerator( _bvg ) ? 1 : 0) + _location;
-                return res;
+                return (Module1.InvokeVariateGenerator( _bvg ) ? 1 : 0) + _location;
             }
             //
             [System.Runtime.CompilerServices.SpecialName]
             public virtual Double  op_FunctionCall( )
             {
-                Double res = Next( );
-                return res;
+                return Next( );
             }
             //
             public Double Min
@@ -527,18 +511,12 @@ namespace Common.Distributions
             // Dispose pattern
             private unsafe void ReleaseGenerator( )
             {
-                 boost.random.bernoulli_generator*generator = _bvg;
-                 void* deleted;
                 // A null generator is skipped, so releasing a generator that was never created
                 // does nothing.
-                if ( generator!=null)
+                if ( _bvg!=null)
                 {
-                    deleted = Module1.DeleteBernoulliGenerator( generator, 1u );
+                    Module1.DeleteBernoulliGenerator( _bvg, 1u );
                     _bvg = null;
-                }
-                else
-                {
-                    deleted = null;
                 }
 
                 GC.KeepAlive( this );  // because finializer/destructor might use a class member and cause a benign AccessViolationException

@@ -283,8 +283,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior a = _currBehavior;
-                return a;
+                return _currBehavior;
             }
             set
             {
@@ -303,29 +302,25 @@ namespace Common.Distributions
         {
             // By default the display range is the whole support. Distributions with unbounded
             // support should override this.
-            Pair<double , double> a = Support();
-            return a;
+            return Support();
         }
             
         public virtual IReadOnlyList<Pair<double , double>> CriticalPoints()
         {
-            IReadOnlyList<Pair<double , double>> a = EMPTY_CRIT_PTS;
-            return a;
+            return EMPTY_CRIT_PTS;
         }
         
         public virtual Log CheckDistribution()
         {
             // A fresh log is started for each check, so results never build up across calls.
-            Log a = CheckDistribution((new Log()));
-            return a;
+            return CheckDistribution((new Log()));
         }
             
         public virtual string Units
         {
             get
             {
-                string a = _units;
-                return a;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -363,8 +358,7 @@ namespace Common.Distributions
             get
             {
                 // By default a distribution is continuous, and discrete types override this.
-                bool a = false;
-                return a;
+                return false;
             }
         }
         [JsonIgnore]
@@ -383,8 +377,7 @@ namespace Common.Distributions
         public override string ToString()
         {
             // The short type name doubles as the text representation.
-            string a = TypeName;
-            return a;
+            return TypeName;
         }
             
         public abstract string TypeName
@@ -405,8 +398,7 @@ namespace Common.Distributions
         {
             get
             {
-                UndoManager a = _undoManager;
-                return a;
+                return _undoManager;
             }
             set
             {
@@ -450,14 +442,12 @@ namespace Common.Distributions
                 // Every draw is the native sample plus a fixed location, so a location of 2.5
                 // turns a native draw of 1.0 into 3.5. A location of zero returns the native
                 // sample unchanged.
-                double a = (Module1.SampleVariate(_bvg) + _location);
-                return a;
+                return (Module1.SampleVariate(_bvg) + _location);
             }
             [System.Runtime.CompilerServices.SpecialName]
             public virtual double op_FunctionCall()
             {
-                double a = Next();
-                return a;
+                return Next();
             }
     
             public double Min
@@ -478,20 +468,14 @@ namespace Common.Distributions
             }
             private unsafe void ReleaseGenerator()
             {
-                boost.random.binomial_generator* d0 = _bvg;
-                void* a;
                 // A null generator state is skipped, so releasing is harmless when no native state
                 // was ever attached.
-                if ( d0 != null )
+                if ( _bvg != null )
                 {
                     // The generator state is handed to the native delete, and _bvg is cleared
                     // afterwards.
-                    a = (Module1.DeleteBinomialGenerator(d0 , 1u));
+                    Module1.DeleteBinomialGenerator(_bvg , 1u);
                     _bvg = null;
-                }
-                else
-                {
-                    a = null;
                 }
                 System.GC.KeepAlive(this);
             }
@@ -515,23 +499,20 @@ namespace Common.Distributions
         protected unsafe double SampleBoost(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // Sampling without a location is the same as sampling with a location of 0.0.
-            double a = SampleBoost(rng , gen , 0.0d);
-            return a;
+            return SampleBoost(rng , gen , 0.0d);
         }
             
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // A generator created without a location shifts its draws by 0.0.
-            IRandomNumberGenerator a = CreateVariateGenerator(rng , gen , 0.0d);
-            return a;
+            return CreateVariateGenerator(rng , gen , 0.0d);
         }
             
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen , double location)
         {
             // The returned generator is disposable and owns native state, so callers should
             // dispose it when they are done drawing.
-            IRandomNumberGenerator a = (new DistributionBase2.LocatedVariateGenerator(rng , gen , location));
-            return a;
+            return (new DistributionBase2.LocatedVariateGenerator(rng , gen , location));
         }
             
         protected unsafe DistributionBase2(SerializationInfo info , System.ValueType context)

@@ -360,9 +360,9 @@ private partial class ShiftedVariateGenerator :
     private unsafe void disposeImpl()
     {
         // Read the field once so the null check and the destroy call act on the same pointer.
-        var tmp1 =_bvg;
+        var generator =_bvg;
         _bvg = null;
-        if (tmp1 != null) Module1.DeleteExponentialGenerator(tmp1, 1u);
+        if (generator != null) Module1.DeleteExponentialGenerator(generator, 1u);
         // Keeps this object reachable until the native destroy call has returned, so a finalizer
         // cannot run mid-call.
         GC.KeepAlive(this);

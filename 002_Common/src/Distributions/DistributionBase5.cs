@@ -352,8 +352,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior a = _currBehavior;
-                return a;
+                return _currBehavior;
             }
             set
             {
@@ -367,8 +366,7 @@ namespace Common.Distributions
         /// </summary>
         public virtual Pair<double, double> PreferredDisplayRange()
         {
-            Pair<double, double> a = Support();
-            return a;
+            return Support();
         }
 
         /// <summary>
@@ -380,22 +378,19 @@ namespace Common.Distributions
 
         public virtual IReadOnlyList<Pair<double, double>> CriticalPoints()
         {
-            IReadOnlyList<Pair<double, double>> a = EMPTY_CRIT_PTS;
-            return a;
+            return EMPTY_CRIT_PTS;
         }
 
         public virtual Log CheckDistribution()
         {
-            Log a = CheckDistribution(new Log());
-            return a;
+            return CheckDistribution(new Log());
         }
 
         public virtual string Units
         {
             get
             {
-                string a = _units;
-                return a;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -431,8 +426,7 @@ namespace Common.Distributions
             [return: MarshalAs(UnmanagedType.U1)]
             get
             {
-                bool a = false;
-                return a;
+                return false;
             }
         }
 
@@ -445,8 +439,7 @@ namespace Common.Distributions
 
         public override string ToString()
         {
-            string a = TypeName;
-            return a;
+            return TypeName;
         }
 
         [JsonIgnore]
@@ -454,8 +447,7 @@ namespace Common.Distributions
         {
             get
             {
-                UndoManager a = _undoManager;
-                return a;
+                return _undoManager;
             }
             set
             {
@@ -481,14 +473,12 @@ namespace Common.Distributions
         /// </summary>
         protected unsafe double NextGammaVariate(gamma_rng* rng, IRandomNumberGenerator gen)
         {
-            double a = NextGammaVariate(rng, gen, 0.0);
-            return a;
+            return NextGammaVariate(rng, gen, 0.0);
         }
 
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(gamma_rng* rng, IRandomNumberGenerator gen)
         {
-            IRandomNumberGenerator a = CreateVariateGenerator(rng, gen, 0.0);
-            return a;
+            return CreateVariateGenerator(rng, gen, 0.0);
         }
 
         /// <summary>
@@ -498,8 +488,7 @@ namespace Common.Distributions
         /// </summary>
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(gamma_rng* rng, IRandomNumberGenerator gen, double location)
         {
-            IRandomNumberGenerator a = new BoostVariateGenerator(rng, gen, location);
-            return a;
+            return new BoostVariateGenerator(rng, gen, location);
         }
 
         protected void ResetUnits(string u)
@@ -562,15 +551,13 @@ namespace Common.Distributions
             {
                 // The location is added after sampling, so it shifts the whole distribution
                 // without changing its shape.
-                double a = global::Module1.SampleVariate(_generator) + _location;
-                return a;
+                return global::Module1.SampleVariate(_generator) + _location;
             }
 
             [SpecialName]
             public virtual double op_FunctionCall()
             {
-                double a = Next();
-                return a;
+                return Next();
             }
 
             public double Min
@@ -593,18 +580,12 @@ namespace Common.Distributions
 
             private unsafe void DestroyGenerator()
             {
-                boost.random.gamma_generator* a = _generator;
-                void* b;
                 // A null generator is skipped, so disposing an instance that has no native state
                 // does not fail.
-                if (a != null)
+                if (_generator != null)
                 {
-                    b = global::Module1.DeleteGammaGenerator(a, 1u);
+                    global::Module1.DeleteGammaGenerator(_generator, 1u);
                     _generator = null;
-                }
-                else
-                {
-                    b = null;
                 }
                 GC.KeepAlive(this);
             }

@@ -225,8 +225,7 @@ namespace Common.Distributions {
 		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen) { 
 			// A location of 0.0 leaves the variates unchanged, so this overload returns the raw
 			// output of the wrapped generator.
-			Common.Random.IRandomNumberGenerator retVal = CreateVariateGenerator(rng, gen, 0.0); 
-			return retVal;
+			return CreateVariateGenerator(rng, gen, 0.0);
 		}
 
 		/// <summary>
@@ -240,8 +239,7 @@ namespace Common.Distributions {
 		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen, double location) { 
 			// The returned generator owns its native state and frees it on Dispose, so callers
 			// should dispose it once they have finished drawing variates.
-			Common.Random.IRandomNumberGenerator retVal = new ShiftedVariateGenerator(rng, gen, location); 
-			return retVal;
+			return new ShiftedVariateGenerator(rng, gen, location);
 		}
 
 		/// <summary>
@@ -264,8 +262,7 @@ namespace Common.Distributions {
 			public unsafe double Next() { 
 				// The shift is added after drawing. For example, a raw variate of 1.25 with a
 				// location of 3.0 returns 4.25.
-				double retVal = (Module1.NextVariate(this._bvg) + this._location); 
-				return retVal;
+				return (Module1.NextVariate(this._bvg) + this._location);
 			}
 			/// <summary>
 			/// Gets the next double value from the boost random number generator.
@@ -275,8 +272,7 @@ namespace Common.Distributions {
 			public virtual double op_FunctionCall() { 
 				// The function-call form draws from the same sequence as Next, so mixing the two
 				// calls does not restart or skip the stream.
-				double retVal = Next(); 
-				return retVal;
+				return Next();
 			}
 			/// <summary>
 			/// Not implemented for this kind of random number generator...
@@ -343,8 +339,7 @@ namespace Common.Distributions {
 		public virtual Util.Pair<double,double> PreferredDisplayRange() {
 			// By default the display range is the full support, so derived types with unbounded
 			// support should override this to give a finite range for displays.
-			Util.Pair<double,double> retval = Support();
-			return retval;
+			return Support();
 		}
 
 		#endregion
@@ -359,8 +354,7 @@ namespace Common.Distributions {
 		public virtual IReadOnlyList<Util.Pair<double, double>> CriticalPoints() {
 			// Every instance that does not override this method returns the same shared list, so
 			// callers must never change it.
-			IReadOnlyList<Util.Pair<double, double>> retval = EMPTY_CRIT_PTS;
-			return retval;
+			return EMPTY_CRIT_PTS;
 		}
 		/// <summary>
 		/// This static list is shared by all distribution types; adding to it would give every
@@ -378,8 +372,7 @@ namespace Common.Distributions {
 		public virtual Logging.Log CheckDistribution() {
 			// This convenience overload always starts from a new log, so earlier log entries are
 			// never carried over.
-			Logging.Log retVal = CheckDistribution(new Logging.Log());
-			return retVal;
+			return CheckDistribution(new Logging.Log());
 		}
 		/// <summary>
 		/// Gets the units for this distribution - just a bit of text conveyed by the distribution that
@@ -448,8 +441,7 @@ namespace Common.Distributions {
 		public override string ToString() {
 			// ToString returns TypeName alone, so two instances with different parameters produce
 			// the same text; use ToDetailString to tell them apart.
-			string retVal = this.TypeName;
-			return retVal;
+			return this.TypeName;
 		}
 		#endregion
 		#endregion

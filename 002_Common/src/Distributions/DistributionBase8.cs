@@ -677,8 +677,7 @@ namespace Common.Distributions
     {
       // The generator takes the location given here, so every value it returns is shifted by that
       // amount.
-      IRandomNumberGenerator result = new BoostRandomGenerator(rng, gen, location);
-      return result;
+      return new BoostRandomGenerator(rng, gen, location);
     }
 
     /// <summary>
@@ -723,9 +722,9 @@ namespace Common.Distributions
       {
         // Nothing is freed when no native generator is held. The pointer is cleared after
         // freeing.
-        boost.random.VariateGenerator* bx = this._bvg;  if (bx != null)
+        if (this._bvg != null)
         {
-          Module1.DeleteUniformGenerator(bx, 1u);
+          Module1.DeleteUniformGenerator(this._bvg, 1u);
           this._bvg = null;
         }
         // Keeps this object reachable until the native call returns, so a finalizer cannot run

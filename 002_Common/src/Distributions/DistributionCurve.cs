@@ -512,8 +512,7 @@ namespace Common.Distributions {
             get {
                 // Returns the reference itself, which may be null for a curve built without a
                 // distribution.
-                IDistribution _ret_ = _dist;
-                return _ret_;
+                return _dist;
             }
             set {
                 // Assigning through the property gives each change its own new undo pack. Call
@@ -786,8 +785,7 @@ namespace Common.Distributions {
             get {
                 // The name comes from the TypeName attribute on this class, so it reads "CDF
                 // curve".
-                string _ret_ = GetTypeName<CDFCurve>(this, "Name");
-                return _ret_;
+                return GetTypeName<CDFCurve>(this, "Name");
             }
         }
 
@@ -824,8 +822,7 @@ namespace Common.Distributions {
             // The copy constructor copies the distribution reference, so the clone and the
             // original share one distribution object. Changing the parameters of that distribution
             // affects both curves.
-            ICurve _ret_ = new CDFCurve(this);
-            return _ret_;
+            return new CDFCurve(this);
         }
 
         /// <summary>

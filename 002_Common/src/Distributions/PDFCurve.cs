@@ -13,8 +13,7 @@ namespace Common.Distributions {
     public class PDFCurve : DistributionCurve {
         public override string TypeName {
             get {
-                string _ret_ = GetTypeName<PDFCurve>(this, "Name");
-                return _ret_;
+                return GetTypeName<PDFCurve>(this, "Name");
             }
         }
 
@@ -35,8 +34,7 @@ namespace Common.Distributions {
         }
 
         public override ICurve Clone() {
-            ICurve _ret_ = new PDFCurve(this);
-            return _ret_;
+            return new PDFCurve(this);
         }
 
         public PDFCurve(SerializationInfo info, ValueType context) : base(info, context) { }

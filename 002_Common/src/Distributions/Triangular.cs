@@ -225,8 +225,7 @@ namespace Common.Distributions
         public override IDistribution Clone() {
             // Copies through the copy constructor, which passes the source to the base class and
             // attaches fresh event forwarding.
-            IDistribution o = new Triangular(this);
-            return o;
+            return new Triangular(this);
         }
 
         /// <summary>Gets the name of the type.</summary>
@@ -234,8 +233,7 @@ namespace Common.Distributions
         {
             get{
                 // The name is looked up through the "Name" attribute member.
-                string o = Common.Util.UtilFuncs.GetTypeName<Triangular>(this,"Name");
-                return o;
+                return Common.Util.UtilFuncs.GetTypeName<Triangular>(this,"Name");
             }
         }
 
@@ -255,8 +253,7 @@ namespace Common.Distributions
         }
 
         public override string ToShortDetailString() {
-            string o = this.ToShortDetailString(", ");
-            return o;
+            return this.ToShortDetailString(", ");
         }
 
         public override string ToDetailString(string delim) {
@@ -268,8 +265,7 @@ namespace Common.Distributions
         }
 
         public override string ToDetailString() {
-            string o = this.ToDetailString(", ");
-            return o;
+            return this.ToDetailString(", ");
         }
 
         public virtual bool Equals(Triangular other) {
@@ -291,16 +287,14 @@ namespace Common.Distributions
             Triangular that = null;
             // "as" yields null for other distribution types, so those compare unequal.
             that = other as Triangular;
-            bool o = !Module1.IsNullReference(that) && this.Equals(that);
-            return o;
+            return !Module1.IsNullReference(that) && this.Equals(that);
         }
 
         public override bool Equals(object other) {
             Triangular that = null;
             // "as" yields null for any other type, so those compare unequal.
             that = other as Triangular;
-            bool o = !Module1.IsNullReference(that) && this.Equals(that);
-            return o;
+            return !Module1.IsNullReference(that) && this.Equals(that);
         }
 
         public static bool operator ==(Triangular lhs,Triangular rhs) {
@@ -318,8 +312,7 @@ namespace Common.Distributions
         public static bool operator !=(Triangular lhs,Triangular rhs) {
             // This is defined as the negation of ==, so the two operators always agree, including
             // for nulls.
-            bool o = (lhs == rhs) == false;
-            return o;
+            return (lhs == rhs) == false;
         }
 
         [SecurityPermission(SecurityAction.LinkDemand,Flags=SecurityPermissionFlag.SerializationFormatter)]

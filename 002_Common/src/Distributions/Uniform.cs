@@ -296,8 +296,7 @@ namespace Common.Distributions
       {
          // The copy constructor registers its own internal handlers but does not copy subscribers
          // of this instance's events.
-         IDistribution retval = new Uniform(this);
-         return retval;
+         return new Uniform(this);
       }
 
 
@@ -308,8 +307,7 @@ namespace Common.Distributions
 
       public override string TypeName {
          get{
-            string retval = GetTypeName<Uniform>(this, "Name");
-            return retval; 
+            return GetTypeName<Uniform>(this, "Name"); 
          }
       }
 
@@ -462,11 +460,10 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public override bool Equals(IDistribution other) {
-         Uniform temp = null; temp = other as Uniform;
+         Uniform temp = other as Uniform;
 
          // A non-Uniform argument, or null, gives false rather than an exception.
-         bool retval = (temp != null) && Equals(temp) ? true : false;
-         return retval;
+         return (temp != null) && Equals(temp) ? true : false;
       }
 
 /**
@@ -480,10 +477,9 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public override bool Equals(object other) {
-         Uniform temp = null; temp = other as Uniform;
+         Uniform temp = other as Uniform;
 
-         bool retval = (temp != null) && Equals(temp) ? true : false;
-         return retval;
+         return (temp != null) && Equals(temp) ? true : false;
       }
 
 /**
@@ -501,8 +497,7 @@ namespace Common.Distributions
       public static bool operator == (Uniform lhs, Uniform rhs) {
          // A null left side is equal only to a null right side; otherwise Equals(Uniform) handles
          // a null right side and returns false.
-         bool retval = ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : lhs.Equals(rhs);
-         return retval;
+         return ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : lhs.Equals(rhs);
       }
 
 /**
@@ -518,8 +513,7 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public static bool operator != (Uniform lhs, Uniform rhs) {
-         bool retval = !(lhs == rhs) ? true : false;
-         return retval;
+         return !(lhs == rhs) ? true : false;
       }
 
 /**

@@ -12,15 +12,13 @@ namespace Common.Distributions.detail
 
         public virtual double Next()
         {
-            double a = _fixedValue;
-            return a;
+            return _fixedValue;
         }
 
         [System.Runtime.CompilerServices.SpecialName]
         public virtual double op_FunctionCall()
         {
-            double a = _fixedValue;
-            return a;
+            return _fixedValue;
         }
 
 
@@ -29,8 +27,7 @@ namespace Common.Distributions.detail
         {
             get
             {
-                double a = _fixedValue;
-                return a;
+                return _fixedValue;
             }
         }
 
@@ -40,8 +37,7 @@ namespace Common.Distributions.detail
         {
             get
             {
-                double a = _fixedValue;
-                return a;
+                return _fixedValue;
             }
         }
 
