@@ -276,9 +276,8 @@ namespace Common.Distributions
             } else {
                 // Exact double comparison. Instances whose parameters are NaN never compare equal,
                 // not even to themselves.
-                bool o2 = (this.Lower==other.Lower && this.Mode==other.Mode && this.Upper==other.Upper);
+                o = (this.Lower==other.Lower && this.Mode==other.Mode && this.Upper==other.Upper);
                 GC.KeepAlive((this));
-                o = o2;
             }
             return o;
         }
