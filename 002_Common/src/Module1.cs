@@ -111,17 +111,17 @@ internal static partial class Module1
     {
         // The generator is looked up on every draw, so a retargeted or reallocated handle takes
         // effect on the next sample.
-        return GetRandomGenerator((NativeHandle8*)engine).Next();
+        return GetRandomGenerator((RandomGeneratorRoot*)engine).Next();
     }
 
     internal static unsafe double MinRandom(Common.Distributions.detail.rng_engine_wrapper* engine)
     {
-        return GetRandomGenerator((NativeHandle8*)engine).Min;
+        return GetRandomGenerator((RandomGeneratorRoot*)engine).Min;
     }
 
     internal static unsafe double MaxRandom(Common.Distributions.detail.rng_engine_wrapper* engine)
     {
-        return GetRandomGenerator((NativeHandle8*)engine).Max;
+        return GetRandomGenerator((RandomGeneratorRoot*)engine).Max;
     }
 
     internal static unsafe void FreeBernoulliHandle(BernoulliRoot* a)
@@ -129,17 +129,17 @@ internal static partial class Module1
         FreeAt(a);
     }
 
-    internal static unsafe IRandomNumberGenerator GetRandomGenerator(NativeHandle8* a)
+    internal static unsafe IRandomNumberGenerator GetRandomGenerator(RandomGeneratorRoot* a)
     {
         return (IRandomNumberGenerator)HandleAt(a).Target;
     }
 
-    internal static unsafe void FreeRandomGeneratorHandle(NativeHandle8* a)
+    internal static unsafe void FreeRandomGeneratorHandle(RandomGeneratorRoot* a)
     {
         FreeAt(a);
     }
 
-    internal static unsafe NativeHandle8* CopyRandomGenerator(NativeHandle8* a, NativeHandle8* source)
+    internal static unsafe RandomGeneratorRoot* CopyRandomGenerator(RandomGeneratorRoot* a, RandomGeneratorRoot* source)
     {
         // A new handle to the same generator is made rather than copying the slot's value, so each
         // copy can be freed on its own without leaving the other slot holding a released handle.
@@ -147,7 +147,7 @@ internal static partial class Module1
         return a;
     }
 
-    internal static unsafe NativeHandle8* AllocRandomGenerator(NativeHandle8* a, IRandomNumberGenerator t)
+    internal static unsafe RandomGeneratorRoot* AllocRandomGenerator(RandomGeneratorRoot* a, IRandomNumberGenerator t)
     {
         AllocAt(a, t);
         return a;

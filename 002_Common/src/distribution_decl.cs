@@ -135,9 +135,9 @@ namespace Common
                     // The value is read from the native implementation on every call, and no
                     // managed copy is kept. Every Equals, ToString and serialization call
                     // therefore crosses into native code.
-                    global::System.Double __fyx_call_result0 = global::Module1.GetSuccessFraction(this.BoostImpl());
+                    global::System.Double result = global::Module1.GetSuccessFraction(this.BoostImpl());
                     global::System.GC.KeepAlive(this);
-                    return __fyx_call_result0;
+                    return result;
                 }
                 set
                 {
@@ -464,10 +464,10 @@ namespace Common
 /// </summary>
 [global::System.Runtime.InteropServices.StructLayout(global::System.Runtime.InteropServices.LayoutKind.Sequential, Size = 8)]
 [global::System.Runtime.CompilerServices.NativeCppClass]
-internal unsafe struct NativeHandle8
+internal unsafe struct RandomGeneratorRoot
 {
     private global::System.Int64 _M_Object;
-    public static void ReleaseHandle(NativeHandle8* handle)
+    public static void ReleaseHandle(RandomGeneratorRoot* handle)
     {
         global::Module1.FreeRandomGeneratorHandle(handle);
     }

@@ -59,7 +59,7 @@ namespace Common.Distributions
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
             boost.random.VariateGenerator g = new boost.random.VariateGenerator { first = rng->lambda };
-            Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
+            Module1.AllocRandomGenerator((RandomGeneratorRoot*)&g.engine, gen);
             try
             {
                 return Module1.NextVariate(&g) + location;

@@ -54,7 +54,7 @@ namespace Common.Distributions
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
             boost.random.gamma_generator g = new boost.random.gamma_generator { dist = *rng };
-            Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
+            Module1.AllocRandomGenerator((RandomGeneratorRoot*)&g.engine, gen);
             try
             {
                 return Module1.SampleVariate(&g) + location;

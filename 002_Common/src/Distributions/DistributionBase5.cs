@@ -521,12 +521,12 @@ namespace Common.Distributions
             _currBehavior = IDistribution.ErrorBehavior.Throw;
         }
 
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
 
                 // Native memory is released only on an explicit Dispose. No finalizer is declared
                 // here, so an instance that is never disposed keeps its native object alive.
-                if (A_0)
+                if (disposing)
                 {
                     DestroyImpl();
                 }
@@ -590,10 +590,10 @@ namespace Common.Distributions
                 GC.KeepAlive(this);
             }
 
-            protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+            protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
             {
 
-                    if (A_0)
+                    if (disposing)
                     {
                         DestroyGenerator();
                     }

@@ -298,11 +298,11 @@ namespace Common.Distributions {
 			/// Cleans up the wrapped implementation.
 			/// The <see cref="IDisposable"/> pattern.
 			/// </summary>
-			/// <param name="A_0">Indicates whether a deterministic or non-deterministic disposing is requested; true means deterministic.</param>
-			protected virtual void Dispose([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool A_0) { 
+			/// <param name="disposing">Indicates whether a deterministic or non-deterministic disposing is requested; true means deterministic.</param>
+			protected virtual void Dispose([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool disposing) { 
 				// Native state is released only on explicit disposal. With no finalizer shown, a
 				// wrapper that is never disposed does not free its generator.
-				if (A_0)
+				if (disposing)
 					 ReleaseGenerator();
 			}
 			

@@ -54,7 +54,7 @@ namespace Common.Distributions
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
             boost.random.triangle_generator g = new boost.random.triangle_generator { dist = *rng };
-            Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
+            Module1.AllocRandomGenerator((RandomGeneratorRoot*)&g.engine, gen);
             try
             {
                 return Module1.NextVariate(&g) + location;
@@ -72,9 +72,9 @@ namespace Common.Distributions
             _boostImpl = null;
         }
 
-        private partial class VariateGenerator2
+        private partial class BoostVariateGenerator
         {
-            internal unsafe VariateGenerator2(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
+            internal unsafe BoostVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
             {
                 _bvg = Module1.NewTriangularGenerator(rng, gen);
                 _location = location;

@@ -239,10 +239,10 @@ namespace Common.Distributions
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // The location is added to every variate this generator produces.
-            return new VariateGenerator2(rng, gen, location);
+            return new BoostVariateGenerator(rng, gen, location);
         }
 
-        private partial class VariateGenerator2 : IRandomNumberGenerator, IDisposable
+        private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
             unsafe boost.random.triangle_generator* _bvg;
             double _location;

@@ -215,7 +215,7 @@ namespace Common.Distributions
         {
             // A variate generator on the stack, as the native code makes one for a single draw.
             boost.random.poisson_generator g = new boost.random.poisson_generator { dist = *rng };
-            Module1.AllocRandomGenerator((NativeHandle8*)&g.engine, gen);
+            Module1.AllocRandomGenerator((RandomGeneratorRoot*)&g.engine, gen);
             try
             {
                 return Module1.NextVariate(&g) + location;

@@ -77,7 +77,7 @@ internal static unsafe partial class Module1
     /// <summary>Destroys an engine wrapper: releases the handle to its managed generator.</summary>
     internal static void ReleaseEngineWrapper(rng_engine_wrapper* wrapper)
     {
-        if (*(long*)wrapper != 0L) FreeRandomGeneratorHandle((NativeHandle8*)wrapper);
+        if (*(long*)wrapper != 0L) FreeRandomGeneratorHandle((RandomGeneratorRoot*)wrapper);
     }
 
     // ---------- the error manager that the error policies report to ----------
@@ -677,7 +677,7 @@ internal static unsafe partial class Module1
     /// <summary>Points an engine wrapper at the managed generator.</summary>
     private static void Attach(rng_engine_wrapper* engine, IRandomNumberGenerator gen)
     {
-        AllocRandomGenerator((NativeHandle8*)engine, gen);
+        AllocRandomGenerator((RandomGeneratorRoot*)engine, gen);
     }
 
     /// <summary>The scalar deleting destructor of a variate generator: releases its engine, frees it when asked.</summary>
