@@ -157,13 +157,13 @@ namespace Common
                     }
                     // The current value is captured before the change. It serves as the "old"
                     // value both for the undo record and for the change description text.
-                    global::System.Double actual = (global::System.Double)SuccessFraction;
+                    global::System.Double actual = SuccessFraction;
                     // ResetSuccessFraction is the apply callback, so the same method sets the new
                     // value and restores the old one on undo. The four fire_ delegates let the
                     // undo manager raise the Changing, AfterChanging, Changed and Canceled events
                     // in its own order. Passing a null comparer leaves equality to the undo
                     // manager.
-                    UndoManager.ExecuteUndoablePropertyChange<global::Common.Distributions.Bernoulli, global::System.Double>(this, "Bernoulli Distribution", (global::System.String)"SuccessFraction", ref actual, value, new global::Common.Util.UtilFuncs.UnarySub<global::System.Double>((global::System.Double obj) => ResetSuccessFraction(obj)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyingValueEventArgs<global::System.Double> _1) => this.fire_ChangingSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyingValueEventArgs<global::System.Double> _1) => this.fire_AfterChangingSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double> _1) => this.fire_ChangedSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double> _1) => this.fire_ChangeSuccessFractionCanceled(_0, _1)), new global::Common.Util.UtilFuncs.UnarySub<global::System.String>((global::System.String propertyName) => RaisePropertyChanged(propertyName)), this.GetType().GetProperty("SuccessFraction", global::System.Type.EmptyTypes), "Success Fraction", global::Common.Undoing.UtilFuncs.BuildChangeDescription<global::System.Double>("success fraction", this.TypeName, actual, value), ref undos, (global::System.Collections.Generic.IEqualityComparer<global::System.Double>)null, true);
+                    UndoManager.ExecuteUndoablePropertyChange<global::Common.Distributions.Bernoulli, global::System.Double>(this, "Bernoulli Distribution", "SuccessFraction", ref actual, value, new global::Common.Util.UtilFuncs.UnarySub<global::System.Double>((global::System.Double obj) => ResetSuccessFraction(obj)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyingValueEventArgs<global::System.Double> _1) => this.fire_ChangingSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyingValueEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyingValueEventArgs<global::System.Double> _1) => this.fire_AfterChangingSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifiedValueWithUndoEventArgs<global::System.Double> _1) => this.fire_ChangedSuccessFraction(_0, _1)), new global::Common.Events.UtilFuncs.EventHandler<global::Common.Distributions.Bernoulli, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double>>((global::Common.Distributions.Bernoulli _0, global::Common.Events.ModifyValueCanceledEventArgs<global::System.Double> _1) => this.fire_ChangeSuccessFractionCanceled(_0, _1)), new global::Common.Util.UtilFuncs.UnarySub<global::System.String>((global::System.String propertyName) => RaisePropertyChanged(propertyName)), this.GetType().GetProperty("SuccessFraction", global::System.Type.EmptyTypes), "Success Fraction", global::Common.Undoing.UtilFuncs.BuildChangeDescription<global::System.Double>("success fraction", this.TypeName, actual, value), ref undos, (global::System.Collections.Generic.IEqualityComparer<global::System.Double>)null, true);
                     global::System.GC.KeepAlive(this);
                 }
             }
@@ -269,18 +269,18 @@ namespace Common
             {
                 // The comparison is exact on doubles. For example, 0.1 + 0.2 and 0.3 are unequal,
                 // and an instance holding NaN is unequal even to itself.
-                return !((object)(other) == null) && (global::System.Boolean)(this.SuccessFraction == other.SuccessFraction);
+                return !((object)(other) == null) && (this.SuccessFraction == other.SuccessFraction);
             }
             public override global::Common.Util.Pair<global::System.Double, global::System.Double> PreferredDisplayRange()
             {
                 // Returns the fixed pair (0.9, 1.1) whatever the current success fraction is.
-                return global::Common.Util.UtilFuncs.MakePair<global::System.Double, global::System.Double>((global::System.Double)(0.9), (global::System.Double)(1.1));
+                return global::Common.Util.UtilFuncs.MakePair<global::System.Double, global::System.Double>(0.9, 1.1);
             }
             public override global::Common.Distributions.IDistribution Clone()
             {
                 // Goes through the copy constructor, so the clone gets its own forwarders and a
                 // null _rngDist. Subscribers of the source are not carried over.
-                return new global::Common.Distributions.Bernoulli((global::Common.Distributions.Bernoulli)(this));
+                return new global::Common.Distributions.Bernoulli(this);
             }
             /// <summary>
             /// After the base replaces the native implementation, the cached _rngDist is freed and
@@ -289,7 +289,7 @@ namespace Common
             protected unsafe override void Reset(boost.math.DistributionImpl* impl)
             {
                 base.Reset(impl);
-                global::Module1.delete((void*)_rngDist, 8ul);
+                global::Module1.delete(_rngDist, 8ul);
                 _rngDist = null;
             }
             /// <summary>
@@ -355,7 +355,7 @@ namespace Common
                     }
                 }
             }
-            public unsafe Bernoulli(global::Common.Distributions.Bernoulli copy) : base((global::Common.Distributions.DistributionBase)(copy))
+            public unsafe Bernoulli(global::Common.Distributions.Bernoulli copy) : base(copy)
             {
                 bool ctor_ok = false;
                 try
@@ -396,7 +396,7 @@ namespace Common
                     try
                     {
                         {
-                            global::Module1.delete((void*)_rngDist, 8ul);
+                            global::Module1.delete(_rngDist, 8ul);
                             global::System.GC.KeepAlive(this);
                         }
                     }

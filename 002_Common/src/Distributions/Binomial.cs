@@ -304,7 +304,7 @@ namespace Common.Distributions
 			// The cached random distribution was built from the old parameters. It is deleted so
 			// it cannot be used with the new ones. Nulling it stops a later free from touching the
 			// deleted block.
-			Module1.delete((void*)_rngDist, 96ul);
+			Module1.delete(_rngDist, 96ul);
 			_rngDist = null;
 		}
 
@@ -441,7 +441,7 @@ namespace Common.Distributions
 
 		private void FreeRandomDistribution()
 		{
-			Module1.delete((void*)_rngDist, 96ul);
+			Module1.delete(_rngDist, 96ul);
 		}
 
 		[global::System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]

@@ -440,13 +440,13 @@ namespace Common.Distributions
 		protected override unsafe void Reset(boost.math.cauchy_distribution* impl)
 		{
 			base.Reset(impl);
-			Module1.delete((void*)_rngDist, 16UL);
+			Module1.delete(_rngDist, 16UL);
 			_rngDist = null;
 		}
 
 		private unsafe void ReleaseRandomEngine()
 		{
-			Module1.delete((void*)_rngDist, 16UL);
+			Module1.delete(_rngDist, 16UL);
 			GC.KeepAlive(this);
 		}
 

@@ -65,14 +65,14 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangingParameter_event_, value );
+				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( _ChangingParameter_event_, value );
 				// KeepAlive keeps this instance reachable until the delegate chain has been
 				// stored.
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangingParameter_event_, value );
+				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( _ChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -99,12 +99,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_AfterChangingParameter_event_, value );
+				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( _AfterChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_AfterChangingParameter_event_, value );
+				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( _AfterChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -128,12 +128,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangedParameter_event_, value );
+				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Combine( _ChangedParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangedParameter_event_, value );
+				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Remove( _ChangedParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -157,12 +157,12 @@ namespace Common.Distributions
         {
             add
             {
-                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangeParameterCanceled_event_, value );
+                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Combine( _ChangeParameterCanceled_event_, value );
                 GC.KeepAlive( this );
             }
             remove
             {
-                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangeParameterCanceled_event_, value );
+                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Remove( _ChangeParameterCanceled_event_, value );
                 GC.KeepAlive( this );
             }
         }
@@ -186,12 +186,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangingUnits_event_, value );
+				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( _ChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangingUnits_event_, value );
+				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( _ChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -212,12 +212,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_AfterChangingUnits_event_, value );
+				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( _AfterChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_AfterChangingUnits_event_, value );
+				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( _AfterChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -241,12 +241,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangedUnits_event_, value );
+				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Combine( _ChangedUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangedUnits_event_, value );
+				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Remove( _ChangedUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -270,12 +270,12 @@ namespace Common.Distributions
         {
             add
             {
-                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangeUnitsCanceled_event_, value );
+                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Combine( _ChangeUnitsCanceled_event_, value );
                 GC.KeepAlive( this );
             }
             remove
             {
-                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangeUnitsCanceled_event_, value );
+                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Remove( _ChangeUnitsCanceled_event_, value );
                 GC.KeepAlive( this );
             }
         }
@@ -443,7 +443,7 @@ namespace Common.Distributions
             // The old native implementation is deleted before the new pointer is stored, so this
             // object owns exactly one implementation at a time. Passing the pointer that is
             // already held would delete it and then keep the deleted pointer.
-            Module1.delete( (void*) _boostImpl, 8ul );
+            Module1.delete( _boostImpl, 8ul );
 
             // From here on this object owns the given implementation, and the next Reset deletes
             // it.

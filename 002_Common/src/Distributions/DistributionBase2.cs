@@ -411,7 +411,7 @@ namespace Common.Distributions
             // The previous native implementation is deleted before the new pointer is stored, so
             // this object owns exactly one implementation at a time. Passing the pointer already
             // held would delete it and then keep the deleted pointer.
-            Module1.delete((void*)_boostImpl , 16ul);
+            Module1.delete(_boostImpl , 16ul);
             _boostImpl = impl;
         }
             

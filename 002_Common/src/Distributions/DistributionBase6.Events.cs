@@ -44,7 +44,7 @@ namespace Common.Distributions {
             // Delegate combination builds a new invocation list and assigns it back, so the add is
             // not atomic; concurrent subscriptions from two threads can lose one handler.
             add {
-                    _ChangingParameter_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<double>>)(_ChangingParameter_event_ + value);
+                    _ChangingParameter_event_ = _ChangingParameter_event_ + value;
                     // GC.KeepAlive keeps this instance reachable until the accessor finishes, so
                     // the object cannot be finalized while the handler field is being replaced.
                     GC.KeepAlive(this);
@@ -52,7 +52,7 @@ namespace Common.Distributions {
             // Removing a handler that was never added leaves the list unchanged, and removing the
             // last handler sets the field back to null, which the fire method checks for.
             remove {
-                    _ChangingParameter_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<double>>)(_ChangingParameter_event_ - value);
+                    _ChangingParameter_event_ = _ChangingParameter_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -76,11 +76,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifyingValueEventArgs<double>> AfterChangingParameter {
             add {
-                    _AfterChangingParameter_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<double>>)(_AfterChangingParameter_event_ + value);
+                    _AfterChangingParameter_event_ = _AfterChangingParameter_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _AfterChangingParameter_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<double>>)(_AfterChangingParameter_event_ - value);
+                    _AfterChangingParameter_event_ = _AfterChangingParameter_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -102,11 +102,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<double>> ChangedParameter {
             add {
-                    _ChangedParameter_event_ = (EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<double>>)(_ChangedParameter_event_ + value);
+                    _ChangedParameter_event_ = _ChangedParameter_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _ChangedParameter_event_ = (EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<double>>)(_ChangedParameter_event_ - value);
+                    _ChangedParameter_event_ = _ChangedParameter_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -128,11 +128,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifyValueCanceledEventArgs<double>> ChangeParameterCanceled {
             add {
-                    _ChangeParameterCanceled_event_ = (EventHandler<IDistribution,ModifyValueCanceledEventArgs<double>>)(_ChangeParameterCanceled_event_ + value);
+                    _ChangeParameterCanceled_event_ = _ChangeParameterCanceled_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _ChangeParameterCanceled_event_ = (EventHandler<IDistribution,ModifyValueCanceledEventArgs<double>>)(_ChangeParameterCanceled_event_ - value);
+                    _ChangeParameterCanceled_event_ = _ChangeParameterCanceled_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -156,11 +156,11 @@ namespace Common.Distributions {
             // The unit events mirror the parameter events but carry string values; they are raised
             // through the Units indexer setter.
             add {
-                    _ChangingUnits_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<string>>)(_ChangingUnits_event_ + value);
+                    _ChangingUnits_event_ = _ChangingUnits_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _ChangingUnits_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<string>>)(_ChangingUnits_event_ - value);
+                    _ChangingUnits_event_ = _ChangingUnits_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -185,11 +185,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifyingValueEventArgs<string>> AfterChangingUnits {
             add {
-                    _AfterChangingUnits_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<string>>)(_AfterChangingUnits_event_ + value);
+                    _AfterChangingUnits_event_ = _AfterChangingUnits_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _AfterChangingUnits_event_ = (EventHandler<IDistribution,ModifyingValueEventArgs<string>>)(_AfterChangingUnits_event_ - value);
+                    _AfterChangingUnits_event_ = _AfterChangingUnits_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -210,11 +210,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<string>> ChangedUnits {
             add {
-                    _ChangedUnits_event_ = (EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<string>>)(_ChangedUnits_event_ + value);
+                    _ChangedUnits_event_ = _ChangedUnits_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _ChangedUnits_event_ = (EventHandler<IDistribution,ModifiedValueWithUndoEventArgs<string>>)(_ChangedUnits_event_ - value);
+                    _ChangedUnits_event_ = _ChangedUnits_event_ - value;
                     GC.KeepAlive(this);
             }
         }
@@ -236,11 +236,11 @@ namespace Common.Distributions {
         /// </summary>
         public virtual event EventHandler<IDistribution,ModifyValueCanceledEventArgs<string>> ChangeUnitsCanceled {
             add {
-                    _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution,ModifyValueCanceledEventArgs<string>>)(_ChangeUnitsCanceled_event_ + value);
+                    _ChangeUnitsCanceled_event_ = _ChangeUnitsCanceled_event_ + value;
                     GC.KeepAlive(this);
             }
             remove {
-                    _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution,ModifyValueCanceledEventArgs<string>>)(_ChangeUnitsCanceled_event_ - value);
+                    _ChangeUnitsCanceled_event_ = _ChangeUnitsCanceled_event_ - value;
                     GC.KeepAlive(this);
             }
         }

@@ -218,7 +218,7 @@ namespace Common.Distributions
             // Frees the native distribution owned so far before taking ownership of the new
             // pointer; skipping this would leak the old one. Callers must not delete the pointer
             // they pass in, since this object now owns it.
-            Module1.delete((void*)_boostImpl, 24ul);
+            Module1.delete(_boostImpl, 24ul);
             // The instance owns this pointer from here on; a null pointer clears the distribution.
             _boostImpl = impl;
         }

@@ -478,7 +478,7 @@ namespace Common.Distributions
             // Frees the cached sampler after the base rebuilds the distribution, so the next
             // sampling call cannot draw from a generator built for the old shape or scale. The
             // pointer is nulled so a later Reset or Dispose does not free the same block twice.
-            Module1.delete((void*)_rngDist, 40UL);
+            Module1.delete(_rngDist, 40UL);
             _rngDist = null;
         }
         
@@ -660,7 +660,7 @@ namespace Common.Distributions
         {
             // The pointer is not nulled here, so this must run only once, from Dispose(true);
             // calling it again would free the same block a second time.
-            Module1.delete((void*)_rngDist, 40UL);
+            Module1.delete(_rngDist, 40UL);
             GC.KeepAlive(this);
         }
 

@@ -566,7 +566,7 @@ namespace Common.Distributions
          // This will reset all of the cached implementations when a parameter
          // of the distribution changes.
 
-         Module1.delete((void*)_rngDist, 16UL);
+         Module1.delete(_rngDist, 16UL);
          // Nulling the pointer after the delete keeps a later Reset or Dispose from referring to
          // the freed sampler.
          _rngDist = null;
@@ -708,7 +708,7 @@ namespace Common.Distributions
       public Uniform() : this(DEFAULT_LOWER, DEFAULT_UPPER) {
       }
       private unsafe void ReleaseRngDistribution() {
-         Module1.delete((void*)_rngDist, 16UL);
+         Module1.delete(_rngDist, 16UL);
 
          GC.KeepAlive(this);
          return;
