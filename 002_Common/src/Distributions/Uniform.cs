@@ -443,7 +443,7 @@ namespace Common.Distributions
 
    // The bounds are compared exactly as doubles, so two distributions whose bounds differ only by
    // rounding are unequal, and a NaN bound makes an instance unequal even to itself.
-   bool retval = Lower == other.Lower && Upper == other.Upper ? true : false;
+   bool retval = Lower == other.Lower && Upper == other.Upper;
    GC.KeepAlive(this);
    return retval;
 }
@@ -463,7 +463,7 @@ namespace Common.Distributions
          Uniform temp = other as Uniform;
 
          // A non-Uniform argument, or null, gives false rather than an exception.
-         return (temp != null) && Equals(temp) ? true : false;
+         return (temp != null) && Equals(temp);
       }
 
 /**
@@ -479,7 +479,7 @@ namespace Common.Distributions
       public override bool Equals(object other) {
          Uniform temp = other as Uniform;
 
-         return (temp != null) && Equals(temp) ? true : false;
+         return (temp != null) && Equals(temp);
       }
 
 /**
@@ -513,7 +513,7 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public static bool operator != (Uniform lhs, Uniform rhs) {
-         return !(lhs == rhs) ? true : false;
+         return !(lhs == rhs);
       }
 
 /**
