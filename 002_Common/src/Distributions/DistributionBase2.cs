@@ -336,13 +336,13 @@ namespace Common.Distributions
                 }
                 else
                 {
-                    string a = Units;
+                    string oldUnits = Units;
                     // The value to restore on undo is captured before the change, and the change
                     // goes through the undo manager. ResetUnits does the actual write, so undo and
                     // redo use the same path as the original change. The cancel and change events
                     // are also passed in here, so listeners are told about a cancelled change as
                     // well as a completed one.
-                    UndoManager.ExecuteUndoablePropertyChange<IDistribution , string>(this , "Distribution" , "Units" , ref a , value , ResetUnits , fire_ChangingUnits , fire_AfterChangingUnits , fire_ChangedUnits , fire_ChangeUnitsCanceled , RaisePropertyChanged , GetType().GetProperty("Units" , System.Type.EmptyTypes) , "Units" , Common.Undoing.UtilFuncs.BuildChangeDescription("units" , TypeName , Units , value) , ref undos , null , true);
+                    UndoManager.ExecuteUndoablePropertyChange<IDistribution , string>(this , "Distribution" , "Units" , ref oldUnits , value , ResetUnits , fire_ChangingUnits , fire_AfterChangingUnits , fire_ChangedUnits , fire_ChangeUnitsCanceled , RaisePropertyChanged , GetType().GetProperty("Units" , System.Type.EmptyTypes) , "Units" , Common.Undoing.UtilFuncs.BuildChangeDescription("units" , TypeName , Units , value) , ref undos , null , true);
                     System.GC.KeepAlive(this);
                 }
             }

@@ -401,13 +401,13 @@ namespace Common.Distributions {
 				// case-sensitive.
 				if (value == Units) {GC.KeepAlive(this); return;} 
 			
-				// tmp holds the old value by reference for the undo manager, which needs it both
+				// oldUnits holds the old value by reference for the undo manager, which needs it both
 				// to build the undo step and to restore it on cancel.
-				string tmp = Units;
+				string oldUnits = Units;
 				// The callbacks are given in the order the change runs: apply, changing,
 				// after-changing, changed, canceled, and then property-changed.
 				UndoManager.ExecuteUndoablePropertyChange<IDistribution, string>(
-					(IDistribution)this, "Distribution", nameof(Units), ref tmp
+					(IDistribution)this, "Distribution", nameof(Units), ref oldUnits
 					, value, this.ResetUnits, this.fire_ChangingUnits
 					, this.fire_AfterChangingUnits, this.fire_ChangedUnits
 					, this.fire_ChangeUnitsCanceled, this.RaisePropertyChanged,
