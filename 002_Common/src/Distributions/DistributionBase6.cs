@@ -407,7 +407,7 @@ namespace Common.Distributions {
 				// The callbacks are given in the order the change runs: apply, changing,
 				// after-changing, changed, canceled, and then property-changed.
 				UndoManager.ExecuteUndoablePropertyChange<IDistribution, string>(
-					(IDistribution)this, "Distribution", nameof(Units), ref oldUnits
+					this, "Distribution", nameof(Units), ref oldUnits
 					, value, this.ResetUnits, this.fire_ChangingUnits
 					, this.fire_AfterChangingUnits, this.fire_ChangedUnits
 					, this.fire_ChangeUnitsCanceled, this.RaisePropertyChanged,
