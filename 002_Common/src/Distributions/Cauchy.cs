@@ -53,7 +53,7 @@ namespace Common.Distributions
 		/// shown starts it as null.
 		/// </summary>
 		[NonSerialized]
-		private unsafe NativeRandomEngine* _rngDist;
+		private unsafe boost.random.cauchy_distribution* _rngDist;
 
 		public event EventHandler<Cauchy, ModifyingValueEventArgs<double>> ChangingLocation
 		{
@@ -261,8 +261,7 @@ namespace Common.Distributions
 
 		public override IDistribution Clone()
 		{
-			IDistribution ret = new Cauchy(this);
-			return ret;
+			return new Cauchy(this);
 		}
 
 		public override string TypeName
@@ -438,16 +437,16 @@ namespace Common.Distributions
 		/// parameters. The field is then set to null so no later use or release sees a pointer to
 		/// freed memory.
 		/// </summary>
-		protected override unsafe void Reset(NativeDistribution* impl)
+		protected override unsafe void Reset(boost.math.cauchy_distribution* impl)
 		{
 			base.Reset(impl);
-			Module1.delete((void*)_rngDist, 16UL);
+			Module1.delete(_rngDist, 16UL);
 			_rngDist = null;
 		}
 
 		private unsafe void ReleaseRandomEngine()
 		{
-			Module1.delete((void*)_rngDist, 16UL);
+			Module1.delete(_rngDist, 16UL);
 			GC.KeepAlive(this);
 		}
 

@@ -65,14 +65,14 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangingParameter_event_, value );
+				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( _ChangingParameter_event_, value );
 				// KeepAlive keeps this instance reachable until the delegate chain has been
 				// stored.
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangingParameter_event_, value );
+				_ChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( _ChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -99,12 +99,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_AfterChangingParameter_event_, value );
+				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Combine( _AfterChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_AfterChangingParameter_event_, value );
+				_AfterChangingParameter_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<double>>)System.Delegate.Remove( _AfterChangingParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -128,12 +128,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangedParameter_event_, value );
+				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Combine( _ChangedParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangedParameter_event_, value );
+				_ChangedParameter_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<double>>)System.Delegate.Remove( _ChangedParameter_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -157,12 +157,12 @@ namespace Common.Distributions
         {
             add
             {
-                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Combine( (System.Delegate)_ChangeParameterCanceled_event_, value );
+                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Combine( _ChangeParameterCanceled_event_, value );
                 GC.KeepAlive( this );
             }
             remove
             {
-                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Remove( (System.Delegate)_ChangeParameterCanceled_event_, value );
+                _ChangeParameterCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<double>>)System.Delegate.Remove( _ChangeParameterCanceled_event_, value );
                 GC.KeepAlive( this );
             }
         }
@@ -186,12 +186,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangingUnits_event_, value );
+				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( _ChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangingUnits_event_, value );
+				_ChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( _ChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -212,12 +212,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_AfterChangingUnits_event_, value );
+				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Combine( _AfterChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_AfterChangingUnits_event_, value );
+				_AfterChangingUnits_event_ = (EventHandler<IDistribution, ModifyingValueEventArgs<String>>)System.Delegate.Remove( _AfterChangingUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -241,12 +241,12 @@ namespace Common.Distributions
 		{
 			add
 			{
-				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangedUnits_event_, value );
+				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Combine( _ChangedUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 			remove
 			{
-				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangedUnits_event_, value );
+				_ChangedUnits_event_ = (EventHandler<IDistribution, ModifiedValueWithUndoEventArgs<String>>)System.Delegate.Remove( _ChangedUnits_event_, value );
 				GC.KeepAlive( this );
 			}
 		}
@@ -270,12 +270,12 @@ namespace Common.Distributions
         {
             add
             {
-                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Combine( (System.Delegate)_ChangeUnitsCanceled_event_, value );
+                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Combine( _ChangeUnitsCanceled_event_, value );
                 GC.KeepAlive( this );
             }
             remove
             {
-                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Remove( (System.Delegate)_ChangeUnitsCanceled_event_, value );
+                _ChangeUnitsCanceled_event_ = (EventHandler<IDistribution, ModifyValueCanceledEventArgs<String>>)System.Delegate.Remove( _ChangeUnitsCanceled_event_, value );
                 GC.KeepAlive( this );
             }
         }
@@ -307,8 +307,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior res = _currBehavior;
-                return res;
+                return _currBehavior;
             }
             set
             {
@@ -322,27 +321,21 @@ namespace Common.Distributions
         {
             // By default the display range is the full support. Distributions with an unbounded
             // support should override this.
-            Pair<Double,Double> res = Support( );
-            return res;
+            return Support( );
         }
         //
         public virtual IReadOnlyList< Pair<Double,Double> > CriticalPoints( )
         {
             // By default there are no critical points. The shared empty list is returned and must
             // not be modified, because every instance gets the same list.
-            IReadOnlyList< Pair<Double,Double> > res = DistributionBase.EMPTY_CRIT_PTS;
-            return res;
+            return DistributionBase.EMPTY_CRIT_PTS;
         }
         //
         public virtual Log CheckDistribution( )
         {
             // This overload starts a fresh log, so only the problems found in this check are
             // reported.
-            Log res;
-            //
-            res = CheckDistribution( new Log( ) );
-            //
-            return res;
+            return CheckDistribution( new Log( ) );
         }
         //
         private String _units;
@@ -350,8 +343,7 @@ namespace Common.Distributions
         {
             get 
             {
-                String res = _units;
-                return res;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -411,8 +403,7 @@ namespace Common.Distributions
             get
             {
                 // By default distributions are continuous, and discrete ones override this.
-                Boolean res = false;
-                return res;
+                return false;
             }
         }
 		//
@@ -426,8 +417,7 @@ namespace Common.Distributions
 		//
         public override String ToString()
         {
-            String res = TypeName;
-            return res;
+            return TypeName;
         }
 
         // Since only the most-derived class must implement ISerializable, I am probably doing this wrong but
@@ -438,8 +428,7 @@ namespace Common.Distributions
         {
 		    get
             {
-                Common.DataManagement.UndoManager res = _undoManager;
-                return res;
+                return _undoManager;
             }
 		    set
             {
@@ -454,39 +443,36 @@ namespace Common.Distributions
             // The old native implementation is deleted before the new pointer is stored, so this
             // object owns exactly one implementation at a time. Passing the pointer that is
             // already held would delete it and then keep the deleted pointer.
-            Module1.delete( (void*) _boostImpl, 8ul );
+            Module1.delete( _boostImpl, 8ul );
 
             // From here on this object owns the given implementation, and the next Reset deletes
             // it.
             _boostImpl = impl;
         }
         //
-        protected unsafe Double NextVariate( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen )
+        protected unsafe Double NextVariate( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
             // A location of 0.0 leaves the drawn value unshifted.
-            Double res = NextVariate( rng, gen, 0.0 );
-            return res;
+            return NextVariate( rng, gen, 0.0 );
         }
         //
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen )
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen )
         {
-            IRandomNumberGenerator res = CreateVariateGenerator( rng, gen, 0.0 );
-            return res;
+            return CreateVariateGenerator( rng, gen, 0.0 );
         }
         //
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.RandomEngineImpl*rng, IRandomNumberGenerator gen, Double location )
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator( boost.random.bernoulli_distribution*rng, IRandomNumberGenerator gen, Double location )
         {
             // The generator keeps the engine pointer and the caller's generator. Callers should
             // dispose it so its native generator is released.
-            IRandomNumberGenerator res = new BoostVariateGenerator( rng, gen, location );
-            return res;
+            return new BoostVariateGenerator( rng, gen, location );
         }
 
         
         // Helper class for allowing Boost distributions to handle RNGs generally.
         private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.VariateGeneratorImpl*_bvg;
+            private unsafe boost.random.bernoulli_generator*_bvg;
 
 			private Double _location;
             //
@@ -494,15 +480,13 @@ namespace Common.Distributions
             {
                 // The generator's result becomes 1 or 0 and is then shifted by _location. For
                 // example, with location 2.5 a true result gives 3.5 and a false result gives 2.5.
-                Double res = (Module1.InvokeVariateGenerator( _bvg ) ? 1 : 0) + _location;
-                return res;
+                return (Module1.InvokeVariateGenerator( _bvg ) ? 1 : 0) + _location;
             }
             //
             [System.Runtime.CompilerServices.SpecialName]
             public virtual Double  op_FunctionCall( )
             {
-                Double res = Next( );
-                return res;
+                return Next( );
             }
             //
             public Double Min
@@ -527,18 +511,12 @@ namespace Common.Distributions
             // Dispose pattern
             private unsafe void ReleaseGenerator( )
             {
-                 boost.random.VariateGeneratorImpl*generator = _bvg;
-                 void* deleted;
                 // A null generator is skipped, so releasing a generator that was never created
                 // does nothing.
-                if ( generator!=null)
+                if ( _bvg!=null)
                 {
-                    deleted = Module1.DeleteRandomEngine( generator, 1u );
+                    Module1.DeleteBernoulliGenerator( _bvg, 1u );
                     _bvg = null;
-                }
-                else
-                {
-                    deleted = null;
                 }
 
                 GC.KeepAlive( this );  // because finializer/destructor might use a class member and cause a benign AccessViolationException

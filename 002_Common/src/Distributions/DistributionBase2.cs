@@ -52,7 +52,7 @@ namespace Common.Distributions
         /// release it. It is not serialized, so a deserialized instance starts with null.
         /// </summary>
         [NonSerialized]
-        private unsafe boost.math.dm* _boostImpl;
+        private unsafe boost.math.binomial_distribution* _boostImpl;
     
         [NonSerialized]
         private UndoManager _undoManager;
@@ -283,8 +283,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior a = _currBehavior;
-                return a;
+                return _currBehavior;
             }
             set
             {
@@ -303,29 +302,25 @@ namespace Common.Distributions
         {
             // By default the display range is the whole support. Distributions with unbounded
             // support should override this.
-            Pair<double , double> a = Support();
-            return a;
+            return Support();
         }
             
         public virtual IReadOnlyList<Pair<double , double>> CriticalPoints()
         {
-            IReadOnlyList<Pair<double , double>> a = EMPTY_CRIT_PTS;
-            return a;
+            return EMPTY_CRIT_PTS;
         }
         
         public virtual Log CheckDistribution()
         {
             // A fresh log is started for each check, so results never build up across calls.
-            Log a = CheckDistribution((new Log()));
-            return a;
+            return CheckDistribution((new Log()));
         }
             
         public virtual string Units
         {
             get
             {
-                string a = _units;
-                return a;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -341,13 +336,13 @@ namespace Common.Distributions
                 }
                 else
                 {
-                    string a = Units;
+                    string oldUnits = Units;
                     // The value to restore on undo is captured before the change, and the change
                     // goes through the undo manager. ResetUnits does the actual write, so undo and
                     // redo use the same path as the original change. The cancel and change events
                     // are also passed in here, so listeners are told about a cancelled change as
                     // well as a completed one.
-                    UndoManager.ExecuteUndoablePropertyChange<IDistribution , string>(this , "Distribution" , "Units" , ref a , value , ResetUnits , fire_ChangingUnits , fire_AfterChangingUnits , fire_ChangedUnits , fire_ChangeUnitsCanceled , RaisePropertyChanged , GetType().GetProperty("Units" , System.Type.EmptyTypes) , "Units" , Common.Undoing.UtilFuncs.BuildChangeDescription("units" , TypeName , Units , value) , ref undos , null , true);
+                    UndoManager.ExecuteUndoablePropertyChange<IDistribution , string>(this , "Distribution" , "Units" , ref oldUnits , value , ResetUnits , fire_ChangingUnits , fire_AfterChangingUnits , fire_ChangedUnits , fire_ChangeUnitsCanceled , RaisePropertyChanged , GetType().GetProperty("Units" , System.Type.EmptyTypes) , "Units" , Common.Undoing.UtilFuncs.BuildChangeDescription("units" , TypeName , Units , value) , ref undos , null , true);
                     System.GC.KeepAlive(this);
                 }
             }
@@ -363,8 +358,7 @@ namespace Common.Distributions
             get
             {
                 // By default a distribution is continuous, and discrete types override this.
-                bool a = false;
-                return a;
+                return false;
             }
         }
         [JsonIgnore]
@@ -383,8 +377,7 @@ namespace Common.Distributions
         public override string ToString()
         {
             // The short type name doubles as the text representation.
-            string a = TypeName;
-            return a;
+            return TypeName;
         }
             
         public abstract string TypeName
@@ -405,8 +398,7 @@ namespace Common.Distributions
         {
             get
             {
-                UndoManager a = _undoManager;
-                return a;
+                return _undoManager;
             }
             set
             {
@@ -414,12 +406,12 @@ namespace Common.Distributions
             }
         }
         
-        protected virtual unsafe void Reset(boost.math.dm* impl)
+        protected virtual unsafe void Reset(boost.math.binomial_distribution* impl)
         {
             // The previous native implementation is deleted before the new pointer is stored, so
             // this object owns exactly one implementation at a time. Passing the pointer already
             // held would delete it and then keep the deleted pointer.
-            Module1.delete((void*)_boostImpl , 16ul);
+            Module1.delete(_boostImpl , 16ul);
             _boostImpl = impl;
         }
             
@@ -428,7 +420,7 @@ namespace Common.Distributions
             _units = u;
         }
             
-        protected unsafe DistributionBase2(boost.math.dm* impl)
+        protected unsafe DistributionBase2(boost.math.binomial_distribution* impl)
         {
             _boostImpl = impl;
             // Every instance starts with its own undo manager and with errors set to throw. The
@@ -443,21 +435,19 @@ namespace Common.Distributions
         protected abstract void VerifyUsable();
         private partial class LocatedVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.dp* _bvg;
+            private unsafe boost.random.binomial_generator* _bvg;
             private double _location;
             public unsafe double Next()
             {
                 // Every draw is the native sample plus a fixed location, so a location of 2.5
                 // turns a native draw of 1.0 into 3.5. A location of zero returns the native
                 // sample unchanged.
-                double a = (Module1.SampleVariate(_bvg) + _location);
-                return a;
+                return (Module1.SampleVariate(_bvg) + _location);
             }
             [System.Runtime.CompilerServices.SpecialName]
             public virtual double op_FunctionCall()
             {
-                double a = Next();
-                return a;
+                return Next();
             }
     
             public double Min
@@ -478,20 +468,14 @@ namespace Common.Distributions
             }
             private unsafe void ReleaseGenerator()
             {
-                boost.random.dp* d0 = _bvg;
-                void* a;
                 // A null generator state is skipped, so releasing is harmless when no native state
                 // was ever attached.
-                if ( d0 != null )
+                if ( _bvg != null )
                 {
                     // The generator state is handed to the native delete, and _bvg is cleared
                     // afterwards.
-                    a = (Module1.DeleteDistributionState(d0 , 1u));
+                    Module1.DeleteBinomialGenerator(_bvg , 1u);
                     _bvg = null;
-                }
-                else
-                {
-                    a = null;
                 }
                 System.GC.KeepAlive(this);
             }
@@ -512,26 +496,23 @@ namespace Common.Distributions
             }
         }
         
-        protected unsafe double SampleBoost(boost.random.dn* rng , IRandomNumberGenerator gen)
+        protected unsafe double SampleBoost(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // Sampling without a location is the same as sampling with a location of 0.0.
-            double a = SampleBoost(rng , gen , 0.0d);
-            return a;
+            return SampleBoost(rng , gen , 0.0d);
         }
             
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.dn* rng , IRandomNumberGenerator gen)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen)
         {
             // A generator created without a location shifts its draws by 0.0.
-            IRandomNumberGenerator a = CreateVariateGenerator(rng , gen , 0.0d);
-            return a;
+            return CreateVariateGenerator(rng , gen , 0.0d);
         }
             
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.dn* rng , IRandomNumberGenerator gen , double location)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.binomial_distribution* rng , IRandomNumberGenerator gen , double location)
         {
             // The returned generator is disposable and owns native state, so callers should
             // dispose it when they are done drawing.
-            IRandomNumberGenerator a = (new DistributionBase2.LocatedVariateGenerator(rng , gen , location));
-            return a;
+            return (new DistributionBase2.LocatedVariateGenerator(rng , gen , location));
         }
             
         protected unsafe DistributionBase2(SerializationInfo info , System.ValueType context)

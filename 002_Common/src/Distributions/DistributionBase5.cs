@@ -37,7 +37,7 @@ namespace Common.Distributions
 
 
         [NonSerialized]
-        private unsafe global::boost.math.io* _boostImpl;
+        private unsafe global::boost.math.gamma_distribution* _boostImpl;
 
 
         /// <summary>
@@ -352,8 +352,7 @@ namespace Common.Distributions
         {
             get
             {
-                IDistribution.ErrorBehavior a = _currBehavior;
-                return a;
+                return _currBehavior;
             }
             set
             {
@@ -367,8 +366,7 @@ namespace Common.Distributions
         /// </summary>
         public virtual Pair<double, double> PreferredDisplayRange()
         {
-            Pair<double, double> a = Support();
-            return a;
+            return Support();
         }
 
         /// <summary>
@@ -380,22 +378,19 @@ namespace Common.Distributions
 
         public virtual IReadOnlyList<Pair<double, double>> CriticalPoints()
         {
-            IReadOnlyList<Pair<double, double>> a = EMPTY_CRIT_PTS;
-            return a;
+            return EMPTY_CRIT_PTS;
         }
 
         public virtual Log CheckDistribution()
         {
-            Log a = CheckDistribution(new Log());
-            return a;
+            return CheckDistribution(new Log());
         }
 
         public virtual string Units
         {
             get
             {
-                string a = _units;
-                return a;
+                return _units;
             }
             set { this[new UndoPack("")] = value; }
         }
@@ -431,8 +426,7 @@ namespace Common.Distributions
             [return: MarshalAs(UnmanagedType.U1)]
             get
             {
-                bool a = false;
-                return a;
+                return false;
             }
         }
 
@@ -445,8 +439,7 @@ namespace Common.Distributions
 
         public override string ToString()
         {
-            string a = TypeName;
-            return a;
+            return TypeName;
         }
 
         [JsonIgnore]
@@ -454,8 +447,7 @@ namespace Common.Distributions
         {
             get
             {
-                UndoManager a = _undoManager;
-                return a;
+                return _undoManager;
             }
             set
             {
@@ -468,7 +460,7 @@ namespace Common.Distributions
         /// pointer already held would free it and then keep it, so callers must pass a different
         /// object or null.
         /// </summary>
-        protected virtual unsafe void Reset(boost.math.io* impl)
+        protected virtual unsafe void Reset(boost.math.gamma_distribution* impl)
         {
             // The native object is released here with a size of 16 bytes; any replacement handed
             // to Reset must have been allocated to match that release.
@@ -481,14 +473,12 @@ namespace Common.Distributions
         /// </summary>
         protected unsafe double NextGammaVariate(gamma_rng* rng, IRandomNumberGenerator gen)
         {
-            double a = NextGammaVariate(rng, gen, 0.0);
-            return a;
+            return NextGammaVariate(rng, gen, 0.0);
         }
 
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(gamma_rng* rng, IRandomNumberGenerator gen)
         {
-            IRandomNumberGenerator a = CreateVariateGenerator(rng, gen, 0.0);
-            return a;
+            return CreateVariateGenerator(rng, gen, 0.0);
         }
 
         /// <summary>
@@ -498,8 +488,7 @@ namespace Common.Distributions
         /// </summary>
         protected unsafe IRandomNumberGenerator CreateVariateGenerator(gamma_rng* rng, IRandomNumberGenerator gen, double location)
         {
-            IRandomNumberGenerator a = new BoostVariateGenerator(rng, gen, location);
-            return a;
+            return new BoostVariateGenerator(rng, gen, location);
         }
 
         protected void ResetUnits(string u)
@@ -524,7 +513,7 @@ namespace Common.Distributions
         /// <summary>
         /// Takes ownership of impl. It is released later by Reset or when the instance is disposed.
         /// </summary>
-        protected unsafe DistributionBase5(boost.math.io* impl)
+        protected unsafe DistributionBase5(boost.math.gamma_distribution* impl)
         {
             _boostImpl = impl;
             //The undo manager isn't part of the state that needs to be serialized.
@@ -532,12 +521,12 @@ namespace Common.Distributions
             _currBehavior = IDistribution.ErrorBehavior.Throw;
         }
 
-        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+        protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
         {
 
                 // Native memory is released only on an explicit Dispose. No finalizer is declared
                 // here, so an instance that is never disposed keeps its native object alive.
-                if (A_0)
+                if (disposing)
                 {
                     DestroyImpl();
                 }
@@ -555,22 +544,20 @@ namespace Common.Distributions
 
         private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            private unsafe boost.random.ip* _generator;
+            private unsafe boost.random.gamma_generator* _generator;
             private double _location;
 
             public unsafe double Next()
             {
                 // The location is added after sampling, so it shifts the whole distribution
                 // without changing its shape.
-                double a = global::Module1.SampleVariate(_generator) + _location;
-                return a;
+                return global::Module1.SampleVariate(_generator) + _location;
             }
 
             [SpecialName]
             public virtual double op_FunctionCall()
             {
-                double a = Next();
-                return a;
+                return Next();
             }
 
             public double Min
@@ -593,26 +580,20 @@ namespace Common.Distributions
 
             private unsafe void DestroyGenerator()
             {
-                boost.random.ip* a = _generator;
-                void* b;
                 // A null generator is skipped, so disposing an instance that has no native state
                 // does not fail.
-                if (a != null)
+                if (_generator != null)
                 {
-                    b = global::Module1.DeleteNormalState(a, 1u);
+                    global::Module1.DeleteGammaGenerator(_generator, 1u);
                     _generator = null;
-                }
-                else
-                {
-                    b = null;
                 }
                 GC.KeepAlive(this);
             }
 
-            protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+            protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
             {
 
-                    if (A_0)
+                    if (disposing)
                     {
                         DestroyGenerator();
                     }

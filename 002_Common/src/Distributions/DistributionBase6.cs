@@ -18,7 +18,7 @@ namespace Common.Distributions {
 		/// The wrapped native distribution implementation.
 		/// </summary>
 		[NonSerialized()]
-		private unsafe boost.math.kb* _boostImpl;
+		private unsafe boost.math.normal_distribution* _boostImpl;
 		/// <summary>
 		/// The undo manager through which changes to this distribution are made undoable.
 		/// </summary>
@@ -63,7 +63,7 @@ namespace Common.Distributions {
 		/// </summary>
 		/// <param name="impl">The C++ implementation to be wrapped (subsequently, when the distribution is
 		/// disposed the original C++ entity should also be destroyed).</param>
-		protected unsafe DistributionBase6(boost.math.kb* impl) {
+		protected unsafe DistributionBase6(boost.math.normal_distribution* impl) {
 			// This instance takes ownership of impl: Reset deletes the old pointer when a new one
 			// is supplied, and disposal goes through DestroyImpl, so the caller must not free impl
 			// itself.
@@ -203,7 +203,7 @@ namespace Common.Distributions {
 		/// Replaces the wrapped native implementation, deleting the previous one.
 		/// </summary>
 		/// <param name="impl">The new implementation to be wrapped.</param>
-		protected virtual unsafe void Reset(boost.math.kb* impl) {
+		protected virtual unsafe void Reset(boost.math.normal_distribution* impl) {
 			// The old implementation is deleted before the new pointer is stored. Passing the
 			// pointer that is already held would delete it and then keep the freed pointer, and
 			// callers must drop any copies of the old pointer.
@@ -222,11 +222,10 @@ namespace Common.Distributions {
 		/// the provided instance.</param>
 		/// <returns>A random number generator instance that may be used to generate (pseudo) random variates from
 		/// any boost distribution via the normal Misc-Dist framework.</returns>
-		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.jz* rng, Common.Random.IRandomNumberGenerator gen) { 
+		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen) { 
 			// A location of 0.0 leaves the variates unchanged, so this overload returns the raw
 			// output of the wrapped generator.
-			Common.Random.IRandomNumberGenerator retVal = CreateVariateGenerator(rng, gen, 0.0); 
-			return retVal;
+			return CreateVariateGenerator(rng, gen, 0.0);
 		}
 
 		/// <summary>
@@ -237,11 +236,10 @@ namespace Common.Distributions {
 		/// <param name="gen">The random number generator being used in the normal Misc-Dist framework.</param>
 		/// <param name="location">The displacement added to each variate.</param>
 		/// <returns>A random number generator instance producing the displaced variates.</returns>
-		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.jz* rng, Common.Random.IRandomNumberGenerator gen, double location) { 
+		protected unsafe Common.Random.IRandomNumberGenerator CreateVariateGenerator(boost.random.normal_distribution* rng, Common.Random.IRandomNumberGenerator gen, double location) { 
 			// The returned generator owns its native state and frees it on Dispose, so callers
 			// should dispose it once they have finished drawing variates.
-			Common.Random.IRandomNumberGenerator retVal = new ShiftedVariateGenerator(rng, gen, location); 
-			return retVal;
+			return new ShiftedVariateGenerator(rng, gen, location);
 		}
 
 		/// <summary>
@@ -254,7 +252,7 @@ namespace Common.Distributions {
 			/// The native variate-generator state, freed by ReleaseGenerator when the wrapper is
 			/// disposed.
 			/// </summary>
-			private unsafe boost.random.kg* _bvg;
+			private unsafe boost.random.normal_generator* _bvg;
 			private double _location;
 			/// <summary>
 			/// Gets the next double value from the boost random number generator.
@@ -264,8 +262,7 @@ namespace Common.Distributions {
 			public unsafe double Next() { 
 				// The shift is added after drawing. For example, a raw variate of 1.25 with a
 				// location of 3.0 returns 4.25.
-				double retVal = (Module1.NextVariate(this._bvg) + this._location); 
-				return retVal;
+				return (Module1.NextVariate(this._bvg) + this._location);
 			}
 			/// <summary>
 			/// Gets the next double value from the boost random number generator.
@@ -275,8 +272,7 @@ namespace Common.Distributions {
 			public virtual double op_FunctionCall() { 
 				// The function-call form draws from the same sequence as Next, so mixing the two
 				// calls does not restart or skip the stream.
-				double retVal = Next(); 
-				return retVal;
+				return Next();
 			}
 			/// <summary>
 			/// Not implemented for this kind of random number generator...
@@ -293,7 +289,7 @@ namespace Common.Distributions {
 				// The null check skips the delete when there is no native state. The pointer is
 				// cleared afterwards, so a second Dispose does not delete it again.
 				if (this._bvg != null) {
-					Module1.DeleteGammaState(this._bvg, 1u);
+					Module1.DeleteNormalGenerator(this._bvg, 1u);
 					this._bvg = null;
 				}
 				System.GC.KeepAlive(this);
@@ -302,11 +298,11 @@ namespace Common.Distributions {
 			/// Cleans up the wrapped implementation.
 			/// The <see cref="IDisposable"/> pattern.
 			/// </summary>
-			/// <param name="A_0">Indicates whether a deterministic or non-deterministic disposing is requested; true means deterministic.</param>
-			protected virtual void Dispose([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool A_0) { 
+			/// <param name="disposing">Indicates whether a deterministic or non-deterministic disposing is requested; true means deterministic.</param>
+			protected virtual void Dispose([System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)] bool disposing) { 
 				// Native state is released only on explicit disposal. With no finalizer shown, a
 				// wrapper that is never disposed does not free its generator.
-				if (A_0)
+				if (disposing)
 					 ReleaseGenerator();
 			}
 			
@@ -343,8 +339,7 @@ namespace Common.Distributions {
 		public virtual Util.Pair<double,double> PreferredDisplayRange() {
 			// By default the display range is the full support, so derived types with unbounded
 			// support should override this to give a finite range for displays.
-			Util.Pair<double,double> retval = Support();
-			return retval;
+			return Support();
 		}
 
 		#endregion
@@ -359,8 +354,7 @@ namespace Common.Distributions {
 		public virtual IReadOnlyList<Util.Pair<double, double>> CriticalPoints() {
 			// Every instance that does not override this method returns the same shared list, so
 			// callers must never change it.
-			IReadOnlyList<Util.Pair<double, double>> retval = EMPTY_CRIT_PTS;
-			return retval;
+			return EMPTY_CRIT_PTS;
 		}
 		/// <summary>
 		/// This static list is shared by all distribution types; adding to it would give every
@@ -378,8 +372,7 @@ namespace Common.Distributions {
 		public virtual Logging.Log CheckDistribution() {
 			// This convenience overload always starts from a new log, so earlier log entries are
 			// never carried over.
-			Logging.Log retVal = CheckDistribution(new Logging.Log());
-			return retVal;
+			return CheckDistribution(new Logging.Log());
 		}
 		/// <summary>
 		/// Gets the units for this distribution - just a bit of text conveyed by the distribution that
@@ -408,13 +401,13 @@ namespace Common.Distributions {
 				// case-sensitive.
 				if (value == Units) {GC.KeepAlive(this); return;} 
 			
-				// tmp holds the old value by reference for the undo manager, which needs it both
+				// oldUnits holds the old value by reference for the undo manager, which needs it both
 				// to build the undo step and to restore it on cancel.
-				string tmp = Units;
+				string oldUnits = Units;
 				// The callbacks are given in the order the change runs: apply, changing,
 				// after-changing, changed, canceled, and then property-changed.
 				UndoManager.ExecuteUndoablePropertyChange<IDistribution, string>(
-					(IDistribution)this, "Distribution", nameof(Units), ref tmp
+					this, "Distribution", nameof(Units), ref oldUnits
 					, value, this.ResetUnits, this.fire_ChangingUnits
 					, this.fire_AfterChangingUnits, this.fire_ChangedUnits
 					, this.fire_ChangeUnitsCanceled, this.RaisePropertyChanged,
@@ -448,8 +441,7 @@ namespace Common.Distributions {
 		public override string ToString() {
 			// ToString returns TypeName alone, so two instances with different parameters produce
 			// the same text; use ToDetailString to tell them apart.
-			string retVal = this.TypeName;
-			return retVal;
+			return this.TypeName;
 		}
 		#endregion
 		#endregion

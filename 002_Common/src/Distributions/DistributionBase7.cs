@@ -211,47 +211,47 @@ namespace Common.Distributions
         }
 
         [NonSerialized]
-        private unsafe boost.math.NativeDistribution2* _boostImpl = null;
+        private unsafe boost.math.triangular_distribution* _boostImpl = null;
 
-        protected virtual unsafe void Reset(boost.math.NativeDistribution2* impl)
+        protected virtual unsafe void Reset(boost.math.triangular_distribution* impl)
         {
             // Frees the native distribution owned so far before taking ownership of the new
             // pointer; skipping this would leak the old one. Callers must not delete the pointer
             // they pass in, since this object now owns it.
-            Module1.delete((void*)_boostImpl, 24ul);
+            Module1.delete(_boostImpl, 24ul);
             // The instance owns this pointer from here on; a null pointer clears the distribution.
             _boostImpl = impl;
         }
 
         public abstract IRandomNumberGenerator VariateGenerator(IRandomNumberGenerator gen);
 
-        protected unsafe double NextVariate(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen)
+        protected unsafe double NextVariate(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen)
         {
             // Passes a location of 0, so the variate is not shifted.
             return NextVariate(rng, gen, 0);
         }
 
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen)
         {
             return CreateVariateGenerator(rng, gen, 0);
         }
 
-        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.RandomGenerator* rng, IRandomNumberGenerator gen, double location)
+        protected unsafe IRandomNumberGenerator CreateVariateGenerator(boost.random.triangle_distribution* rng, IRandomNumberGenerator gen, double location)
         {
             // The location is added to every variate this generator produces.
-            return new VariateGenerator2(rng, gen, location);
+            return new BoostVariateGenerator(rng, gen, location);
         }
 
-        private partial class VariateGenerator2 : IRandomNumberGenerator, IDisposable
+        private partial class BoostVariateGenerator : IRandomNumberGenerator, IDisposable
         {
-            unsafe boost.random.variate_generator_distribution_base* _bvg;
+            unsafe boost.random.triangle_generator* _bvg;
             double _location;
 
             public unsafe double Next()
             {
                 // The native variate is shifted by the location; with a sample of 1.5 and a
                 // location of 2, Next returns 3.5.
-                return Module1.rand(_bvg) + _location;
+                return Module1.NextVariate(_bvg) + _location;
             }
 
             [System.Runtime.CompilerServices.SpecialName]
@@ -275,7 +275,7 @@ namespace Common.Distributions
             {
                 if (_bvg != null)
                 {
-                    Module1.DeleteUniformState(_bvg, 1u);
+                    Module1.DeleteTriangularGenerator(_bvg, 1u);
                     _bvg = null;
                 }
             }
@@ -321,7 +321,7 @@ namespace Common.Distributions
             _currBehavior = IDistribution.ErrorBehavior.Throw;
         }
 
-        protected unsafe DistributionBase7(boost.math.NativeDistribution2* impl)
+        protected unsafe DistributionBase7(boost.math.triangular_distribution* impl)
         {
             // This instance takes ownership of impl and frees it in Reset when it is replaced.
             _boostImpl = impl;

@@ -296,8 +296,7 @@ namespace Common.Distributions
       {
          // The copy constructor registers its own internal handlers but does not copy subscribers
          // of this instance's events.
-         IDistribution retval = new Uniform(this);
-         return retval;
+         return new Uniform(this);
       }
 
 
@@ -308,8 +307,7 @@ namespace Common.Distributions
 
       public override string TypeName {
          get{
-            string retval = GetTypeName<Uniform>(this, "Name");
-            return retval; 
+            return GetTypeName<Uniform>(this, "Name"); 
          }
       }
 
@@ -445,7 +443,7 @@ namespace Common.Distributions
 
    // The bounds are compared exactly as doubles, so two distributions whose bounds differ only by
    // rounding are unequal, and a NaN bound makes an instance unequal even to itself.
-   bool retval = Lower == other.Lower && Upper == other.Upper ? true : false;
+   bool retval = Lower == other.Lower && Upper == other.Upper;
    GC.KeepAlive(this);
    return retval;
 }
@@ -462,11 +460,10 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public override bool Equals(IDistribution other) {
-         Uniform temp = null; temp = other as Uniform;
+         Uniform temp = other as Uniform;
 
          // A non-Uniform argument, or null, gives false rather than an exception.
-         bool retval = (temp != null) && Equals(temp) ? true : false;
-         return retval;
+         return (temp != null) && Equals(temp);
       }
 
 /**
@@ -480,10 +477,9 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public override bool Equals(object other) {
-         Uniform temp = null; temp = other as Uniform;
+         Uniform temp = other as Uniform;
 
-         bool retval = (temp != null) && Equals(temp) ? true : false;
-         return retval;
+         return (temp != null) && Equals(temp);
       }
 
 /**
@@ -501,8 +497,7 @@ namespace Common.Distributions
       public static bool operator == (Uniform lhs, Uniform rhs) {
          // A null left side is equal only to a null right side; otherwise Equals(Uniform) handles
          // a null right side and returns false.
-         bool retval = ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : lhs.Equals(rhs);
-         return retval;
+         return ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : lhs.Equals(rhs);
       }
 
 /**
@@ -518,8 +513,7 @@ namespace Common.Distributions
 
       [return:MarshalAs(UnmanagedType.U1)]
       public static bool operator != (Uniform lhs, Uniform rhs) {
-         bool retval = !(lhs == rhs) ? true : false;
-         return retval;
+         return !(lhs == rhs);
       }
 
 /**
@@ -572,7 +566,7 @@ namespace Common.Distributions
          // This will reset all of the cached implementations when a parameter
          // of the distribution changes.
 
-         Module1.delete((void*)_rngDist, 16UL);
+         Module1.delete(_rngDist, 16UL);
          // Nulling the pointer after the delete keeps a later Reset or Dispose from referring to
          // the freed sampler.
          _rngDist = null;
@@ -714,7 +708,7 @@ namespace Common.Distributions
       public Uniform() : this(DEFAULT_LOWER, DEFAULT_UPPER) {
       }
       private unsafe void ReleaseRngDistribution() {
-         Module1.delete((void*)_rngDist, 16UL);
+         Module1.delete(_rngDist, 16UL);
 
          GC.KeepAlive(this);
          return;
