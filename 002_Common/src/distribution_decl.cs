@@ -397,6 +397,7 @@ namespace Common
                     {
                         {
                             global::Module1.delete(_rngDist, 8ul);
+                            _rngDist = null;
                             global::System.GC.KeepAlive(this);
                         }
                     }

@@ -442,6 +442,7 @@ namespace Common.Distributions
 		private void FreeRandomDistribution()
 		{
 			Module1.delete(_rngDist, 96ul);
+			_rngDist = null;
 		}
 
 		[global::System.Runtime.ExceptionServices.HandleProcessCorruptedStateExceptions]

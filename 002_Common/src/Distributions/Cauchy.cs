@@ -447,6 +447,7 @@ namespace Common.Distributions
 		private unsafe void ReleaseRandomEngine()
 		{
 			Module1.delete(_rngDist, 16UL);
+			_rngDist = null;
 			GC.KeepAlive(this);
 		}
 

@@ -658,9 +658,9 @@ namespace Common.Distributions
 
         void delete_rngs()
         {
-            // The pointer is not nulled here, so this must run only once, from Dispose(true);
-            // calling it again would free the same block a second time.
+            // The pointer is nulled, so a second Dispose does not free the same block again.
             Module1.delete(_rngDist, 40UL);
+            _rngDist = null;
             GC.KeepAlive(this);
         }
 

@@ -501,6 +501,7 @@ namespace Common.Distributions
 
         private unsafe void ReleaseRandomGenerator() {
             Module1.@delete(this._rngDist, 64ul);
+            this._rngDist = null;
             GC.KeepAlive((this));
         }
 

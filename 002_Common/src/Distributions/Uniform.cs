@@ -709,6 +709,7 @@ namespace Common.Distributions
       }
       private unsafe void ReleaseRngDistribution() {
          Module1.delete(_rngDist, 16UL);
+         _rngDist = null;
 
          GC.KeepAlive(this);
          return;
