@@ -68,11 +68,15 @@ namespace Tests.CS
         }
 
         [Fact]
-        public void AVariateGeneratorCanBeDisposedTwice()
+        public void AVariateGeneratorAndADistributionCanBeDisposedTwice()
         {
             var g = (IDisposable)new Normal(10.0, 2.0).VariateGenerator(new MersenneTwister19937(1));
             g.Dispose();
             g.Dispose();
+            var d = new Gamma(2.0, 3.0);
+            d.NextRandom(new MersenneTwister19937(1));
+            d.Dispose();
+            d.Dispose();
         }
     }
 }
