@@ -51,9 +51,12 @@ Public Class DelegateKeyedCollection(Of KeyT, T)
   End Sub
 
   Public Sub New(extractor As UnaryFunction(Of KeyT, T), copy As IEnumerable(Of T), compare As IEqualityComparer(Of KeyT), Optional threshold As Integer = 0)
-    MyBase.New(copy, compare, threshold)
+    MyBase.New(compare, threshold)
     _extractor = extractor
     If _extractor Is Nothing Then Throw New ArgumentException("The extractor supplied to a DelegateKeyedCollection cannot be a null reference")
+    For Each item As T In copy
+      MyBase.Add(item)
+    Next item
   End Sub
 
   Protected Sub New(info As SerializationInfo, context As StreamingContext)
