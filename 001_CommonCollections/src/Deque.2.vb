@@ -232,7 +232,7 @@ Public Class Deque(Of T)
 
   Public Sub PushBack(item As T)
     If (_size >= _guts.Length) Then Grow()
-    _guts(IncrementIndex(Tail)) = item
+    _guts(ToGutIndex(_size)) = item
     _size += 1
   End Sub
 
