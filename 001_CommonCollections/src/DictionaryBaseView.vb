@@ -11,7 +11,7 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
     Private ReadOnly _guts As IReadOnlyDictionary(Of KeyT, TrueT)
     ''' <summary>Wrapper for the values in the dictionary</summary>
     <NonSerialized()> _
-    Private ReadOnly _gutValWrap As CollectionBaseView(Of TrueT, BaseT)
+    Private _gutValWrap As CollectionBaseView(Of TrueT, BaseT)
 #End Region
 #Region "Methods"
 #Region "IReadOnlyDictionary(Of KeyT, BaseT) Implementation"
@@ -61,7 +61,8 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
     ''' <summary>Gets an IReadOnlyCollection that contains the values in this dictionary.</summary>
     Public ReadOnly Property Values() As IReadOnlyCollection(Of BaseT) Implements IReadOnlyDictionary(Of KeyT, BaseT).Values
         Get
-            ' This is the same view instance on every call, built once in the constructor.
+            ' This is the same view instance on every call, built once in the constructor or
+            ' after deserialization.
             Return _gutValWrap
         End Get
     End Property
@@ -140,6 +141,13 @@ Public Class DictionaryBaseView(Of KeyT, TrueT As BaseT, BaseT)
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
         _gutValWrap = New CollectionBaseView(Of TrueT, BaseT)(_guts.Values)
     End Sub
+
+
+    ''' <summary>Rebuilds the values view after deserialization</summary>
+    <OnDeserialized()> _
+    Private Sub _RebuildValuesView(ByVal context As StreamingContext)
+        _gutValWrap = New CollectionBaseView(Of TrueT, BaseT)(_guts.Values)
+    End Sub
 #End Region
 End Class
 
@@ -200,9 +208,8 @@ Friend Class DictionaryBaseViewEnumerator(Of KeyT, TrueT As BaseT, BaseT)
     ''' <summary>Gets the Current Value the Non-Generic Way</summary>
     Private ReadOnly Property IEnumerator_Current() As Object Implements System.Collections.IEnumerator.Current
         Get
-            ' This boxes the inner KeyValuePair(Of KeyT, TrueT). Non-generic callers therefore get
-            ' a different pair type than the generic Current builds.
-            Return _wrapped.Current
+            ' This boxes the same KeyValuePair(Of KeyT, BaseT) that the generic Current builds.
+            Return Me.Current
         End Get
     End Property
 #End Region
@@ -274,9 +281,8 @@ Public Class DictionaryDerivedViewEnumerator(Of KeyT, BaseT, DerivedT As BaseT)
     ''' <summary>Gets the Current Value the Non-Generic Way</summary>
     Private ReadOnly Property IEnumerator_Current() As Object Implements System.Collections.IEnumerator.Current
         Get
-            ' This boxes the inner KeyValuePair(Of KeyT, BaseT), not the DerivedT pair that the
-            ' generic Current builds.
-            Return _wrapped.Current
+            ' This boxes the DerivedT pair that the generic Current builds.
+            Return Me.Current
         End Get
     End Property
 #End Region
