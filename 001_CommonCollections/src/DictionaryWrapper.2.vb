@@ -217,7 +217,7 @@ Public Class DictionaryWrapper(Of KeyT, T)
     If Not TypeOf val Is T Then _
       Throw New ArgumentException("Attempt to add item of invalid " & _
                                   "type to dictionary. """ & _
-                                  val.GetType.Name & """ received, """ & _
+                                  If(val Is Nothing, "Nothing", val.GetType.Name) & """ received, """ & _
                                   GetType(T).Name & """ expected.")
     Me.Add(DirectCast(key, KeyT), DirectCast(val, T))
   End Sub
@@ -234,11 +234,56 @@ Public Class DictionaryWrapper(Of KeyT, T)
   End Function
 
   ''' <summary>
-  ''' Returns Nothing when the wrapped dictionary does not implement the non-generic IDictionary.
+  ''' Adapts the wrapped dictionary's generic enumerator when it does not implement the non-generic IDictionary.
   ''' </summary>
   Private Function GetEnumerator() As System.Collections.IDictionaryEnumerator Implements System.Collections.IDictionary.GetEnumerator
-    Return TryCast(_guts, System.Collections.IDictionary)?.GetEnumerator()
+    Dim idict = TryCast(_guts, System.Collections.IDictionary)
+    If idict IsNot Nothing Then Return idict.GetEnumerator()
+    Return New PairEnumerator(DirectCast(_guts, IEnumerable(Of KeyValuePair(Of KeyT, T))).GetEnumerator())
   End Function
+
+  Private Class PairEnumerator
+    Implements System.Collections.IDictionaryEnumerator
+
+    Private ReadOnly _pairs As IEnumerator(Of KeyValuePair(Of KeyT, T))
+
+    Public Sub New(ByVal pairs As IEnumerator(Of KeyValuePair(Of KeyT, T)))
+      _pairs = pairs
+    End Sub
+
+    Public ReadOnly Property Entry As System.Collections.DictionaryEntry _
+      Implements System.Collections.IDictionaryEnumerator.Entry
+      Get
+        Return New System.Collections.DictionaryEntry(_pairs.Current.Key, _pairs.Current.Value)
+      End Get
+    End Property
+
+    Public ReadOnly Property Key As Object Implements System.Collections.IDictionaryEnumerator.Key
+      Get
+        Return _pairs.Current.Key
+      End Get
+    End Property
+
+    Public ReadOnly Property Value As Object Implements System.Collections.IDictionaryEnumerator.Value
+      Get
+        Return _pairs.Current.Value
+      End Get
+    End Property
+
+    Public ReadOnly Property Current As Object Implements System.Collections.IEnumerator.Current
+      Get
+        Return Entry
+      End Get
+    End Property
+
+    Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
+      Return _pairs.MoveNext()
+    End Function
+
+    Public Sub Reset() Implements System.Collections.IEnumerator.Reset
+      _pairs.Reset()
+    End Sub
+  End Class
 
 #End Region
 
