@@ -78,6 +78,7 @@ Friend Class EnumerableBaseViewEnumerator(Of TrueT As BaseT, BaseT)
     ''' <summary>Closes this enumerator</summary>
     ''' <param name="disposing">Are we actually trying to clean everything up, or did somebody inadvertently clone this object?</param>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Not _disposedValue Then _wrapped.Dispose()
         _disposedValue = True
     End Sub
 #End Region
