@@ -49,6 +49,9 @@ Public Class EnumerableDerivedViewEnumerator(Of BaseT, DerivedT As BaseT)
   Protected Overridable Sub Dispose(disposing As Boolean)
     If Not Me._disposedValue Then
       If disposing Then
+        If _wrapped IsNot Nothing Then
+          _wrapped.Dispose()
+        End If
       End If
     End If
     Me._disposedValue = True
