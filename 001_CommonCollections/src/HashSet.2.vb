@@ -91,8 +91,8 @@ Public Class HashSet(Of T)
   ''' Constructs a new HashSet that is a copy of another HashSet.
   ''' </summary>
   Public Sub New(copy As HashSet(Of T))
-    ' The copy uses the default comparer, not the comparer of the set being copied.
-    MyBase.New(copy)
+    ' The copy uses the same comparer as the set being copied.
+    MyBase.New(copy, If(copy Is Nothing, Nothing, copy.Comparer))
   End Sub
   ''' <summary>
   ''' constructs a new HashSet with the given comparer.
