@@ -148,7 +148,7 @@ Public Class ListWrapper(Of T)
         Set(ByVal Value As Object)
             ' Checking the type first turns a mismatched value into an ArgumentException naming
             ' both types, instead of an InvalidCastException from the cast below.
-            If Not TypeOf Value Is T Then
+            If Value IsNot Nothing AndAlso Not TypeOf Value Is T Then
                 Throw New ArgumentException("An attempt was made to assign an item of type """ + _
                                             Value.GetType.Name + """ to a location in a list that holds items of type """ + _
                                             GetType(T).Name + """.")
@@ -167,7 +167,7 @@ Public Class ListWrapper(Of T)
     Private Function NonGenericContains(ByVal item As Object) As Boolean Implements System.Collections.IList.Contains
         ' A value of the wrong type is rejected with an exception rather than reported as absent,
         ' the same rule the other non-generic members follow.
-        If Not TypeOf item Is T Then
+        If item IsNot Nothing AndAlso Not TypeOf item Is T Then
             Throw New ArgumentException("An attempt was made to determine containment an item of ""type " + _
                                         item.GetType.Name + """ in a list that holds items of type """ + _
                                         GetType(T).Name + """.")
@@ -204,10 +204,9 @@ Public Class ListWrapper(Of T)
                                         item.GetType.Name + """ to a list that holds items of type """ + _
                                         GetType(T).Name + """.")
         End If
-        ' The index is looked up after adding, so it is the first position holding an item equal
-        ' to item. That is the new item's position only when no equal item comes before it.
+        ' The wrapped list appends the new item, so its position is the last index after adding.
         Add(CType(item, T))
-        Return IndexOf(CType(item, T))
+        Return Count - 1
     End Function
 
 
