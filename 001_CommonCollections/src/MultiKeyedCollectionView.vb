@@ -94,7 +94,7 @@ Public Class MultiKeyedCollectionView(Of KeyT, T)
 		' counts of all earlier ones. With counts 3 and 4 and the item at 1 in the second, the
 		' result is 4.
 		For Each colAsList As IReadOnlyList(Of T) In _colOfCols
-			Dim idx = colAsList.IndexOf(item)
+			Dim idx = colAsList.IndexOf(item, comparer)
 			If idx >= 0 Then Return runningIdx + idx
 			runningIdx += colAsList.Count
 		Next
