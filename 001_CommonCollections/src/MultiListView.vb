@@ -48,7 +48,7 @@ Public Class MultiListView(Of T)
 		' of all earlier lists. With counts 2 and 5 and the item at 3 in the second, the result is
 		' 5.
 		For Each colAsList In _colOfLists
-			Dim idx = colAsList.IndexOf(item)
+			Dim idx = colAsList.IndexOf(item, comparer)
 			If idx >= 0 Then Return runningIdx + idx
 			runningIdx += colAsList.Count
 		Next
