@@ -5,7 +5,7 @@ Public Class ReadOnlyDictionaryDerivedView(Of KeyT, BaseT, DerivedT As BaseT)
 	Private ReadOnly _guts As IReadOnlyDictionary(Of KeyT, BaseT)
 
 	''' <summary>
-	''' Built once in the constructor and returned by every Values call.
+	''' Built once in the constructor and returned by Values; after deserialization Values builds a fresh view instead.
 	''' </summary>
 	<NonSerialized()> Private ReadOnly _gutValWrap As ReadOnlyCollectionDerivedView(Of BaseT, DerivedT)
 
@@ -34,7 +34,7 @@ Public Class ReadOnlyDictionaryDerivedView(Of KeyT, BaseT, DerivedT As BaseT)
 
 	Public ReadOnly Property Values As IReadOnlyCollection(Of DerivedT) Implements IReadOnlyDictionary(Of KeyT, DerivedT).Values
 		Get
-			Return _gutValWrap
+			Return If(_gutValWrap, New ReadOnlyCollectionDerivedView(Of BaseT, DerivedT)(_guts.Values))
 		End Get
 	End Property
 
