@@ -205,7 +205,15 @@ Imports Util
             Return _guts.Keys(index)
         End Get
         Set(ByVal Value As T)
-            _guts.Add(Value, Nothing)
+            ' Replaces the item at index; the new item then takes its own sorted position.
+            Dim old As T = _guts.Keys(index)
+            _guts.RemoveAt(index)
+            Try
+                _guts.Add(Value, Nothing)
+            Catch
+                _guts.Add(old, Nothing)
+                Throw
+            End Try
         End Set
     End Property
 
