@@ -115,7 +115,7 @@ Imports System.Runtime.Serialization
         Dim _gap As Integer = 0
         Dim _start As Integer
 
-        For _start = 0 To _count - 1
+        For _start = _from To _guts.Count - 1
 
             If _from >= _guts.Count Then Exit For
 
@@ -126,7 +126,7 @@ Imports System.Runtime.Serialization
 
         Next
 
-        For _gap = _gap To _count
+        For _gap = 1 To _count
 
             _guts.RemoveAt(_guts.Count - 1)
 
@@ -141,7 +141,7 @@ Imports System.Runtime.Serialization
                    IReadOnlyList(Of T).IndexOf, _
                    System.Collections.Generic.IList(Of T).IndexOf
 
-        Return _guts.IndexOf(item) - _loIndex
+        Return Me.IndexOf(item, Nothing)
 
     End Function
 
@@ -239,7 +239,10 @@ Imports System.Runtime.Serialization
     Public Overloads Function Remove(ByVal item As T) As Boolean _
         Implements System.Collections.Generic.ICollection(Of T).Remove
 
-        Dim _retVal As Boolean = _guts.Remove(item)
+        Dim _i As Integer = Me.IndexOf(item, Nothing)
+        Dim _retVal As Boolean = _i >= 0
+
+        If _retVal Then _guts.RemoveAt(_i + _loIndex)
 
         If _retVal Then _count -= 1
 
@@ -263,7 +266,7 @@ Imports System.Runtime.Serialization
         Set(ByVal value As Object)
 
             ' A non-null value that is not a T raises ArgumentException naming both types.
-            If TypeOf (value) Is T Then
+            If TypeOf (value) Is T OrElse (value Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
                 Me.Item(index) = DirectCast(value, T)
 
@@ -272,7 +275,7 @@ Imports System.Runtime.Serialization
                 Throw New ArgumentException( _
                     "An attempt was made to assign an item " & _
                     "of type """ & _
-                    value.GetType.Name & _
+                    If(value Is Nothing, "Nothing", value.GetType.Name) & _
                     """ to a location in a list that holds" & _
                     " items of type """ & _
                     GetType(T).Name & _
@@ -288,7 +291,7 @@ Imports System.Runtime.Serialization
     Private Function IList_Contains(ByVal item As Object) As Boolean _
         Implements System.Collections.IList.Contains
 
-        If TypeOf (item) Is T Then
+        If TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
             Return Me.Contains(DirectCast(item, T))
 
@@ -297,7 +300,7 @@ Imports System.Runtime.Serialization
             Throw New ArgumentException( _
                 "An attempt was made to determine containment an item of " & _
                 """type " & _
-                item.GetType.Name & _
+                If(item Is Nothing, "Nothing", item.GetType.Name) & _
                 """ in a list that holds items of type """ & _
                 GetType(T).Name & _
                 """." _
@@ -310,7 +313,7 @@ Imports System.Runtime.Serialization
     Private Sub IList_Remove(ByVal item As Object) _
         Implements System.Collections.IList.Remove
 
-        If TypeOf (item) Is T Then
+        If TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
             Me.Remove(DirectCast(item, T))
 
@@ -318,7 +321,7 @@ Imports System.Runtime.Serialization
 
             Throw New ArgumentException( _
                 "An attempt was made to remove an item of type """ & _
-                item.GetType.Name & _
+                If(item Is Nothing, "Nothing", item.GetType.Name) & _
                 """ from a list that holds items of type """ & _
                 GetType(T).Name & _
                 """." _
@@ -331,7 +334,7 @@ Imports System.Runtime.Serialization
     Private Function IList_Add(ByVal item As Object) As Integer _
         Implements System.Collections.IList.Add
 
-        If TypeOf (item) Is T Then
+        If TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
             Me.Add(DirectCast(item, T))
             ' IList.Add must return the new item's index, which is the last slot of the view.
@@ -341,7 +344,7 @@ Imports System.Runtime.Serialization
 
             Throw New ArgumentException( _
                 "An attempt was made to add an item of type """ & _
-                item.GetType.Name & _
+                If(item Is Nothing, "Nothing", item.GetType.Name) & _
                 """ to a list that holds items of type """ & _
                 GetType(T).Name & _
                 """." _
@@ -354,7 +357,7 @@ Imports System.Runtime.Serialization
     Private Sub IList_Insert(ByVal index As Integer, ByVal item As Object) _
         Implements System.Collections.IList.Insert
 
-        If TypeOf (item) Is T Then
+        If TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
             Me.Insert(index, DirectCast(item, T))
 
@@ -362,7 +365,7 @@ Imports System.Runtime.Serialization
 
             Throw New ArgumentException( _
                 "An attempt was made to add an item of type """ & _
-                item.GetType.Name & _
+                If(item Is Nothing, "Nothing", item.GetType.Name) & _
                 """ to a list that holds items of type """ & _
                 GetType(T).Name & _
                 """." _
@@ -375,7 +378,7 @@ Imports System.Runtime.Serialization
     Private Function IList_IndexOf(ByVal item As Object) As Integer _
         Implements System.Collections.IList.IndexOf
 
-        If TypeOf (item) Is T Then
+        If TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType) Then
 
             Return Me.IndexOf(DirectCast(item, T))
 
@@ -384,7 +387,7 @@ Imports System.Runtime.Serialization
             Throw New ArgumentException( _
                 "An attempt was made to determine the index of an item" & _
                 " of ""type " & _
-                item.GetType.Name & _
+                If(item Is Nothing, "Nothing", item.GetType.Name) & _
                 """ in a list that holds items of type """ & _
                 GetType(T).Name & _
                 """." _
@@ -523,7 +526,7 @@ Imports System.Runtime.Serialization
         If count < 0 Then
             Throw New ArgumentOutOfRangeException( _
                 "Sublist Constructor", _
-                loIndex, _
+                count, _
                 "Count supplied must be greater than or equal to 0" _
             )
         End If
