@@ -265,7 +265,7 @@
             toPrnt.AddChild(Me)
 
         End If
-        Return Nothing
+        Return Not toPrnt Is Nothing AndAlso _parent Is toPrnt
 
     End Function
 
@@ -288,8 +288,8 @@
                    IReadOnlyCollection(Of ITreeNode(Of T)).Contains, _
                    System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Contains
 
-        ' Answers from the child's ParentNode link rather than scanning the child list.
-        Return item.ParentNode Is Me
+        ' Scans the child list by reference identity.
+        Return Me.IndexOf(item) >= 0
 
     End Function
 
@@ -602,7 +602,9 @@
 
                 ' Children are copied through Clone, so each one is copied together with its whole
                 ' subtree.
-                _children.Add(child.Clone)
+                Dim childCopy As ITreeNode(Of T) = child.Clone
+                childCopy.ParentNode = Me
+                _children.Add(childCopy)
 
             Next
 
