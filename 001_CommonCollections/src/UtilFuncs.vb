@@ -830,7 +830,7 @@ Public NotInheritable Class UtilFuncs
 
         Using oIter = order.GetEnumerator()
 
-            While oIter.MoveNext()
+            While i < l2.Count AndAlso oIter.MoveNext()
 
                 If comparer.Equals(oIter.Current, l2(i)) Then
                     i += 1
