@@ -583,8 +583,10 @@ Public Class CurveChooserControl
             RaiseEvent CurveChanged(Me, New SingleValueEventArgs( Of Type)(CType(Nothing, Type)))
         Else
             Me.myInputCont = Me._proxy.CreateInputControl(Me, forCurve)
-            Me.myInputCont.Dock = DockStyle.Fill
-            Me.panCurveParams.Controls.Add(Me.myInputCont)
+            If Me.myInputCont IsNot Nothing Then
+                Me.myInputCont.Dock = DockStyle.Fill
+                Me.panCurveParams.Controls.Add(Me.myInputCont)
+            End If
         End If
     End Sub
 
@@ -784,7 +786,7 @@ Public Class CurveChooserControl
         Dim x As Double = min
         Dim maxSamp As Double = Double.MinValue
         Dim minSamp As Double = Double.MaxValue
-        While x < max
+        While x < max AndAlso pointIdx < series.PointData.Length - 1
             xValueContinuous(pointIdx) = x
             Try
                 Dim sampleval As Double = myCurve.Sample(x)
@@ -966,7 +968,7 @@ Public Class CurveChooserControl
         AddHandler Me.comboChooseCurve.SelectedValueChanged, AddressOf Me.comboChooseCurve_SelectedValueChanged
 
         If curve Is Nothing Then
-            Me.SetProxyPanel(Nothing)
+            Me.SetProxy(CType(Nothing, Proxy), Nothing)
         Else
             Me.SetProxy(Registry.GetProxyFor(curve.TypeName), curve)
         End If
