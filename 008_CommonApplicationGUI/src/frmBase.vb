@@ -1289,7 +1289,7 @@ Public Class frmBase
                                              As Util.Pair(Of String(), Integer)
 
 
-    Dim dlgFile As New OpenFileDialog With {.Multiselect = multiSelect,
+    Using dlgFile As New OpenFileDialog With {.Multiselect = multiSelect,
                                .Filter = filter,
                                .FilterIndex = FindIndex(currExt, filter) + 1}
     If Not String.IsNullOrEmpty(initDir) Then dlgFile.InitialDirectory = initDir
@@ -1299,6 +1299,7 @@ Public Class frmBase
                  Return New Util.Pair(Of String(), Integer)(New String() {}, -1)
 
     Return New Util.Pair(Of String(), Integer)(dlgFile.FileNames, dlgFile.FilterIndex)
+    End Using
 
 
   End Function
@@ -1324,7 +1325,7 @@ Public Class frmBase
 
         ' Compares from the first "." of each pattern, so "*.txt" becomes ".txt". The comparison
         ' with the prepared extension is an exact, case-sensitive string match.
-        If element.Substring(element.IndexOf("."c)) = ext Then
+        If element.IndexOf("."c) >= 0 AndAlso element.Substring(element.IndexOf("."c)) = ext Then
 
           Return ctr
 
@@ -1428,7 +1429,7 @@ Public Class frmBase
                                               Optional ByVal addExt As Boolean = True) _
                                             As Util.Pair(Of String, Integer)
 
-    Dim dlgFile As New SaveFileDialog()
+    Using dlgFile As New SaveFileDialog()
     If Not String.IsNullOrEmpty(initName) Then
 
       ' A directory in initName takes priority over initDir. For example, "C:\Docs\a.txt" opens
@@ -1450,6 +1451,7 @@ Public Class frmBase
         Return New Util.Pair(Of String, Integer)(String.Empty, -1)
 
     Return New Util.Pair(Of String, Integer)(dlgFile.FileName, dlgFile.FilterIndex)
+    End Using
 
   End Function
 
