@@ -45,7 +45,7 @@ Public Class frmMain
         Dim overage As Integer = addy.Length - maxWdth + 3 '3 is to account for the elipsis and parens terminator
         ' Worked example: the title with the file name is 160 characters and maxWdth is 150, so
         ' overage is 13. Dropping 13 characters and adding "..." gives 150.
-        file = file.Substring(0, file.Length - overage) & "..."
+        file = file.Substring(0, Math.Max(0, file.Length - overage)) & "..."
         addy = title & " (" & file & ")"
         SetTextIfShortEnough(addy, maxWdth)
         Return Me.Text
