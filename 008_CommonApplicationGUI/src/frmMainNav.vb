@@ -135,7 +135,7 @@ Public Class frmMainNav
             Return gridInfo.ListensForInputEntryDoubleClick
         End Get
         Set(ByVal value As Boolean)
-            If value = Me.ListensForInputEntryDoubleClick Then Return
+            If value = Me.ListensForInputEntryDoubleClick(ofGrid) Then Return
             _wizGrids(ofGrid).ListensForInputEntryDoubleClick = value
             If ofGrid Is Nothing Then Return
             If value Then
@@ -241,6 +241,8 @@ Public Class frmMainNav
 
         ' Add it to the list.
         _wizGrids.Add(wizGrid, New WizGridInfo())
+        ' No handlers are wired to this grid yet, so its stored state starts off.
+        _wizGrids(wizGrid).ListensForInputEntryDoubleClick = False
 
         ' Set to listen for double-clicks by default.
         Me.ListensForInputEntryDoubleClick(wizGrid) = True
@@ -277,8 +279,8 @@ Public Class frmMainNav
         ' Set all of the wizard grids accordingly.
         MyBase.OnRealTimeErrorCheckChanged()
         For Each wizGrid As WizardGrid In _wizGrids.Keys
-            ' Grid testing is on exactly when real-time error checking is off.
-            wizGrid.EnableTesting = (Not Me.RealTimeErrorCheck)
+            ' Grid testing is on exactly when real-time error checking is on.
+            wizGrid.EnableTesting = Me.RealTimeErrorCheck
         Next wizGrid
     End Sub
 
