@@ -145,6 +145,7 @@ Partial Public Class frmNavSubforms
             Dim wizEnt As WizardTreeEntry = pData.WizardEntry
             If wizEnt IsNot Nothing Then
                 Dim wizGrid As WizardGrid = Me.FindWizGrid(wizEnt)
+                If wizGrid Is Nothing Then Exit Sub
                 ' Making the entry current comes before the lookup. Navigation to the sub-page
                 ' happens only when a frmSubForm is open for the entry by then.
                 wizGrid.CurrentEntry = wizEnt
@@ -426,7 +427,7 @@ Partial Public Class frmNavSubforms
             pair.First.Row = pair.First.GetRowOf(pair.Second).Index
             Return True
         Else
-            pair.First.Row = If(pair.First.Rows.Count = 0, -1, 0)
+            If pair.First IsNot Nothing Then pair.First.Row = If(pair.First.Rows.Count = 0, -1, 0)
             Return False
         End If
     End Function
