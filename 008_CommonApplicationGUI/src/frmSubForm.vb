@@ -19,7 +19,7 @@ Public Class frmSubForm
             ' re-pointed.
             If value IsNot Me.UndoStack Then
                 MyBase.UndoStack = value
-                _cancelStack.UndoStack = value
+                If _cancelStack IsNot Nothing Then _cancelStack.UndoStack = value
             End If
         End Set
     End Property
