@@ -205,7 +205,7 @@ Public Class NaturalStringComparer(Of T)
         ' Only the text from index onward is scanned.
         If index > 0 Then str = str.Substring(index, str.Length - index)
 
-        Dim match As Match = Regex.Match(str, RN_RX)
+        Dim match As Match = Regex.Match(str, "^(?:" & RN_RX & ")")
         If match.Success = False Then Return Double.NaN
 
         Dim numStr As String = match.Groups(0).Captures(0).Value.Trim()
