@@ -181,7 +181,7 @@ Partial Public Class Range(Of T As IComparable(Of T))
 
         ' Here at lies outside the range, and the gap to the nearer bound becomes its own range.
         ' For [5, 8], at 2 gives {[2, 5], [5, 8]} and at 10 gives {[5, 8], [8, 10]}.
-        If _lower.CompareTo(at) = 1 Then
+        If _lower.CompareTo(at) > 0 Then
             Return New Range(Of T)() {New Range(Of T)(at, _lower, False), Me}
         Else
             Return New Range(Of T)() {Me, New Range(Of T)(_upper, at, False)}
