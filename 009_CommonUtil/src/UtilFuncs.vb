@@ -971,17 +971,18 @@ Public NotInheritable Class UtilFuncs
     Public Shared Function PlainTextify(ByVal txt As String) As String
         ' We can only evaluate certain patterns
         txt = txt.Replace("<br>", Environment.NewLine)
-        txt = txt.Replace("&amp;", "&")
+        ' This removes every remaining tag, including the <sup> wrappers added by
+        ' HTMLifyOrdinals, so "3<sup>rd</sup>" returns to "3rd". Only "<br>" exactly became a
+        ' newline above; "<br/>" is simply removed here.
+        txt = RegEx.Replace(txt, HTML_PAT, String.Empty)
         txt = txt.Replace("&lt;", "<")
         txt = txt.Replace("&gt;", ">")
         ' The four-&nbsp; run must become a tab before single &nbsp; become spaces. In the
         ' other order every tab would come back as four spaces.
         txt = txt.Replace("&nbsp;&nbsp;&nbsp;&nbsp;", vbTab)
         txt = txt.Replace("&nbsp;", " ")
-        ' This removes every remaining tag, including the <sup> wrappers added by
-        ' HTMLifyOrdinals, so "3<sup>rd</sup>" returns to "3rd". Only "<br>" exactly became a
-        ' newline above; "<br/>" is simply removed here.
-        Return RegEx.Replace(txt, HTML_PAT, String.Empty)
+        txt = txt.Replace("&amp;", "&")
+        Return txt
     End Function
     ''' <summary>
     ''' Convert ordinals so they display properly (eg from "3rd" to "3<sup>rd</sup>")
@@ -1535,9 +1536,9 @@ Public NotInheritable Class UtilFuncs
 
         If (nonPunct.EndsWith("o")) Then Return MakePair(1, "oes")
         If (nonPunct.EndsWith("O")) Then Return MakePair(1, "OES")
-        If (nonPunct.EndsWith("zoon")) Then Return MakePair(1, "zoa")
-        If (nonPunct.EndsWith("ZOON")) Then Return MakePair(1, "ZOA")
-        If (nonPunct.EndsWith("zoon", True, Nothing)) Then Return MakePair(1, "zoa")
+        If (nonPunct.EndsWith("zoon")) Then Return MakePair(4, "zoa")
+        If (nonPunct.EndsWith("ZOON")) Then Return MakePair(4, "ZOA")
+        If (nonPunct.EndsWith("zoon", True, Nothing)) Then Return MakePair(4, "zoa")
 
         ' The fallback appends "s", in uppercase when the last character is uppercase: "Dog"
         ' gives "Dogs" and "DOG" gives "DOGS".
