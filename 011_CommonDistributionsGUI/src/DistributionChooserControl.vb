@@ -10,6 +10,7 @@ Imports Common.GUI.Util
 Imports Common.Logging
 Imports Common.Reflection
 Imports Common.Util
+Imports System.Linq
 
 Public Partial Class DistributionChooserControl
    Inherits InputVerifiedUserControl
@@ -206,7 +207,7 @@ Public Partial Class DistributionChooserControl
 
    Public Property AllowedDistributions As IEnumerable(Of String)
       Get
-         Return DistributionChooserControl.Registry.GetAllProxies().Keys()
+         Return Me.comboChooseDist.Items.Cast(Of Proxy)().Select( Function(p) p.DistributionName ).ToList()
       End Get
       Set( value As IEnumerable(Of String) )
          LoadProxies( value )
@@ -357,10 +358,11 @@ Public Partial Class DistributionChooserControl
       RemoveHandler Me.comboChooseDist.SelectedValueChanged, AddressOf Me.comboChooseDist_SelectedValueChanged
       Try
          If dist Is Nothing Then Me.comboChooseDist.SelectedIndex = -1 Else _
-            Me.comboChooseDist.SelectedIndex = comboChooseDist.FindStringExact( dist.TypeName )
+            Me.comboChooseDist.SelectedIndex = Me.comboChooseDist.Items.IndexOf( Registry.GetProxyFor( dist.TypeName ) )
       Finally
          AddHandler Me.comboChooseDist.SelectedValueChanged, AddressOf Me.comboChooseDist_SelectedValueChanged
       End Try
+      Me._prevSelVal = Me.comboChooseDist.SelectedItem
       If dist Is Nothing Then Me.SetProxy( DirectCast( Nothing, Proxy ), Nothing ) Else _
          Me.SetProxy( Registry.GetProxyFor( dist.TypeName ), dist )
    End Sub
