@@ -238,7 +238,7 @@ Partial Public Class ObservableBindingList(Of T) : Implements IBindingList(Of T)
                 ' detached even when the new value is Nothing, and a handler is attached only
                 ' to a new value that is not Nothing.
                 _guts(index) = value
-                If T_RAISES_PROP_CHNG Then RemoveHandler DirectCast(oldObj, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                If T_RAISES_PROP_CHNG AndAlso oldObj IsNot Nothing Then RemoveHandler DirectCast(oldObj, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                 If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents AndAlso value IsNot Nothing Then AddHandler DirectCast(value, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                 ' A replacement is reported as ItemChanged at the same index and is not
                 ' checked against the current sort order.
@@ -373,7 +373,8 @@ Partial Public Class ObservableBindingList(Of T) : Implements IBindingList(Of T)
         For Each listItem In Me
             ' This is a linear scan that returns the first index whose property value Equals
             ' the key, or -1 when none matches.
-            If prop.GetValue(listItem).Equals(key) Then Return i
+            Dim value As Object = prop.GetValue(listItem)
+            If value IsNot Nothing AndAlso value.Equals(key) Then Return i
             i += 1
         Next
 
@@ -647,7 +648,7 @@ Partial Public Class ObservableBindingList(Of T) : Implements IBindingList(Of T)
             Dim sorted As Boolean = True
 
             For i = first To last - 1
-                If _currComparer.Compare(_guts(i), _guts(i + 1)) = 1 Then
+                If _currComparer.Compare(_guts(i), _guts(i + 1)) > 0 Then
                     sorted = False
                     Exit For
                 End If
@@ -684,7 +685,7 @@ Partial Public Class ObservableBindingList(Of T) : Implements IBindingList(Of T)
         End Get
         Set(value As Object)
             VerifyType(value, True)
-            _guts(index) = DirectCast(value, T)
+            Me.Item(index) = DirectCast(value, T)
         End Set
     End Property
 
