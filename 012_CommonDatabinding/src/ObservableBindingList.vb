@@ -261,7 +261,8 @@ Partial Public Class ObservableBindingList(Of T)
         ' canceled args wrap that same object.
         If Not cancel Then
             _guts.RemoveAt(index)
-            If T_RAISES_PROP_CHNG Then
+            If T_RAISES_PROP_CHNG AndAlso
+               removed IsNot Nothing Then
                 RemoveHandler DirectCast(removed,
                                          INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
 
@@ -476,7 +477,8 @@ Partial Public Class ObservableBindingList(Of T)
             End If
             If Not cancel Then
                 _guts(index) = value
-                If T_RAISES_PROP_CHNG Then
+                If T_RAISES_PROP_CHNG AndAlso
+                   old IsNot Nothing Then
                     RemoveHandler DirectCast(old,
                                              INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
 
@@ -1009,7 +1011,8 @@ Partial Public Class ObservableBindingList(Of T)
             ' and the indexer detach regardless. Removing a handler that was never attached
             ' does nothing.
             If T_RAISES_PROP_CHNG AndAlso
-               RaisesItemChangedEvents Then
+               RaisesItemChangedEvents AndAlso
+               item IsNot Nothing Then
                 AddHandler DirectCast(item,
                                       INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
 
@@ -1137,7 +1140,7 @@ Partial Public Class ObservableBindingList(Of T)
             For l = lo To hi - 1
                 Dim res As Integer = _currComparer.Compare(_guts(l),
                                                            _guts(l + 1))
-                If res = 1 Then
+                If res > 0 Then
                     sorted = False
                     Exit For
 
@@ -1193,7 +1196,7 @@ Partial Public Class ObservableBindingList(Of T)
             VerifyType(value,
                        True)
             'cancels and exceptions will surface here...
-            _guts(index) = CType(value, T)
+            Item(index) = CType(value, T)
 
         End Set
 
@@ -1207,9 +1210,11 @@ Partial Public Class ObservableBindingList(Of T)
                          T)
         'cancel and exceptions surface here...
         Dim index As Integer = FindIndexForNewItem(item)
-        Insert(index,
-               item,
-               False)
+        If Not Insert(index,
+                      item,
+                      False) Then
+            index = -1
+        End If
         Return index
 
     End Function
