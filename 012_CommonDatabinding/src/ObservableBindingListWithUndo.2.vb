@@ -23,8 +23,11 @@ Public Class ObservableBindingListWithUndo(Of T)
     ' The pack is held only for the length of the base call, so change handlers raised during the
     ' call can read it from LastUndoPack.
     _lastUndos = undos
-    Remove = Remove(item)
-    _lastUndos = Nothing
+    Try
+      Remove = Remove(item)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Function
 
   ''' <summary>
@@ -34,8 +37,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="undos"></param>
   Public Overloads Function RemoveAt(index As Integer, undos As IUndoPack) As Boolean Implements IListWithUndo(Of T).RemoveAt
     _lastUndos = undos
-    RemoveAt = RemoveAt(index)
-    _lastUndos = Nothing
+    Try
+      RemoveAt = RemoveAt(index)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Function
 
   ''' <summary>
@@ -46,8 +52,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="undos"></param>
   Public Overloads Sub Move(fromIndex As Integer, toIndex As Integer, undos As IUndoPack) Implements IListWithUndo(Of T).Move
     _lastUndos = undos
-    Move(fromIndex, toIndex)
-    _lastUndos = Nothing
+    Try
+      Move(fromIndex, toIndex)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Sub
 
   ''' <summary>
@@ -58,8 +67,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <returns></returns>
   Public Overloads Function Add(item As T, undos As IUndoPack) As Integer Implements IListWithUndo(Of T).Add
     _lastUndos = undos
-    Add = Add(item)
-    _lastUndos = Nothing
+    Try
+      Add = Add(item)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Function
 
   ''' <summary>
@@ -70,8 +82,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="undos"></param>
   Public Overloads Function Insert(index As Integer, item As T, undos As IUndoPack) As Boolean Implements IListWithUndo(Of T).Insert
     _lastUndos = undos
-    Insert = Insert(index, item)
-    _lastUndos = Nothing
+    Try
+      Insert = Insert(index, item)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Function
 
   ''' <summary>
@@ -98,8 +113,11 @@ Public Class ObservableBindingListWithUndo(Of T)
       _lastUndos = undos
       ' This writes through MyBase so that it does not go back into the single-argument Item
       ' setter. That setter calls this property, so writing through it would recurse without end.
-      MyBase.Item(index) = value
-      _lastUndos = Nothing
+      Try
+        MyBase.Item(index) = value
+      Finally
+        _lastUndos = Nothing
+      End Try
     End Set
   End Property
 
@@ -141,8 +159,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="undos"></param>
   Public Overridable Overloads Sub ApplySort(prop As PropertyDescriptor, direction As ListSortDirection, undos As IUndoPack) Implements ISortableList(Of T).ApplySort
     _lastUndos = undos
-    MyBase.ApplySort(prop, direction)
-    _lastUndos = Nothing
+    Try
+      MyBase.ApplySort(prop, direction)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Sub
 
   ''' <summary>
@@ -167,8 +188,11 @@ Public Class ObservableBindingListWithUndo(Of T)
   ''' <param name="undos"></param>
   Public Overridable Overloads Sub ApplySort(comparer As IComparer(Of T), type As SortType, undos As IUndoPack) Implements ISortableList(Of T).ApplySort
     _lastUndos = undos
-    MyBase.Sort(comparer, type)
-    _lastUndos = Nothing
+    Try
+      MyBase.Sort(comparer, type)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Sub
 
   ' Track the last used undos so that observable operations are
