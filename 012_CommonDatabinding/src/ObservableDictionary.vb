@@ -117,7 +117,7 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
          ' constructor get no PropertyChanged handler and raise no events.
          If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
             Dim item = CType(value, INotifyPropertyChanged)
-            AddHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
+            If item IsNot Nothing Then AddHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
          End If
          OnDictionaryChanged(DictionaryChangedType.Add, key, value)
 
@@ -179,7 +179,7 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
             _guts.Item(key) = value
             If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
                Dim item = CType(value, INotifyPropertyChanged)
-               AddHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
+               If item IsNot Nothing Then AddHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
             End If
             ' This is reported as ReplaceValue even when found is False and the key was just
             ' inserted.
@@ -231,7 +231,7 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
          If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
             If found Then
                Dim item = CType(curr, INotifyPropertyChanged)
-               RemoveHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
+               If item IsNot Nothing Then RemoveHandler item.PropertyChanged, AddressOf OnItemPropertyChanged
             End If
          End If
 
@@ -406,11 +406,11 @@ Partial Public MustInherit Class ObservableDictionary(Of KeyT, T)
 
    Public Sub Clear() Implements ICollection(Of KeyValuePair(Of KeyT, T)).Clear
       ' Clear removes one key at a time, so each entry raises the full remove sequence and is
-      ' unhooked. A handler must not cancel during Clear: the key would stay, Count would never
-      ' reach zero, and the loop would retry the same first key.
-      While Count > 0
-         Remove(_guts.Keys.First())
-      End While
+      ' unhooked. The keys are taken up front, so an entry whose removal a handler cancels stays
+      ' and the rest are still removed.
+      For Each key In _guts.Keys.ToList()
+         Remove(key)
+      Next
    End Sub
 
 #End Region ' IEnumerable
