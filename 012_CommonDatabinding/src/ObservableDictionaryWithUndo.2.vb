@@ -37,8 +37,11 @@ Public Class ObservableDictionaryWithUndo(Of KeyT, T)
 
   Public Overloads Sub Add(ByVal key As KeyT, ByVal item As T, ByVal undos As IUndoPack) Implements IDictionaryWithUndo(Of KeyT, T).Add
     _lastUndos = undos
-    Add(key, item)
-    _lastUndos = Nothing
+    Try
+      Add(key, item)
+    Finally
+      _lastUndos = Nothing
+    End Try
   End Sub
 
   Public Overloads Sub Clear(ByVal undos As IUndoPack) Implements IDictionaryWithUndo(Of KeyT, T).Clear
