@@ -688,17 +688,14 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         ' ApplySort because ApplySort also ends up here.
         If Me.SupportsSorting = False Then Throw New NotSupportedException("ApplySort is not supported on a binding list unless sorting is supported.")
 
+        ' Set the comparer to use
+        _currComparer = comparer
+        ' A Nothing comparer marks the list unsorted (IsSorted False) and returns before
+        ' SortApplied and the Reset are raised.
+        If _currComparer Is Nothing Then Return
+
         ' Make sure there's something to sort...
         If Me.Count >= 2 Then
-
-            ' Set the comparer to use
-            _currComparer = comparer
-            ' A Nothing comparer marks the list unsorted (IsSorted False) and returns before
-            ' SortApplied and the Reset are raised. This line is only reached with two or more
-            ' items. With fewer, the comparer is never stored, so IsSorted keeps its previous
-            ' value and later Adds still append, yet SortApplied and the Reset below are
-            ' raised anyway.
-            If _currComparer Is Nothing Then Return
 
             ' Use any default sort type local or otherwise
             If type = SortType.Default Then type = If(_sortType = SortType.Default, SortType.Stable, _sortType)
@@ -810,7 +807,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
     Public Overridable ReadOnly Property IsSorted As Boolean Implements IBindingList.IsSorted
         Get
             ' IsSorted turns False when VerifySort finds items out of order or when Sort is
-            ' given Nothing with two or more items.
+            ' given Nothing.
             Return _currComparer IsNot Nothing
         End Get
     End Property
@@ -1459,7 +1456,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
 
         ' See if the list is still in the required sort order.
         For i As Integer = lo To hi - 1
-            If _currComparer.Compare(_guts(i), _guts(i + 1)) = 1 Then
+            If _currComparer.Compare(_guts(i), _guts(i + 1)) > 0 Then
                 goodSort = False
                 Exit For
             End If
@@ -1538,7 +1535,7 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         VerifyType(value)
         Dim item As T = DirectCast(value, T)
         Dim index As Integer = FindIndexForNewItem(item)
-        Insert(index, item, False)
+        If Insert(index, item, False) = False Then Return -1
         Return index
     End Function
 
