@@ -193,6 +193,7 @@ Public Sub Move(currIndex As Integer, newIndex As Integer) Implements IKeyedColl
     If T_RAISES_PROP_CHNG Then
       Dim itemAsNotifyPropChng = DirectCast(item, INotifyPropertyChanged)
       RemoveHandler itemAsNotifyPropChng.PropertyChanged, AddressOf OnItemPropertyChanged
+      If RaisesItemChangedEvents Then AddHandler itemAsNotifyPropChng.PropertyChanged, AddressOf OnItemPropertyChanged
     End If
     ' No sort check runs on a move; _currComparer is kept as it was.
     OnListChanged(ListChangedType.ItemMoved, newIndex, currIndex)
@@ -605,7 +606,7 @@ Public Overridable Function Find(prop As PropertyDescriptor, key As Object) As I
   Using iter As IEnumerator(Of T) = GetEnumerator()
     While iter.MoveNext
       Dim item As T = iter.Current
-      If prop.GetValue(item).Equals(key) Then Return index
+      If Object.Equals(prop.GetValue(item), key) Then Return index
       index += 1
     End While
   End Using
@@ -1092,7 +1093,7 @@ Private Function VerifySort(Optional newIndex As Integer = -1) As Boolean
   Dim sorted As Boolean = True
   For i As Integer = first To finish - 1
     Dim res As Integer = _currComparer.Compare(_guts(i), _guts(i + 1))
-    If res = 1 Then
+    If res > 0 Then
       sorted = False
       Exit For
     End If
@@ -1142,7 +1143,7 @@ Private Function NonGenericAdd(value As Object) As Integer Implements IList.Add
   VerifyType(value, True)
   Dim item As T = DirectCast(value, T)
   Dim index As Integer = FindIndexForNewItem(item)
-  Insert(index, item, False)
+  If Not Insert(index, item, False) Then Return -1
   Return index
 End Function
 
