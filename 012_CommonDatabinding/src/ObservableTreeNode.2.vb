@@ -161,7 +161,10 @@ Partial Public Class ObservableTreeNode(Of T)
             If Not cancel Then
                 Dim oldValue = _item
                 _item = value
-                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(CObj(value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
+                    If CObj(oldValue) IsNot Nothing Then RemoveHandler DirectCast(CObj(oldValue), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    If CObj(value) IsNot Nothing Then AddHandler DirectCast(CObj(value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                End If
                 ' The ItemChanged index is this node's position in its parent, or -1 when it has
                 ' no parent.
                 OnListChanged(ListChangedType.ItemChanged, If(_parent Is Nothing, -1, _parent.IndexOf(Me)))
@@ -201,7 +204,6 @@ Partial Public Class ObservableTreeNode(Of T)
                 ' Only the parent reference changes here. No child list is touched, so Insert and
                 ' RemoveAt do the list work around this call.
                 _parent = value
-                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(value, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                 If (Not BoolValue(Bools.EVENTS_SUSPENDED)) Then RaiseEvent ChangedParent(Me, New ModifiedValueEventArgs(Of ITreeNode(Of T))(oldValue, value))
             ElseIf Not BoolValue(Bools.EVENTS_SUSPENDED) Then
                 RaiseEvent ChangeParentCanceled(Me, New ModifyValueCanceledEventArgs(Of ITreeNode(Of T))(args))
@@ -224,7 +226,9 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' Suitable for drag and drop functionality.
     ''' </summary>
     Public Function AddSelf(ByVal toPrnt As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).AddSelf
+        If _parent IsNot Nothing AndAlso _parent.IndexOf(Me) >= 0 AndAlso Not _parent.RemoveChild(Me) Then Return False
         toPrnt.AddChild(Me)
+        Return _parent Is toPrnt
     End Function
 
     ''' <summary>
@@ -285,7 +289,10 @@ Partial Public Class ObservableTreeNode(Of T)
                 ' args, before the list changes.
                 Dim oldValue = _children(index)
                 _children(index) = val
-                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(CObj(Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
+                    RemoveHandler DirectCast(CObj(oldValue.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    AddHandler DirectCast(CObj(val.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                End If
                 OnListChanged(ListChangedType.ItemChanged, index)
                 If (Not BoolValue(Bools.EVENTS_SUSPENDED)) Then RaiseEvent ChangedChild(Me, New ModifiedListValueEventArgs(Of ITreeNode(Of T))(index, oldValue, val))
             ElseIf Not BoolValue(Bools.EVENTS_SUSPENDED) Then
@@ -365,9 +372,11 @@ Partial Public Class ObservableTreeNode(Of T)
     End Function
 
     Public Function RemoveChildren(ByVal ParamArray children As ITreeNode(Of T)()) As Boolean Implements ITreeNode(Of T).RemoveChildren
+        Dim removed = False
         For Each c In children
-            RemoveChild(c)
+            If RemoveChild(c) Then removed = True
         Next
+        Return removed
     End Function
 
     Public Sub RemoveAt(ByVal index As Integer) Implements Common.Collections.IList(Of ITreeNode(Of T)).RemoveAt, IList.RemoveAt
@@ -395,7 +404,7 @@ Partial Public Class ObservableTreeNode(Of T)
             ' so any parent events on the child fire while it is still listed here.
             oldChild.ParentNode = Nothing
             _children.RemoveAt(index)
-            If T_RAISES_PROP_CHNG Then RemoveHandler DirectCast(oldChild, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+            If T_RAISES_PROP_CHNG Then RemoveHandler DirectCast(CObj(oldChild.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             OnListChanged(ListChangedType.ItemDeleted, index)
             If (Not BoolValue(Bools.EVENTS_SUSPENDED)) Then RaiseEvent RemovedChild(Me, New ModifiedTreeNodeEventArgs(Of T)(Me, oldChild, index))
         ElseIf Not BoolValue(Bools.EVENTS_SUSPENDED) Then
@@ -484,7 +493,7 @@ Partial Public Class ObservableTreeNode(Of T)
             ' one here.
             MutableChildren.Insert(index, item)
 
-            If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(item, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+            If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(CObj(item.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             OnListChanged(ListChangedType.ItemAdded, index)
             If (Not BoolValue(Bools.EVENTS_SUSPENDED)) Then RaiseEvent AddedChild(Me, New ModifiedTreeNodeEventArgs(Of T)(Me, item, index))
         ElseIf Not BoolValue(Bools.EVENTS_SUSPENDED) Then
@@ -565,6 +574,7 @@ Partial Public Class ObservableTreeNode(Of T)
             _children.RemoveAt(fromIndex)
             _children.Insert(toIndex, item)
             If T_RAISES_PROP_CHNG Then RemoveHandler DirectCast(CObj(item.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+            If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then AddHandler DirectCast(CObj(item.Value), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             ' ListChanged takes the new index first and the old index second.
             OnListChanged(ListChangedType.ItemMoved, toIndex, fromIndex)
             If (Not BoolValue(Bools.EVENTS_SUSPENDED)) Then RaiseEvent MovedItem(Me, New MovedListItemEventArgs(Of ITreeNode(Of T))(toIndex, fromIndex, item))
@@ -687,11 +697,11 @@ Partial Public Class ObservableTreeNode(Of T)
     End Sub
 
     ''' <summary>
-    ''' The non-generic IList members below act on _children directly. They raise no tree events and
+    ''' The non-generic IList members below act on the child list directly. They raise no tree events and
     ''' set no ParentNode.
     ''' </summary>
     Private Function Add(ByVal value As Object) As Integer Implements IList.Add
-        Return CType(_children, IList).Add(value)
+        Return CType(MutableChildren(), IList).Add(value)
     End Function
 
     Private Sub Remove(ByVal value As Object) Implements IList.Remove
@@ -738,7 +748,7 @@ Partial Public Class ObservableTreeNode(Of T)
     End Function
 
     Private Sub Insert1(ByVal index As Integer, ByVal value As Object) Implements System.Collections.IList.Insert
-        CType(_children, IList).Insert(index, value)
+        CType(MutableChildren(), IList).Insert(index, value)
     End Sub
 
     Private ReadOnly Property Item1(ByVal index As Integer) As ITreeNode(Of T) Implements System.Collections.Generic.IReadOnlyList(Of ITreeNode(Of T)).Item
@@ -748,10 +758,12 @@ Partial Public Class ObservableTreeNode(Of T)
     End Property
 
     ''' <summary>
-    ''' IList.IndexOf expects a value of type T, not a node. The value is matched by reference
-    ''' through IndexOf(T), and a non-T argument fails the cast.
+    ''' IList.IndexOf accepts a listed node, matched by reference through IndexOf(ITreeNode), or a
+    ''' value of type T, matched by reference through IndexOf(T). Any other argument fails the cast.
     ''' </summary>
     Private Function IndexOf1(ByVal value As Object) As Integer Implements IList.IndexOf
+        Dim node = TryCast(value, ITreeNode(Of T))
+        If node IsNot Nothing Then Return IndexOf(node)
         Return IndexOf(CType(value, T))
     End Function
 
@@ -840,7 +852,9 @@ Partial Public Class ObservableTreeNode(Of T)
         Else
             _children = New BindingList(Of ITreeNode(Of T))
             For Each n In copy._children
-                _children.Add(n.Clone())
+                Dim c = n.Clone()
+                c.ParentNode = Me
+                _children.Add(c)
             Next
         End If
     End Sub
