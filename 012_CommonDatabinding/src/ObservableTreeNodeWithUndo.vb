@@ -78,8 +78,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
         End Get
         Set(value As ITreeNode(Of T))
             _lastUndos = undos
-            MyBase.Item(index) = value
-            _lastUndos = Nothing
+            Try
+                MyBase.Item(index) = value
+            Finally
+                _lastUndos = Nothing
+            End Try
         End Set
     End Property
 
@@ -92,8 +95,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
         ' unchanged returns False.
         Dim prevCount = Count()
         _lastUndos = undos
-        Insert(index, item)
-        _lastUndos = Nothing
+        Try
+            Insert(index, item)
+        Finally
+            _lastUndos = Nothing
+        End Try
         Return prevCount < Count
     End Function
 
@@ -102,8 +108,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
     ''' <inheritdoc cref="IListWithMoving(Of ITreeNode(Of T))"/>
     Public Overloads Sub Move(fromIndex As Integer, toIndex As Integer, undos As IUndoPack) Implements ITreeNodeWithUndo(Of T).Move
         _lastUndos = undos
-        Move(fromIndex, toIndex)
-        _lastUndos = Nothing
+        Try
+            Move(fromIndex, toIndex)
+        Finally
+            _lastUndos = Nothing
+        End Try
     End Sub
 
     ''' <inheritdoc cref="IList(Of ITreeNode(Of T)).Add(ITreeNode(Of T))" select="summary"/>
@@ -116,8 +125,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
         _lastUndos = undos
         ' The single-argument overload is the base AddChild, so this does not call back into the
         ' undo overload.
-        AddChild(item)
-        _lastUndos = Nothing
+        Try
+            AddChild(item)
+        Finally
+            _lastUndos = Nothing
+        End Try
         If prevCount < Count Then
             Return Count - 1
         Else
@@ -133,8 +145,12 @@ Public Class ObservableTreeNodeWithUndo(Of T)
     ''' <returns>The <see cref="ITreeNode(Of T)"/> that is added</returns>
     Public Overloads Function AddChild(item As T, undos As IUndoPack) As ITreeNode(Of T) Implements ITreeNodeWithUndo(Of T).AddChild
         _lastUndos = undos
-        Dim lastSort = MyBase.AddChild(item)
-        _lastUndos = Nothing
+        Dim lastSort As ITreeNode(Of T)
+        Try
+            lastSort = MyBase.AddChild(item)
+        Finally
+            _lastUndos = Nothing
+        End Try
 
         Return lastSort
     End Function
@@ -144,8 +160,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
     ''' <param name="undos"><inheritdoc cref="IListWithUndo(Of ITreeNode(Of T)).Add(ITreeNode(Of T), IUndoPack)" select="param[@name='undos']"/></param>
     Public Overloads Sub AddChild(child As ITreeNode(Of T), undos As IUndoPack) Implements ITreeNodeWithUndo(Of T).AddChild
         _lastUndos = undos
-        MyBase.AddChild(child)
-        _lastUndos = Nothing
+        Try
+            MyBase.AddChild(child)
+        Finally
+            _lastUndos = Nothing
+        End Try
     End Sub
 
     ''' <summary>Inserts <paramref name="child"/> into this <see cref="ObservableTreeNodeWithUndo(Of T)"/>'s <see cref="ChildNodes"/> at <paramref name="index"/></summary>
@@ -156,8 +175,12 @@ Public Class ObservableTreeNodeWithUndo(Of T)
     Public Overloads Function Insert(index As Integer, child As T, undos As IUndoPack) As ITreeNode(Of T) Implements ITreeNodeWithUndo(Of T).Insert
         _lastUndos = undos
         ' Returns the node that the base creates for child.
-        Dim lastSort = MyBase.Insert(index, child)
-        _lastUndos = Nothing
+        Dim lastSort As ITreeNode(Of T)
+        Try
+            lastSort = MyBase.Insert(index, child)
+        Finally
+            _lastUndos = Nothing
+        End Try
         Return lastSort
     End Function
 
@@ -255,8 +278,11 @@ Public Class ObservableTreeNodeWithUndo(Of T)
         ' Success comes from Count dropping, for example from 4 to 3.
         Dim prevCount = Count
         _lastUndos = undos
-        RemoveAt(index)
-        _lastUndos = Nothing
+        Try
+            RemoveAt(index)
+        Finally
+            _lastUndos = Nothing
+        End Try
         Return prevCount > Count
     End Function
 
