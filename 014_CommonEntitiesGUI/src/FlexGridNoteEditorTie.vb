@@ -59,6 +59,12 @@ Public Class FlexGridNoteEditorTie
     ''' Clearing the WithEvents fields detaches the BeforeEdit and BeforeDropDownOpen handlers.
     ''' </summary>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Not _disposedValue AndAlso myEditor IsNot Nothing Then
+            If myGrid IsNot Nothing AndAlso myGrid.Cols.Contains(_col) AndAlso myGrid.Cols(_col).Editor Is myEditor Then
+                myGrid.Cols(_col).Editor = Nothing
+            End If
+            myEditor.Dispose()
+        End If
         myEditor = Nothing
 
 
