@@ -561,6 +561,10 @@ Public MustInherit Class Entity : Inherits BasicStringAndUniquelyIdentified : Im
       Return True
     End If
 
+    If o1 Is Nothing OrElse o2 Is Nothing Then
+      Return False
+    End If
+
     If o1._notes <> o2._notes Then
       Return False
     End If
@@ -881,10 +885,10 @@ Public MustInherit Class Entity : Inherits BasicStringAndUniquelyIdentified : Im
     ' Doubled because each character can gain one backslash.
     Dim sb As New StringBuilder(str.Length * 2)
     For Each ch As Char In str
-      ' Every character that is not a letter, digit or whitespace is escaped. Example: "a.b(c)"
+      ' Every character that is not a letter, digit, underscore or whitespace is escaped. Example: "a.b(c)"
       ' becomes "a\.b\(c\)". Whitespace stays literal because the pattern is built without
       ' IgnorePatternWhitespace.
-      If Not (Char.IsLetterOrDigit(ch) OrElse Char.IsWhiteSpace(ch)) Then
+      If Not (Char.IsLetterOrDigit(ch) OrElse Char.IsWhiteSpace(ch) OrElse ch = "_"c) Then
         sb.Append("\"c)
       End If
       sb.Append(ch)
