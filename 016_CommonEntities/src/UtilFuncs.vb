@@ -1156,6 +1156,7 @@ Public Class UtilFuncs
       As IUndoPack
       ' Only the list is given here, so the pack is resolved from the list alone.
       Dim u As IUndoPack = Databinding.UtilFuncs.ResolveUndoPack(Of ItemT)(list)
+      If u Is Nothing Then Return Nothing
       ' The method is looked up on the list's runtime type as a public Move taking two Integer
       ' parameters.
       Dim mthd As MethodInfo = list.GetType().GetMethod("Move", New Type() {GetType(Integer), GetType(Integer)})
