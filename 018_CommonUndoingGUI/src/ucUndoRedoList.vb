@@ -191,6 +191,7 @@ Public Class ucUndoRedoList
             RaiseEvent UndoableChosen(Me, New SingleValueEventArgs(Of IUndoable)(DirectCast(lbItems.Items(index), IUndoable)))
             AddHandler myUndoStack.Changed, AddressOf myUndoStack_Changed
 
+            _needReload = True
             ReloadList()
         End If
     End Sub
