@@ -31,8 +31,10 @@ Namespace Chart
         area As Rectangle) As Image
 
       ' The bitmap takes area's width and height. The caller owns the returned image.
-      Dim bmp As New Bitmap(area.Width, area.Height)
-      chrt.DrawToBitmap(bmp, area)
+      Dim full As New Bitmap(chrt.Width, chrt.Height)
+      chrt.DrawToBitmap(full, New Rectangle(0, 0, chrt.Width, chrt.Height))
+      Dim bmp As Bitmap = full.Clone(area, full.PixelFormat)
+      full.Dispose()
       Return bmp
 
     End Function
@@ -45,7 +47,8 @@ Namespace Chart
         chrt As C1Chart, _
         area As Rectangle)
 
-      ' The clipboard requires the calling thread to be STA.
+      ' The clipboard requires the calling thread to be STA. The image stays the clipboard's: Mono
+      ' keeps it and renders it only when another program pastes, so it is not disposed here.
       Clipboard.SetImage(CopyChartToImage(chrt, area))
 
     End Sub
