@@ -105,7 +105,7 @@ Public Class HostedControlManager(Of ContT As Control)
       ' A span must cover at least its own cell.
       If value < 1 Then
         Throw New ArgumentException("The row span of a hosted control cannot be less than 1.")
-      ElseIf EndRow >= myGrid.Rows.Count Then
+      ElseIf _r + value - 1 >= myGrid.Rows.Count Then
         Throw New ArgumentException("The row span of a hosted control cannot be such that " _
            + "the last effected row is greater than the total number of rows.")
       Else
@@ -154,7 +154,7 @@ Public Class HostedControlManager(Of ContT As Control)
     Set(value As Integer)
       If value < 1 Then
         Throw New ArgumentException("The column span of a hosted control cannot be less than 1.")
-      ElseIf EndColumn >= myGrid.Cols.Count Then
+      ElseIf _c + value - 1 >= myGrid.Cols.Count Then
         Throw New ArgumentException("The column span of a hosted control cannot be such that " _
            + "the last effected column is greater than the total number of columns.")
       Else
@@ -332,22 +332,28 @@ Public Class HostedControlManager(Of ContT As Control)
                  rIndex As Integer, cIndex As Integer,
                  Optional rSpan As Integer = 1, Optional cSpan As Integer = 1,
                  Optional prefRowHeight As Integer = -1)
-    ' Assigning the WithEvents field hooks the grid handlers at once, before the argument checks.
-    Me.myGrid = flexGrid
+    ' Assigning the WithEvents field hooks the grid handlers at once, so it is done after the
+    ' argument checks.
     _HostedControl = cont
 
     ' Check arguments
-    If myGrid Is Nothing Then
+    If flexGrid Is Nothing Then
       Throw New ApplicationError("A null flex grid was received by a HostedControlManager constructor.")
     ElseIf HostedControl Is Nothing Then
       Throw New ApplicationError("A null control was received by a HostedControlManager constructor.")
     Else
+      Me.myGrid = flexGrid
       ' Initialize indexing information
       _r = rIndex : _c = cIndex
       ' The index fields and the grid must be set before this, because the span setters use them.
       ' Going through the setters applies the span checks and invalidates the grid.
-      RowSpan = rSpan
-      ColumnSpan = cSpan
+      Try
+        RowSpan = rSpan
+        ColumnSpan = cSpan
+      Catch
+        myGrid = Nothing
+        Throw
+      End Try
       ' The preferred height is stored without any validation.
       _prefHeight = prefRowHeight
 
