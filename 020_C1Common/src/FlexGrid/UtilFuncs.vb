@@ -1043,9 +1043,10 @@ Partial Public Module UtilFuncs
     End Sub
     ''' <summary>Catch the control-v coming in and set _pasting accordingly.</summary>
     Private Sub grid_KeyDownEdit(sender As Object, e As C1.Win.C1FlexGrid.KeyEditEventArgs) Handles myGrid.KeyDownEdit
-      ' Ctrl+V in the editor is only noted here and marked handled. The pasted text is written on
-      ' key release in grid_KeyUpEdit.
-      If e.Control AndAlso e.KeyCode = Keys.V Then
+      ' Ctrl+V in a text box editor of a trimmed column is only noted here and marked handled. The
+      ' pasted text is written on key release in grid_KeyUpEdit.
+      If e.Control AndAlso e.KeyCode = Keys.V AndAlso TypeOf myGrid.Editor Is TextBox AndAlso
+         ((_colsToTrim.Count <= 0) OrElse (_colsToTrim.Contains(GetColumnName(e.Col)))) Then
         _pasting = True
         e.Handled = True
       End If
@@ -1731,8 +1732,8 @@ Partial Public Module UtilFuncs
     If suspendUpdating Then inGrid.BeginUpdate()
     Try
       With inGrid.Rows
-        For i = ri To .Count - 1
-          Dim r = .Item(ri)
+        For i = ri + 1 To .Count - 1
+          Dim r = .Item(i)
           If r.IsNode Then
             If r.Node.Level <= lvl Then
               Return
@@ -2119,7 +2120,11 @@ Partial Public Module UtilFuncs
   ''' <param name="grid">The grid to render.</param>
   ''' <remarks></remarks>
   Public Sub CopyGridToClipboard(grid As C1FlexGrid)
-    Clipboard.SetImage(New Bitmap(grid.CreateImage))
+    ' Only the grid's image is disposed. The Bitmap stays the clipboard's: Mono keeps it and
+    ' renders it only when another program pastes.
+    Using img = grid.CreateImage()
+      Clipboard.SetImage(New Bitmap(img))
+    End Using
   End Sub
   ''' <summary>Draws and copies a portion of the grid as an image to the clipboard.</summary>
   ''' <param name="grid">The grid to render.</param>
@@ -2157,8 +2162,9 @@ Partial Public Module UtilFuncs
     If 2 * margin >= r.Height Then Return
     r.Height -= 2 * margin
     r.Y += margin
-    Dim br As New LinearGradientBrush(r, c1, c2, gradMode)
-    drawArgs.Graphics.FillRectangle(br, r)
+    Using br As New LinearGradientBrush(r, c1, c2, gradMode)
+      drawArgs.Graphics.FillRectangle(br, r)
+    End Using
     drawArgs.Graphics.DrawRectangle(Pens.Black, r)
     ' Content is drawn last so it sits above the gradient and border. Only content is drawn; the
     ' grid's own background and border are not.
@@ -2383,7 +2389,7 @@ Partial Public Module UtilFuncs
       Return
     End If
     Dim rw = grid.Rows(hti.Row), c = grid.Cols(hti.Column)
-    ManageRightClickSelection(grid, rw, c, wholeRowsOnly, False)
+    ManageRightClickSelection(grid, rw, c, wholeRowsOnly, wholeColsOnly)
   End Sub
 
 
