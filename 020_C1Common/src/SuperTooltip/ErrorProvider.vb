@@ -91,6 +91,10 @@ Namespace SuperTooltip
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             Try
                 If disposing Then
+                    For Each kvp As KeyValuePair(Of Control, ControlData) In Me._conts
+                        Me.ReleaseControlData(kvp.Key, kvp.Value)
+                    Next kvp
+                    Me._conts.Clear()
                     If components IsNot Nothing Then components.Dispose()
                 End If
             Finally
@@ -171,6 +175,7 @@ Namespace SuperTooltip
                         Dim picBx As PictureBox = kvp.Value.picBox
 
                         If Not picBx Is Nothing Then
+                            nonMain.SetToolTip(picBx, Nothing)
                             sttMain.SetToolTip(picBx, kvp.Value.message)
                         End If
                     Next kvp
@@ -210,7 +215,7 @@ Namespace SuperTooltip
                         ' The icon is rebuilt from the bitmap's HICON so icon and bitmap share the
                         ' 16 x 16 size; PositionIcon and the picture box size use the icon's
                         ' dimensions, while the picture box displays the bitmap.
-                        Me._defIcon = Drawing.Icon.FromHandle(newSzeBM.GetHicon)
+                        Me._defIcon = IconFromBitmap(newSzeBM)
                     End If
                 Else
                     Me._defIcon = Nothing
@@ -267,7 +272,7 @@ Namespace SuperTooltip
                                 grfx.DrawIcon(values, New Rectangle(0, 0, 16, 16))
                             End Using
                             cDta.iconBM = newSzeBM
-                            cDta.icon = Drawing.Icon.FromHandle(newSzeBM.GetHicon)
+                            cDta.icon = IconFromBitmap(newSzeBM)
                         End If
 
                         ' The current message is passed as the old one, so changing only the icon
@@ -362,6 +367,7 @@ Namespace SuperTooltip
                 If kvp.Value.picBox Is Nothing = False Then
                     kvp.Value.picBox.Parent = Nothing
                 End If
+                Me.ReleaseControlData(kvp.Key, kvp.Value)
             Next kvp
 
             ' After clearing, the next use of a control creates a fresh entry with the current
@@ -434,6 +440,29 @@ Namespace SuperTooltip
             Return cdRes
         End Function
 
+        <DllImport("user32.dll")>
+        Private Shared Function DestroyIcon(hIcon As IntPtr) As Boolean
+        End Function
+
+        Private Shared Function IconFromBitmap(bm As Drawing.Bitmap) As Drawing.Icon
+            Dim hIcn As IntPtr = bm.GetHicon
+            Try
+                Using tmpIcn As Drawing.Icon = Drawing.Icon.FromHandle(hIcn)
+                    Return CType(tmpIcn.Clone(), Drawing.Icon)
+                End Using
+            Finally
+                ' The handle is a native icon only on Windows; elsewhere (Mono) user32 has no
+                ' DestroyIcon and the temporary icon's own bitmap holds the image.
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then DestroyIcon(hIcn)
+            End Try
+        End Function
+
+        Private Sub ReleaseControlData(forCont As Control, cd As ControlData)
+            Me.RemoveControlHandlers(forCont)
+            If cd.blinker IsNot Nothing Then cd.blinker.Dispose()
+            If cd.picBox IsNot Nothing Then cd.picBox.Dispose()
+        End Sub
+
         Private Sub ManageAllIcons()
             For Each item As KeyValuePair(Of Control, ControlData) In Me._conts
                 ManageIcon(item.Key, item.Value, item.Value.message)
@@ -447,10 +476,10 @@ Namespace SuperTooltip
             If Not data Is Nothing _
                     AndAlso (data.picBox Is Nothing = False OrElse Not String.IsNullOrEmpty(data.message)) Then
                 If data.picBox Is Nothing Then
-                    ' The control must have a parent when its first error is shown; the icon is a
-                    ' sibling placed in the parent's coordinates.
+                    ' The icon is a sibling placed in the parent's coordinates; without a parent it
+                    ' is attached once the control gets one.
                     data.picBox = New PictureBox() With {.Parent = forCont.Parent, .BackColor = Color.Transparent}
-                    forCont.Parent.Controls.Add(data.picBox)
+                    If forCont.Parent IsNot Nothing Then forCont.Parent.Controls.Add(data.picBox)
                 End If
 
                 ' The bitmap is refreshed even when the icon is about to be hidden, so a later
@@ -460,6 +489,7 @@ Namespace SuperTooltip
                 ' The icon is hidden when there is no icon, the control is invisible or the
                 ' message is empty; a hidden icon neither blinks nor gets its tip updated.
                 If data.icon Is Nothing OrElse Not forCont.Visible OrElse String.IsNullOrEmpty(data.message) Then
+                    If Me.IsBlinking(forCont, data) Then data.blinker.Stop()
                     'hide icon
                     data.picBox.Visible = False
                 Else
