@@ -493,7 +493,7 @@ Public Structure TimeAccumulation
     <JsonIgnore()>
     Public ReadOnly Property FiveYearsOnly As Long
         Get
-            Return TotalYears
+            Return TotalFiveYears
         End Get
     End Property
 
@@ -520,7 +520,7 @@ Public Structure TimeAccumulation
 
     ''' <summary>
     ''' Mod keeps the sign of _totalTime, so for a negative total these parts are negative too.
-    ''' The remainder is divided as Double and rounded, not truncated.
+    ''' The months remainder is divided as Double and rounded; the smaller parts are truncated.
     ''' </summary>
     <JsonIgnore()>
     Public ReadOnly Property MonthsOnly As Long
@@ -532,35 +532,35 @@ Public Structure TimeAccumulation
     <JsonIgnore()>
     Public ReadOnly Property WeeksOnly As Long
         Get
-            Return (_totalTime Mod MILLISECONDS_IN_YEAR) / MILLISECONDS_IN_WEEK
+            Return (_totalTime Mod MILLISECONDS_IN_YEAR) \ MILLISECONDS_IN_WEEK
         End Get
     End Property
 
     <JsonIgnore()>
     Public ReadOnly Property DaysOnly As Long
         Get
-            Return (_totalTime Mod MILLISECONDS_IN_WEEK) / MILLISECONDS_IN_DAY
+            Return ((_totalTime Mod MILLISECONDS_IN_YEAR) Mod MILLISECONDS_IN_WEEK) \ MILLISECONDS_IN_DAY
         End Get
     End Property
 
     <JsonIgnore()>
     Public ReadOnly Property HoursOnly As Long
         Get
-            Return (_totalTime Mod MILLISECONDS_IN_DAY) / MILLISECONDS_IN_HOUR
+            Return (_totalTime Mod MILLISECONDS_IN_DAY) \ MILLISECONDS_IN_HOUR
         End Get
     End Property
 
     <JsonIgnore()>
     Public ReadOnly Property MinutesOnly As Long
         Get
-            Return (_totalTime Mod MILLISECONDS_IN_HOUR) / MILLISECONDS_IN_MINUTE
+            Return (_totalTime Mod MILLISECONDS_IN_HOUR) \ MILLISECONDS_IN_MINUTE
         End Get
     End Property
 
     <JsonIgnore()>
     Public ReadOnly Property SecondsOnly As Long
         Get
-            Return (_totalTime Mod MILLISECONDS_IN_MINUTE) / MILLISECONDS_IN_SECOND
+            Return (_totalTime Mod MILLISECONDS_IN_MINUTE) \ MILLISECONDS_IN_SECOND
         End Get
     End Property
 
@@ -770,19 +770,17 @@ Public Structure TimeAccumulation
     Public Overrides Function ToString() As String
         Dim ticksStr As String = String.Empty
         ' Because the parts below can be negative, each one is printed through Math.Abs, and
-        ' this single leading "-" carries the sign. The larger parts appear only when their
-        ' rounded total is nonzero.
+        ' this single leading "-" carries the sign. The years field is always written; weeks
+        ' and days appear only when their rounded total is nonzero.
         If _totalTime < 0 Then
             ticksStr = "-"
         End If
-        If TotalYears <> 0L Then
-            ticksStr &= Math.Abs(YearsOnly).ToString() & "-"
-        End If
+        ticksStr &= Math.Abs(_totalTime \ MILLISECONDS_IN_YEAR).ToString() & "-"
         If TotalWeeks <> 0L Then
             ticksStr &= Math.Abs(WeeksOnly).ToString() & ", "
         End If
         If TotalDays <> 0L Then
-            ticksStr &= Format(Math.Abs(DaysOnly), "00") & "-"
+            ticksStr &= Format(Math.Abs(DaysOnly), "00") & "."
         End If
 
         'Always displayed!!!!
