@@ -147,6 +147,10 @@ Partial Public MustInherit Class GraphicalMessageManager
 		' A hidden check box stays unchecked unless changed in code, so WillShow is set back to
 		' True whenever the box was not shown.
 		WillShow = Not _dialog.DontShow
+		' The message control can be one the manager hands out on every show (a user control
+		' manager keeps one), so it is taken off the panel before the dialog is disposed.
+		_dialog.MessagePanel.Controls.Clear()
+		_dialog.Dispose()
 		' From here on the button text getters return their fixed default labels, and IsVisible is
 		' False.
 		_dialog = Nothing
@@ -570,6 +574,10 @@ Partial Public MustInherit Class GraphicalMessageManager
 
 		Private Sub DisableXButton()
 			Me.ControlBox = False
+		End Sub
+
+		Private Sub Dialog_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+			If picNotifyIcon.Image IsNot Nothing Then picNotifyIcon.Image.Dispose()
 		End Sub
 
 		Public Sub New(ByVal dlgStyle As Style, ByVal msgPanSize As Size, ByVal ico As Icon, _
