@@ -128,12 +128,14 @@ Public Class SingleValueCancelEventArgs(Of T) : Inherits ReasonedCancelEventArgs
     _Value = copy.Value
   End Sub
 
-  Public ReadOnly Property Value() As T
+  Public Property Value() As T
     Get
-      ' Read-only after construction, so handlers can read the value but cannot store a result
-      ' in it.
+      ' Handlers can read the value and may store a result in it for the raiser.
       Return _Value
     End Get
+    Set(ByVal value As T)
+      _Value = value
+    End Set
   End Property
 End Class
 
