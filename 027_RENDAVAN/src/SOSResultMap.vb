@@ -21,6 +21,10 @@ Public Class SOSResultMap
     ''' </summary>
     Private _modelResults As KeyedCollection(Of String, ModelResultMap)
     Private _echelonResults As KeyedCollection(Of String, EchelonResultMap)
+    <NonSerialized>
+    Private _ownsModelResults As Boolean
+    <NonSerialized>
+    Private _ownsEchelonResults As Boolean
 
     ''' <summary>
     ''' Gets the name of the SOS.
@@ -105,12 +109,14 @@ Public Class SOSResultMap
                 ' A keyed collection is adopted by reference, so later changes by the caller
                 ' show up in this map.
                 Me._modelResults = modResultKeyed
+                Me._ownsModelResults = False
             Else
-                ' Here the field is Nothing (first call from a constructor) or the shared
-                ' placeholder. A fresh collection is needed so the placeholder stays empty;
-                ' otherwise the current collection is reused after clearing.
-                If Me._modelResults Is Nothing OrElse Me._modelResults Is EMPTY_MOD_RESULTS Then
+                ' Here the field may be Nothing (first call from a constructor), the shared
+                ' placeholder or a caller's adopted collection. A fresh collection is needed so
+                ' neither of those changes; otherwise the collection this map created is reused after clearing.
+                If Me._modelResults Is Nothing OrElse Me._modelResults Is EMPTY_MOD_RESULTS OrElse Not Me._ownsModelResults Then
                     Me._modelResults = New ModelResultMapKeyedCollection
+                    Me._ownsModelResults = True
                 Else
                     Me._modelResults.Clear()
                 End If
@@ -126,6 +132,7 @@ Public Class SOSResultMap
         ' Keyed input is adopted by reference; empty or Nothing input takes the shared
         ' placeholder.
         Me._modelResults = If(results Is Nothing OrElse results.Count = 0, EMPTY_MOD_RESULTS, results)
+        Me._ownsModelResults = False
     End Sub
 
     Protected Friend Sub ResetEchelonResults(modResults As ICollection(Of EchelonResultMap))
@@ -136,9 +143,11 @@ Public Class SOSResultMap
 
             If modResultKeyed IsNot Nothing Then
                 Me._echelonResults = modResultKeyed
+                Me._ownsEchelonResults = False
             Else
-                If Me._echelonResults Is Nothing OrElse Me._echelonResults Is EMPTY_ECH_RESULTS Then
+                If Me._echelonResults Is Nothing OrElse Me._echelonResults Is EMPTY_ECH_RESULTS OrElse Not Me._ownsEchelonResults Then
                     Me._echelonResults = New EchelonResultMapKeyedCollection
+                    Me._ownsEchelonResults = True
                 Else
                     Me._echelonResults.Clear()
                 End If
@@ -152,6 +161,7 @@ Public Class SOSResultMap
 
     Protected Friend Sub ResetEchelonResults(results As KeyedCollection(Of String, EchelonResultMap))
         Me._echelonResults = If(results Is Nothing OrElse results.Count = 0, EMPTY_ECH_RESULTS, results)
+        Me._ownsEchelonResults = False
     End Sub
 
     Public Sub New(sos As String, resps As ICollection(Of Response), modResults As ICollection(Of ModelResultMap), echResults As ICollection(Of EchelonResultMap), Optional annotations As String = Nothing)
