@@ -186,6 +186,7 @@ Public Class SOSUpgradeMap
     Protected Friend Overrides Sub Clear()
         Me._sos = String.Empty
         Me._modelUpgrades = EMPTY_MODEL_MAP
+        Me._echelonUpgrades = EMPTY_ECHELON_MAP
         MyBase.Clear()
     End Sub
 
