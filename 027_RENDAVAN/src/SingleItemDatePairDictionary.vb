@@ -8,7 +8,7 @@ Public Class SingleItemDatePairDictionary(Of T)
 
     ''' <summary>
     ''' Yields the single entry once. MoveNext flips the flag, so the first call returns True
-    ''' and the next returns False.
+    ''' when an entry exists and the next returns False.
     ''' </summary>
     Private Class Enumerator
         Implements IEnumerator(Of KeyValuePair(Of DatePair, T))
@@ -36,12 +36,12 @@ Public Class SingleItemDatePairDictionary(Of T)
         End Property
 
         Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-            Me._isCurrent = Not Me._isCurrent
+            Me._isCurrent = Not Me._isCurrent AndAlso Me._theList.Count > 0
             Return Me._isCurrent
         End Function
 
         Public Sub Reset() Implements IEnumerator.Reset
-            Me._isCurrent = True
+            Me._isCurrent = False
         End Sub
 
         Protected Overridable Overloads Sub Dispose(disposing As Boolean)
