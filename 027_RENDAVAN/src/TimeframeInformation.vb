@@ -128,7 +128,7 @@ Public Class TimeframeInformation
             Else
                 ' The guess fell short, so step onward until toDate is hit or passed. Non-strict
                 ' takes back the final step, giving the last count that does not pass toDate.
-                Dim stepping As Integer = If(numIncrs < 0, -1, 1)
+                Dim stepping As Integer = If(toDate < fromDate, -1, 1)
                 Dim steps As Integer = stepping
                 Do
                     Dim steppedDate As Date = IncrementDate(incrementedDate, givenUnits, steps)
