@@ -307,8 +307,8 @@ Public MustInherit Class UpgradeMap
                 _optionUpgrades.Add(optUpgrd.Clone(mutable))
             Next optUpgrd
         End If
-        ' Requested responses are shared with the source, not cloned.
-        _desiredResps = copy._desiredResps
+        ' The requested responses collection is copied; the responses in it are shared with the source.
+        _desiredResps = If(copy._desiredResps Is EMPTY_RESPONSES_MAP, EMPTY_RESPONSES_MAP, copy._desiredResps.Clone())
     End Sub
 
     Private _optionUpgrades As KeyedCollection(Of String, OptionUpgradeMap)
