@@ -81,6 +81,9 @@ Public Class VariableUpgradeMap
     End Sub
 
     Protected Function GetVariableValueContainer() As IDictionary(Of DatePair, VariableValue)
+        If _variableValues Is EMPTY_VVS Then
+            _variableValues = New SortedList(Of DatePair, VariableValue)(5, DatePair.Comparer.INSTANCE)
+        End If
         Return _variableValues
     End Function
 
