@@ -32,7 +32,7 @@ Private ReadOnly _entryLock As New System.Threading.ReaderWriterLockSlim(System.
 ''' each lock must be released on the thread that took it.
 ''' </summary>
 Public Sub LockForReading(Optional timeout As Integer = -1)
-	_entryLock.TryEnterReadLock(timeout)
+	If Not _entryLock.TryEnterReadLock(timeout) Then Throw New TimeoutException()
 End Sub
 
 Public Sub ReleaseReadingLock()
@@ -40,7 +40,7 @@ Public Sub ReleaseReadingLock()
 End Sub
 
 Public Sub LockForWriting(Optional timeout As Integer = -1)
-	_entryLock.TryEnterWriteLock(timeout)
+	If Not _entryLock.TryEnterWriteLock(timeout) Then Throw New TimeoutException()
 End Sub
 
 Public Sub ReleaseWritingLock()
@@ -424,25 +424,28 @@ Public Function Merge(who As Object, other As Log) As Log
 	' Merging a log into itself would enumerate a LinkedList while AddLast appends to it.
 	' LinkedList enumeration throws when the list changes underneath it.
 	If other Is Nothing OrElse other Is Me Then Return Me
-	' The other log's read lock is taken before this log's write lock.
+	' The other log's entries are gathered under its read lock, which is released before this
+	' log's write lock is taken.
+	Dim gathered As New List(Of LogEntry)
 	other._entryLock.EnterReadLock()
 	Try
 		If other._count = 0 Then Return Me
-		_entryLock.EnterWriteLock()
-		Try
-			For Each cat In LogEntry.Categories
-				If other._entries(cat) Is Nothing Then Continue For
-				' Entries are shared by reference with the other log, unlike the copy constructor,
-				' which clones them. Each entry still passes this log's WillLog filter and raises
-				' AddedEntry.
-				For Each e In other._entries(cat) : AddEntry(who, e) : Next
-			Next
-			Return Me
-		Finally
-			_entryLock.ExitWriteLock()
-		End Try
+		For Each cat In LogEntry.Categories
+			If other._entries(cat) Is Nothing Then Continue For
+			gathered.AddRange(other._entries(cat))
+		Next
 	Finally
 		other._entryLock.ExitReadLock()
+	End Try
+	_entryLock.EnterWriteLock()
+	Try
+		' Entries are shared by reference with the other log, unlike the copy constructor,
+		' which clones them. Each entry still passes this log's WillLog filter and raises
+		' AddedEntry.
+		For Each e In gathered : AddEntry(who, e) : Next
+		Return Me
+	Finally
+		_entryLock.ExitWriteLock()
 	End Try
 End Function
 #End Region
@@ -683,6 +686,7 @@ End Sub
 	' IDisposable
 	Protected Overridable Sub Dispose(disposing As Boolean)
 		If Not Me._disposedValue Then
+			myLog = Nothing
 		End If
 		Me._disposedValue = True
 	End Sub
@@ -771,6 +775,7 @@ End Class
 		copy._entryLock.EnterReadLock()
 		Try
 			_uData = copy._uData
+			_ico = copy._ico
 			_defLevel = copy.DefaultLoggingLevel
 			_count = copy._count
 			If copy._count > 0 Then
@@ -840,7 +845,7 @@ End Class
 		' ToBitmap produces a new bitmap even when no scaling is needed.
 		If ico.Height = height AndAlso ico.Width = width Then Return ico.ToBitmap()
 		Dim rVal As New Bitmap(width, height)
-		Using g = Graphics.FromImage(rVal) : g.DrawImage(ico.ToBitmap(), 0, 0, width, height) : End Using
+		Using src = ico.ToBitmap(), g = Graphics.FromImage(rVal) : g.DrawImage(src, 0, 0, width, height) : End Using
 		Return rVal
 	End Function
 	Private Shared Function ResizeImage(img As Bitmap, width As Integer, height As Integer) As Bitmap
