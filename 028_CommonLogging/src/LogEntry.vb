@@ -118,6 +118,7 @@ Public Class LogEntry
         End Get
         Set(value As Icon)
             ICON_MAP(CType(ofCat, Byte)) = value
+            IMG_MAP(CType(ofCat, Byte)) = If(value Is Nothing, Nothing, ToImage(value, 16, 16))
         End Set
     End Property
 
@@ -398,8 +399,8 @@ Public Class LogEntry
         ' When the size already matches, the icon's own bitmap is used without scaling.
         If ico.Height = height AndAlso ico.Width = width Then Return ico.ToBitmap()
         Dim img As New Bitmap(width, height)
-        Using g = Graphics.FromImage(img)
-            g.DrawImage(ico.ToBitmap(), 0, 0, width, height)
+        Using g = Graphics.FromImage(img), src = ico.ToBitmap()
+            g.DrawImage(src, 0, 0, width, height)
         End Using
         Return img
     End Function
