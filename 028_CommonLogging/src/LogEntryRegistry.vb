@@ -224,10 +224,12 @@ Public Class LogEntryRegistry(Of IIDT, TagT)
 
     Default Public ReadOnly Property Prototype(forEntTpe As Type, iid As IIDT) As LogEntryPrototype
         Get
-            ' When the type or iid is unknown, GetTag returns Nothing. For a value-type TagT
-            ' that is its default, e.g. 0 for Integer, which is then looked up like any other
-            ' tag.
-            Return Prototype(GetTag(forEntTpe, iid))
+            ' When the type or iid is unknown, Nothing is returned, even for a value-type TagT
+            ' whose default, e.g. 0 for Integer, is itself a registered tag.
+            Dim tagMap As Dictionary(Of IIDT, TagT) = GetEntityIDMap(forEntTpe)
+            Dim tag As TagT = Nothing
+            If tagMap Is Nothing OrElse Not tagMap.TryGetValue(iid, tag) Then Return Nothing
+            Return Prototype(tag)
         End Get
     End Property
 
