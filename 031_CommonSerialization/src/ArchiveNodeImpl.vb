@@ -93,6 +93,7 @@ Partial Public Class ArchiveNodeImpl
         If _namedChildren Is Nothing Then
             _namedChildren = New Dictionary(Of String, IInputArchiveNode)()
         End If
+        _namedChildren.Add(node.Name, node)
         _allChildren.AddLast(node)
         Dim l As LinkedList(Of IInputArchiveNode) = Nothing
         If Not _typedChildren.TryGetValue(node._type, l) Then
@@ -100,7 +101,6 @@ Partial Public Class ArchiveNodeImpl
             _typedChildren.Add(node._type, l)
         End If
         l.AddLast(node)
-        _namedChildren.Add(node.Name, node)
         AddHandler node.ChangedType, AddressOf child_ChangedType
         AddHandler node.ChangedName, AddressOf child_ChangedName
     End Sub
@@ -615,6 +615,7 @@ Partial Public Class ArchiveNodeImpl
             _type = DirectCast(formatter.Deserialize(stream), Type)
         Catch exT As TypeLoadException
             If formatter.Binder Is Nothing Then
+                Throw
             Else
                 _type = formatter.Binder.BindToType(System.Reflection.Assembly.GetEntryAssembly.FullName, exT.TypeName)
             End If
@@ -635,6 +636,10 @@ Partial Public Class ArchiveNodeImpl
         _allChildren.OnDeserialization(sender)
         If _typedChildren Is Nothing OrElse _namedChildren Is Nothing Then
             RebuildSubMaps()
+            For Each c As ArchiveNodeImpl In _allChildren
+                AddHandler c.ChangedType, AddressOf child_ChangedType
+                AddHandler c.ChangedName, AddressOf child_ChangedName
+            Next
         End If
     End Sub
 #End Region
