@@ -104,6 +104,7 @@ Public Class BinarySerializer
 
                 If _compress Then
                     Using zs As New ZipInputStream(_stream)
+                        zs.IsStreamOwner = False
                         Dim ze = zs.GetNextEntry
                         Dim innerFileName = If(usingFile, Path.GetFileName(Filename) & ".uncompressed", "dk.uncompressed")
                         While ze IsNot Nothing AndAlso Not ze.IsFile
@@ -181,37 +182,42 @@ Public Class BinarySerializer
             'Get the binary formatter
             Dim fmt As New BinaryFormatter
 
-            'Write it out to a file, possibly using zip.
-            Dim fileStrm As New FileStream(Filename, FileMode.Create)
+            'Write it out to a file (or the supplied stream), possibly using zip.
+            Dim ownsStrm As Boolean = (_stream Is Nothing)
+            Dim fileStrm As Stream = If(ownsStrm, New FileStream(Filename, FileMode.Create), _stream)
             Dim strmToUse As Stream = fileStrm
             Dim zos As ZipOutputStream = Nothing
-            If _compress Then
-                'Then, create a zipped stream and wrap the file in it.
-                zos = New ZipOutputStream(fileStrm)
-                zos.SetLevel(_compLev)
-                Dim innerFileName = Path.GetFileName(Filename) & ".uncompressed"
-                Dim entry As New ZipEntry(innerFileName)
-                entry.DateTime = Date.Now
-                zos.PutNextEntry(entry)
-                strmToUse = zos
-            End If
+            Try
+                If _compress Then
+                    'Then, create a zipped stream and wrap the file in it.
+                    zos = New ZipOutputStream(fileStrm)
+                    zos.IsStreamOwner = ownsStrm
+                    zos.SetLevel(_compLev)
+                    Dim innerFileName = If(ownsStrm, Path.GetFileName(Filename) & ".uncompressed", "dk.uncompressed")
+                    Dim entry As New ZipEntry(innerFileName)
+                    entry.DateTime = Date.Now
+                    zos.PutNextEntry(entry)
+                    strmToUse = zos
+                End If
 
-            'Write out the archive
-            ar.WriteFormatted(fmt, strmToUse)
+                'Write out the archive
+                ar.WriteFormatted(fmt, strmToUse)
 
 
-            'Close any zip entry and output
-            If _compress Then
-                zos.CloseEntry()
-                zos.Flush()
-            End If
+                'Close any zip entry and output
+                If _compress Then
+                    zos.CloseEntry()
+                    zos.Flush()
+                End If
 
-            'Close the file
-            fileStrm.Flush()
-            If _compress Then
-                zos.Close()
-            End If
-            fileStrm.Close()
+                'Close the file
+                fileStrm.Flush()
+            Finally
+                If zos IsNot Nothing Then
+                    zos.Close()
+                End If
+                If ownsStrm Then fileStrm.Close()
+            End Try
 
             'Done.
             Return errLog
