@@ -165,6 +165,8 @@ Partial Public Class DataStore(Of KeyT)
                     Return DoMakeCurrent(Of SByte)(index, _ds._sbytes, _sbytes)
                 Case 17
                     Return DoMakeCurrent(Of Char)(index, _ds._chars, _chars)
+                Case 18
+                    Return DoMakeCurrent(Of System.Numerics.Complex)(index, _ds._complex, _complex)
                 Case Else
                     Reset()
                     Return False
