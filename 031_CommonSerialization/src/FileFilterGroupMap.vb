@@ -24,7 +24,7 @@ Public Class FileFilterGroupMap
 #Region "Methods"
 
     Protected Sub BuildFilterAndMap(groups As IEnumerable(Of Serialization.FileFormatGroup))
-        Dim e = groups.GetEnumerator()
+        Dim e = groups.Where(Function(g) g.Formats.Count > 0).GetEnumerator()
         ' With no groups, Filter stays Nothing rather than "", and Groups is empty.
         If Not e.MoveNext() Then Exit Sub
 
