@@ -58,8 +58,9 @@ Imports Common.Util
     ''' hash-based collection.
     ''' </summary>
     Public Overrides Function GetHashCode() As Integer
-        GetHashCode = _name.GetHashCode()
-        For Each f In _formats : GetHashCode = HashCombine(GetHashCode, f.GetHashCode()) : Next
+        Dim formatsHash As Integer = 0
+        For Each f In _formats : formatsHash = formatsHash Xor f.GetHashCode() : Next
+        GetHashCode = HashCombine(If(_name, "").GetHashCode(), formatsHash)
     End Function
 
 #Region "Format Properties"
