@@ -70,7 +70,7 @@ Public Class JSONSerializer : Inherits BasicSerializerImpl
                 Using writer As New Utf8JsonWriter(stream, Me.WriterOptions)
                     ' WriterOptions controls the writer's layout, while SerializerOptions goes to
                     ' the archive for its values.
-                    ar.WriteJSON(writer, Me.SerializerOptions, Nothing)
+                    ar.WriteJSON(writer, Me.SerializerOptions, errLog)
                     ' Flush pushes buffered output into the file stream before the streams close.
                     writer.Flush()
                 End Using
