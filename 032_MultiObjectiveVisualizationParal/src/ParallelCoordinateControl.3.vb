@@ -179,9 +179,9 @@ Partial Public Class ParallelCoordinateControl
                 Dim maxView As Integer = Me.panAxes.Width - Me.panMain.Width
                 Dim p As Point = Me.panMain.AutoScrollPosition
                 If minX < leftVis Then
-                    p.X = 0 - minX
+                    p.X = minX
                 ElseIf maxX > rightVis Then
-                    p.X = 0 - (minX + Me.panMain.Width - w)
+                    p.X = minX + w - Me.panMain.Width
                 End If
                 Me.panMain.AutoScrollPosition = p
 
