@@ -319,6 +319,7 @@ Partial Public Class ParallelCoordinateControl
                 Exit For
             End If
         Next
+        If loAx <> -1 AndAlso hiAx = -1 Then hiAx = _axisConts.Count - 1
 
         Return SelectAllInBox(box, loAx, hiAx)
     End Function
@@ -605,6 +606,8 @@ Partial Public Class ParallelCoordinateControl
         Try
             ResetAllGridValues()
         Finally
+            RemoveHandler gridUpper.CellValueChanged, AddressOf gridUpper_CellValueChanged
+            RemoveHandler gridLower.CellValueChanged, AddressOf gridLower_CellValueChanged
             AddHandler gridUpper.CellValueChanged, AddressOf gridUpper_CellValueChanged
             AddHandler gridLower.CellValueChanged, AddressOf gridLower_CellValueChanged
         End Try
@@ -830,6 +833,7 @@ Partial Public Class ParallelCoordinateControl
 
         panAxes.Controls.Remove(axCont)
         _axisConts.RemoveAt(index)
+        axCont.Dispose()
 
         ' Later controls close the gap left by the removed one; with none left, the panel width is
         ' 0.
