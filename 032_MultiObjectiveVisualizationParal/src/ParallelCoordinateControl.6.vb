@@ -212,7 +212,7 @@ Partial Public Class ParallelCoordinateControl
       End If
 
       If targetKey Is Nothing Then
-        val = Double.Parse(cellVal)
+        val = Double.Parse(cellVal, NumberStyles.Any)
       Else
         val = Double.Parse(targetKey.ToString())
       End If
@@ -283,12 +283,16 @@ Partial Public Class ParallelCoordinateControl
     Me.ColorScheme = ColorSchemes.Gradient
   End Sub
   Private Function CreateSolidIcon(ByVal solidColor As System.Drawing.Color) As Bitmap
-    Return CreateIcon(New SolidBrush(solidColor))
+    Using solidBrush As New SolidBrush(solidColor)
+      Return CreateIcon(solidBrush)
+    End Using
   End Function
   Private Function CreateGradientIcon(color1 As Color, color2 As Color) As Bitmap
     ' At 90 degrees the gradient runs vertically, with color1 at the top of the 16 by 16 icon and
     ' color2 at the bottom.
-    Return CreateIcon(New LinearGradientBrush(New Rectangle(0, 0, 16, 16), color1, color2, 90.0F))
+    Using gradBrush As New LinearGradientBrush(New Rectangle(0, 0, 16, 16), color1, color2, 90.0F)
+      Return CreateIcon(gradBrush)
+    End Using
   End Function
   Private Function CreateIcon(usingBrush As Brush) As Bitmap
     Dim bmp As New Bitmap(16, 16)
@@ -453,6 +457,7 @@ Partial Public Class ParallelCoordinateControl
       Dim imgWidth As Integer = Me.panAxes.Width
       Dim imgHeight As Integer = Me.panAxes.Height
       If imgWidth > 0 AndAlso imgHeight > 0 Then
+        If _lImage IsNot Nothing Then _lImage.Dispose()
         _lImage = New Bitmap(imgWidth, imgHeight)
         Using lGfx As Graphics = Graphics.FromImage(_lImage)
           If Me.Axes.Count > 1 Then
