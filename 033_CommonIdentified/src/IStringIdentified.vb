@@ -271,15 +271,16 @@ Public NotInheritable Class UtilFuncs
      Optional ByVal skipNullEntries As Boolean = True) As Integer
         ' A null source adds nothing and returns 0.
         If fromCol Is Nothing Then Return 0
-        Dim cnt As Integer = fromCol.Count
+        Dim cnt As Integer = 0
         For Each entry As T In fromCol
+            If entry Is Nothing Then cnt = cnt + 1
             ' With skipNullEntries False, a null entry adds Guid.Empty, since a Guid cannot hold
             ' Nothing. into then cannot tell it apart from an item whose GUID is Guid.Empty.
             If ((Not skipNullEntries) OrElse (entry IsNot Nothing)) Then
                 into.Add(If((entry Is Nothing), Guid.Empty, entry.GUID))
             End If
         Next
-        Return fromCol.Count - cnt
+        Return cnt
     End Function
 
     ''' <summary>
