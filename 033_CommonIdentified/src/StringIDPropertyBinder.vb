@@ -118,12 +118,12 @@ Public Class StringIDPropertyBinder(Of T As Class)
             _prop.SetValue(_item, _emptyStr, _args)
         Else
             Dim value As String = myStringIdentified.StringID
-            If _doubleAmpersands Then
+            If _doubleAmpersands AndAlso value IsNot Nothing Then
                 value = value.Replace("&", "&&")
             End If
             ' Every "%s" is replaced. Template "Open %s" with StringID "A&B" and DoubleAmpersands
             ' set gives "Open A&&B".
-            _prop.SetValue(_item, _tmplStr.Replace("%s", value), _args)
+            _prop.SetValue(_item, If(_tmplStr, String.Empty).Replace("%s", value), _args)
         End If
     End Sub
 
