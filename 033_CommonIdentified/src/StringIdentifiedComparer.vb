@@ -17,8 +17,8 @@ Public Class StringIdentifiedComparer(Of T As IStringIdentified)
         ' A null item sorts as String.Empty, tying with an item whose StringID is empty.
         Dim s1 As String = String.Empty
         Dim s2 As String = String.Empty
-        If si1 IsNot Nothing Then s1 = si1.StringID
-        If si2 IsNot Nothing Then s2 = si2.StringID
+        If si1 IsNot Nothing Then s1 = If(si1.StringID, String.Empty)
+        If si2 IsNot Nothing Then s2 = If(si2.StringID, String.Empty)
         ' String.CompareTo uses the current culture, while Equals below is ordinal, so Compare can
         ' return 0 for strings that Equals reports as different.
         Return s1.CompareTo(s2)
@@ -28,8 +28,8 @@ Public Class StringIdentifiedComparer(Of T As IStringIdentified)
      Boolean Implements System.Collections.Generic.IEqualityComparer(Of T).Equals
         Dim s1 As String = String.Empty
         Dim s2 As String = String.Empty
-        If si1 IsNot Nothing Then s1 = si1.StringID
-        If si2 IsNot Nothing Then s2 = si2.StringID
+        If si1 IsNot Nothing Then s1 = If(si1.StringID, String.Empty)
+        If si2 IsNot Nothing Then s2 = If(si2.StringID, String.Empty)
         Return s1.Equals(s2)
     End Function
 
