@@ -45,18 +45,24 @@ Partial Public Class WizardGrid
         ' one. LoadTheGrid then rebuilds every row from Entries in one pass.
         RemoveHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
         RemoveHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
-        myManager.ReadEntries(fromFile, append)
-        AddHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
-        AddHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
+        Try
+            myManager.ReadEntries(fromFile, append)
+        Finally
+            AddHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
+            AddHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
+        End Try
         LoadTheGrid()
     End Sub
 
     Public Sub Reload(ByVal fromText As System.IO.TextReader, Optional ByVal append As Boolean = False)
         RemoveHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
         RemoveHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
-        myManager.ReadEntries(fromText, append)
-        AddHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
-        AddHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
+        Try
+            myManager.ReadEntries(fromText, append)
+        Finally
+            AddHandler myManager.AddedEntry, AddressOf myManager_AddedEntry
+            AddHandler myManager.RemovedEntry, AddressOf myManager_RemovedEntry
+        End Try
         LoadTheGrid()
     End Sub
 
@@ -499,6 +505,7 @@ Partial Public Class WizardGrid
     End Sub
 
     Protected Overrides Sub OnDragOver(ByVal e As System.Windows.Forms.DragEventArgs)
+        MyBase.OnDragOver(e)
         e.Effect = DragDropEffects.All
         Dim oldent As WizardTreeEntry = _hoverEntry
         ' HitTest without arguments uses the current mouse position.
