@@ -143,14 +143,16 @@ Public Class WizardTreeManager
   Public Sub ReadEntries(ByVal fromFile As String, Optional ByVal append As Boolean = False)
     If Not File.Exists(fromFile) Then Throw New ApplicationError("An attempt was made to open a wizard tree entry file """ & fromFile & """ that does not exist.")
     ' This overload closes the reader. The TextReader overload leaves closing to the caller.
-    ReadEntries(File.OpenText(fromFile), append).Close()
+    Using tr As TextReader = File.OpenText(fromFile)
+      ReadEntries(tr, append)
+    End Using
   End Sub
 
 
   Public Function ReadEntries(ByVal tr As TextReader, Optional ByVal append As Boolean = False) As TextReader
-    ' This clears the list directly, so no RemovedEntry events are raised and the old testers
-    ' and logs stay in their dictionaries.
-    If Not append Then _entries.Clear()
+    ' This clears the list through ClearEntries, so RemovedEntry events are raised and the old
+    ' testers and logs are dropped.
+    If Not append Then ClearEntries()
     Dim nextEntry As WizardTreeEntry
     ' Peek returns -1 at end of stream.
     While tr.Peek() > 0
