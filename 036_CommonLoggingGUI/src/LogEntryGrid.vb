@@ -71,10 +71,11 @@ Public Class LogEntryGrid
             Return Me._maxEntries
         End Get
         Set(value As Integer)
+            Dim wasFull As Boolean = Me.Full
             Me._maxEntries = value
-            ' A rebuild is only needed when capped and full; otherwise every entry is already
-            ' shown.
-            If Me.myLog IsNot Nothing AndAlso Me.Full Then Me.RebuildSource()
+            ' A rebuild is only needed when capped and full before or after the change; otherwise
+            ' every entry is already shown.
+            If Me.myLog IsNot Nothing AndAlso (wasFull OrElse Me.Full) Then Me.RebuildSource()
         End Set
     End Property
 
@@ -264,6 +265,7 @@ Public Class LogEntryGrid
         Finally
             Me.EndUpdate()
         End Try
+        Return True
     End Function
 
     Protected Friend Sub OnLoad()
