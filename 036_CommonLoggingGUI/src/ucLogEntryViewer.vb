@@ -223,8 +223,10 @@ Public Class ucLogEntryViewer
         Dim proto As LogEntryPrototype = _protoGetter(loadEnt)
 
         Dim frmProto As New GUI.ucLogEntryPrototypeViewer(proto, _protoGetter.IssuerType(loadEnt), True)
-        Dim dtls As New Common.GUI.Util.BasicDialog(Of GUI.ucLogEntryPrototypeViewer)("Log Entry Prototype", frmProto, True, True)
-        dtls.ShowDialog()
+        Using dtls As New Common.GUI.Util.BasicDialog(Of GUI.ucLogEntryPrototypeViewer)("Log Entry Prototype", frmProto, True, True)
+            dtls.ShowDialog()
+        End Using
+        frmProto.Dispose()
     End Sub
 
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
