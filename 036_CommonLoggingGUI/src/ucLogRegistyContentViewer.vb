@@ -158,6 +158,7 @@ Public Class ucLogRegistyContentViewer(Of IIDT, TagT)
                 myRegistry = value
                 ucTaboo.Registry = myRegistry
                 ReReadRegistryContent()
+                ResetIcons()
             End If
         End Set
     End Property
