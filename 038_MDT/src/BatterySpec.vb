@@ -1638,7 +1638,7 @@ Public Class BatterySpec : Inherits Specification
         "{0} cannot have a minimum state of charge value less than 0 (0%).", _
         "Battery state of charge values must be greater than or equal to 0.  A value less than 0 would indicate that the battery can be discharged to less than 0 energy stored.", _
         New String() {"The type and name of this battery specification."})
-    LOGENTMGR.Prototype(ERRS.MAX_SOC_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning, _
+    LOGENTMGR.Prototype(ERRS.MAX_SOC_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, _
         "{0} cannot have a maximum state of charge value less than 0 (0%).", _
         "Battery state of charge values must be greater than or equal to 0.  A value less than 0 would indicate that the battery can be discharged to less than 0 energy stored.", _
         New String() {"The type and name of this battery specification."})
