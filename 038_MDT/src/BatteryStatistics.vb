@@ -54,7 +54,7 @@ Imports Common
                                                     Optional unitSys As Units.Managed.System = Nothing,
                                                     Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
     Get
-      Return Me.VoltageReport(unitSys, inHTML)
+      Return Me.VoltageReport(unitSys, inHTML).Replace(GetHeaderText(), GetHeaderText(realSite))
     End Get
   End Property
 
@@ -221,7 +221,7 @@ Imports Common
   ''' <param name="failMode">The failure mode of which to set the statistics</param>
   ''' <param name="stats">The fail mode; if nothing, the stored statistics would be cleared</param>
   Public Sub SetFailureModeStatistics(failMode As FailureMode, stats As FailureModeStatistics) Implements IUnreliableStatistics.SetFailureModeStatistics
-    Me._unrelStats.SetFailureModeStatistics(failMode, stats)
+    Me.ValidateUnrelStats.SetFailureModeStatistics(failMode, stats)
   End Sub
 
   ''' <summary>
@@ -530,6 +530,8 @@ Imports Common
     info.AddValue("_chargeEfficiency", Me._chargeEfficiency)
     info.AddValue("_dischargeEfficiency", Me._dischargeEfficiency)
     info.AddValue("_socHist", Me.StateOfChargeHistogram)
+    info.AddValue("_todSocHist", Me.TimeOfDayStateOfChargeHistogram)
+    info.AddValue("_chrgSrcAttribution", Me._chrgSrcAttribution)
     info.AddValue("_voltage", Me._voltage)
   End Sub
 
@@ -640,6 +642,8 @@ Imports Common
     ExtractClassValue(Me._chargeEfficiency, "_chargeEfficiency", info, False)
     ExtractClassValue(Me._dischargeEfficiency, "_dischargeEfficiency", info, False)
     ExtractClassValue(Me.StateOfChargeHistogram, "_socHist", info, False)
+    ExtractClassValue(Me._TimeOfDayStateOfChargeHistogram, "_todSocHist", info, False)
+    ExtractClassValue(Me._chrgSrcAttribution, "_chrgSrcAttribution", info, False)
     ExtractClassValue(Me._voltage, "_voltage", info, False)
 
   End Sub
