@@ -20,7 +20,7 @@ Partial Public Class Bus
 
     Private Sub me_AddingPropaneGenerator(sender As Bus, args As ModifyingListEventArgs(Of PropaneGenerator)) Handles Me.AddingPropaneGenerator
         ' When _validateNames is False the add is always allowed.
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myPGens) Then
             'VALID
         Else
             ' Cancelling the add keeps the item out of the list; the reason names the item type
@@ -43,7 +43,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingSolarGenerator(sender As Bus, args As ModifyingListEventArgs(Of SolarGenerator)) Handles Me.AddingSolarGenerator
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, mySGens) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
@@ -67,7 +67,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingWindGenerator(sender As Bus, args As ModifyingListEventArgs(Of WindGenerator)) Handles Me.AddingWindGenerator
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myWGens) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
@@ -89,7 +89,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingHydroGenerator(sender As Bus, args As ModifyingListEventArgs(Of HydroGenerator)) Handles Me.AddingHydroGenerator
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myHGens) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
@@ -111,7 +111,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingBattery(sender As Bus, args As ModifyingListEventArgs(Of Battery)) Handles Me.AddingBattery
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myBats) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
@@ -128,7 +128,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingInverter(sender As Bus, args As ModifyingListEventArgs(Of Inverter)) Handles Me.AddingInverter
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myInverters) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
@@ -145,7 +145,7 @@ Partial Public Class Bus
     End Sub
 
     Private Sub me_AddingUninterruptiblePowerSupply(sender As Bus, args As ModifyingListEventArgs(Of UninterruptiblePowerSupply)) Handles Me.AddingUninterruptiblePowerSupply
-        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myDGens) Then
+        If Not _validateNames OrElse Common.Identified.UtilFuncs.CheckIDUniqueness(args.Item.StringID, myUPSs) Then
             'VALID
         Else
             args.CancelWithReason(args.Item.TypeName & " names must be unique and one with the name """ & args.Item.StringID & """ already exists in the bus.", LogCategories.Error)
