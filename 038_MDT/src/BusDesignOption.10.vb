@@ -36,7 +36,7 @@ Partial Public Class BusDesignOption
             ' maxValueList {2, 3} this yields (0,0) (0,1) (0,2) (1,0) (1,1) (1,2), six
             ' realizations. maxValueList must hold at least one entry, since index 0 is read
             ' directly.
-            While currentIndices(0) < maxValueList(0)
+            While currentIndices(0) < maxValueList(0) AndAlso Not maxValueList.Contains(0)
                 Dim schlimazl As Integer = currentIndices.Count - 1
                 ' A position with a maximum of 0 adds nothing here, and the carry still walks
                 ' past it, so a 0 anywhere leaves the result empty rather than looping.
