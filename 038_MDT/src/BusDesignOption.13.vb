@@ -65,9 +65,9 @@ Partial Public Class BusDesignOption
             ''' a fresh copy of the Bus.  This should be enough fresh objects to ensure the clone is complete
             ''' and only shares the Microgrid object with the original.
             Dim b As Bus = myBus
-            ' The clone replaces myBus only when the bus now in that field points back at this
-            ' new option. Otherwise the bus in the field stays shared.
-            If b.ComplexBusOption Is Me Then myBus = CType(copy.Bus.Clone(myMicrogrid, copyUID), Bus)
+            ' The clone replaces myBus only when the bus now in that field does not point back at
+            ' this new option. Otherwise the bus in the field is kept.
+            If b.ComplexBusOption IsNot Me Then myBus = CType(copy.Bus.Clone(myMicrogrid, copyUID), Bus)
         End If
         ' Each equipment list of copy is duplicated into the matching list of this option, in
         ' this fixed order, with copyUID passed through unchanged.
