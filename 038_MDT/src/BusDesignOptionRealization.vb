@@ -836,6 +836,7 @@ Public Class BusDesignOptionRealization
       If resolvedBus Is Nothing Then
         Throw New ApplicationError("Unable to resolve reference to bus in bus design option realization " & StringID)
       End If
+      _resDat.BusID = Guid.Empty
       For Each desOpt As BusDesignOption In mgDesOpt.BusOptions
         If desOpt.GUID = _resDat.OptionID Then
           _busOpt = desOpt
