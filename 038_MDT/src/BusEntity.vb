@@ -101,9 +101,9 @@ Partial Public MustInherit Class BusEntity
 		If bersc.Count = 0 AndAlso myBus IsNot Nothing Then
 			LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
 		ElseIf bersc.Count = 1 AndAlso bersc.First IsNot Bus Then
-			LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bersc.First.GetTypeAndIDString)
+			LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), If(myBus Is Nothing, String.Empty, FirstCharUpper(myBus.GetTypeAndIDString)), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bersc.First.GetTypeAndIDString)
 		ElseIf bersc.Count > 1 Then
-			LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bersc.First.GetTypeAndIDString)
+			LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), If(myBus Is Nothing, String.Empty, FirstCharUpper(myBus.GetTypeAndIDString)), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bersc.First.GetTypeAndIDString)
 		Else
 			' Everything checks out
 		End If
