@@ -156,9 +156,9 @@ Partial Public MustInherit Class BusNodeEntity
         ElseIf busses.Count = 1 AndAlso busses.First IsNot Bus Then
 
 
-            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(myBus.GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString()), busses.First.GetTypeAndIDString())
+            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(If(myBus?.GetTypeAndIDString(), String.Empty)), Common.Util.UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString()), busses.First.GetTypeAndIDString())
         ElseIf busses.Count > 1 Then
-            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(myBus.GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString()), busses.First.GetTypeAndIDString())
+            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), Common.Util.UtilFuncs.FirstCharUpper(If(myBus?.GetTypeAndIDString(), String.Empty)), Common.Util.UtilFuncs.FirstCharUpper(myMicrogrid.GetTypeAndIDString()), busses.First.GetTypeAndIDString())
         End If
 
         Return errLog
@@ -185,10 +185,10 @@ Partial Public MustInherit Class BusNodeEntity
     Public Overrides Function VerifyUsability(Optional ByVal errLog As Log = Nothing) As Log
         errLog = MyBase.VerifyUsability(errLog)
 
-        ' The connectivity check and the ownership check both add to the same log that the base
-        ' verification returned.
-        CheckIsSinglyConnected(errLog)
-        CheckIsOwned(errLog)
+        ' The connectivity check and the ownership check both add to the log, which is kept from
+        ' their return values.
+        errLog = CheckIsSinglyConnected(errLog)
+        errLog = CheckIsOwned(errLog)
 
         Return errLog
     End Function
@@ -204,7 +204,7 @@ Partial Public MustInherit Class BusNodeEntity
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 
 
-        into.AddGuid(BUS_ID_TAG, myBus.GUID)
+        into.AddGuid(BUS_ID_TAG, If(myBus Is Nothing, Guid.Empty, myBus.GUID))
 
         Return errLog
     End Function
