@@ -105,9 +105,9 @@ Public Class BusStatistics
     ''' <param name="inHTML">Whether or not to output the result in HTML</param>
     Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            ' The site argument is not used here, so the output is the same as the report without
-            ' a site.
-            Return VoltageReport(unitSys, inHTML)
+            ' The report matches the one without a site, except that the header carries the
+            ' site's outage count.
+            Return VoltageReport(unitSys, inHTML).Replace(GetHeaderText(), GetHeaderText(realSite))
         End Get
     End Property
 
