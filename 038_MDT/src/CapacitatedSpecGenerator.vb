@@ -299,10 +299,12 @@ Public MustInherit Class CapacitatedSpecGenerator
                              " (" & NamePattern & ").",
                              ICompoundUndoable.BehaviorType.SEQUENTIAL)
 
-    ' VB evaluates min, max and inc once, and when min is above max the body never runs. The
-    ' step is added repeatedly, so rounding error builds up: 0.1 added three times gives
+    ' The step count is evaluated once, and when min is above max the body never runs. Each
+    ' capacity is computed from min, but rounding error remains: 0.1 + 2 * 0.1 gives
     ' 0.30000000000000004.
-    For cap As Double = min To max Step inc
+    Dim count As Long = CLng(Math.Floor(Math.Round((max - min) / inc, 8)))
+    For i As Long = 0 To count
+      Dim cap As Double = min + i * inc
       Dim spec As New SpecT
       ' Rounding to 8 decimals removes that drift, so the example above stores 0.3. The capacity
       ' is set before InstallProperties, so anything derived from it during installation sees
@@ -310,7 +312,7 @@ Public MustInherit Class CapacitatedSpecGenerator
       SetCapacity(spec, Math.Round(cap, 8))
       InstallProperties(spec)
       spec.InstallSelf(pack)
-    Next cap
+    Next i
   End Sub
 
   Private Sub SetCapacity(ByVal spec As Specification, ByVal cap As Double)
@@ -325,6 +327,7 @@ Public MustInherit Class CapacitatedSpecGenerator
   End Sub
 
   Private Function ExtractCapacity(ByVal fromSpec As Specification) As Double
+    If fromSpec Is Nothing Then Return 0
     Dim capProp As PropertyInfo = fromSpec.GetType().GetProperty("Capacity", Type.EmptyTypes)
     ' Returning 0 drops the capacity-based terms, leaving only the base cost, weight and volume.
     If capProp Is Nothing Then
