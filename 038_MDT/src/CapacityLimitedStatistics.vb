@@ -113,10 +113,11 @@ Public MustInherit Class CapacityLimitedStatistics
                 summary.Append(newLine).Append(newLine)
                 '======================================================================================================================================
                 ' Chance of overload and droop/overload properties
-                Dim overloadCt As ULong = _overload.Count
-                ' The ratio is worked out in floating point, so 2 overloads over 5 DBT occurrences
+                Dim overloadCt As ULong = _overloadPeriods.Count
+                ' The ratio is worked out in floating point, so 2 outages with overload over 5 DBT occurrences
                 ' shows 40% and not 0. Math.Min caps it at 1, so 7 over 5 shows 100%.
-                summary.Append(HTML.Bold("Likelihood of any overloads during DBT: ", inHTML)).Append(Math.Min(overloadCt / ct, 1).ToString("0.##%")).Append(newLine)
+                Dim likelihood As Double = If(ct = 0UL, 0.0, Math.Min(overloadCt / ct, 1))
+                summary.Append(HTML.Bold("Likelihood of any overloads during DBT: ", inHTML)).Append(likelihood.ToString("0.##%")).Append(newLine)
                 '======================================================================================================================================
             End With
             If inHTML Then summary.Append("</html>")
@@ -191,6 +192,7 @@ Public MustInherit Class CapacityLimitedStatistics
         ' The histogram is stored under "_overloadHist", the name read back in the serialization
         ' constructor.
         info.AddValue("_overloadHist", OverloadHistogram)
+        info.AddValue("_overloadPeriods", _overloadPeriods)
     End Sub
 
     ''' <summary>
@@ -216,6 +218,9 @@ Public MustInherit Class CapacityLimitedStatistics
     ''' </summary>
     Public Sub New(copy As CapacityLimitedStatistics)
         MyBase.New(copy)
+        _overload = New MinMaxWMeanMoment(copy._overload)
+        _overloadPeriods = New MinMaxMeanMoment(copy._overloadPeriods)
+        OverloadHistogram = New HistogramStat(copy.OverloadHistogram)
     End Sub
 
     ''' <summary>
@@ -227,6 +232,7 @@ Public MustInherit Class CapacityLimitedStatistics
         ' the default values in place.
         ExtractClassValue(_overload, "_overload", info, False)
         ExtractClassValue(OverloadHistogram, "_overloadHist", info, False)
+        ExtractClassValue(_overloadPeriods, "_overloadPeriods", info, False)
     End Sub
 #End Region
 
