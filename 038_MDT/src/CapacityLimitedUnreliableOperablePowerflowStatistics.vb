@@ -132,7 +132,7 @@ Public Class CapacityLimitedUnreliableOperablePowerflowStatistics
             result.Append(tab).Append(HTML.Bold("Standard Deviation: ", inHTML)).Append(sd).Append(" Amps")
 
             ' When losses are left out, the report ends right after the current section.
-            If Not includeLosses Then Return result.ToString()
+            If Not includeLosses Then Return result.Append(If(inHTML, "</html>", "")).ToString()
 
             result.Append(newLine)
             result.Append(newLine)
@@ -171,9 +171,9 @@ Public Class CapacityLimitedUnreliableOperablePowerflowStatistics
     ''' <param name="includeLosses">Whether losses should be included</param>
     Public Overridable ReadOnly Property PowerflowReport(realSite As SiteRealization, Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String Implements IPowerflowStatistics.PowerflowReport
         Get
-            ' The site argument is not used. The output equals the report built from inHTML and
-            ' includeLosses alone.
-            Return PowerflowReport(inHTML, includeLosses)
+            ' The site argument adds the outage occurrence count to the header. The rest equals
+            ' the report built from inHTML and includeLosses alone.
+            Return PowerflowReport(inHTML, includeLosses).Replace(HTML.Bold(GetHeaderText(), inHTML), HTML.Bold(GetHeaderText(realSite), inHTML))
         End Get
     End Property
 
