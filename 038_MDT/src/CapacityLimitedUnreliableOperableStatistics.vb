@@ -132,6 +132,7 @@ Public MustInherit Class CapacityLimitedUnreliableOperableStatistics : Inherits 
     Public Sub New(ByVal copy As CapacityLimitedUnreliableOperableStatistics)
         MyBase.New(copy)
         Me._opStats = New OperableStatistics(copy)
+        Me.OperationalCost = copy.OperationalCost
     End Sub
 
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
