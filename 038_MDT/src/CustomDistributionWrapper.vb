@@ -284,6 +284,14 @@ Public Class CustomDistributionWrapper
     End Sub
 
     ''' <summary>
+    ''' Runs just before the object is saved, so _toStrCache reflects the current state of _impl.
+    ''' </summary>
+    <OnSerializing>
+    Private Sub OnSerializingWrapper(context As StreamingContext)
+        ValidateImpl()
+    End Sub
+
+    ''' <summary>
     ''' inner must not be Nothing, because its ToString is called at once. The text is cached
     ''' immediately so a new instance can be saved without ValidateImpl having run.
     ''' </summary>
