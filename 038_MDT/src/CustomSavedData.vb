@@ -55,6 +55,7 @@ Public Class CustomSavedData : Implements ISerializable
       RaiseEvent Deserializing(Me, New DeserializeEventArgs(from, typeTag, forAppVersion, errLog))
       ' This replaces the whole dictionary, so entries set before loading are discarded.
       _configEntries = from.ExtractObject(Of Dictionary(Of String, Object))(CONFIG_ENT_TAG, Nothing, Nothing, "UI Configuration")
+      If (_configEntries Is Nothing) Then _configEntries = New Dictionary(Of String, Object)(10)
       Return errLog
    End Function
 End Class
