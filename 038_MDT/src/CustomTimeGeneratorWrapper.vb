@@ -17,26 +17,37 @@ Public Class CustomTimeGeneratorWrapper : Implements FragilityCurve.ITimeGenerat
    Private _toStrCache As String = ""
    Public Overrides Function ToString() As String
       ' ToString, TypeName and GenerateTime all delegate to _impl, so they need it to be non-null.
+      ValidateImpl()
       Return _impl.ToString
    End Function
 
    Public Overridable ReadOnly Property TypeName() As String
       Get
+         ValidateImpl()
          Return _impl.TypeName
       End Get
    End Property
 
    Public Overridable Function Clone() As FragilityCurve.ITimeGenerator Implements FragilityCurve.ITimeGenerator.Clone
       ' The inner generator is cloned, so the copy shares no generator instance with this one.
+      ValidateImpl()
       Return New CustomTimeGeneratorWrapper(Me)
    End Function
 
    Public Overridable Function GenerateTime(ByVal currTime As Double, ByVal endTime As Double, ByVal intensity As Double) As Double Implements FragilityCurve.ITimeGenerator.GenerateTime
+      ValidateImpl()
       Return _impl.GenerateTime(currTime, endTime, intensity)
    End Function
 
    Public Overridable Function Equals(ByVal other As FragilityCurve.ITimeGenerator) As Boolean Implements IEquatable(Of FragilityCurve.ITimeGenerator).Equals
-      ' Equality is decided by the inner generator, which receives other exactly as given.
+      ' Equality is decided by the inner generator, which receives the inner generator of other
+      ' when other is a wrapper, and other exactly as given otherwise.
+      ValidateImpl()
+      Dim otherWrapper As CustomTimeGeneratorWrapper = TryCast(other, CustomTimeGeneratorWrapper)
+      If otherWrapper IsNot Nothing Then
+         otherWrapper.ValidateImpl()
+         Return _impl.Equals(otherWrapper._impl)
+      End If
       Return _impl.Equals(other)
    End Function
 
