@@ -235,9 +235,11 @@ Public Class DataGeneratorConfig
                     stepsPerYear = CInt(365 * (86400.0 / period))
             End Select
 
-            ' Multiplies the one-year count by YearlyPeriod: hourly steps with YearlyPeriod 2
+            ' Multiplies a sub-day one-year count by YearlyPeriod: hourly steps with YearlyPeriod 2
             ' give 17520. CInt rounds halves to even.
-            If YearlyPeriod <> 1 Then
+            If YearlyPeriod <> 1 AndAlso (periodUnits = TimeAccumulation.Units.Hours OrElse
+                    periodUnits = TimeAccumulation.Units.Minutes OrElse
+                    periodUnits = TimeAccumulation.Units.Seconds) Then
                 stepsPerYear = CInt(stepsPerYear * YearlyPeriod)
             End If
 
