@@ -276,7 +276,7 @@ Public Class DemandStatistics
 
       If inHTML Then sbBlock.Append("<html>")
 
-      sbBlock.Append(HTML.Bold("Demand Service Statistics:", inHTML)).Append(NL)
+      sbBlock.Append(HTML.Bold(GetHeaderText(), inHTML)).Append(NL)
       If inHTML Then sbBlock.Append("<hr>")
 
       If inHTML Then sbBlock.Append("</html>")
@@ -325,7 +325,7 @@ Public Class DemandStatistics
             _totalDNS.TryGetValue(tierID, tDNS)) Then
           Dim dt As LoadTier = Driver.INSTANCE.FindTier(tierID)
           If dt Is Nothing Then
-            sbBlock.Append(HTML.Bold(("Tier with Priority = " & dt.Priority), inHTML)).Append(NL)
+            sbBlock.Append(HTML.Bold(("Tier with ID = " & tierID), inHTML)).Append(NL)
           Else
             sbBlock.Append(HTML.Bold((dt.StringID & " (Priority=" & dt.Priority & ")"), inHTML)).Append(NL)
           End If
@@ -504,8 +504,9 @@ Public Class DemandStatistics
 
   Public Sub CopyFrom(fromStats As IDemandStatistics) Implements IDemandStatistics.CopyFrom
     Dim tierIDs As IEnumerable(Of String) = fromStats.DemandTiers
-    ' The five dictionaries are rebuilt, so earlier results in them are dropped. _tiers and
-    ' _dropData keep their current contents.
+    ' The five dictionaries and the tier set are rebuilt, so earlier results in them are dropped.
+    ' _dropData keeps its current contents.
+    Me._tiers = New HashSet(Of String)(tierIDs)
     Me._totalDS = New Dictionary(Of String, MinMaxMeanMoment)(tierIDs.Count)
     Me._totalDNS = New Dictionary(Of String, MinMaxMeanMoment)(tierIDs.Count)
     Me._postStartupDS = New Dictionary(Of String, MinMaxMeanMoment)(tierIDs.Count)
