@@ -238,6 +238,7 @@ Public Class DependencyTerm
             Select Case (True)
                 Case TypeOf OptionEntity Is ISpecifiedBase
                     'deal with asset specifications
+                    If Not (TypeOf SuboptionEntity Is Guid) Then Return String.Empty
                     Dim guid = CType(SuboptionEntity, Guid)
                     Dim spec As Specification = Nothing
                     CType(OptionEntity, ISpecifiedBase).BaseSpecifications.TryGetItem(guid, spec)
