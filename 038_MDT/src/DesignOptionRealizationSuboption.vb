@@ -41,7 +41,7 @@ Public Class DesignOptionRealizationSuboption
     ''Methods
     '''<inheritdoc/>
     Public Overrides Function Clone(Optional copyUID As Boolean = False) As IEntity
-        Return New DesignOptionRealizationSuboption(Me, False)
+        Return New DesignOptionRealizationSuboption(Me, copyUID)
     End Function
 
     '''<inheritdoc/>
@@ -49,7 +49,7 @@ Public Class DesignOptionRealizationSuboption
         'We have the entity - make a complete clone
         Dim asModelOpt = UtilFuncs.CastToModelOption(forOpt, True)
         ' The option's model also serves as the clone's outer time provider.
-        Return New DesignOptionRealizationSuboption(Me, asModelOpt, asModelOpt.Model, False)
+        Return New DesignOptionRealizationSuboption(Me, asModelOpt, asModelOpt.Model, copyUID)
     End Function
 
 #Region "Serialization/Deserialization"
@@ -75,7 +75,7 @@ Public Class DesignOptionRealizationSuboption
         If frees.Count = 0 Then
             _realization = Nothing
         Else
-            Dim free = frees.First.Deserialize(Of MicrogridDesignOptionRealization)("OUTPUT", errLog)
+            Dim free = frees.First.Deserialize(Of MicrogridDesignOptionRealization)(typeTag, errLog)
             _realization = free.First
         End If
 
