@@ -260,10 +260,10 @@ Public Class DieselGenerator
             LOGENTMGR.AddEntryIf(ERRS.NO_TANKS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), FirstCharUpper(myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString))
         End If
 
-        ' Both operands of And are always evaluated. An empty tank list passes both null-tank
-        ' checks, because each loop finds nothing to reject and returns True. So a non-null
-        ' generator with no tanks logs NULL_TANK_ONLY as well as NO_TANKS.
-        If (Me.CheckForNullTankScenario() And Not IsNull) Then
+        ' An empty tank list passes both null-tank checks, because each loop finds nothing to
+        ' reject and returns True. So the null-tank checks only run when at least one tank is
+        ' assigned.
+        If (myTanks.Count > 0 AndAlso Me.CheckForNullTankScenario() AndAlso Not IsNull) Then
             ' All tanks are the null tank, so no fuel can ever reach the generator. Otherwise
             ' at least one tank is non-null but could still become null, which only warrants a
             ' warning.
