@@ -71,6 +71,8 @@ Public Class DieselTankStatistics : Inherits Statistics
 
     Public Sub New(ByVal copy As DieselTankStatistics)
         MyBase.New(copy)
+        Me._quantityUsed = New MinMaxSumVariance(copy._quantityUsed)
+        Me._FuelLevel = New HistogramStat(copy._FuelLevel)
     End Sub
 
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
