@@ -203,7 +203,12 @@ Public Class DiscreteEntry
   ''' collections will miss them.
   ''' </summary>
   Public Overloads Function GetHashCode(obj As DiscreteEntry) As Integer Implements IEqualityComparer(Of DiscreteEntry).GetHashCode
-    Return obj.GetHashCode
+    ' Adding 0.0 turns -0.0 into 0.0, since the two compare equal.
+    Return (obj._value + 0.0).GetHashCode() Xor (obj._prob + 0.0).GetHashCode()
+  End Function
+
+  Public Overrides Function GetHashCode() As Integer
+    Return GetHashCode(Me)
   End Function
 
   ''' <summary>
