@@ -717,6 +717,8 @@ Partial Public NotInheritable Class Driver
     CheckDieselTankSpecNotesForToDos(toDoLog, ignoreCase)
     CheckPropaneTankSpecNotesForToDos(toDoLog, ignoreCase)
     CheckWaterPumpSpecNotesForToDos(toDoLog, ignoreCase)
+    CheckWaterTankSpecNotesForToDos(toDoLog, ignoreCase)
+    CheckWaterValveSpecNotesForToDos(toDoLog, ignoreCase)
     Return toDoLog
   End Function
 
