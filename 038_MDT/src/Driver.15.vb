@@ -358,6 +358,10 @@ Partial Public NotInheritable Class Driver
         CheckInverterSpecifications(errLog)
         CheckUninterruptiblePowerSupplySpecifications(errLog)
         CheckTransformerSpecifications(errLog)
+        CheckWaterPipeSpecifications(errLog)
+        CheckWaterPumpSpecifications(errLog)
+        CheckWaterTankSpecifications(errLog)
+        CheckWaterValveSpecifications(errLog)
         Return errLog
 
     End Function
