@@ -388,7 +388,7 @@ Partial Public NotInheritable Class Driver
     End Sub
 
     Protected Sub ResetLastSerializedParamStudy(toPSSolver As DRANONO.SolverInterface)
-        If myParamStudySolver Is Nothing Then
+        If toPSSolver Is Nothing Then
             _lastSerializedParamStudySolver = Nothing
             Return
         End If
