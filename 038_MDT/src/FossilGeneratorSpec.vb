@@ -1431,7 +1431,7 @@ Public MustInherit Class FossilGeneratorSpec
     End Sub
 
     Private Sub myFuelUsePerfVals_ChangedItem(sender As Object, args As ModifiedListValueEventArgs(Of Double)) Handles myFuelUsePerfVals.ChangedItem
-        RaisePropertyChanged("FuelUtilizationValues")
+        RaisePropertyChanged(FUEL_USE_VALS_TAG)
         ' When no undo pack is resolved, no undo entry is recorded and
         ' ChangedFuelUtilizationValue is not raised. The property change above is raised
         ' either way.
