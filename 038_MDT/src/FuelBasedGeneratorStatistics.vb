@@ -182,7 +182,7 @@ Public Class FuelBasedGeneratorStatistics : Inherits ResourcedGeneratorStatistic
             Dim maxSA As Double = startAttStats.Max
             Dim avgSA As Double = startAttStats.Mean
 
-            Dim pr As Double = startsStats.Mean / startAttStats.Mean
+            Dim pr As Double = If(startAttStats.Mean > 0, startsStats.Mean / startAttStats.Mean, 0)
             pe.AddSubProperty("Percentage", pr, "Successful Starts", , PropertyEntry.PCT2_STYLE)
 
             ' Start-attempt entries mirror the successful-start entries: per-period style for
@@ -216,6 +216,9 @@ Public Class FuelBasedGeneratorStatistics : Inherits ResourcedGeneratorStatistic
 
     Public Sub New(ByVal copy As FuelBasedGeneratorStatistics)
         MyBase.New(copy)
+        Me._fuelUsed = New MinMaxSumVariance(copy._fuelUsed)
+        Me._startAttempts = New MinMaxMeanStat(copy._startAttempts)
+        Me._starts = New MinMaxMeanStat(copy._starts)
     End Sub
 
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
