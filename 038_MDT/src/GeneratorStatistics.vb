@@ -164,7 +164,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     ''' <param name="fmStats">The statistics to set.</param>
     ''' <exception cref="ArgumentNullException">Thrown when <paramref name="failMode"/> or <paramref name="fmStats" /> is <c>Nothing/null</c>.</exception>
     Public Sub SetFailureModeStatistics(failMode As FailureMode, fmStats As FailureModeStatistics) Implements IUnreliableStatistics.SetFailureModeStatistics
-        Me._unrelStats.SetFailureModeStatistics(failMode, fmStats)
+        Me.ValidateUnrelStats.SetFailureModeStatistics(failMode, fmStats)
     End Sub
 #End Region 'Set
 
@@ -341,7 +341,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
             Dim hrs As Unit = Driver.Units.Hour
 
             'Run Time
-            builder.Append(tb).Append(Bold(Underline("Run Time", inHTML), True)).Append(newln)
+            builder.Append(tb).Append(Bold(Underline("Run Time", inHTML), inHTML)).Append(newln)
             ' Run and down times are labelled in hours from Driver.Units.
             AppendData(builder, Me.OperatingDuration, hrs, inHTML:=inHTML)
             builder.Append(newln).Append(newln)
@@ -619,7 +619,7 @@ Public MustInherit Class GeneratorStatistics : Inherits OperableStatistics
     ''' <param name="inHTML"><c>True</c> to include HTML decorations, <c>false</c> otherwise.</param>
     Public Overridable Overloads ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            Return Me.VoltageReport(unitSys, inHTML)
+            Return Me.VoltageReport(unitSys, inHTML).Replace(GetVoltageHeaderText, GetVoltageHeaderText(realSite)).ToString
         End Get
     End Property
 
