@@ -404,7 +404,7 @@ Public Class HydroGenerator
         ' Verify our hydro resource
         If (_resDat.HydroResourceID <> Guid.Empty) Then _
             LOGENTMGR.AddEntryIf(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString( )),
-                                 FirstCharUpper(myBus.GetTypeAndIDString( )), FirstCharUpper(myMicrogrid.GetTypeAndIDString( )),
+                                 FirstCharUpper(If(myBus Is Nothing, String.Empty, myBus.GetTypeAndIDString( ))), FirstCharUpper(myMicrogrid.GetTypeAndIDString( )),
                                  _resDat.HydroResourceID.ToString( ))
 
         ' Done
