@@ -143,7 +143,7 @@ Public Class HydroGeneratorSpecSuboption
         Dim optt As TMO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
         ' The target must be a model technology option, and its model serves as the copy's outer
         ' timeframe provider.
-        Return New HydroGeneratorSpecSuboption(Me, optt, optt.Model, False)
+        Return New HydroGeneratorSpecSuboption(Me, optt, optt.Model, copyUID)
     End Function
 
     Public Overrides Sub ResolveAllReferences()
