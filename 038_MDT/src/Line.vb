@@ -538,7 +538,7 @@ Public Class Line
     End Property
     ' The regex used in IsDefaultNamed
     Private Shared ReadOnly END_INT_RX As _
-        New System.Text.RegularExpressions.Regex("\s*\d*")
+        New System.Text.RegularExpressions.Regex("\A\s*\d*\z")
 
     ''' <summary>
     ''' Helper function to return what my name should be based on my nodes.
