@@ -308,9 +308,9 @@ Public Class LineSpec
 
         Dim impedanceOrResistance As String
 
-        ' The wording depends on the powerflow type. The numeric checks below are the same for
-        ' DC and AC.
-        impedanceOrResistance = If(Driver.INSTANCE.PRMSettings.PowerflowType = PRMSettings.PowerflowTypeEnum.DC, "resistance", "impedance")
+        ' The wording and the zero check depend on the powerflow type. DC uses resistance only.
+        Dim isDC As Boolean = Driver.INSTANCE.PRMSettings.PowerflowType = PRMSettings.PowerflowTypeEnum.DC
+        impedanceOrResistance = If(isDC, "resistance", "impedance")
 
         ' Line impedance values must be greater than or equal to 0 and should be strictly greater.
         If _impedance.Real < 0 OrElse _impedance.Imaginary < 0 Then
@@ -324,7 +324,7 @@ Public Class LineSpec
         ' Line impedance values should be greater than 0.  They can be equal to zero but the risk of zero impedance
         ' paths becomes higher if this is the case.  Zero impedance paths are not properly handled by the powerflow
         ' solver.
-        If _impedance = Complex.Zero Then
+        If (isDC AndAlso _impedance.Real = 0) OrElse _impedance = Complex.Zero Then
             LOGENTMGR.AddEntryIf(LineSpec.ERRS.ZERO_IMPEDANCE,
                                     errLog, Me, Driver.LogEntryRegistry,
                                     FirstCharUpper(Me.GetTypeAndIDString()), MakeAorAnPhrase(impedanceOrResistance, False))
