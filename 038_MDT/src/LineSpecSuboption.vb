@@ -17,9 +17,9 @@ Public Class LineSpecSuboption
 
     Public Overrides Function Clone(forOpt As DRANONO.TechnologyOption, Optional copyUID As Boolean = False) As DRANONO.TechnologySuboption
         Dim modelOpt = UtilFuncs.CastToModelOption(forOpt, True)
-        ' copyUID is not passed on, so this copy always gets the constructor default of False and
-        ' a new UID. The target option's model serves as the outer time provider.
-        Return New LineSpecSuboption(Me, modelOpt, modelOpt.Model)
+        ' copyUID is passed on, so this copy keeps the UID only when copyUID is true.
+        ' The target option's model serves as the outer time provider.
+        Return New LineSpecSuboption(Me, modelOpt, modelOpt.Model, copyUID)
     End Function
 
     ''' <summary>
