@@ -440,6 +440,7 @@ Public Class LoadSectionStatistics
         MyBase.New(copy)
         _voltage = New MinMaxWMeanMoment(copy._voltage)
         _lsImpl = New LoadedStatistics(copy._lsImpl)
+        _dropData = New List(Of Util.Pair(Of Double, MinMaxMeanMoment))(copy._dropData)
     End Sub
 
 
