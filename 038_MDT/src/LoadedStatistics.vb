@@ -383,18 +383,18 @@ Public Class LoadedStatistics
     ReadOnly Property HasStatisticsForTier(ByVal tier As Integer) As Boolean Implements ILoadedStatistics.HasStatisticsForTier
         Get
             ' Tiers outside the range from MinNonZeroTier to MaxLoadTier return False without
-            ' touching the lists. Inside that range every list is indexed, so each one must
-            ' reach that tier, even if only with a padded entry.
+            ' touching the lists. Inside that range each list is checked only where it reaches
+            ' that tier and holds an entry there.
             If tier < MinNonZeroTier OrElse tier > MaxLoadTier Then Return False
-            Return _totalLNS(tier).Count > 0 _
-                   OrElse _totalLS(tier).Count > 0 _
-                   OrElse _postStartupLS(tier).Count > 0 _
-                   OrElse _totalLS(tier).Count > 0 _
-                   OrElse _totalLNS(tier).Count > 0 _
-                   OrElse _postStartupLS(tier).Count > 0 _
-                   OrElse _postStartupLNS(tier).Count > 0 _
-                   OrElse _outOnlyLNS(tier).Count > 0 _
-                   OrElse _overallDrops(tier).Count > 0
+            Return HasCountAt(_totalLNS, tier) _
+                   OrElse HasCountAt(_totalLS, tier) _
+                   OrElse HasCountAt(_postStartupLS, tier) _
+                   OrElse HasCountAt(_totalLS, tier) _
+                   OrElse HasCountAt(_totalLNS, tier) _
+                   OrElse HasCountAt(_postStartupLS, tier) _
+                   OrElse HasCountAt(_postStartupLNS, tier) _
+                   OrElse HasCountAt(_outOnlyLNS, tier) _
+                   OrElse HasCountAt(_overallDrops, tier)
         End Get
     End Property
 
@@ -665,8 +665,8 @@ Public Class LoadedStatistics
         _outOnlyLNS = New List(Of MinMaxMeanMoment)(maxTier + 1)
         _overallDrops = New List(Of MinMaxMeanMoment)(maxTier + 1)
         _postStartupDrops = New List(Of MinMaxMeanMoment)(maxTier + 1)
-        ' Histogram lists are sized like the others, but they are the only ones padded for
-        ' tiers below minTier.
+        ' Histogram lists are sized like the others, and like them are padded for tiers
+        ' below minTier.
         _postStartupDBTAvailHists = New List(Of HistogramStat)(maxTier + 1)
         _overallDBTAvailHists = New List(Of HistogramStat)(maxTier + 1)
         ' MinNonZeroTier is -1 when the source has no tier with demand, so it is clamped to 0
@@ -674,21 +674,29 @@ Public Class LoadedStatistics
         Dim minTier As Integer = Math.Max(0, fromStats.MinNonZeroTier)
         'ADD EMPTY, NULL ENTRIES FOR THE QUANTITIES ON WHICH THIS TIER DOES NOT DEPEND.
         For tier = 0 To minTier - 1
+            _totalLS.Add(Nothing)
+            _totalLNS.Add(Nothing)
+            _postStartupLS.Add(Nothing)
+            _postStartupLNS.Add(Nothing)
+            _outOnlyLNS.Add(Nothing)
+            _overallDrops.Add(Nothing)
+            _postStartupDrops.Add(Nothing)
             _postStartupDBTAvailHists.Add(Nothing)
             _overallDBTAvailHists.Add(Nothing)
         Next
-        ' CopyData and CopyHistogram append, and they skip Nothing entries in the source, so a
-        ' null source entry adds nothing to the target list.
+        ' CopyData and CopyHistogram append, and a null source entry appends Nothing, so each
+        ' tier keeps its index in the target list.
+        Dim fromLoaded As LoadedStatistics = TryCast(fromStats, LoadedStatistics)
         For tier = minTier To maxTier
-            CopyData(fromStats.GetOverallDropData(tier), _overallDrops)
-            CopyData(fromStats.GetPostStartupDropData(tier), _postStartupDrops)
+            If tier < fromStats.GetOverallDropData.Count Then CopyData(fromStats.GetOverallDropData(tier), _overallDrops)
+            If tier < fromStats.GetPostStartupDropData.Count Then CopyData(fromStats.GetPostStartupDropData(tier), _postStartupDrops)
             CopyData(fromStats.TotalLoadServed(tier), _totalLS)
             CopyData(fromStats.TotalLoadNotServed(tier), _totalLNS)
             CopyData(fromStats.PostStartupLoadServed(tier), _postStartupLS)
             CopyData(fromStats.PostStartupLoadNotServed(tier), _postStartupLNS)
             CopyData(fromStats.OutagesOnlyLoadNotServed(tier), _outOnlyLNS)
-            CopyHistogram(fromStats.PostStartupPerDBTEnergyAvailabilityHistogram(tier), _postStartupDBTAvailHists)
-            CopyHistogram(fromStats.OverallPerDBTEnergyAvailabilityHistogram(tier), _overallDBTAvailHists)
+            If fromLoaded Is Nothing OrElse tier < fromLoaded._postStartupDBTAvailHists.Count Then CopyHistogram(fromStats.PostStartupPerDBTEnergyAvailabilityHistogram(tier), _postStartupDBTAvailHists)
+            If fromLoaded Is Nothing OrElse tier < fromLoaded._overallDBTAvailHists.Count Then CopyHistogram(fromStats.OverallPerDBTEnergyAvailabilityHistogram(tier), _overallDBTAvailHists)
         Next
     End Sub
 
@@ -712,6 +720,13 @@ Public Class LoadedStatistics
         info.AddValue(NameOf(_postStartupDBTAvailHists), _postStartupDBTAvailHists)
         info.AddValue(NameOf(_overallDBTAvailHists), _overallDBTAvailHists)
     End Sub
+
+    ''' <summary>
+    ''' True if <paramref name="statList"/> reaches <paramref name="tier"/> and holds an entry there with a count above 0.
+    ''' </summary>
+    Private Shared Function HasCountAt(ByVal statList As IReadOnlyList(Of MinMaxMeanMoment), ByVal tier As Integer) As Boolean
+        Return tier < statList.Count AndAlso statList(tier) IsNot Nothing AndAlso statList(tier).Count > 0
+    End Function
 
     ''' <summary>
     ''' Examines the drop to determine if it has a count greater than 0.
@@ -774,13 +789,13 @@ Public Class LoadedStatistics
     Private Shared Sub CopyData(ByVal val As MinMaxMeanMoment, ByVal intoCol As IList(Of MinMaxMeanMoment))
         ' A new MinMaxMeanMoment is built from val instead of adding val itself, so this
         ' instance and the source do not hold the same object.
-        If val IsNot Nothing Then intoCol.Add(New MinMaxMeanMoment(val))
+        intoCol.Add(If(val Is Nothing, Nothing, New MinMaxMeanMoment(val)))
     End Sub
 
     Private Shared Sub CopyHistogram(val As HistogramStat, intoCol As IList(Of HistogramStat))
         ' A new HistogramStat is built from val, so later AddDataPoint calls on either
         ' instance do not reach the other.
-        If val IsNot Nothing Then intoCol.Add(New HistogramStat(val))
+        intoCol.Add(If(val Is Nothing, Nothing, New HistogramStat(val)))
     End Sub
 
     ''' <summary>
@@ -796,7 +811,7 @@ Public Class LoadedStatistics
         ' that rounded value, not the raw sum.
         Dim dbtDur As Double = Math.Round(realSite.PowerUtilityStatistics.OutageDuration.Sum, 3)
         Dim unitName As String = Driver.Units.Hour.ToUnitString()
-        Return header & " (Total DBT Time " & dbtDur.ToString("#,###.##") & " " & PluralizeIf(unitName, dbtDur, False, True) & ")"
+        Return header & " (Total DBT Time " & dbtDur.ToString("#,0.##") & " " & PluralizeIf(unitName, dbtDur, False, True) & ")"
     End Function
 
     ''' <summary>
