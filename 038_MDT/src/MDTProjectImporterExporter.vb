@@ -225,11 +225,13 @@ Public Class MDTProjectImporterExporter
         ' 1) Don't store resolution errors - just ignore and overwrite
         Driver.INSTANCE.StoreResolveErrors = False
 
-        ' 2) Force whatever is on disk to Driver singleton
-        ser.Load("INPUT", Driver.INSTANCE, errLog)
-
-        ' 3) Resume storing resolution errors
-        Driver.INSTANCE.StoreResolveErrors = True
+        Try
+            ' 2) Force whatever is on disk to Driver singleton
+            ser.Load("INPUT", Driver.INSTANCE, errLog)
+        Finally
+            ' 3) Resume storing resolution errors
+            Driver.INSTANCE.StoreResolveErrors = True
+        End Try
         ManageUnresolvedSpecifications(errLog)
 
         RaiseEvent BinaryFileRead(Me, New SingleValueEventArgs(Of String)(fileName))
