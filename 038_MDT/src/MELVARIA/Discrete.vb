@@ -89,7 +89,7 @@ Namespace Global.MDT
     ''' </summary>
     <NonSerialized> Private _pSums As List(Of Pair(Of Double, Integer)) = Nothing
     <NonSerialized> Private _probSum As Double = -1.0
-    <NonSerialized> Private ReadOnly _undoManager As New UndoManager()
+    <NonSerialized> Private _undoManager As New UndoManager()
 
     'Some property info objects
     <NonSerialized> Private Shared ReadOnly UNITS_PROP As PropertyInfo = GetType(Discrete).GetProperty("Units", Type.EmptyTypes)
@@ -426,7 +426,9 @@ Namespace Global.MDT
         ' Quantile(0.2) returns 2 and Quantile(0.7) returns 3.
         If dSum > p Then Return entry.Value
       Next
-      ' Reached whenever p is at least the total probability of all entries.
+      ' A p equal to the total probability of all entries gives the largest value.
+      If p <= dSum Then Return entries(entries.Count - 1).Value
+      ' Reached whenever p exceeds the total probability of all entries.
       Throw New InvalidOperationException(
         "The desired quantile of this discrete distribution cannot be determined because there is less than " & p.ToString("0.##%") &
         " probability represented by the entries.")
@@ -535,7 +537,11 @@ Namespace Global.MDT
 
     Public Overloads Function GetHashCode(obj As Discrete) As Integer _
       Implements IEqualityComparer(Of Discrete).GetHashCode
-      Return obj.GetHashCode()
+      Dim h As Integer = 0
+      For Each de In obj.myValues
+        h = h Xor de.Value.GetHashCode() Xor de.Probability.GetHashCode()
+      Next
+      Return h
     End Function
 
 #End Region
@@ -567,6 +573,7 @@ Namespace Global.MDT
     ''' forces the cache to be rebuilt on the first draw.
     ''' </summary>
     Public Sub OnDeserialization(sender As Object) Implements IDeserializationCallback.OnDeserialization
+      If _undoManager Is Nothing Then _undoManager = New UndoManager()
       AddHandler myValues.AddingItem, AddressOf myValues_AddingItem
       AddHandler myValues.AfterAddingItem, AddressOf myValues_AfterAddingItem
       AddHandler myValues.AddedItem, AddressOf myValues_AddedItem
