@@ -207,7 +207,7 @@ Namespace Global.MDT
         End Function
 
         Public Function CDF_C(x As Double) As Double Implements ICDF.CDF_C
-            Return Me._fixedValue
+            Return 1.0 - Me._fixedValue
         End Function
 
         Public Function CheckDistribution() As Log Implements IDistribution.CheckDistribution
@@ -469,7 +469,7 @@ Namespace Global.MDT
             Return x._fixedValue = y._fixedValue
         End Function
         Public Overloads Function GetHashCode(obj As FixedCDFDist) As Integer Implements IEqualityComparer(Of FixedCDFDist).GetHashCode
-            Return obj.GetHashCode()
+            Return obj._fixedValue.GetHashCode()
         End Function
 
         ''' <summary>
