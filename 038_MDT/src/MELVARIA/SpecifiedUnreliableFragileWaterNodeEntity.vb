@@ -147,7 +147,7 @@ Namespace Global.MDT
         Public Overrides Function CheckRetrofitCost(Optional ByVal errLog As Log = Nothing) As Log
             ' Error prefixes name the network's type and ID, with the first letter upper-cased,
             ' rather than this node.
-            Return CheckRetrofitCost(FirstCharUpper(WaterNetwork.GetTypeAndIDString()), errLog)
+            Return CheckRetrofitCost(If(WaterNetwork Is Nothing, FirstCharUpper(Me.TypeName), FirstCharUpper(WaterNetwork.GetTypeAndIDString())), errLog)
         End Function
 
         ''' <summary>
@@ -157,7 +157,7 @@ Namespace Global.MDT
         ''' <returns>The log with the errors (if any) added.</returns>
         Public Overrides Function CheckHasSpecifications(Optional ByVal errLog As Log = Nothing) As Log
             ' Uses the same network-based prefix as the other checks.
-            Return CheckHasSpecifications(FirstCharUpper(WaterNetwork.GetTypeAndIDString()), errLog)
+            Return CheckHasSpecifications(If(WaterNetwork Is Nothing, FirstCharUpper(Me.TypeName), FirstCharUpper(WaterNetwork.GetTypeAndIDString())), errLog)
         End Function
 
         ''' <summary>
@@ -166,7 +166,7 @@ Namespace Global.MDT
         ''' <param name="errLog">Provides the log to which to add the errors (if any) added by this method.</param>
         ''' <returns>The log with the errors (if any) added.</returns>
         Public Overrides Function CheckHasBaselineSpecification(Optional ByVal errLog As Log = Nothing) As Log
-            Return CheckHasBaselineSpecification(FirstCharUpper(WaterNetwork.GetTypeAndIDString()), errLog)
+            Return CheckHasBaselineSpecification(If(WaterNetwork Is Nothing, FirstCharUpper(Me.TypeName), FirstCharUpper(WaterNetwork.GetTypeAndIDString())), errLog)
         End Function
 
         ''' <summary>
@@ -175,7 +175,7 @@ Namespace Global.MDT
         ''' <param name="errLog">Provides the log to which to add the errors (if any) added by this method.</param>
         ''' <returns>The log with the errors (if any) added.</returns>
         Public Overrides Function CheckHasFailureModes(Optional ByVal errLog As Log = Nothing) As Log
-            Return CheckHasFailureModes(FirstCharUpper(WaterNetwork.GetTypeAndIDString()), errLog)
+            Return CheckHasFailureModes(If(WaterNetwork Is Nothing, FirstCharUpper(Me.TypeName), FirstCharUpper(WaterNetwork.GetTypeAndIDString())), errLog)
         End Function
 
 
@@ -205,7 +205,7 @@ Namespace Global.MDT
 
         Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
             ' Names the network in unresolved-reference errors, the same way as the check methods.
-            Return VerifyAllReferencesResolved(FirstCharUpper(WaterNetwork.GetTypeAndIDString), errLog)
+            Return VerifyAllReferencesResolved(If(WaterNetwork Is Nothing, FirstCharUpper(Me.TypeName), FirstCharUpper(WaterNetwork.GetTypeAndIDString)), errLog)
         End Function
 
 
