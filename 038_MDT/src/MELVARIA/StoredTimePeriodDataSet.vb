@@ -408,13 +408,15 @@ Namespace Global.MDT
         'to wanting to load the data, we also need to 
         'know what exactly was serialized -- especially
         'when the type does not match the type in the app
-        Dim outputFile As New IO.FileStream(Me.FilePath, IO.FileMode.Open)
+        Dim outputFile As New IO.FileStream(Me.FilePath, IO.FileMode.Open, IO.FileAccess.Read)
         Dim bfSer As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-        bfSer.Binder = New Driver.CustomSerializationBinder
-        lastArchive.ReadFormatted(bfSer, outputFile)
-
-        outputFile.Close()
+        Try
+          bfSer.Binder = New Driver.CustomSerializationBinder
+          lastArchive.ReadFormatted(bfSer, outputFile)
+        Finally
+          outputFile.Close()
+        End Try
 
         'The stored load configuration is written to file as a 
         'ArchiveNodeImpl with a SiteDataResource child 
@@ -464,15 +466,17 @@ Namespace Global.MDT
       errLog.Merge(result)
 
       If result.IsEmpty Then
-        Dim outputFile As New IO.FileStream(Me.FilePath, IO.FileMode.Open)
+        Dim outputFile As New IO.FileStream(Me.FilePath, IO.FileMode.Open, IO.FileAccess.Read)
         Dim bfSer As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
         Dim lastArchive As New Common.Serialization.Archive
         Dim profileROA As IInputArchiveNode
 
-        bfSer.Binder = New Driver.CustomSerializationBinder
-        lastArchive.ReadFormatted(bfSer, outputFile)
-
-        outputFile.Close()
+        Try
+          bfSer.Binder = New Driver.CustomSerializationBinder
+          lastArchive.ReadFormatted(bfSer, outputFile)
+        Finally
+          outputFile.Close()
+        End Try
 
         'The stored load configuration is written to file as a 
         'ArchiveNodeImpl with a SiteDataResource child 
