@@ -37,6 +37,7 @@ Namespace Global.MDT
         Public ReadOnly Property FirstRelinkPipe As WaterPipe
             Get
                 ' Nothing when no pipes were relinked.
+                If Me.RelinkPipes Is Nothing Then Return Nothing
                 Return Me.RelinkPipes.FirstOrDefault
             End Get
         End Property
@@ -114,7 +115,14 @@ Namespace Global.MDT
             ' Creates the pack first so that the removal and the relinks share it.
             undos = UninstallPhase1(undos)
 
-            Me.WaterNetwork.Junctions.Remove(Me, undos)
+            Dim gc As IGridComponent = TryCast(Me.OriginalNode, IGridComponent)
+            Dim wndopt As WaterNetworkDesignOption = Nothing
+            If gc IsNot Nothing Then wndopt = TryCast(gc.ComplexOption, WaterNetworkDesignOption)
+            If wndopt Is Nothing Then
+                Me.WaterNetwork.Junctions.Remove(Me, undos)
+            Else
+                wndopt.Junctions.Remove(Me, undos)
+            End If
 
             UninstallPhase2(undos)
 
@@ -156,6 +164,7 @@ Namespace Global.MDT
 
             ' Only pipe ends that still point at this junction go back to OriginalNode. Ends that
             ' were moved elsewhere are left alone.
+            If IsNullOrEmpty(Me.RelinkPipes) Then Exit Sub
             For Each relinkPipe As WaterPipe In Me.RelinkPipes
                 If relinkPipe.FirstNode Is Me Then
                     relinkPipe.FirstNode(undos) = Me.OriginalNode
