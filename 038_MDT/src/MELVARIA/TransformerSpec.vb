@@ -97,7 +97,7 @@ Namespace Global.MDT
         ''' </summary>
         Private Shared ReadOnly TYPE_PROP As System.Reflection.PropertyInfo = GetType(TransformerSpec).GetProperty(TYPE_TAG, System.Type.EmptyTypes)
         Private Shared ReadOnly CAPACITY_PROP As System.Reflection.PropertyInfo = GetType(TransformerSpec).GetProperty(CAP_TAG, System.Type.EmptyTypes)
-        Private Shared ReadOnly IMPEDANCE_PROP As System.Reflection.PropertyInfo = GetType(SwitchSpec).GetProperty(IMP_TAG, System.Type.EmptyTypes)
+        Private Shared ReadOnly IMPEDANCE_PROP As System.Reflection.PropertyInfo = GetType(TransformerSpec).GetProperty(IMP_TAG, System.Type.EmptyTypes)
 
 #End Region ' Shared Properties
 
