@@ -136,9 +136,8 @@ Namespace Global.MDT
 
    Public Overridable Function CheckHasEffectiveDemand(Optional errLog As Log = Nothing) As Log
       If errLog Is Nothing Then errLog = New Log
-      ' The owner must be set whenever demand is effectively zero, because its type and ID fill
-      ' argument {1} of the warning.
-      If Me.HasEffectivelyZeroDemand Then LOGENTMGR.AddEntryIf(ERRS.EFFECTIVELY_ZERO_DEMAND, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.Owner.GetTypeAndIDString))
+      ' The owner's type and ID fill argument {1} of the warning, or "no owner" when there is none.
+      If Me.HasEffectivelyZeroDemand Then LOGENTMGR.AddEntryIf(ERRS.EFFECTIVELY_ZERO_DEMAND, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), If(Me.Owner Is Nothing, "no owner", FirstCharUpper(Me.Owner.GetTypeAndIDString)))
       Return errLog
    End Function
 
