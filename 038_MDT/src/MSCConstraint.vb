@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Text.Json
 Imports Common
@@ -136,7 +137,7 @@ Public MustInherit Class MSCConstraint
             Dim varToken As JsonElement = Me.GetVariableToken
             Dim tokenValueJson As New JsonElement
             If (Not varToken.TryGetProperty(tokenStr, tokenValueJson)) Then Return value
-            If (Not Double.TryParse(tokenValueJson.GetProperty("Value").ToString, value)) Then
+            If (Not Double.TryParse(tokenValueJson.GetProperty("Value").ToString, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, value)) Then
                 value = -1.0
             End If
         Catch ex As Exception
@@ -146,6 +147,7 @@ Public MustInherit Class MSCConstraint
     Protected Function ExtractAllVariableTokens(startingTxt As String) As IList(Of JsonProperty)
         Dim varToken As JsonElement = Me.GetVariableToken
         Dim result As New List(Of JsonProperty)(2 ^ 8)
+        If (varToken.ValueKind <> JsonValueKind.Object) Then Return result
         For Each item In varToken.EnumerateObject
             If (item.Name.StartsWith(startingTxt)) Then
                 result.Add(item)
@@ -166,8 +168,8 @@ Public MustInherit Class MSCConstraint
     ''' that path is absent, the later lookup throws and GetTokenValue falls back to -1.0.
     ''' </summary>
     Private Function GetVariableToken() As JsonElement
-        Dim root As JsonElement = _resultDoc.RootElement
         Try
+            Dim root As JsonElement = _resultDoc.RootElement
             Dim vtoken As JsonElement = root.GetProperty("Solution")(1).GetProperty("Variable")
             Return vtoken
         Catch ex As Exception
