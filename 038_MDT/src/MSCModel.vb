@@ -53,11 +53,11 @@ Public Class MSCModel
     End Sub
 
     ''' <summary>
-    ''' The capability reference comes from copy. forMSC only supplies the SystemOfSystems.
+    ''' The capability reference and the SystemOfSystems both come from forMSC.
     ''' </summary>
     Public Sub New(copy As MSCModel, forMSC As MicrogridSizingCapability, Optional copyUID As Boolean = True)
         MyBase.New(copy, forMSC.SystemOfSystems, copyUID)
-        Me.myMSC = copy.myMSC
+        Me.myMSC = forMSC
     End Sub
 
     ''' <summary>
