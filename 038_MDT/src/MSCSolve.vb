@@ -188,28 +188,32 @@ Public Class MicrogridSizingSolver
   Public Overrides Function Run(Optional ByVal errLog As Log = Nothing) As Log
 
     'hook up events for status and errors
-    For Each constRes As ModelConstraint In SystemOfSystems.Models(0).Constraints
-      ' Handlers are attached before the base run so that status updates raised during
-      ' constraint evaluation are forwarded through this solver's event.
-      Dim constraint As MSCConstraint = TryCast(constRes, MSCConstraint)
+    If (SystemOfSystems IsNot Nothing AndAlso SystemOfSystems.Models.Count > 0) Then
+      For Each constRes As ModelConstraint In SystemOfSystems.Models(0).Constraints
+        ' Handlers are attached before the base run so that status updates raised during
+        ' constraint evaluation are forwarded through this solver's event.
+        Dim constraint As MSCConstraint = TryCast(constRes, MSCConstraint)
 
-      If (constraint IsNot Nothing) Then
-        AddHandler constraint.EvaluationStatusUpdated, AddressOf constraint_EvaluationStatusUpdated
-      End If
-    Next
+        If (constraint IsNot Nothing) Then
+          AddHandler constraint.EvaluationStatusUpdated, AddressOf constraint_EvaluationStatusUpdated
+        End If
+      Next
+    End If
 
     errLog = MyBase.Run(errLog)
 
     'unhook events for status
-    For Each constRes As ModelConstraint In SystemOfSystems.Models(0).Constraints
-      ' The handlers are detached after each run so that repeated runs do not stack duplicate
-      ' handlers on the same constraints.
-      Dim constraint As MSCConstraint = TryCast(constRes, MSCConstraint)
+    If (SystemOfSystems IsNot Nothing AndAlso SystemOfSystems.Models.Count > 0) Then
+      For Each constRes As ModelConstraint In SystemOfSystems.Models(0).Constraints
+        ' The handlers are detached after each run so that repeated runs do not stack duplicate
+        ' handlers on the same constraints.
+        Dim constraint As MSCConstraint = TryCast(constRes, MSCConstraint)
 
-      If (constraint IsNot Nothing) Then
-        RemoveHandler constraint.EvaluationStatusUpdated, AddressOf constraint_EvaluationStatusUpdated
-      End If
-    Next
+        If (constraint IsNot Nothing) Then
+          RemoveHandler constraint.EvaluationStatusUpdated, AddressOf constraint_EvaluationStatusUpdated
+        End If
+      Next
+    End If
 
     '' Update results/ verifies output, if any
     If (SystemOfSystems IsNot Nothing AndAlso SystemOfSystems.Models.Count > 0) Then
@@ -254,12 +258,9 @@ Public Class MicrogridSizingSolver
       Dim respGroups As IKeyedCollectionWithUndo(Of Guid, ResponseFunctionGroup) = Me.ResponseFunctionGroups
       Evaluator.ComputeAllResponses(newConfig, errLog)
 
-      ' A failure while assessing fitness is ignored, so the evaluated configuration is still
-      ' recorded as a solution without fitness values.
-      Try
-        FitnessAssessor.AssessFitness(newConfig, respGroups, errLog)
-      Catch ex As Exception
-      End Try
+      ' A failure while assessing fitness is passed on to the outer handler, so it is logged and
+      ' the configuration is not recorded as a solution.
+      FitnessAssessor.AssessFitness(newConfig, respGroups, errLog)
 
       Dim data As NewIterationData = New NewIterationData(mySOS, 0, 1)
       data.AddConfiguration(newConfig)
