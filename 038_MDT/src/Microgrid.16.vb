@@ -234,9 +234,8 @@ Partial Public Class Microgrid
     If Not MyBase.Equals(other, idMap) Then Return False
     ' The base class is compared first, then the two scalar settings, then each child list.
     ' AndAlso stops at the first mismatch, so the cheap scalar checks run before the list
-    ' comparisons. The cost constraint is called directly on this instance, so this overload
-    ' requires it to be set here. The other two comparisons pass it to a helper that accepts
-    ' Nothing.
+    ' comparisons. The cost constraint may be Nothing on either side here, as in the other two
+    ' comparisons, which pass it to a helper that accepts Nothing.
     Return _
       _spinReserve = that._spinReserve AndAlso
       _minRunningFossilGens = that._minRunningFossilGens AndAlso
@@ -251,7 +250,8 @@ Partial Public Class Microgrid
       Common.Entities.UtilFuncs.ItemListEquality(Of PropaneTank, PropaneTank)(that.myPropaneTanks, myPropaneTanks, idMap, True) AndAlso
       Common.Entities.UtilFuncs.ItemListEquality(Of MicrogridNecessitationDependency, MicrogridNecessitationDependency)(that.myNecDeps, myNecDeps, idMap, True) AndAlso
       Common.Entities.UtilFuncs.ItemListEquality(Of MicrogridNodeGroup, MicrogridNodeGroup)(that.myGroups, myGroups, idMap, True) AndAlso
-      myCostConstraint.Equals(that.myCostConstraint, idMap)
+      ((myCostConstraint Is Nothing AndAlso that.myCostConstraint Is Nothing) OrElse
+       (myCostConstraint IsNot Nothing AndAlso myCostConstraint.Equals(that.myCostConstraint, idMap)))
   End Function
 
   ''' <summary>
