@@ -132,7 +132,7 @@ Partial Public Class Microgrid
         End Function
 
         Public Overrides Function Clone(forMG As Microgrid, Optional copyUID As Boolean = False) As IMicrogridEntity
-            Return New BlankNode(Me.Microgrid)
+            Return New BlankNode(forMG)
         End Function
 
         Public Overrides ReadOnly Property MinConnections As Integer
