@@ -408,9 +408,9 @@ Public MustInherit Class MicrogridNodeEntity
  As Log
   errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 
-  ' Runs after the base has written its fields, and needs a microgrid, because its GUID is read
-  ' without a null check.
-  Call into.AddGuid(MG_ID_TAG, Me.myMicrogrid.GUID)
+  ' Runs after the base has written its fields; an empty GUID is written when there is no
+  ' microgrid.
+  Call into.AddGuid(MG_ID_TAG, If(Me.myMicrogrid Is Nothing, Guid.Empty, Me.myMicrogrid.GUID))
 
   Return errLog
  End Function
