@@ -705,12 +705,12 @@ Public Class MicrogridControllerSettings
                 ExtractInt32(from, CONTROLLER_TAG, CInt(ControllerTypeEnum.Standard), errLog,
                              StringID, "Standard Controller"),
                 ControllerTypeEnum)
-        ' When the tag is absent, this falls back to 20 / (60 * 60), which is 20 / 3600, about
-        ' 0.005556.
-        _genSyncDelay = ExtractDouble(from, GEN_SYNC_DELAY_TAG, 20 / (60 * 60), errLog, StringID, "")
         ' When the tag is absent, this falls back to 15 / (60 * 60), which is 15 / 3600, about
         ' 0.004167.
-        _busSyncDelay = ExtractDouble(from, BUS_SYNC_DEL_TAG, 15 / (60 * 60), errLog, StringID, "")
+        _genSyncDelay = ExtractDouble(from, GEN_SYNC_DELAY_TAG, 15 / (60 * 60), errLog, StringID, "")
+        ' When the tag is absent, this falls back to 20 / (60 * 60), which is 20 / 3600, about
+        ' 0.005556.
+        _busSyncDelay = ExtractDouble(from, BUS_SYNC_DEL_TAG, 20 / (60 * 60), errLog, StringID, "")
         ' When the tag is absent, this falls back to 15 / 3600, about 0.004167.
         _genRestartDelay = ExtractDouble(from, GEN_RSTRT_DELAY_TAG, 15 / (60 * 60), errLog, StringID, "")
         ' When the tag is absent, these fall back to the same values as the field
