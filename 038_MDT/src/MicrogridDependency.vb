@@ -383,7 +383,7 @@ Public MustInherit Class MicrogridDependency
                 ' specifications. For an IComplexOption it holds the display string itself.
                 Dim key As Guid = CType(TargetSuboption, Guid)
                 Dim spec As Specification = Nothing
-                specBase.BaseSpecifications.TryGetItem(key, spec)
+                If Not specBase.BaseSpecifications.TryGetItem(key, spec) Then Return String.Empty
                 Return spec.StringID
             ElseIf TypeOf TargetOption Is IComplexOption Then
                 Return CStr(TargetSuboption)
