@@ -225,9 +225,11 @@ Partial Public Class MicrogridDesignOption
             ' option must be built. Otherwise this returns Nothing, which for Decimal is 0D.
             If Not IsTaboo(EmptyRealizationName) Then Return Nothing
             Dim res As Decimal = If(_fixedPieces Is Nothing, 0D, _fixedPieces.FixedCost)
-            ' Only the first bus option's fixed parts are added. With no bus options, the
+            ' Every bus option's fixed parts are added. With no bus options, the
             ' result is just the fixed pieces' cost, or 0D when there are none.
-            If myBusOpts.Count > 0 Then res += myBusOpts(0).FixedParts.FixedCost
+            For Each bopt In myBusOpts
+                res += bopt.FixedParts.FixedCost
+            Next
             Return res
         End Get
     End Property
