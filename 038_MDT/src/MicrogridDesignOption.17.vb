@@ -37,6 +37,7 @@ Partial Public Class MicrogridDesignOption
     myLines.Clear(undos)
     myNodes.Clear(undos)
     mySwitches.Clear(undos)
+    myTransformers.Clear(undos)
     myThermalLoads.Clear(undos)
   End Sub
 
