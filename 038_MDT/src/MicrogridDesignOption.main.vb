@@ -94,7 +94,7 @@ Partial Public Class MicrogridDesignOption
 		''' <summary>Tests that this is an option that does nothing, false otherwise</summary>
 		Public ReadOnly Property IsEmpty As Boolean
 			Get
-				Return (Me Is EMPTY) AndAlso
+				Return (Me Is EMPTY) OrElse
 					   AllNullOrEmpty(Me.Transformers.Keys, Me.Lines.Keys, Me.Nodes, Me.ThermalLoads,
 									  Me.Switches.Keys, Me.Insertions,
 									  Me.DieselTanks.Keys, Me.PropaneTanks.Keys)
@@ -119,7 +119,7 @@ Partial Public Class MicrogridDesignOption
 
 			If Me.Nodes.Count > 0 Then AppendTextItems(Me.Nodes, outTxt, tabs, "Nodes", writeSingularHeaders, inHTML)
 			If Me.ThermalLoads.Count > 0 Then _
-				 AppendTextItems(Me.ThermalLoads, outTxt, tabs, "Nodes", writeSingularHeaders, inHTML)
+				 AppendTextItems(Me.ThermalLoads, outTxt, tabs, "Thermal Loads:", writeSingularHeaders, inHTML)
 
 			If Lines.Count > 0 Then AppendTextItems(Me.Lines, outTxt, tabs, "Lines:", writeSingularHeaders, inHTML)
 			If Not IsNullOrEmpty(Me.Insertions) Then
@@ -266,7 +266,7 @@ Partial Public Class MicrogridDesignOption
 				tabs &= Util.UtilFuncs.HTML.Tab(inHTML)
 			End If
 			For Each ent In ents
-				outTxt.Append(tabs).Append(EachWordUpper(ent.GetTypeAndIDString()))
+				outTxt.Append(tabs).Append(EachWordUpper(ent.GetTypeAndIDString())).Append(Util.UtilFuncs.HTML.Newline(inHTML))
 			Next
 			outTxt.Append(Util.UtilFuncs.HTML.Newline(inHTML))
 		End Sub
