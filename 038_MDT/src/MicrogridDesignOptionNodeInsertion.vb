@@ -349,7 +349,7 @@ Public Class MicrogridDesignOptionNodeInsertion
     End Sub
 
     Public Overrides Sub Install(into As Site, Optional undos As IUndoPack = Nothing)
-        UtilFuncs.InstallMicrogridEntity(Me, into, "Microgrid Design Option Node Insertion", Nothing)
+        UtilFuncs.InstallMicrogridEntity(Me, into, "Microgrid Design Option Node Insertion", undos)
     End Sub
 
     Public Shared ReadOnly Property NodeDescription As String
@@ -492,8 +492,8 @@ Public Class MicrogridDesignOptionNodeInsertion
         ' are not equal, so break points computed in different ways can make otherwise
         ' identical insertions unequal.
         Return _breakPt = o._breakPt AndAlso
-                EqualsMaybeNull(myLine, o.myLine, Nothing) AndAlso
-                EqualsMaybeNull(myNode, o.myNode, Nothing)
+                Common.Entities.UtilFuncs.EqualsMaybeNull(myLine, o.myLine, idMap) AndAlso
+                Common.Entities.UtilFuncs.EqualsMaybeNull(Of IEntity, IEntity)(CType(myNode, IEntity), CType(o.myNode, IEntity), idMap)
     End Function
 
     ''' <summary>
@@ -994,17 +994,18 @@ Public Class MicrogridDesignOptionNodeInsertion
                    Optional copyUID As Boolean = False)
         MyBase.New(copy, forMG, copyUID)
 
-        ' This compares against the copied line's microgrid, not copy.Microgrid. The copy must
-        ' have a line, and when the microgrids differ it must also have a node, because both
-        ' are dereferenced here.
-        If forMG Is copy.Line.Microgrid Then
+        ' This compares against the copied line's microgrid, not copy.Microgrid, unless the
+        ' copy has no line. A missing line or node is kept as an empty ID.
+        If forMG Is If(copy.myLine Is Nothing, copy.Microgrid, copy.myLine.Microgrid) Then
             ' Same microgrid, so re-use
             myLine = copy.myLine
             myNode = copy.myNode
         Else
             ' In a different microgrid, the copied objects do not belong to forMG. Only their
             ' IDs are kept, and ResolveAllReferences later looks them up in forMG.
-            _resDat = New ResolveData() With {.LineID = copy.myLine.GUID, .NodeID = copy.myNode.GUID}
+            _resDat = New ResolveData() With {
+                .LineID = If(copy.myLine Is Nothing, Guid.Empty, copy.myLine.GUID),
+                .NodeID = If(copy.myNode Is Nothing, Guid.Empty, copy.myNode.GUID)}
         End If
 
         ' The break point is copied as is, with no change events and no undo record.
