@@ -101,13 +101,13 @@ Public Class MicrogridDesignOptionRealizationSuboption : Inherits DRANONO.ModelT
 #Region "Methods to Support General Implementations"
 
   Public Overrides Function Clone(Optional copyUID As Boolean = False) As IEntity
-    Return New MicrogridDesignOptionRealizationSuboption(Me, copyUID:=False)
+    Return New MicrogridDesignOptionRealizationSuboption(Me, copyUID:=copyUID)
   End Function
 
   Public Overrides Function Clone(forOpt As DRANONO.TechnologyOption, Optional copyUID As Boolean = False) As DRANONO.TechnologySuboption
     Dim forMOpt As DRANONO.ModelTechnologyOption = CastToModelOption(forOpt, True)
     ' The target option's model serves as the parent time provider of the new suboption.
-    Return New MicrogridDesignOptionRealizationSuboption(Me, forMOpt, forMOpt.Model, copyUID:=False)
+    Return New MicrogridDesignOptionRealizationSuboption(Me, forMOpt, forMOpt.Model, copyUID:=copyUID)
   End Function
 
   ''' <inheritdoc/>
