@@ -422,8 +422,8 @@ Partial Public Class MicrogridSizingCapability
       loadBus.LoadSections.Add(section)
       ' LoadSections(0) is the section added on the line above.
       Dim tierData As New LoadDataWithTier("Tier Load Configuration 1", CType(loadBus.LoadSections(0), ILoadContainer), 0.0)
-      ' LoadTiers(0) assumes the driver holds at least one load tier whenever it exists.
-      If (Driver.INSTANCE IsNot Nothing) Then
+      ' The first load tier is assigned only when the driver exists and holds at least one tier.
+      If (Driver.INSTANCE IsNot Nothing) AndAlso (Driver.INSTANCE.LoadTiers.Count > 0) Then
         tierData.LoadTier = Driver.INSTANCE.LoadTiers(0)
       End If
       section.LoadDataSets.Add(tierData)
