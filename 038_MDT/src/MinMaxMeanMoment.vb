@@ -24,7 +24,9 @@ Public Class MinMaxMeanMoment
     ''' </summary>
     Public Overridable Sub ConvertVarianceValue(ByVal fromUnit As Units.Managed.Unit, ByVal toUnit As Units.Managed.Unit, _
                                                 Optional decPrec As Integer = -1)
-        Variance = UtilFuncs.ConvertValue(Variance, fromUnit, toUnit, decPrec)
+        Dim scale As Double = UtilFuncs.ConvertValue(1.0R, fromUnit, toUnit, -1) - UtilFuncs.ConvertValue(0.0R, fromUnit, toUnit, -1)
+        Variance = Variance * scale * scale
+        If decPrec >= 0 Then Variance = Math.Round(Variance, decPrec)
     End Sub
 
     ''' <summary>
