@@ -46,7 +46,6 @@ Public Class MissionFunction : Inherits SiteEntity
 
 	Public Sub New(ByVal s As Site)
 		Me.New(s, String.Empty)
-		AddSiteHandlers()
 		myLoadTree.CheckForMultipleChildren = False
 	End Sub
 
@@ -73,6 +72,10 @@ Public Class MissionFunction : Inherits SiteEntity
     ' ResolveAllReferences rebuilds the tree later. Until then the tree is an empty AndNode.
     If copy.Site Is mySite Then
       Me.myLoadTree = CType(copy.myLoadTree.Clone, AndNode)
+      For Each child As ITreeNode(Of Object) In CType(Me.myLoadTree, ITreeNode(Of Object)).ChildNodes
+        Dim childOp As DRANONO.OperatorNode = TryCast(child, DRANONO.OperatorNode)
+        If childOp IsNot Nothing Then AddAllChildNodeHandlers(childOp)
+      Next
     Else 'will have to be resolved.
       _resDat = New ResolveData With {.DataTree = copy.MakeResolveDataTree()}
     End If
@@ -110,7 +113,9 @@ Public Class MissionFunction : Inherits SiteEntity
   End Function
 
   Public Function AddAndedLoads(ByVal toNode As DRANONO.ExpressionNode, ByVal load1 As ILoadSection, ByVal load2 As ILoadSection, ByVal ParamArray loads() As ILoadSection) As AndNode
-    Return LoadNodeChildren(Of AndNode)(New AndNode(toNode), load1, load2, loads)
+    Dim newAndNode As AndNode = LoadNodeChildren(Of AndNode)(New AndNode(toNode), load1, load2, loads)
+    toNode.AddChild(newAndNode)
+    Return newAndNode
   End Function
 
   Public Function AddOredLoads(ByVal load1 As ILoadSection, ByVal load2 As ILoadSection, ByVal ParamArray loads() As ILoadSection) As OrNode
@@ -317,6 +322,7 @@ Public Class MissionFunction : Inherits SiteEntity
 #Region "Site Events"
 
   Private Sub AddSiteHandlers()
+    If Me.mySite Is Nothing Then Return
     For Each mg As Microgrid In Me.mySite.Microgrids
       AddMicrogridHandlers(mg)
     Next
@@ -503,6 +509,10 @@ Public Class MissionFunction : Inherits SiteEntity
     AddHandler opNode.AfterRemovingChild, AddressOf Me.myLoadTree_AfterRemovingChild
     AddHandler opNode.RemovedChild, AddressOf Me.myLoadTree_RemovedChild
     AddHandler opNode.RemoveChildCanceled, AddressOf Me.myLoadTree_RemoveChildCanceled
+    For Each child As ITreeNode(Of Object) In CType(opNode, ITreeNode(Of Object)).ChildNodes
+      Dim childOp As DRANONO.OperatorNode = TryCast(child, DRANONO.OperatorNode)
+      If childOp IsNot Nothing Then AddAllChildNodeHandlers(childOp)
+    Next
   End Sub
 
   Private Sub RemoveAllChildNodeHandlers(ByVal opNode As DRANONO.OperatorNode)
@@ -514,6 +524,10 @@ Public Class MissionFunction : Inherits SiteEntity
     RemoveHandler opNode.AfterRemovingChild, AddressOf Me.myLoadTree_AfterRemovingChild
     RemoveHandler opNode.RemovedChild, AddressOf Me.myLoadTree_RemovedChild
     RemoveHandler opNode.RemoveChildCanceled, AddressOf Me.myLoadTree_RemoveChildCanceled
+    For Each child As ITreeNode(Of Object) In CType(opNode, ITreeNode(Of Object)).ChildNodes
+      Dim childOp As DRANONO.OperatorNode = TryCast(child, DRANONO.OperatorNode)
+      If childOp IsNot Nothing Then RemoveAllChildNodeHandlers(childOp)
+    Next
   End Sub
 
 #End Region
