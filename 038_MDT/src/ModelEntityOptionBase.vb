@@ -253,9 +253,9 @@ Public MustInherit Class ModelEntityOptionBase : Inherits ModelTechnologyOption
   ''' Keeps this option's StringID in step with its entity's StringID.
   ''' </summary>
   Private Sub entity_ChangedStringID(sender As IStringIdentified, args As ModifiedValueWithUndoEventArgs(Of String)) Handles myEntity.ChangedStringID
-    ' Replaces the StringID with the entity's bare new StringID, even when MakeDefaultName had
-    ' built a full path. It fires only for the entity currently held in myEntity.
-    StringID = args.NewValue
+    ' Rebuilds the StringID by the default naming rule, so a full path is kept when the site
+    ' requires one. It fires only for the entity currently held in myEntity.
+    StringID = MakeDefaultName()
   End Sub
 
 #End Region 'Event Handlers
