@@ -18,9 +18,9 @@ Public Class NaturalGasGeneratorSpecSuboption
 
     Public Overrides Function Clone(forOpt As DRANONO.TechnologyOption, Optional copyUID As Boolean = False) As DRANONO.TechnologySuboption
         Dim modelOpt = UtilFuncs.CastToModelOption(forOpt, True)
-        ' copyUID is not passed on, so this copy always gets the constructor default of False and
-        ' a new UID. The target option's model serves as the outer time provider.
-        Return New NaturalGasGeneratorSpecSuboption(Me, modelOpt, modelOpt.Model)
+        ' copyUID is passed on, so this copy keeps the original UID only when it is true.
+        ' The target option's model serves as the outer time provider.
+        Return New NaturalGasGeneratorSpecSuboption(Me, modelOpt, modelOpt.Model, copyUID)
     End Function
 
     ''' <summary>
