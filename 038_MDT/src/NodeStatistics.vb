@@ -101,7 +101,7 @@ Public Class NodeStatistics
     Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Units.Managed.System = Nothing,
                                             Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            Return VoltageReport(unitSys, inHTML)
+            Return VoltageReport(unitSys, inHTML).Replace(GetHeaderText(), GetHeaderText(realSite))
         End Get
     End Property
 
