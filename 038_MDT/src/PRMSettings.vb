@@ -1165,7 +1165,7 @@ Public Class PRMSettings
 		Else
 			' The loop does not stop at the first match, so the entry is offered once for
 			' every microgrid that needs powerflow results.
-			For Each mg As Microgrid In Driver.INSTANCE.Site.Microgrids
+			For Each mg As Microgrid In Me.Site.Microgrids
 				If (mg.NeedsPowerflowCalculations) Then
 					LOGENTMGR.AddEntryIf(ERRS.NEED_PF_CALCS, errLog, Me, Driver.LogEntryRegistry)
 				End If
