@@ -197,7 +197,7 @@ Public Class DictionaryWrapper(Of KeyT, T)
         If TypeOf key IsNot KeyT Then Throw New ArgumentException("Attempt to add item to dictionary using invalid key type. """ & key.GetType.Name & """ received, """ & GetType(KeyT).Name & """ expected.")
         ' Both key and value are type-checked before anything is added, so a failed check
         ' leaves the dictionary unchanged.
-        If TypeOf val IsNot T Then Throw New ArgumentException("Attempt to add item of invalid type to dictionary. """ & val.GetType.Name & """ received, """ & GetType(T).Name & """ expected.")
+        If TypeOf val IsNot T Then Throw New ArgumentException("Attempt to add item of invalid type to dictionary. """ & If(val Is Nothing, "Nothing", val.GetType.Name) & """ received, """ & GetType(T).Name & """ expected.")
         Add(CType(key, KeyT), CType(val, T))
     End Sub 'Add
 
@@ -207,13 +207,12 @@ Public Class DictionaryWrapper(Of KeyT, T)
     End Function 'Contains
 
     Private Function GetDictionaryEnumerator() As System.Collections.IDictionaryEnumerator Implements System.Collections.IDictionary.GetEnumerator
-        ' An enumerator exists only when the wrapped dictionary has the non-generic form.
-        ' Otherwise Nothing is returned, so callers of IDictionary.GetEnumerator must check
-        ' for Nothing.
+        ' A wrapped dictionary without the non-generic form is enumerated through a copy of its
+        ' pairs.
         If TypeOf _guts Is System.Collections.IDictionary Then
             Return CType(_guts, System.Collections.IDictionary).GetEnumerator()
         Else
-            Return Nothing
+            Return CType(New System.Collections.Generic.Dictionary(Of KeyT, T)(_guts), System.Collections.IDictionary).GetEnumerator()
         End If
     End Function 'GetEnumerator
 
