@@ -52,6 +52,8 @@ Namespace Global.Common
 
             If Not _disposedValue Then
 
+                If disposing Then _wrapped.Dispose()
+
             End If
 
             _disposedValue = True
