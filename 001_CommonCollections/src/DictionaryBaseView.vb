@@ -199,6 +199,7 @@ Friend Class DictionaryBaseViewEnumerator(Of KeyT, TrueT As BaseT, BaseT)
     ''' <param name="disposing">Are we actually trying to clean everything up, or did somebody inadvertently clone this object?</param>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not disposedValue Then
+            If disposing Then _wrapped.Dispose()
         End If
         disposedValue = True
     End Sub
@@ -273,6 +274,7 @@ Public Class DictionaryDerivedViewEnumerator(Of KeyT, BaseT, DerivedT As BaseT)
     ''' <param name="disposing">Are we actually trying to clean everything up, or did somebody inadvertently clone this object?</param>
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not disposedValue Then
+            If disposing Then _wrapped.Dispose()
         End If
         disposedValue = True
     End Sub
