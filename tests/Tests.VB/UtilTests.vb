@@ -11,4 +11,12 @@ Public Class UtilTests
         Assert.False(r.Overlaps(New Range(Of Integer)(9, 12)))
         Assert.True(r = New Range(Of Integer)(2, 8))
     End Sub
+
+    <Fact>
+    Public Sub TimeAccumulationTextReadsBackTheSameSpan()
+        For Each days In {2.0, 200.0, 366.0}
+            Dim t As New Common.Time.TimeAccumulation(days, Common.Time.TimeAccumulation.Units.Days)
+            Assert.Equal(t.TotalMilliseconds, Common.Time.TimeAccumulation.Parse(t.ToString()).TotalMilliseconds)
+        Next
+    End Sub
 End Class
