@@ -39,4 +39,17 @@ Public Class EntityTests
             IO.File.Delete(file)
         End Try
     End Sub
+
+    <Fact> Public Sub EntityComparesWithNothing()
+        Dim ent As New TestEntity("Pump A")
+        Assert.False(ent = Nothing)
+        Assert.True(ent <> Nothing)
+    End Sub
+
+    <Fact> Public Sub ToDoWithAnUnderscoreIsRemoved()
+        Dim ent As New TestEntity("Pump A")
+        ent.Notes = "Check seals. TODO replace gasket_2"
+        Assert.True(ent.RemoveToDo("replace gasket_2"))
+        Assert.DoesNotContain("TODO", ent.Notes)
+    End Sub
 End Class
