@@ -116,8 +116,9 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
             _guts.Add(key, value)
             If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
                 ' The item is hooked even while events are suspended. Its property changes
-                ' therefore reach DictionaryChanged again once events resume.
-                AddHandler CType(value, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                ' therefore reach DictionaryChanged again once events resume. A Nothing value has
+                ' nothing to hook.
+                If CObj(value) IsNot Nothing Then AddHandler CType(value, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             End If
             ' Called unconditionally because OnDictionaryChanged checks suspension and
             ' SupportsChangeNotification itself.
@@ -180,7 +181,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
                 ' value the dictionary does not yet hold.
                 If T_RAISES_PROP_CHNG Then
                     '' adding new property changed callback
-                    If RaisesItemChangedEvents Then
+                    If RaisesItemChangedEvents AndAlso CObj(value) IsNot Nothing Then
                         AddHandler CType(value, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                     End If
                 End If
@@ -222,7 +223,7 @@ Public MustInherit Class ObservableDictionary(Of KeyT, T)
         End If
         If Not canceled Then
             If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
-                If existed Then
+                If existed AndAlso CObj(oldValue) IsNot Nothing Then
                     ' The item is unhooked before removal. This is done only when
                     ' RaisesItemChangedEvents is True, matching the condition Add used to hook it.
                     RemoveHandler CType(oldValue, INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
