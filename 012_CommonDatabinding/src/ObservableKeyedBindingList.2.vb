@@ -753,8 +753,9 @@ Public MustInherit Class ObservableKeyedBindingList(Of KeyT, T)
         For Each item As T In Me
             ' The property value's own Equals decides the match. A boxed Integer 1 does not
             ' equal a boxed Long 1, so key must have the property's exact type. An item whose
-            ' property value is Nothing throws here. The first match in list order wins.
-            If prop.GetValue(item).Equals(key) Then
+            ' property value is Nothing matches only a Nothing key. The first match in list order
+            ' wins.
+            If Object.Equals(prop.GetValue(item), key) Then
                 Return i
             Else
                 i += 1
