@@ -123,7 +123,8 @@ Partial Public Class ObservableTreeNode(Of T)
                 Dim oldChild As T = _item
                 _item = value
                 If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
-                    AddHandler CType(CType(value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    If CObj(oldChild) IsNot Nothing Then RemoveHandler CType(CType(oldChild, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    If CObj(value) IsNot Nothing Then AddHandler CType(CType(value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                 End If
                 ' The ItemChanged notice carries this node's position in its parent, or -1 when it
                 ' has no parent.
@@ -163,9 +164,6 @@ Partial Public Class ObservableTreeNode(Of T)
             If Not canceled Then
                 Dim oldChild As ITreeNode(Of T) = _parent
                 _parent = value
-                If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
-                    AddHandler CType(CType(value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
-                End If
                 If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent ChangedParent(Me, New ModifiedValueEventArgs(Of ITreeNode(Of T))(oldChild, value))
             Else
                 If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent ChangeParentCanceled(Me, New ModifyValueCanceledEventArgs(Of ITreeNode(Of T))(modEvArgs))
@@ -174,7 +172,9 @@ Partial Public Class ObservableTreeNode(Of T)
     End Property
 
     Public Function AddSelf(toPrnt As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).AddSelf
+        If _parent IsNot Nothing AndAlso _parent.IndexOf(Me) >= 0 AndAlso Not _parent.RemoveChild(Me) Then Return False
         toPrnt.AddChild(Me)
+        Return _parent Is toPrnt
     End Function
     ''' <summary>
     ''' Matches by reference identity (Is), so an equal but distinct node gives -1.
@@ -236,7 +236,8 @@ Partial Public Class ObservableTreeNode(Of T)
                 ' here.
                 _children(index) = val
                 If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
-                    AddHandler CType(CType(Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    RemoveHandler CType(CType(oldChild.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                    AddHandler CType(CType(val.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
                 End If
                 OnListChanged(ListChangedType.ItemChanged, index)
                 If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent ChangedChild(Me, New ModifiedListValueEventArgs(Of ITreeNode(Of T))(index, oldChild, val))
@@ -299,9 +300,11 @@ Partial Public Class ObservableTreeNode(Of T)
     ''' rest.
     ''' </summary>
     Public Function RemoveChildren(ParamArray children() As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).RemoveChildren
+        Dim removed As Boolean = False
         For Each c As ITreeNode(Of T) In children
-            RemoveChild(c)
+            If RemoveChild(c) Then removed = True
         Next
+        Return removed
     End Function
 
     Public Sub RemoveAt(index As Integer) Implements IList(Of ITreeNode(Of T)).RemoveAt, IList.RemoveAt
@@ -327,7 +330,7 @@ Partial Public Class ObservableTreeNode(Of T)
             child.ParentNode = Nothing
             _children.RemoveAt(index)
             If T_RAISES_PROP_CHNG Then
-                RemoveHandler CType(CType(child, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                RemoveHandler CType(CType(child.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             End If
             OnListChanged(ListChangedType.ItemDeleted, index)
             If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent RemovedChild(Me, New ModifiedTreeNodeEventArgs(Of T)(Me, child, index))
@@ -400,7 +403,7 @@ Partial Public Class ObservableTreeNode(Of T)
             ' Swaps the shared empty list for a node-owned one before the first insert.
             MutableChildren.Insert(index, item)
             If T_RAISES_PROP_CHNG AndAlso RaisesItemChangedEvents Then
-                AddHandler CType(CType(item, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                AddHandler CType(CType(item.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             End If
             OnListChanged(ListChangedType.ItemAdded, index)
             If Not BoolValue(Bools.EVENTS_SUSPENDED) Then RaiseEvent AddedChild(Me, New ModifiedTreeNodeEventArgs(Of T)(Me, item, index))
@@ -468,6 +471,7 @@ Partial Public Class ObservableTreeNode(Of T)
             _children.Insert(toIndex, child)
             If T_RAISES_PROP_CHNG Then
                 RemoveHandler CType(CType(child.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
+                If RaisesItemChangedEvents Then AddHandler CType(CType(child.Value, Object), INotifyPropertyChanged).PropertyChanged, AddressOf OnItemPropertyChanged
             End If
             ' Follows ListChangedEventArgs order: the new index first, then the old one.
             OnListChanged(ListChangedType.ItemMoved, toIndex, fromIndex)
@@ -552,7 +556,7 @@ Partial Public Class ObservableTreeNode(Of T)
     Private Function IListAdd(value As Object) As Integer Implements IList.Add
         ' The non-generic IList members go straight to the inner list. They raise no Adding/Added
         ' or Removing events, set no ParentNode and attach no handlers.
-        Return CType(_children, IList).Add(value)
+        Return CType(MutableChildren(), IList).Add(value)
     End Function
     Private Sub IListRemove(value As Object) Implements IList.Remove
         CType(_children, IList).Remove(value)
@@ -599,7 +603,7 @@ Partial Public Class ObservableTreeNode(Of T)
     End Function
 
     Private Sub IListInsert(index As Integer, value As Object) Implements IList.Insert
-        CType(_children, IList).Insert(index, value)
+        CType(MutableChildren(), IList).Insert(index, value)
     End Sub
     Private ReadOnly Property IReadOnlyListIndexer(index As Integer) As ITreeNode(Of T) Implements IReadOnlyList(Of ITreeNode(Of T)).Item
         Get
@@ -607,7 +611,10 @@ Partial Public Class ObservableTreeNode(Of T)
         End Get
     End Property
     Private Function IListIndexOf(value As Object) As Integer Implements IList.IndexOf
-        ' Searches by child Value, so value must be a T. A node passed here fails the DirectCast.
+        ' A listed node is found by reference; any other value is searched by child Value, so it
+        ' must be a T.
+        Dim node = TryCast(value, ITreeNode(Of T))
+        If node IsNot Nothing Then Return IndexOf(node)
         Return IndexOf(DirectCast(value, T))
     End Function
 #End Region
@@ -662,9 +669,11 @@ Partial Public Class ObservableTreeNode(Of T)
             _children = New BindingList(Of ITreeNode(Of T))
             Using en As IEnumerator(Of ITreeNode(Of T)) = copy._children.GetEnumerator
                 While en.MoveNext
-                    ' Each child is copied through its own Clone. The parent each clone gets is
-                    ' whatever that Clone sets.
-                    _children.Add(en.Current.Clone)
+                    ' Each child is copied through its own Clone and then given this copy as its
+                    ' parent.
+                    Dim c As ITreeNode(Of T) = en.Current.Clone
+                    c.ParentNode = Me
+                    _children.Add(c)
                 End While
             End Using
         End If
