@@ -36,4 +36,33 @@ Public Class ListEventsTests
         Assert.Equal(1, canceled)
         Assert.Empty(pack.Undoables)
     End Sub
+
+    ' A bound grid writes through the non-generic indexer; the change must be raised as any other is.
+    <Fact>
+    Public Sub NonGenericIndexerWriteRaisesTheChangeEvents()
+        Dim list As New ObservableBindingListWithUndo(Of String)({"a", "b"})
+        Dim seen As New List(Of String)
+        AddHandler list.ListChanged, Sub(s, e) seen.Add(e.ListChangedType.ToString())
+        AddHandler list.ChangedItem, Sub(s, e) seen.Add(e.OldValue & ">" & e.NewValue)
+        DirectCast(list, System.Collections.IList)(1) = "c"
+        Assert.Equal({"ItemChanged", "b>c"}, seen)
+    End Sub
+
+    ' A grid sorts its list when it binds, before any item is there; later adds must land in order.
+    <Fact>
+    Public Sub KeyedListSortedWhileEmptyPlacesLaterAddsInOrder()
+        Dim list As New KeyIsValueObservableKeyedBindingList(Of Integer)()
+        list.Sort(Comparer(Of Integer).Default)
+        For Each v In {5, 1, 3} : list.Add(v) : Next
+        Assert.Equal({1, 3, 5}, list)
+    End Sub
+
+    ' Data binding adds through the non-generic list; the child must not appear under every other leaf.
+    <Fact>
+    Public Sub NonGenericAddToALeafNodeStaysInThatNode()
+        Dim leaf As New ObservableTreeNode(Of String)(), other As New ObservableTreeNode(Of String)()
+        DirectCast(leaf, System.Collections.IList).Add(New ObservableTreeNode(Of String)())
+        Assert.Equal(1, leaf.Count)
+        Assert.Equal(0, other.Count)
+    End Sub
 End Class
