@@ -73,6 +73,9 @@ Public Class OptionUpgradeMap
     End Sub
 
     Protected Function GetSuboptionChoiceContainer() As IDictionary(Of DatePair, SuboptionChoice)
+        If _choices Is EMPTY_CHOICES Then
+            _choices = New SortedList(Of DatePair, SuboptionChoice)(5, DatePair.Comparer.INSTANCE)
+        End If
         Return _choices
     End Function
 
