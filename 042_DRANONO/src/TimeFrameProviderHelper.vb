@@ -549,9 +549,9 @@ Public Class TimeframeProviderHelper
         '--- after (for a positive numIncs) give the same result as this branch.
         '--- To accomplish this scenario on either positive or negative numIncs, we "flip" things so we are 
         '--- incrementing in the same direction that linearlly takes us towards toDate.
-        Dim multiple As Integer = If((numIncs < 0), -1, 1)
-        ' The estimate falls short of toDate, so the loop keeps stepping in the same direction
-        ' as numIncs.
+        Dim multiple As Integer = If((toDate < fromDate), -1, 1)
+        ' The estimate falls short of toDate, so the loop keeps stepping toward toDate. The
+        ' direction comes from the dates, as numIncs is 0 when a backward range is under one unit.
         Dim newNum As Integer = multiple
         Dim estNextEndDate As Date
 
