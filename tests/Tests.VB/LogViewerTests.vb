@@ -23,4 +23,18 @@ Public Class LogViewerTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LiftingTheCapShowsTheHiddenEntries()
+        Dim log As New Log()
+        For i As Integer = 1 To 5 : log.AddInformation("step " & i) : Next
+        Using f As New Form()
+            Dim g As New LogEntryGrid(log, 2) With {.Dock = DockStyle.Fill}
+            f.Controls.Add(g) : f.Show() : Application.DoEvents()
+            Assert.Equal(4, g.Rows.Count) ' two entries and the summary row
+            g.MaxEntries = -1 : Application.DoEvents()
+            Assert.Equal(6, g.Rows.Count)
+            f.Close()
+        End Using
+    End Sub
 End Class
