@@ -589,15 +589,16 @@ Public Class BatterySpecGenerator
 
         ' The outer loop runs over charge rates and the inner loop over energy capacities, so
         ' one spec is made per pair. The defaults (rates 100 to 1000 step 100, energy 1 to 1)
-        ' give 10 specs.
-        For it As Double = chrgL To chrgH Step chrgI
+        ' give 10 specs. Each end is widened by a hundred-millionth of a step, so the drift
+        ' described below cannot drop the last value (0.1 to 0.3 step 0.1 gives three).
+        For it As Double = chrgL To chrgH + chrgI / 100000000.0 Step chrgI
 
             ' The Double loop variable gathers rounding error from repeated addition, so the
             ' rate is rounded to 8 places. For example, 0.1 added three times gives
             ' 0.30000000000000004, which is stored as 0.3.
             Dim chgRate As Double = Math.Round(it, 8)
 
-            For iteng As Double = engL To engH Step engI
+            For iteng As Double = engL To engH + engI / 100000000.0 Step engI
 
                 ' In Hours mode the capacity is hours times charge rate, using the unrounded
                 ' loop value; for example, 2 hours at 500 gives 1000. In KWH mode the loop
