@@ -113,11 +113,11 @@ Public MustInherit Class ResourcedCapacityStatistics
                 Dim rsEhMean = .OutageDuration.Mean
                 sb.Append(nline).Append(nline)
 
-                Dim AnyRate = _overLoad.Count
+                Dim AnyRate = _overloadPeriods.Count
 
-                ' Overloads per outage occurrence, capped at 1. For example, 1 overload over 4
-                ' occurrences shows 25%, and 3 over 2 shows 100%.
-                sb.Append(Common.Util.UtilFuncs.HTML.Bold("Likelihood of any overloads during DBT: ", inHTML)).Append(Math.Min(AnyRate / rsEhc, 1).ToString("0.##%")).Append(nline)
+                ' Overload periods per outage occurrence, capped at 1, and 0 with no occurrence.
+                ' For example, 1 period over 4 occurrences shows 25%, and 3 over 2 shows 100%.
+                sb.Append(Common.Util.UtilFuncs.HTML.Bold("Likelihood of any overloads during DBT: ", inHTML)).Append(If(rsEhc = 0, 0.0, Math.Min(AnyRate / rsEhc, 1)).ToString("0.##%")).Append(nline)
 
             End With
 
