@@ -188,8 +188,8 @@ Public Class UnreliableStatistics
             Dim numFailures As ULong = _outageDuration.Count
             ' VB "/" on two ULongs gives a Double, so the ratio keeps its fraction. Several
             ' failures can fall in one DBT, so the ratio is capped at 1: for example, 3 failures
-            ' over 2 DBTs gives 1.5, which is shown as 100%.
-            report.Append(HTML.Bold("Likelihood of any Failure during DBT: ", inHTML)).Append(Math.Min(numFailures / totNumberOfDbts, 1).ToString("0.##%")).Append(newLine)
+            ' over 2 DBTs gives 1.5, which is shown as 100%. With no DBT it shows 0%.
+            report.Append(HTML.Bold("Likelihood of any Failure during DBT: ", inHTML)).Append(If(totNumberOfDbts = 0UL, 0.0, Math.Min(numFailures / totNumberOfDbts, 1)).ToString("0.##%")).Append(newLine)
             If inHTML Then report.Append("</html>")
 
             Return report.ToString
