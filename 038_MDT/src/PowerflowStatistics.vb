@@ -66,6 +66,7 @@ Public Class PowerflowStatistics
             rbu.Append(tabStr).Append(Bold("Standard Deviation: ", inHTML)).Append(sdString).Append(" Amps")
             ' Without losses, the report ends after the current section.
             If Not includeLosses Then
+                If inHTML Then rbu.Append("</html>")
                 Return rbu.ToString
             End If
             rbu.Append(nl)
@@ -90,7 +91,7 @@ Public Class PowerflowStatistics
     End Property
     Public Overridable ReadOnly Property PowerflowReport(realSite As SiteRealization, Optional inHTML As Boolean = True, Optional includeLosses As Boolean = True) As String Implements IPowerflowStatistics.PowerflowReport
         Get
-            Return PowerflowReport(inHTML, includeLosses)
+            Return PowerflowReport(inHTML, includeLosses).Replace(GetHeaderText(Nothing), GetHeaderText(realSite))
         End Get
     End Property
     ''' <summary>
