@@ -161,7 +161,7 @@ Public Class WaterTankStatistics
     <JsonIgnore>
     Public Overridable ReadOnly Property TankReport(realSite As SiteRealization, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHTML As Boolean = True) As String
         Get
-            Return Me.TankReport(unitSys, inHTML)
+            Return Me.TankReport(unitSys, inHTML).Replace(GetHeaderText(), GetHeaderText(realSite))
         End Get
     End Property
 
