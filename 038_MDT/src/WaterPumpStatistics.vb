@@ -203,7 +203,7 @@ Imports Common.Util.UtilFuncs
 
   ''' <inheritdoc/>
   Public Sub SetFailureModeStatistics(failMode As FailureMode, stats As FailureModeStatistics) Implements IUnreliableStatistics.SetFailureModeStatistics
-    _unrelStats.SetFailureModeStatistics(failMode, stats)
+    ValidateUnrelStats().SetFailureModeStatistics(failMode, stats)
   End Sub
 
   ''' <inheritdoc cref="IUnreliableStatistics.FailureModeStatistics()"/>
