@@ -306,13 +306,13 @@ Partial Public MustInherit Class UnreliableBusEntity
             ' assigned bus, {2} microgrid and {3} the bus actually reached.
             LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry,
                                  FirstCharUpper(GetTypeAndIDString()),
-                                 FirstCharUpper(myBus.GetTypeAndIDString()),
+                                 FirstCharUpper(myBus?.GetTypeAndIDString()),
                                  FirstCharUpper(myMicrogrid.GetTypeAndIDString()),
                                  allBusses.First.GetTypeAndIDString())
         ElseIf allBusses.Count > 1 Then
             LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry,
                                  FirstCharUpper(GetTypeAndIDString()),
-                                 FirstCharUpper(myBus.GetTypeAndIDString()),
+                                 FirstCharUpper(myBus?.GetTypeAndIDString()),
                                  FirstCharUpper(myMicrogrid.GetTypeAndIDString()),
                                  allBusses.First.GetTypeAndIDString())
         End If
@@ -353,7 +353,7 @@ Partial Public MustInherit Class UnreliableBusEntity
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
         ' The bus is saved by GUID only, and loading resolves that reference against the
         ' microgrid's buses or its design options.
-        into.AddGuid(BUS_ID_TAG, myBus.GUID)
+        into.AddGuid(BUS_ID_TAG, If(myBus Is Nothing, Guid.Empty, myBus.GUID))
 
         Return errLog
 
