@@ -200,9 +200,9 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
         If connectedBusses.Count = 0 AndAlso myBus IsNot Nothing Then
             LOGENTMGR.AddEntryIf(ERRS.SINGLY_CONNECTED_VIOLATION_NULL_BUS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()))
         ElseIf connectedBusses.Count = 1 AndAlso connectedBusses.First() IsNot Me.Bus Then
-            LOGENTMGR.AddEntryIf(ERRS.SINGLY_CONNECTED_VIOLATION_WRONG_BUS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), connectedBusses.First().GetTypeAndIDString())
+            LOGENTMGR.AddEntryIf(ERRS.SINGLY_CONNECTED_VIOLATION_WRONG_BUS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(myBus?.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), connectedBusses.First().GetTypeAndIDString())
         ElseIf connectedBusses.Count > 1 Then
-            LOGENTMGR.AddEntryIf(ERRS.SINGLY_CONNECTED_VIOLATION_MULTIPLE_BUSSES, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), connectedBusses.First().GetTypeAndIDString())
+            LOGENTMGR.AddEntryIf(ERRS.SINGLY_CONNECTED_VIOLATION_MULTIPLE_BUSSES, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(myBus?.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), connectedBusses.First().GetTypeAndIDString())
         End If
         Return errLog
     End Function
@@ -234,7 +234,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
     Public Overrides Function Serialize(typeTag As Object, into As IOutputArchiveNode, forAppVersion As Version, Optional errLog As Log = Nothing) As Log
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
         ' The bus is saved only by its GUID and linked again in ResolveAllReferences.
-        into.AddGuid(BUS_ID_TAG, myBus.GUID)
+        into.AddGuid(BUS_ID_TAG, If(myBus Is Nothing, Guid.Empty, myBus.GUID))
         Return errLog
     End Function
 
