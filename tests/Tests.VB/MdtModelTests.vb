@@ -119,4 +119,20 @@ Public Class MdtModelTests
         t2.StringID = "T1"
         Assert.Equal("T2", t2.StringID)
     End Sub
+
+    ' A model saved with no UI settings writes no configuration node; reopened, its drawing asks whether
+    ' the configuration is empty.
+    <Fact>
+    Public Sub EmptyUIConfigurationReloads()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".bin")
+        Try
+            Assert.False(New BinarySerializer(file).Save("INPUT", New CustomSavedData()).HasErrors)
+            Dim back As New CustomSavedData()
+            Call New BinarySerializer(file).Load("INPUT", back)
+            Assert.True(back.IsEmpty)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class
