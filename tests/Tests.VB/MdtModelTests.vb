@@ -135,4 +135,18 @@ Public Class MdtModelTests
         End Try
     End Sub
 
+    ' Generated data for a load of two years in daily steps has one step a day.
+    <Fact>
+    Public Sub GeneratedDataOfTwoYearsInDaysHasOneStepADay()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Dim ls = Build(d, pump, pumpLine).Busses.Single().LoadSections.OfType(Of LoadSection)().First()
+        ls.Interval = 2 : ls.IntervalUnits = Common.Time.TimeAccumulation.Units.Years
+        ls.Period = 1 : ls.PeriodUnits = Common.Time.TimeAccumulation.Units.Days
+        Dim cfg = DataGeneratorConfig.GetDefaultBuildLoadConfiguration()
+        cfg.ApplyTimeProperties(ls)
+        Assert.Equal(730, cfg.TimeSteps)
+    End Sub
 End Class
