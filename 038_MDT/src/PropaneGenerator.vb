@@ -366,11 +366,10 @@ Public Class PropaneGenerator
                                  FirstCharUpper(myMicrogrid.GetTypeAndIDString))
         End If
 
-        ' The And operator evaluates both sides, so CheckForNullTankScenario always runs.
         ' Generators that are themselves null get no null-tank warnings. With an empty tank list,
-        ' both CheckForNullTankScenario and CanOnlyHaveNullTanks return True, so an empty,
-        ' non-null generator logs NULL_TANK_ONLY as well as the NO_TANKS entry above.
-        If CheckForNullTankScenario() And Not IsNull Then
+        ' both CheckForNullTankScenario and CanOnlyHaveNullTanks return True, so the null-tank
+        ' checks only run when at least one tank is assigned.
+        If myTanks.Count > 0 AndAlso CheckForNullTankScenario() AndAlso Not IsNull Then
             If CanOnlyHaveNullTanks Then
                 LOGENTMGR.AddEntryIf(ERRS.NULL_TANK_ONLY, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString),
                                      FirstCharUpper(myBus.GetTypeAndIDString),
