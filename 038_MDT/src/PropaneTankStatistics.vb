@@ -54,6 +54,8 @@ End Sub
 
 Public Sub New(copy As PropaneTankStatistics)
   MyBase.New(copy)
+  _quantityUsed = New MinMaxSumVariance(copy._quantityUsed)
+  FuelLevel = New HistogramStat(copy.FuelLevel)
 End Sub
 
 ' Deserialization constructor.
