@@ -120,6 +120,56 @@ Public Class MdtModelTests
         Assert.Equal("T2", t2.StringID)
     End Sub
 
+    ' A line named after its nodes with text of its own after that is not default-named: a node's new name
+    ' leaves it as it is, while a line with the plain default name follows the node.
+    <Fact>
+    Public Sub LineKeepsItsOwnNameWhenANodeIsRenamed()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Dim mg = Build(d, pump, pumpLine)
+        Dim ln = mg.Lines.Single(Function(l) l.StringID = "Line1")
+        ln.StringID = "Line ""Bus1"" to ""Load1"" feeder"
+        pumpLine.StringID = "Line ""Bus1"" to ""Pump1"""
+        mg.Busses.Single().StringID = "Bus2"
+        Assert.Equal("Line ""Bus1"" to ""Load1"" feeder", ln.StringID)
+        Assert.Equal("Line ""Bus2"" to ""Pump1""", pumpLine.StringID)
+    End Sub
+
+    ' A dependency term whose variable goes from a design option (with a realization chosen) to an asset still
+    ' shows its choice; the realization's name is no specification of the asset.
+    <Fact>
+    Public Sub DependencyTermTakesAnAssetAfterARealization()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg = Build(d, Nothing, Nothing)
+        Dim mdo As New MicrogridDesignOption(mg, "DO1") : mg.DesignOptions.Add(mdo)
+        Dim term As New DependencyTerm With {.OptionEntity = mdo}
+        term.SuboptionEntity = "Realization 1"
+        term.OptionEntity = mg.Busses.Single().DieselGenerators.Single()
+        Assert.Equal(String.Empty, term.SuboptionDisplayName)
+    End Sub
+
+    ' The water service report of a site names each tier of its results, also one the model no longer has
+    ' (renamed after the run), and its header gives the site's total DBT time.
+    <Fact>
+    Public Sub DemandReportNamesATierTheModelNoLongerHas()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        Dim ds As New DemandStatistics()
+        ds.SetTotalDemandServedStatistics("Old tier", 1, 1, 1, 1, 0)
+        ds.SetTotalDemandNotServedStatistics("Old tier", 0, 0, 0, 1, 0)
+        ds.SetPostStartupDemandServedStatistics("Old tier", 1, 1, 1, 1, 0)
+        ds.SetPostStartupDemandNotServedStatistics("Old tier", 0, 0, 0, 1, 0)
+        Dim rpt = ds.DemandReport(sr, New WaterNetwork(d.Site, "WN1").UnitSystem, False)
+        Assert.Contains("Old tier", rpt)
+        Assert.Contains("Total DBT Time", rpt)
+    End Sub
+
     ' A model saved with no UI settings writes no configuration node; reopened, its drawing asks whether
     ' the configuration is empty.
     <Fact>
