@@ -307,6 +307,8 @@ Partial Public Class frmMDT
 #End Region ' End Serialization
 
       Finally
+        ' Re-enable storeResolveError also when the load throws.
+        myDriver.StoreResolveErrors = True
         ' Remove the progress message handler.
         RemoveHandler ser.ProgressChanged, AddressOf serializer_ProgressChanged
       End Try
