@@ -168,11 +168,14 @@ Public Class StoredResourceProfile : Inherits SiteEntity
 
         ''Load the data
         'Creates a FileStream and binary formatter
-        Dim fs As New FileStream(FilePath, FileMode.Open)
+        Dim fs As New FileStream(FilePath, FileMode.Open, FileAccess.Read)
         Dim binF As New BinaryFormatter()
         Dim in_archive As New Archive()
-        in_archive.ReadFormatted(binF, fs)
-        fs.Close()
+        Try
+            in_archive.ReadFormatted(binF, fs)
+        Finally
+            fs.Close()
+        End Try
 
         'Read in the data
         Dim workspaceNode As ArchiveNodeImpl = in_archive.FirstNodeOfType(GetType(StoredResourceProfile), False)
