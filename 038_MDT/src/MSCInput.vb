@@ -533,11 +533,11 @@ Public Class MSCInput
     End Function
 
     ''' <summary>
-    ''' Same formatting rule as DemandDataTableAsString: values follow the current culture.
+    ''' Rows are formatted like those of LoadDataTableAsString, numbers with US_CULTURE.
     ''' </summary>
     Private Shared Function DataTableAsString(ByVal table As DataTable) As String
         Return String.Join(Environment.NewLine, From x As DataRow In table.Rows _
-                                                        Select String.Join(" ", x.ItemArray))
+                                                        Select ToString(x))
     End Function
 
     ''' <summary>
@@ -1091,8 +1091,7 @@ Public Class MSCInput
 
         Public Function GetSolarInsolationDataTableAsString() As String
             Using table As DataTable = Me.GetWindOrSolarResource(_solar.SolarResource.LoadDataList)
-                Return String.Join(Environment.NewLine, From x As DataRow In table.Rows _
-                                                            Select String.Join(" ", x.ItemArray))
+                Return DataTableAsString(table)
             End Using
         End Function
 
@@ -1123,9 +1122,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While wind.MoveNext()
                     With wind.Current
-                        ' Numeric ToString calls in the wind methods follow the current
-                        ' culture, not US_CULTURE.
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .SprintCap.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.SprintCap) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1139,7 +1136,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While wind.MoveNext()
                     With wind.Current
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .MaxPurchase.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.MaxPurchase) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1169,7 +1166,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While wind.MoveNext()
                     With wind.Current
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .MinPurchase.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.MinPurchase) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1197,7 +1194,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While (wind.MoveNext())
                     With wind.Current
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .Lifetime.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.Lifetime) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1211,7 +1208,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While wind.MoveNext()
                     With wind.Current
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .FixedCost.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.FixedCost) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1225,7 +1222,7 @@ Public Class MSCInput
             Using wind As IEnumerator(Of MSCWindGenerator) = Me._wind.GetEnumerator()
                 While wind.MoveNext()
                     With wind.Current
-                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & .FixedMaintenance.ToString & " ")
+                        If .UsedSwitch Then sb.AppendLine(cnt.ToString & " " & USCulture(.FixedMaintenance) & " ")
                         cnt = cnt + 1
                     End With
                 End While
@@ -1249,7 +1246,7 @@ Public Class MSCInput
                 If windFarm.UsedSwitch = True Then
                     Using table As DataTable = Me.GetWindOrSolarResource(windFarm.WindResource.LoadDataList)
                         Dim data As String = String.Join(Environment.NewLine, From x As DataRow In table.Rows
-                                                                              Select (i1.ToString & " " + String.Join(" ", x.ItemArray)))
+                                                                              Select (i1.ToString & " " + MSCInput.ToString(x)))
                         sb.AppendLine(data)
                     End Using
                 End If
@@ -1438,10 +1435,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        ' CStr and Convert.ToString format under the current culture, so a
-                        ' decimal may get a comma separator, unlike the US_CULTURE formatting
-                        ' of the load table.
-                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & CStr(.FixedCost) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & USCulture(.FixedCost) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1455,7 +1449,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & Convert.ToString(.FixedMaintenance) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & USCulture(.FixedMaintenance) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1470,7 +1464,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & Convert.ToString(.VariableCost) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString & " " & USCulture(.VariableCost) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1484,7 +1478,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(.SprintCap) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(.SprintCap) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1498,7 +1492,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(.Efficiency) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(.Efficiency) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1513,7 +1507,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(.Lifetime) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(.Lifetime) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1527,7 +1521,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(.MinLoad) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(.MinLoad) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1541,7 +1535,7 @@ Public Class MSCInput
             Using der As IEnumerator(Of DER) = Me.DERInvestments.GetEnumerator()
                 While der.MoveNext()
                     With der.Current
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(.MaxAnnualHours) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(.MaxAnnualHours) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1558,7 +1552,7 @@ Public Class MSCInput
                         ' In a baseline run, every used DER is written with a MaxPurchase of
                         ' 0.
                         Dim maxPurch As Double = If(isBaseline, 0, .MaxPurchase)
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(maxPurch) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(maxPurch) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1575,7 +1569,7 @@ Public Class MSCInput
                         ' In a baseline run, every used DER is written with a MinPurchase of
                         ' 0.
                         Dim minPurch As Double = If(isBaseline, 0, .MinPurchase)
-                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & Convert.ToString(minPurch) & Environment.NewLine)
+                        If .UsedSwitch Then sb.Append(cnt.ToString() & " " & USCulture(minPurch) & Environment.NewLine)
                         cnt = cnt + 1
                     End With
                 End While
@@ -1599,7 +1593,7 @@ Public Class MSCInput
                                 If .FuelType IsNot Nothing Then
                                     fuelRate = .FuelType.Rate
                                 End If
-                                sb.Append(cnt.ToString() & " " & Convert.ToString(fuelRate) & Environment.NewLine)
+                                sb.Append(cnt.ToString() & " " & USCulture(fuelRate) & Environment.NewLine)
                             End If
                         End If
                         cnt = cnt + 1
