@@ -34,4 +34,13 @@ Public Class MdtSpecAndDropTests
         bus.DieselGenerators.Add(New DieselGeneratorDropRep("Diesel Generator").MakeItem(bus))
         Assert.Equal(0.0, mg.FixedWeight)
     End Sub
+
+    ' A transformer specification's impedance is changed and undone, as its spec form does.
+    <Fact> Public Sub TransformerSpecImpedanceChangesAndUndoes()
+        Dim spec As New TransformerSpec("T1"), before = spec.Impedance, pack As New Common.Undoing.UndoPack("impedance")
+        spec.Impedance(pack) = New Numerics.Complex(0.01, 0.05)
+        Assert.Equal(New Numerics.Complex(0.01, 0.05), spec.Impedance)
+        Assert.True(pack.Undo())
+        Assert.Equal(before, spec.Impedance)
+    End Sub
 End Class
