@@ -89,4 +89,18 @@ Public Class MdtResultsViewTests
             Assert.True(grid.Redraw)
         End Using
     End Sub
+
+    ' The load report asks each tier from the first with demand to the last whether it has statistics: a tier
+    ' between whose load records all count 0 (and with no drop record, as the evaluator writes none) has none.
+    <Fact> Public Sub LoadTierWithoutRecordsHasNoStatistics()
+        Dim s As New LoadedStatistics()
+        For tier = 0 To 1
+            Dim n As ULong = If(tier = 0, 1UL, 0UL), e As Double = If(tier = 0, 10.0, 0.0)
+            s.SetTotalLoadServedStatistics(tier, e, e, e, n, 0) : s.SetTotalLoadNotServedStatistics(tier, 0, 0, 0, n, 0)
+            s.SetPostStartupLoadServedStatistics(tier, e, e, e, n, 0) : s.SetPostStartupLoadNotServedStatistics(tier, 0, 0, 0, n, 0)
+            s.SetOutagesOnlyLoadNotServedStatistics(tier, 0, 0, 0, n, 0)
+        Next
+        Assert.True(s.HasStatisticsForTier(0))
+        Assert.False(s.HasStatisticsForTier(1))
+    End Sub
 End Class
