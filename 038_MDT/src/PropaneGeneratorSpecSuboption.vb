@@ -22,7 +22,7 @@ Public Class PropaneGeneratorSpecSuboption
 
   Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
     Dim option_ As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
-    Return New PropaneGeneratorSpecSuboption(Me, option_, option_.Model, False)
+    Return New PropaneGeneratorSpecSuboption(Me, option_, option_.Model, copyUID)
   End Function
 
   ''' <summary>
