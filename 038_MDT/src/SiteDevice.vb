@@ -116,7 +116,7 @@ Public Class BatterySpecSuboption
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim ent = UtilFuncs.CastToModelOption(forOpt, True)
         ' The option's model also serves as the outer timeframe provider for the clone.
-        Return New BatterySpecSuboption(Me, ent, ent.Model, False)
+        Return New BatterySpecSuboption(Me, ent, ent.Model, copyUID)
     End Function
 
 #End Region
@@ -271,7 +271,7 @@ Public Class DieselGeneratorSpecSuboption
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim forMod As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
         ' The new option's model doubles as the outer timeframe provider.
-        Return New DieselGeneratorSpecSuboption(Me, forMod, forMod.Model, False)
+        Return New DieselGeneratorSpecSuboption(Me, forMod, forMod.Model, copyUID)
     End Function
 
 #End Region
