@@ -21,8 +21,8 @@ Public Class SolarGeneratorSpecSuboption
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mOpt As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt)
         ' The clone binds to the given option and uses that option's model as its time
-        ' provider. It never keeps the UID, because copyUID is not passed on.
-        Return New SolarGeneratorSpecSuboption(Me, mOpt, mOpt.Model, False)
+        ' provider. It keeps the UID only when copyUID is true.
+        Return New SolarGeneratorSpecSuboption(Me, mOpt, mOpt.Model, copyUID)
     End Function
     Public Overrides Sub ResolveAllReferences()
         MyBase.ResolveAllReferences()
