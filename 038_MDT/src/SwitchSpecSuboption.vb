@@ -17,7 +17,7 @@ Public Class SwitchSpecSuboption
   Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
     Dim modelOpt = CastToModelOption(forOpt, True)
     ' The target option's model serves as the outer time provider.
-    Return New SwitchSpecSuboption(Me, modelOpt, modelOpt.Model, False)
+    Return New SwitchSpecSuboption(Me, modelOpt, modelOpt.Model, copyUID)
   End Function
 
   Public Overrides Sub ResolveAllReferences()
