@@ -54,12 +54,12 @@ Public Class WaterDesignOptionRealizationSuboption
   ''' <returns></returns>
   ''' <remarks></remarks>
   Public Overrides Function Clone(Optional copyUID As Boolean = False) As Common.Entities.IEntity
-    Return New WaterDesignOptionRealizationSuboption(Me, False)
+    Return New WaterDesignOptionRealizationSuboption(Me, copyUID)
   End Function
 
   Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
     Dim modelOpt As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
-    Return New WaterDesignOptionRealizationSuboption(Me, modelOpt, modelOpt.Model, False)
+    Return New WaterDesignOptionRealizationSuboption(Me, modelOpt, modelOpt.Model, copyUID)
   End Function
 
   Public Overrides Function Serialize(typeTag As Object, into As Serialization.IOutputArchiveNode, forAppVersion As Version, Optional errLog As Logging.Log = Nothing) As Logging.Log
