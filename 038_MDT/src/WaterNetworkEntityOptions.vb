@@ -139,7 +139,7 @@ Public Class WaterStorageTankSpecSuboption
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mForOpt As ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
         ' The new option's model serves as the outer time provider of the copy.
-        Return New WaterStorageTankSpecSuboption(Me, mForOpt, mForOpt.Model, False)
+        Return New WaterStorageTankSpecSuboption(Me, mForOpt, mForOpt.Model, copyUID)
     End Function
 
 #End Region
@@ -318,7 +318,7 @@ Public Class WaterValveSpecSuboption
     ''' </summary>
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mForOpt As ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
-        Return New WaterValveSpecSuboption(Me, mForOpt, mForOpt.Model, False)
+        Return New WaterValveSpecSuboption(Me, mForOpt, mForOpt.Model, copyUID)
     End Function
 
 #End Region
