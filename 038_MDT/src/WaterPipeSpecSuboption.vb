@@ -21,7 +21,7 @@ Public Class WaterPipeSpecSuboption
 
   Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
     Dim option_ As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
-    Return New WaterPipeSpecSuboption(Me, option_, option_.Model, False)
+    Return New WaterPipeSpecSuboption(Me, option_, option_.Model, copyUID)
   End Function
 
   ''' <summary>
