@@ -21,7 +21,7 @@ Public Class WaterPumpSpecSuboption
 
   Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
     Dim option_ As DRANONO.ModelTechnologyOption = UtilFuncs.CastToModelOption(forOpt, True)
-    Return New WaterPumpSpecSuboption(Me, option_, option_.Model, False)
+    Return New WaterPumpSpecSuboption(Me, option_, option_.Model, copyUID)
   End Function
 
   ''' <summary>
