@@ -108,7 +108,7 @@ Public Class TransformerSpecSuboption
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mopt = UtilFuncs.CastToModelOption(forOpt, True)
         ' The target option's model is passed as the outer time provider of the copy.
-        Return New TransformerSpecSuboption(Me, mopt, mopt.Model, False)
+        Return New TransformerSpecSuboption(Me, mopt, mopt.Model, copyUID)
     End Function
 #End Region
 
@@ -247,7 +247,7 @@ Public Class UPSSpecSuboption
     End Function
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mopt = UtilFuncs.CastToModelOption(forOpt, True)
-        Return New UPSSpecSuboption(Me, mopt, mopt.Model, False)
+        Return New UPSSpecSuboption(Me, mopt, mopt.Model, copyUID)
     End Function
 #End Region
 
@@ -384,7 +384,7 @@ Public Class WindGeneratorSpecSuboption
     End Function
     Public Overrides Function Clone(forOpt As TechnologyOption, Optional copyUID As Boolean = False) As TechnologySuboption
         Dim mopt = UtilFuncs.CastToModelOption(forOpt, True)
-        Return New WindGeneratorSpecSuboption(Me, mopt, mopt.Model, False)
+        Return New WindGeneratorSpecSuboption(Me, mopt, mopt.Model, copyUID)
     End Function
 #End Region
 
