@@ -120,6 +120,30 @@ Public Class MdtModelTests
         Assert.Equal("T2", t2.StringID)
     End Sub
 
+    ' Copying a design option whose node insertion has no line yet gives a copy whose insertion has none.
+    <Fact>
+    Public Sub DesignOptionWithAnInsertionWithoutALineCanBeCopied()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim opt As New MicrogridDesignOption(mg, "Opt1")
+        opt.NodeInsertions.Add(New MicrogridDesignOptionNodeInsertion(mg, "Ins1"))
+        Dim cl = DirectCast(opt.Clone(), MicrogridDesignOption)
+        Assert.Null(cl.NodeInsertions.Single().Line)
+    End Sub
+
+    ' A design option that holds nothing fails the input check as having no components.
+    <Fact>
+    Public Sub EmptyDesignOptionIsReported()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim opt As New MicrogridDesignOption(mg, "Opt1")
+        Assert.Contains("does not have any components", opt.CheckForEmptyOption(Nothing).ToString())
+    End Sub
+
     ' A line named after its nodes with text of its own after that is not default-named: a node's new name
     ' leaves it as it is, while a line with the plain default name follows the node.
     <Fact>
