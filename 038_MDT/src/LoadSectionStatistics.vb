@@ -339,8 +339,8 @@ Public Class LoadSectionStatistics
             Dim str As New System.Text.StringBuilder
 
             If inHTML Then str.Append("<html>")
-            ' GetHeaderText is called with no site, so the header is always the short "Voltage
-            ' Statistics:".
+            ' Without a site the header is the short "Voltage Statistics:"; the site's report
+            ' replaces it.
             str.Append(Util.UtilFuncs.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
             If inHTML Then str.Append("<hr>")
 
@@ -365,7 +365,7 @@ Public Class LoadSectionStatistics
     Public Overridable ReadOnly Property VoltageReport(realSite As SiteRealization, Optional unitSys As Units.Managed.System = Nothing,
                                             Optional inHTML As Boolean = True) As String Implements IVoltageStatistics.VoltageReport
         Get
-            Return VoltageReport(unitSys, inHTML)
+            Return VoltageReport(unitSys, inHTML).Replace(GetHeaderText(), GetHeaderText(realSite))
         End Get
     End Property
 
