@@ -385,7 +385,7 @@ Imports System.Text.Json.Serialization
                 If (inHTML) Then
                     load.Append("<html>")
                 End If
-                load.Append(Common.Util.UtilFuncs.HTML.Bold("Load Service Statistics:", inHTML)).Append(newLine)
+                load.Append(Common.Util.UtilFuncs.HTML.Bold(GetHeaderText(), inHTML)).Append(newLine)
                 If (inHTML) Then
                     load.Append("<hr>")
                 End If
