@@ -232,10 +232,16 @@ Public Class CustomDistributionWrapper
     ''' Equality is decided by the wrapped distribution, not by the wrapper itself.
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
-        Return _impl.Equals(obj)
+        Return Equals(TryCast(obj, IDistribution))
     End Function
 
+    ''' <summary>
+    ''' The wrapped distribution decides, and receives the wrapped distribution of other when other
+    ''' is a wrapper, so a wrapper equals itself.
+    ''' </summary>
     Public Overridable Overloads Function Equals(other As IDistribution) As Boolean Implements IEquatable(Of IDistribution).Equals
+        Dim otherWrapper As CustomDistributionWrapper = TryCast(other, CustomDistributionWrapper)
+        If otherWrapper IsNot Nothing Then Return _impl.Equals(otherWrapper._impl)
         Return _impl.Equals(other)
     End Function
 
