@@ -232,10 +232,16 @@ Public Class CustomDistributionWrapper
     ''' Equality is decided by the wrapped distribution, not by the wrapper itself.
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
-        Return _impl.Equals(obj)
+        Return Equals(TryCast(obj, IDistribution))
     End Function
 
+    ''' <summary>
+    ''' The wrapped distribution decides, and receives the wrapped distribution of other when other
+    ''' is a wrapper, so a wrapper equals itself.
+    ''' </summary>
     Public Overridable Overloads Function Equals(other As IDistribution) As Boolean Implements IEquatable(Of IDistribution).Equals
+        Dim otherWrapper As CustomDistributionWrapper = TryCast(other, CustomDistributionWrapper)
+        If otherWrapper IsNot Nothing Then Return _impl.Equals(otherWrapper._impl)
         Return _impl.Equals(other)
     End Function
 
@@ -280,6 +286,14 @@ Public Class CustomDistributionWrapper
     ''' so ValidateImpl takes the rebuild branch.
     ''' </summary>
     Public Overridable Sub OnDeserialization(sender As Object) Implements IDeserializationCallback.OnDeserialization
+        ValidateImpl()
+    End Sub
+
+    ''' <summary>
+    ''' Runs just before the object is saved, so _toStrCache reflects the current state of _impl.
+    ''' </summary>
+    <OnSerializing>
+    Private Sub OnSerializingWrapper(context As StreamingContext)
         ValidateImpl()
     End Sub
 
