@@ -194,6 +194,20 @@ Public Class MdtModelTests
         Assert.Contains("Total DBT Time", rpt)
     End Sub
 
+    ' A voltage report given a site, as the diagram's voltage tooltip asks for it, counts the site's DBTs
+    ' in its header.
+    <Fact>
+    Public Sub VoltageReportWithASiteCountsItsDBTs()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        For Each stats As IVoltageStatistics In New IVoltageStatistics() {New BusStatistics(), New NodeStatistics(), New LoadSectionStatistics()}
+            stats.SetVoltageStatistics(1, 1, 1, 1, 1, 1, 1, 0)
+            Assert.Contains("DBT Occurrence", stats.VoltageReport(sr, Nothing, False))
+        Next
+    End Sub
+
     ' A model saved with no UI settings writes no configuration node; reopened, its drawing asks whether
     ' the configuration is empty.
     <Fact>
