@@ -116,16 +116,18 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
     End Using
 
     REM Extract and define each tabular set of elements in sequence.
-    ParseBusses(undos)
-    ParseLoads(undos)
-    ParseTransformers(undos)
-    ParseLines(undos)
-    ParseSwitches(undos)
-    ParseGenerators(undos)
-
-    ' Releases the document once every table has been read. Each row parser has already copied out
-    ' the values it needs.
-    _jDoc.Dispose()
+    Try
+      ParseBusses(undos)
+      ParseLoads(undos)
+      ParseTransformers(undos)
+      ParseLines(undos)
+      ParseSwitches(undos)
+      ParseGenerators(undos)
+    Finally
+      ' Releases the document once the tables have been read or a row parser has thrown. Each row
+      ' parser has already copied out the values it needs.
+      _jDoc.Dispose()
+    End Try
   End Sub
 
   Private Sub ParseBusses(undos As IUndoPack)
@@ -571,9 +573,8 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
   ''' <summary>
   ''' Each table's "_object" value is itself a JSON string, so it is parsed a second time. Each row
-  ''' of "data" is then handed to the parser with its zero-based row position. That position, not
-  ''' the values in "index", becomes the "Index = n" in Notes that the Find*ByIndex lookups match
-  ''' on.
+  ''' of "data" is then handed to the parser with its matching value from "index". That value
+  ''' becomes the "Index = n" in Notes that the Find*ByIndex lookups match on.
   ''' </summary>
   Private Sub ParseFunc(elemNodeName As String, parser As Action(Of JsonElement, List(Of JsonElement), Integer, IUndoPack), undos As IUndoPack)
     Dim tabularElem As JsonElement = GetProperty(GetProperty(GetProperty(_jDoc.RootElement, "_object"), elemNodeName), "_object")
@@ -587,7 +588,7 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
       Dim data As JsonElement = GetProperty(dataMainNode, "data")
       Dim ind As Integer = 0
       For Each item In (data.EnumerateArray())
-        parser(item, colVec, ind, undos)
+        parser(item, colVec, indVec(ind).GetInt32(), undos)
         ind = ind + 1
       Next
     End Using
@@ -637,11 +638,11 @@ Public Class PandaPowerImporter : Inherits BasicImporterImpl
 
     ' Guards the positional lookup, so an index past the end goes straight to the scan.
     Dim candidate As T = If(index >= elems.Count, Nothing, elems.ElementAtOrDefault(index))
-    If candidate IsNot Nothing AndAlso candidate.Notes.EndsWith(index.ToString()) Then
+    If candidate IsNot Nothing AndAlso candidate.Notes.EndsWith($"Index = {index}") Then
       Return candidate
     Else
       For Each item In elems
-        If item.Notes.EndsWith(index.ToString()) Then
+        If item.Notes.EndsWith($"Index = {index}") Then
           Return item
         End If
       Next
