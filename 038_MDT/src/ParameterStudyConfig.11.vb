@@ -197,6 +197,8 @@ Partial Public Class ParameterStudyConfig
         If dieselTankResult.First Then Return dieselTankResult.Second
         Dim propaneTankResult = TryGetSpecForEntity(entity, PropaneTankSelections)
         If propaneTankResult.First Then Return propaneTankResult.Second
+        Dim batteryResult = TryGetSpecForEntity(entity, BatterySelections)
+        If batteryResult.First Then Return batteryResult.Second
 
         Return Nothing
     End Function
