@@ -391,7 +391,7 @@ Public Class ParameterStudySolver
             ' Only the microgrid owning the configured design option is changed. Its selected
             ' realization is installed and the option is then removed, so it is fixed in the
             ' site rather than left as a variable.
-            If cfgDesOpt IsNot Nothing AndAlso cfgDesOpt.Microgrid Is mg Then
+            If cfgDesOpt IsNot Nothing AndAlso cfgDesOpt.Microgrid.GUID = mg.GUID Then
                 ' The solver's site is a clone made with copied IDs, so entities and options
                 ' from the configuration are found here by GUID.
                 Dim mgDesOpt As MicrogridDesignOption = mg.DesignOptions(Configuration.DesOptOfEntity.GUID)
