@@ -776,9 +776,9 @@ Public Class Path
   ''' <remarks></remarks>
   Public Overridable Sub LoadPropertyEntries(ByVal pe As PropertyEntry)
     pe.AddSubProperty("First Node", Node1, "Nodes", "The first terminal node of this path.", Nothing _
-                      , Node2.GetTypeAndIDString(), Nothing)
+                      , Node2?.GetTypeAndIDString(), Nothing)
     pe.AddSubProperty("Second Node", Node2, "Nodes", "The second terminal node of this path.", Nothing _
-                      , Node1.GetTypeAndIDString(), Nothing)
+                      , Node1?.GetTypeAndIDString(), Nothing)
     pe.AddSubProperty("Line Count", Lines.Count, "Counts", "The number of lines on this path.", Nothing, Nothing, Nothing)
     pe.AddSubProperty("Transformer Count", Transformers.Count, "Counts", "The number of transformers on this path.", Nothing, Nothing, Nothing)
     pe.AddSubProperty("Switch Count", Switches.Count, "Counts", "The number of switches on this path.", Nothing, Nothing, Nothing)
