@@ -100,8 +100,8 @@ Public Class PlacementDistribution
 
     ''' <summary>
     ''' This is a cached simulated mean. It is not serialized, so after deserialization it is
-    ''' recomputed on the next Mean call. Only Mean clears it, and only when the distribution is
-    ''' not usable.
+    ''' recomputed on the next Mean call. It is cleared when the subsequent distribution is
+    ''' replaced or a sub-distribution raises PropertyChanged, and by Mean when not usable.
     ''' </summary>
     <NonSerialized>
     Private _mean As Double?
@@ -239,7 +239,7 @@ Public Class PlacementDistribution
     End Function
 
     Public Overloads Function GetHashCode(obj As PlacementDistribution) As Integer Implements IEqualityComparer(Of PlacementDistribution).GetHashCode
-        Return obj.GetHashCode()
+        Return If(obj?._units, String.Empty).GetHashCode()
     End Function
 
     Public Overrides Function ToString() As String
@@ -476,8 +476,8 @@ Public Class PlacementDistribution
 
     ''' <summary>
     ''' An unusable distribution returns Double.MinValue rather than NaN and drops the cache.
-    ''' Otherwise the cached value is returned without checking whether the sub-distributions
-    ''' changed since it was computed.
+    ''' Otherwise the cached value is returned; it is cleared when the sub-distributions
+    ''' change.
     ''' </summary>
     Public Function Mean() As Double Implements IDistribution.Mean
         If Not IsUsable Then
@@ -669,6 +669,7 @@ Public Class PlacementDistribution
 
     Protected Sub ResetSubseqDist(dist As IDistribution)
         mySubseqDist = dist
+        _mean = Nothing
     End Sub
 
 #End Region
@@ -702,6 +703,7 @@ Public Class PlacementDistribution
     ''' which sub-distribution changed.
     ''' </summary>
     Private Sub subDist_PropertyChanged(sender As Object, e As PropertyChangedEventArgs) Handles myInitDist.PropertyChanged, mySubseqDist.PropertyChanged
+        _mean = Nothing
         RaisePropertyChanged(e.PropertyName)
     End Sub
 
@@ -753,8 +755,8 @@ Public Class PlacementDistribution
 
     Private Sub me_ChangedBasisDistribution(sender As PlacementDistribution,
                                             args As ModifiedValueWithUndoEventArgs(Of IDistribution)) Handles Me.ChangedSubsequentDistribution
-        ' A newly assigned subsequent distribution always gets "years", whatever Units holds.
-        args.NewValue.Units = "years"
+        ' A newly assigned subsequent distribution takes this object's units.
+        args.NewValue.Units = Units
     End Sub
 
     ''' <summary>
