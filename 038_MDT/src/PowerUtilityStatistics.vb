@@ -52,6 +52,7 @@ Public Class PowerUtilityStatistics
     End Sub
     Public Sub New(copy As PowerUtilityStatistics)
         MyBase.New(copy)
+        TimeOfYearHistogram = New HistogramStat(copy.TimeOfYearHistogram)
     End Sub
 #End Region 'Constructor
 
