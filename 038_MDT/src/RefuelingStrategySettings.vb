@@ -523,9 +523,9 @@ Public Class RefuelingStrategySettings
 
     ' A value missing from the archive falls back to the default given here, and ExtractDouble
     ' receives the log for reporting it.
-    _refuelPeriod = ExtractDouble(from, REF_PER_TAG, 48.0, errLog, StringID, "")
+    _refuelPeriod = ExtractDouble(from, REF_PER_TAG, 24.0, errLog, StringID, "")
 
-    _refuelTOD = ExtractDouble(from, REF_TIME_TAG, 8.0, errLog, StringID, "")
+    _refuelTOD = ExtractDouble(from, REF_TIME_TAG, 7.0, errLog, StringID, "")
 
     ' The default of -1 means no limit, which is why "No Limit" is passed alongside it.
     _refuelQty = ExtractDouble(from, REF_QTY_TAG, -1.0, errLog, StringID, "No Limit")
