@@ -388,7 +388,8 @@ Public MustInherit Class RegularPeriodDataEntity
   '''<param name="owner">Optional owner sector/transformation of this data's regular time periods.</param>
   '''<param name="defaultVal">The default value to fill this time series with.</param>
   Public Sub New(Optional owner As ILoadContainer = Nothing, Optional defaultVal As Double = 0)
-    Me.New("", owner, defaultVal)
+    Me.New("", If(owner Is Nothing, 0, owner.NumTimePeriods(TimeAccumulation.Units.HOURS)), defaultVal)
+    Me.myOwner = owner
   End Sub
 
   '''<summary>Constructor with a number of data points.</summary>
