@@ -195,7 +195,7 @@ Public MustInherit Class SingularSearchSpaceSolver
   Public Overrides Function Deserialize(typeTag As Object, from As IInputArchiveNode, forVersion As Version, Optional errLog As Log = Nothing) As Log
     errLog = MyBase.Deserialize(typeTag, from, forVersion, errLog)
 
-    Common.Serialization.UtilFuncs.ExtractUInt32(from, RNG_TAG, 0, errLog, GUID.ToString(), "")
+    RandomSeed = Common.Serialization.UtilFuncs.ExtractUInt32(from, RNG_TAG, 0, errLog, GUID.ToString(), "")
 
     ' Only the first NewIterationDataSet child is used. If there is none, the results from
     ' before the call are kept.
