@@ -554,7 +554,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overrides Function VerifyUsability(Optional errLog As Log = Nothing) As Log
         errLog = MyBase.VerifyUsability(errLog)
-        _utility.VerifyUsability(errLog)
+        If _utility IsNot Nothing Then _utility.VerifyUsability(errLog)
         Common.Entities.UtilFuncs.VerifyEntities(errLog, myWindResources, mySolarResources, myHydroResources,
                        myMissions, myMissionFuncs, myNecDeps)
         ' Node groups go through CheckNodeGroups rather than the VerifyEntities call above.
@@ -634,7 +634,7 @@ Partial Public Class Site
              o._propaneDeliveryCharge <> Me._propaneDeliveryCharge OrElse
              o._propaneFuelCost <> Me._propaneFuelCost OrElse
              o._natGasCost <> Me._natGasCost OrElse
-             Not o._utility.NonGUIDEquals(Me._utility) Then Return False
+             If(o._utility Is Nothing, Me._utility IsNot Nothing, Not o._utility.NonGUIDEquals(Me._utility)) Then Return False
 
         Return Common.Collections.UtilFuncs.ItemListEquality(myWindResources, o.myWindResources, IUniquelyIdentified.NonGUIDComparer(Of WindResource).INSTANCE) AndAlso
             Common.Collections.UtilFuncs.ItemListEquality(mySolarResources, o.mySolarResources, IUniquelyIdentified.NonGUIDComparer(Of SolarResource).INSTANCE) AndAlso
