@@ -63,7 +63,7 @@ Public Class SiteNecessitationDependency
         If inHTML Then desc.Append("<html>")
 
         Dim targetString As String = Common.Util.UtilFuncs.FirstCharUpper(Me.GetTargetTypeAndIDString(inHTML))
-        desc.Append(targetString & """ requires the " & _
+        desc.Append("""" & targetString & """ requires the " & _
                     Common.Util.UtilFuncs.HTML.Bold(Common.Util.UtilFuncs.HTML.Italic("presence", inHTML), inHTML) & " of ")
 
         If multiple Then desc.Append(":"c).Append(nl) Else desc.Append(" "c)
