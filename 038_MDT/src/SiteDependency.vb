@@ -354,12 +354,13 @@ Public MustInherit Class SiteDependency
   End Sub
   Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
     errLog = MyBase.VerifyAllReferencesResolved(errLog)
+    If (myTarget IsNot Nothing) Then myTarget.VerifyAllReferencesResolved(errLog)
     Common.Entities.UtilFuncs.VerifyAllReferencesResolved(myTerms, errLog)
     Return errLog
   End Function
 
   Protected Function FindEntity(id As Guid) As IEntity
-    mySite.ResolveID(id)
+    id = mySite.ResolveID(id)
     ' The first microgrid containing the ID wins. Water networks are not searched here; use the
     ' overload taking a WaterNetwork.
     For Each mg In mySite.Microgrids
@@ -442,9 +443,9 @@ Public MustInherit Class SiteDependency
     ' The type-and-ID text is preferred. A plain string is used only when none is produced.
     ' Anything else gives "Unspecified".
     Dim typeAndIDStr = Common.Entities.UtilFuncs.GetTypeAndIDString(forEnt)
-    If Not String.IsNullOrEmpty(typeAndIDStr) Then Return HTMLify(typeAndIDStr)
+    If Not String.IsNullOrEmpty(typeAndIDStr) Then Return If(inHTML, HTMLify(typeAndIDStr), typeAndIDStr)
 
-    If TypeOf (forEnt) Is String Then Return HTMLify(CStr(forEnt))
+    If TypeOf (forEnt) Is String Then Return If(inHTML, HTMLify(CStr(forEnt)), CStr(forEnt))
     Return "Unspecified"
   End Function
 
