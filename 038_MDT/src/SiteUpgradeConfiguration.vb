@@ -195,9 +195,9 @@ Public Class SiteUpgradeConfiguration
 
     Public ReadOnly Property IsEvaluated As Boolean
         Get
-            ' Reads the field directly, so it never builds a realization. _realizedSite must
-            ' already be set by the copy constructor, Deserialize or RealizedSite.
-            Return _realizedSite.SiteStatistics IsNot Nothing
+            ' Reads the field directly, so it never builds a realization. If _realizedSite has
+            ' not been set by the copy constructor, Deserialize or RealizedSite, it returns False.
+            Return _realizedSite?.SiteStatistics IsNot Nothing
         End Get
     End Property
     Public Sub ConvertAllResultUnits(fromSys As Units.Managed.System, toSys As Units.Managed.System)
