@@ -710,7 +710,7 @@ Public Class SolarGenerator
       ' The arguments follow the UNRESOLVED_RESOURCE prototype: {0} generator, {1} bus, {2}
       ' microgrid, {3} the missing ID.
       LOGENTMGR.AddEntryIf(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()),
-                                 FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.SolarResourceID.ToString())
+                                 FirstCharUpper(If(myBus Is Nothing, String.Empty, myBus.GetTypeAndIDString())), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.SolarResourceID.ToString())
 
     End If
 
