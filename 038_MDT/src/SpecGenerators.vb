@@ -582,6 +582,7 @@ Public Class BatterySpecGenerator
         ' The same rule applies to charge rate: equal bounds give exactly one pass whatever
         ' ChargeRateIncrement holds.
         Dim chrgI As Double = If(chrgL = chrgH, 1.0, ChargeRateIncrement)
+        If engI = 0 OrElse chrgI = 0 Then Return
 
         ' Every spec generated below is installed into this one pack, which is labelled with
         ' the NamePattern.
