@@ -245,12 +245,12 @@ Public MustInherit Class SpecificationGenerator
   ''' <param name="into"></param>
   ''' <remarks></remarks>
   Public Overridable Sub InstallProperties(into As Specification)
-    into.StringID = DecodeNamePattern(NamePattern, into)
     ' Each Make call receives into, so a value can depend on fields already set on the spec.
     into.Cost = MakeCostValue(into)
     into.OperationalCost = MakeOperationalCostValue(into)
     into.Weight = MakeWeightValue(into)
     into.Volume = MakeVolumeValue(into)
+    into.StringID = DecodeNamePattern(NamePattern, into)
     ' Adds to any failure modes into already has; nothing is cleared first.
     For Each fc As FailureMode In FailureModes
       into.FailureModes.Add(fc)
