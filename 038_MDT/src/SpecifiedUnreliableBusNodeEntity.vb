@@ -199,9 +199,9 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
         If bs.Count = 0 AndAlso Me.myBus IsNot Nothing Then
             LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString)) 'not connected to anything; this is just an error
         ElseIf bs.Count = 1 AndAlso Not bs.First Is Me.Bus Then
-            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bs.First.GetTypeAndIDString)
+            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(If(Me.myBus?.GetTypeAndIDString, String.Empty)), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bs.First.GetTypeAndIDString)
         ElseIf bs.Count > 1 Then
-            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bs.First.GetTypeAndIDString)
+            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(If(Me.myBus?.GetTypeAndIDString, String.Empty)), FirstCharUpper(myMicrogrid.GetTypeAndIDString), bs.First.GetTypeAndIDString)
         End If
 
         Return errLog
@@ -238,7 +238,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
         ' Only the GUID is written. On load, ResolveAllReferences turns it back into a Bus,
         ' first in the microgrid and then in its design options.
-        into.AddGuid(BUS_ID_TAG, myBus.GUID)
+        into.AddGuid(BUS_ID_TAG, If(myBus Is Nothing, Guid.Empty, myBus.GUID))
         Return errLog
     End Function
     Private Const BUS_ID_TAG As String = "BusID"
