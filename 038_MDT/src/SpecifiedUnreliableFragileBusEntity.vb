@@ -88,7 +88,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 	Public Overrides Function Serialize(ByVal typeTag As Object, ByVal into As IOutputArchiveNode, ByVal forAppVersion As Version, Optional errLog As Log = Nothing) As Log
 		errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 		' Deserialize reads this GUID back under the same BUS_ID_TAG.
-		into.AddGuid(BUS_ID_TAG, Me.myBus.GUID)
+		into.AddGuid(BUS_ID_TAG, If(Me.myBus Is Nothing, Guid.Empty, Me.myBus.GUID))
 		Return errLog
 	End Function
 
@@ -129,7 +129,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 	End Sub
 
 	Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
-		errLog = VerifyAllReferencesResolved(FirstCharUpper(Me.Bus.GetTypeAndIDString) & "/" & FirstCharUpper(Me.Bus.GetTypeAndIDString), errLog)
+		errLog = VerifyAllReferencesResolved(If(Me.Bus Is Nothing, FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString), FirstCharUpper(Me.Bus.GetTypeAndIDString) & "/" & FirstCharUpper(Me.Bus.GetTypeAndIDString)), errLog)
 		Return errLog
 	End Function
 
@@ -198,10 +198,10 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusEntity(Of SpecT As
 			LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString))
 		ElseIf busses.Count = 1 AndAlso Not busses.First Is Me.Bus Then
 			'wrong bus
-			LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString), busses.First.GetTypeAndIDString)
+			LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), If(Me.myBus Is Nothing, String.Empty, FirstCharUpper(Me.myBus.GetTypeAndIDString)), FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString), busses.First.GetTypeAndIDString)
 		ElseIf busses.Count > 1 Then
 			'multiple connections
-			LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), FirstCharUpper(Me.myBus.GetTypeAndIDString), FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString), busses.First.GetTypeAndIDString)
+			LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(Me.GetTypeAndIDString), If(Me.myBus Is Nothing, String.Empty, FirstCharUpper(Me.myBus.GetTypeAndIDString)), FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString), busses.First.GetTypeAndIDString)
 		End If
 
 		Return errLog
