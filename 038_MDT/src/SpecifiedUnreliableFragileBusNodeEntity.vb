@@ -158,7 +158,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
         ' Without a bus the check is skipped and the log returned unchanged; CheckHasBus
         ' reports the missing bus.
         If Me.Bus Is Nothing Then Return ValidateLog(errLog)
-        Return MyBase.CheckRetrofitCost($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
+        Return MyBase.CheckRetrofitCost($"{FirstCharUpper(Me.Microgrid.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
     End Function
 
     Public Overrides Function CheckHasSpecifications(Optional errLog As Log = Nothing) As Log
@@ -198,13 +198,13 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
         ElseIf b.Count = 1 AndAlso Not b.First Is Me.Bus Then
             LOGENTMGR.AddEntryIf(ERRS.ATTACHED_TO_WRONG_BUS, errLog, Me, Driver.LogEntryRegistry,
                                  FirstCharUpper(Me.GetTypeAndIDString),
-                                 FirstCharUpper(Me.myBus.GetTypeAndIDString),
+                                 If(Me.myBus Is Nothing, String.Empty, FirstCharUpper(Me.myBus.GetTypeAndIDString)),
                                  FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString),
                                  b.First.GetTypeAndIDString)
         ElseIf b.Count > 1 Then
             LOGENTMGR.AddEntryIf(ERRS.MULTI_BUS, errLog, Me, Driver.LogEntryRegistry,
                                  FirstCharUpper(Me.GetTypeAndIDString),
-                                 FirstCharUpper(Me.myBus.GetTypeAndIDString),
+                                 If(Me.myBus Is Nothing, String.Empty, FirstCharUpper(Me.myBus.GetTypeAndIDString)),
                                  FirstCharUpper(Me.myMicrogrid.GetTypeAndIDString),
                                  b.First.GetTypeAndIDString)
         End If
@@ -256,10 +256,10 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
     Public Overrides Function Serialize(typeTag As Object, into As Serialization.IOutputArchiveNode, forAppVersion As Version, Optional errLog As Log = Nothing) As Log
         errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
 
-        ' Precondition: a bus is assigned, because the next line reads its GUID.
+        ' Expected: a bus is assigned; without one an empty GUID is written.
         Debug.Assert(Me.Bus IsNot Nothing)
 
-        into.AddGuid(BUS_ID_TAG, Me.Bus.GUID)
+        into.AddGuid(BUS_ID_TAG, If(Me.Bus?.GUID, Guid.Empty))
 
         Return errLog
     End Function
@@ -312,7 +312,7 @@ Partial Public MustInherit Class SpecifiedUnreliableFragileBusNodeEntity(Of Spec
     End Sub
 
     Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
-        errLog = MyBase.VerifyAllReferencesResolved($"{FirstCharUpper(Me.Bus.GetTypeAndIDString)}/{FirstCharUpper(Me.Bus.GetTypeAndIDString)}", errLog)
+        errLog = MyBase.VerifyAllReferencesResolved($"{FirstCharUpper(Me.Microgrid.GetTypeAndIDString)}/{If(Me.Bus Is Nothing, String.Empty, FirstCharUpper(Me.Bus.GetTypeAndIDString))}", errLog)
 
         Debug.Assert(_resDat Is Nothing)
 
