@@ -244,9 +244,10 @@ Public MustInherit Class SpecifiedUnreliableMicrogridEntity(Of SpecT As Specific
   ''' <param name="errLog">(optional) Will contain the error entries upon return if there were errors.</param>
   ''' <returns>The passed log or a new log with the errors if there were any, else Nothing.</returns>
   Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
-    ' Errors are labeled with the owning microgrid's type and ID, with the first character
-    ' upper-cased.
-    Return VerifyAllReferencesResolved(FirstCharUpper(Microgrid.GetTypeAndIDString), errLog)
+    ' Errors are labeled with the owning microgrid's type and ID, or with this entity's type name
+    ' when no microgrid is set, with the first character upper-cased.
+    Return VerifyAllReferencesResolved(
+        FirstCharUpper(If(Microgrid Is Nothing, TypeName, Microgrid.GetTypeAndIDString)), errLog)
   End Function
 
 #End Region ' Serialization
