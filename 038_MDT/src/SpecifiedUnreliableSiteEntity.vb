@@ -629,9 +629,9 @@ Public MustInherit Class SpecifiedUnreliableSiteEntity(Of SpecT As Specification
                 If masterList.TryGetItem(masterCopy.GUID, destCopy) AndAlso Not masterCopy.NonGUIDEquals(destCopy) Then .DifferentSpecs.Add(masterCopy)
             Next
 
-            ' Resolve data is dropped only when no spec ID is pending and the baseline ID has
-            ' been cleared.
-            If IsNullOrEmpty(.SpecIDs) AndAlso .BaseSpecID = Guid.Empty Then _resDat = Nothing
+            ' Resolve data is dropped only when no spec ID is pending, the baseline ID has
+            ' been cleared and no differing stored copy was recorded.
+            If IsNullOrEmpty(.SpecIDs) AndAlso .BaseSpecID = Guid.Empty AndAlso .DifferentSpecs.Count = 0 Then _resDat = Nothing
         End With
     End Sub
 
