@@ -845,7 +845,7 @@ Public Class StartupControllerSettings
   ''' These initial values apply to instances built with a constructor. Deserialize supplies its
   ''' own fallback values instead.
   ''' </summary>
-  Private _genRestartDelay As Double = 15
+  Private _genRestartDelay As Double = 60
   Private _genSyncDelay As Double = 15
   Private _busSyncDelay As Double = 20
   Private _genFailGridDelay As Double = 120
