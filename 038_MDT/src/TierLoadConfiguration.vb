@@ -305,7 +305,13 @@ Public Class TierLoadConfiguration
   ''' </summary>
   Public Function ResizeDataList(ndp As Int32) As ObservableBindingListWithUndo(Of Double)
     Dim retData As ObservableBindingListWithUndo(Of Double) = myLoadData
-    If myLoadData Is Nothing Then retData = New ObservableBindingListWithUndo(Of Double)(ndp, SortType.UNSORTED)
+    If myLoadData Is Nothing Then
+      retData = New ObservableBindingListWithUndo(Of Double)(ndp, SortType.UNSORTED)
+      For i As Int32 = 0 To ndp - 1
+        retData.Add(0)
+      Next
+      Return retData
+    End If
     If myLoadData.Count > ndp Then
       Dim vals As New List(Of Double)(myLoadData)
       vals.RemoveRange(ndp, vals.Count - ndp)
@@ -451,9 +457,9 @@ Public Class TierLoadConfiguration
     Dim nStP As StoredTierLoadConfiguration = args.NewValue
     If myLoadSection.LoadConfigurations.Count = 0 Then Return
     If LoadSectionMatchesTLC(nStP) Then Return
-    ' The first configuration of the section may take a profile with a different interval or
+    ' The only configuration of the section may take a profile with a different interval or
     ' period. Any other one is cancelled with a SEVERE reason.
-    If myLoadSection.LoadConfigurations(0) Is Me Then Return
+    If myLoadSection.LoadConfigurations.Count = 1 AndAlso myLoadSection.LoadConfigurations(0) Is Me Then Return
     args.CancelWithReason("Failed to match stored load data in " & nStP.StringID & " to the interval and period of " & myLoadSection.GetTypeAndIDString() & " which has other load tiers defined.", LogCategories.Critical)
   End Sub
 
