@@ -365,7 +365,10 @@ Public Class TimeOfYearBiasDistribution
             Return _currentTime
         End Get
         Set(value As Double)
-            _currentTime = value
+            If value <> _currentTime Then
+                _currentTime = value
+                NullTheMean()
+            End If
         End Set
     End Property
 
@@ -457,6 +460,10 @@ Public Class TimeOfYearBiasDistribution
         If myToyDist IsNot Nothing Then
             myToyDist.Units = Me.Units
         End If
+
+        AddHandler Me.ChangedUnits, AddressOf me_ChangedUnits
+        AddHandler Me.ChangedTimeOfYearDistribution, AddressOf me_ChangedTimeOfYearDistribution
+        AddHandler Me.ChangedBasisDistribution, AddressOf me_ChangedBasisDistribution
 
         AddSubDistHandlers()
     End Sub
@@ -665,9 +672,9 @@ Public Class TimeOfYearBiasDistribution
         End If
 
         ' The cached mean is cleared only through NullTheMean. That happens on
-        ' sub-distribution parameter changes, on replacing either sub-distribution, and when
-        ' Mean finds this distribution unusable. Changing CurrentTime or Units does not clear
-        ' it.
+        ' sub-distribution parameter changes, on replacing either sub-distribution, on
+        ' changing CurrentTime, and when Mean finds this distribution unusable. Changing Units
+        ' does not clear it.
         If Not _mean.HasValue Then
             ResetMean()
         End If
@@ -1150,8 +1157,9 @@ Public Class TimeOfYearBiasDistribution
     End Function
 
     Public Overloads Function GetHashCode(obj As TimeOfYearBiasDistribution) As Integer Implements IEqualityComparer(Of TimeOfYearBiasDistribution).GetHashCode
-        ' This hashes the instance given, not the values that Equals compares.
-        Return obj.GetHashCode
+        ' This hashes only the units, which Equals also compares, so equal instances share a
+        ' hash code.
+        Return If(obj Is Nothing OrElse obj._units Is Nothing, 0, obj._units.GetHashCode())
     End Function
 
 #End Region 'Equality members
