@@ -381,7 +381,8 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
 
     ''' <inheritdoc/>
     Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
-        ' Resolving always consumes the whole staging map, so nothing is left to report.
+        errLog = MyBase.VerifyAllReferencesResolved(errLog)
+        ' Resolving always consumes the whole staging map, so nothing more is left to report here.
         ValidateLog(errLog)
         Return errLog
     End Function
@@ -480,9 +481,8 @@ Public MustInherit Class UnreliableFragileSiteEntity : Inherits UnreliableSiteEn
         Dim fc As FragilityCurve = Nothing
 
         If (myFragCurves.TryGetValue(sender, fc)) Then
-            ' Units follow the hazard's new value. This relies on the curve having a
-            ' probability generator.
-            fc.ProbabilityGenerator.Units = args.NewValue
+            ' Units follow the hazard's new value when the curve has a probability generator.
+            If (fc?.ProbabilityGenerator IsNot Nothing) Then fc.ProbabilityGenerator.Units = args.NewValue
         End If
     End Sub
     Private Sub AddHazardHandlers(haz As Hazard)
