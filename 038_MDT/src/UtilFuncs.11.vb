@@ -112,7 +112,7 @@ Partial Public Module UtilFuncs
 		Dim cta As Boolean = (connectsToNode.MGNode IsNot Nothing AndAlso ancestry.AllAssets.ContainsKey(connectsToNode.MGNode.GUID))
 
 		' Special case the next rule that the only path outside doesn't connect to any previously accounted assets || we haven't found assets enough
-		If ancestry.Node1 IsNot connectsToNode AndAlso ancestry.Node2 IsNot connectsToNode Then
+		If connectsToNode.MGNode Is Nothing OrElse (ancestry.Node1 IsNot connectsToNode.MGNode AndAlso ancestry.Node2 IsNot connectsToNode.MGNode) Then
 			Return cta
 		Else
 			Return True
