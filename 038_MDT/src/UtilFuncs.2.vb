@@ -229,9 +229,9 @@ Partial Public Module UtilFuncs
    Public Sub GetWaterLinkStatProperties(linkStats As IWaterLinkStatistics, pe As PropertyEntry)
       ' A null statistics object adds nothing and raises no error.
       If linkStats IsNot Nothing Then 'in the case of a SPECIFIC NODE, flowrates will not be set; hence the check here...
-         pe.AddSubProperty("Min", linkStats.Flowrate.Min, "Flow Rate", "The minimum flow rate recorded through this link at any time.", PropertyEntry.LENGTH_STYLE)
-         pe.AddSubProperty("Max", linkStats.Flowrate.Max, "Flow Rate", "The maximum flow rate recorded through this link at any time.", PropertyEntry.HOURS_STYLE)
-         pe.AddSubProperty("Average", linkStats.Flowrate.Mean, "Flow Rate", "The average flow rate recorded through this link at any time.", PropertyEntry.HOURS_STYLE)
+         pe.AddSubProperty("Min", linkStats.Flowrate.Min, "Flow Rate", "The minimum flow rate recorded through this link at any time.")
+         pe.AddSubProperty("Max", linkStats.Flowrate.Max, "Flow Rate", "The maximum flow rate recorded through this link at any time.")
+         pe.AddSubProperty("Average", linkStats.Flowrate.Mean, "Flow Rate", "The average flow rate recorded through this link at any time.")
 
          ' The mean of the open fraction is shown as a percentage.
          pe.AddSubProperty("% of time in Open state", linkStats.FractionOpen.Mean, "Status Statistics", "The percentage of " & DBTOrDeployment(False) & " time for which this link was in the open state.", PropertyEntry.PCT2_STYLE)
