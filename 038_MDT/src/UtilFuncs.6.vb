@@ -188,8 +188,8 @@ Partial Public Module UtilFuncs
         If onMG Is Nothing Then Return New List(Of Bus)
 
         Dim pthsForAsset As IReadOnlyList(Of Path) = Nothing
-        ' When the per-asset cache exists it is used whatever includeMDOs says. An asset with no
-        ' entry in it gets an empty list.
+        ' When the per-asset cache exists it is used whatever includeMDOs says, since it is built
+        ' with the Design Options (ResetDefaultAssetPathCache). An asset with no entry gets an empty list.
         Dim cache As IReadOnlyDictionary(Of IUniquelyIdentified, IReadOnlyList(Of Path)) = onMG.DefaultAssetPathCache
         If cache Is Nothing Then
             pthsForAsset = FindAllPaths(onMG, forAsset, includeMDOs)
@@ -393,7 +393,12 @@ Partial Public Module UtilFuncs
 
         If forAsset Is Nothing Then Return Nothing
         'Get all paths in the solution...
-        Dim mgPths = forAsset.Microgrid.BuildAllPaths(False)
+        Dim mgPths As IEnumerable(Of Path)
+        If includeMDOs Then
+            mgPths = forAsset.Microgrid.BuildAllPaths(forAsset.Microgrid.DesignOptions)
+        Else
+            mgPths = forAsset.Microgrid.BuildAllPaths(False)
+        End If
 
         Return FindConnectedOrRelatedTerminalAssets(forAsset, mgPths)
     End Function
@@ -585,9 +590,10 @@ Partial Public Module UtilFuncs
                 Dim candidateFoundAssets As UIDHashSet(Of IUniquelyIdentified) = New UIDHashSet(Of IUniquelyIdentified)(pth.AllAssets.Count)
                 Dim found As Boolean = False
                 ' Walks from n1 across this path's lines, one hop per matching line, until n2 is
-                ' reached or every line has been used once. foundN changes inside the For Each, so
+                ' reached, every line has been used once, or a pass finds no further line. foundN changes inside the For Each, so
                 ' one pass can move several hops when the lines happen to be listed in walk order.
                 While foundN IsNot n2 AndAlso (examinedLines.Count < pth.Lines.Count)
+                    Dim examinedBefore As Integer = examinedLines.Count
                     For Each ln In pth.Lines
                         If examinedLines.Contains(ln) Then Continue For
 
@@ -612,6 +618,7 @@ Partial Public Module UtilFuncs
                             End If
                         End If
                     Next
+                    If examinedLines.Count = examinedBefore Then Exit While
                 End While
 END_ITERATION:
                 ' A walk that used up its lines without reaching n2 adds nothing, so dead-end
