@@ -144,15 +144,17 @@ Partial Public Module UtilFuncs
         Dim upTime As Double = 0.0
         Dim downTime As Double = 0.0
         Dim repairTime As Double
+        Dim breakdowns As Integer = 0
 
         ' Each pass handles one system-level breakdown. Any single failure mode failing takes
         ' the whole system down, which is a series model.
-        For rep = 0 To replicates
+        For rep = 0 To replicates - 1
             Dim failedFM = nextFailure.First
             ' Up time for this breakdown runs from the end of the previous repair, or from
             ' time zero, to this failure.
             upTime += nextFailure.Second - clock
             clock = nextFailure.Second
+            breakdowns += 1
 
             Dim repairDist = failedFM.MTTR
             If (repairDist IsNot Nothing) Then
@@ -187,15 +189,17 @@ Partial Public Module UtilFuncs
                         nextFailure = failTime
                     End If
                 Next
+            Else
+                Exit For
             End If
         Next
 
         ' MTBF is the average up time per breakdown. For example, 5000 hours of up time over
-        ' 1000 replicates gives 5.
-        Dim estMTBF As Double = upTime / replicates
+        ' 1000 breakdowns gives 5.
+        Dim estMTBF As Double = upTime / breakdowns
         ' If any failing mode has no repair distribution, the system is eventually never
         ' repaired, so MTTR is infinite whatever the simulated down time is.
-        Dim estMTTR As Double = If(neverRepaired, Double.PositiveInfinity, downTime / replicates)
+        Dim estMTTR As Double = If(neverRepaired, Double.PositiveInfinity, downTime / breakdowns)
         Return Common.Util.UtilFuncs.MakePair(estMTBF, estMTTR)
     End Function
 
