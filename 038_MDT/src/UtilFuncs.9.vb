@@ -57,9 +57,10 @@ Partial Public Module UtilFuncs
     End Function
 
     Sub LoadAllDependencies(s As Site)
-        ' Unlike the microgrid overload, this list is not cleared, so each call appends the
-        ' site-level dependencies again. Each microgrid's list is then rebuilt separately.
+        ' Like the microgrid overload, this list is cleared first, so rebuilding does not
+        ' duplicate entries. Each microgrid's list is then rebuilt separately.
         Dim newDPs = s.NecessitationSuboptionDependencies
+        newDPs.Clear()
         For Each dep In s.NecessitationDependencies
             Dim newDp = MakeTMONecessitationDependency(dep)
             If newDp IsNot Nothing Then newDPs.Add(newDp)
