@@ -151,7 +151,7 @@ Partial Public Class WaterJunction
     LOGENTMGR.Prototype(ERRS.INVALID_INTERVAL_UNITS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} has invalid interval units assigned {2}.",
       "The data interval time units must be chosen from the list of allowable units.  They are: " & allowedIntervals & ".",
-      New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction."})
+      New String() {"The type and name of this water junction.", "The type and name of the owner of this water junction.", "The invalid units that are currently assigned."})
 
     allowedPeriods = ALLOWED_PERIOD_UNITS(0).ToString()
     For idx As Integer = 1 To ALLOWED_PERIOD_UNITS.Count - 1
