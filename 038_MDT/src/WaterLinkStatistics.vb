@@ -163,7 +163,7 @@ Imports Common.Util.UtilFuncs
       Dim tb As String = HTML.Tab(inHTML)
       ' With no unit system given, the report falls back to WNTR units.
       If unitSys Is Nothing Then unitSys = Driver.Units.WNTR
-      Dim vtg As String = " " & unitSys.UnitOf(Common.Units.Managed.DimensionManager.Voltage).ToUnitString(inHTML)
+      Dim vtg As String = " " & unitSys.UnitOf(Driver.Units.Flow).ToUnitString(inHTML)
       Dim myStr As New System.Text.StringBuilder()
       If inHTML Then myStr.Append("<html>")
       myStr.Append(HTML.Bold(GetHeaderText(), inHTML)).Append(NL)
@@ -179,12 +179,12 @@ Imports Common.Util.UtilFuncs
       myStr.Append(tb).Append(HTML.Bold("Max: ", inHTML)).Append(val).Append(vtg).Append(NL)
       If inHTML Then myStr.Append("<hr>")
       myStr.Append("Open Status (% Open):")
-      val = Math.Round(_fractionOpen.Mean, 3)
-      myStr.Append(tb).Append(HTML.Bold("Mean: ", inHTML)).Append(val).Append(vtg).Append(NL)
-      val = Math.Round(_fractionOpen.Min, 3)
-      myStr.Append(tb).Append(HTML.Bold("Min: ", inHTML)).Append(val).Append(vtg).Append(NL)
-      val = Math.Round(_fractionOpen.Max, 3)
-      myStr.Append(tb).Append(HTML.Bold("Max: ", inHTML)).Append(val).Append(vtg).Append(NL)
+      val = Math.Round(_fractionOpen.Mean * 100, 3)
+      myStr.Append(tb).Append(HTML.Bold("Mean: ", inHTML)).Append(val).Append(" %").Append(NL)
+      val = Math.Round(_fractionOpen.Min * 100, 3)
+      myStr.Append(tb).Append(HTML.Bold("Min: ", inHTML)).Append(val).Append(" %").Append(NL)
+      val = Math.Round(_fractionOpen.Max * 100, 3)
+      myStr.Append(tb).Append(HTML.Bold("Max: ", inHTML)).Append(val).Append(" %").Append(NL)
       If inHTML Then myStr.Append("</html>")
       Return myStr.ToString()
     End Get
