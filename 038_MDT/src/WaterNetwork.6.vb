@@ -679,9 +679,9 @@ Partial Public Class WaterNetwork
         ' capture an evenly distributed time amount, if available
         If prr < 7 Then Return New TimeAccumulation(prr, TimeAccumulation.Units.Days)
 
-        ' A whole number of days that is 7 or more (for example, 604800 s) falls through to a
-        ' default TimeAccumulation, not a day count.
-        Return New TimeAccumulation()
+        ' A whole number of days that is 7 or more (for example, 604800 s) is returned as a
+        ' day count.
+        Return New TimeAccumulation(prr, TimeAccumulation.Units.Days)
     End Function
 
     ''' <summary>
