@@ -421,7 +421,7 @@ Partial Public Class WaterNetwork
     ''' <summary>
     ''' Builds a network graph of the network with edges [only!]
     ''' </summary>
-    Private Function BuildGraphEdgesOnly(g As Graph, Optional withReals As IEnumerable(Of WaterNetworkDesignOptionRealization) = Nothing) As Graph
+    Private Function BuildGraphEdgesOnly(g As Graph, withReals As IEnumerable(Of WaterNetworkDesignOptionRealization)) As Graph
 
         Dim obp As WaterPipe
 
