@@ -159,7 +159,7 @@ Partial Public Class WaterNetwork : Inherits DRANONO.Model : Implements ISiteEnt
             Return New BlankNode(Me.WaterNetwork)
         End Function
         Public Overrides Function Clone(forWN As WaterNetwork, Optional copyUID As Boolean = False) As IWaterEntity
-            Return New BlankNode(Me.WaterNetwork)
+            Return New BlankNode(forWN)
         End Function
 
         ''' <summary>
