@@ -221,6 +221,7 @@ Partial Public Class WaterNetworkDesignOption
         CheckTanks(errLog)
         CheckValves(errLog)
         CheckPumps(errLog)
+        CheckJunctions(errLog)
 
         CheckHasRealizations(errLog)
         CheckForEmptyOption(errLog)
@@ -510,7 +511,7 @@ Partial Public Class WaterNetworkDesignOption
         End If
         UtilFuncs.GatherUnresolvedSpecifications( _
             specList, _
-            [myPipes], _
+            [myPumps], _
             [myPipes], _
             [myValves], _
             [myTanks])
