@@ -254,11 +254,11 @@ Partial Public Class WaterNetworkDesignOption
         Public ReadOnly Property HasAnyFailureModes As Boolean
             Get
                 ' Checks each group on its own and returns at the first one that has
-                ' fragility. The order is pipes, pumps, valves, tanks.
-                If UtilFuncs.HasAnyFragility(Pipes.Keys) Then Return True
-                If UtilFuncs.HasAnyFragility(Pumps.Keys) Then Return True
-                If UtilFuncs.HasAnyFragility(Valves.Keys) Then Return True
-                If UtilFuncs.HasAnyFragility(Tanks.Keys) Then Return True
+                ' failure modes. The order is pipes, pumps, valves, tanks.
+                If UtilFuncs.HasAnyFailureModes(Pipes.Keys) Then Return True
+                If UtilFuncs.HasAnyFailureModes(Pumps.Keys) Then Return True
+                If UtilFuncs.HasAnyFailureModes(Valves.Keys) Then Return True
+                If UtilFuncs.HasAnyFailureModes(Tanks.Keys) Then Return True
                 Return False
             End Get
         End Property
