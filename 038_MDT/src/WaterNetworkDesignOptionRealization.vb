@@ -697,7 +697,7 @@ Public Class WaterNetworkDesignOptionRealization
  Public Sub ResolveAllReferences(wn As WaterNetwork)
    If _resDat Is Nothing Then Return
 
-   If wn.DesignOptions.TryGetItem(_resDat.OptionID, _desOpt) Then
+   If _resDat.OptionID <> Guid.Empty AndAlso wn.DesignOptions.TryGetItem(_resDat.OptionID, _desOpt) Then
      ' Clearing OptionID is what lets IsFullyResolved report the option as done.
      _resDat.OptionID = Guid.Empty
    End If
@@ -974,7 +974,8 @@ Public Class WaterNetworkDesignOptionRealization
  Private Sub ValidateGraphNode(g As WaterNetwork.Graph, ByRef gNode As WaterNetwork.GNode, n As IWaterNode)
    If gNode.IsEmpty AndAlso n IsNot Nothing AndAlso Not n.IsNull AndAlso Not ContainsNode(n) Then
      ' if the node does not exist, create it, and add it to the graph, connect it to the graph since only needed topologically
-     g.Add(New WaterNetwork.GNode(n, INullable.NullStatusEnum.CannotBeNull, Nothing))
+     gNode = New WaterNetwork.GNode(n, INullable.NullStatusEnum.CannotBeNull, Nothing)
+     g.Add(gNode)
    End If
  End Sub
 
