@@ -188,13 +188,13 @@ Partial Public Class WaterNetworkDesignOption
     End Sub
 
     Private Sub me_AddedWaterValve(ByVal sender As WaterNetworkDesignOption, ByVal args As ModifiedListWithUndoEventArgs(Of WaterValve))
-        AddHandler args.Item.ChangingStringID, AddressOf pipe_ChangingStringID
+        AddHandler args.Item.ChangingStringID, AddressOf valve_ChangingStringID
         AddValveHandlers(args.Item)
         OnStructureChanged(args)
     End Sub
 
     Private Sub me_RemovedWaterValve(ByVal sender As WaterNetworkDesignOption, ByVal args As ModifiedListWithUndoEventArgs(Of WaterValve))
-        RemoveHandler args.Item.ChangingStringID, AddressOf pipe_ChangingStringID
+        RemoveHandler args.Item.ChangingStringID, AddressOf valve_ChangingStringID
         RemoveValveHandlers(args.Item)
         OnStructureChanged(args)
         args.Item.OnDeleted(args.UndoPack)
@@ -455,7 +455,7 @@ Partial Public Class WaterNetworkDesignOption
 
         'Freeze all Microgrid LineNames to prevent corruption
         For Each p As WaterPump In Me.Pumps
-            freezeMap.Add(p.Microgrid, p.Microgrid.FreezeLineNames)
+            If Not freezeMap.ContainsKey(p.Microgrid) Then freezeMap.Add(p.Microgrid, p.Microgrid.FreezeLineNames)
             p.Microgrid.FreezeLineNames = True
         Next
 
