@@ -106,8 +106,8 @@ Public MustInherit Class WaterNodeEntity
 
 	Public Overrides Function Serialize(typeTag As Object, into As IOutputArchiveNode, forAppVersion As System.Version, Optional errLog As Log = Nothing) As Log
 		errLog = MyBase.Serialize(typeTag, into, forAppVersion, errLog)
-		' Only the network's GUID is written, under WN_ID_TAG, after the base data.
-		into.AddGuid(WN_ID_TAG, myWaterNet.GUID)
+		' Only the network's GUID (empty when there is no network) is written, under WN_ID_TAG, after the base data.
+		into.AddGuid(WN_ID_TAG, If(myWaterNet?.GUID, Guid.Empty))
 		Return errLog
 	End Function
 
