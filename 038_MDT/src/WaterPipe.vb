@@ -126,7 +126,7 @@ Public Class WaterPipe
 
     Private Shared ReadOnly ATTRIBUTES As WaterControlAttribute()
 
-    Private Shared ReadOnly END_INT_RX As New Regex("\s*\d*")
+    Private Shared ReadOnly END_INT_RX As New Regex("^\s*\d*$")
 
     Protected WithEvents myDriver As Driver
 
@@ -925,8 +925,11 @@ Public Class WaterPipe
         _n = Me.FindNode(resID, wndo.Pumps)
         If resID = EMPTY_ID Then id = EMPTY_ID : Return _n
 
-        _n = Me.FindNode(id, wndo.Valves)
-        If id = EMPTY_ID Then Return _n
+        _n = Me.FindNode(resID, wndo.Tanks)
+        If resID = EMPTY_ID Then id = EMPTY_ID : Return _n
+
+        _n = Me.FindNode(resID, wndo.Valves)
+        If resID = EMPTY_ID Then id = EMPTY_ID : Return _n
 
         Return Nothing
     End Function
