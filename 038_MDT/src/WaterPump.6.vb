@@ -178,8 +178,8 @@ Partial Public Class WaterPump
     Implements ILoadSection.MinNonZeroTierPriority
 
     Get
-      ' Uses the same comparer as MaxLoadTierPriority, taking the lowest-ranked configuration.
-      Return MathExt.Min(myLoadConfigs, LTP_COMP_FUNC).LoadTier.Priority
+      ' Takes the lowest tier priority among configurations whose priority is not zero.
+      Return myLoadConfigs.Select(Function(c) c.LoadTier.Priority).Where(Function(p) p <> 0).DefaultIfEmpty(0).Min()
     End Get
   End Property
 
