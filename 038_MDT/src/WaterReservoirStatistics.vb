@@ -83,7 +83,7 @@ Imports Common
   Public Sub New(copy As WaterReservoirStatistics)
     MyBase.New(copy)
     ' Builds a new demand instance instead of sharing the copy's object.
-    _demand = New MinMaxWMean(copy._demand)
+    If copy._demand IsNot Nothing Then _demand = New MinMaxWMean(copy._demand)
   End Sub
 
 #End Region
