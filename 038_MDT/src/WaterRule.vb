@@ -121,6 +121,7 @@ Public Class WaterRule
     LOGENTMGR.Prototype(ERRS.NO_CONDITIONS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} has no conditions defined.", "Water rules must have at least 1 condition defined.  Otherwise there is no trigger for the rule.", New String() {"The type and name of this water rule."})
     LOGENTMGR.Prototype(ERRS.NO_TRUE_ACTIONS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} has no true actions defined.", "Water rules must have at least 1 true action defined.  Otherwise there is no action to take in response to this rule.", New String() {"The type and name of this water rule."})
     LOGENTMGR.Prototype(ERRS.PRIORITY_LT_MIN) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a priority less than the minimum allowable ({1}).", "All priority values must be greater than or equal to 0.  Negative values are not allowed.", New String() {"The type and name of this water rule.", "The minimum allowable priority."})
+    LOGENTMGR.Prototype(ERRS.PRIORITY_GT_MAX) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot have a priority greater than the maximum allowable ({1}).", "All priority values must be less than or equal to the maximum allowable priority.", New String() {"The type and name of this water rule.", "The maximum allowable priority."})
     LOGENTMGR.AssertEntityType(GetType(WaterRule))
   End Sub
 
@@ -706,7 +707,7 @@ Public Class WaterRule
 
   Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
     errLog = MyBase.VerifyAllReferencesResolved(errLog)
-    Common.Entities.UtilFuncs.VerifyAllReferencesResolved(errLog, New IEnumerable(Of Common.Entities.IEntity)() {myTrueActions, myFalseActions})
+    Common.Entities.UtilFuncs.VerifyAllReferencesResolved(errLog, New IEnumerable(Of Common.Entities.IEntity)() {myConditions, myTrueActions, myFalseActions})
     Return errLog
   End Function
 
@@ -933,8 +934,10 @@ Public Class WaterRule
     result = firstAct.ToRuleString(nameTransformFunc)
     For i = i + 1 To actionList.Count - 1
       Dim act As WaterAction = actionList(i)
-      Dim opStr As String = Common.Util.UtilFuncs.GetEnumDisplayValue(Of WNTRSettings.ConditionOperators)(WNTRSettings.ConditionOperators.And, "Name").ToUpper()
-      result = result & " " & opStr & " " & act.ToRuleString(nameTransformFunc)
+      If IsUsableTerm(wnr, act) Then
+        Dim opStr As String = Common.Util.UtilFuncs.GetEnumDisplayValue(Of WNTRSettings.ConditionOperators)(WNTRSettings.ConditionOperators.And, "Name").ToUpper()
+        result = result & " " & opStr & " " & act.ToRuleString(nameTransformFunc)
+      End If
     Next
     Return result
   End Function
