@@ -453,7 +453,7 @@ Public Class WaterStorageTankSpec
     If Shape = Shapes.Cylindrical Then
       pe.AddSubProperty(DIAMETER_TAG, Diameter, "", "", diamStyle)
     Else
-      pe.AddSubProperty("Volume vs. Level", FormatPairListToReadonlyStringList(LevelVsVolumeValues, "0.00"), "", "", diamStyle)
+      pe.AddSubProperty("Volume vs. Level", FormatPairListToReadonlyStringList(LevelVsVolumeValues, "0.00"), "", "", New PropertyStyle(PropertyEntry.LENGTH_STYLE, lvlUnitAbbrev & ", " & volUnitAbbrev))
     End If
     pe.AddSubProperty("Min Water Level", MinimumWaterLevel, "", "", lvlStyle)
     pe.AddSubProperty("Max Water Level", MaximumWaterLevel, "", "", lvlStyle)
@@ -1287,7 +1287,7 @@ Public Class WaterStorageTankSpec
 
   Private Sub myVolVsLevVals_AddedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of Pair(Of Double, Double))) _
    Handles myLevVsVolVals.AddedItem
-    RaisePropertyChanged("VolumeVsLevelValues")
+    RaisePropertyChanged("LevelVsVolumeValues")
     Dim addUndos As Undoing.IUndoPack = Databinding.UtilFuncs.ResolveUndoPack(Of Pair(Of Double, Double))( _
       myLevVsVolVals, AddedLevelVsVolumeValueEvent)
     ' AddedLevelVsVolumeValue is raised only when an undo pack is resolved. Adds made with no
@@ -1321,7 +1321,7 @@ Public Class WaterStorageTankSpec
 
   Private Sub myVolVsLevVals_RemovedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of Pair(Of Double, Double))) _
     Handles myLevVsVolVals.RemovedItem
-    RaisePropertyChanged("VolumeVsLevelValues")
+    RaisePropertyChanged("LevelVsVolumeValues")
     Dim rmvUndos As Undoing.IUndoPack = Common.Entities.UtilFuncs.CreateCheckedUndoableListRemove(Of Pair(Of Double, Double))( _
       myLevVsVolVals, RemovedLevelVsVolumeValueEvent, args, PairToString(args.Item), _
       Me)
