@@ -567,6 +567,14 @@ Public Class WaterValve
                                                                    "A source node defining direction of operation has not been assigned for {0}.", _
                                                                    "Direction of operation for a water valve is defined by assigning a source node.  This must be in place in order to perform a hydraulics analysis.  Operation means different things for different valve types.  It could be flow direction, direction of pressure reduction, etc.", _
                                                                    New String() {})
+    LOGENTMGR.Prototype(ERRS.TOO_MANY_CONNECTIONS) = FLog.MakePrototype(LogCategories.Error, _
+                                                                         "{0} is connected to more than two nodes.", _
+                                                                         "A water valve must be connected to exactly two nodes in order to perform a hydraulics analysis.", _
+                                                                         New String() {})
+    LOGENTMGR.Prototype(ERRS.TOO_FEW_CONNECTIONS) = FLog.MakePrototype(LogCategories.Error, _
+                                                                        "{0} is connected to fewer than two nodes.", _
+                                                                        "A water valve must be connected to exactly two nodes in order to perform a hydraulics analysis.", _
+                                                                        New String() {})
     LOGENTMGR.AssertEntityType(GetType(WaterValve))
     ' These are the controllable attributes of the valve and their value types. The shared array
     ' is handed out directly by ControlAttributes.
