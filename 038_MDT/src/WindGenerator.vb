@@ -240,8 +240,9 @@ Public Class WindGenerator
   End Property
 
   Public Overrides Function GetChosenSpecification(fromSR As SiteRealization) As WindGeneratorSpec
-    ' Returns Nothing when fromSR or any step of the lookup is missing. myBus is dereferenced
-    ' without a check.
+    ' Returns Nothing when fromSR or any step of the lookup is missing. A generator with no bus
+    ' has no chosen specification here.
+    If myBus Is Nothing Then Return Nothing
     Return fromSR?(myBus.Microgrid)?.BusRealization(myBus)?.WindGeneratorSpecification(Me)
   End Function
 
