@@ -265,7 +265,7 @@ Partial Public Class WindmillTextImporter
         PushAllLinesIntoMG(undos, errLog)
 
         _currStatStr = "Parsing Consumer Elements"
-        _currProgVal = 75
+        _currProgVal = 95
         SetCurrent(_currProgVal, _currStatStr, True)
         Dim customerLines = ReadConsumerLines(lines, undos, errLog)
         ParseConsumerLines(customerLines, undos, errLog)
@@ -313,7 +313,7 @@ Partial Public Class WindmillTextImporter
                 Dim parentNode = parentAsLine.SecondNode
                 If parentNode Is Nothing Then
                     Dim newNode = New Node(_mg, "Link """ & childAsLine.StringID & """ to """ & parentAsLine.StringID & """")
-                    _mg.Nodes.Add(newNode)
+                    _mg.Nodes.Add(newNode, undos)
                     parentNode = newNode
                     parentAsLine.SecondNode = newNode
                 End If
@@ -366,9 +366,9 @@ Partial Public Class WindmillTextImporter
 
             Dim name = dict("Element Name")
             Dim prntName = dict("Parent Name")
-            ' Double.Parse uses the current culture and throws FormatException on an empty or
+            ' Double.Parse uses the invariant culture and throws FormatException on an empty or
             ' non-numeric Length column.
-            Dim len = Double.Parse(dict("Length"))
+            Dim len = Double.Parse(dict("Length"), System.Globalization.CultureInfo.InvariantCulture)
 
             Dim line As New Line(_mg, name) With {.Length = len}
             _allLines.Add(line)
