@@ -142,9 +142,9 @@ Public Class frmChoosePrevDB
     ''' <returns></returns>
     Private Function ExecuteCopyAndUpdate(ByVal fromPth As String) As Boolean
 
-        ' The dialog reports OK whatever the copy and update results; only the Boolean result
-        ' carries success.
-        DialogResult = Windows.Forms.DialogResult.OK
+        ' The dialog reports OK only when the copy and update succeed, and Cancel otherwise. The
+        ' form is disabled while they run, so input is not handled in the middle of them.
+        Me.Enabled = False
 
         Dim res = False
 
@@ -160,6 +160,8 @@ Public Class frmChoosePrevDB
         End If
 
         ' The dialog closes in every case, including failure.
+        Me.Enabled = True
+        DialogResult = If(res, Windows.Forms.DialogResult.OK, Windows.Forms.DialogResult.Cancel)
         Close()
 
         Return res
@@ -170,7 +172,7 @@ Public Class frmChoosePrevDB
         txtStatus.Select(txtStatus.Text.Length, 0)
         txtStatus.ScrollToCaret()
         ' DoEvents repaints the status box during the synchronous copy and update. It also
-        ' processes queued input, so button clicks can be handled in the middle of the operation.
+        ' processes queued input, which the form ignores while ExecuteCopyAndUpdate keeps it disabled.
         Application.DoEvents()
     End Sub
 
@@ -333,10 +335,10 @@ Public Class frmChoosePrevDB
                     'apply our corrections
                     AddStatusLine("    Updating from DB version " & curVer.ToString() & " to " & mngrVer.ToString())
 
-                    ' Each step uses <= against the version that brought its change, so a database
+                    ' Most steps use <= against the version that brought their change, so a database
                     ' at exactly that version runs the step again. AddColumnIfNotExits and
-                    ' ContainsTable turn repeated schema changes into no-ops. Data steps such as
-                    ' Extrapolate0thValues rewrite their values every time they run.
+                    ' ContainsTable turn repeated schema changes into no-ops. The 1.1.860 data step
+                    ' uses < instead, so a database already at that version keeps its values.
                     If (curVer <= ver1_0740) Then
                         'Then apply the Battery/UPS effeciency value updates
                         AddStatusLine(vbCrLf & "    Updating Battery/UPS Tables...")
@@ -357,7 +359,7 @@ Public Class frmChoosePrevDB
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1860) Then 'charge/discharge corrected
+                    If (curVer < ver1_1860) Then 'charge/discharge corrected
                         AddStatusLine(vbCrLf & "    Updating Performance Tables...")
                         Add5thPerformanceValues(conn)
                     End If
@@ -747,9 +749,9 @@ Public Class frmChoosePrevDB
         For Each er In reads
             Dim m = (er.Val50 - er.Val25) / 0.25
             ' The slope term below is multiplied by 0, so v0 is b clamped at 0. Example: Val25
-            ' 0.80 and Val50 0.90 give m 0.4 and b 0.775, which is stored as a Single. Val25 0.10
-            ' and Val50 0.60 give b -0.025, which is stored as 0.
-            Dim b = er.Val25 - ((er.Val50 - er.Val25) * 0.25)
+            ' 0.80 and Val50 0.90 give m 0.4 and b 0.70, which is stored as a Single. Val25 0.10
+            ' and Val50 0.60 give b -0.40, which is stored as 0.
+            Dim b = er.Val25 - (m * 0.25)
             Dim v0 = Math.Max((m * 0) + b, 0)
 
             Dim updCmd = "UPDATE " & tabName & " SET " & col0 & "=@val WHERE Id=@id"
@@ -1127,15 +1129,19 @@ Public Class frmChoosePrevDB
         ' String defaults are quoted and other values go through ToString. For example, 0.0
         ' becomes DEFAULT(0), "1.0" becomes DEFAULT('1.0') and Nothing becomes DEFAULT(NULL).
         ' Adding a NOT NULL column with a default fills existing rows with that default. Returns
-        ' True only when the column was added; it returns False when the column exists or the
-        ' ALTER failed.
+        ' True only when the column was added; it returns False when the column exists and
+        ' throws when the ALTER fails.
         Dim isStrType = TypeOf def Is String
         Dim defStr = If(def Is Nothing, "NULL", def.ToString())
         If isStrType Then
             defStr = "'" & defStr & "'"
         End If
 
-        Return ExecNonQuery("ALTER TABLE " & tabName & " ADD " & colName & " " & datType & " " & If(canBeNull, "NULL", "NOT NULL") & " DEFAULT(" & defStr & ")", conn) Is Nothing
+        Dim alterEx = ExecNonQuery("ALTER TABLE " & tabName & " ADD " & colName & " " & datType & " " & If(canBeNull, "NULL", "NOT NULL") & " DEFAULT(" & defStr & ")", conn)
+        If alterEx IsNot Nothing Then
+            Throw alterEx
+        End If
+        Return True
     End Function
 
     Private Shared Function ContainsColumn(ByVal conn As SqlClient.SqlConnection, ByVal tabName As String, ByVal colName As String) As Boolean
