@@ -315,7 +315,8 @@ Public Class PerformanceIndicator
 
 	#Region "Methods"
 	Public Overrides Function GetTooltipText(Optional realSite As SiteRealization = Nothing, Optional unitSys As Common.Units.Managed.System = Nothing, Optional inHtml As Boolean = True) As String
-		' The header always precedes the stored text, e.g. "x" gives the header, a rule, then "x".
+		' The header always precedes the stored text, e.g. "x" gives the header, a rule (HTML only), then "x".
+		If (Not inHtml) Then Return "Performance Indicators:" & vbCrLf & Replace(_tipTxt, "<br>", vbCrLf)
 		Return "<b>Performance Indicators:</b><br><hr>" & _tipTxt
 	End Function
 	#End Region 'Methods
