@@ -41,7 +41,7 @@ Public Class DieselFuelLineDiagramLink : Inherits MDTGoLink
       If gn Is Nothing Then _
       gn = TryCast(ToNode, DieselGeneratorDiagramNode)
       If gn IsNot Nothing Then
-        gn.DieselGenerator.Tanks.Remove(tn.DieselTank)
+        gn.DieselGenerator.Tanks.Remove(tn.DieselTank, undos)
       End If
     End If
   End Sub
@@ -268,8 +268,8 @@ Public Class DieselFuelLineDiagramLink : Inherits MDTGoLink
 
         ' Like the node's method, we know that the obs changed has taken place.
         ' So what we need to do now is figure out what remains after the relinking took place.
-        Dim remainingNode As MDTGoNode = TryCast(pOld.Node, MDTGoNode)
-        Dim disconnectedNode As MDTGoNode = TryCast(pNew.Node, MDTGoNode)
+        Dim remainingNode As MDTGoNode = TryCast(pOld?.Node, MDTGoNode)
+        Dim disconnectedNode As MDTGoNode = TryCast(pNew?.Node, MDTGoNode)
         If disconnectedNode Is Nothing AndAlso _rli Is Nothing Then
 
           ' First, be sure that the link is still connected to the node that is expected
