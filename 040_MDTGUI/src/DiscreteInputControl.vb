@@ -87,13 +87,13 @@ Public Class DiscreteInputControl
 
     MyBase.OnLoad(e)
 
-    Me.UpdateAllErrorIndicators()
     ' The handler is attached only after binding and grid setup, so the Reset raised by
     ' assigning DataSource does not reach it.
     Me.DiscreteEntryBindingSource.DataSource = Me.myDiscDist.Entries
 
     DRANONO.GUI.Controls.UtilFuncs.DefaultInitializeGrid(Me.gridValues, True, True)
     C1Common.FlexGrid.UtilFuncs.ManageRowIndices(Me.gridValues, -1, -1, Integer.MinValue)
+    Me.UpdateAllErrorIndicators()
     AddHandler Me.DiscreteEntryBindingSource.ListChanged, AddressOf Me.entrySource_ListChanged
 
   End Sub
