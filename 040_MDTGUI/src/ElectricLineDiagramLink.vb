@@ -193,7 +193,7 @@ Partial Public Class ElectricLineDiagramLink
         ' Fails when the line is on no path or on a path from one node to another.
         If Not IsOnAssetPath(myLinPths) Then Return MakeNonePair(Pluralize(FirstCharUpper(droppable.EntityType), False, True) & " can only be placed on paths that connect assets to busses.")
         ' Only one inverter may sit on any asset path that this line belongs to.
-        If IsOnPathWithInverter(myLinPths) Then Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " onto " & AorAnEntityType & " that is on an asset path that already contains an " & droppable.AorAnEntityType & ".")
+        If IsOnPathWithInverter(myLinPths) Then Return MakeNonePair("Cannot drop " & droppable.AorAnEntityType & " onto " & AorAnEntityType & " that is on an asset path that already contains " & droppable.AorAnEntityType & ".")
         Return MakePair(evt.AllowedEffect, EMPTY_LOG)
     End Function
 
@@ -213,10 +213,13 @@ Partial Public Class ElectricLineDiagramLink
         Dim paths As IList(Of Path) = myLine.Microgrid.BuildAllPaths(False)
 
         ' Any terminal asset that is not a LoadSection blocks the drop. A line that reaches no
-        ' assets allows it.
+        ' assets passes this loop.
         For Each asset In FindConnectedTerminalAssets(myLine, paths, Nothing)
             If Not TypeOf (asset) Is LoadSection Then Return MakeNonePair(FirstCharUpper(droppable.AorAnEntityType) & " cannot be dropped onto " & myLine.GetTypeAndIDString() & " because " & myLine.StringID & " is on a path that contains a non-load section asset """ & Common.Entities.UtilFuncs.GetTypeAndIDString(asset) & """")
         Next
+
+        ' The UPS needs a bus, either from a load path or singly connected to this line.
+        If FindLoadPath(paths) Is Nothing AndAlso FindSinglyConnectedBus(myLine, paths) Is Nothing Then Return MakeNonePair(FirstCharUpper(droppable.AorAnEntityType) & " cannot be dropped onto " & myLine.GetTypeAndIDString() & " because no bus is connected to " & myLine.StringID & ".")
 
         ' On success every effect is allowed, not just evt.AllowedEffect.
         Return MakeAllowAllPair("")
