@@ -356,9 +356,13 @@ Public Class LoadSectionDiagramNode
                         ' that load.
                         If asset IsNot myBus Then
                             Dim pathsToA = MDT.UtilFuncs.FindAllPaths(asset, allPaths)
+                            Dim isShared As Boolean = False
                             For Each pathToA In pathsToA
                                 If pathsToBus.Contains(pathToA) Then Continue For ' Will delete this one when we get to the link
+                                isShared = True
+                                Exit For
                             Next
+                            If isShared Then Continue For
                             ' Assets that have no object on the diagram are skipped. The rest are
                             ' deleted through their node or link so that each uses its own delete
                             ' logic.
