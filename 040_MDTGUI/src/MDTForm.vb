@@ -552,7 +552,7 @@ Public Class MDTForm
 
   Protected Overridable Sub fragile_RemovedFragilityCurve(ByVal sender As IFragile, ByVal args As ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
       entity_ChangedProp_ForAll(sender, args)
-      RemoveFragilityCurveHandlers(args.NewValue)
+      RemoveFragilityCurveHandlers(args.OldValue)
   End Sub
 
   Private Sub EntityChangePropEventForAll(Of T)(ByVal sender As T, ByVal args As UndoPackEventArgs)
