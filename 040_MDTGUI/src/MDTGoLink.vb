@@ -324,6 +324,9 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 		' Cleared first so that a route from an earlier menu can never be merged when this
 		' menu does not offer the entry.
 		_lineMergeRoute = Nothing
+		If IsReadOnly Then
+			Return 0
+		End If
 		Dim sel = MDTView.Selection
 		If sel.Count < 2 Then
 			Return 0
@@ -1165,18 +1168,17 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 			Return
 		End If
 
-		' Both route ends must be diagram nodes. If either is not, nothing is changed.
-		Dim firstNode = TryCast(_lineMergeRoute.Items.FirstOrDefault, MDTGoNode)
-		Dim lastNode = TryCast(_lineMergeRoute.Items.LastOrDefault, MDTGoNode)
+		' Both route ends must have diagram nodes. If either does not, nothing is changed.
+		Dim firstNode = FindDiagramNode(_lineMergeRoute.Items.FirstOrDefault)
+		Dim lastNode = FindDiagramNode(_lineMergeRoute.Items.LastOrDefault)
 		If firstNode Is Nothing OrElse lastNode Is Nothing Then
 			Return
 		End If
 		Dim undos = New Common.Undoing.UndoPack("Merge all selected lines into a single line and remove all intermediate nodes.",
 				  ICompoundUndoable.BehaviorType.Sequential)
 		For Each itm In _lineMergeRoute.Items
-			Dim asLnkDLink = TryCast(itm, ElectricLineDiagramLink)
-			If asLnkDLink IsNot Nothing Then
-				Dim lnkEnt = asLnkDLink.Line
+			Dim lnkEnt = TryCast(itm, Line)
+			If lnkEnt IsNot Nothing Then
 				' The kept line's own length is summed too, before it is skipped. Example:
 				' lines of 100, 250 and 50 give the merged line a length of 400.
 				lnkA += lnkEnt.Length
@@ -1185,7 +1187,7 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 				End If
 				lnkEnt.Microgrid.Lines.Remove(lnkEnt, undos)
 			End If
-			Dim asDNode = TryCast(itm, MDTGoNode)
+			Dim asDNode = FindDiagramNode(itm)
 			If asDNode IsNot Nothing Then
 				If (asDNode Is firstNode) OrElse (asDNode Is lastNode) Then
 					Continue For
@@ -1255,6 +1257,10 @@ Public MustInherit Class MDTGoLink : Inherits GoLink
 	End Sub
 
 #End Region
+
+	Private Function FindDiagramNode(ent As IMicrogridEntity) As MDTGoNode
+		Return TryCast(MDTView.FindUCDiagram().FindGoObject(ent), MDTGoNode)
+	End Function
 
 	Protected Function CountSelectedLines() As Integer
 		Dim num = 0
