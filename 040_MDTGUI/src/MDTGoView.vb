@@ -132,7 +132,9 @@ Public Class MDTGoView
 
     Public Sub MakeComplexOptionFromSelection()
         Dim theMG As Microgrid = FindMicrogridFromSels()
-        MakeComplexOptionFromSelection(theMG)
+        If theMG IsNot Nothing Then
+            MakeComplexOptionFromSelection(theMG)
+        End If
     End Sub
 
     Public Sub ScrollSelectionIntoView()
