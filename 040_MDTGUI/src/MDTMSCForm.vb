@@ -11,6 +11,11 @@ Public Class MDTMSCForm
     ''' </summary>
     Protected WithEvents myMSC As MicrogridSizingCapability
 
+    ''' <summary>
+    ''' True while the form is loaded and handlers for myMSC are attached
+    ''' </summary>
+    Private myHandlersActive As Boolean = False
+
 
     ''' <summary>
     ''' Microgrid sizing capability this form represents
@@ -31,7 +36,7 @@ Public Class MDTMSCForm
             myMSC = value
 
             ' Add handlers
-            AddMSCHandlers()
+            If myHandlersActive Then AddMSCHandlers()
 
         End Set
     End Property
@@ -47,6 +52,7 @@ Public Class MDTMSCForm
         MyBase.OnLoad(e)
 
         'Add handlers
+        myHandlersActive = True
         AddMSCHandlers()
 
     End Sub
@@ -62,6 +68,7 @@ Public Class MDTMSCForm
         MyBase.OnFormClosed(e)
 
         ' Remove handlers
+        myHandlersActive = False
         RemoveMSCHandlers()
 
         ' Remove *ALL* references to the MSC or add a pesky memory leak
