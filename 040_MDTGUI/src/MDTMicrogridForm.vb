@@ -6,6 +6,7 @@ Public Class MDTMicrogridForm
 #Region " Fields "
 
     Protected WithEvents myMicrogrid As Microgrid
+    Private myHandlersAttached As Boolean
 
 #End Region
 
@@ -16,11 +17,11 @@ Public Class MDTMicrogridForm
             Return myMicrogrid
         End Get
         Set(ByVal value As Microgrid)
-            ' Detach from the old microgrid before the swap so its events stop reaching this form,
-            ' then attach to the new one.
-            RemoveMicrogridHandlers()
+            ' Once the form has loaded, detach from the old microgrid before the swap so its events
+            ' stop reaching this form, then attach to the new one. Before that, OnLoad attaches.
+            If myHandlersAttached Then RemoveMicrogridHandlers()
             myMicrogrid = value
-            AddMicrogridHandlers()
+            If myHandlersAttached Then AddMicrogridHandlers()
         End Set
     End Property
 
@@ -31,12 +32,14 @@ Public Class MDTMicrogridForm
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
         AddMicrogridHandlers()
+        myHandlersAttached = True
     End Sub
 
     Protected Overrides Sub OnFormClosed(e As System.Windows.Forms.FormClosedEventArgs)
         MyBase.OnFormClosed(e)
         ' Detach while myMicrogrid still holds the instance the handlers were added to.
         RemoveMicrogridHandlers()
+        myHandlersAttached = False
         Me.myMicrogrid = Nothing
     End Sub
 
