@@ -100,8 +100,8 @@ Public Class MDTWaterNetForm
             ' and reattaches its handlers.
             Me.RemoveWaterNetHandlers()
             myWaterNet = value
-            ' Runs whenever the property is set, whether or not the form has loaded.
-            Me.AddWaterNetHandlers()
+            ' Before the form has loaded, OnLoad attaches the handlers instead.
+            If myLoaded Then Me.AddWaterNetHandlers()
         End Set
     End Property
 
@@ -119,6 +119,7 @@ Public Class MDTWaterNetForm
         ' calling derived handler code.
         If Not Me.DesignMode Then
             Me.AddWaterNetHandlers()
+            myLoaded = True
         End If
     End Sub
 
@@ -156,6 +157,11 @@ Public Class MDTWaterNetForm
     ''' Handles the form's data link to the water network.
     ''' </summary>
     Protected WithEvents myWaterNet As WaterNetwork
+
+    ''' <summary>
+    ''' Whether OnLoad has attached the water network handlers.
+    ''' </summary>
+    Private myLoaded As Boolean
 
 #End Region
 
