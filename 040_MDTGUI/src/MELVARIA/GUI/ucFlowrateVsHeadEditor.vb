@@ -205,6 +205,7 @@ Partial Public Class ucFlowrateVsHeadEditor
         myPumpSpec = Nothing
         Me.NeedsReload = False
         gridHeadVsFlow.DataSource = GetType(FHEntry)
+        RemoveHandler Application.Idle, AddressOf application_Idle
 
     End Sub
 
@@ -213,6 +214,10 @@ Partial Public Class ucFlowrateVsHeadEditor
 #Region "Implementation"
 
     Private Sub application_Idle(ByVal sender As Object, ByVal args As EventArgs)
+        If Me.IsDisposed Then
+            RemoveHandler Application.Idle, AddressOf application_Idle
+            Return
+        End If
         If Me.NeedsReload Then
             ReloadValuesGrid()
             Me.NeedsReload = False
@@ -266,12 +271,15 @@ Partial Public Class ucFlowrateVsHeadEditor
     End Sub
 
     Private Sub gridHeadVsFlow_BeforeDeleteRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles gridHeadVsFlow.BeforeDeleteRow
-        ' The grid's own delete is cancelled, and the pair is removed from the spec instead. The
-        ' removal event then marks the grid for reload. With Fixed = 1, grid row 3 is list index
-        ' 2.
-        e.Cancel = True
+        ' For a row held in the spec, the grid's own delete is cancelled, and the pair is removed
+        ' from the spec instead. The removal event then marks the grid for reload. With Fixed = 1,
+        ' grid row 3 is list index 2.
+        Dim listIndex As Integer = e.Row - gridHeadVsFlow.Rows.Fixed
+        If listIndex < myPumpSpec.FlowrateVsHeadValues.Count Then
+            e.Cancel = True
 
-        myPumpSpec.FlowrateVsHeadValues.RemoveAt(e.Row - gridHeadVsFlow.Rows.Fixed)
+            myPumpSpec.FlowrateVsHeadValues.RemoveAt(listIndex)
+        End If
 
     End Sub
 
