@@ -48,7 +48,7 @@ Public MustInherit Class MissionDiagramNodeBase
       Dim myLoc As PointF = Icon.Location
       Dim dx As Single = dgPt.X - myLoc.X
       Dim dy As Single = dgPt.Y - myLoc.Y
-      Return (dx < 16 AndAlso dy < 16)
+      Return (dx >= 0 AndAlso dx < 16 AndAlso dy >= 0 AndAlso dy < 16)
     End Get
   End Property
 
