@@ -57,7 +57,7 @@ Public Class MissionFunctionNodeDropRep
 
   Public Overrides ReadOnly Property EntityType As String
     Get
-      Return Common.Util.UtilFuncs.GetTypeName(GetType(OrDiagramNode), "Name")
+      Return Common.Util.UtilFuncs.GetTypeName(GetType(MissionFunction), "Name")
     End Get
   End Property
 
