@@ -7,8 +7,10 @@ Partial Class PlacementInputControl
             components.Dispose()
         End If
         MyBase.Dispose(disposing)
-        RemoveDistributionHandlers(myPlaceDist.InitialDistribution)
-        RemoveDistributionHandlers(myPlaceDist.SubsequentDistribution)
+        If myPlaceDist IsNot Nothing Then
+            RemoveDistributionHandlers(myPlaceDist.InitialDistribution)
+            RemoveDistributionHandlers(myPlaceDist.SubsequentDistribution)
+        End If
 
         myPlaceDist = Nothing
     End Sub
