@@ -117,12 +117,14 @@ Public Class PlacementInputControl
 
     Private Sub dccInitDist_DistributionChanged(sender As DistributionChooserControl, args As Common.Events.SingleValueEventArgs(Of Type)) Handles dccInitDist.DistributionChanged
         ' The new choice is written back before refreshing, so the check sees it.
+        RemoveDistributionHandlers(myPlaceDist.InitialDistribution)
         myPlaceDist.InitialDistribution = dccInitDist.CurrentDistribution
         UpdateAllErrorIndicators()
         AddDistributionHandlers(sender.CurrentDistribution)
     End Sub
 
     Private Sub dccSubseqDist_DistributionChanged(sender As DistributionChooserControl, args As Common.Events.SingleValueEventArgs(Of Type)) Handles dccSubseqDist.DistributionChanged
+        RemoveDistributionHandlers(myPlaceDist.SubsequentDistribution)
         myPlaceDist.SubsequentDistribution = dccSubseqDist.CurrentDistribution
         UpdateAllErrorIndicators()
         AddDistributionHandlers(sender.CurrentDistribution)
