@@ -63,7 +63,7 @@ Public Class PropaneFuelLineDiagramLink
       Dim genNode As PropaneGeneratorDiagramNode = TryCast(FromNode, PropaneGeneratorDiagramNode)
       If genNode Is Nothing Then genNode = TryCast(ToNode, PropaneGeneratorDiagramNode)
       If genNode IsNot Nothing Then
-        genNode.PropaneGenerator.Tanks.Remove(tankNode.PropaneTank)
+        genNode.PropaneGenerator.Tanks.Remove(tankNode.PropaneTank, undos)
       End If
     End If
   End Sub
@@ -211,6 +211,8 @@ Public Class PropaneFuelLineDiagramLink
 
             ShutDownRelinkingOperation()
 
+          Else
+            ShutDownRelinkingOperation()
           End If
         End If
       End If
