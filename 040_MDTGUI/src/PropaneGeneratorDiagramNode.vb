@@ -280,7 +280,7 @@ Public Class PropaneGeneratorDiagramNode
         ' a thermal load.
         If IsCopyAction(evt) Then Return MakeNoReplaceAllowedPair(droppable)
         ' A thermal load may be dropped only while none is attached.
-        If myPGen.ThermalLoad Is Nothing Then Return GetAllowedDropLog(DragDropEffects.Copy)
+        If myPGen.ThermalLoad Is Nothing Then Return GetAllowedDropLog(UtilFuncs.GetSpecifiedEffect(evt))
         Return UtilFuncs.MakeNonePair(myPGen.GetTypeAndIDString & " is already connected to " & myPGen.ThermalLoad.GetTypeAndIDString) ' object is already connected TL.
     End Function
 
