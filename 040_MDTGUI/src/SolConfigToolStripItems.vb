@@ -151,8 +151,8 @@ Public Class SolConfigToolStripItems
          End If
       Finally
          ids.ReleaseReadingLock()
+         AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf tsComboConfigNum_SelectedIndexChanged
       End Try
-      AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf tsComboConfigNum_SelectedIndexChanged
    End Sub
 
    Private Class SolutionComboWrapper
