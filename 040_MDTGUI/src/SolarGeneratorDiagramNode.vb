@@ -78,9 +78,9 @@ Public Class SolarGeneratorDiagramNode
             Dim totalSGenEnergyProduced As Double = Statistics.Energy.Sum
             Dim solarGenerationAvailable As Double = mgr.FixedSolarGeneration
             ' When this bus has no specification for the generator, the null-conditional
-            ' yields Nothing instead of calling Capacity, so sgenPotential does not come from
-            ' a capacity value in that case.
-            Dim sgenPotential As Double = b.SolarGeneratorSpecification(mySGen)?.Capacity
+            ' yields Nothing instead of calling Capacity, so sgenPotential falls back to 0 in
+            ' that case.
+            Dim sgenPotential As Double = If(b.SolarGeneratorSpecification(mySGen)?.Capacity, 0)
             ' Both ratios fall back to 0 when their denominator is 0, so a microgrid with no
             ' solar figures cannot raise a divide-by-zero. For example, capacity 50 against
             ' fixed solar generation 200 gives an opportunity of 0.25.
