@@ -498,6 +498,7 @@ Public Class SwitchDiagramNode
         If MDTGoNode.IsCopyAction(evt) Then
             Dim newRez = MyBase.DoReplaceWithOtherMG(Of Inverter, Switch)(Me.mySwitch,
                                                         Function(mg) droppable.MakeItem(sBus), Me.mySwitch.Microgrid.Switches, sBus.Inverters)
+            Return (newRez.Item1, Nothing, newRez.Item2)
         End If
 
         'Now, drop it onto the secondary bus:
