@@ -287,8 +287,8 @@ Public Class ThermalLoadDiagramLink : Inherits MDTGoLink
 
             ' The same port on both sides means the end did not move.
             If oldEnd IsNot newEnd Then
-                Dim oldEndNode = TryCast(oldEnd.Node, MDTGoNode)
-                Dim newEndNode = TryCast(newEnd.Node, MDTGoNode)
+                Dim oldEndNode = TryCast(oldEnd?.Node, MDTGoNode)
+                Dim newEndNode = TryCast(newEnd?.Node, MDTGoNode)
 
                 ' First event of a drag: the end came loose and no relink info exists yet, so
                 ' relink tracking starts.
