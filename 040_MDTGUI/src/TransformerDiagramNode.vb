@@ -306,7 +306,7 @@ Public Class TransformerDiagramNode
     Public Overrides Function IsDropEffectAllowed(droppable As UPSDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Common.Logging.Log)
         ' A copy drop replaces the transformer with a UPS. That is allowed only when every
         ' terminal asset it reaches is a load section. If it reaches none, the loop does nothing
-        ' and the drop is allowed.
+        ' and the drop is allowed once a single connected bus is found.
         If IsCopyAction(evt) Then
             'Can only replace with UPS if not attached to a line going onto something other than a load section.
             Dim pths As IList(Of Path) = myTrans.Microgrid.BuildAllPaths(False)
@@ -315,6 +315,7 @@ Public Class TransformerDiagramNode
                 ' names that asset.
                 If Not TypeOf n Is LoadSection Then Return MakeNonePair("A UPS cannot be dropped onto " & myTrans.GetTypeAndIDString & " because " & myTrans.StringID & " is on a path that contains a non-load section asset """ & Common.Entities.UtilFuncs.GetTypeAndIDString(n) & """")
             Next
+            If FindSinglyConnectedBus(FindAllPaths(myTrans, pths), Nothing) Is Nothing Then Return MakeNonePair("A UPS cannot be dropped onto " & myTrans.GetTypeAndIDString & " because " & myTrans.StringID & " is not connected to a single bus.")
             Return AllowAllPair()
         Else
             ' Passing True marks "UPS" as an acronym, so the message reads "an UPS" style article
@@ -348,13 +349,15 @@ Public Class TransformerDiagramNode
                                                                 " because it is part of a path that already has " & droppable.AorAnEntityType & " on it.")
                 Next
             Else
-                ' With no terminal assets, zero or one connected bus is accepted. Two or more
+                ' With no terminal assets, the number of connected busses is checked. Two or more
                 ' busses are refused because the replacement would not know which bus to sit on.
                 Dim connectedBusses = FindAllConnectedBusses(myTrans, pths)
                 Dim b As Bus = If(connectedBusses.Count = 1, connectedBusses.First, Nothing)
                 If b Is Nothing AndAlso connectedBusses.Count > 1 Then Return MakeNonePair("Cannot replace " & myTrans.GetTypeAndIDString & " with " & droppable.AorAnEntityType &
                                                                                            " because it is connected to multiple busses.")
             End If
+            If FindSinglyConnectedBus(myTrans, False) Is Nothing Then Return MakeNonePair("Cannot replace " & myTrans.GetTypeAndIDString & " with " & droppable.AorAnEntityType &
+                                                                                       " because it is not connected to a single bus.")
             Return AllowAllPair()
         Else
             ' "Inverter" is not an acronym, so the default article is used.
