@@ -156,7 +156,7 @@ Public NotInheritable Class UtilFuncs
             ' By default the centre is the midpoint of the node extents. It is evaluated once,
             ' before any object moves, so earlier moves do not shift the centre used for later
             ' objects.
-            centroidFunc = Function() FindCentroid(objects, view)
+            centroidFunc = Function() view.ConvertViewToDoc(PointF2Point(FindCentroid(objects, view)))
         End If
 
         Dim centroid = centroidFunc()
@@ -313,13 +313,14 @@ Public NotInheritable Class UtilFuncs
         Const regKey As String = "SOFTWARE\Dravotix National Laboratories\Microgrid Design Toolkit"
         ' The key is opened read-only under HKEY_LOCAL_MACHINE. Nothing is returned when the
         ' key does not exist.
-        Dim key = My.Computer.Registry.LocalMachine.OpenSubKey(regKey, False)
-        If key Is Nothing Then
-            Return Nothing
-        End If
-        ' TryCast gives Nothing when the value is missing or is not a string.
-        Dim pluginDir = TryCast(key.GetValue("mdt_pvlib_plugin_folder"), String)
-        Return pluginDir
+        Using key = My.Computer.Registry.LocalMachine.OpenSubKey(regKey, False)
+            If key Is Nothing Then
+                Return Nothing
+            End If
+            ' TryCast gives Nothing when the value is missing or is not a string.
+            Dim pluginDir = TryCast(key.GetValue("mdt_pvlib_plugin_folder"), String)
+            Return pluginDir
+        End Using
     End Function
 
     Public Shared Function HavePVLibPlugin() As Boolean
@@ -570,7 +571,9 @@ Public NotInheritable Class UtilFuncs
             '' Now search the path to find the link
             Dim mgNode As IMicrogridNode = TryCast(disConn, IMicrogridNode)
             Dim connNodes As New UIDHashSet(Of IMicrogridNode)(brokenPath.Lines.Count * 2) From {mgNode}
-            While (Not mgNode.IsTerminal) AndAlso connLines.Count < brokenPath.Lines.Count
+            Dim prevLineCnt As Integer = -1
+            While prevLineCnt < connLines.Count AndAlso (Not mgNode.IsTerminal) AndAlso connLines.Count < brokenPath.Lines.Count
+                prevLineCnt = connLines.Count
                 For Each ln In brokenPath.Lines
                     If connLines.Contains(ln) Then Continue For
                     If (connNodes.Contains(ln.FirstNode) OrElse connNodes.Contains(ln.SecondNode)) Then
@@ -1903,6 +1906,7 @@ Public NotInheritable Class UtilFuncs
 
                 Dim currRow As Integer = intoGrid.Row
                 Dim currCol As Integer = intoGrid.Col
+                intoGrid.BeginUpdate()
                 Try
                     Dim nRows As Integer = Math.Min(rows.Count, intoGrid.Rows.Count - currRow)
                     ' The current selection is saved and restored after the paste. The paste
@@ -3226,7 +3230,7 @@ Public NotInheritable Class UtilFuncs
                                                   assetType As String,
                                                   Optional units As String = Nothing,
                                                   Optional colName As String = "Reactance")
-        If units Is Nothing Then units = UnitManager.Volt().ToUnitString(True)
+        If units Is Nothing Then units = Driver.Units.Ohm.ToUnitString(True)
         toDict.Add(colName, "The imaginary part of impedance (Cartesian) for this " & assetType & " (" & units & ").")
     End Sub
 
@@ -3681,6 +3685,7 @@ Public NotInheritable Class UtilFuncs
         Private Sub StopAllActions()
             If timerSizeAndScroll IsNot Nothing Then
                 timerSizeAndScroll.Stop()
+                timerSizeAndScroll.Dispose()
                 timerSizeAndScroll = Nothing
             End If
         End Sub
@@ -3690,7 +3695,7 @@ Public NotInheritable Class UtilFuncs
             If CSng(Math.Round(_view.DocScale, 4)) = _origDocScale Then
                 ' The pass ended at the scale it started with, so no further pass is needed.
                 ' The grid and the handles are restored.
-                timerSizeAndScroll = Nothing
+                StopAllActions()
                 If _turnGridOn Then _view.Grid.Visible = True
                 _turnGridOn = False
 
