@@ -87,9 +87,9 @@ Public Class WaterJunctionDiagramNode
     Dim cpx As IComplexOption = Me.EntityComplexOption
     If cpx IsNot Nothing Then myStr = myStr & Newline(inHtml, 1) & "Part of " & EachWordUpper(cpx.GetTypeAndIDString)
 
-    ' The table is written as HTML markup. With no demand data sets it is empty, and only the line
-    ' break is added.
-    myStr = myStr & Newline(inHtml, 1) & BuildHTMLJunctionTooltipTable()
+    ' The table is written as HTML markup, so it is left out of plain text. With no demand data
+    ' sets it is empty, and only the line break is added.
+    myStr = myStr & Newline(inHtml, 1) & If(inHtml, BuildHTMLJunctionTooltipTable(), String.Empty)
     Return myStr
   End Function
 
