@@ -330,12 +330,12 @@ Public Class WaterPipeDiagramLink
     End Function
 
     Protected Overrides Sub OnObservedChanged(observed As GoObject, subhint As Integer, oldI As Integer, oldVal As Object, oldRect As RectangleF, newI As Integer, newVal As Object, newRect As RectangleF)
-        If observed Is Me AndAlso subhint = 1302 OrElse subhint = 1303 Then
+        If observed Is Me AndAlso (subhint = 1302 OrElse subhint = 1303) Then
             Dim oldPort As GoPort = TryCast(oldVal, GoPort)
             Dim newPort As GoPort = TryCast(newVal, GoPort)
             If oldPort IsNot newPort Then
-                Dim oldNode As MDTGoNode = TryCast(oldPort.Node, MDTGoNode)
-                Dim newNode As MDTGoNode = TryCast(newPort.Node, MDTGoNode)
+                Dim oldNode As MDTGoNode = If(oldPort Is Nothing, Nothing, TryCast(oldPort.Node, MDTGoNode))
+                Dim newNode As MDTGoNode = If(newPort Is Nothing, Nothing, TryCast(newPort.Node, MDTGoNode))
 
                 ' A port lost its node while no relinking is in progress. This is the first stage
                 ' of delinking, so it is handed off and nothing else runs.
@@ -459,6 +459,7 @@ Public Class WaterPipeDiagramLink
         Dim dX As Single = pt1.X - pt0.X
         Dim dY As Single = pt1.Y - pt0.Y
         Dim pathFirstSegLen As Double = Math.Sqrt(dX * dX + dY * dY)
+        If pathFirstSegLen = 0 Then Return
 
         'exclude case where link doesn't need to be changed
         If pathFirstSegLen = MARKER_LEN Then
@@ -494,6 +495,7 @@ Public Class WaterPipeDiagramLink
         Dim dX As Single = pt1.X - pt0.X
         Dim dY As Single = pt1.Y - pt0.Y
         Dim pathLastSegLen As Double = Math.Sqrt(dX * dX + dY * dY)
+        If pathLastSegLen = 0 Then Return
 
         'exclude case where link doesn't need to be changed
         If pathLastSegLen = MARKER_LEN Then
