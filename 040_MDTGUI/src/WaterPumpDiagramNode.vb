@@ -170,7 +170,7 @@ Public Class WaterPumpDiagramNode
         Dim myBus As Bus = Me.myWP.Bus
         If myBus IsNot Nothing Then myBus.LoadSections.Remove(Me.myWP, undos)
 
-        Me.myWP.WaterNetwork.Pumps.Remove(Me.myWP, undos)
+        If Me.myWP.WaterNetwork IsNot Nothing Then Me.myWP.WaterNetwork.Pumps.Remove(Me.myWP, undos)
 
     End Sub
 
