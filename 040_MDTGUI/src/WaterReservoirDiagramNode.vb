@@ -95,7 +95,7 @@ Public Class WaterReservoirDiagramNode
         ttText &= HTML.Newline(inHtml)
         ' No tier column here. The table is empty when there are no load data sets, so the tooltip
         ' then ends with the newline after the title.
-        ttText &= Me.BuildHTMLReservoirTooltipTable(False)
+        If inHtml Then ttText &= Me.BuildHTMLReservoirTooltipTable(False)
         ' The "Part of" line appears only when the entity belongs to a complex option.
         If id IsNot Nothing Then ttText &= HTML.Newline(inHtml) & "Part of " & id.GetTypeAndIDString().EachWordUpper()
         Return ttText
