@@ -89,7 +89,7 @@ Public Class WaterTankDiagramNode
     End Function
 
     Public Overrides Sub DeleteEntity(ByVal undos As IUndoPack)
-        If Me.myWT IsNot Nothing Then Me.myWT.WaterNetwork.Tanks.Remove(Me.myWT, undos)
+        If Me.myWT IsNot Nothing AndAlso Me.myWT.WaterNetwork IsNot Nothing Then Me.myWT.WaterNetwork.Tanks.Remove(Me.myWT, undos)
 	End Sub
 
     Public Overrides Function GetEditor(ByVal sfUtils As SubformUtilities) As System.Windows.Forms.Form
