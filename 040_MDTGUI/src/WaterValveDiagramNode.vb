@@ -307,7 +307,9 @@ Public Class WaterValveDiagramNode
             Dim existPipe As WaterPipe = If(existPLink Is Nothing, Nothing, existPLink.Pipe)
             If Not existPipe Is Nothing AndAlso connPipes.Contains(existPipe) Then
                 Dim pOther As IWaterNode = If(existPipe.FirstNode Is myWV, existPipe.SecondNode, existPipe.FirstNode)
-                connNodes(pOther) -= 1
+                If Not pOther Is Nothing AndAlso connNodes.ContainsKey(pOther) Then
+                    connNodes(pOther) -= 1
+                End If
             End If
         End If
         Dim numConnNodes As Integer = 0
