@@ -376,9 +376,9 @@ Public Class frmBatteries
 
         Dim bat As Battery = GetBoundRowItem(Of Battery)(gridBats, e.Row)
         If bat Is Nothing Then
-            ' The new-row placeholder has no battery. Opening the spec or failure-mode editor is
-            ' blocked there; the baseline and fragility columns are not blocked here.
-            e.Cancel = (e.Col = iSpec) OrElse (e.Col = iFM)
+            ' The new-row placeholder has no battery. Opening the spec, baseline, failure-mode or
+            ' fragility editor is blocked there.
+            e.Cancel = (e.Col = iSpec) OrElse (e.Col = iFM) OrElse (e.Col = iBaselineSpec) OrElse (e.Col = iFC)
             Exit Sub
         End If
 
