@@ -560,7 +560,7 @@ Public Class frmBatterySpecs
     End Sub
 
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
-        Dim specGenUI As New frmGenerateSpecs(Of BatterySpecGenerator, ucBatterySpecGenerator)()
+        Using specGenUI As New frmGenerateSpecs(Of BatterySpecGenerator, ucBatterySpecGenerator)()
         specGenUI.Width = 1200
         specGenUI.Height = 775
         Dim genFrm = specGenUI
@@ -569,6 +569,7 @@ Public Class frmBatterySpecs
             ' specifications unchanged.
             genFrm.SpecificationGenerator.Generate()
         End If
+        End Using
     End Sub
     Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         'We want to add the generate button to the form, but can't just add it now as the form is deactivated and the parent form is activating
