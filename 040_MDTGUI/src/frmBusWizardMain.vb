@@ -161,6 +161,7 @@ Public Class frmBusWizardMain
 		' The grid is rebound to the shared empty list so it no longer points at the bus once the
 		' fields are cleared.
 		C1Common.FlexGrid.UtilFuncs.RebindGrid(Of Bus)(gridBusProps, EMPTY_BUS_SRC, EMPTY_BUS_SRC, Nothing)
+		RemoveBusHandlers()
 		myBus = Nothing
 		myMicrogrid = Nothing
 		mySite = Nothing
