@@ -281,6 +281,7 @@ Partial Public Class frmBusses
 
     Private Sub gridBusses_GetUnboundValue(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridBusses.GetUnboundValue
         Dim b As Bus = gridBusses.GetBoundRowItem(Of Bus)(e.Row)
+        If (b Is Nothing) Then Return
         Dim avgFixedLoadCol As Integer = gridBusses.Cols("AvgFixedLoadCol").Index
         ' AvgFixedLoadCol is unbound, so its value is computed from the bus on every request.
         If (e.Col = avgFixedLoadCol) Then
@@ -431,7 +432,7 @@ Partial Public Class frmBusses
             End Try
         End Using
 
-        AddBusHandlers(b)
+        AddBusHandlers(_editBus)
 
         _editBus = Nothing
 
