@@ -65,6 +65,16 @@ Public Class frmChooseUnresolvedSpecs
 
         ColorAllRows()
     End Sub
+
+    Protected Overrides Sub OnVisibleChanged(e As EventArgs)
+        If Visible Then myDriver = Driver.INSTANCE
+        MyBase.OnVisibleChanged(e)
+    End Sub
+
+    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+        myDriver = Nothing
+        MyBase.OnFormClosed(e)
+    End Sub
 #End Region 'Event Handlers
 
 #Region " Methods "
