@@ -326,6 +326,10 @@ Partial Public Class frmDeploymentSettings
         If (fm Is Nothing) Then
             fm = New DesignBasisThreat("Deployment Occurrences")
             fm.MTTR = New Fixed(DeploymentDuration * 24)
+
+            Dim cup As UndoPack = New UndoPack("Condition failure modes and distributions for PRIDAVIK deployments")
+            myPowerUtility.FailureModes.Clear(cup)
+            myPowerUtility.FailureModes.Add(fm, cup)
         End If
 
         ' The rate is one over the hours left in a 365-day year after the deployment. Example: a
@@ -358,10 +362,14 @@ Partial Public Class frmDeploymentSettings
         Dim pu As PowerUtility = myPowerUtility
         Dim koc As IKeyedCollectionWithUndo(Of Guid, DesignBasisThreat) = pu.FailureModes
 
+        Dim up As UndoPack = New UndoPack("Change of deployment timing from """ & _prevTiming & """ to """ & currTiming & """.")
+
         If (fm Is Nothing) Then
 
             fm = New DesignBasisThreat("Deployment Occurrences")
             fm.MTTR = New Fixed(DeploymentDuration * 24)
+            koc.Clear(up)
+            koc.Add(fm, up)
         End If
 
         Dim frstD As Double = 0
@@ -370,8 +378,6 @@ Partial Public Class frmDeploymentSettings
         'Assign Upper And Lower bounds of the initial Distribution.
         Dim pd As PlacementDistribution = New PlacementDistribution(New Fixed(frstD), New Fixed(secD))
 
-        Dim up As UndoPack = New UndoPack("Change of deployment timing from """ & _prevTiming & """ to """ & currTiming & """.")
-
         fm.MTBF(up) = pd
     End Sub
 
@@ -379,7 +385,7 @@ Partial Public Class frmDeploymentSettings
     ''' These fix the month and day of each season start. Only Month and Day are read, so the year
     ''' captured when the class loads does not matter.
     ''' </summary>
-    Private Shared ReadOnly FDOW As Date = New Date(Date.Now.Year, 12, 31)
+    Private Shared ReadOnly FDOW As Date = New Date(Date.Now.Year, 12, 21)
     Private Shared ReadOnly FDOS As Date = New Date(Date.Now.Year, 6, 20)
     Private Shared ReadOnly FDOF As Date = New Date(Date.Now.Year, 9, 22)
     Private Shared ReadOnly FDOSp As Date = New Date(Date.Now.Year, 3, 20)
@@ -532,7 +538,7 @@ Partial Public Class frmDeploymentSettings
             Return
         End If
 
-        Dim oldDays As Double = dist.Mean()
+        Dim oldDays As Double = DurationDays
 
         Dim up As UndoPack = New UndoPack("Change of deployment duration from " & CStr(oldDays) & " to " & CStr(dur) & " days.")
 
