@@ -109,11 +109,10 @@ Public Class frmDesignOptions
 	End Property
 
 	Public Overrides Function NavigateTo(pData As Object) As Boolean
-		' The base form gets the first try. Otherwise the editor is asked, but False is still
+		' The base form gets the first try. Otherwise the editor is asked, and its result is
 		' returned.
 		If MyBase.NavigateTo(pData) Then Return True
-		ucEditDesOpts.NavigateTo(pData)
-		Return False
+		Return ucEditDesOpts.NavigateTo(pData)
 	End Function
 
 	Protected Overrides Sub OnLoad(e As EventArgs)
