@@ -508,7 +508,7 @@ Public Class frmDieselGenSpecs
         ' value would be lost.
         ucDistEdit.StoreInput()
         ' The MTTR is written back only if the current column is still the MTTR column.
-        If c = gridSpecs.Cols("StartFailureMTTRCol").Index Then
+        If spec IsNot Nothing AndAlso c = gridSpecs.Cols("StartFailureMTTRCol").Index Then
             spec.StartFailureMTTR = ucDistEdit.Distribution
         End If
         Me(False, True, True, True) = True
@@ -650,12 +650,13 @@ Public Class frmDieselGenSpecs
     End Sub
 
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
-        Dim specGenForm As New frmGenerateSpecs(Of DieselGeneratorSpecGenerator, ucGeneratorSpecGenerator)
+        Using specGenForm As New frmGenerateSpecs(Of DieselGeneratorSpecGenerator, ucGeneratorSpecGenerator)
 
-        If specGenForm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            ' Specifications are generated only when the dialog is confirmed with OK.
-            specGenForm.SpecificationGenerator.Generate()
-        End If
+            If specGenForm.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                ' Specifications are generated only when the dialog is confirmed with OK.
+                specGenForm.SpecificationGenerator.Generate()
+            End If
+        End Using
     End Sub
 
     Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
@@ -679,6 +680,9 @@ Public Class frmDieselGenSpecs
         ' The menu opens only if copy-down or reset applies.
         e.Cancel = (Not la) AndAlso (Not ls)
         If Not e.Cancel Then
+            cmsItemCopyDown.Visible = True
+            tsMenuSepCopyReset.Visible = True
+            tsMenuItemResetPerf.Visible = True
             If Not la Then
                 cmsItemCopyDown.Visible = False
                 ' The separator is hidden whenever either item is hidden, so it never sits next to
