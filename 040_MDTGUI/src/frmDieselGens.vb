@@ -429,9 +429,10 @@ Public Class frmDieselGens
         ' generator before it opens.
         Dim gen As DieselGenerator = GetBoundRowItem(Of DieselGenerator)(gridGens, e.Row)
         If gen Is Nothing Then
-            ' With no bound generator, as on the new-row line, the specification, failure mode
-            ' and tank editors are blocked because they need a generator to edit.
-            e.Cancel = e.Col = specCol OrElse e.Col = failCol OrElse e.Col = tankCol
+            ' With no bound generator, as on the new-row line, the specification, baseline
+            ' specification, failure mode, tank and fragility editors are blocked because they
+            ' need a generator to edit.
+            e.Cancel = e.Col = specCol OrElse e.Col = bspcol OrElse e.Col = failCol OrElse e.Col = tankCol OrElse e.Col = fcCol
         ElseIf specCol = e.Col Then
             ' One spec editor serves both spec columns; SelectBaselineSpec switches it between
             ' the option list and the baseline choice.
