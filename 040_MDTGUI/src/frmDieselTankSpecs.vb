@@ -360,10 +360,11 @@ Public Partial Class frmDieselTankSpecs
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
         ' Specs are generated only when the dialog returns OK, and cancelling leaves the
         ' collection unchanged.
-        Dim genForm As New frmGenerateSpecs(Of DieselTankSpecGenerator, ucFuelTankSpecGenerator)() With {.Height = 400}
-        If genForm.ShowDialog() = DialogResult.OK Then
-            genForm.SpecificationGenerator.Generate()
-        End If
+        Using genForm As New frmGenerateSpecs(Of DieselTankSpecGenerator, ucFuelTankSpecGenerator)() With {.Height = 400}
+            If genForm.ShowDialog() = DialogResult.OK Then
+                genForm.SpecificationGenerator.Generate()
+            End If
+        End Using
     End Sub
 
     Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
