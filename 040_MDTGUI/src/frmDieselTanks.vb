@@ -460,8 +460,8 @@ Partial Public Class frmDieselTanks
         Dim dt As DieselTank = GetBoundRowItem(Of DieselTank)(gridTanks, e.Row)
         If dt Is Nothing Then
             ' A row with no bound tank, such as the new-row line, may not open the specifications
-            ' editor. Other columns, the baseline one included, may still start editing.
-            e.Cancel = (e.Col = iSpecsCol)
+            ' or baseline editor. Other columns may still start editing.
+            e.Cancel = (e.Col = iSpecsCol OrElse e.Col = iBaseCol)
             Return
         End If
 
