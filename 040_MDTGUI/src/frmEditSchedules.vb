@@ -93,6 +93,9 @@ Public Class frmEditSchedules
         ' The session is shut down only once the close can no longer be cancelled.
         Me.ucSchedEditor.ShutDownCurrentSession()
 
+        ' Clearing the WithEvents field unsubscribes this form from the view manager.
+        Me.myViewMgr = Nothing
+
     End Sub
 
     Protected Overrides ReadOnly Property HelpTopic As String
