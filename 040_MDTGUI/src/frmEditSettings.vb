@@ -47,7 +47,7 @@ Public Partial Class frmEditSettings
     Private Sub txtAutoBackupInterval_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtAutoBackupInterval.Validating
         Dim value As ULong = Nothing
         ' No sign is allowed, so negatives fail; zero passes.
-        If Not ULong.TryParse( txtAutoBackupInterval.Text, NumberStyles.AllowThousands, CultureInfo.InvariantCulture, value ) THEN
+        If Not ULong.TryParse( txtAutoBackupInterval.Text, NumberStyles.AllowThousands, CultureInfo.CurrentCulture, value ) THEN
             MsgBox( "The Auto Backup Interval must be a positive integer.", MsgBoxStyle.OkOnly, "Invalid Input" )
             e.Cancel = True
         Else
