@@ -371,6 +371,7 @@ Public Class frmEditWaterReservoir
     ' Release all resource references
     RebindGrid(gridReservoirs, EMPTY_WR_SRC, EMPTY_WR_SRC, AddressOf list_SortApplied)
 
+    RemoveReservoirHandlers(myReservoir)
     myReservoir = Nothing
 
     _notesBinder.Close()
