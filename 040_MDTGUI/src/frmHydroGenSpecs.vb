@@ -406,13 +406,14 @@ Partial Public Class frmHydroGenSpecs
     End Sub
 
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
-        Dim frm As New frmGenerateSpecs(Of HydroGeneratorSpecGenerator, ucGeneratorSpecGenerator)
+        Using frm As New frmGenerateSpecs(Of HydroGeneratorSpecGenerator, ucGeneratorSpecGenerator)
 
         'launch form
         If frm.ShowDialog() = DialogResult.OK Then
             'generate specifications
             frm.SpecificationGenerator.Generate()
         End If
+        End Using
     End Sub
 
 #End Region
