@@ -269,7 +269,11 @@ Public Class frmHydroGens
     End Sub
 
     Private Sub RebindGeneratorGrid()
-        FlexGrid.RebindGrid(Me.gridGens, myBus.HydroGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            FlexGrid.RebindGrid(Me.gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        Else
+            FlexGrid.RebindGrid(Me.gridGens, myBus.HydroGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As Global.C1.Win.C1FlexGrid.DragRowColEventArgs) Handles gridGens.BeforeDragRow
