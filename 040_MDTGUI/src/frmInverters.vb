@@ -480,11 +480,11 @@ Public Class frmInverters
         'Get the inverter.
         Dim i = GetBoundRowItem(Of Inverter)(gridInverters, e.Row)
 
-        'Cancel the edit of the specification or failure mode cell if an inverter is not present.
+        'Cancel the edit of any dropdown cell if an inverter is not present.
         If i Is Nothing Then
-            ' With no bound inverter, such as on the new-row line, only the specification and
-            ' failure-mode cells are blocked. Those dropdown editors have no inverter to work on.
-            e.Cancel = (e.Col = specCol) OrElse (e.Col = fModesCol)
+            ' With no bound inverter, such as on the new-row line, every dropdown cell is
+            ' blocked. Those dropdown editors have no inverter to work on.
+            e.Cancel = (e.Col = specCol) OrElse (e.Col = fModesCol) OrElse (e.Col = baseSpecCol) OrElse (e.Col = fragCol)
             Exit Sub
         End If
 
