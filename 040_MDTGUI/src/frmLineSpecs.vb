@@ -444,6 +444,7 @@ Public Class frmLineSpecs
             If selected.c1 <= iFailModes AndAlso selected.c2 >= iFailModes Then
                 CopyFailureModesDown(specs, index, True, undo)
             End If
+            UndoStack.Push(undo)
         End If
     End Sub
 #End Region
@@ -455,6 +456,7 @@ Public Class frmLineSpecs
         If f.ShowDialog() = DialogResult.OK Then
             f.SpecificationGenerator.Generate()
         End If
+        f.Dispose()
     End Sub
 
 #End Region
