@@ -354,7 +354,7 @@ Public Class frmLines
             ' The spec, failure mode and fragility cells go through this call and share
             ' oldPack, so clearing the node cells and the other cells in one Delete press
             ' gives a single undo step. oldPack is Nothing when no node column is selected.
-            e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of LineSpec, Line)(gridLines, myMicrogrid.Lines, EachWordUpper(GetTypeName(Of Line)("Name")),
+            e.Handled = e.Handled Or OnDeleteFromSpecifiedUnreliableGrid(Of LineSpec, Line)(gridLines, myMicrogrid.Lines, EachWordUpper(GetTypeName(Of Line)("Name")),
                                                                                myMicrogrid.GetTypeAndIDString(), oldPack, "SpecificationsCol", "FailModes",
                                                                                "FragCurves") > 0
         End If
