@@ -845,6 +845,8 @@ Public Class frmLoadSections
         DoCopyDown(primaryVal, rowIndex, Function(spec As ILoadSection) spec.Priority, Sub(spec As ILoadSection, val As Integer) spec.Priority(copyUndo) = val)
         'Copy the notes down.
         DoCopyDown(notesCol, rowIndex, Function(spec As ILoadSection) spec.Notes, Sub(spec As ILoadSection, val As String) spec.Notes(copyUndo) = val)
+        'push the undoable event:
+        myUndoStack.Push(copyUndo)
 
     End Sub
 
