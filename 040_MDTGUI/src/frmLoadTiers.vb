@@ -415,6 +415,9 @@ Public Class frmLoadTiers
             DoCopyDown(priorityCol, indx, Function(spec As LoadTier) spec.Priority, Sub(spec As LoadTier, val As Integer) spec.Priority(pack) = val)
             DoCopyDown(notesCol, indx, Function(spec As LoadTier) spec.Notes, Sub(spec As LoadTier, val As String) spec.Notes(pack) = val)
 
+            'Update undo/redo stacks
+            UndoStack.Push(pack)
+
         End If
 
     End Sub
