@@ -129,7 +129,7 @@ Partial Public Class frmMDT
 		Dim oldStyle As ProgressBarStyle = sspbProgress.Style
 		sslStatusDat.Text = "Checking Input"
 		sspbProgress.Style = ProgressBarStyle.Marquee
-		MyBase.CheckAllInput(errLog)
+		errLog = MyBase.CheckAllInput(errLog)
 		sspbProgress.Style = oldStyle
 		sslStatusDat.Text = String.Empty
 
@@ -139,7 +139,7 @@ Partial Public Class frmMDT
 			If (checkedDict(mg)) Then mg.ClearDefaultPathCache()
 		Next
 
-		' This returns the log that was passed in, which is Nothing when the caller gave none.
+		' This returns the log produced by the base check.
 		Return errLog
 	End Function
 
