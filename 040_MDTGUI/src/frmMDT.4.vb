@@ -336,6 +336,9 @@ Partial Public Class frmMDT
                         _shutDownAfterSave = True
                         e.Cancel = True
                         SaveFile()
+                        If Not bgwFileOperation.IsBusy Then
+                            _shutDownAfterSave = False
+                        End If
                     Case MsgBoxResult.No
 
                         _changesNotWanted = True
@@ -417,6 +420,7 @@ Partial Public Class frmMDT
                 Me.Close()
             End If
         End If
+        _shutDownAfterSave = False
     End Sub
 
     ''' <summary>
