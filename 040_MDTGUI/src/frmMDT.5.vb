@@ -55,7 +55,7 @@ Partial Public Class frmMDT
         ' The wizard needs an MDT.Solver, so any other solver is rebuilt around the run's
         ' site. The rebuilt solver keeps the original's evaluator, fitness assessor and
         ' response groups.
-        If TryCast(sln, MDT.Solver) Is Nothing Then
+        If sln IsNot Nothing AndAlso TryCast(sln, MDT.Solver) Is Nothing Then
             Dim ns As New Solver(s) With {
                     .Evaluator = sln.Evaluator,
                     .FitnessAssessor = sln.FitnessAssessor
@@ -243,6 +243,11 @@ Partial Public Class frmMDT
                 sslStatusDat.Text = "Exporting File"
 
             Catch ex2 As Exception
+                tsMain.Enabled = True
+                msMain.Enabled = True
+                tsSolver.Enabled = True
+                nbMain.Enabled = True
+                gridProgressView.Enabled = True
                 If MMExportFailed.WillShow Then
                     MMExportFailed.HeaderText = "Exporting to file """ & fn & """ resulted in the following messages:"
                     MMExportFailed.Show(
@@ -250,6 +255,7 @@ Partial Public Class frmMDT
                             "An exception of type " & ex2.GetType.FullName & " occurred when attempting to export file """ & fn &
                             """ reading """ & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex2, True, False) & """.  No file was saved."))
                 End If
+                Return False
             End Try
 
             Return True
@@ -262,7 +268,7 @@ Partial Public Class frmMDT
 
     Protected Overrides Sub OnSettingsChanged(ByVal propName As String)
         MyBase.OnSettingsChanged(propName)
-        If propName = "AutoBackupFrequency" Then
+        If propName = "AutoBackupFrequency" OrElse propName = "AutoBackup" Then
             ' Timer.Interval is in milliseconds and throws ArgumentOutOfRangeException below
             ' 1, so this setting must be positive.
             timerBackup.Interval = My.Settings.AutoBackupFrequency
@@ -679,6 +685,7 @@ Partial Public Class frmMDT
             OpenFile({System.IO.Path.GetFullPath(filePth)}, Nothing, "OPEN INPUT")
         ElseIf String.Compare(ext, ".mpf", True) = 0 Then
             Dim fmt = ImporterUtils.FindFileFormat("INPUT", ext)
+            If bgwFileOperation.IsBusy Then Return
             ImportFile(System.IO.Path.GetFullPath(filePth), fmt)
         End If
     End Sub
