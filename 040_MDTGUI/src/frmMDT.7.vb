@@ -597,7 +597,7 @@ Partial Public Class frmMDT
                                              ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgwSolver.RunWorkerCompleted
         ' Handlers are removed here on the UI thread rather than in DoWork, so they stay attached
         ' on every exit path, including the early Returns.
-        RemoveRunningSolverHandlers(_currentRunInfo.Solver)
+        If _currentRunInfo IsNot Nothing Then RemoveRunningSolverHandlers(_currentRunInfo.Solver)
         _currentRunInfo = Nothing
     End Sub
 
