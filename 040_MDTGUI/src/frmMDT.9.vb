@@ -225,10 +225,12 @@ Partial Public Class frmMDT
       Dim dlgRes = chooser.ShowDialog()
 
       If dlgRes = DialogResult.Cancel Then
+        chooser.Dispose()
         Exit Try
       End If
 
       Dim selections = chooser.Selections
+      chooser.Dispose()
       Dim installs = 0
       Dim updates = 0
 
@@ -237,6 +239,7 @@ Partial Public Class frmMDT
       _failedSpecAddLog = New Log
       AddAllSpecAddListeners()
 
+      Try
       For Each selection In selections
         ' Only entries the user ticked in the chooser are processed.
         If Not selection.Value Then Continue For
@@ -250,9 +253,11 @@ Partial Public Class frmMDT
             If issue.Specification.UpdateSelf(Nothing) Then updates += 1
         End Select
       Next
+      Finally
       ' Handlers are detached here, before the log is shown and reset to Nothing. Otherwise a
       ' later canceled add would merge into Nothing.
       RemoveAllSpecAddListeners()
+      End Try
 
       If Not _failedSpecAddLog.IsEmpty Then
         MMSpecInstallFailed.Show(_failedSpecAddLog)
@@ -269,6 +274,7 @@ Partial Public Class frmMDT
     Finally
       ' This runs on every exit path: no issues, a canceled dialog, a normal finish or an
       ' exception. As a result, errLog always receives the reference verification results.
+      _failedSpecAddLog = Nothing
       Driver.INSTANCE.VerifyAllReferencesResolved(errLog)
     End Try
   End Sub
