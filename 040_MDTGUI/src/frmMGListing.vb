@@ -143,8 +143,10 @@ Partial Public Class frmMGListing
                     'Check generators.
                     TestMGDiagramObjects(b.DieselGenerators, i, gridDefaults, entry, retInvalidLoads)
                     TestMGDiagramObjects(b.NaturalGasGenerators, i, gridDefaults, entry, retInvalidLoads)
+                    TestMGDiagramObjects(b.PropaneGenerators, i, gridDefaults, entry, retInvalidLoads)
                     TestMGDiagramObjects(b.SolarGenerators, i, gridDefaults, entry, retInvalidLoads)
                     TestMGDiagramObjects(b.WindGenerators, i, gridDefaults, entry, retInvalidLoads)
+                    TestMGDiagramObjects(b.HydroGenerators, i, gridDefaults, entry, retInvalidLoads)
 
                     'Check batteries.
                     TestMGDiagramObjects(b.Batteries, i, gridDefaults, entry, retInvalidLoads)
@@ -201,8 +203,8 @@ Partial Public Class frmMGListing
             Dim retInvalidIO As Log = New Log()
 
             'Check microgrids.
-            For i As Integer = 0 To s.Models.Count - 1
-                Dim m As Microgrid = TryCast(s.Models(i), Microgrid)
+            For i As Integer = 0 To s.Microgrids.Count - 1
+                Dim m As Microgrid = s.Microgrids(i)
                 If m IsNot Nothing Then
                     Dim mgLog As Log = TaskTest(m)
                     Dim gridNav As C1FlexGridRowColNavigation = New C1FlexGridRowColNavigation(i, Nothing, 0)
@@ -868,9 +870,9 @@ Partial Public Class frmMGListing
         AddMicrogridHandlers(args.OldValue)
         RemoveMicrogridHandlers(args.NewValue)
         Dim newMG = args.NewValue
-        ' Looks up the index by reference in Site.Models. Grid row = index + fixed rows, so index
+        ' Looks up the index by reference in Site.Microgrids. Grid row = index + fixed rows, so index
         ' 2 with 1 fixed row selects row 3. Not found (-1) clears the row.
-        Dim mgIndex = mySite.Models.IndexOf(newMG, ReferenceEqualityComparer(Of DRANONO.Model).INSTANCE)
+        Dim mgIndex = mySite.Microgrids.IndexOf(newMG, ReferenceEqualityComparer(Of Microgrid).INSTANCE)
         gridMicrogrids.Row = If(mgIndex = -1, -1, mgIndex + gridMicrogrids.Rows.Fixed)
     End Sub
 
