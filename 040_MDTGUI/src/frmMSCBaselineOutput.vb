@@ -63,7 +63,9 @@ Public Class frmMSCBaselineOutput
 
         Me.panFormBtns.Visible = False
         ' The designer sets ViewManager to Nothing, so the real manager is applied at load.
-        Me.ucSolText.ViewManager = Me.myViewMgr
+        If Me.ucSolText IsNot Nothing Then
+            Me.ucSolText.ViewManager = Me.myViewMgr
+        End If
 
         Me.ManageFormTitle()
 
