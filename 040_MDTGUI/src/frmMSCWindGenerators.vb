@@ -244,7 +244,11 @@ Partial Public Class frmMSCWindGenerators
   End Sub
 
   Private Sub RebindWindGeneratorGrid()
-    C1Common.FlexGrid.UtilFuncs.RebindGrid(Of MSCWindGenerator)(gridWindGenerators, myMSC.WindGenerators, EMPTY_WINDGENERATOR_SRC, AddressOf list_SortApplied)
+    If myMSC IsNot Nothing Then
+      C1Common.FlexGrid.UtilFuncs.RebindGrid(Of MSCWindGenerator)(gridWindGenerators, myMSC.WindGenerators, EMPTY_WINDGENERATOR_SRC, AddressOf list_SortApplied)
+    Else
+      C1Common.FlexGrid.UtilFuncs.RebindGrid(Of MSCWindGenerator)(gridWindGenerators, EMPTY_WINDGENERATOR_SRC, EMPTY_WINDGENERATOR_SRC, AddressOf list_SortApplied)
+    End If
   End Sub
 
   Private Sub gridWindGenerators_AfterAddRow(sender As Object, e As RowColEventArgs) Handles gridWindGenerators.AfterAddRow
