@@ -352,6 +352,18 @@ Public Class frmMarket
             For Each element As DemandRate In Me.myMarket.DemandRates
                 Me.RemoveDemandRateHandlers(element)
             Next
+
+            For Each element As NaturalGasPrice In Me.myMarket.NaturalGasPrices
+                Me.RemoveNaturalGasPriceHandlers(element)
+            Next
+
+            For Each element As ElectricityMarketPrice In Me.myMarket.ElectricityMarketPrices
+                Me.RemoveElectricityMarketPriceHandlers(element)
+            Next
+
+            For Each element As FuelType In Me.myMarket.FuelTypes
+                Me.RemoveFuelPriceHandlers(element)
+            Next
         End If
     End Sub
 
@@ -361,7 +373,7 @@ Public Class frmMarket
         ' this runs.
         UtilFuncs.AddAllAffiliatedValueEvents(Me.myMarket, Me)
 
-        ' Only electricity and demand rate items are walked here and in RemoveMSCHandlers. The two
+        ' Every item list of the market is walked here and in RemoveMSCHandlers. The two
         ' methods must walk the same lists so that every handler set attached here is later
         ' removed.
         For Each element As ElectricityRate In Me.myMarket.ElectricityRates
@@ -370,6 +382,18 @@ Public Class frmMarket
 
         For Each element As DemandRate In Me.myMarket.DemandRates
             Me.AddDemandRateHandlers(element)
+        Next
+
+        For Each element As NaturalGasPrice In Me.myMarket.NaturalGasPrices
+            Me.AddNaturalGasPriceHandlers(element)
+        Next
+
+        For Each element As ElectricityMarketPrice In Me.myMarket.ElectricityMarketPrices
+            Me.AddElectricityMarketPriceHandlers(element)
+        Next
+
+        For Each element As FuelType In Me.myMarket.FuelTypes
+            Me.AddFuelPriceHandlers(element)
         Next
     End Sub
 
@@ -691,6 +715,8 @@ Public Class frmMarket
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
+        Me.myMarket = s.Market
+
     End Sub
 
     ''' <summary>Creates a Form with a parent Form</summary>
@@ -709,7 +735,7 @@ Public Class frmMarket
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        ' Only the constructors that take both a MicrogridSizingCapability and a parent set
+        ' Only the constructors that take a MicrogridSizingCapability set
         ' myMarket. With the others it stays Nothing, and OnLoad hands Nothing to the control.
         Me.myMarket = msc.Market
     End Sub
