@@ -119,7 +119,9 @@ Public Class frmMissions
     End Sub
 
     Protected Overridable Sub RemoveAllSiteHandlers()
-        Me.RemoveAllMissionHandlers()
+        If Not Me.mySite Is Nothing Then
+            Me.RemoveAllMissionHandlers()
+        End If
     End Sub
 
     Protected Overridable Sub AddAllMissionHandlers()
@@ -149,7 +151,7 @@ Public Class frmMissions
     Private Sub mySite_AddedMission(ByVal sender As Site, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of Mission)) Handles mySite.AddedMission
         Me.AddMissionHandlers(args.Item)
     End Sub
-    Private Sub mySite_RemovedMission(ByVal sender As Site, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of Mission)) Handles mySite.AddedMission
+    Private Sub mySite_RemovedMission(ByVal sender As Site, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of Mission)) Handles mySite.RemovedMission
         Me.RemoveMissionHandlers(args.Item)
     End Sub
 
