@@ -383,10 +383,10 @@ Public Class frmNatGasGenSpecs
             Dim siStartProbs As Integer = Me.gridSpecs.Cols("StartProbabilitiesCol").Index
 
             Dim gb As NaturalGasGeneratorSpec = Me.gridSpecs.GetBoundRowItem(Of NaturalGasGeneratorSpec)(e.Row)
-            ' A row with no bound item is not blocked from editing, so the new-row line can still
-            ' start an entry.
+            ' A row with no bound item is not blocked from editing, except in the start-MTTR
+            ' column, so the new-row line can still start an entry.
             If gb Is Nothing Then
-                e.Cancel = False
+                e.Cancel = (siStartFailureMTTR = e.Col)
             ElseIf siPervVal = e.Col Then
                 Me._pvEditor.FossilGeneratorSpecification = gb
             ElseIf siStartFailureMTTR = e.Col Then
@@ -544,6 +544,7 @@ Public Class frmNatGasGenSpecs
         ' Specs are generated only when the dialog returns OK, so Cancel leaves the list
         ' unchanged.
         If newMF.ShowDialog() = DialogResult.OK Then newMF.SpecificationGenerator.Generate()
+        newMF.Dispose()
     End Sub
 
     Private Sub me_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
@@ -574,6 +575,9 @@ Public Class frmNatGasGenSpecs
         ' apply is hidden, and the separator is hidden whenever either item is missing.
         e.Cancel = Not doCopyDown AndAlso Not showResetPerf
         If Not e.Cancel Then
+            Me.cmsItemCopyDown.Visible = True
+            Me.tsMenuSepCopyReset.Visible = True
+            Me.tsMenuItemResetPerf.Visible = True
             If Not doCopyDown Then
                 Me.cmsItemCopyDown.Visible = False
                 Me.tsMenuSepCopyReset.Visible = False
