@@ -391,10 +391,10 @@ Public Class frmNatGasGens
         Dim src As NaturalGasGenerator = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of NaturalGasGenerator)(gridGens, e.Row)
 
 
-        ' The new-row placeholder has no bound generator. Editing its specification and failure
-        ' mode cells is refused.
+        ' The new-row placeholder has no bound generator. Editing its specification, baseline
+        ' specification, failure mode and fragility cells is refused.
         If item Is Nothing Then
-            e.Cancel = (e.Col = specCol OrElse e.Col = fmCol)
+            e.Cancel = (e.Col = specCol OrElse e.Col = fmCol OrElse e.Col = baseSpecCol OrElse e.Col = fragCol)
         ElseIf specCol = e.Col Then
             ' Both specification columns use the same _specEditor. SelectBaselineSpec must be set
             ' on every edit, or it keeps the mode of the last column edited.
@@ -417,7 +417,7 @@ Public Class frmNatGasGens
         ' before the current load is selected.
         Me._thermalLoadSelector.Microgrid = Me.myMicrogrid
         Me._thermalLoadSelector.GrabFocus()
-        Me._thermalLoadSelector.SelectedThermalLoad = gen.ThermalLoad
+        If gen IsNot Nothing Then Me._thermalLoadSelector.SelectedThermalLoad = gen.ThermalLoad
     End Sub
     Private Sub cddcFragCurves_DropDownOpened(sender As Object, e As EventArgs) Handles cddcFragCurves.DropDownOpened
         Me._fcEditor.GrabFocus()
