@@ -112,6 +112,7 @@ Partial Public Class frmPRMSettings
         MyBase.ClearErrorIndicators()
 
         tpDieselRefueler.ImageIndex = -1
+        tpPropaneRefueler.ImageIndex = -1
         C1Common.FlexGrid.UtilFuncs.ClearRowErrors(gridStartupSettings, True, False)
         tpStartup.ImageIndex = -1
         C1Common.FlexGrid.UtilFuncs.ClearRowErrors(gridMicrogridSettings, True, False)
@@ -256,11 +257,14 @@ Partial Public Class frmPRMSettings
 
             curErrLog = Me.SetError(txtDieselTofD, refuelSets.CheckRefuelingTimeOfDay(Nothing), ErrorIconAlignment.MiddleRight, 12)
             Dim timeCategory As Integer = If(curErrLog.IsEmpty, -1, CInt(curErrLog.MostSeriousEntryCategory))
+            errLog.Merge(curErrLog)
             Me.tpDieselRefueler.ImageIndex = Math.Max(timeCategory, periodCategory)
 
             curErrLog = Me.SetError(txtDieselMaxQty, refuelSets.CheckRefuelingQuantity(Nothing), ErrorIconAlignment.MiddleRight, 12)
             Dim qtyCategory As Integer = If(curErrLog.IsEmpty, -1, CInt(curErrLog.MostSeriousEntryCategory))
-            Me.tpDieselRefueler.ImageIndex = Math.Max(qtyCategory, periodCategory)
+            Me.tpDieselRefueler.ImageIndex = Math.Max(qtyCategory, Math.Max(timeCategory, periodCategory))
+            errLog.Merge(curErrLog)
+            curErrLog = Nothing
         End If
 
         refuelSets = Me.myPropaneRefuelerSets
@@ -273,11 +277,12 @@ Partial Public Class frmPRMSettings
 
             curErrLog = Me.SetError(txtPropaneTofD, refuelSets.CheckRefuelingTimeOfDay(Nothing), ErrorIconAlignment.MiddleRight, 12)
             Dim timeCategory As Integer = If(curErrLog.IsEmpty, -1, CInt(curErrLog.MostSeriousEntryCategory))
+            errLog.Merge(curErrLog)
             Me.tpPropaneRefueler.ImageIndex = Math.Max(timeCategory, periodCategory)
 
             curErrLog = Me.SetError(txtPropaneMaxQty, refuelSets.CheckRefuelingQuantity(Nothing), ErrorIconAlignment.MiddleRight, 12)
             Dim qtyCategory As Integer = If(curErrLog.IsEmpty, -1, CInt(curErrLog.MostSeriousEntryCategory))
-            Me.tpPropaneRefueler.ImageIndex = Math.Max(qtyCategory, periodCategory)
+            Me.tpPropaneRefueler.ImageIndex = Math.Max(qtyCategory, Math.Max(timeCategory, periodCategory))
         End If
 
         Return errLog.Merge(curErrLog)
