@@ -575,7 +575,9 @@ Public Class frmPropaneGenSpecs
             Dim lDGSpec As PropaneGeneratorSpec = GetBoundRowItem(Of PropaneGeneratorSpec)(gridSpecs, e.Row)
             'Convert from seconds to hrs.  This adjustment is one of the only display adjustments
             ' that does not go through a GridValueAdapter.
-            lDGSpec.StartupTime = CDbl(e.Value) / 3600
+            If (lDGSpec IsNot Nothing) Then
+                lDGSpec.StartupTime = CDbl(e.Value) / 3600
+            End If
 
         End If
     End Sub
@@ -628,7 +630,7 @@ Public Class frmPropaneGenSpecs
         ucDistEdit.StoreInput()
 
         ' The MTTR is written only when the current cell is the MTTR column.
-        If (lCol = gridSpecs.Cols("StartFailureMTTRCol").Index) Then
+        If (lCol = gridSpecs.Cols("StartFailureMTTRCol").Index AndAlso lDGSpec IsNot Nothing) Then
             lDGSpec.StartFailureMTTR = ucDistEdit.Distribution
         End If
         Me(False, True, True, True) = True
@@ -789,6 +791,7 @@ Public Class frmPropaneGenSpecs
                 .SpecificationGenerator.Generate()
 
             End If
+            .Dispose()
         End With
 
     End Sub
