@@ -308,7 +308,11 @@ Public Class frmPropaneGens
         entity_ChangePropCanceled(sender, args)
     End Sub
     Private Sub RebindGeneratorGrid()
-        RebindGrid(gridGens, myBus.PropaneGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied(Of PropaneGenerator))
+        If myBus Is Nothing Then
+            RebindGrid(gridGens, EMPTY_DGEN_SRC, EMPTY_DGEN_SRC, AddressOf list_SortApplied(Of PropaneGenerator))
+        Else
+            RebindGrid(gridGens, myBus.PropaneGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied(Of PropaneGenerator))
+        End If
     End Sub
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
         '# We don't want C1FlexGrid's doing this.  Deal with it ourselves.  #
@@ -486,10 +490,10 @@ Public Class frmPropaneGens
         Dim fcCol As Integer = gridGens.Cols("FragCurves").Index
         Dim gen As PropaneGenerator = GetBoundRowItem(Of PropaneGenerator)(gridGens, e.Row)
 
-        ' The new-row line has no generator. Editing is cancelled in the specification, failure
-        ' mode and tank columns, whose editors need a generator.
+        ' The new-row line has no generator. Editing is cancelled in the specification, baseline
+        ' specification, failure mode, tank and fragility columns, whose editors need a generator.
         If gen Is Nothing Then
-            e.Cancel = (e.Col = specCol OrElse e.Col = fmCol OrElse e.Col = tankCol)
+            e.Cancel = (e.Col = specCol OrElse e.Col = baseSpecCol OrElse e.Col = fmCol OrElse e.Col = tankCol OrElse e.Col = fcCol)
             Exit Sub
         End If
 
