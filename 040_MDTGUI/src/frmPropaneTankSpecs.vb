@@ -389,10 +389,11 @@ Public Class frmPropaneTankSpecs
    End Sub
 
    Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
-      Dim generateForm As New frmGenerateSpecs(Of PropaneTankSpecGenerator, ucFuelTankSpecGenerator)() With {.Height = 400}
-      If (generateForm.ShowDialog() = DialogResult.OK) Then
-         generateForm.SpecificationGenerator.Generate()
-      End If
+      Using generateForm As New frmGenerateSpecs(Of PropaneTankSpecGenerator, ucFuelTankSpecGenerator)() With {.Height = 400}
+         If (generateForm.ShowDialog() = DialogResult.OK) Then
+            generateForm.SpecificationGenerator.Generate()
+         End If
+      End Using
    End Sub
 
    Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
