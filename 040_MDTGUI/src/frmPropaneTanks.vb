@@ -383,9 +383,9 @@ Public Class frmPropaneTanks
         Dim baseCol = gridTanks.Cols("BaselineSpecCol").Index
         Dim bound = GetBoundRowItem(Of PropaneTank)(gridTanks, e.Row)
         If bound Is Nothing Then
-            ' Without a bound tank only the specifications column is blocked; other cells stay
+            ' Without a bound tank only the two spec columns are blocked; other cells stay
             ' editable so typing can add a row.
-            e.Cancel = e.Col = specCol
+            e.Cancel = e.Col = specCol OrElse e.Col = baseCol
         ElseIf specCol = e.Col Then
             ' Both spec columns share one drop-down editor, so it must be told the tank and
             ' the mode here, before it opens.
