@@ -172,7 +172,7 @@ Public Class frmResultsMain
         ucProperties.SelectedObject = Nothing
         cdtpProperties.Text = "Properties"
 
-        If myViewMgr IsNot Nothing AndAlso myViewMgr.CurrentSolution IsNot Nothing Then
+        If myViewMgr IsNot Nothing AndAlso TypeOf myViewMgr.CurrentSolution Is SiteUpgradeConfiguration Then
             Dim solUpgradeConfig = TryCast(myViewMgr.CurrentSolution, SiteUpgradeConfiguration)
             Dim realizedSite = solUpgradeConfig.RealizedSite
 
