@@ -106,6 +106,7 @@ Public Class frmSelectBus
                 Next
 
                 For Each dsgnOpt As MicrogridDesignOption In myMicrogrid.DesignOptions
+                    If _includedOpts.Count > 0 AndAlso Not _includedOpts.Contains(dsgnOpt) Then Continue For
                     For Each op As BusDesignOption In dsgnOpt.BusOptions
                         ' A bus can appear both in the microgrid and in a design option. The set
                         ' keeps it once, and taboo busses stay out.
@@ -117,9 +118,9 @@ Public Class frmSelectBus
 
                 '//Now have gridbusses fill in a list
                 Dim r As Integer = .Rows.Fixed
-                ' This trims rows left over from an earlier build. Rows still missing because of
-                ' the fixed rows are added by AddRowIfNeeded.
-                .Rows.Count = busses.Count
+                ' This trims rows left over from an earlier build and keeps the fixed rows. Any
+                ' rows still missing are added by AddRowIfNeeded.
+                .Rows.Count = busses.Count + .Rows.Fixed
                 Dim colIdx As Integer = .Cols(colName).Index
                 For Each bus As Bus In busses
                     Dim row As Row = AddRowIfNeeded(r)
