@@ -427,7 +427,7 @@ Public Class frmSiteSettings
         End If
     End Sub
 
-    Private Sub cddcHazardEdit_DropDownOpened(sender As Object, e As EventArgs) Handles cddcDistEdit.DropDownOpened
+    Private Sub cddcHazardEdit_DropDownOpened(sender As Object, e As EventArgs) Handles cddcHazards.DropDownOpened
         ucHazEdit.GrabFocus()
 	End Sub
 	
