@@ -456,7 +456,7 @@ Public Class frmSolarGenSpecs
 
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
 
-        Dim genSpecForm As New frmGenerateSpecs(Of SolarGeneratorSpecGenerator, ucGeneratorSpecGenerator)()
+        Using genSpecForm As New frmGenerateSpecs(Of SolarGeneratorSpecGenerator, ucGeneratorSpecGenerator)()
 
         If genSpecForm.ShowDialog() = DialogResult.OK Then
 
@@ -464,6 +464,7 @@ Public Class frmSolarGenSpecs
             genSpecForm.SpecificationGenerator.Generate()
 
         End If
+        End Using
     End Sub
 
     Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
