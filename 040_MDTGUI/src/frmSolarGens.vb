@@ -438,7 +438,7 @@ Public Class frmSolarGens : Inherits MDTBusForm
                     ' The same pack, or Nothing when the resource column is not selected, is
                     ' passed on so spec, failure mode and fragility clears land in one undo step
                     ' with the resource clear.
-                    e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of SolarGeneratorSpec, SolarGenerator)(gridGens, myBus.SolarGenerators, EachWordUpper(GetTypeName(Of SolarGenerator)("Name")), myBus.GetTypeAndIDString, deletePack, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                    e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of SolarGeneratorSpec, SolarGenerator)(gridGens, myBus.SolarGenerators, EachWordUpper(GetTypeName(Of SolarGenerator)("Name")), myBus.GetTypeAndIDString, deletePack, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
                 End With
 
             End If
@@ -519,10 +519,10 @@ Public Class frmSolarGens : Inherits MDTBusForm
 
             'Get "grid object" -> solar generator.
             Dim gen As SolarGenerator = gridGens.GetBoundRowItem(Of SolarGenerator)(e.Row)
-            ' On the new-row line there is no generator, so only the spec and failure mode editors
-            ' are blocked. The other columns can still open.
+            ' On the new-row line there is no generator, so only the spec, baseline, failure mode
+            ' and fragility editors are blocked. The other columns can still open.
             If gen Is Nothing Then
-                e.Cancel = e.Col = specCol OrElse e.Col = failModesCol
+                e.Cancel = e.Col = specCol OrElse e.Col = failModesCol OrElse e.Col = baseCol OrElse e.Col = fragCol
             Else
                 ' Both spec columns share one editor, and SelectBaselineSpec switches it between
                 ' editing the spec list and picking the baseline. It must be set here, before the
