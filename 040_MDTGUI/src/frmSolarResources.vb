@@ -403,7 +403,7 @@ Public Class frmSolarResources
         Dim colP As Integer = gridSolarResources.Cols("StoredProfileCol").Index
         If e.Col = colP Then
             Dim sr As SolarResource = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of SolarResource)(Me.gridSolarResources, e.Row)
-            e.Value = sr.StoredConfiguration
+            If sr IsNot Nothing Then e.Value = sr.StoredConfiguration
         End If
     End Sub
 
@@ -447,6 +447,7 @@ Public Class frmSolarResources
 
     Private Sub ReloadStoredDataComboData()
         Dim filePaths As String() = System.IO.Directory.GetFiles(ucSolarResource.StoredProfileDataDirectory, "*.msrd")
+        _knownStoredProfiles.Clear()
         Dim comboList As String = "<None>|"
         For Each path In filePaths
             Dim p As New StoredTierLoadConfiguration(path)
