@@ -198,7 +198,7 @@ Public Class MicrogridNecessitationDependency
 
   Dim describeMe As String =
    FirstCharUpper(Me.GetTargetTypeAndIDString(inHTML))
-  description.Append(describeMe).Append(
+  description.Append(""""c).Append(describeMe).Append(
    """ requires the " & HTML.Bold(HTML.Italic("presence", inHTML), inHTML) & " of ")
   If hasMultipleTerms _
   Then description.Append(":"c).Append(nl) Else description.Append(" "c)
