@@ -581,9 +581,9 @@ Public MustInherit Class MicrogridDependency
         If forEnt Is Nothing Then Return "Unspecified"
         Dim optStr As String = Common.Entities.UtilFuncs.GetTypeAndIDString(forEnt)
         If Not String.IsNullOrEmpty(optStr) Then _
-            Return HTMLify(optStr, True)
+            Return If(inHTML, HTMLify(optStr, True), optStr)
         Dim optionStr As String = TryCast(forEnt, String)
-        If optionStr IsNot Nothing Then Return HTMLify(optionStr, True)
+        If optionStr IsNot Nothing Then Return If(inHTML, HTMLify(optionStr, True), optionStr)
         Return "Unspecified"
     End Function
 
