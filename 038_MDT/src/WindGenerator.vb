@@ -362,7 +362,7 @@ Public Class WindGenerator
   Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
     errLog = MyBase.VerifyAllReferencesResolved(errLog)
     If _resDat Is Nothing Then Return errLog
-    If _resDat.WindResourceID <> Guid.Empty Then LOGENTMGR.AddEntryIf(Of String)(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.WindResourceID.ToString())
+    If _resDat.WindResourceID <> Guid.Empty Then LOGENTMGR.AddEntryIf(Of String)(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(If(myBus Is Nothing, String.Empty, myBus.GetTypeAndIDString())), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.WindResourceID.ToString())
     Return errLog
   End Function
 
