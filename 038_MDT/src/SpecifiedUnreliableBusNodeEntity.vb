@@ -305,7 +305,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusNodeEntity(Of SpecT As Sp
     End Sub
 
     Public Overrides Function VerifyAllReferencesResolved(Optional ByVal errLog As Log = Nothing) As Log
-        errLog = VerifyAllReferencesResolved(FirstCharUpper(Me.Bus.GetTypeAndIDString) & "/" & FirstCharUpper(Me.Bus.GetTypeAndIDString), errLog)
+        errLog = VerifyAllReferencesResolved(If(Me.Bus Is Nothing, FirstCharUpper(myMicrogrid.GetTypeAndIDString), FirstCharUpper(Me.Bus.GetTypeAndIDString) & "/" & FirstCharUpper(Me.Bus.GetTypeAndIDString)), errLog)
         Return errLog
     End Function
 
