@@ -312,7 +312,7 @@ Partial Public Class MDTUserControl
 
     Protected Overridable Sub fragile_RemovedFragilityCurve(sender As IFragile, args As ModifiedDependentValueWithUndoEventArgs(Of Hazard, FragilityCurve))
         entity_ChangedProp_ForAll(sender, args)
-        RemoveFragilityCurveHandlers(args.NewValue)
+        RemoveFragilityCurveHandlers(args.OldValue)
     End Sub
 
     Protected Overridable Sub list_SortApplied(Of T)(who As ISortable(Of T), args As System.EventArgs)
