@@ -171,8 +171,8 @@ Public Class PropaneFuelLineDiagramLink
       Dim pOld As GoPort = TryCast(oldVal, GoPort)
       Dim pNew As GoPort = TryCast(newVal, GoPort)
       If Not pOld Is pNew Then
-        Dim remNode As MDTGoNode = TryCast(pOld.Node, MDTGoNode)
-        Dim detNode As MDTGoNode = TryCast(pNew.Node, MDTGoNode)
+        Dim remNode As MDTGoNode = TryCast(pOld?.Node, MDTGoNode)
+        Dim detNode As MDTGoNode = TryCast(pNew?.Node, MDTGoNode)
         ' A Nothing node on the new port means the end was dragged off a node. The _rli check
         ' keeps a second detach from restarting an open relink.
         If detNode Is Nothing AndAlso _rli Is Nothing Then
