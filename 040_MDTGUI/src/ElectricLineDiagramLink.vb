@@ -527,8 +527,8 @@ Partial Public Class ElectricLineDiagramLink
             Dim newPort As GoPort = TryCast(newVal, GoPort)
             ' Re-setting the same port is not a change and is ignored.
             If Not oldPort Is newPort Then
-                Dim oldNode As MDTGoNode = TryCast(oldPort.Node, MDTGoNode)
-                Dim newNode As MDTGoNode = TryCast(newPort.Node, MDTGoNode)
+                Dim oldNode As MDTGoNode = TryCast(oldPort?.Node, MDTGoNode)
+                Dim newNode As MDTGoNode = TryCast(newPort?.Node, MDTGoNode)
                 ' An end lost its node while no relinking is under way, so this starts the
                 ' delinking of the previously attached node.
                 If newNode Is Nothing AndAlso RelinkingInfo Is Nothing Then
