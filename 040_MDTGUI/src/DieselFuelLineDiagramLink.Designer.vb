@@ -318,6 +318,8 @@ Public Class DieselFuelLineDiagramLink : Inherits MDTGoLink
               ShutDownRelinkingOperation()
 
             End If
+          Else
+            ShutDownRelinkingOperation()
           End If
         End If
       End If
