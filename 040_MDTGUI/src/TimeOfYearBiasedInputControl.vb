@@ -115,6 +115,7 @@ Public Class TimeOfYearBiasedInputControl
     Private Sub dccTOY_DistributionChanged(sender As DistributionChooserControl, args As SingleValueEventArgs(Of Type)) Handles dccTOY.DistributionChanged
 
         If myToyBiasDist IsNot Nothing Then
+            RemoveDistributionHandlers(myToyBiasDist.TimeOfYearDistribution)
             myToyBiasDist.TimeOfYearDistribution = dccTOY.CurrentDistribution
             UpdateAllErrorIndicators()
             AddDistributionHandlers(sender.CurrentDistribution)
@@ -123,6 +124,7 @@ Public Class TimeOfYearBiasedInputControl
 
     Private Sub dccBasis_DistributionChanged(sender As DistributionChooserControl, args As SingleValueEventArgs(Of Type)) Handles dccBasis.DistributionChanged
         If myToyBiasDist IsNot Nothing Then
+            RemoveDistributionHandlers(myToyBiasDist.BasisDistribution)
             myToyBiasDist.BasisDistribution = dccBasis.CurrentDistribution
             UpdateAllErrorIndicators()
             AddDistributionHandlers(sender.CurrentDistribution)
