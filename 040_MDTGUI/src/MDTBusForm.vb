@@ -9,6 +9,7 @@ Public Class MDTBusForm
     ''' Reference to the bus being displayed.
     ''' </summary>
     Protected WithEvents myBus As Bus
+    Private myHandlersAttached As Boolean
 
     ''' <summary>
     ''' Bus property. When a new bus is assigned, the event handlers for the old bus are
@@ -21,10 +22,10 @@ Public Class MDTBusForm
         End Get
         Set(value As Bus)
             ' Handlers must come off while myBus still refers to the old bus, so the old bus stops
-            ' notifying this form before the field is replaced.
-            RemoveBusHandlers()
+            ' notifying this form before the field is replaced. Before the form loads, OnLoad attaches.
+            If myHandlersAttached Then RemoveBusHandlers()
             myBus = value
-            AddBusHandlers()
+            If myHandlersAttached Then AddBusHandlers()
         End Set
     End Property
 
@@ -36,6 +37,7 @@ Public Class MDTBusForm
         ' Constructors set myBus directly, without hooking its events, so handlers are first
         ' attached here when the window loads.
         AddBusHandlers()
+        myHandlersAttached = True
     End Sub
 
     ''' <summary>
@@ -48,6 +50,7 @@ Public Class MDTBusForm
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         MyBase.OnFormClosed(e)
         RemoveBusHandlers()
+        myHandlersAttached = False
         ' Clearing the WithEvents field also detaches any Handles-clause handlers from the closed
         ' form.
         myBus = Nothing
