@@ -252,8 +252,8 @@ Public Class DieselGeneratorDiagramNode
 
     Public Overrides Function IsDropEffectAllowed(droppable As ThermalLoadDropRep, evt As DragEventArgs) As Pair(Of DragDropEffects, Log)
         If IsCopyAction(evt) Then Return MakeNoReplaceAllowedPair(droppable)
-        ' A thermal load can be dropped, as Copy, only while the generator has none.
-        If myDGen.ThermalLoad Is Nothing Then Return GetAllowedDropLog(DragDropEffects.Copy)
+        ' A thermal load can be dropped only while the generator has none.
+        If myDGen.ThermalLoad Is Nothing Then Return GetAllowedDropLog(GetSpecifiedEffect(evt))
         Return MakeNonePair(myDGen.GetTypeAndIDString() & " is already connected to " & myDGen.ThermalLoad.GetTypeAndIDString())
     End Function
 
