@@ -902,10 +902,9 @@ Public Class frmViewManager
             End If
         Finally
             allData.ReleaseReadingLock()
+            AddHandler comboCurrSolConfigNum.SelectedIndexChanged, AddressOf Me.comboCurrSolConfigNum_SelectedIndexChanged
+            AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf Me.tsComboConfigNum_SelectedIndexChanged
         End Try
-
-        AddHandler comboCurrSolConfigNum.SelectedIndexChanged, AddressOf Me.comboCurrSolConfigNum_SelectedIndexChanged
-        AddHandler tsComboConfigNum.SelectedIndexChanged, AddressOf Me.tsComboConfigNum_SelectedIndexChanged
 
     End Sub
     ''' <summary>
