@@ -213,10 +213,11 @@ Public Class SwitchDiagramNode
             Dim paths = Me.mySwitch.Microgrid.BuildAllPaths(False)
             ' A UPS may replace the switch only if every terminal asset reachable through its
             ' paths is a LoadSection. The first asset of any other type rejects the drop and
-            ' is named in the message. If no assets are found, the replacement is allowed.
+            ' is named in the message. The UPS also needs a single bus to sit on.
             For Each asset In FindConnectedTerminalAssets(Me.mySwitch, paths)
                 If Not TypeOf asset Is LoadSection Then Return UtilFuncs.MakeNonePair("A UPS cannot be dropped onto " + Me.mySwitch.GetTypeAndIDString + " because " + Me.mySwitch.StringID + " is on a path that contains a non-load section asset """ + asset.GetTypeAndIDString + """")
             Next
+            If FindSinglyConnectedBus(FindAllPaths(Me.mySwitch, paths)) Is Nothing Then Return UtilFuncs.MakeNonePair("A UPS cannot be dropped onto " + Me.mySwitch.GetTypeAndIDString + " because " + Me.mySwitch.StringID + " is not connected to a single bus.")
             'Otherwise, we're ok:
             Return MDTGoNode.AllowAllPair()
         Else
@@ -252,6 +253,7 @@ Public Class SwitchDiagramNode
                     Return MakeNonePair("Cannot replace " + Me.mySwitch.GetTypeAndIDString + " with an inverter because it is connected to multiple busses.")
                 End If
             End If
+            If FindSinglyConnectedBus(Me.mySwitch, False) Is Nothing Then Return MakeNonePair("Cannot replace " + Me.mySwitch.GetTypeAndIDString + " with an inverter because it is not connected to a single bus.")
 
             'If the above fails, then we're ok:
             Return MDTGoNode.AllowAllPair()
