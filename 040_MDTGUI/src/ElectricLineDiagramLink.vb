@@ -522,7 +522,7 @@ Partial Public Class ElectricLineDiagramLink
     Protected Overrides Sub OnObservedChanged(observed As GoObject, subhint As Integer, oldI As Integer, oldVal As Object, oldRect As RectangleF, newI As Integer, newVal As Object, newRect As RectangleF)
         ' This branch treats the old and new values as ports, so it acts only on changes that
         ' swap which port an end of the link is attached to.
-        If observed Is Me AndAlso subhint = 1302 OrElse subhint = 1303 Then
+        If observed Is Me AndAlso (subhint = 1302 OrElse subhint = 1303) Then
             Dim oldPort As GoPort = TryCast(oldVal, GoPort)
             Dim newPort As GoPort = TryCast(newVal, GoPort)
             ' Re-setting the same port is not a change and is ignored.
