@@ -167,7 +167,7 @@ Public Class PropaneFuelLineDiagramLink
 #Region "Event handling"
   Protected Overrides Sub OnObservedChanged(observed As GoObject, subhint As Integer, oldI As Integer, oldVal As Object, oldRect As System.Drawing.RectangleF, newI As Integer, newVal As Object, newRect As System.Drawing.RectangleF)
 
-    If observed Is Me AndAlso subhint = GoLink.ChangedFromPort OrElse subhint = GoLink.ChangedToPort Then
+    If observed Is Me AndAlso (subhint = GoLink.ChangedFromPort OrElse subhint = GoLink.ChangedToPort) Then
       Dim pOld As GoPort = TryCast(oldVal, GoPort)
       Dim pNew As GoPort = TryCast(newVal, GoPort)
       If Not pOld Is pNew Then
