@@ -261,7 +261,7 @@ Public Class DieselFuelLineDiagramLink : Inherits MDTGoLink
                                             newVal As Object,
                                             newRect As RectangleF)
 
-    If observed Is Me AndAlso subhint = 1302 OrElse subhint = 1303 Then
+    If observed Is Me AndAlso (subhint = 1302 OrElse subhint = 1303) Then
       Dim pOld As GoPort = TryCast(oldVal, GoPort)
       Dim pNew As GoPort = TryCast(newVal, GoPort)
       If pOld IsNot pNew Then
