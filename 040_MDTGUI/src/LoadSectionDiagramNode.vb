@@ -118,7 +118,7 @@ Public Class LoadSectionDiagramNode
         Dim toReturn As String = HTML.Bold(EachWordUpper(myLS.GetTypeAndIDString), inHtml)
         ' Voltage is shown only when the settings say powerflow will be computed.
         If Driver.INSTANCE.PRMSettings.WillComputePowerflow Then toReturn &= ":" & HTML.Tab(inHtml) & HTML.Bold("  Voltage: ", inHtml) & VoltageString(myLS.Voltage)
-        toReturn &= HTML.Newline(inHtml) & BuildHTMLLoadTooltipTable(myLS)
+        toReturn &= HTML.Newline(inHtml) & If(inHtml, BuildHTMLLoadTooltipTable(myLS), String.Empty)
         ' Loads that belong to a complex option name that option at the end of the tooltip.
         If cc IsNot Nothing Then toReturn &= HTML.Newline(inHtml) & "*Part of " & EachWordUpper(cc.GetTypeAndIDString)
         Return toReturn
