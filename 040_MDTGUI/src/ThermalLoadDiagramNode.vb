@@ -145,7 +145,7 @@ Public Class ThermalLoadDiagramNode
         Else
             Dim tlComplexOpt = Me.EntityComplexOption
             toRet = HTML.Bold(EachWordUpper(myThermLoad.GetTypeAndIDString), inHtml) + ":" + HTML.Newline(inHtml, 1)
-            toRet += BuildHTMLLoadTooltipTable(myThermLoad, False)
+            If inHtml Then toRet += BuildHTMLLoadTooltipTable(myThermLoad, False)
             If tlComplexOpt Is Nothing Then
                 Return toRet
             Else
