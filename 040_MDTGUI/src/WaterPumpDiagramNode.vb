@@ -123,7 +123,7 @@ Public Class WaterPumpDiagramNode
             baseResult &= "Flow is coming from " & Common.Entities.UtilFuncs.GetTypeAndIDString(sourceNode)
         End If
 
-        Return baseResult & HTML.Newline(inHtml) & UtilFuncs.BuildHTMLLoadTooltipTable(Me.myWP, True)
+        Return baseResult & HTML.Newline(inHtml) & If(inHtml, UtilFuncs.BuildHTMLLoadTooltipTable(Me.myWP, True), String.Empty)
 
     End Function
 
