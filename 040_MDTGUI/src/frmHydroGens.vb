@@ -479,9 +479,9 @@ Public Class frmHydroGens
 
         ' If there is no generator for this row, cancel the edit for specification and failure modes
         If gen Is Nothing Then
-            ' With no generator (the new-row line), only the specification and failure mode
-            ' editors are blocked; other columns may still be edited.
-            e.Cancel = (e.Col = specsColIndex OrElse e.Col = failureModesColIdx)
+            ' With no generator (the new-row line), the specification, baseline, failure mode and
+            ' fragility editors are blocked; other columns may still be edited.
+            e.Cancel = (e.Col = specsColIndex OrElse e.Col = baselineSpecColIndex OrElse e.Col = failureModesColIdx OrElse e.Col = fragColIdx)
             Return
         End If
 
