@@ -517,11 +517,10 @@ Public Class frmTransformers
         ' get the row clicked on - check if mouse over row
         Dim bdItem = gridTransformers.GetBoundRowItem(Of Transformer)(e.Row)
 
-        ' Without a bound item, editing is cancelled only for the specification and failure-mode
-        ' columns.
+        ' Without a bound item, editing is cancelled for the columns whose editors need one.
         If bdItem Is Nothing Then
             ' no
-            e.Cancel = (specCol = e.Col) OrElse (failCol = e.Col)
+            e.Cancel = (specCol = e.Col) OrElse (baseSpecCol = e.Col) OrElse (failCol = e.Col) OrElse (fragCol = e.Col)
         Else
             ' yes
 
