@@ -633,9 +633,9 @@ Public Class frmUPSs
         Dim fragInd As Integer = gridUPSs.Cols("FragCurves").Index
         Dim u As UninterruptiblePowerSupply = GetBoundRowItem(Of UninterruptiblePowerSupply)(gridUPSs, e.Row)
         If u Is Nothing Then
-            ' With no bound item, as on the new-row line, editing the specification and failure
-            ' mode columns is refused. Other columns may still begin an edit.
-            e.Cancel = e.Col = specsCol OrElse e.Col = fmCol
+            ' With no bound item, as on the new-row line, editing the specification, baseline,
+            ' failure mode and fragility columns is refused. Other columns may still begin an edit.
+            e.Cancel = e.Col = specsCol OrElse e.Col = baselineSpecCol OrElse e.Col = fmCol OrElse e.Col = fragInd
         Else
             ' Both specification columns share cddcSpecs, so the editor must be told which one is
             ' being edited before it drops down.
