@@ -659,10 +659,10 @@ Partial Public Class frmSwitches
 
         Dim sw As Switch = GetBoundRowItem(Of Switch)(Me.gridSwitches, e.Row)
 
-        ' The add-new row has no bound switch. Only the failure-mode column is blocked there; the
-        ' other columns stay editable.
+        ' The add-new row has no bound switch. The columns whose editors need one are blocked
+        ' there; the other columns stay editable.
         If sw Is Nothing Then
-            e.Cancel = (e.Col = colFails)
+            e.Cancel = (e.Col = colSpecs OrElse e.Col = colBaseSpecs OrElse e.Col = colFails OrElse e.Col = colFrags)
         ElseIf Not colSpecs = e.Col Then
             ' The specification editor is shared by two columns, so its target switch and baseline
             ' mode must be set before every edit. A stale SelectBaselineSpec would edit the wrong
