@@ -558,9 +558,9 @@ Partial Public Class frmWaterPipes
         Dim p As WaterPipe = gridPipes.GetBoundRowItem(Of WaterPipe)(e.Row)
 
         If p Is Nothing Then
-            ' With no pipe behind the row, editing is blocked for the spec, failure mode and both
-            ' node columns, since their dropdowns need a pipe to work on.
-            e.Cancel = e.Col = specCol OrElse e.Col = fmCol OrElse e.Col = firstNodeCol OrElse e.Col = secondNodeCol
+            ' With no pipe behind the row, editing is blocked for the spec, baseline, failure mode,
+            ' fragility and both node columns, since their dropdowns need a pipe to work on.
+            e.Cancel = e.Col = specCol OrElse e.Col = specBaseCol OrElse e.Col = fmCol OrElse e.Col = fcCol OrElse e.Col = firstNodeCol OrElse e.Col = secondNodeCol
         Else
             If specCol = e.Col Then
                 _specEditor.WaterPipe = p
