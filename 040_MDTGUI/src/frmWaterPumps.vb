@@ -779,9 +779,9 @@ Public Class frmWaterPumps
         'get the tools we need
         Dim wp As WaterPump = GetBoundRowItem(Of WaterPump)(gridPumps, e.Row)
         If wp Is Nothing Then
-            ' With no pump behind the row (the add-new row), editing the specification and failure
-            ' mode cells is cancelled.
-            e.Cancel = (e.Col = specCol OrElse e.Col = failCol)
+            ' With no pump behind the row (the add-new row), editing the specification, baseline,
+            ' failure mode and fragility cells is cancelled.
+            e.Cancel = (e.Col = specCol OrElse e.Col = baseSpecCol OrElse e.Col = failCol OrElse e.Col = fragCol)
             Exit Sub
         End If
 
