@@ -570,8 +570,8 @@ Public Class frmWaterTanks
         Dim wt = GetBoundRowItem(Of WaterStorageTank)(Me.gridTanks, e.Row)
         If wt Is Nothing Then
             ' A row with no bound tank, such as the new-row placeholder, cannot open the
-            ' specification or failure-mode editors.
-            e.Cancel = (e.Col = specCol OrElse e.Col = failModesCol)
+            ' specification, baseline, failure-mode or fragility editors.
+            e.Cancel = (e.Col = specCol OrElse e.Col = baseSpecCol OrElse e.Col = failModesCol OrElse e.Col = fragCurvesCol)
         Else
             ' Both specification columns share one editor. SelectBaselineSpec tells it which
             ' column is being edited, and must be set before the drop-down opens.
