@@ -448,8 +448,8 @@ Public Class frmWaterValves
         Dim v As WaterValve = gridValves.GetBoundRowItem(Of WaterValve)(e.Row)
 
         If v Is Nothing Then
-            ' If no valve, don't allow edit of spec or failure mode column.
-            e.Cancel = (e.Col = iSpecCol OrElse e.Col = iFMCol)
+            ' If no valve, don't allow edit of spec, baseline, failure mode or fragility column.
+            e.Cancel = (e.Col = iSpecCol OrElse e.Col = iBSCol OrElse e.Col = iFMCol OrElse e.Col = iFCCol)
         ElseIf iSpecCol = e.Col Then
             ' Both specification columns share one editor. SelectBaselineSpec switches it between
             ' editing the list and picking the baseline, and must be set before the drop-down
