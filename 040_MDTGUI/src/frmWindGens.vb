@@ -388,7 +388,7 @@ Public Class frmWindGens
         ' The new-row placeholder has no bound generator, so editing its specification and failure
         ' mode cells is refused.
         If gen Is Nothing Then
-            e.Cancel = e.Col = specCol OrElse e.Col = failCol
+            e.Cancel = e.Col = specCol OrElse e.Col = baseSpecCol OrElse e.Col = failCol OrElse e.Col = fragCurveCol
         Else
             ' Both specification columns share _specEditor. SelectBaselineSpec tells it which of
             ' the two to edit.
