@@ -608,6 +608,7 @@ Partial Public Class frmTransformerSpecs
         If frmGen.ShowDialog() = Windows.Forms.DialogResult.OK Then
             frmGen.SpecificationGenerator.Generate()
         End If
+        frmGen.Dispose()
     End Sub  'tsbGenerateSpecs_Click
 
     Private Sub me_Activated(sender As Object, e As EventArgs) Handles Me.Activated
