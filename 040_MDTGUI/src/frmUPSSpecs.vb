@@ -502,6 +502,7 @@ Partial Public Class frmUPSSpecs
             If .ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 .SpecificationGenerator.Generate()
             End If
+            .Dispose()
         End With
     End Sub
 
