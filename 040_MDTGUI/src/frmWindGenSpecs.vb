@@ -393,6 +393,7 @@ Public Class frmWindGenSpecs
         Dim genFrm = New frmGenerateSpecs(Of WindGeneratorSpecGenerator, ucGeneratorSpecGenerator)
         ' Specs are generated only when the dialog returns OK. Cancel changes nothing.
         If genFrm.ShowDialog = DialogResult.OK Then genFrm.SpecificationGenerator.Generate()
+        genFrm.Dispose()
     End Sub
 
     Private Sub me_Activated(sender As Object, e As EventArgs) _
