@@ -125,13 +125,12 @@ Public Class frmConstraints
     Public Overrides Function NavigateTo(ByVal pData As Object) As Boolean
 
         ' The base form gets the first chance; the editing control is tried only when the base
-        ' does not handle the data, and False is returned even then.
+        ' does not handle the data, and its result is returned.
         If MyBase.NavigateTo(pData) Then
             Return True
         End If
 
-        Me.ucEditMGCons.NavigateTo(pData)
-        Return False
+        Return Me.ucEditMGCons.NavigateTo(pData)
 
     End Function
 
