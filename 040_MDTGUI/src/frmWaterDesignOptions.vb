@@ -100,11 +100,10 @@ Public Class frmWaterDesignOptions
     Public Overrides Function NavigateTo(pData As Object) As Boolean
 
         ' The base form gets the first chance to navigate, and when it succeeds the editor control
-        ' is not asked. After the editor control has been asked, False is still returned.
+        ' is not asked. Otherwise the editor control's result is returned.
         If MyBase.NavigateTo(pData) Then Return True
 
-        ucEditDesOpts.NavigateTo(pData)
-        Return False
+        Return ucEditDesOpts.NavigateTo(pData)
     End Function
 
     Protected Overrides Sub OnLoad(e As EventArgs)
