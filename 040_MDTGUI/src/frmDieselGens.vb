@@ -235,7 +235,11 @@ Public Class frmDieselGens
 
     '   Grid events
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.DieselGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_DGEN_SRC, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.DieselGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(sender As Object, e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
