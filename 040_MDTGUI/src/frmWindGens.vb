@@ -210,7 +210,11 @@ Public Class frmWindGens
     End Sub
 
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.WindGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.WindGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(sender As Object, e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
