@@ -282,8 +282,12 @@ Public Class frmInverters
 #Region "Refresh"
 
     Private Sub RebindGeneratorGrid()
-        ' myBus must be set here. The empty list is passed as the fallback source.
-        RebindGrid(gridInverters, myBus.Inverters, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        ' With no bus the grid is bound to the empty list, which is also the fallback source.
+        If myBus Is Nothing Then
+            RebindGrid(gridInverters, EMPTY_INV_SRC, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        Else
+            RebindGrid(gridInverters, myBus.Inverters, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
 #End Region
