@@ -228,7 +228,11 @@ Public Class frmNatGasGens
 #End Region
 
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        End If
     End Sub
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) _
         Handles gridGens.BeforeDragRow
