@@ -307,7 +307,11 @@ Public Class frmSolarGens : Inherits MDTBusForm
     End Sub
 
     Private Sub RebindGeneratorGrid()
-        RebindGrid(gridGens, myBus.SolarGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            RebindGrid(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        Else
+            RebindGrid(gridGens, myBus.SolarGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(sender As Object, e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
