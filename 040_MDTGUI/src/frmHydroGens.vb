@@ -403,12 +403,11 @@ Public Class frmHydroGens
                 e.Handled = True
             End If
 
-            ' Handled is assigned again here. It ends True only when this call reports a change,
-            ' even if hydro resources were cleared above. The undo pack from the resource clearing
-            ' is passed along, so one undo covers both; it is Nothing when the resource column is
-            ' not selected.
+            ' Handled stays True when hydro resources were cleared above. The undo pack from the
+            ' resource clearing is passed along, so one undo covers both; it is Nothing when the
+            ' resource column is not selected.
             e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of HydroGeneratorSpec, HydroGenerator)(Me.gridGens, myBus.HydroGenerators, GetTypeName(Of HydroGenerator), _
-                myBus.GetTypeAndIDString, undo, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                myBus.GetTypeAndIDString, undo, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
         End If
     End Sub
 
