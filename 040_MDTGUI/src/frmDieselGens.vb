@@ -360,7 +360,7 @@ Public Class frmDieselGens
 
             ' tankClrPk is handed in so the tank clearing and the other cleared cells share
             ' one undo pack; it is Nothing when tanks were not selected.
-            e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of DieselGeneratorSpec, DieselGenerator)(gridGens, myBus.DieselGenerators, "Diesel Generator", myBus.GetTypeAndIDString, tankClrPk, "SpecificationsCol", "FailModes", "FragCurves") > 0
+            e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of DieselGeneratorSpec, DieselGenerator)(gridGens, myBus.DieselGenerators, "Diesel Generator", myBus.GetTypeAndIDString, tankClrPk, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
         End If
     End Sub
 
