@@ -541,9 +541,8 @@ Public Class frmUPSs
                     Next
                     e.Handled = True
                 End If
-                ' This result replaces any earlier value of e.Handled, so the key counts as
-                ' handled only when this call clears something.
-                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of UPSSpec, UninterruptiblePowerSupply)(gridUPSs, myBus.UninterruptiblePowerSupplies, "Uninterruptible Power Supply", myBus.GetTypeAndIDString(), pack, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                ' The key stays handled when the load section was cleared above.
+                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of UPSSpec, UninterruptiblePowerSupply)(gridUPSs, myBus.UninterruptiblePowerSupplies, "Uninterruptible Power Supply", myBus.GetTypeAndIDString(), pack, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
             End If
         End If
     End Sub
