@@ -543,6 +543,7 @@ Public Class frmWindResources
         ' Combo entries are separated by "|". Files with StringIDs A and B give "<None>|A|B|",
         ' trimmed to "<None>|A|B". With no files the list is just "<None>".
         Dim dataCombos As String = "<None>|"
+        _knownStoredProfiles.Clear()
 
         For Each f As String In dataFiles
             Dim data As New StoredTierLoadConfiguration(f)
