@@ -419,8 +419,8 @@ Imports System.Text.Json.Serialization
                 ' This is the fraction of outage occurrences that lost any load. For example, 3
                 ' load-loss records over 12 occurrences gives 0.25, shown as 25.00% by the "p"
                 ' format.
-                Dim probLostLoad As Double = CDbl(_totalLNS.Count) / occurrences
-                Dim probLostLoadAfterStartup As Double = CDbl(_postStartupLNS.Count) / occurrences
+                Dim probLostLoad As Double = If(occurrences = 0, 0, CDbl(_totalLNS.Count) / occurrences)
+                Dim probLostLoadAfterStartup As Double = If(occurrences = 0, 0, CDbl(_postStartupLNS.Count) / occurrences)
                 Dim totalLoadServed As Double = _totalLS.Sum
                 Dim totalLoadNotServed As Double = _totalLNS.Sum
                 Dim postStartupLoadServed As Double = _postStartupLS.Sum
