@@ -686,6 +686,7 @@ Imports System.Text.Json.Serialization
         Public Sub New(ByVal copy As UnreliableOperableStatistics)
             MyBase.New(copy)
             _opStats = New OperableStatistics(copy)
+            OperationalCost = copy.OperationalCost
 
         End Sub
 
