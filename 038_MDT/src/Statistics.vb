@@ -112,7 +112,10 @@ Imports System.Text.Json.Serialization
         End Function
 
         Protected Shared Function ExtractClassValue(Of T As Class, AlternateType As Class)(ByRef val As T, ByVal tag As String, ByVal alternateTag As String, ByVal info As SerializationInfo, ByVal Optional matchExact As Boolean = False) As AlternateType
-            ' The alternate tag is searched whenever this call returns no AlternateType value.
+            ' The alternate tag is searched only when tag holds neither a T nor an AlternateType value.
+            If (ExtractClassValue(Of T)(val, tag, info, matchExact)) Then
+                Return Nothing
+            End If
             Dim os As AlternateType = ExtractClassValue(Of T, AlternateType)(val, tag, info, matchExact)
             If (Not os Is Nothing) Then
                 Return os
