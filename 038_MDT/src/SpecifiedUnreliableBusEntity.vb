@@ -279,7 +279,7 @@ Partial Public MustInherit Class SpecifiedUnreliableBusEntity(Of SpecT As Specif
     End Sub
 
     Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
-        errLog = VerifyAllReferencesResolved(FirstCharUpper(Bus.GetTypeAndIDString()) + "/" + FirstCharUpper(Bus.GetTypeAndIDString()), errLog)
+        errLog = VerifyAllReferencesResolved(If(Bus Is Nothing, FirstCharUpper(myMicrogrid.GetTypeAndIDString()), FirstCharUpper(Bus.GetTypeAndIDString()) + "/" + FirstCharUpper(Bus.GetTypeAndIDString())), errLog)
         Return errLog
     End Function
 
