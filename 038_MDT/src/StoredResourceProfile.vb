@@ -180,7 +180,7 @@ Public Class StoredResourceProfile : Inherits SiteEntity
         'Read in the data
         Dim workspaceNode As ArchiveNodeImpl = in_archive.FirstNodeOfType(GetType(StoredResourceProfile), False)
         If workspaceNode Is Nothing Then Throw New Exception("No stored resource data node found in " & FilePath)
-        Return LoadResourceData(workspaceNode)
+        Return LoadResourceData(workspaceNode, errLog)
     End Function
 
     ''' <summary>
