@@ -361,13 +361,13 @@ Imports Common.Util.UtilFuncs
                         PropertyEntry.POWER_STYLE)
       pe.AddSubProperty("Max", .Max, "Power Load",
                         "The maximum power load at any point for this pump.",
-                        PropertyEntry.LENGTH_STYLE)
+                        PropertyEntry.POWER_STYLE)
       pe.AddSubProperty("Mean", .Mean, "Power Load",
                         "The average power load for this pump.",
-                        PropertyEntry.LENGTH_STYLE)
+                        PropertyEntry.POWER_STYLE)
       pe.AddSubProperty("Weighted Mean", .WeightedMean, "Power Load",
                         "The time averaged power load for this pump.",
-                        PropertyEntry.TIME_WGHTED_LENTH_STYLE)
+                        PropertyEntry.POWER_STYLE)
     End With
   End Sub
 
