@@ -237,4 +237,27 @@ Public Class MdtModelTests
         cfg.ApplyTimeProperties(ls)
         Assert.Equal(730, cfg.TimeSteps)
     End Sub
+
+    ' A PandaPower network whose bus rows carry the index values 1 and 11 (rows removed before it was saved):
+    ' its line joins the buses that its from_bus and to_bus name.
+    <Fact>
+    Public Sub PandaPowerLineJoinsTheBusesItsIndexValuesName()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim table = Function(cols As String, idx As String, rows As String) _
+            "{""_object"":" & Text.Json.JsonSerializer.Serialize($"{{""columns"":[{cols}],""index"":[{idx}],""data"":[{rows}]}}") & "}"
+        Dim none = table("", "", "")
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllText(file, "{""_object"":{""bus"":" & table("""name"",""vn_kv""", "1,11", "[""B1"",0.4],[""B11"",0.4]") &
+            ",""line"":" & table("""name"",""from_bus"",""to_bus"",""length_km""", "0", "[""L1"",11,1,1.0]") &
+            ",""load"":" & none & ",""trafo"":" & none & ",""switch"":" & none & ",""gen"":" & none & "}}")
+        Try
+            Call New PandaPowerImporter().Import(file)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Dim ln = Driver.INSTANCE.Site.Microgrids.Single().Lines.Single()
+        Assert.Equal("B11", DirectCast(ln.FirstNode, Bus).StringID)
+        Assert.Equal("B1", DirectCast(ln.SecondNode, Bus).StringID)
+    End Sub
 End Class
