@@ -43,4 +43,12 @@ Public Class MdtSpecAndDropTests
         Assert.True(pack.Undo())
         Assert.Equal(before, spec.Impedance)
     End Sub
+
+    ' A generated specification is named from the cost generated for it, as its name pattern's <Cost> asks.
+    <Fact> Public Sub GeneratedSpecIsNamedFromItsGeneratedCost()
+        SpecDbServer.InitializeModelDB()
+        Dim id = Guid.NewGuid().ToString("N")
+        Call New PropaneTankSpecGenerator() With {.NamePattern = "Tank <Cost> " & id, .LowCapacity = 100, .HighCapacity = 100, .BaseCost = 7, .CostMultiplier = 2}.Generate()
+        Assert.Contains(Driver.INSTANCE.PropaneTankSpecifications, Function(s) s.StringID = "Tank 207 " & id)
+    End Sub
 End Class
