@@ -260,4 +260,16 @@ Public Class MdtModelTests
         Assert.Equal("B11", DirectCast(ln.FirstNode, Bus).StringID)
         Assert.Equal("B1", DirectCast(ln.SecondNode, Bus).StringID)
     End Sub
+
+    ' A generator made for the microgrid, with no bus yet: its references verify and it saves (an empty bus id).
+    <Fact>
+    Public Sub GeneratorWithoutABusVerifiesAndSaves()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim dg As New DieselGenerator(New Microgrid(d.Site, "MG1"))
+        dg.VerifyAllReferencesResolved(Nothing)
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(DieselGenerator), dg.GUID.ToString())
+        dg.Serialize(GetType(DieselGenerator), node, New Version(1, 0))
+    End Sub
 End Class
