@@ -272,4 +272,19 @@ Public Class MdtModelTests
         Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(DieselGenerator), dg.GUID.ToString())
         dg.Serialize(GetType(DieselGenerator), node, New Version(1, 0))
     End Sub
+
+    ' Fixed times: mode A fails at 10 and takes 1 to repair, B would fail only at 1000. One breakdown gives
+    ' MTBF 10 and MTTR 1; with modes that are never repaired the run ends at the first breakdown.
+    <Fact>
+    Public Sub ReliabilityIsAveragedOverTheBreakdownsSimulated()
+        Dim a As New FailureMode("A") With {.MTBF = New Common.Distributions.Fixed(10.0), .MTTR = New Common.Distributions.Fixed(1.0)}
+        Dim b As New FailureMode("B") With {.MTBF = New Common.Distributions.Fixed(1000.0), .MTTR = New Common.Distributions.Fixed(1.0)}
+        Dim est = MDT.UtilFuncs.EstimateReliability({a, b}, 1)
+        Assert.Equal(10.0, est.First, 6)
+        Assert.Equal(1.0, est.Second, 6)
+        a.MTTR = Nothing : b.MTTR = Nothing
+        est = MDT.UtilFuncs.EstimateReliability({a, b})
+        Assert.Equal(10.0, est.First, 6)
+        Assert.Equal(Double.PositiveInfinity, est.Second)
+    End Sub
 End Class
