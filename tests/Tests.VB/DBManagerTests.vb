@@ -24,6 +24,18 @@ Public Class DBManagerTests
                 Using cmd As New SqlClient.SqlCommand(IO.File.ReadAllText(IO.Path.Combine(root, "039_MDTDBManager/try/prev-1.0.740.sql")), conn)
                     cmd.ExecuteNonQuery()
                 End Using
+                ' A natural gas generator whose 25% and 50% fuel use differ: its zero-load value is extrapolated.
+                Using cmd As New SqlClient.SqlCommand("INSERT INTO NaturalGasGeneratorSpecs (Id, GUID, StringID, Capacity, StartupTime, StartProbabilities, StartFailMTTRDistStr, Cost, " &
+                                                      "Eff25, Eff50, Eff75, Eff100, FUse25, FUse50, FUse75, FUse100, Volume) VALUES (@id, @guid, @name, @one, @zero, @prob, @mttr, @zero, " &
+                                                      "@zero, @zero, @zero, @zero, @f25, @f50, @f75, @one, @zero)", conn)
+                    For Each p In {New SqlClient.SqlParameter("@id", 1), New SqlClient.SqlParameter("@guid", Guid.NewGuid()), New SqlClient.SqlParameter("@name", "NG 1"),
+                                   New SqlClient.SqlParameter("@one", 1.0), New SqlClient.SqlParameter("@zero", 0.0), New SqlClient.SqlParameter("@prob", "1.0"),
+                                   New SqlClient.SqlParameter("@mttr", "2;E[0.25;0]"), New SqlClient.SqlParameter("@f25", 0.4), New SqlClient.SqlParameter("@f50", 0.55),
+                                   New SqlClient.SqlParameter("@f75", 0.7)}
+                        cmd.Parameters.Add(p)
+                    Next
+                    cmd.ExecuteNonQuery()
+                End Using
             End Using
             SqlClient.SqlConnection.ClearAllPools()
             Using frm As New frmChoosePrevDB()
@@ -58,6 +70,11 @@ Public Class DBManagerTests
                         ' old efficiency copied and extrapolated; idle fuel use set to 22.5% of FUse100 0.3 x Capacity 100
                         Assert.Equal(0.85, CDbl(rd(0)), 5) : Assert.Equal(0.85, CDbl(rd(1)), 5) : Assert.Equal(6.75, CDbl(rd(2)), 5)
                     End Using
+                End Using
+                ' The line through 0.4 at 25% and 0.55 at 50% meets zero load at 0.25, within the kept idle range.
+                Using cmd As New SqlClient.SqlCommand("SELECT FUse0 FROM NaturalGasGeneratorSpecs WHERE Id = @id", conn)
+                    cmd.Parameters.AddWithValue("@id", 1)
+                    Assert.Equal(0.25, CDbl(cmd.ExecuteScalar()), 5)
                 End Using
             End Using
         Finally
