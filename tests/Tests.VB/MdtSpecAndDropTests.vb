@@ -51,4 +51,16 @@ Public Class MdtSpecAndDropTests
         Call New PropaneTankSpecGenerator() With {.NamePattern = "Tank <Cost> " & id, .LowCapacity = 100, .HighCapacity = 100, .BaseCost = 7, .CostMultiplier = 2}.Generate()
         Assert.Contains(Driver.INSTANCE.PropaneTankSpecifications, Function(s) s.StringID = "Tank 207 " & id)
     End Sub
+
+    ' A UPS or inverter copy-dropped onto a transformer that reaches no bus is refused, as the replacement needs one.
+    <Fact> Public Sub ReplaceDropOntoATransformerWithNoBusIsRefused()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim tr As New Transformer(mg, "T1") : mg.Transformers.Add(tr)
+        Dim node As New TransformerDiagramNode(tr, New MDTGoView())
+        Dim copy As New DragEventArgs(New DataObject(), 4, 0, 0, DragDropEffects.Copy Or DragDropEffects.Link, DragDropEffects.Copy)
+        Assert.True(node.IsDropEffectAllowed(New UPSDropRep("UPS"), copy).Second.HasErrors)
+        Assert.True(node.IsDropEffectAllowed(New InverterDropRep("Inverter"), copy).Second.HasErrors)
+    End Sub
 End Class
