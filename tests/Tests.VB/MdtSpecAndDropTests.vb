@@ -35,6 +35,24 @@ Public Class MdtSpecAndDropTests
         Assert.Equal(0.0, mg.FixedWeight)
     End Sub
 
+    ' The new-row line of a bus's generator grid has no generator: its baseline spec cell opens no editor, which still
+    ' holds the generator edited before.
+    <Fact> Public Sub GeneratorGridNewRowOpensNoBaselineSpecEditor()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
+        bus.DieselGenerators.Add(New DieselGenerator(bus, "DG1"))
+        Using frm As New frmDieselGens(bus)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(T.M(frm, "gridGens"), C1.Win.C1FlexGrid.C1FlexGrid), col = grid.Cols("BaselineSpecCol").Index
+            T.Handle(frm, "gridGens_BeforeEdit", grid, New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Fixed, col))
+            Dim e As New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Count - 1, col)
+            T.Handle(frm, "gridGens_BeforeEdit", grid, e)
+            Assert.True(e.Cancel)
+        End Using
+    End Sub
+
     ' A transformer specification's impedance is changed and undone, as its spec form does.
     <Fact> Public Sub TransformerSpecImpedanceChangesAndUndoes()
         Dim spec As New TransformerSpec("T1"), before = spec.Impedance, pack As New Common.Undoing.UndoPack("impedance")
