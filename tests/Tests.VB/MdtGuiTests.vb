@@ -207,6 +207,29 @@ Public Class MdtGuiTests
         End Sub)
     End Sub
 
+    ' The bus picker of a design option lists that option's busses only, and keeps its header row when none is left.
+    <Fact> Public Sub BusPickerListsTheIncludedOptionOnly()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim a As New MicrogridDesignOption(mg, "A"), b As New MicrogridDesignOption(mg, "B")
+        mg.DesignOptions.Add(a) : mg.DesignOptions.Add(b)
+        Dim busA As New Bus(mg, "BusA"), busB As New Bus(mg, "BusB")
+        a.BusOptions.Add(New BusDesignOption(busA)) : b.BusOptions.Add(New BusDesignOption(busB))
+        Using frm As New frmSelectBus(mg)
+            frm.IncludedDesignOptions = New Global.Common.Databinding.UIDHashSet(Of MicrogridDesignOption)(1) From {a}
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(frm, "gridBusses"), C1FlexGrid)
+            Assert.Equal(grid.Rows.Fixed + 1, grid.Rows.Count)
+            Assert.Same(busA, grid(grid.Rows.Fixed, "Bus"))
+            frm.TabooBusses = New Global.Common.Databinding.UIDHashSet(Of Bus)(1) From {busA}
+            Assert.Equal(grid.Rows.Fixed, grid.Rows.Count)
+            Assert.True(grid.Rows.Fixed > 0)
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact> Public Sub TitleNamesTheOpenChildOnce()
         SpecDbServer.InitializeModelDB()
         OnMainWindow(Sub(main)
