@@ -230,6 +230,16 @@ Public Class MdtGuiTests
         End Using
     End Sub
 
+    ' The sizing market form built with only the capability opens on its market.
+    <Fact> Public Sub MarketFormOpensOnTheCapabilitysMarket()
+        SpecDbServer.InitializeModelDB()
+        Using frm As New frmMarket(Driver.INSTANCE.MicrogridSizingCapability)
+            frm.Show() : Application.DoEvents()
+            Assert.Same(Driver.INSTANCE.MicrogridSizingCapability.Market, DirectCast(M(frm, "UcMarket1"), ucMarket).Market)
+            frm.Close()
+        End Using
+    End Sub
+
     <Fact> Public Sub TitleNamesTheOpenChildOnce()
         SpecDbServer.InitializeModelDB()
         OnMainWindow(Sub(main)
