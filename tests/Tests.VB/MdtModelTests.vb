@@ -194,6 +194,17 @@ Public Class MdtModelTests
         Assert.Contains("Total DBT Time", rpt)
     End Sub
 
+    ' A thermal load's service report for a site with no DBT occurrence shows no load loss, not zero over zero.
+    <Fact>
+    Public Sub ThermalLoadReportOfASiteWithNoDBTShowsNoLoss()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        Dim rpt = New ThermalLoadStatistics().LoadedReport(sr, False)
+        Assert.Contains((0.0).ToString("p") & " of DBT Occurrences Suffered Some Load Loss", rpt)
+    End Sub
+
     ' A voltage report given a site, as the diagram's voltage tooltip asks for it, counts the site's DBTs
     ' in its header.
     <Fact>
