@@ -196,8 +196,8 @@ Public Class WaterTankStatistics
         ' MinMaxWMean instances.
         MyBase.New(CType(copy, UnreliableOperableStatistics))
         'Overloaded stuff
-        _demand = New MinMaxWMean(copy._demand)
-        _level = New MinMaxWMean(copy._level)
+        If copy._demand IsNot Nothing Then _demand = New MinMaxWMean(copy._demand)
+        If copy._level IsNot Nothing Then _level = New MinMaxWMean(copy._level)
     End Sub
 
     'Source constructor
