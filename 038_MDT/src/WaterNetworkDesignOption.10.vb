@@ -495,7 +495,7 @@ Partial Public Class WaterNetworkDesignOption
     Public Sub ClearStoreSpecificationCaches()
         UtilFuncs.ClearStoreSpecificationCaches( _
             [myPipes], _
-            myPipes, _
+            [myPumps], _
             [myValves], _
             [myTanks])
     End Sub
