@@ -210,11 +210,11 @@ Partial Public Class WaterNetworkDesignOption
     End Sub
 
     Private Sub myTanks_AddedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of WaterStorageTank)) Handles myTanks.AddedItem
-        AddHandler args.Item.ChangingStringID, AddressOf valve_ChangingStringID
+        AddHandler args.Item.ChangingStringID, AddressOf tank_ChangingStringID
     End Sub
 
     Private Sub myTanks_RemovedItem(ByVal sender As Object, ByVal args As ModifiedListEventArgs(Of WaterStorageTank)) Handles myTanks.RemovedItem
-        RemoveHandler args.Item.ChangingStringID, AddressOf valve_ChangingStringID
+        RemoveHandler args.Item.ChangingStringID, AddressOf tank_ChangingStringID
     End Sub
 #End Region ' Storage Tanks
 
