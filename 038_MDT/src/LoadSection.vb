@@ -531,7 +531,7 @@ Public Class LoadSection
   Public ReadOnly Property MinNonZeroTierPriority As Integer Implements ILoadContainer.MinNonZeroTierPriority
     Get
       If myLoadConfigs.Count = 0 Then Return 0
-      Return Common.Numeric.MathExt.Min(myLoadConfigs, LTP_COMP_FUNC).LoadTier.Priority
+      Return myLoadConfigs.Select(Function(c) c.LoadTier.Priority).Where(Function(p) p <> 0).DefaultIfEmpty(0).Min()
     End Get
   End Property
 
