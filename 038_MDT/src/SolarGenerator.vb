@@ -310,6 +310,7 @@ Public Class SolarGenerator
   Public Overrides Function GetChosenSpecification(fromSR As SiteRealization) As SolarGeneratorSpec
     ' This returns Nothing when fromSR is Nothing or it holds no realization for this bus's
     ' microgrid.
+    If myBus Is Nothing Then Return Nothing
     Dim br = fromSR?(myBus.Microgrid)?.BusRealization(myBus)
 
     Return br?.SolarGeneratorSpecification(Me)
