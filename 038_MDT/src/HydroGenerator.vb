@@ -105,6 +105,7 @@ Public Class HydroGenerator
     Public Overrides Function GetChosenSpecification(ByVal fromSR As SiteRealization) As HydroGeneratorSpec
         ' Returns Nothing when no realization is given or our microgrid or bus was not realized in
         ' it.
+        If myBus Is Nothing Then Return Nothing
         Dim from As BusRealization = fromSR?(myBus.Microgrid)?.BusRealization(myBus)
         Return from?.HydroGeneratorSpecification(Me)
     End Function
