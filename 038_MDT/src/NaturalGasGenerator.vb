@@ -76,6 +76,7 @@ Public Class NaturalGasGenerator
     Public Overrides Overloads Function GetChosenSpecification(ByVal fromSR As SiteRealization) As NaturalGasGeneratorSpec
         ' Returns Nothing when there is no site realization or no realization for this bus's
         ' microgrid or bus.
+        If myBus Is Nothing Then Return Nothing
         Return fromSR?(myBus.Microgrid)?.BusRealization(myBus)?.NaturalGasGeneratorSpecification(Me)
     End Function
 
