@@ -248,6 +248,7 @@ Public Class PropaneGenerator
 
         ' Returns Nothing when fromSR is Nothing, or when the site realization has no entry for
         ' this bus's microgrid.
+        If myBus Is Nothing Then Return Nothing
         Dim br = fromSR?(myBus.Microgrid)?.BusRealization(myBus)
         Return br?.PropaneGeneratorSpecification(Me)
 
