@@ -298,4 +298,19 @@ Public Class MdtModelTests
         Assert.Equal(10.0, est.First, 6)
         Assert.Equal(Double.PositiveInfinity, est.Second)
     End Sub
+
+    ' A pipe whose own name starts with its default name keeps it when an end junction is renamed.
+    <Fact>
+    Public Sub PipeKeepsItsOwnNameWhenAJunctionIsRenamed()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim j1 As New WaterJunction(wn, "J1") : wn.Junctions.Add(j1)
+        Dim j2 As New WaterJunction(wn, "J2") : wn.Junctions.Add(j2)
+        Dim p As New WaterPipe(wn, "P1") : wn.Pipes.Add(p) : p.FirstNode = j1 : p.SecondNode = j2
+        p.StringID = "Pipe ""J1"" to ""J2"" main"
+        j1.StringID = "J3"
+        Assert.Equal("Pipe ""J1"" to ""J2"" main", p.StringID)
+    End Sub
 End Class
