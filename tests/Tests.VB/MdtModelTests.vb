@@ -313,4 +313,17 @@ Public Class MdtModelTests
         j1.StringID = "J3"
         Assert.Equal("Pipe ""J1"" to ""J2"" main", p.StringID)
     End Sub
+
+    ' A tank of a water design option can be renamed.
+    <Fact>
+    Public Sub TankOfAWaterDesignOptionCanBeRenamed()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim wdo As New WaterNetworkDesignOption(wn, "DO1") : wn.DesignOptions.Add(wdo)
+        Dim t As New WaterStorageTank(wn, "T1") : wdo.Tanks.Add(t)
+        t.StringID = "T2"
+        Assert.Equal("T2", t.StringID)
+    End Sub
 End Class
