@@ -326,4 +326,17 @@ Public Class MdtModelTests
         t.StringID = "T2"
         Assert.Equal("T2", t.StringID)
     End Sub
+
+    ' The tank report given a site, as the tank indicator asks for it, names the site's DBT count once.
+    <Fact>
+    Public Sub TankReportWithASiteCountsItsDBTsOnce()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        Dim ts As New WaterTankStatistics()
+        ts.SetDemandStatistics(1, 1, 1, 1, 1, 1, 1)
+        ts.SetLevelStatistics(1, 1, 1, 1, 1, 1, 1)
+        Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ts.TankReport(sr, Nothing, True), "DBT Occurrence").Count)
+    End Sub
 End Class
