@@ -112,7 +112,10 @@ Imports System.Text.Json.Serialization
         End Function
 
         Protected Shared Function ExtractClassValue(Of T As Class, AlternateType As Class)(ByRef val As T, ByVal tag As String, ByVal alternateTag As String, ByVal info As SerializationInfo, ByVal Optional matchExact As Boolean = False) As AlternateType
-            ' The alternate tag is searched whenever this call returns no AlternateType value.
+            ' The alternate tag is searched only when tag holds neither a T nor an AlternateType value.
+            If (ExtractClassValue(Of T)(val, tag, info, matchExact)) Then
+                Return Nothing
+            End If
             Dim os As AlternateType = ExtractClassValue(Of T, AlternateType)(val, tag, info, matchExact)
             If (Not os Is Nothing) Then
                 Return os
@@ -419,8 +422,8 @@ Imports System.Text.Json.Serialization
                 ' This is the fraction of outage occurrences that lost any load. For example, 3
                 ' load-loss records over 12 occurrences gives 0.25, shown as 25.00% by the "p"
                 ' format.
-                Dim probLostLoad As Double = CDbl(_totalLNS.Count) / occurrences
-                Dim probLostLoadAfterStartup As Double = CDbl(_postStartupLNS.Count) / occurrences
+                Dim probLostLoad As Double = If(occurrences = 0, 0, CDbl(_totalLNS.Count) / occurrences)
+                Dim probLostLoadAfterStartup As Double = If(occurrences = 0, 0, CDbl(_postStartupLNS.Count) / occurrences)
                 Dim totalLoadServed As Double = _totalLS.Sum
                 Dim totalLoadNotServed As Double = _totalLNS.Sum
                 Dim postStartupLoadServed As Double = _postStartupLS.Sum
@@ -686,6 +689,7 @@ Imports System.Text.Json.Serialization
         Public Sub New(ByVal copy As UnreliableOperableStatistics)
             MyBase.New(copy)
             _opStats = New OperableStatistics(copy)
+            OperationalCost = copy.OperationalCost
 
         End Sub
 

@@ -240,8 +240,9 @@ Public Class WindGenerator
   End Property
 
   Public Overrides Function GetChosenSpecification(fromSR As SiteRealization) As WindGeneratorSpec
-    ' Returns Nothing when fromSR or any step of the lookup is missing. myBus is dereferenced
-    ' without a check.
+    ' Returns Nothing when fromSR or any step of the lookup is missing. A generator with no bus
+    ' has no chosen specification here.
+    If myBus Is Nothing Then Return Nothing
     Return fromSR?(myBus.Microgrid)?.BusRealization(myBus)?.WindGeneratorSpecification(Me)
   End Function
 
@@ -361,7 +362,7 @@ Public Class WindGenerator
   Public Overrides Function VerifyAllReferencesResolved(Optional errLog As Log = Nothing) As Log
     errLog = MyBase.VerifyAllReferencesResolved(errLog)
     If _resDat Is Nothing Then Return errLog
-    If _resDat.WindResourceID <> Guid.Empty Then LOGENTMGR.AddEntryIf(Of String)(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(myBus.GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.WindResourceID.ToString())
+    If _resDat.WindResourceID <> Guid.Empty Then LOGENTMGR.AddEntryIf(Of String)(ERRS.UNRESOLVED_RESOURCE, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(If(myBus Is Nothing, String.Empty, myBus.GetTypeAndIDString())), FirstCharUpper(myMicrogrid.GetTypeAndIDString()), _resDat.WindResourceID.ToString())
     Return errLog
   End Function
 

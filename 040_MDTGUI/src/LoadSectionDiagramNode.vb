@@ -118,7 +118,7 @@ Public Class LoadSectionDiagramNode
         Dim toReturn As String = HTML.Bold(EachWordUpper(myLS.GetTypeAndIDString), inHtml)
         ' Voltage is shown only when the settings say powerflow will be computed.
         If Driver.INSTANCE.PRMSettings.WillComputePowerflow Then toReturn &= ":" & HTML.Tab(inHtml) & HTML.Bold("  Voltage: ", inHtml) & VoltageString(myLS.Voltage)
-        toReturn &= HTML.Newline(inHtml) & BuildHTMLLoadTooltipTable(myLS)
+        toReturn &= HTML.Newline(inHtml) & If(inHtml, BuildHTMLLoadTooltipTable(myLS), String.Empty)
         ' Loads that belong to a complex option name that option at the end of the tooltip.
         If cc IsNot Nothing Then toReturn &= HTML.Newline(inHtml) & "*Part of " & EachWordUpper(cc.GetTypeAndIDString)
         Return toReturn
@@ -356,9 +356,13 @@ Public Class LoadSectionDiagramNode
                         ' that load.
                         If asset IsNot myBus Then
                             Dim pathsToA = MDT.UtilFuncs.FindAllPaths(asset, allPaths)
+                            Dim isShared As Boolean = False
                             For Each pathToA In pathsToA
                                 If pathsToBus.Contains(pathToA) Then Continue For ' Will delete this one when we get to the link
+                                isShared = True
+                                Exit For
                             Next
+                            If isShared Then Continue For
                             ' Assets that have no object on the diagram are skipped. The rest are
                             ' deleted through their node or link so that each uses its own delete
                             ' logic.

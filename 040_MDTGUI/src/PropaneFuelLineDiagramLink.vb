@@ -63,7 +63,7 @@ Public Class PropaneFuelLineDiagramLink
       Dim genNode As PropaneGeneratorDiagramNode = TryCast(FromNode, PropaneGeneratorDiagramNode)
       If genNode Is Nothing Then genNode = TryCast(ToNode, PropaneGeneratorDiagramNode)
       If genNode IsNot Nothing Then
-        genNode.PropaneGenerator.Tanks.Remove(tankNode.PropaneTank)
+        genNode.PropaneGenerator.Tanks.Remove(tankNode.PropaneTank, undos)
       End If
     End If
   End Sub
@@ -167,12 +167,12 @@ Public Class PropaneFuelLineDiagramLink
 #Region "Event handling"
   Protected Overrides Sub OnObservedChanged(observed As GoObject, subhint As Integer, oldI As Integer, oldVal As Object, oldRect As System.Drawing.RectangleF, newI As Integer, newVal As Object, newRect As System.Drawing.RectangleF)
 
-    If observed Is Me AndAlso subhint = GoLink.ChangedFromPort OrElse subhint = GoLink.ChangedToPort Then
+    If observed Is Me AndAlso (subhint = GoLink.ChangedFromPort OrElse subhint = GoLink.ChangedToPort) Then
       Dim pOld As GoPort = TryCast(oldVal, GoPort)
       Dim pNew As GoPort = TryCast(newVal, GoPort)
       If Not pOld Is pNew Then
-        Dim remNode As MDTGoNode = TryCast(pOld.Node, MDTGoNode)
-        Dim detNode As MDTGoNode = TryCast(pNew.Node, MDTGoNode)
+        Dim remNode As MDTGoNode = TryCast(pOld?.Node, MDTGoNode)
+        Dim detNode As MDTGoNode = TryCast(pNew?.Node, MDTGoNode)
         ' A Nothing node on the new port means the end was dragged off a node. The _rli check
         ' keeps a second detach from restarting an open relink.
         If detNode Is Nothing AndAlso _rli Is Nothing Then
@@ -211,6 +211,8 @@ Public Class PropaneFuelLineDiagramLink
 
             ShutDownRelinkingOperation()
 
+          Else
+            ShutDownRelinkingOperation()
           End If
         End If
       End If

@@ -235,7 +235,11 @@ Public Class frmDieselGens
 
     '   Grid events
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.DieselGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_DGEN_SRC, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.DieselGenerators, EMPTY_DGEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(sender As Object, e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
@@ -356,7 +360,7 @@ Public Class frmDieselGens
 
             ' tankClrPk is handed in so the tank clearing and the other cleared cells share
             ' one undo pack; it is Nothing when tanks were not selected.
-            e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of DieselGeneratorSpec, DieselGenerator)(gridGens, myBus.DieselGenerators, "Diesel Generator", myBus.GetTypeAndIDString, tankClrPk, "SpecificationsCol", "FailModes", "FragCurves") > 0
+            e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of DieselGeneratorSpec, DieselGenerator)(gridGens, myBus.DieselGenerators, "Diesel Generator", myBus.GetTypeAndIDString, tankClrPk, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
         End If
     End Sub
 
@@ -429,9 +433,10 @@ Public Class frmDieselGens
         ' generator before it opens.
         Dim gen As DieselGenerator = GetBoundRowItem(Of DieselGenerator)(gridGens, e.Row)
         If gen Is Nothing Then
-            ' With no bound generator, as on the new-row line, the specification, failure mode
-            ' and tank editors are blocked because they need a generator to edit.
-            e.Cancel = e.Col = specCol OrElse e.Col = failCol OrElse e.Col = tankCol
+            ' With no bound generator, as on the new-row line, the specification, baseline
+            ' specification, failure mode, tank and fragility editors are blocked because they
+            ' need a generator to edit.
+            e.Cancel = e.Col = specCol OrElse e.Col = bspcol OrElse e.Col = failCol OrElse e.Col = tankCol OrElse e.Col = fcCol
         ElseIf specCol = e.Col Then
             ' One spec editor serves both spec columns; SelectBaselineSpec switches it between
             ' the option list and the baseline choice.

@@ -269,7 +269,11 @@ Public Class frmHydroGens
     End Sub
 
     Private Sub RebindGeneratorGrid()
-        FlexGrid.RebindGrid(Me.gridGens, myBus.HydroGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            FlexGrid.RebindGrid(Me.gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        Else
+            FlexGrid.RebindGrid(Me.gridGens, myBus.HydroGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As Global.C1.Win.C1FlexGrid.DragRowColEventArgs) Handles gridGens.BeforeDragRow
@@ -399,12 +403,11 @@ Public Class frmHydroGens
                 e.Handled = True
             End If
 
-            ' Handled is assigned again here. It ends True only when this call reports a change,
-            ' even if hydro resources were cleared above. The undo pack from the resource clearing
-            ' is passed along, so one undo covers both; it is Nothing when the resource column is
-            ' not selected.
+            ' Handled stays True when hydro resources were cleared above. The undo pack from the
+            ' resource clearing is passed along, so one undo covers both; it is Nothing when the
+            ' resource column is not selected.
             e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of HydroGeneratorSpec, HydroGenerator)(Me.gridGens, myBus.HydroGenerators, GetTypeName(Of HydroGenerator), _
-                myBus.GetTypeAndIDString, undo, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                myBus.GetTypeAndIDString, undo, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
         End If
     End Sub
 
@@ -475,9 +478,9 @@ Public Class frmHydroGens
 
         ' If there is no generator for this row, cancel the edit for specification and failure modes
         If gen Is Nothing Then
-            ' With no generator (the new-row line), only the specification and failure mode
-            ' editors are blocked; other columns may still be edited.
-            e.Cancel = (e.Col = specsColIndex OrElse e.Col = failureModesColIdx)
+            ' With no generator (the new-row line), the specification, baseline, failure mode and
+            ' fragility editors are blocked; other columns may still be edited.
+            e.Cancel = (e.Col = specsColIndex OrElse e.Col = baselineSpecColIndex OrElse e.Col = failureModesColIdx OrElse e.Col = fragColIdx)
             Return
         End If
 

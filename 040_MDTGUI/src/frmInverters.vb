@@ -282,8 +282,12 @@ Public Class frmInverters
 #Region "Refresh"
 
     Private Sub RebindGeneratorGrid()
-        ' myBus must be set here. The empty list is passed as the fallback source.
-        RebindGrid(gridInverters, myBus.Inverters, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        ' With no bus the grid is bound to the empty list, which is also the fallback source.
+        If myBus Is Nothing Then
+            RebindGrid(gridInverters, EMPTY_INV_SRC, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        Else
+            RebindGrid(gridInverters, myBus.Inverters, EMPTY_INV_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
 #End Region
@@ -480,11 +484,11 @@ Public Class frmInverters
         'Get the inverter.
         Dim i = GetBoundRowItem(Of Inverter)(gridInverters, e.Row)
 
-        'Cancel the edit of the specification or failure mode cell if an inverter is not present.
+        'Cancel the edit of any dropdown cell if an inverter is not present.
         If i Is Nothing Then
-            ' With no bound inverter, such as on the new-row line, only the specification and
-            ' failure-mode cells are blocked. Those dropdown editors have no inverter to work on.
-            e.Cancel = (e.Col = specCol) OrElse (e.Col = fModesCol)
+            ' With no bound inverter, such as on the new-row line, every dropdown cell is
+            ' blocked. Those dropdown editors have no inverter to work on.
+            e.Cancel = (e.Col = specCol) OrElse (e.Col = fModesCol) OrElse (e.Col = baseSpecCol) OrElse (e.Col = fragCol)
             Exit Sub
         End If
 

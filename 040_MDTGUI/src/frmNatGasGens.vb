@@ -228,7 +228,11 @@ Public Class frmNatGasGens
 #End Region
 
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(Of NaturalGasGenerator)(gridGens, myBus.NaturalGasGenerators, EMPTY_GEN_SRC, Sub(s As ISortable(Of NaturalGasGenerator), evt As EventArgs) list_SortApplied(s, evt))
+        End If
     End Sub
     Private Sub gridGens_BeforeDragRow(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.DragRowColEventArgs) _
         Handles gridGens.BeforeDragRow
@@ -391,10 +395,10 @@ Public Class frmNatGasGens
         Dim src As NaturalGasGenerator = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of NaturalGasGenerator)(gridGens, e.Row)
 
 
-        ' The new-row placeholder has no bound generator. Editing its specification and failure
-        ' mode cells is refused.
+        ' The new-row placeholder has no bound generator. Editing its specification, baseline
+        ' specification, failure mode and fragility cells is refused.
         If item Is Nothing Then
-            e.Cancel = (e.Col = specCol OrElse e.Col = fmCol)
+            e.Cancel = (e.Col = specCol OrElse e.Col = fmCol OrElse e.Col = baseSpecCol OrElse e.Col = fragCol)
         ElseIf specCol = e.Col Then
             ' Both specification columns use the same _specEditor. SelectBaselineSpec must be set
             ' on every edit, or it keeps the mode of the last column edited.
@@ -417,7 +421,7 @@ Public Class frmNatGasGens
         ' before the current load is selected.
         Me._thermalLoadSelector.Microgrid = Me.myMicrogrid
         Me._thermalLoadSelector.GrabFocus()
-        Me._thermalLoadSelector.SelectedThermalLoad = gen.ThermalLoad
+        If gen IsNot Nothing Then Me._thermalLoadSelector.SelectedThermalLoad = gen.ThermalLoad
     End Sub
     Private Sub cddcFragCurves_DropDownOpened(sender As Object, e As EventArgs) Handles cddcFragCurves.DropDownOpened
         Me._fcEditor.GrabFocus()

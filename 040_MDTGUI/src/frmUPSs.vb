@@ -541,9 +541,8 @@ Public Class frmUPSs
                     Next
                     e.Handled = True
                 End If
-                ' This result replaces any earlier value of e.Handled, so the key counts as
-                ' handled only when this call clears something.
-                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of UPSSpec, UninterruptiblePowerSupply)(gridUPSs, myBus.UninterruptiblePowerSupplies, "Uninterruptible Power Supply", myBus.GetTypeAndIDString(), pack, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                ' The key stays handled when the load section was cleared above.
+                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of UPSSpec, UninterruptiblePowerSupply)(gridUPSs, myBus.UninterruptiblePowerSupplies, "Uninterruptible Power Supply", myBus.GetTypeAndIDString(), pack, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
             End If
         End If
     End Sub
@@ -633,9 +632,9 @@ Public Class frmUPSs
         Dim fragInd As Integer = gridUPSs.Cols("FragCurves").Index
         Dim u As UninterruptiblePowerSupply = GetBoundRowItem(Of UninterruptiblePowerSupply)(gridUPSs, e.Row)
         If u Is Nothing Then
-            ' With no bound item, as on the new-row line, editing the specification and failure
-            ' mode columns is refused. Other columns may still begin an edit.
-            e.Cancel = e.Col = specsCol OrElse e.Col = fmCol
+            ' With no bound item, as on the new-row line, editing the specification, baseline,
+            ' failure mode and fragility columns is refused. Other columns may still begin an edit.
+            e.Cancel = e.Col = specsCol OrElse e.Col = baselineSpecCol OrElse e.Col = fmCol OrElse e.Col = fragInd
         Else
             ' Both specification columns share cddcSpecs, so the editor must be told which one is
             ' being edited before it drops down.

@@ -210,7 +210,11 @@ Public Class frmWindGens
     End Sub
 
     Private Sub RebindGeneratorGrid()
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.WindGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        If myBus Is Nothing Then
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, EMPTY_GEN_SRC, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        Else
+            C1Common.FlexGrid.UtilFuncs.RebindGrid(gridGens, myBus.WindGenerators, EMPTY_GEN_SRC, AddressOf list_SortApplied)
+        End If
     End Sub
 
     Private Sub gridGens_BeforeDragRow(sender As Object, e As DragRowColEventArgs) Handles gridGens.BeforeDragRow
@@ -388,7 +392,7 @@ Public Class frmWindGens
         ' The new-row placeholder has no bound generator, so editing its specification and failure
         ' mode cells is refused.
         If gen Is Nothing Then
-            e.Cancel = e.Col = specCol OrElse e.Col = failCol
+            e.Cancel = e.Col = specCol OrElse e.Col = baseSpecCol OrElse e.Col = failCol OrElse e.Col = fragCurveCol
         Else
             ' Both specification columns share _specEditor. SelectBaselineSpec tells it which of
             ' the two to edit.

@@ -194,6 +194,17 @@ Public Class MdtModelTests
         Assert.Contains("Total DBT Time", rpt)
     End Sub
 
+    ' A thermal load's service report for a site with no DBT occurrence shows no load loss, not zero over zero.
+    <Fact>
+    Public Sub ThermalLoadReportOfASiteWithNoDBTShowsNoLoss()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        Dim rpt = New ThermalLoadStatistics().LoadedReport(sr, False)
+        Assert.Contains((0.0).ToString("p") & " of DBT Occurrences Suffered Some Load Loss", rpt)
+    End Sub
+
     ' A voltage report given a site, as the diagram's voltage tooltip asks for it, counts the site's DBTs
     ' in its header.
     <Fact>
@@ -236,5 +247,96 @@ Public Class MdtModelTests
         Dim cfg = DataGeneratorConfig.GetDefaultBuildLoadConfiguration()
         cfg.ApplyTimeProperties(ls)
         Assert.Equal(730, cfg.TimeSteps)
+    End Sub
+
+    ' A PandaPower network whose bus rows carry the index values 1 and 11 (rows removed before it was saved):
+    ' its line joins the buses that its from_bus and to_bus name.
+    <Fact>
+    Public Sub PandaPowerLineJoinsTheBusesItsIndexValuesName()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim table = Function(cols As String, idx As String, rows As String) _
+            "{""_object"":" & Text.Json.JsonSerializer.Serialize($"{{""columns"":[{cols}],""index"":[{idx}],""data"":[{rows}]}}") & "}"
+        Dim none = table("", "", "")
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllText(file, "{""_object"":{""bus"":" & table("""name"",""vn_kv""", "1,11", "[""B1"",0.4],[""B11"",0.4]") &
+            ",""line"":" & table("""name"",""from_bus"",""to_bus"",""length_km""", "0", "[""L1"",11,1,1.0]") &
+            ",""load"":" & none & ",""trafo"":" & none & ",""switch"":" & none & ",""gen"":" & none & "}}")
+        Try
+            Call New PandaPowerImporter().Import(file)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Dim ln = Driver.INSTANCE.Site.Microgrids.Single().Lines.Single()
+        Assert.Equal("B11", DirectCast(ln.FirstNode, Bus).StringID)
+        Assert.Equal("B1", DirectCast(ln.SecondNode, Bus).StringID)
+    End Sub
+
+    ' A generator made for the microgrid, with no bus yet: its references verify and it saves (an empty bus id).
+    <Fact>
+    Public Sub GeneratorWithoutABusVerifiesAndSaves()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim dg As New DieselGenerator(New Microgrid(d.Site, "MG1"))
+        dg.VerifyAllReferencesResolved(Nothing)
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(DieselGenerator), dg.GUID.ToString())
+        dg.Serialize(GetType(DieselGenerator), node, New Version(1, 0))
+    End Sub
+
+    ' Fixed times: mode A fails at 10 and takes 1 to repair, B would fail only at 1000. One breakdown gives
+    ' MTBF 10 and MTTR 1; with modes that are never repaired the run ends at the first breakdown.
+    <Fact>
+    Public Sub ReliabilityIsAveragedOverTheBreakdownsSimulated()
+        Dim a As New FailureMode("A") With {.MTBF = New Common.Distributions.Fixed(10.0), .MTTR = New Common.Distributions.Fixed(1.0)}
+        Dim b As New FailureMode("B") With {.MTBF = New Common.Distributions.Fixed(1000.0), .MTTR = New Common.Distributions.Fixed(1.0)}
+        Dim est = MDT.UtilFuncs.EstimateReliability({a, b}, 1)
+        Assert.Equal(10.0, est.First, 6)
+        Assert.Equal(1.0, est.Second, 6)
+        a.MTTR = Nothing : b.MTTR = Nothing
+        est = MDT.UtilFuncs.EstimateReliability({a, b})
+        Assert.Equal(10.0, est.First, 6)
+        Assert.Equal(Double.PositiveInfinity, est.Second)
+    End Sub
+
+    ' A pipe whose own name starts with its default name keeps it when an end junction is renamed.
+    <Fact>
+    Public Sub PipeKeepsItsOwnNameWhenAJunctionIsRenamed()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim j1 As New WaterJunction(wn, "J1") : wn.Junctions.Add(j1)
+        Dim j2 As New WaterJunction(wn, "J2") : wn.Junctions.Add(j2)
+        Dim p As New WaterPipe(wn, "P1") : wn.Pipes.Add(p) : p.FirstNode = j1 : p.SecondNode = j2
+        p.StringID = "Pipe ""J1"" to ""J2"" main"
+        j1.StringID = "J3"
+        Assert.Equal("Pipe ""J1"" to ""J2"" main", p.StringID)
+    End Sub
+
+    ' A tank of a water design option can be renamed.
+    <Fact>
+    Public Sub TankOfAWaterDesignOptionCanBeRenamed()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim wdo As New WaterNetworkDesignOption(wn, "DO1") : wn.DesignOptions.Add(wdo)
+        Dim t As New WaterStorageTank(wn, "T1") : wdo.Tanks.Add(t)
+        t.StringID = "T2"
+        Assert.Equal("T2", t.StringID)
+    End Sub
+
+    ' The tank report given a site, as the tank indicator asks for it, names the site's DBT count once.
+    <Fact>
+    Public Sub TankReportWithASiteCountsItsDBTsOnce()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim sr As New SiteRealization(d.Site) With {.PowerUtilityStatistics = New PowerUtilityStatistics()}
+        Dim ts As New WaterTankStatistics()
+        ts.SetDemandStatistics(1, 1, 1, 1, 1, 1, 1)
+        ts.SetLevelStatistics(1, 1, 1, 1, 1, 1, 1)
+        Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ts.TankReport(sr, Nothing, True), "DBT Occurrence").Count)
     End Sub
 End Class

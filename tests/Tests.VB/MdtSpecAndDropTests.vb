@@ -35,6 +35,24 @@ Public Class MdtSpecAndDropTests
         Assert.Equal(0.0, mg.FixedWeight)
     End Sub
 
+    ' The new-row line of a bus's generator grid has no generator: its baseline spec cell opens no editor, which still
+    ' holds the generator edited before.
+    <Fact> Public Sub GeneratorGridNewRowOpensNoBaselineSpecEditor()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
+        bus.DieselGenerators.Add(New DieselGenerator(bus, "DG1"))
+        Using frm As New frmDieselGens(bus)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(T.M(frm, "gridGens"), C1.Win.C1FlexGrid.C1FlexGrid), col = grid.Cols("BaselineSpecCol").Index
+            T.Handle(frm, "gridGens_BeforeEdit", grid, New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Fixed, col))
+            Dim e As New C1.Win.C1FlexGrid.RowColEventArgs(grid.Rows.Count - 1, col)
+            T.Handle(frm, "gridGens_BeforeEdit", grid, e)
+            Assert.True(e.Cancel)
+        End Using
+    End Sub
+
     ' A transformer specification's impedance is changed and undone, as its spec form does.
     <Fact> Public Sub TransformerSpecImpedanceChangesAndUndoes()
         Dim spec As New TransformerSpec("T1"), before = spec.Impedance, pack As New Common.Undoing.UndoPack("impedance")
@@ -42,5 +60,25 @@ Public Class MdtSpecAndDropTests
         Assert.Equal(New Numerics.Complex(0.01, 0.05), spec.Impedance)
         Assert.True(pack.Undo())
         Assert.Equal(before, spec.Impedance)
+    End Sub
+
+    ' A generated specification is named from the cost generated for it, as its name pattern's <Cost> asks.
+    <Fact> Public Sub GeneratedSpecIsNamedFromItsGeneratedCost()
+        SpecDbServer.InitializeModelDB()
+        Dim id = Guid.NewGuid().ToString("N")
+        Call New PropaneTankSpecGenerator() With {.NamePattern = "Tank <Cost> " & id, .LowCapacity = 100, .HighCapacity = 100, .BaseCost = 7, .CostMultiplier = 2}.Generate()
+        Assert.Contains(Driver.INSTANCE.PropaneTankSpecifications, Function(s) s.StringID = "Tank 207 " & id)
+    End Sub
+
+    ' A UPS or inverter copy-dropped onto a transformer that reaches no bus is refused, as the replacement needs one.
+    <Fact> Public Sub ReplaceDropOntoATransformerWithNoBusIsRefused()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim tr As New Transformer(mg, "T1") : mg.Transformers.Add(tr)
+        Dim node As New TransformerDiagramNode(tr, New MDTGoView())
+        Dim copy As New DragEventArgs(New DataObject(), 4, 0, 0, DragDropEffects.Copy Or DragDropEffects.Link, DragDropEffects.Copy)
+        Assert.True(node.IsDropEffectAllowed(New UPSDropRep("UPS"), copy).Second.HasErrors)
+        Assert.True(node.IsDropEffectAllowed(New InverterDropRep("Inverter"), copy).Second.HasErrors)
     End Sub
 End Class
