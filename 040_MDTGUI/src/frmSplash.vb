@@ -53,12 +53,15 @@ Public Class frmSplash
             With e.Graphics
                 .FillRectangle(br, e.Bounds)
                 ' Text tabs draw their Tag, not their Text, so each needs a non-null Tag.
-                .DrawString(tp.Tag.ToString(),
-                            tp.Font,
-                            New SolidBrush(tp.ForeColor),
-                            e.Bounds,
-                            fm)
+                Using textBrush As New SolidBrush(tp.ForeColor)
+                    .DrawString(tp.Tag.ToString(),
+                                tp.Font,
+                                textBrush,
+                                e.Bounds,
+                                fm)
+                End Using
             End With
+            fm.Dispose()
         Else
             With e.Graphics
                 .FillRectangle(Brushes.White, e.Bounds)
