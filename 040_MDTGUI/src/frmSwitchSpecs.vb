@@ -413,6 +413,8 @@ Partial Public Class frmSwitchSpecs
         ' Failure modes are copied separately, and only when the selection's column range c1..c2
         ' (inclusive) covers FailModes. For example, columns 3..7 with FailModes at 5 are copied.
         If cr.c1 <= failCol AndAlso cr.c2 >= failCol Then CopyFailureModesDown(switchSpecs, li, True, pack)
+
+        UndoStack.Push(pack)
     End Sub
 
     ''' <summary> Checks if entries within the selected cells can be copied down without data loss and no row deletion occurring. </summary>
