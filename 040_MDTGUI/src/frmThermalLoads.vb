@@ -382,6 +382,11 @@ Public Class frmThermalLoads
     End Function
 
     Private Sub RebindLoadGrid()
+        If myMicrogrid Is Nothing Then
+            RebindGrid(gridThermLoads, EMPTY_LOAD_SRC, EMPTY_LOAD_SRC,
+                       AddressOf list_SortApplied)
+            Return
+        End If
         RebindGrid(gridThermLoads, myMicrogrid.ThermalLoads, EMPTY_LOAD_SRC,
                    AddressOf list_SortApplied)
     End Sub
