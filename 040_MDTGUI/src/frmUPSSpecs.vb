@@ -463,6 +463,7 @@ Partial Public Class frmUPSSpecs
         Dim copyPack As UndoPack = New UndoPack("Copy all selected items from " & curSpec.GetTypeAndIDString() & " down to all UPS specifications below.", ICompoundUndoable.BehaviorType.Sequential)
 
         ' go through each copy down option and handle them
+        DoCopyDown(iMaxC, deci, Function(item) item.MaxChargeRate, Sub(spec, val) spec.MaxChargeRate(copyPack) = val)
         DoCopyDown(iMaxD, deci, Function(item) item.MaxDischargeRate, Sub(spec, val) spec.MaxDischargeRate(copyPack) = val)
         DoCopyDown(iCap, deci, Function(item) item.EnergyCapacity, Sub(spec, val) spec.EnergyCapacity(copyPack) = val)
 
