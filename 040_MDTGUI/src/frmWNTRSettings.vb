@@ -403,7 +403,9 @@ Public Class frmWNTRSettings
         If P IsNot Nothing Then
             Dim S As Splitter = TryCast(P.Tag, Splitter)
             panRules.Controls.Remove(P)
+            P.Dispose()
             If S IsNot Nothing Then panRules.Controls.Remove(S)
+            S?.Dispose()
         End If
 
         Me(False, True, True, True) = True
