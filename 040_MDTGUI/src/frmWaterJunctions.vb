@@ -389,9 +389,9 @@ Public Class frmWaterJunctions
 
         If (wj IsNot Nothing) Then
             If (e.Col = gridJunctions.Cols("StringID").Index) Then
-                wj.StringID = e.Value.ToString()
+                wj.StringID = Convert.ToString(e.Value)
             ElseIf (e.Col = gridJunctions.Cols("Notes").Index) Then
-                wj.Notes = e.Value.ToString()
+                wj.Notes = Convert.ToString(e.Value)
             End If
         End If
     End Sub
@@ -698,6 +698,8 @@ Public Class frmWaterJunctions
                        smi, _
                        Function(spec As WaterJunction) spec.Notes, _
                        Sub(spec As WaterJunction, val As String) spec.Notes(upd) = val)
+
+            UndoStack.Push(upd)
         End If
     End Sub
 
