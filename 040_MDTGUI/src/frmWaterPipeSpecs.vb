@@ -472,6 +472,8 @@ Partial Public Class frmWaterPipeSpecs
 
         End If
 
+        UndoStack.Push(up)
+
     End Sub
 
     Private Sub cmsSpecs_Opening(sender As Object, e As CancelEventArgs) Handles cmsSpecs.Opening
