@@ -667,6 +667,7 @@ Public Class frmWaterReservoirs : Inherits MDTWaterNetForm
         UtilFuncs.DoCopyDown(wr, myWaterNet.Reservoirs, selCells, notesCol, wrIndex,
                                 Function(spec As WaterReservoir) spec.Notes,
                                 Sub(spec, val) spec.Notes(nSelUp) = val)
+        UndoStack.Push(nSelUp)
 
     End Sub 'cmsItemCopyDown_Click
 
