@@ -184,14 +184,14 @@ Partial Public Class frmWaterTankSpecs
     ' The Shape column shows each enum value's Name display value.
     gridSpecs.Cols("Shape").DataMap = C1Common.FlexGrid.UtilFuncs.GetEnumDataMap(Of WaterStorageTankSpec.Shapes)("Name")
 
-    ManageShapeColumns()
-
     ' Based on Normal but carrying the curve drop-down editor. Non-cylindrical rows open the
     ' curve editor from their VolVsLevCol cell.
     _enabledVLStyle = gridSpecs.Styles.Add("EnabledVLV", gridSpecs.Styles.Normal)
     With _enabledVLStyle
       .Editor = cddcVolvsLev
     End With
+
+    ManageShapeColumns()
 
     gridSpecs.Cols("UnitSystem").DataMap = WaterNetwork.UnitSystemDataMap
 
