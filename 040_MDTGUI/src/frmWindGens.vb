@@ -314,16 +314,16 @@ Public Class frmWindGens
                     Else
                         ut = New UndoPack(If(selGens.Count > 1, "Clear multiple properties from multiple wind generators.", String.Empty))
                     End If
-                    For Each g In selGens : g.WindResource = Nothing : Next
+                    For Each g In selGens : g.WindResource(ut) = Nothing : Next
                     e.Handled = True
                 End If
 
                 ' Clears the specification, failure mode and fragility curve cells in the
                 ' selection. OrElse keeps the key handled when a wind resource was already
                 ' cleared.
-                e.Handled = e.Handled OrElse OnDeleteFromSpecifiedUnreliableGrid(Of WindGeneratorSpec, WindGenerator)(
+                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of WindGeneratorSpec, WindGenerator)(
                         gridGens, myBus.WindGenerators, "Wind Generator", myBus.GetTypeAndIDString(),
-                        ut, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                        ut, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
             End If
         End If
     End Sub
