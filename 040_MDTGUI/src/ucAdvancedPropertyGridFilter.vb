@@ -77,7 +77,7 @@ Public Class ucAdvancedPropertyGridFilter
             ' Also drops the separator after the entry, so "A;B" minus "A" gives "B". The last
             ' entry has no separator after it, so "A;B" minus "B" gives "A;". InsertFilterTxt
             ' accepts a trailing ";" without adding another.
-            If idx + removeLen < filterTxt.Length - 1 AndAlso CStr(filterTxt.Chars(idx + removeLen)) = ";" Then
+            If idx + removeLen < filterTxt.Length AndAlso CStr(filterTxt.Chars(idx + removeLen)) = ";" Then
                 removeLen += 1
             End If
             Me.Filter = filterTxt.Remove(idx, removeLen)
