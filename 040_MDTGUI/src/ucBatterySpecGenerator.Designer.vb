@@ -3,6 +3,7 @@ Partial Class ucBatterySpecGenerator
     Inherits ucSpecGenerator
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso Me.components IsNot Nothing Then Me.components.Dispose()
         MyBase.Dispose(disposing)
         Me.myBatSpecGen = Nothing
     End Sub
