@@ -76,6 +76,9 @@ Partial Public Class ucCapacitatedImpedingSpecGenerator
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
         MyBase.Dispose(disposing)
         myImpSpecGen = Nothing
     End Sub
