@@ -9,6 +9,9 @@ Partial Class ucCapacitatedSpecGenerator
     ''' don't have hanging bindings to disposed objects).</summary>
     ''' <param name="disposing">A <see cref="Boolean"/> value that is passed on to base class handler.</param>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
         MyBase.Dispose(disposing)
         myCapSpecGen = Nothing
     End Sub
