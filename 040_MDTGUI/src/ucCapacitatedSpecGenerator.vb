@@ -17,6 +17,11 @@ Public Class ucCapacitatedSpecGenerator
     ''' </summary>
     Protected WithEvents myCapSpecGen As CapacitatedSpecGenerator
 
+    ''' <summary>Original label texts holding the {0} placeholder for the capacity units.</summary>
+    Private myMinCapFormat As String
+    Private myMaxCapFormat As String
+    Private myCapIncFormat As String
+
 #End Region
 
 #Region "Public interface"
@@ -70,8 +75,7 @@ Public Class ucCapacitatedSpecGenerator
             AddHandler txtMaxCap.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
             AddHandler txtCapInc.Validated, AddressOf Common.GUI.Util.UtilFuncs.boundTextBox_Validated_Revert
 
-            ' Fills the base label's {0} placeholder with "Capacity"; like the unit labels, it can
-            ' only be filled once.
+            ' Fills the base label's {0} placeholder with "Capacity"; it can only be filled once.
             labMultInst.Text = String.Format(labMultInst.Text, "Capacity")
             SetCapacityUnits()
         End If
@@ -118,12 +122,15 @@ Public Class ucCapacitatedSpecGenerator
         If myCapSpecGen Is Nothing Then Return
         ' Set the units on the appropriate field labels
         Dim units As String = myCapSpecGen.CapacityUnits
-        ' String.Format fills the {0} placeholder, so only the first call with a generator changes
-        ' the labels. For example, "Min Capacity ({0})" with "kW" becomes "Min Capacity (kW)", and
-        ' later calls with other units leave it unchanged.
-        labMinCap.Text = String.Format(labMinCap.Text, units)
-        labMaxCap.Text = String.Format(labMaxCap.Text, units)
-        labCapInc.Text = String.Format(labCapInc.Text, units)
+        ' String.Format fills the {0} placeholder of the original label texts, which are kept so
+        ' every call with a generator changes the labels. For example, "Min Capacity ({0})" with
+        ' "kW" becomes "Min Capacity (kW)", and later calls with other units show those units.
+        If myMinCapFormat Is Nothing Then myMinCapFormat = labMinCap.Text
+        If myMaxCapFormat Is Nothing Then myMaxCapFormat = labMaxCap.Text
+        If myCapIncFormat Is Nothing Then myCapIncFormat = labCapInc.Text
+        labMinCap.Text = String.Format(myMinCapFormat, units)
+        labMaxCap.Text = String.Format(myMaxCapFormat, units)
+        labCapInc.Text = String.Format(myCapIncFormat, units)
     End Sub
 
 #End Region
