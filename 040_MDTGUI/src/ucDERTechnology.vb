@@ -126,11 +126,11 @@ Public Class ucDERTechnology : Inherits MDTUserControl
 
 #Region "Work with myDER"
     ''' <summary>
-    ''' The selector form is not in the components container, so it must be closed here; clearing
+    ''' The selector form is not in the components container, so it must be disposed here; clearing
     ''' myDER detaches its WithEvents handlers.
     ''' </summary>
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        _fuelTypeSelector.Close()
+        _fuelTypeSelector.Dispose()
         myDER = Nothing
     End Sub
 
