@@ -10,6 +10,9 @@ Partial Class ucDefineWNTRControlRule
                 _notesBinder.Close()
             End If
         End If
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
     End Sub
 
     'Required by the Windows Form Designer
