@@ -633,6 +633,7 @@ Public Class ucDefineWNTRControlRule
     Private Sub myRule_MovedCondition(sender As WaterRule, args As Common.Databinding.MovedListItemWithUndoEventArgs(Of WaterCondition)) Handles myRule.MovedCondition
         ' A move can change which condition is first, so every row's operator style is reassigned.
         SetAllOperatorDataMaps()
+        UndoStack.Push(args.UndoPack)
     End Sub
 
     Private Sub myRule_AddedCondition(sender As WaterRule, args As ModifiedListWithUndoEventArgs(Of WaterCondition)) Handles myRule.AddedCondition
