@@ -79,7 +79,7 @@ Public Class ucDependencies : Inherits MDTUserControl
             gridNecDeps.AllowDelete = Not value
         End Set
         Get
-            Return gridNecDeps.AllowEditing
+            Return Not gridNecDeps.AllowEditing
         End Get
     End Property
 
