@@ -184,7 +184,11 @@ Partial Public Class ucDesignOptionSelectorControl
     ''' </summary>
     Private Sub ucDesignOptionSelectorControl_Disposed(sender As Object, e As EventArgs) Handles MyBase.Disposed
 
+        RemoveHandler Application.Idle, AddressOf application_Idle
+
         ' release the DO
+        gbMain.DesignOption = Nothing
+        btnChooseColor.DesignOption = Nothing
         myDO = Nothing
 
     End Sub
@@ -304,8 +308,9 @@ Partial Public Class ucDesignOptionSelectorControl
                 fillRect.Height += 2
                 fillRect.Location = New Point(fillRect.X, fillRect.Y - 2)
 
-                Dim myBrush As New LinearGradientBrush(fillRect, Me.Color, Me.BackColor, 0)
-                e.Graphics.FillRectangle(myBrush, fillRect)
+                Using myBrush As New LinearGradientBrush(fillRect, Me.Color, Me.BackColor, 0)
+                    e.Graphics.FillRectangle(myBrush, fillRect)
+                End Using
             End If
         End Sub
 
@@ -357,8 +362,9 @@ Partial Public Class ucDesignOptionSelectorControl
                 Dim fillRect As Rectangle = ClientRectangle
                 fillRect.Inflate(-3, -3)
 
-                Dim myBrush As New LinearGradientBrush(fillRect, Me.Color, Me.BackColor, 0)
-                e.Graphics.FillRectangle(myBrush, fillRect)
+                Using myBrush As New LinearGradientBrush(fillRect, Me.Color, Me.BackColor, 0)
+                    e.Graphics.FillRectangle(myBrush, fillRect)
+                End Using
             End If
         End Sub
 
