@@ -2,6 +2,7 @@ Imports MDT.GUI.ucDesignOptionSelectorControl
 Imports Common.Util
 Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
+Imports System.Linq
 Imports Common.Events
 Imports Common.Collections
 Imports Common.Entities.Entity
@@ -32,8 +33,9 @@ Partial Public Class ucDesignOptionSelectorPanel
 			rect.Location = New Point(rect.X, rect.Y - 2)
 			' An angle of 0 runs the gradient left to right, from the option's highlight colour
 			' into the box background.
-			Dim lgBrush As New LinearGradientBrush(rect, Me.HighlightColor, Me.BackColor, 0.0F)
-			e.Graphics.FillRectangle(lgBrush, rect)
+			Using lgBrush As New LinearGradientBrush(rect, Me.HighlightColor, Me.BackColor, 0.0F)
+				e.Graphics.FillRectangle(lgBrush, rect)
+			End Using
 		End Sub
 
 		Public Sub New(ByVal innerBGColor As Color)
@@ -60,6 +62,7 @@ Partial Public Class ucDesignOptionSelectorPanel
 	''' </summary>
 	Public Property NeedsNewControls As IComplexOption = Nothing
 	Private _allowSelection As Boolean = True
+	Private _optionMenu As ContextMenuStrip = Nothing
 
 #End Region
 
@@ -136,6 +139,7 @@ Partial Public Class ucDesignOptionSelectorPanel
 			' This is a reference comparison. Assigning the same microgrid again does not rebuild
 			' the controls.
 			If Not (value Is myMicrogrid) Then
+				Me.RemoveAllDesignOptionHandlers()
 				myMicrogrid = value
 				Me.AddAllMGDesignOptionHandlers()
 				Me.Reload()
@@ -144,7 +148,11 @@ Partial Public Class ucDesignOptionSelectorPanel
 	End Property
 	Public Sub Reload()
 		Me.RemoveAllControlHandlers()
+		Dim oldCtrls As ucDesignOptionSelectorControl() = Me.Controls.OfType(Of ucDesignOptionSelectorControl)().ToArray()
 		Me.Controls.Clear()
+		For Each oldCtrl As ucDesignOptionSelectorControl In oldCtrls
+			oldCtrl.Dispose()
+		Next oldCtrl
 		' Controls.Clear also removed the designer-created select-all box.
 		Me.Controls.Add(Me.ckbHighlightOpts) 'need to manually add this back
 		If Me.myMicrogrid Is Nothing = False Then
@@ -251,6 +259,7 @@ Partial Public Class ucDesignOptionSelectorPanel
 	End Sub
 
 	Private Sub myMicrogrid_AddedDesignOption(ByVal sender As Microgrid, ByVal args As Common.Events.ModifiedListWithUndoEventArgs(Of MicrogridDesignOption)) Handles myMicrogrid.AddedDesignOption
+		If Me.NeedsNewControls Is Nothing = False Then Me.OnOptionAdded(Me.NeedsNewControls)
 		Me.NeedsNewControls = args.Item
 	End Sub
 
@@ -279,6 +288,7 @@ Partial Public Class ucDesignOptionSelectorPanel
 		If cont Is Nothing = False Then
 			Me.RemoveControlHandlers(cont)
 			Me.Controls.Remove(cont)
+			cont.Dispose()
 			Me.RemoveDesignOptionHandlers(args.Item)
 		End If
 	End Sub
@@ -364,6 +374,7 @@ Partial Public Class ucDesignOptionSelectorPanel
 	Private Sub AddAllMGDesignOptionHandlers()
 		If Me.myMicrogrid Is Nothing Then Exit Sub
 		Dim sMGDOs As ISortable(Of MicrogridDesignOption) = TryCast(Me.myMicrogrid.DesignOptions, ISortable(Of MicrogridDesignOption))
+		If sMGDOs Is Nothing = False Then RemoveHandler sMGDOs.SortApplied, AddressOf MGDesignOptions_SortApplied
 		If sMGDOs Is Nothing = False Then AddHandler sMGDOs.SortApplied, AddressOf MGDesignOptions_SortApplied
 		For Each mdo As MicrogridDesignOption In Me.myMicrogrid.DesignOptions
 			Me.AddMGDesignOptionHandlers(mdo)
@@ -395,7 +406,9 @@ Partial Public Class ucDesignOptionSelectorPanel
 		If e.Button = MouseButtons.Right Then
 			' A fresh menu is built on each right-click. The item's Tag carries the clicked option
 			' to PerformParameterStudy.
+			If Me._optionMenu Is Nothing = False Then Me._optionMenu.Dispose()
 			Dim cms As New ContextMenuStrip
+			Me._optionMenu = cms
 			Dim mi As ToolStripMenuItem = New ToolStripMenuItem("Perform Parameter Study", Nothing,
 																	Sub(s As Object, evt As EventArgs)
 																		Me.PerformParameterStudy(s, evt)
@@ -475,6 +488,8 @@ Partial Public Class ucDesignOptionSelectorPanel
 		' tooltip.
 		Me.myMicrogrid = Nothing
 		Me.toolTip = Nothing
+		If Me._optionMenu Is Nothing = False Then Me._optionMenu.Dispose()
+		Me._optionMenu = Nothing
 	End Sub
 
 	Private Sub ckbHighlightOpts_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ckbHighlightOpts.CheckedChanged
