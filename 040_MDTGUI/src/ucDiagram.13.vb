@@ -271,6 +271,10 @@ Partial Public Class ucDiagram
                     End If
                 Catch ex As Exception
                     MsgBox("There was an error saving the diagram as " & MakeAorAnPhrase(fileType, False) & " file. " & Environment.NewLine & Environment.NewLine & "Details:" & Environment.NewLine & ex.Message, MsgBoxStyle.Exclamation, "MDT - Saving Diagram")
+                Finally
+                    If img IsNot Nothing Then
+                        img.Dispose()
+                    End If
                 End Try
             End If
         End Using
