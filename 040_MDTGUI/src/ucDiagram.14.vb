@@ -221,7 +221,7 @@ Partial Public Class ucDiagram
                 (e.KeyCode = Keys.Add OrElse e.KeyCode = Keys.Oemplus) Then
             ScaleUp()
 
-        ElseIf e.Control AndAlso Not e.Shift AndAlso Not e.Alt AndAlso e.KeyCode = Keys.U Then
+        ElseIf e.Control AndAlso Not e.Shift AndAlso Not e.Alt AndAlso e.KeyCode = Keys.U AndAlso Not IsResultsDiagram Then
             myMicrogrid.SimplifyNetwork()
 
         ElseIf e.Control AndAlso e.Shift AndAlso Not e.Alt AndAlso
@@ -264,7 +264,7 @@ Partial Public Class ucDiagram
     ''' </summary>
     Private Sub WriteAllLoadsToCSV()
         ' Begin File Output...
-        Dim writer As New StreamWriter("C:/temp/all_loads.csv")
+        Using writer As New StreamWriter("C:/temp/all_loads.csv")
         writer.Write(",")
         For Each mgOfSite As Microgrid In mySite.Microgrids
             For Each bus In mgOfSite.Busses
@@ -294,6 +294,7 @@ Partial Public Class ucDiagram
         Next
         writer.Flush()
         writer.Close()
+        End Using
     End Sub
 
 #Region "Delete Complex Option"
@@ -477,7 +478,7 @@ Partial Public Class ucDiagram
                 Dim fragile As IFragile = TryCast(ent, IFragile)
                 If fragile Is Nothing OrElse fragile.FragilityCurves.Count = 0 Then Return False
             End If
-            If needUnreliableCheck Then
+            If failureModes Then
                 Dim unrelaible As IUnreliable(Of FailureMode) = TryCast(ent, IUnreliable(Of FailureMode))
                 If unrelaible Is Nothing Then Return False
                 Dim specified As ISpecifiedBase = TryCast(ent, ISpecifiedBase)
@@ -537,7 +538,7 @@ Partial Public Class ucDiagram
                     If Not TestForFind(txt, sh.GetEntity(), sh, matcher, result, e) Then
                         ' Section not accepted?  Need to check individual loads and tiers...
                         For Each ld In sh.LoadSection.LoadDataSets
-                            TestForFind(txt, ld, sh, matcher, result, e)
+                            If TestForFind(txt, ld, sh, matcher, result, e) Then Exit For
                         Next
                     End If
                 Else
