@@ -82,7 +82,7 @@ Partial Public Class ucDiagram
     ''' every event run its handler twice.
     ''' </summary>
     Protected Overridable Sub RemoveBusHandlers(ByVal bus As Bus)
-        RemoveAllAffiliatedValueEvents(bus, Me)
+        RemoveNodeHandlers(bus)
         RemoveHandler bus.AddedLoadSection, AddressOf OnAddedItem(Of Bus, ILoadSection)
         RemoveHandler bus.RemovedLoadSection, AddressOf OnRemovedItem(Of Bus, ILoadSection)
         RemoveHandler bus.AddedDieselGenerator, AddressOf OnBusAddedDieselGenerator
