@@ -37,7 +37,7 @@ Partial Public Class ucDiagram
         End If
     End Sub
     Private Sub tsbHighlightLoads_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightLoads.DoubleClick
-        Me.ScrollMGOnDoubleClick(myMicrogrid.LoadSections(False), Function(mdor) mdor.LoadSections)
+        If myMicrogrid IsNot Nothing Then Me.ScrollMGOnDoubleClick(myMicrogrid.LoadSections(False), Function(mdor) mdor.LoadSections)
 
         ' Clearing Checked raises CheckedChanged, which highlights with Color.Empty. So the
         ' double-click leaves no lasting highlight. If the button was already unchecked, no
@@ -50,7 +50,7 @@ Partial Public Class ucDiagram
         End If
     End Sub
     Private Sub tsbHighlightDieselTanks_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightDieselTanks.DoubleClick
-        Me.ScrollMGOnDoubleClick(myMicrogrid.DieselTanks, Function(mdor) mdor.DieselTanks)
+        If myMicrogrid IsNot Nothing Then Me.ScrollMGOnDoubleClick(myMicrogrid.DieselTanks, Function(mdor) mdor.DieselTanks)
 
         tsbHighlightDieselTanks.Checked = False
     End Sub
@@ -60,7 +60,7 @@ Partial Public Class ucDiagram
         End If
     End Sub
     Private Sub tsbHighlightPropaneTanks_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightPropaneTanks.DoubleClick
-        Me.ScrollMGOnDoubleClick(myMicrogrid.PropaneTanks, Function(mdor) mdor.PropaneTanks)
+        If myMicrogrid IsNot Nothing Then Me.ScrollMGOnDoubleClick(myMicrogrid.PropaneTanks, Function(mdor) mdor.PropaneTanks)
 
         tsbHighlightPropaneTanks.Checked = False
     End Sub
@@ -70,7 +70,7 @@ Partial Public Class ucDiagram
         End If
     End Sub
     Private Sub tsbHighlightThermLoads_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightThermLoads.DoubleClick
-        Me.ScrollMGOnDoubleClick(myMicrogrid.ThermalLoads, Function(mdor) mdor.ThermalLoads)
+        If myMicrogrid IsNot Nothing Then Me.ScrollMGOnDoubleClick(myMicrogrid.ThermalLoads, Function(mdor) mdor.ThermalLoads)
 
         tsbHighlightThermLoads.Checked = False
     End Sub
@@ -275,7 +275,8 @@ Partial Public Class ucDiagram
                     getRealizationAssets(rzn).CopyTo(assets)
                 End If
             Next
-            tsbHighlightUPSs.ToolTipText = "Highlight All " & assetType & " (" & CStr(assets.Count) & ")"
+            Dim tsb As ToolStripButton = If(assetType = "Inverters", tsbHighlightInverters, If(assetType = "Load Sections", tsbHighlightLoads, tsbHighlightUPSs))
+            tsb.ToolTipText = "Highlight All " & assetType & " (" & CStr(assets.Count) & ")"
             Me.HighlightDiagramElements(CType(assets, IEnumerable(Of IUniquelyIdentified)), withColor, Drawing2D.DashStyle.Solid)
         End If
     End Sub
