@@ -405,9 +405,8 @@ Partial Public Class ucDiagram
         End Get
         Set(value As Boolean)
             gridPaths.Cols("Resistance").Visible = value
-            ' Reactance is hidden whichever value is set, so only the resistance column ever
-            ' toggles.
-            gridPaths.Cols("Reactance").Visible = False
+            ' Reactance follows the same value, so both impedance columns toggle together.
+            gridPaths.Cols("Reactance").Visible = value
         End Set
     End Property
 
