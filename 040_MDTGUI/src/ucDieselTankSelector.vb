@@ -224,8 +224,9 @@ Public Class ucDieselTankSelector
         End Get
         Set(value As IReadOnlyCollection(Of DieselTank))
             ' Replaces rather than merges: the old selections are dropped first.
+            Dim incoming As New List(Of DieselTank)(value)
             Me._selections.Clear()
-            For Each n As DieselTank In value
+            For Each n As DieselTank In incoming
                 Me._selections.Add(n)
             Next
             Me.RebuildTankGrid()
@@ -359,8 +360,11 @@ Public Class ucDieselTankSelector
     End Sub
 
     Private Sub myMicrogrid_AddedDesignOption(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of MicrogridDesignOption)) Handles myMicrogrid.AddedDesignOption
-        ' The option's tank events are wired whether or not it is in IncludedDesignOptions.
-        Me.AddMGDesOptHandlers(args.Item)
+        ' The option's tank events are wired once, and only if it is in IncludedDesignOptions.
+        If _includedOpts.Contains(args.Item) Then
+            Me.RemoveMGDesOptHandlers(args.Item)
+            Me.AddMGDesOptHandlers(args.Item)
+        End If
         Me.RebuildTankGrid()
     End Sub
     Private Sub myMicrogrid_RemovedDesignOption(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of MicrogridDesignOption)) Handles myMicrogrid.RemovedDesignOption
