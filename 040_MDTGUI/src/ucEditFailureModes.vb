@@ -521,6 +521,7 @@ Partial Public Class ucEditFailureModes
   ''' <param name="e">The event arguments</param>
   Private Sub gridModes_GetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridModes.GetUnboundValue
     Dim fm As FailureMode = FlexGrid.UtilFuncs.GetBoundRowItem(Of FailureMode)(Me.gridModes, e.Row)
+    If fm Is Nothing Then Return
 
     If e.Col = Me.gridModes.Cols("MTTRCol").Index Then
       e.Value = fm.MTTR
