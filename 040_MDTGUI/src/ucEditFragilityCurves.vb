@@ -286,7 +286,7 @@ Partial Public Class ucEditFragilityCurves
         Dim fc As FragilityCurve = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of FragilityCurve)(gridFragCurves, row)
         Dim ev As UnboundValueEventArgs
 
-        If col = gridFragCurves.Cols("HazardCol").Index Then
+        If fc IsNot Nothing AndAlso col = gridFragCurves.Cols("HazardCol").Index Then
             Dim h1 As Hazard = myFragile.FindHazard(fc)
             ' A NullHazard stands for "no hazard", so the undo text and the hazard key never hold
             ' Nothing; it shows as "None".
@@ -710,6 +710,7 @@ Partial Public Class ucEditFragilityCurves
     Private Sub gridFragCurves_GetUnboundValue(sender As Object, e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridFragCurves.GetUnboundValue
 
         Dim f As FragilityCurve = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of FragilityCurve)(gridFragCurves, e.Row)
+        If f Is Nothing Then Return
         If e.Col = gridFragCurves.Cols("MTTRCol").Index Then
             e.Value = f.MTTR
         ElseIf e.Col = gridFragCurves.Cols("ProbGenCol").Index Then
