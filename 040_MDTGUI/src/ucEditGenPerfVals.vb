@@ -163,12 +163,14 @@ Public Class ucEditGenPerfVals
       ByVal sender As FossilGeneratorSpec, _
       ByVal args As ModifyListValueCanceledEventArgs(Of Double)) Handles myFBGenSpec.ChangeEfficiencyValueCanceled
     UtilFuncs.DisplayCancellationReasons(args, MMPropChangeCanceled, True)
+    ReloadValuesGrid()
   End Sub
 
   Private Sub myFBGenSpec_ChangeFuelUtilizationValueCanceled( _
       ByVal sender As FossilGeneratorSpec, _
       ByVal args As ModifyListValueCanceledEventArgs(Of Double)) Handles myFBGenSpec.ChangeFuelUtilizationValueCanceled
     UtilFuncs.DisplayCancellationReasons(args, MMPropChangeCanceled, True)
+    ReloadValuesGrid()
   End Sub
 
   Private Sub me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
