@@ -102,6 +102,7 @@ Public Class ucEditHazards
     gridHazards.RebindGrid(EMPTY_HAZ_SRC, EMPTY_HAZ_SRC, AddressOf list_SortApplied)
 
     ' remove other handlers
+    RemoveAllHazardHandlers()
     myDBT = Nothing
 
     ' close note watchers
