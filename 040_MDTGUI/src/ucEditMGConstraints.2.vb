@@ -306,6 +306,9 @@ Partial Public Class ucEditMGConstraints
                 components.Dispose()
             End If
 
+            Me.RemoveMicrogridHandlers()
+            Me.RemoveSiteHandlers()
+
             ' The references are dropped so the control no longer holds the microgrid or site
             ' after disposal.
             Me.myMicrogrid = Nothing
