@@ -282,7 +282,7 @@ Partial Public Class ucEditMGConstraints
 			Dim oCPos As Integer = conGrid.Cols("SingleValueObjective").Index
 
 			'Interate through rows and reset cell's formats.
-			For i As Integer = conGrid.Rows.Fixed To conGrid.Rows.Count
+			For i As Integer = conGrid.Rows.Fixed To conGrid.Rows.Count - 1
 				Dim curCon As ResponseFunction = GetBoundRowItem(Of ResponseFunction)(conGrid, i)
 				If curCon IsNot Nothing Then
 					Dim lf As String = curCon.PreferredFormat
