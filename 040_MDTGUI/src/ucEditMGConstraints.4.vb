@@ -173,7 +173,7 @@ Partial Public Class ucEditMGConstraints
     ElseIf items = 1 Then
       ' A lone selection takes the path without a shared pack. With zero items nothing runs and
       ' metricsDeleted stays 0.
-      If ExecuteMetricDelete(selItems.First()) Then metricsDeleted = 1
+      If selItems.First() IsNot Nothing AndAlso ExecuteMetricDelete(selItems.First()) Then metricsDeleted = 1
     End If
     ' The key is marked handled only when at least one metric was really removed. Otherwise it
     ' passes on to other handlers, for example when every GUID was missing.
