@@ -256,7 +256,7 @@ Partial Public Class ucEditMGDesignOptions
             Dim firstNodeColIndex As Int32 = Me.gridLines.Cols("FirstNodeCol").Index
             Dim secondNodeColInd As Int32 = Me.gridLines.Cols("SecondNodeCol").Index
             Dim baselineSpecColInd As Int32 = Me.gridLines.Cols("BaselineSpecCol").Index
-            Dim curveColgrdtrans As Int32 = Me.gridTransformers.Cols("FragCurves").Index
+            Dim curveColgrdtrans As Int32 = Me.gridLines.Cols("FragCurves").Index
 
             Dim rowLine As Line = GetBoundRowItem(Of Line)(gridLines, e.Row)
             ' A row with no bound Line cannot open the specification, failure-mode, node or
@@ -528,7 +528,7 @@ Partial Public Class ucEditMGDesignOptions
         ' The busses already used by bus options are passed to the dialog as taboo. Contains
         ' keeps each bus in the list once.
         For Each mgDesOpt As MicrogridDesignOption In myMicrogrid.DesignOptions
-            For Each busOpt As BusDesignOption In selectedDesignOption.BusOptions
+            For Each busOpt As BusDesignOption In mgDesOpt.BusOptions
                 If busOpt.Bus IsNot Nothing AndAlso Not busTaboos.Contains(busOpt.Bus) Then busTaboos.Add(busOpt.Bus)
             Next
         Next
