@@ -346,6 +346,7 @@ Partial Public Class ucEditMGDesignOptions
         Dim iDCSCol As Integer = Me.gridUPSs.Cols("BaselineSpecCol").Index
         Dim iFailModeCol As Integer = Me.gridUPSs.Cols("FailModes").Index
         Dim iNotesCol As Integer = Me.gridUPSs.Cols("Notes").Index
+        Dim iLoadSectionCol As Integer = Me.gridUPSs.Cols("LoadSectionCol").Index
         Dim iFragCurvesCol As Integer = Me.gridUPSs.Cols("FragCurves").Index
 
         ' Same flow as the diesel copy-down, using the UninterruptiblePowerSupplies list of the
@@ -369,7 +370,7 @@ Partial Public Class ucEditMGDesignOptions
         If selRange.c1 <= iFragCurvesCol AndAlso selRange.c2 >= iFragCurvesCol Then
             CopyFragilityCurvesDown(bdoOption.UninterruptiblePowerSupplies, iGenIndex, True, undos)
         End If
-        If selRange.c1 <= iNotesCol AndAlso selRange.c2 >= iNotesCol Then
+        If selRange.c1 <= iLoadSectionCol AndAlso selRange.c2 >= iLoadSectionCol Then
             For iIndex As Integer = iGenIndex + 1 To bdoOption.UninterruptiblePowerSupplies.Count - 1
                 bdoOption.UninterruptiblePowerSupplies(iIndex).LoadSection(undos) = ups.LoadSection
             Next
