@@ -343,10 +343,10 @@ Partial Public Class ucEditMGDesignOptions
             Dim stringIDCol As Integer = gridLoadSects.Cols("StringID").Index
             If e.Col = stringIDCol Then
                 ' The entered value is stored as its string form.
-                ls.StringID = e.Value.ToString()
+                ls.StringID = If(e.Value Is Nothing, String.Empty, e.Value.ToString())
             Else
                 Dim notesCol As Integer = gridLoadSects.Cols("Notes").Index
-                If e.Col = notesCol Then ls.Notes = e.Value.ToString()
+                If e.Col = notesCol Then ls.Notes = If(e.Value Is Nothing, String.Empty, e.Value.ToString())
             End If
         End Sub
 
