@@ -89,7 +89,7 @@ Partial Public Class ucEditMGDesignOptions
 			' Handlers go on only after the field holds the new microgrid, then the grid is
 			' rebound from it.
 			AddMicrogridHandlers()
-			RebindOptionGrid()
+			If myMicrogrid IsNot Nothing Then RebindOptionGrid()
 			LoadViewRealizationButtons()
 
 
@@ -97,7 +97,7 @@ Partial Public Class ucEditMGDesignOptions
 			' microgrid until it runs.
 			_lineNodeEditor.Microgrid = myMicrogrid
 			_breakNodeEditor.Microgrid = myMicrogrid
-			_lineSelector.Lines = myMicrogrid.Lines
+			_lineSelector.Lines = myMicrogrid?.Lines
 		End Set
 	End Property
 
