@@ -41,6 +41,7 @@ Partial Public Class ucEditMGDesignOptions
         Call InitializeGrid(gridDGens)
         Call InitializeGrid(gridPGens)
         Call InitializeGrid(gridDTanks)
+        Call InitializeGrid(gridPTanks)
         Call InitializeGrid(gridLoadSects)
         Call InitializeGrid(gridNGGens)
         Call InitializeGrid(gridNodes)
@@ -223,9 +224,10 @@ Partial Public Class ucEditMGDesignOptions
     ''' each design option are removed. In the designer only the base disposal runs.
     ''' </summary>
     Protected Overrides Sub Dispose(disposing As Boolean)
+        Dim inDesigner As Boolean = DesignMode
         MyBase.Dispose(disposing)
 
-        If DesignMode Then Exit Sub
+        If inDesigner Then Exit Sub
 
         _lSpecEditor.Close()
         _tSpecEditor.Close()
@@ -250,7 +252,9 @@ Partial Public Class ucEditMGDesignOptions
         _wgWResourceEditor.Close()
         _hgHResourceEditor.Close()
 
-        _dgSpecEditor.Close()
+        _pgSpecEditor.Close()
+        _ptSpecEditor.Close()
+        _dtSpecEditor.Close()
 
         _dgThermLoadSelector.Close()
         _pgThermLoadSelector.Close()
