@@ -35,6 +35,7 @@ Public Class ucEditNodeGroupBoxProps
                 rect.Location = New System.Drawing.Point(rect.X, rect.Y - 2)
                 lgb = New LinearGradientBrush(rect, myNG.Color, Me.BackColor, 0.0F)
                 e.Graphics.FillRectangle(lgb, rect)
+                lgb.Dispose()
             End If
         End Sub
 
@@ -108,6 +109,7 @@ Public Class ucEditNodeGroupBoxProps
     ''' Clearing the WithEvents fields detaches their handlers from the box and group.
     ''' </summary>
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        gbNodeBox.NodeGroup = Nothing
         myNGP = Nothing
         myGP = Nothing
     End Sub
@@ -143,12 +145,12 @@ Public Class ucEditNodeGroupBoxProps
 
     End Sub
     Private Sub ucEditNodeGroupBoxProps_MouseEnter(sender As Object, e As EventArgs) Handles Me.MouseEnter, comboTxtAlign.MouseEnter _
-        , c1cpBkgColor.MouseEnter, labTxtAlign.MouseEnter, btnModifyFont.MouseEnter
+        , c1cpBkgColor.MouseEnter, labTxtAlign.MouseEnter, btnModifyFont.MouseEnter, txtFont.MouseEnter
 
         RaiseEvent Entered(Me, e)
     End Sub
     Private Sub ucEditNodeGroupBoxProps_MouseLeave(sender As Object, e As EventArgs) Handles Me.MouseLeave, comboTxtAlign.MouseLeave _
-        , c1cpBkgColor.MouseLeave, labTxtAlign.MouseLeave, btnModifyFont.MouseLeave
+        , c1cpBkgColor.MouseLeave, labTxtAlign.MouseLeave, btnModifyFont.MouseLeave, txtFont.MouseLeave
 
         RaiseEvent Exited(Me, e)
     End Sub
