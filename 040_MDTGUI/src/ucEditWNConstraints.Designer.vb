@@ -11,9 +11,8 @@ Partial Class ucEditWNConstraints
                 components.Dispose()
             End If
         End If
-        MyBase.Dispose(disposing)
 
-        If Not Me.DesignMode Then
+        If disposing AndAlso Not Me.DesignMode Then
             _tierSelector.Close()
 
             For Each ed As Common.Entities.GUI.FlexGridNoteEditorTie In _notesEditors
@@ -27,6 +26,7 @@ Partial Class ucEditWNConstraints
             myWaterNet = Nothing
             mySite = Nothing
         End If
+        MyBase.Dispose(disposing)
     End Sub
 
     'Required by the Control Designer
