@@ -64,8 +64,8 @@ Partial Public Class ucEditWNConstraints
                 RemoveWaterNetworkHandlers()
                 RemoveSiteHandlers()
                 myWaterNet = value
-                ' Setting Nothing clears both references. ReloadMetricLists then does nothing, so
-                ' the lists keep their previous contents.
+                ' Setting Nothing clears both references. ReloadMetricLists then empties the
+                ' display lists and the summary.
                 mySite = myWaterNet?.Site
                 AddWaterNetworkHandlers()
                 AddSiteHandlers()
@@ -355,6 +355,12 @@ Partial Public Class ucEditWNConstraints
 
             ' The summary is rebuilt after the grids, in the same network-then-site order.
             RebuildSummaryList()
+        Else
+            RemoveAllMetricCollectionHandlers()
+            myCostMetrics.Clear()
+            myDemandMetrics.Clear()
+            AddAllMetricCollectionHandlers()
+            _summaryList.Clear()
         End If
     End Sub
 
