@@ -226,6 +226,7 @@ Partial Public Class ucEditWNDesignOptions
         _pmpSpecEditor.Close()
         _fmEditor.Close()
         _fcEditor.Close()
+        _pipeNodeEditor.Close()
         For Each binder As FlexGridNoteEditorTie In _notesBinders
             binder.Close()
         Next
