@@ -28,7 +28,7 @@ Partial Public Class ucEditWNDesignOptions
         Dim secondNodeCol As Integer = gridPipes.Cols("SecondNodeCol").Index
         Dim baselinePipeSpecCol As Integer = gridPipes.Cols("BaselineSpecCol").Index
 
-        Dim pumpFragColumn As Integer = gridPumps.Cols("FragCurves").Index
+        Dim pipeFragColumn As Integer = gridPipes.Cols("FragCurves").Index
 
         Dim pipe As WaterPipe = C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of WaterPipe)(Me.gridPipes, e.Row)
         If pipe Is Nothing Then
@@ -36,10 +36,11 @@ Partial Public Class ucEditWNDesignOptions
             ' There is no bound pipe on this row, so edits are blocked for the columns whose
             ' editors need one. Every other column keeps its default edit behaviour.
             e.Cancel = (e.Col = specCol OrElse
+                        e.Col = baselinePipeSpecCol OrElse
                         e.Col = fmCol OrElse
                         e.Col = firstNodeCol OrElse
                         e.Col = secondNodeCol OrElse
-                        e.Col = pumpFragColumn)
+                        e.Col = pipeFragColumn)
             Return
         End If
         Dim designOption As WaterNetworkDesignOption = C1Common.FlexGrid.UtilFuncs.GetSelectedBoundRowItem(Of WaterNetworkDesignOption)(gridDesOpts)
