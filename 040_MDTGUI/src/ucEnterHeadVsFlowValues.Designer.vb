@@ -55,7 +55,7 @@ Partial Class ucEnterHeadVsFlowValues
     Me.txtFlowrate.Location = New System.Drawing.Point(137, 67)
     Me.txtFlowrate.Name = "txtFlowrate"
     Me.txtFlowrate.Size = New System.Drawing.Size(236, 26)
-    Me.txtFlowrate.TabIndex = 2
+    Me.txtFlowrate.TabIndex = 3
     '
     'ucEnterHeadVsFlowValues
     '
