@@ -167,6 +167,7 @@ Partial Public Class ucFlowVsLossEditor
       myValveSpec = Nothing
       NeedsReload = False
       gridFlowVsLoss.DataSource = GetType(HFEntry)  ' This prevents a changed value after closing from messing up the undo manager.
+      RemoveHandler Application.Idle, AddressOf application_Idle
    End Sub
 
 
@@ -176,6 +177,7 @@ Partial Public Class ucFlowVsLossEditor
    ''' </summary>
    Private Sub application_Idle(ByVal sender As Object, ByVal args As System.EventArgs)
       If NeedsReload Then
+         ConvertAllNewEntries()
          ReloadValuesGrid()
          NeedsReload = False
       End If
