@@ -194,6 +194,10 @@ Public Class ucGenLoadData
         ZoomFullScrollView()
     End Sub
 
+    Private Sub me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Application.Idle, AddressOf application_Idle
+    End Sub
+
 
 #Region "Simple Control Codebehind"
 
