@@ -3,6 +3,9 @@ Partial Class ucGeneratorSpecGenerator
     Inherits MDT.GUI.ucCapacitatedSpecGenerator
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
         MyBase.Dispose(disposing)
         myGenSpecGen = Nothing
     End Sub
