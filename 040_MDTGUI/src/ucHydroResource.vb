@@ -59,6 +59,7 @@ Public Class ucHydroResource
 
             ' Assigning the same instance again does nothing, which avoids an extra reload.
             If value Is myHydroResource Then Return
+            If myHydroResource IsNot Nothing Then RemoveHandler myHydroResource.ChangedStringID, AddressOf myHydroResource_ChangedStringID
             myHydroResource = value
             ' The placeholder gives the bindings a non-null object to bind to while the control is
             ' disabled.
@@ -197,6 +198,7 @@ Public Class ucHydroResource
             Dim sampRec As Integer = Me.gridData.Cols.Fixed + 1
             Me.gridData.Cols(sampRec).Caption = myHydroResource.StringID & DataUnitsLabel
 
+            RemoveHandler myHydroResource.ChangedStringID, AddressOf myHydroResource_ChangedStringID
             AddHandler myHydroResource.ChangedStringID, AddressOf myHydroResource_ChangedStringID
 
         Finally
@@ -250,6 +252,7 @@ Public Class ucHydroResource
 
         _dataGenDlg.Close()
 
+        If myHydroResource IsNot Nothing Then RemoveHandler myHydroResource.ChangedStringID, AddressOf myHydroResource_ChangedStringID
         myHydroResource = Nothing
 
     End Sub
@@ -273,7 +276,7 @@ Public Class ucHydroResource
         Dim val As Double = 0.0
         ' TryParse uses the current culture. Text that does not parse and negative values are
         ' dropped without any message.
-        If Double.TryParse(e.Value.ToString, val) Then
+        If e.Value IsNot Nothing AndAlso Double.TryParse(e.Value.ToString, val) Then
             If val >= 0.0 Then _
                 drow.Item(dataInd, _datPasteUndos) = val
         End If
@@ -284,7 +287,7 @@ Public Class ucHydroResource
         ByVal sender As IStringIdentified, ByVal args As ModifiedValueWithUndoEventArgs(Of String))
 
         Dim sampRec As Integer = Me.gridData.Cols.Fixed + 1
-        Me.gridData.Cols(sampRec).Caption = myHydroResource.StringID
+        Me.gridData.Cols(sampRec).Caption = myHydroResource.StringID & DataUnitsLabel
 
     End Sub
 
@@ -305,7 +308,7 @@ Public Class ucHydroResource
         Dim profilePath As String = IO.Path.Combine(StoredProfileDataDirectory, txt.Text & ".msrd")
         Dim rrp As New StoredResourceProfile(profilePath, Me.myHydroResource.Site) With _
             {.DataResource = Me.HydroResource}
-        Dim outStream As New IO.FileStream(profilePath, IO.FileMode.Create)
+        Using outStream As New IO.FileStream(profilePath, IO.FileMode.Create)
         Dim bFormatter As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
         Dim arch As New Archive(My.Application.Info.Version)
@@ -315,6 +318,7 @@ Public Class ucHydroResource
         arch.WriteFormatted(bFormatter, outStream)
 
         outStream.Close()
+        End Using
         ' The profile is applied only after its file has been written.
         Me.HydroResource.ApplyStoredProfile(rrp, Nothing)
         RaiseEvent SavedProfile(Me, New Common.Events.SingleValueEventArgs(Of String)(profilePath))
@@ -437,7 +441,7 @@ Public Class ucHydroResource
             Else
                 newlen = perPerDay * 7 * dataInt
             End If
-            Dim resized(newlen) As Double
+            Dim resized(newlen - 1) As Double
             Array.Copy(newdata, 0, resized, 0, newlen)
             newdata = resized
 
