@@ -62,7 +62,7 @@ Public Class ucLevelVsVolumeEditor
         ''' overwriting an element in place.
         ''' </summary>
         Private Sub InstallNewPair(ByVal h As Double, ByVal f As Double)
-            Dim pr As Pair(Of Double, Double) = Common.Util.UtilFuncs.MakePair(h, f)
+            Dim pr As Pair(Of Double, Double) = Common.Util.UtilFuncs.MakePair(f, h)
             Dim lvl As IListWithUndo(Of Pair(Of Double, Double)) = Me.TankSpec.LevelVsVolumeValues
             Dim cur As Pair(Of Double, Double) = lvl(Me.Index)
             Dim pk As New UndoPack("Changing level vs. volume values from " & ToString(cur) & " to " & ToString(pr) & ".")
@@ -115,7 +115,7 @@ Public Class ucLevelVsVolumeEditor
         ''' </summary>
         Public Sub Install()
             ' Always appends to the end of the list. Index is not used here.
-            Me.TankSpec.LevelVsVolumeValues.Add(Common.Util.UtilFuncs.MakePair(Me.Volume, Me.Level))
+            Me.TankSpec.LevelVsVolumeValues.Add(Common.Util.UtilFuncs.MakePair(Me.Level, Me.Volume))
         End Sub
 
 #End Region 'Methods
@@ -223,6 +223,8 @@ Public Class ucLevelVsVolumeEditor
     Protected Overrides Sub OnFormClosed(ByVal e As System.Windows.Forms.FormClosedEventArgs)
         MyBase.OnFormClosed(e)
 
+        RemoveHandler Application.Idle, AddressOf application_Idle
+
         ' Dropping the spec detaches its event handlers. Clearing the flag stops a pending idle
         ' reload for the closed editor.
         myTankSpec = Nothing
@@ -244,6 +246,7 @@ Public Class ucLevelVsVolumeEditor
         ' Deferring to idle folds a burst of add/remove events into one rebuild. It also keeps the
         ' rebuild out of the grid's own event handling.
         If NeedsReload Then
+            ConvertAllNewEntries()
             Me.ReloadValuesGrid()
             NeedsReload = False
         End If
