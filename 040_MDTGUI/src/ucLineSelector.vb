@@ -36,10 +36,11 @@ Public Class ucLineSelector : Inherits DropDownForm
             ' The selection is stored only once Lines has been set; before that the assignment is
             ' ignored and the old selection stays.
             If Lines IsNot Nothing Then
+                Dim idx As Integer = If(value Is Nothing, -1, Lines.IndexOf(value))
                 _selLine = value
                 ' Grid rows are offset by the fixed header rows, so with one fixed row list index
                 ' 0 is grid row 1. -1 clears the grid selection.
-                gridLines.Row = If(value Is Nothing, -1, Lines.IndexOf(value) + gridLines.Rows.Fixed)
+                gridLines.Row = If(idx < 0, -1, idx + gridLines.Rows.Fixed)
             End If
         End Set
     End Property
