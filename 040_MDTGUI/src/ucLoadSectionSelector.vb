@@ -55,6 +55,7 @@ Public Class ucLoadSectionSelector : Inherits DropDownForm
                     ' attached. BeginUpdate hides the empty grid in between.
                     gridLoadSects.DataSource = GetType(ILoadSection)
                     gridLoadSects.DataSource = _allowedSects
+                    If _selLoadSect IsNot Nothing AndAlso Not _allowedSects.Contains(_selLoadSect) Then _selLoadSect = Nothing
                 Finally
                     ' Painting resumes even if the copy throws.
                     gridLoadSects.EndUpdate()
