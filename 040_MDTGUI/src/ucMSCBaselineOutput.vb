@@ -70,7 +70,7 @@ Public Class ucMSCBaselineOutput
 
                     lineCount = Me.rtbMain.Lines.Count
                     If firstLine >= lineCount Then
-                        firstLine = lineCount - 1
+                        firstLine = Math.Max(lineCount - 1, 0)
                     End If
 
                     charIndex = Me.rtbMain.GetFirstCharIndexFromLine(firstLine)
