@@ -76,7 +76,7 @@ Public Class ucMSCOutput
         Dim annotations As String = sosSoln.Annotations.Replace(vbCrLf, vbLf)
         rtbMain.Text = annotations
 
-        If topLine >= 0 Then
+        If topLine >= 0 AndAlso rtbMain.Lines.Count > 0 Then
           Dim totLines As Integer = rtbMain.Lines.Count
           If topLine >= totLines Then
             topLine = totLines - 1
