@@ -254,7 +254,6 @@ Public Class ucMarket
 
 
         errLog.Merge(UpdateRowErrors(gridElectricityMarketPrices, Function(e As ElectricityMarketPrice) TestEntity(e), True, False))
-        errLog.Merge(UpdateRowErrors(gridElectricityMarketPrices, Function(e As ElectricityMarketPrice) TestEntity(e), True, False))
         errLog.Merge(UpdateRowErrors(gridNaturalGasPrices, Function(e As NaturalGasPrice) TestEntity(e), True, False))
         Return errLog.Merge(UpdateRowErrors(gridOtherFuels, Function(e As FuelType) TestEntity(e), True, False))
 
