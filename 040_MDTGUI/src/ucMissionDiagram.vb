@@ -219,9 +219,10 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 #Region " Site Level Handlers "
 
 	''' <summary>
-	''' mySite is dereferenced, so it must be set.
+	''' Does nothing when mySite is Nothing.
 	''' </summary>
 	Protected Sub RebindAllGrids()
+		If mySite Is Nothing Then Return
 		gridMissions.RebindGrid(mySite.Missions, EMPTY_MISS_SRC, Sub(s, evt) list_SortApplied(s, evt))
 		gridMissionFuncs.RebindGrid(mySite.MissionFunctions, EMPTY_MISS_FUNC_SRC, Sub(s, evt) list_SortApplied(s, evt))
 		RebindLoadSectionsGrid()
@@ -627,18 +628,19 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 		End If
 	End Sub
 	''' <summary>
-	''' This checks whether the node's tree parent belongs to a selected diagram node. The
-	''' recursive call keeps walking only when that parent object is itself a
-	''' MissionDiagramNodeBase; otherwise it returns False.
+	''' This checks whether any of the node's tree ancestors belongs to a selected diagram
+	''' node, walking up the tree until the root is reached.
 	''' </summary>
 	Private Shared Function HasParentInList(node As MissionDiagramNodeBase, selList As GoSelection) As Boolean
 		If node Is Nothing Then Return False
 		Dim nodeParent As ITreeNode(Of Object) = node.TreeNode.ParentNode
-		If nodeParent Is Nothing Then Return False
-		For Each n As MissionDiagramNodeBase In selList
-			If n IsNot Nothing AndAlso n.TreeNode Is nodeParent Then Return True
-		Next
-		Return HasParentInList(TryCast(nodeParent, MissionDiagramNodeBase), selList)
+		While nodeParent IsNot Nothing
+			For Each n As MissionDiagramNodeBase In selList
+				If n IsNot Nothing AndAlso n.TreeNode Is nodeParent Then Return True
+			Next
+			nodeParent = nodeParent.ParentNode
+		End While
+		Return False
 	End Function
 	''' <summary>
 	''' A node whose ancestor is also selected is skipped, because deleting the ancestor removes
@@ -1070,7 +1072,7 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 
 				gridLoadSections.DoDragDrop(New DataObject("DropNodes", dropReps), DragDropEffects.Copy Or DragDropEffects.Link)
 			ElseIf numSel = 1 AndAlso e.Button = MouseButtons.Left Then
-				gridMissionFuncs.DoDragDrop(New DataObject("DropNode", New LoadSectionNodeDropRep(selMissFuncs.First())),
+				gridLoadSections.DoDragDrop(New DataObject("DropNode", New LoadSectionNodeDropRep(selMissFuncs.First())),
 									  DragDropEffects.Copy Or DragDropEffects.Link)
 			Else
 				If toolTip IsNot Nothing Then
@@ -1094,7 +1096,7 @@ Partial Public Class ucMissionDiagram : Inherits MDTUserControl
 
 				gridWaterJunctions.DoDragDrop(New DataObject("DropNodes", dropReps), DragDropEffects.Copy Or DragDropEffects.Link)
 			ElseIf numSel = 1 AndAlso e.Button = MouseButtons.Left Then
-				gridMissionFuncs.DoDragDrop(New DataObject("DropNode", New WaterLoadNodeDropRep(selWJs.First())),
+				gridWaterJunctions.DoDragDrop(New DataObject("DropNode", New WaterLoadNodeDropRep(selWJs.First())),
 									  DragDropEffects.Copy Or DragDropEffects.Link)
 			Else
 				If toolTip IsNot Nothing Then
