@@ -94,7 +94,7 @@ Public Class ucNameAndNotes
 
         If tblStrt <> -1 Then
             MMStripToTable.Show(New Log(LogCategories.Information, "An HTML table was found in the dropped data.  Would you like to strip it down to only the first table found?"))
-            If MMStripToTable.LastResponse = GraphicalMessageManager.OperationResult.Yes Then
+            If MMStripToTable.LastResponse = GraphicalMessageManager.OperationResult.Yes AndAlso tblEnd >= tblStrt Then
                 ' The length adds the closing tag. Example: start 10 and "</table>" at 50 gives 48
                 ' characters, ending just after the closing tag.
                 htmlStr = htmlStr.Substring(tblStrt, tblEnd - tblStrt + Len("</table>"))
@@ -141,9 +141,9 @@ Public Class ucNameAndNotes
                 Dim r1Index As Integer = notesStr.IndexOf("<tr", t2Index)
                 notesStr = notesStr.Remove(closeTblIndex, r1Index - closeTblIndex)
 
-                ' The cut removes the next table's opening tag, so searching from the first table
-                ' again finds the one after it.
-                t2Index = notesStr.IndexOf("<table", t1Index)
+                ' The cut removes the next table's opening tag, so searching past the first table's
+                ' opening tag again finds the one after it.
+                t2Index = notesStr.IndexOf("<table", t1Index + 8)
             Loop
             txtNotes.Text = notesStr
         End If
