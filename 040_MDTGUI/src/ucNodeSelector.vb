@@ -704,7 +704,7 @@ Public Class ucNodeSelector
 
     End Sub
     ''' <summary>
-    ''' Returns the one IncludeBools flag that is set, ignoring None. Returns None when no flag or
+    ''' Returns the one IncludeBools flag that is set, ignoring None and WaterPumps. Returns None when no flag or
     ''' more than one flag is set. Example: only Batteries set gives Batteries; Batteries and
     ''' Inverters set gives None.
     ''' </summary>
@@ -712,7 +712,7 @@ Public Class ucNodeSelector
         Dim foundOne As Boolean = False
         Dim which As IncludeBools = IncludeBools.None
         For Each ib As IncludeBools In [Enum].GetValues(GetType(IncludeBools))
-            If ib = IncludeBools.None Then Continue For
+            If ib = IncludeBools.None OrElse ib = IncludeBools.WaterPumps Then Continue For
             If _includeBools(ib) Then
                 If foundOne Then Return IncludeBools.None
                 foundOne = True
@@ -1048,6 +1048,17 @@ Public Class ucNodeSelector
         AddHandler desOpt.AddedLoadSection, AddressOf Me.RebuildCallback
         AddHandler desOpt.AddedInverter, AddressOf Me.RebuildCallback
 
+        AddHandler desOpt.RemovedDieselGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedPropaneGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedNaturalGasGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedSolarGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedWindGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedHydroGenerator, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedBattery, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedUninterruptiblePowerSupply, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedLoadSection, AddressOf Me.RebuildCallback
+        AddHandler desOpt.RemovedInverter, AddressOf Me.RebuildCallback
+
     End Sub
     Private Sub RemoveAllMGDesOptHandlers()
         For Each mdo As MicrogridDesignOption In _includedOpts
@@ -1081,6 +1092,17 @@ Public Class ucNodeSelector
         RemoveHandler desOpt.AddedUninterruptiblePowerSupply, AddressOf Me.RebuildCallback
         RemoveHandler desOpt.AddedLoadSection, AddressOf Me.RebuildCallback
         RemoveHandler desOpt.AddedInverter, AddressOf Me.RebuildCallback
+
+        RemoveHandler desOpt.RemovedDieselGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedPropaneGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedNaturalGasGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedSolarGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedWindGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedHydroGenerator, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedBattery, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedUninterruptiblePowerSupply, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedLoadSection, AddressOf Me.RebuildCallback
+        RemoveHandler desOpt.RemovedInverter, AddressOf Me.RebuildCallback
 
     End Sub
 
