@@ -136,6 +136,15 @@ Partial Public Class ucParamStudy
             ' Stale fixed selections are pruned before the variable lists are rebuilt from the
             ' site.
             UpdateParamStudyConfig()
+            ' Drop the variables of any earlier load before the lists are rebuilt
+            For Each oldVs As VariableSelection In _variableSelections
+                RemoveHandler oldVs.ChangedSelectedSpecification, AddressOf ChangedSpecOfVariable
+            Next oldVs
+            _variableSelections.Clear()
+            For Each oldCvs As ComplexVariableSelection In _complexVariableSelections
+                RemoveHandler oldCvs.ChangedRealization, AddressOf ChangedRealizationOfVariable
+            Next oldCvs
+            _complexVariableSelections.Clear()
             ' Microgrid design option realizations
             For Each mg As Microgrid In Driver.INSTANCE.Site.Microgrids
                 ' Spec-based variables
@@ -176,7 +185,7 @@ Partial Public Class ucParamStudy
             For Each vs As VariableSelection In _variableSelections
                 ' A spec already chosen in the config takes priority over the default below.
                 If _paramStudyConfig.GetSpecForEntity(vs.Entity) IsNot Nothing Then
-                    Exit For
+                    Continue For
                 ElseIf vs.SelectedSpecification Is Nothing Then
                     Dim ispec As ISpecifiedBase = TryCast(vs.Entity, ISpecifiedBase)
                     If ispec IsNot Nothing Then
@@ -190,7 +199,7 @@ Partial Public Class ucParamStudy
             ' Default any selected realizations to the current one, if not already set
             For Each cvs As ComplexVariableSelection In _complexVariableSelections
                 If _paramStudyConfig.GetRealizationForDesignOption(cvs.DesignOption) IsNot Nothing Then
-                    Exit For
+                    Continue For
                 ElseIf cvs.SelectedRealization Is Nothing Then
                     If cvs.SelectedRealization Is Nothing Then
                         ' The default comes from the config's SelectedRealizations for the design
@@ -603,7 +612,7 @@ Partial Public Class ucParamStudy
         If e.Col = selectedRealizationNameIdx Then
             ' Return the realization stringID.
             Dim selection As ComplexVariableSelection = GetBoundRowItem(Of ComplexVariableSelection)(gridComplexVars, e.Row)
-            If selection Is Nothing Then
+            If selection Is Nothing OrElse selection.SelectedRealization Is Nothing Then
                 e.Value = ""
             Else
                 e.Value = selection.SelectedRealization.StringID
@@ -673,7 +682,7 @@ Partial Public Class ucParamStudy
                 toolTip.SetToolTip(gridRealizations, String.Empty)
                 Return
             End If
-            If mouseRow <= gridRealizations.Rows.Fixed Then
+            If mouseRow < gridRealizations.Rows.Fixed Then
                 toolTip.SetToolTip(gridRealizations, String.Empty)
                 Return
             End If
@@ -699,7 +708,7 @@ Partial Public Class ucParamStudy
                 toolTip.SetToolTip(gridComplexVars, String.Empty)
                 Return
             End If
-            If mouseRow <= gridComplexVars.Rows.Fixed Then
+            If mouseRow < gridComplexVars.Rows.Fixed Then
                 toolTip.SetToolTip(gridComplexVars, String.Empty)
                 Return
             End If
@@ -1000,9 +1009,9 @@ Partial Public Class ucParamStudy
         Dim varLst As IEnumerable(Of Object)
         varLst = TryCast(gridVars.DataSource, IEnumerable(Of Object))
         ' A list that cannot be enumerated as objects counts as empty.
-        cspFixOtherVars.Collapsed = (varLst IsNot Nothing AndAlso varLst.Count > 0)
+        cspFixOtherVars.Collapsed = Not (varLst IsNot Nothing AndAlso varLst.Count > 0)
         varLst = TryCast(gridComplexVars.DataSource, IEnumerable(Of Object))
-        cspFixComplexVars.Collapsed = (varLst IsNot Nothing AndAlso varLst.Count > 0)
+        cspFixComplexVars.Collapsed = Not (varLst IsNot Nothing AndAlso varLst.Count > 0)
     End Sub
 
     Private Sub RebindVarGrids()
@@ -1106,7 +1115,7 @@ Partial Public Class ucParamStudy
             Dim realX As IComplexOptionRealization = x.SelectedRealization
             Dim realY As IComplexOptionRealization = y.SelectedRealization
 
-            Return retVal * realX.StringID.CompareTo(realY.StringID)
+            Return retVal * String.Compare(realX?.StringID, realY?.StringID)
         End Function
 
         Public Sub New(sortDir As SortFlags)
