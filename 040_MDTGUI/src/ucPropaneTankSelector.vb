@@ -589,7 +589,8 @@ Public Class ucPropaneTankSelector
     End Sub
 
     Private Sub myMicrogrid_AddedDesignOption(sender As Microgrid, args As ModifiedListWithUndoEventArgs(Of MicrogridDesignOption)) Handles myMicrogrid.AddedDesignOption
-        AddMGDesOptHandlers(args.Item)
+        RemoveMGDesOptHandlers(args.Item)
+        If Me._includedOpts.Contains(args.Item) Then AddMGDesOptHandlers(args.Item)
         Me.RebuildTankGrid()
     End Sub
 
