@@ -218,7 +218,7 @@ Public Class ucResponseValueSelector
                         Dim rStats As ILoadedStatistics = mgReal.GridStatistics
                         If rStats Is Nothing Then Exit Property
                         Dim minPriority As Integer = rStats.MinNonZeroTier
-                        If minPriority < 0 Then Exit For
+                        If minPriority < 0 Then Continue For
                         For p = minPriority To rStats.MaxLoadTier
                             Dim t = Driver.INSTANCE.FindTier( p )
                             If Not tiers.ContainsKey( t ) Then tiers.Add( t,p )
