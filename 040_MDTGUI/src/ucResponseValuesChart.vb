@@ -232,6 +232,7 @@ Public Class ucResponseValuesChart
 #End Region
 
     Private Sub me_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+        RemoveHandler Application.Idle, AddressOf application_Idle
         RemoveHandler cddcRespValY1.ValueChanged, AddressOf responseVar_SelectedIndexChanged
         RemoveHandler cddcRespValY2.ValueChanged, AddressOf responseVar_SelectedIndexChanged
     End Sub
@@ -424,7 +425,7 @@ Public Class ucResponseValuesChart
     ''' A design option returns Nothing so that InitializeChartAndGrid falls back to realizations.
     ''' </summary>
     Private Function GetSpecifications() As UIDObservableKeyedBindingList(Of Specification)
-        If TypeOf _varTechOption Is MicrogridDesignOptionOption Then
+        If _varTechOption Is Nothing OrElse TypeOf _varTechOption Is MicrogridDesignOptionOption Then
             Return Nothing
         End If
 
@@ -530,7 +531,7 @@ Public Class ucResponseValuesChart
                     Dim maxUpgradeConfig As SiteUpgradeConfiguration = maxUpgradeConfigList
                     Dim maxModelUpgradeConfig As DRANONO.ModelUpgradeConfiguration = maxUpgradeConfig.ModelUpgradeConfigs.Values.FirstOrDefault()
                     Dim realization As MicrogridDesignOptionRealization = maxUpgradeConfig.RealizedSite.MicrogridRealizations(0).DesignOptionSelection(mgOption.DesignOption)
-                    _realSiteUpgradeConfigMap.Add(realization.StringID, maxUpgradeConfig)
+                    If Not _realSiteUpgradeConfigMap.ContainsKey(realization.StringID) Then _realSiteUpgradeConfigMap.Add(realization.StringID, maxUpgradeConfig)
                 Next
             Next
         Next
@@ -546,7 +547,7 @@ Public Class ucResponseValuesChart
     ''' </summary>
     Private Sub InitSpecSiteUpgradeConfigMap()
 
-        If TypeOf _varTechOption Is MicrogridDesignOptionOption Then
+        If _varTechOption Is Nothing OrElse TypeOf _varTechOption Is MicrogridDesignOptionOption Then
             Return
         End If
 
@@ -597,7 +598,7 @@ Public Class ucResponseValuesChart
                     ' spec is still Nothing here only when the entity is none of the five
                     ' site-level types above. Only then is it looked up as a bus entity.
                     If spec IsNot Nothing Then
-                        _specSiteUpgradeConfigMap.Add(spec, maxUpgradeConfig)
+                        If Not _specSiteUpgradeConfigMap.ContainsKey(spec) Then _specSiteUpgradeConfigMap.Add(spec, maxUpgradeConfig)
                     Else
                         Dim generator As IBusEntity = TryCast(varTechOptionEntity, IBusEntity)
                         If generator IsNot Nothing Then
@@ -655,7 +656,7 @@ Public Class ucResponseValuesChart
                                 End If
                             End If
                             If spec IsNot Nothing Then
-                                _specSiteUpgradeConfigMap.Add(spec, maxUpgradeConfig)
+                                If Not _specSiteUpgradeConfigMap.ContainsKey(spec) Then _specSiteUpgradeConfigMap.Add(spec, maxUpgradeConfig)
                             End If
                         End If
                     End If
@@ -667,8 +668,9 @@ Public Class ucResponseValuesChart
     End Sub
 
     ''' <summary>
-    ''' Builds one x entry per item, in list order. y values are added only for items that have a
-    ''' configuration. The axis names and units come from the last such item.
+    ''' Builds one x entry per item, in list order. Items without a configuration or a value get
+    ''' Double.NaN so both y lists match the labels. The axis names and units come from the last
+    ''' item with a configuration.
     ''' </summary>
     Private Sub LoadConstraintDataSet(Of ItemT As IStringIdentified)(ByVal xAxisLabels As IReadOnlyList(Of ItemT))
         Dim yValues As IList(Of Double) = New List(Of Double)
@@ -677,6 +679,7 @@ Public Class ucResponseValuesChart
         Dim y2AxisName As String = String.Empty
         Dim yUnitDisp As String = Nothing
         Dim y2UnitDisp As String = Nothing
+        Dim itemCount As Integer = 0
 
         For Each item As ItemT In xAxisLabels
             Dim upgradeConfig As SiteUpgradeConfiguration = Nothing
@@ -698,6 +701,13 @@ Public Class ucResponseValuesChart
                 yUnitDisp = yRV.Units
                 y2UnitDisp = y2RV.Units
             End If
+            itemCount += 1
+            While yValues.Count < itemCount
+                yValues.Add(Double.NaN)
+            End While
+            While y2Values.Count < itemCount
+                y2Values.Add(Double.NaN)
+            End While
         Next
 
         Me.SetChartTitle()
