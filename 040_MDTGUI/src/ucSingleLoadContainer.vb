@@ -33,13 +33,13 @@ Partial Public Class ucSingleLoadContainer
 
         Default Public Property Item(ByVal col As Integer) As Double
             Get
-                ' With no container the grid shows -1. With no data set or col out of range it
-                ' shows 0.
+                ' With no container the grid shows -1. With no data set or col or this row out of
+                ' range it shows 0.
                 If LoadContainer Is Nothing Then
                     Return -1
                 End If
                 Dim lds As IListWithUndo(Of Double) = LoadContainer.LoadDataSets.FirstOrDefault()?.LoadDataList
-                If lds Is Nothing OrElse col >= lds.Count Then
+                If lds Is Nothing OrElse col >= lds.Count OrElse _index >= lds.Count Then
                     Return 0.0
                 End If
                 ' The value always comes from this row's own index. col only decides whether a
@@ -58,7 +58,7 @@ Partial Public Class ucSingleLoadContainer
                 End If
                 Dim lds As IListWithUndo(Of Double) = LoadContainer.LoadDataSets.FirstOrDefault()?.LoadDataList
                 ' Writing an equal value is skipped, so no undo entry or change event results.
-                If lds Is Nothing OrElse lds(_index) = value Then
+                If lds Is Nothing OrElse _index >= lds.Count OrElse lds(_index) = value Then
                     Exit Property
                 End If
                 lds.Item(_index, undos) = value
@@ -470,7 +470,7 @@ Partial Public Class ucSingleLoadContainer
         Dim dbl As Double = 0.0
         ' Unparsable or negative input is dropped without a message, and the cell keeps its old
         ' value.
-        If Double.TryParse(e.Value.ToString(), dbl) AndAlso dbl >= 0.0 Then
+        If Double.TryParse(Convert.ToString(e.Value), dbl) AndAlso dbl >= 0.0 Then
             r.Item(c, _datPasteUndos) = dbl
         End If
     End Sub
