@@ -116,6 +116,7 @@ Public Class ucSolarDataContainer
         LoadContainer.SetPeriodAndInterval(1, TimeAccumulation.Units.Years, 1, TimeAccumulation.Units.Hours, _pvLibUndos, True)
       Else
         MMPVLIBCanceledWrongDatasetSize.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, "pvlib execution canceled.  The dataset period and increment are not correct."))
+        _pvLibUndos = Nothing
         Return
       End If
     End If
@@ -132,6 +133,7 @@ Public Class ucSolarDataContainer
   Private Sub bgwPVLib_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bgwPVLib.DoWork
     ' The container is captured at start so completion can tell whether it changed during the run.
     _pvLibLoadCont = LoadContainer
+    _stdErr.Clear()
 
     'Turn off the user interface so they can't do anything while running the external exe
     BeginInvoke(Sub() LockForPVLibExecution())
@@ -173,6 +175,9 @@ Public Class ucSolarDataContainer
       RemoveHandler process.ErrorDataReceived, AddressOf process_ErrorDataReceived
 
     Catch ex As Exception
+      Throw
+    Finally
+      process.Dispose()
     End Try
 
   End Sub
@@ -180,7 +185,8 @@ Public Class ucSolarDataContainer
   Private Sub process_OutputDataReceived(sender As Object, e As DataReceivedEventArgs)
     ' Each non-empty stdout line is one value, appended in arrival order. Empty lines and the
     ' end-of-stream null are skipped.
-    If Not String.IsNullOrEmpty(e.Data) Then _pvLibValues.Add(Double.Parse(e.Data))
+    Dim value As Double
+    If Not String.IsNullOrEmpty(e.Data) AndAlso Double.TryParse(e.Data, value) Then _pvLibValues.Add(value)
   End Sub
 
   Private Sub process_ErrorDataReceived(sender As Object, e As DataReceivedEventArgs)
@@ -191,6 +197,16 @@ Public Class ucSolarDataContainer
     ' The control is re-enabled first, so it is usable on both the discard path and the apply
     ' path.
     Enabled = True
+
+    If e.Error IsNot Nothing OrElse _exitCode <> 0 Then
+      Dim reason As String = If(e.Error IsNot Nothing, e.Error.Message, _stdErr.ToString())
+      MMPVLIBLoadContChanged.Log = New Common.Logging.Log(Common.Logging.LogCategories.Error, "pvlib execution failed.  " & reason)
+      MMPVLIBLoadContChanged.Show()
+      _pvLibUndos = Nothing
+      _pvLibValues.Clear()
+      _pvLibLoadCont = Nothing
+      Return
+    End If
 
     ' The values belong to the captured container. If the user switched containers, they are
     ' dropped rather than written into the wrong one.
