@@ -77,7 +77,7 @@ Public Class ucSolarResourceSelector
         Dim srs As Common.Databinding.IKeyedCollectionWithUndo(Of Guid, SolarResource) = Driver.INSTANCE.Site.SolarResources
         Dim dSrc As Object = Me.gridSolarResources.DataSource
 
-        If (sr IsNot Nothing AndAlso dSrc IsNot Nothing) Then
+        If (sr IsNot Nothing AndAlso dSrc Is srs) Then
             Dim srIndex As Int32 = srs.IndexOf(sr)
             Dim fRows As Int32 = Me.gridSolarResources.Rows.Fixed
             ' The grid row is the list index plus the header rows. For example, index 2 with one
