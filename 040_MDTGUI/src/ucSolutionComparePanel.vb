@@ -300,7 +300,7 @@ Public Class ucSolutionComparePanel
         tsComboConfigNum.Items.Clear()
         tsComboConfigNum.SelectedIndex = -1
 
-        Dim res As DRANONO.ResultViewManager.SolutionInfo = myViewMgr.CurrentSolutionInfo
+        Dim res As DRANONO.ResultViewManager.SolutionInfo = If(myViewMgr Is Nothing, Nothing, myViewMgr.CurrentSolutionInfo)
         If res IsNot Nothing Then
             With CType(res.RunInfo, SolverRunInfo)
                 If .Solver Is Nothing Then
