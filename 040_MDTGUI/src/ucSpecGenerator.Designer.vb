@@ -6,13 +6,17 @@ Partial Class ucSpecGenerator
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         MyBase.Dispose(disposing)
 
+        RemoveAllFailureModeHandlers()
         mySpecGen = Nothing ' release memory
         gridFailModes.DataSource = EMPTY_FM_SRC
-        RemoveAllFailureModeHandlers()
 
         If _notesBinder IsNot Nothing Then
             _notesBinder.Close()
             _notesBinder.Dispose()
+        End If
+
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
         End If
     End Sub
 
