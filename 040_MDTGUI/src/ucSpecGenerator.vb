@@ -27,7 +27,9 @@ Public Class ucSpecGenerator
         Set(ByVal value As SpecificationGenerator)
             ' The binding source is set before the error, combo and grid refreshes, since those
             ' read mySpecGen.
+            RemoveAllFailureModeHandlers()
             mySpecGen = value
+            AddAllFailureModeHandlers()
             SpecificationGeneratorBindingSource.DataSource = mySpecGen
             UpdateAllErrorIndicators()
             ReloadNamePatternCombo()
@@ -258,6 +260,7 @@ Public Class ucSpecGenerator
 
     Private Sub gridFailModes_GetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridFailModes.GetUnboundValue
         Dim fm As FailureMode = GetBoundRowItem(Of FailureMode)(gridFailModes, e.Row)
+        If fm Is Nothing Then Return
         If e.Col = gridFailModes.Cols("MTTRCol").Index Then
             e.Value = fm.MTTR
         ElseIf e.Col = gridFailModes.Cols("MTBFCol").Index Then
