@@ -46,7 +46,7 @@ Public Class ucThermalLoad
                 End If
 
                 Dim dat As ObservableBindingListWithUndo(Of Double) = Me.ThermalLoad.LoadDataList
-                If dat Is Nothing OrElse col >= dat.Count Then
+                If dat Is Nothing OrElse _index >= dat.Count Then
                     Return 0
                 End If
 
@@ -60,7 +60,7 @@ Public Class ucThermalLoad
 
         Default Public WriteOnly Property Data(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
-                If Me.ThermalLoad IsNot Nothing AndAlso Me.ThermalLoad.LoadDataList IsNot Nothing Then
+                If Me.ThermalLoad IsNot Nothing AndAlso Me.ThermalLoad.LoadDataList IsNot Nothing AndAlso _index < Me.ThermalLoad.LoadDataList.Count Then
                     Me.ThermalLoad.LoadDataList.Item(_index, undos) = value
                 End If
             End Set
