@@ -76,8 +76,9 @@ Public Class ucThermalLoadSelector
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         MyBase.OnFormClosed(e)
 
-        ' Assigning Nothing detaches the microgrid's RemovedThermalLoad handler.
+        ' Assigning Nothing detaches the RemovedThermalLoad handlers of the microgrid and the design option.
         Me.myMicrogrid = Nothing
+        Me.myMDO = Nothing
     End Sub
 
     Private Sub gridThermalLoads_GetUnboundValue(sender As Object, e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridThermalLoads.GetUnboundValue
