@@ -47,7 +47,12 @@ Partial Public Class ucVariableSelectionPanel
             RemoveHandler ctl.MouseLeave, AddressOf txtVarSelection_MouseLeave
             RemoveHandler ctl.MouseDoubleClick, AddressOf txtVarSelection_MouseDoubleClick
         Next
+        Dim removed(Me.Controls.Count - 1) As Control
+        Call Me.Controls.CopyTo(removed, 0)
         Call Me.Controls.Clear()
+        For Each ctl As Control In removed
+            Call ctl.Dispose()
+        Next
 
         ' With no realization, the panel is left empty.
         If myMGR Is Nothing Then Return
@@ -101,8 +106,8 @@ Partial Public Class ucVariableSelectionPanel
         Dim txtbx As New TextBox With {.Tag = item, .Multiline = True, .ReadOnly = True,
                                             .BackColor = SystemColors.Info, .Dock = DockStyle.Top,
                                             .WordWrap = False, .Text = txt, .BorderStyle = BorderStyle.FixedSingle}
-        txtbx.SendToBack()
         Me.Controls.Add(txtbx)
+        txtbx.BringToFront()
         ' MeasureText counts every line, so a two-line block gets twice the height of a one-line
         ' block.
         Dim textSize As Size = System.Windows.Forms.TextRenderer.MeasureText(txt, txtbx.Font)
