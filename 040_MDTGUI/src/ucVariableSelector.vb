@@ -106,6 +106,9 @@ Public Class ucVariableSelector
                     Reload(enm.Current, excludes)
                 End While
             End Using
+            For Each wn As WaterNetwork In _site.Models.OfType(Of WaterNetwork)()
+                Reload(wn, excludes)
+            Next
         Finally
             'Update flexgrid 
             gridVarEnts.EndUpdate()
