@@ -99,13 +99,20 @@ Public Class ucVariableSummaryPanel
 
         ' Handlers are detached before Clear so the removed boxes stop raising block events
         ' through this panel.
-        For Each ctl As Control In panItems.Controls
+        Dim oldControls(panItems.Controls.Count - 1) As Control
+        panItems.Controls.CopyTo(oldControls, 0)
+
+        For Each ctl As Control In oldControls
             RemoveHandler ctl.MouseEnter, AddressOf txtVarSummary_MouseEnter
             RemoveHandler ctl.MouseLeave, AddressOf txtVarSummary_MouseLeave
             RemoveHandler ctl.MouseDoubleClick, AddressOf txtVarSummary_MouseDoubleClick
         Next
 
         panItems.Controls.Clear()
+
+        For Each ctl As Control In oldControls
+            ctl.Dispose()
+        Next
 
         ' Microgrid blocks are added before water network blocks, each in the order of the calls
         ' below.
@@ -301,8 +308,8 @@ Public Class ucVariableSummaryPanel
 
         End With
 
-        txtVariable.SendToBack()
         panItems.Controls.Add(txtVariable)
+        txtVariable.BringToFront()
 
         ' The height is measured from the text so the whole block shows without its own scrollbar.
         ' WordWrap is off, so each vbCrLf is one line; an item with 3 specs measures 4 lines.
