@@ -46,6 +46,19 @@ Public Class ucWindGenSpecSelector
         MyBase.OnLoad(e)
 
         Call DRANONO.GUI.Controls.UtilFuncs.DefaultInitializeGrid(gridSpecs, True, True)
+        Call BindSpecs()
+    End Sub
+
+    Protected Overrides Sub OnVisibleChanged(ByVal e As System.EventArgs)
+        MyBase.OnVisibleChanged(e)
+
+        ' Restore the binding dropped in OnFormClosed when the drop-down is shown again.
+        If Visible AndAlso gridSpecs.DataSource Is Nothing Then
+            Call BindSpecs()
+        End If
+    End Sub
+
+    Private Sub BindSpecs()
         gridSpecs.DataSource = Driver.INSTANCE.WindGeneratorSpecifications  ' specs may be added at any time (e.g., through the Manage Wind Gen Specs dialog)
         ' autosize special columns
         Call gridSpecs.AutoSizeCol(gridSpecs.Cols("StringID").Index)
