@@ -68,7 +68,7 @@ Public Class ucWindResource
             Get
                 If WindResource Is Nothing Then Return -1
                 Dim ResourceDataList As ObservableBindingListWithUndo(Of Double) = WindResource.LoadDataList
-                If col >= ResourceDataList.Count Then Return 0.0R
+                If _index >= ResourceDataList.Count Then Return 0.0R
                 Return ResourceDataList(_index)
             End Get
             Set(value As Double)
@@ -78,7 +78,7 @@ Public Class ucWindResource
         End Property
         Default Public WriteOnly Property Data(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
-                If WindResource Is Nothing Then Return
+                If WindResource Is Nothing OrElse _index >= WindResource.LoadDataList.Count Then Return
                 WindResource.LoadDataList.Item(_index, undos) = value
             End Set
         End Property
@@ -102,6 +102,7 @@ Public Class ucWindResource
         Set(value As WindResource)
             If value Is myWindResource Then Return
 
+            If myWindResource IsNot Nothing Then RemoveHandler myWindResource.ChangedStringID, AddressOf myWindResource_ChangedStringID
             myWindResource = value
 
             ' The binding source always gets a WindResource, so the bound text boxes and combos
@@ -262,6 +263,7 @@ Public Class ucWindResource
             Dim idx As Integer = gridData.Cols.Fixed + 1
             gridData.Cols(idx).Caption = myWindResource.StringID + DataUnitsLabel
 
+            RemoveHandler myWindResource.ChangedStringID, AddressOf myWindResource_ChangedStringID
             AddHandler myWindResource.ChangedStringID, AddressOf myWindResource_ChangedStringID
         Finally
             ' Also runs on the early return and on exceptions, so the grid is never left bound to
@@ -305,6 +307,7 @@ Public Class ucWindResource
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         RemoveHandler Application.Idle, AddressOf application_Idle
         _dataGenDlg.Close()
+        If myWindResource IsNot Nothing Then RemoveHandler myWindResource.ChangedStringID, AddressOf myWindResource_ChangedStringID
         myWindResource = Nothing
     End Sub
 
@@ -327,14 +330,14 @@ Public Class ucWindResource
         Dim val As Double = 0
 
         'check that the input data are valid (double)
-        If Double.TryParse(e.Value.ToString(), val) AndAlso val >= 0 Then
+        If e.Value IsNot Nothing AndAlso Double.TryParse(e.Value.ToString(), val) AndAlso val >= 0 Then
             wr.Data(WindIndex, _datPasteUndos) = val
         End If
     End Sub
 
     Private Sub myWindResource_ChangedStringID(sender As IStringIdentified, args As ModifiedValueWithUndoEventArgs(Of String))
         Dim idx = gridData.Cols.Fixed + 1
-        gridData.Cols(idx).Caption = myWindResource.StringID
+        gridData.Cols(idx).Caption = myWindResource.StringID + DataUnitsLabel
     End Sub
 
 #Region " Load Data to and from stored profiles "
@@ -481,7 +484,7 @@ Public Class ucWindResource
                 Else
                     length = regenRate * 7 * timeStepLength
                 End If
-                Dim subDataSet(0 To length) As Double
+                Dim subDataSet(0 To length - 1) As Double
 
                 ' Array.Copy throws if length exceeds the generated data, for example an Interval
                 ' past 365 days.
