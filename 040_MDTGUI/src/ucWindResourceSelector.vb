@@ -143,7 +143,9 @@ Public Class ucWindResourceSelector
 
 			' Grid rows count the fixed header rows, so list index 0 sits at grid row Fixed;
 			' with one header row, index 2 is grid row 3.
-			gridWindResources.Row = iRow + fx
+			If iRow + fx < gridWindResources.Rows.Count Then
+				gridWindResources.Row = iRow + fx
+			End If
 		End If
 
 	End Sub
