@@ -280,7 +280,7 @@ Public Class BaselineWCData
    ''' </summary>
    Public ReadOnly Property RFG0Sum() As Double
       Get
-         Return _sumOf000Vals.Value
+         Return SumValues(myRFG000Vals)
       End Get
    End Property
 
@@ -312,7 +312,7 @@ Public Class BaselineWCData
 
    Public ReadOnly Property RFG025Sum() As Double
       Get
-         Return _sumOf025Vals.Value
+         Return SumValues(myRFG025Vals)
       End Get
    End Property
 
@@ -343,7 +343,7 @@ Public Class BaselineWCData
 
    Public ReadOnly Property RFG045Sum() As Double
       Get
-         Return _sumOf045Vals.Value
+         Return SumValues(myRFG045Vals)
       End Get
    End Property
 
@@ -376,9 +376,20 @@ Public Class BaselineWCData
 
    Public ReadOnly Property RFG075Sum() As Double
       Get
-         Return _sumOf075Vals.Value
+         Return SumValues(myRFG075Vals)
       End Get
    End Property
+
+   ''' <summary>
+   ''' Sums the stored values of the given venue map
+   ''' </summary>
+   Private Shared Function SumValues(vals As ObservableDictionaryWithUndo(Of Venue, Double)) As Double
+      Dim total As Double = 0
+      For Each kvp In vals
+         total += kvp.Value
+      Next
+      Return total
+   End Function
 
 #End Region 'Properties
 
