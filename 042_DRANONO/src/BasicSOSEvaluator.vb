@@ -198,10 +198,12 @@ Public Class BasicSOSEvaluator
 
       'Compute all responses for indirectly-evaluated response functions
       If Me._erCache.Count > 0 Then
-        ' Indirect results are written onto the SOS-level configuration by response function.
+        ' Indirect results are written onto the response set that owns each response function.
         Dim indirectResps As IReadOnlyDictionary(Of ResponseFunction, Response) = IndirectHelper.Evaluate(Me._erCache, config, evalNum, errLog)
         For Each rsp As KeyValuePair(Of ResponseFunction, Response) In indirectResps
-          config.Response(rsp.Key) = rsp.Value
+          Dim ownerSet As ResponseSet = Me.FindResponseSet(rsp.Key, config)
+          If ownerSet Is Nothing Then ownerSet = config
+          ownerSet.Response(rsp.Key) = rsp.Value
         Next rsp
       End If
 
