@@ -116,6 +116,7 @@ Partial Public Class BinExpressionTreeHealer
         If numBranchesStillTrue = branches.Count Then
             'The tree is solved. All branches are true.
             'Nothing more to do!
+            healed = config
             Return True
         End If
 
@@ -281,6 +282,10 @@ Partial Public Class BinExpressionTreeHealer
                         failedBranchIndices = New HashSet(Of Integer)(16)
                     End If
                 End If
+            Else
+                For Each brch In savedNodesMap.ReadOnlyKeys
+                    branches(brch) = savedNodesMap(brch)
+                Next
             End If
         Next
 
@@ -330,6 +335,12 @@ Partial Public Class BinExpressionTreeHealer
     ''' at or below zero rejects it.
     ''' </summary>
     Public Function IsValidConfig(config As SOSUpgradeConfiguration, Optional status As Common.Collections.Dictionary(Of DateRange, ExpressionTree) = Nothing) As Boolean
+        If status Is Nothing Then
+            For Each trPack In _exprTrees
+                If trPack.Value.ComputeProbabilityOfTrueWithConfig(trPack.Key, config) <= 0 Then Return False
+            Next
+            Return True
+        End If
         For Each expPack In status
             If expPack.Value.ComputeProbabilityOfTrue(expPack.Key) <= 0 Then Return False
         Next
@@ -942,9 +953,9 @@ Partial Public Class BinExpressionTreeHealer
     Public Sub New(rSeed As UInt32, activeSOS As SystemOfSystems, dSpace As DesignSpace)
         _randomSeed = rSeed
         ' A seed of 0 gives a time-seeded Random, so runs do not repeat; any other seed
-        ' repeats the same search. CInt throws OverflowException for seeds above
-        ' Int32.MaxValue.
-        _rng = If(_randomSeed = 0, New Random, New Random(CInt(_randomSeed)))
+        ' repeats the same search. The seed's bits are reinterpreted as a signed value,
+        ' so every UInt32 seed is accepted.
+        _rng = If(_randomSeed = 0, New Random, New Random(BitConverter.ToInt32(BitConverter.GetBytes(_randomSeed), 0)))
         _sos = activeSOS
         _dSpace = dSpace
 
