@@ -47,7 +47,7 @@ Public Class CollapseNotsRule : Inherits ExpressionRule
                 For Each n2 In node1
                     Dim exp1 = TryCast(c2, ExpressionNode)
                     Dim exp2 = TryCast(n2, ExpressionNode)
-                    If (exp1 Is Nothing OrElse exp1 Is Nothing) Then Continue For
+                    If (exp1 Is Nothing OrElse exp2 Is Nothing) Then Continue For
                     If (exp2.IsNegationOf(exp1)) Then Return ExpressionTreeUtils.CollapseToSOP(rootAnd, node1, exp2)
                 Next n2
             Next c2
