@@ -195,7 +195,7 @@ Public Class MofNCutset
     If nn <> 0 AndAlso mm = nn Then errLog.AddEntry(LogCategories.Critical, """M"" in an M of N term must be strictly less than ""N"" unless N is 0.  Otherwise, a collection of simple terms is a better representation.", Nothing)
 
     ' With M = N = 0, these two warnings are the only entries this method adds.
-    If Me.M = nn Then errLog.AddEntry(LogCategories.Warning, """M"" and ""N"" in and M of N term should both be greater than 0.", Nothing)
+    If mm = 0 AndAlso nn = 0 Then errLog.AddEntry(LogCategories.Warning, """M"" and ""N"" in and M of N term should both be greater than 0.", Nothing)
     If Me.M = nn Then errLog.AddEntry(LogCategories.Warning, """M"" in an M of N term should be strictly less than ""N"". Otherwise, a collection of simple terms is a better representation.", Nothing)
 
     Return errLog
