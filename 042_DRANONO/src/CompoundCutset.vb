@@ -304,7 +304,10 @@ Public MustInherit Class CompoundCutset
                     Return False
                 End If
 
-                If Not kvp.Value = otherCC._qtys(otherID) Then
+                Dim otherQty As Integer = 0
+                If Not otherCC._qtys.TryGetValue(otherID, otherQty) Then otherQty = 1
+
+                If Not kvp.Value = otherQty Then
                     Return False
                 End If
 
@@ -555,9 +558,8 @@ Public MustInherit Class CompoundCutset
 
     Private Sub myTerms_MovedItem(sender As Object, args As MovedListItemEventArgs(Of IEquationTerm)) Handles myTerms.MovedItem
 
-        ' Unlike add and remove, a move raises a property change for "EchelonTerms" rather
-        ' than "Terms".
-        RaisePropertyChanged("EchelonTerms")
+        ' As with add and remove, a move raises a property change for "Terms".
+        RaisePropertyChanged("Terms")
 
         Dim undo As IUndoPack = Databinding.ResolveUndoPack(myTerms, MovedTermEvent)
 
