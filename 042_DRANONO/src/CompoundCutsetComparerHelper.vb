@@ -40,8 +40,12 @@ Public NotInheritable Class CompoundCutsetComparerHelper
    Public Shared Function Equals(x As CompoundCutset, y As CompoundCutset) As Boolean
       If Object.ReferenceEquals(x, y) Then Return True
       If Not x.Terms.Count = y.Terms.Count Then Return False
-      ' Matches on term identity only; per-term counts are not compared here.
-      Return ItemListEquality(x.Terms, y.Terms, UniquelyIdentifiedComparer(Of IEquationTerm).INSTANCE)
+      ' Matches on term identity first, then on per-term counts.
+      If Not ItemListEquality(x.Terms, y.Terms, UniquelyIdentifiedComparer(Of IEquationTerm).INSTANCE) Then Return False
+      For Each te In x.Terms
+         If x.TermCount(te) <> y.TermCount(te) Then Return False
+      Next
+      Return True
    End Function
    Public Shared Function GetHashCode(obj As CompoundCutset) As Integer
       ' The hash comes from the BasicStringAndUniquelyIdentified base.
