@@ -70,7 +70,7 @@ Public Class CompoundOptionTerm
   ''' </summary>
   Private Shared ReadOnly DES_PRES_PROP As System.Reflection.PropertyInfo = GetType(CompoundOptionTerm).GetProperty(
     "DesiredPresence",
-    GetType(IIsPresentInSolution))
+    GetType(Boolean), New Type() {GetType(IIsPresentInSolution)})
 
   Private Class ResolveData
     Public Property IsPresentList As System.Collections.Generic.ICollection(Of UID)
