@@ -176,7 +176,7 @@ Public MustInherit Class Constraint
         If doSalvage AndAlso
                  DiffSoGroup AndAlso
                  PrevEff IsNot Nothing Then _
-              ReturnRespMap(ThisDRPair.Key) -= PrevEff.SalvageEffect(PrevEndDate, ThisStartDate)
+              ReturnRespMap(New DateRange(ThisStartDate, ProviderLoc.IncrementDate(ThisStartDate, 1) - DateRange.MARGIN, True)) -= PrevEff.SalvageEffect(PrevEndDate, ThisStartDate)
 
         If doImplementation OrElse doSustainment Then
           'New impact for implementation and suotainment end the effect of current, like salvage,                        
