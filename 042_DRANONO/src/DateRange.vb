@@ -231,9 +231,9 @@ Public Class DateRange
     Dim result As DateRange() = New DateRange([base].Length - 1) {}
     Dim idx As Integer = 0
     For Each r In [base]
-      ' Every piece, the last included, loses MARGIN at its upper end. Example: [0:00, 5:00) and
-      ' [5:00, 9:00) become [0:00, 4:59:59.999] and [5:00, 8:59:59.999].
-      result(idx) = New DateRange(r.Lower, r.Upper - MARGIN, True)
+      ' Every piece but the last loses MARGIN at its upper end. Example: [0:00, 5:00) and
+      ' [5:00, 9:00) become [0:00, 4:59:59.999] and [5:00, 9:00].
+      result(idx) = New DateRange(r.Lower, If(idx < [base].Length - 1, r.Upper - MARGIN, r.Upper), True)
       idx += 1
     Next
     Return result
