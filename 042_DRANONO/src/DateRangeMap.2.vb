@@ -139,9 +139,12 @@ Public Class DateRangeMap(Of T)
 
     _autoReduce = autoReduce
     ResetEqualityComparer(eqComp)
-    ' Only the list is new. The keys are the source's DateRange objects and merges widen keys in
-    ' place, so a reduce here or a later merging add also changes the source's ranges.
-    _guts = New List(Of KeyValuePair(Of DateRange, T))(copy._guts)
+    ' The list and its DateRange keys are new, so merges that widen keys in place leave the
+    ' source's ranges alone.
+    _guts = New List(Of KeyValuePair(Of DateRange, T))(copy._guts.Count)
+    For Each kvp As KeyValuePair(Of DateRange, T) In copy._guts
+      _guts.Add(New KeyValuePair(Of DateRange, T)(New DateRange(kvp.Key), kvp.Value))
+    Next
 
     ' A source that already auto-reduces is taken as reduced, so entries that only a different
     ' eqComp would call equal stay separate.
@@ -221,7 +224,9 @@ Public Class DateRangeMap(Of T)
     Else
       ' Without auto-reduce the entry goes at the date-search position for key.Lower, keeping
       ' order by start date; no merge is attempted.
-      _guts.Insert(Search(key.Lower).First, New KeyValuePair(Of DateRange, T)(If(safeDR, key, New DateRange(key)), value))
+      Dim pos As Pair(Of Integer, Boolean) = Search(key.Lower)
+      If pos.Second Then Throw New ApplicationError("Attempt to use AddNoConflict with a DateRange that is already contained in the map.")
+      _guts.Insert(pos.First, New KeyValuePair(Of DateRange, T)(If(safeDR, key, New DateRange(key)), value))
 
     End If
     Return
@@ -432,11 +437,16 @@ Public Class DateRangeMap(Of T)
   ''' <returns></returns>
   ''' <remarks></remarks>
   Public Function [Remove](key As DateRange) As Boolean Implements System.Collections.Generic.IDictionary(Of DateRange, T).Remove
-    Dim oldCount As Integer = _guts.Count
+    Dim oldGuts As List(Of KeyValuePair(Of DateRange, T)) = _guts
     ' Cuts key out of every entry it touches and keeps the pieces outside it.
     AlterDateRangeMap(key, Nothing, True)
 
-    Return _guts.Count <> oldCount
+    If _guts.Count <> oldGuts.Count Then Return True
+    ' Trimmed entries get new DateRange objects; untouched ones keep theirs.
+    For i As Integer = 0 To _guts.Count - 1
+      If _guts(i).Key IsNot oldGuts(i).Key Then Return True
+    Next
+    Return False
 
   End Function
 
@@ -624,6 +634,7 @@ Public Class DateRangeMap(Of T)
 
     ' Also covers both operands being Nothing.
     If o1 Is o2 Then Return True
+    If o1 Is Nothing OrElse o2 Is Nothing Then Return False
     ' Entries are compared by position. Keys use DateRange.Equals and values use o1's comparer,
     ' so the result can depend on operand order when the maps hold different comparers.
     ' AutoReduce settings are not compared.
@@ -924,7 +935,7 @@ Public Class DateRangeMap(Of T)
     ' An index outside the list leaves that side's range and data Nothing, so the Nothing tests
     ' below keep that side out of merging.
     Dim tLowIx As Integer = posDiddle.First - 1
-    Dim tHighIx As Integer = posDiddle.First + 1
+    Dim tHighIx As Integer = posDiddle.First
 
     Dim topLowerDateRange As DateRange = If(tLowIx >= 0, _guts(tLowIx).Key, Nothing)
     Dim topLowerData As T = If(tLowIx >= 0, _guts(tLowIx).Value, Nothing)
@@ -1060,7 +1071,7 @@ Public Class DateRangeMap(Of T)
       ' MARGIN after Jan 20 to Jan 31.
       If tDR.Contains(forRange) Then
 
-        If _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
+        If Not [remove] AndAlso _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
           Return   'the existing entry already covers the range with the same data.
         End If
 
@@ -1083,7 +1094,7 @@ Public Class DateRangeMap(Of T)
       ' forRange is kept, ending one MARGIN short of it.
       If tDR.OverlapsLow(forRange) Then
 
-        If _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
+        If Not [remove] AndAlso _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
           forRange.Lower = tDR.Lower
           Continue For
         End If
@@ -1098,7 +1109,7 @@ Public Class DateRangeMap(Of T)
       ' out, or keep the part after forRange starting one MARGIN past it.
       If tDR.OverlapsHigh(forRange) Then
 
-        If _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
+        If Not [remove] AndAlso _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) Then
           forRange.Upper = tDR.Upper
           Continue For
         End If
@@ -1112,7 +1123,7 @@ Public Class DateRangeMap(Of T)
       'now we have disjunctive ranges, either overlapping ranges that match data (reduce) 
       'or non-overlapping ranges with matched data but close together.
 
-      If _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) AndAlso tDR.IsAdjacent(forRange) Then
+      If Not [remove] AndAlso _autoReduce AndAlso _eqComp.Equals(newData, tKVP.Value) AndAlso tDR.IsAdjacent(forRange) Then
         ' A disjoint but adjacent entry with equal data is folded into forRange. Min and Max let
         ' the neighbour lie on either side.
         forRange.SetLowerAndUpper(MathExt.Min(tDR.Lower, forRange.Lower), MathExt.Max(tDR.Upper, forRange.Upper), False)
