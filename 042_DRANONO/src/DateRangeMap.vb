@@ -145,15 +145,15 @@ Public Class DateRangeMap(Of T)
 
         If _guts.Count < 2 Then Return
         ' Fewer than two entries cannot merge. The rebuild appends the old entries in order
-        ' through the append-and-merge path, so it is one linear pass. Old key objects are reused
-        ' (safeDR True), so a merge stretches the surviving key in place.
+        ' through the append-and-merge path, so it is one linear pass. Each key is copied as it is
+        ' appended (safeDR False), so a merge stretches only the copy in the new list.
         Dim oldGuts As Common.Collections.List(Of KeyValuePair(Of DateRange, T)) = _guts
         _guts = New Common.Collections.List(Of KeyValuePair(Of DateRange, T))(oldGuts.Count)
         Dim oldReduceSetting As Boolean = _autoReduce
         _autoReduce = True
 
         For Each rvp In oldGuts
-            AddLastNoConflictReduce(rvp.Key, rvp.Value, True)
+            AddLastNoConflictReduce(rvp.Key, rvp.Value, False)
         Next
         _autoReduce = oldReduceSetting
     End Sub 'Reduce
@@ -208,7 +208,7 @@ Public Class DateRangeMap(Of T)
 
         ' Get the ranges and data for the neighbors:
         Dim lowerNeighbor As Integer = toFind.first - 1
-        Dim higherNeighbor As Integer = toFind.first + 1
+        Dim higherNeighbor As Integer = toFind.first
 
         ' Index 0 has no lower neighbour, and the Nothing range makes the adjacency test below
         ' fail.
@@ -387,7 +387,7 @@ Public Class DateRangeMap(Of T)
                 ' identicle to one we already have... so there is nothing to do.
                 '   Note that if autoReduce were on then lower <= upper value
                 '   of forRange would be false and we would never get here.
-                If _autoReduce AndAlso
+                If _autoReduce AndAlso Not remove AndAlso
                 _eqComp.Equals(newData, rvp.Value) Then Return
 
                 ' When the existing entry strictly surrounds forRange, it is split around it and
@@ -412,7 +412,7 @@ Public Class DateRangeMap(Of T)
             ' down to the entry's Lower and absorbs it.
             If (rvp.Key.OverlapsLow(forRange)) Then
 
-                If _autoReduce AndAlso
+                If _autoReduce AndAlso Not remove AndAlso
                 _eqComp.Equals(newData, rvp.Value) Then
 
                     ' If making the new range would cause an adjacent-reduction problem then:
@@ -429,7 +429,7 @@ Public Class DateRangeMap(Of T)
             ' absorbs it.
             If (rvp.Key.OverlapsHigh(forRange)) Then
 
-                If _autoReduce AndAlso
+                If _autoReduce AndAlso Not remove AndAlso
                 _eqComp.Equals(newData, rvp.Value) Then
 
                     ' If making the new range would cause an adjacent-reduction problem then:
@@ -451,7 +451,7 @@ Public Class DateRangeMap(Of T)
             ' finds that something is adjacent to it, and isn't configured to be able
             ' to autoreduce, it will simply do a plain add and just put it and
             ' forRange that would normally go in the position to fill in together.
-            If _autoReduce AndAlso
+            If _autoReduce AndAlso Not remove AndAlso
             _eqComp.Equals(newData, rvp.Value) AndAlso
             rvp.Key.IsAdjacent(forRange) Then
 
@@ -542,20 +542,18 @@ Public Class DateRangeMap(Of T)
         Return Equals(TryCast(obj, DateRangeMap(Of T)))
     End Function
 
-    ''' <summary>
-    ''' Nothing is ruled out here because the operator reads Count without a check.
-    ''' </summary>
     Public Overloads Function Equals(other As DateRangeMap(Of T)) As Boolean
         Equals = other IsNot Nothing AndAlso Me = other
     End Function
 
     ''' <summary>
     ''' Entries are compared in order, keys by DateRange.Equals and values with o1's comparer only,
-    ''' so the result can depend on operand order when the comparers differ. Count is read without a
-    ''' check, so both operands must be non-Nothing unless they are the same object.
+    ''' so the result can depend on operand order when the comparers differ. A Nothing operand equals
+    ''' only Nothing.
     ''' </summary>
     Public Shared Operator =(o1 As DateRangeMap(Of T), o2 As DateRangeMap(Of T)) As Boolean
         If o1 Is o2 Then Return True
+        If o1 Is Nothing OrElse o2 Is Nothing Then Return False
         If Not o1.Count = o2.Count Then Return False
 
         Dim i1 As IEnumerator(Of KeyValuePair(Of DateRange, T)) = o1._guts.GetEnumerator
@@ -706,14 +704,19 @@ Public Class DateRangeMap(Of T)
     End Function
 
     ''' <summary>
-    ''' This clears the dates of key from every entry they touch, whatever the values are.
+    ''' This clears the dates of key from every entry they touch, whatever the values are, and is
+    ''' True when any entry was dropped or trimmed.
     ''' </summary>
     Public Function Remove(ByVal key As DateRange) As Boolean Implements IDictionary(Of DateRange, T).Remove
-        Dim cnt As Integer = Me._guts.Count
+        Dim oldGuts As Common.Collections.List(Of KeyValuePair(Of DateRange, T)) = Me._guts
         Me.AlterDateRangeMap(key, Nothing, True)
 
-        ' The result is True only when the number of entries changed.
-        Return Me._guts.Count <> cnt
+        If Me._guts.Count <> oldGuts.Count Then Return True
+        ' Trimmed entries get new DateRange objects; untouched ones keep theirs.
+        For i As Integer = 0 To Me._guts.Count - 1
+            If Me._guts(i).Key IsNot oldGuts(i).Key Then Return True
+        Next
+        Return False
     End Function
 
     Public Sub Clear() Implements ICollection(Of KeyValuePair(Of DateRange, T)).Clear
@@ -1279,7 +1282,11 @@ Public Class DateRangeMap(Of T)
         _autoReduce = autoReduce
         ResetEqualityComparer(eqComp)
 
-        _guts = New Common.Collections.List(Of KeyValuePair(Of DateRange, T))(copy._guts)
+        ' The keys are copied too, so merges that widen keys in place leave the source's ranges alone.
+        _guts = New Common.Collections.List(Of KeyValuePair(Of DateRange, T))(copy._guts.Count)
+        For Each rvp In copy._guts
+            _guts.Add(New KeyValuePair(Of DateRange, T)(New DateRange(rvp.Key), rvp.Value))
+        Next
 
         ' A source that was already reducing is taken as merged, so Reduce runs only when
         ' switching reduction on. Entries that are equal only under a new eqComp then stay
