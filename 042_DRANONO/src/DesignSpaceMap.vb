@@ -181,7 +181,7 @@ Public Class DesignSpaceMap
 
             sw.Write("Size of Design Space: ")
             Dim sz As BigInteger = Me.ComputeSizeOfSearchSpace()
-            sw.Write(sz.ToString("E"))
+            sw.WriteLine(sz.ToString("E"))
             sw.WriteLine(lineSep)
             sw.WriteLine()
         End If
