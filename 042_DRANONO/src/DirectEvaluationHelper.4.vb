@@ -391,6 +391,9 @@ Partial Public Class DirectEvaluationHelper
 		For Each kvp As KeyValuePair(Of ResponseFunction, String) In _resAssemblyMap
 			TestAssemblyMapping(kvp.Key, kvp.Value, errLog)
 		Next
+		For Each kvp As KeyValuePair(Of ResponseFunction, System.Type) In _resEvalTypeMap
+			TestEvaluatorMapping(kvp.Key, kvp.Value, errLog)
+		Next
 		Return errLog
 	End Function
 
