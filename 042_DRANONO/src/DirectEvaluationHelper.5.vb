@@ -73,6 +73,7 @@ Partial Public Class DirectEvaluationHelper
     ''' <remarks>DO NOT test equality of log instance, just test the values that need to be serialized/deserialized</remarks>
     Public Shared Operator =(ByVal o1 As DirectEvaluationHelper, ByVal o2 As DirectEvaluationHelper) As Boolean
         If (o1 Is o2) Then Return True
+        If (o1 Is Nothing OrElse o2 Is Nothing) Then Return False
         If (Not Common.Collections.UtilFuncs.KeyOnlyEquality(o1._evalParams, o2._evalParams)) Then Return False
         For Each kvp In o1._evalParams
             If (Not Common.Collections.UtilFuncs.ItemDictionaryEquality(kvp.Value, o2._evalParams(kvp.Key))) Then Return False
@@ -262,9 +263,13 @@ Partial Public Class DirectEvaluationHelper
             Dim resultsGot As List(Of RENDAVAN.SOSUpgradeMap) = New List(Of RENDAVAN.SOSUpgradeMap)(3) 'should be larger in future but for now a 1 deep egine, 1 main system, 1 col per echelon
             ' The resolver listener is registered only for the duration of the plug-in's Evaluate
             ' call.
+            Dim result As RENDAVAN.SOSResultMap = Nothing
             _assmResolver.RegisterListener()
-            Dim result As RENDAVAN.SOSResultMap = ientrd.Key.Evaluate(ientrd.Value, sosData, resultsGot)
-            _assmResolver.UnregisterListener()
+            Try
+                result = ientrd.Key.Evaluate(ientrd.Value, sosData, resultsGot)
+            Finally
+                _assmResolver.UnregisterListener()
+            End Try
 
             ' Names are kept in a set, so a response returned more than once counts once toward
             ' the completeness check below.
@@ -345,6 +350,7 @@ Partial Public Class DirectEvaluationHelper
 
             ' Every name handed to the evaluator must come back in either the system-level or the
             ' model-level results. Anything missing is a hard error, not a partial result.
+            resFound = New HashSet(Of String)(resFound.Intersect(ientrd.Value))
             If (resFound.Count < ientrd.Value.Count) Then
                 Dim lstOfMissed As List(Of String) = New List(Of String)(ientrd.Value.Count - resFound.Count)
                 For Each lstrs In ientrd.Value
