@@ -276,9 +276,13 @@ Partial Public Class DirectEvaluationHelper
         Dim retCol As New DelegateKeyedCollection(Of String, Type)(OnExists)
         Me._assmResolver.Hint = assmName
         Me._assmResolver.RegisterListener()
-        Dim assm As Assembly = LoadAssembly(assmName) 'need to load the local assembly directly to derive the evaluation types contained in that assembly ONLY
-        Me._assmResolver.UnregisterListener()
-        Me._assmResolver.Hint = String.Empty
+        Dim assm As Assembly = Nothing
+        Try
+            assm = LoadAssembly(assmName) 'need to load the local assembly directly to derive the evaluation types contained in that assembly ONLY
+        Finally
+            Me._assmResolver.UnregisterListener()
+            Me._assmResolver.Hint = String.Empty
+        End Try
         If assm Is Nothing Then Return retCol
         ' Only exported, non-abstract types that implement ITMODirectEvaluator are collected.
         ' An assembly without any yields an empty collection.
@@ -678,7 +682,8 @@ Partial Public Class DirectEvaluationHelper
     ''' <returns>The <see cref="Echelon" />; or <see langword="Nothing" /> if none were found.</returns>
     Private Function FindEchelonByPath(inCol As IEnumerable(Of Echelon), byPath As String) As Echelon
         For Each e As Echelon In inCol
-            If e.FullPath = byPath Then Return e
+            Dim found As Echelon = FindEchelonByPath(e, byPath)
+            If found IsNot Nothing Then Return found
         Next
         Return Nothing
     End Function
