@@ -182,13 +182,14 @@ Partial Public Class DirectEvaluationHelper
       If responses.Count = 0 Then Return _evalerCache
 
       '** Gather the direct evaluators to the response descriptors that they will supply
+      Try
       For Each idItem In responses
         For Each kvp In idItem.Value
 
           '** Get the evaluator
           Dim de = GetEvaluator(kvp.Value)
-          ' If this throws partway through, the entries already added stay in the cache. Because
-          ' the cache is then non-empty, later calls return that partial mapping.
+          ' If this throws partway through, the entries already added are cleared so that the
+          ' next call builds the mapping again from the start.
           If de Is Nothing Then Throw New Exception("No evaluator could be obtained for " & kvp.Value.GetTypeAndIDString() & ".")
 
           '** Build up the reverse mapping
@@ -202,6 +203,10 @@ Partial Public Class DirectEvaluationHelper
           evLst.Add(kvp.Key)
         Next kvp
       Next idItem
+      Catch
+        _evalerCache.Clear()
+        Throw
+      End Try
 
     End SyncLock
 
