@@ -58,6 +58,9 @@ Partial Public Class DirectEvaluationHelper
 			' Only the response function's GUID is kept, not the object itself.
 			c.Add(New Pair(Of Guid, String)(m.Key.GUID, m.Value))
 		Next
+		If copy._resDat IsNot Nothing AndAlso copy._resDat.AssmMap2Resolve IsNot Nothing Then
+			c.AddRange(copy._resDat.AssmMap2Resolve)
+		End If
 		_resDat.AssmMap2Resolve = c
 
 		c = New List(Of Pair(Of Guid, String))(copy._resEvalTypeMap.Count)
@@ -66,6 +69,9 @@ Partial Public Class DirectEvaluationHelper
 			' response function is recorded separately in AssmMap2Resolve.
 			c.Add(New Pair(Of Guid, String)(r.Key.GUID, r.Value.Name))
 		Next
+		If copy._resDat IsNot Nothing AndAlso copy._resDat.EvtMap2Resolve IsNot Nothing Then
+			c.AddRange(copy._resDat.EvtMap2Resolve)
+		End If
 		_resDat.EvtMap2Resolve = c
 
 		_resDat.EvalParams2Resolve = New List(Of Common.Tuples.Tuple(Of String, String, IDictionary(Of String, String)))(10)
@@ -74,6 +80,11 @@ Partial Public Class DirectEvaluationHelper
 			' parameter dictionary).
 			_resDat.EvalParams2Resolve.Add(New Common.Tuples.Tuple(Of String, String, IDictionary(Of String, String))(copy.FindAssembly(u.Key), u.Key.Name, u.Value))
 		Next
+		If copy._resDat IsNot Nothing AndAlso copy._resDat.EvalParams2Resolve IsNot Nothing Then
+			For Each p In copy._resDat.EvalParams2Resolve
+				_resDat.EvalParams2Resolve.Add(p)
+			Next
+		End If
 	End Sub
 
 	Private Class ResolveData
