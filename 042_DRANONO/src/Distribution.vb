@@ -1319,14 +1319,14 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Alpha = mfPars(1)
         Beta = mfPars(2)
-        ' Same exponential shortcut as in GammaProb. The rate passed here is 1 / Beta.
+        ' Same exponential shortcut as in GammaProb. The rate passed here is Beta.
         If Math.Abs(Alpha - 1) < 0.000001 Then
             'Gamma distribution is an exponential if for all practical purposes Alpha = 1
             'Set the first parameter so that alpha=1 does not influence the calculation
             Y = mfPars(1)
             ' mfPars is written directly so the cached gamma state is kept. The original value is
             ' restored right after the call.
-            mfPars(1) = CSng(1 / Beta)
+            mfPars(1) = CSng(Beta)
             GammaDist = ExponentialDist(sMessage, Prob, MinX, Random, Conditional)
             'Restore the original parameter
             mfPars(1) = CSng(Y)
@@ -1674,7 +1674,6 @@ ErrorHandler:
                                 If Height < (LeftSlope * (LeftEnd - X) + 1) / AreaPoint Then
                                     Exit Sub
                                 End If
-                                Height = Height * LeftEndHeight * AreaPoint
                                 If AreaPoint > 0 Then
                                     'First, work on transition triangles
                                     X = LeftEnd - Math.Log(AreaPoint) / LeftSlope
@@ -2472,6 +2471,7 @@ ErrorHandler:
                     ' Prob 0 forces a random draw and MinX 0 makes it unconditional. Wearout and
                     ' Weibull means are 200-sample estimates, so they change from call to call.
                     Sampling = Sampling + DistVal(vMessage, 0, 0)
+                    If vMessage <> "" Then Throw New Exception(vMessage)
                 Next
                 MeanValue = Sampling / NumSamples
             Case eDistType.seExponential
@@ -2492,6 +2492,7 @@ ErrorHandler:
                 Sampling = 0
                 For I = 1 To NumSamples
                     Sampling = Sampling + DistVal(vMessage, 0, 0)
+                    If vMessage <> "" Then Throw New Exception(vMessage)
                 Next
                 'Pars 1 is shape parameter beta, parameter 2 is scale parameter alpha and
                 'parameter 3 is location parameter Theta
@@ -2533,6 +2534,7 @@ ErrorHandler:
             Case "NORMAL" : Return eDistType.seNormal
             Case "WEIBULL" : Return eDistType.seWeibull
             Case "LOGNORMAL" : Return eDistType.seLogNormal
+            Case "GAMMA" : Return eDistType.seGamma
             Case Else : Return eDistType.seNone
         End Select
     End Function
@@ -3045,6 +3047,7 @@ ErrorHandler:
         End If
         ' Each value goes through the Pars setter, so the caches are cleared and counts above
         ' MAX_PARS raise.
+        If IsNothing(mfPars) OrElse mfPars.GetUpperBound(0) < miNumPars Then ReDim Preserve mfPars(miNumPars)
         For I As Integer = 1 To miNumPars
             Pars(I) = CSng(AllSplit(I + 1))
         Next
