@@ -288,7 +288,7 @@ Public Class EchelonConstraint
         If (resolved AndAlso modRef.IsSelected) Then
           Dim modConRef As ModelConstraint = Nothing
           resolved = UtilFuncs.ResolveReference(modRef.Constraints, modRef.ResolveID(resolvePair.Second), modConRef, Me)
-          myContribModCons.Add(modConRef)
+          If (resolved) Then myContribModCons.Add(modConRef)
         End If
 
         ' Pairs that did not resolve stay in the pending list. A later call can retry them, and
@@ -319,8 +319,8 @@ Public Class EchelonConstraint
         Dim resolved As Boolean = UtilFuncs.ResolveReference(myEchelon.Subechelons, myEchelon.ResolveID(resolvePair.First), ech, Me)
         If (resolved) Then
           Dim echConRef As EchelonConstraint = Nothing
-          UtilFuncs.ResolveReference(ech.Constraints, ech.ResolveID(resolvePair.Second), echConRef, Me)
-          myContribEchCons.Add(echConRef)
+          resolved = UtilFuncs.ResolveReference(ech.Constraints, ech.ResolveID(resolvePair.Second), echConRef, Me)
+          If (resolved) Then myContribEchCons.Add(echConRef)
         End If
         If (resolved) Then
           resolvedPairs.Add(resolvePair)
