@@ -318,7 +318,9 @@ Public Class EquationModification : Inherits Common.Entities.Entity
         If (_resDat.FuncID <> Guid.Empty) Then
             ' We need to resolve the function reference.
             _resDat.FuncID = resolveFunc(_resDat.FuncID)
-            myFunc = masterFuncList(_resDat.FuncID)
+            Dim potentialFunc As FuncT = Nothing
+            If (Not masterFuncList.TryGetItem(_resDat.FuncID, potentialFunc)) OrElse (potentialFunc Is Nothing) Then Return
+            myFunc = potentialFunc
             _resDat.FuncID = Guid.Empty
             ' The cutset ID is mapped through the function just found, so the function has to
             ' be resolved first. When FuncID is empty, CutsetID is left as it was read.
