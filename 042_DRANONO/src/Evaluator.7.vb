@@ -491,7 +491,7 @@ Partial Public MustInherit Class Evaluator
     ''' Checks all configuration values of this evaluator and logs any problems found.
     ''' </summary>
     Public Overrides Function VerifyUsability(Optional ByVal errLog As Log = Nothing) As Log
-        ValidateLog(errLog)
+        errLog = ValidateLog(errLog)
         ' Every check runs whatever earlier ones reported, so one pass collects all problems
         ' into the same log. The base entity's verification runs last and supplies the return
         ' value.
