@@ -48,6 +48,7 @@ Public Class MofNNode
 
   Public Sub New(ByVal copy As MofNNode)
     MyBase.New(copy)
+    _m = copy._m
   End Sub
 
   Public Sub New(Optional ByVal prnt As ExpressionNode = Nothing)
@@ -156,6 +157,8 @@ Public Class MofNNode
   ''' throws.
   ''' </summary>
   Public Overrides Overloads Function ComputeProbabilityOfTrue(ByVal dr As DateRange) As Double
+    ' An M value of 0 or less is satisfied under all conditions.
+    If _m <= 0 Then Return 1.0
     ' This is taken before any enumeration so it can check the loop afterwards. For example, n =
     ' 4 and m = 2 give 4! / (2! * 2!) = 6 expected steps.
     Dim prevComputeSize As ULong = ComputeEnumeratedSize()
@@ -201,6 +204,7 @@ Public Class MofNNode
       For j = 0 To mFac
         Dim prbProd As Double = 1.0
         Do While branchStep(mValue - 1) < pFac
+          prbProd = 1.0
           For Each ji As Integer In branchStep
             prbProd *= prbs(ji + pFacP)
           Next ji
@@ -246,7 +250,7 @@ Public Class MofNNode
 
     ' MAX_N matches the factorial limit of ComputeEnumeratedSize. This only logs a warning and
     ' does not stop computation.
-    If ChildNodes.Count >= MAX_N Then LOGENTMGR.AddEntryIf(ERRS.N_TOO_LARGE, errLog, Me, TMODriver.LogEntryRegistry, FirstCharUpper(TypeName))
+    If ChildNodes.Count > MAX_N Then LOGENTMGR.AddEntryIf(ERRS.N_TOO_LARGE, errLog, Me, TMODriver.LogEntryRegistry, FirstCharUpper(TypeName))
     Return errLog
   End Function
 
@@ -488,7 +492,8 @@ Public Class NotNode
     soCol = ValidateSuboptCollection(soCol, 8)
     'Pick a suboption that can be changed; 
     'first look if we have a model as the child
-    Dim operand As OperandNode = CType(Me.ChildNodes(0), OperandNode)
+    Dim operand As OperandNode = TryCast(Me.ChildNodes(0), OperandNode)
+    If operand Is Nothing Then Return soCol
     Dim mstsub As ModelTechnologySuboption = TryCast(operand.Value, ModelTechnologySuboption)
     ' Only a model technology suboption operand can produce candidates. Any other value returns
     ' the collection unchanged.
