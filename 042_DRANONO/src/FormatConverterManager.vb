@@ -24,7 +24,8 @@ Public Class FormatConverterManager(Of NativeInputT, NativeOutputT)
 
     ' The check is done at registration so that a wrong type fails here rather than when a
     ' converter is requested.
-    If convType.GetInterface(CONVERTER_TYPE_NAME) Is Nothing Then Throw New ApplicationError(
+    If Array.IndexOf(convType.GetInterfaces(),
+                     GetType(IFormatConverter(Of NativeInputT, NativeOutputT))) < 0 Then Throw New ApplicationError(
                "An attempt was made to register a serialized data format converter of type """ &
                 convType.FullName & """ which does not inherit from " & CONVERTER_TYPE_NAME &
                 " for native input type """ & GetType(NativeInputT).Name &
