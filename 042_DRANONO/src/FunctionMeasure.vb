@@ -43,8 +43,8 @@ Public MustInherit Class FunctionMeasure : Inherits ResponseFunction
     ''' identifier returned.
     ''' </summary>
     Public Overrides Function GetTypeAndIDString() As String
-        ' By default the identifier includes the owning Function's identifier, which requires
-        ' that Function to be set.
+        ' By default the identifier includes the owning Function's identifier when that
+        ' Function is set.
         Return GetTypeAndIDString(True)
     End Function
 
@@ -65,12 +65,11 @@ Public MustInherit Class FunctionMeasure : Inherits ResponseFunction
         ' MyBase is required here: calling GetTypeAndIDString(format) on Me would reach the
         ' override above, which routes back into this method and never returns.
         Dim str As String = MyBase.GetTypeAndIDString(format)
-        If (withFunc = False) Then
+        If (withFunc = False OrElse [Function] Is Nothing) Then
             Return str
         Else
-            ' With withFunc set, the owning Function must be set. After Detach it is Nothing,
-            ' so only the withFunc = False form works. The result reads "<measure id> of
-            ' <function id>".
+            ' With withFunc set and an owning Function present (it is Nothing after Detach),
+            ' the result reads "<measure id> of <function id>".
             Return String.Concat(str, " of ", [Function].GetTypeAndIDString(format))
         End If
     End Function
@@ -83,11 +82,11 @@ Public MustInherit Class FunctionMeasure : Inherits ResponseFunction
         ' As above, MyBase avoids looping back through the parameterless override into this
         ' overload.
         Dim str As String = MyBase.GetTypeAndIDString()
-        If (withFunc = False) Then
+        If (withFunc = False OrElse [Function] Is Nothing) Then
             Return str
         Else
-            ' The same precondition applies: the owning Function must not be Nothing when
-            ' withFunc is True.
+            ' As above, the Function's identifier is added only when the owning Function is
+            ' set.
             Return String.Concat(str, " of ", [Function].GetTypeAndIDString())
         End If
     End Function
