@@ -50,7 +50,7 @@ Public Class IndirectEvaluationHelper
   End Property
 
   Public Overridable Function CheckFileDirectory(Optional errLog As Log = Nothing) As Log
-    Return TestFileDirectory(_fDir)
+    Return TestFileDirectory(_fDir, errLog)
   End Function
 
   Public Overridable Function TestFileDirectory(potential As String, Optional errLog As Log = Nothing) As Log
@@ -66,7 +66,7 @@ Public Class IndirectEvaluationHelper
       Dim postfix As String = If(resolvedDir = potential, String.Empty, $" ({resolvedDir})")
 
       ' Check that path name is valid.
-      If resolvedDir.Contains(New String(Path.GetInvalidPathChars())) Then errLog.AddEntry(New LogEntry(LogCategories.Error, $"The path ""{Path.GetDirectoryName(resolvedDir)}"" contains one or more of the invalid characters ""{ New String(Path.GetInvalidPathChars())}""."))
+      If resolvedDir.IndexOfAny(Path.GetInvalidPathChars()) <> -1 Then errLog.AddEntry(New LogEntry(LogCategories.Error, $"The path ""{Path.GetDirectoryName(resolvedDir)}"" contains one or more of the invalid characters ""{ New String(Path.GetInvalidPathChars())}""."))
 
       ' check if exists
       Try
@@ -93,7 +93,7 @@ Public Class IndirectEvaluationHelper
   End Property
 
   Public Overridable Function CheckWindowStyle(Optional errLog As Log = Nothing) As Log
-    Return TestWindowStyle(_windowStyle)
+    Return TestWindowStyle(_windowStyle, errLog)
   End Function
 
   Public Overridable Function TestWindowStyle(potential As ProcessWindowStyle, Optional errLog As Log = Nothing) As Log
@@ -180,7 +180,7 @@ Public Class IndirectEvaluationHelper
         ' checks is tested for existence.
         If Path.GetFileName(resolvedName).IndexOfAny(Path.GetInvalidFileNameChars()) <> -1 Then
           errLog.AddEntry(New LogEntry(LogCategories.Error, $"The file name ""{Path.GetFileName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidFileNameChars())}""."))
-        ElseIf Path.GetDirectoryName(resolvedName).Contains(New String(Path.GetInvalidPathChars())) Then
+        ElseIf Path.GetDirectoryName(resolvedName).IndexOfAny(Path.GetInvalidPathChars()) <> -1 Then
           errLog.AddEntry(New LogEntry(LogCategories.Error, $"The path ""{Path.GetDirectoryName(resolvedName)}"" contains one or more of the invalid characters ""{New String(Path.GetInvalidPathChars())}""."))
         ElseIf Not File.Exists(resolvedName) Then
           Dim postfix As String = If(resolvedName = potential, String.Empty, $" ({resolvedName})")
@@ -273,7 +273,7 @@ Public Class IndirectEvaluationHelper
       ' Create a process to which info is provided and runs the evaluation program.
       Dim evalDriver As String = Common.Util.UtilFuncs.ResolveEnvironmentVariables(_evalDriver)
       Dim fDir As String = Common.Util.UtilFuncs.ResolveEnvironmentVariables(_fDir)
-      Dim p As New Process()
+      Using p As New Process()
       With p
         With .StartInfo
           .FileName = evalDriver
@@ -289,6 +289,7 @@ Public Class IndirectEvaluationHelper
         .Start()
         .WaitForExit()
       End With
+      End Using
 
       ' Read results file
       Dim returnDict As IReadOnlyDictionary(Of ResponseFunction, Response) = ReadResultsFile(responses, fNames.Second, idDict, evalNum)
@@ -300,7 +301,7 @@ Public Class IndirectEvaluationHelper
       Return returnDict
 
     Catch aEx As ArgumentException
-      Throw New Exception($"The external evaluator was not supplied an evaluation program or script name.  Evaluation cannot be completed.")
+      Throw New Exception($"The external evaluator encountered an invalid argument: {aEx.Message}  Evaluation cannot be completed.", aEx)
     Catch w32Ex As System.ComponentModel.Win32Exception
       ' Process.Start raises Win32Exception when the driver file cannot be started. It is
       ' replaced here by a message naming the driver.
