@@ -26,7 +26,16 @@ Public MustInherit Class JEGAMOSOSOptimizer
 
 #Region "Functional Methods and Properties"
 
-    Private Property SOSEvaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+    Private Property SOSEvaluator As SOSEvaluator
+
+    Private Property ISOSSolver_Evaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+        Get
+            Return SOSEvaluator
+        End Get
+        Set(ByVal value As SOSEvaluator)
+            Me.Evaluator = value
+        End Set
+    End Property
 
     Public Overridable Function GetDesignSpaceMap() As DesignSpaceMap
         Return Me.GetDesignSpace()(Me.mySOS)
