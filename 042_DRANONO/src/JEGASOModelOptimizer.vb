@@ -14,10 +14,20 @@ Public MustInherit Class JEGASOModelOptimizer
   Private _ftnsAssessor As ModelFitnessAssessor
 
   ''' <summary>
-  ''' Typed storage for Evaluator and IModelSolver.Evaluator. Setting it directly skips
+  ''' Typed storage for Evaluator. Setting it directly skips
   ''' OnChangedEvaluator.
   ''' </summary>
-  Private Property ModelEvaluator As ModelEvaluator Implements IModelSolver.Evaluator
+  Private Property ModelEvaluator As ModelEvaluator
+
+  Private Property IModelSolver_Evaluator() As ModelEvaluator Implements IModelSolver.Evaluator
+    Get
+      Return ModelEvaluator
+    End Get
+    Set(ByVal value As ModelEvaluator)
+      ' This goes through the public setter so the type check and change handler run.
+      Evaluator = value
+    End Set
+  End Property
 
   Public Overrides Property FitnessAssessor() As FitnessAssessor
     Get
