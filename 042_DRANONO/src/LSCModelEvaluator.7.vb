@@ -271,11 +271,13 @@ Partial Public Class LSCModelEvaluator
       Dim inflStr As DeflateStream = New DeflateStream(fStream, CompressionMode.Decompress, True)
       Dim bf As New BinaryFormatter()
       Dim ar As New Archive
-      ar.ReadFormatted(bf, inflStr)
-
-      ' First clean up.
-      inflStr.Close()
-      fStream.Close()
+      Try
+         ar.ReadFormatted(bf, inflStr)
+      Finally
+         ' First clean up.
+         inflStr.Close()
+         fStream.Close()
+      End Try
       File.Delete(fName)
 
       ' Then, find the ErrorLog that was serialized and add those issues to
