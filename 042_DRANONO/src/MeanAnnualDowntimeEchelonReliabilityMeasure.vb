@@ -130,9 +130,9 @@ Public Class MeanAnnualDowntimeEchelonReliabilityMeasure
     End Function
 
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction, args As ModifyingValueEventArgs(Of ResponseFunction.EvaluationModeEnum)) Handles Me.ChangingEvaluationMode
-        ' This reads as (Internal and cumulative) or single value, so a set single value flag
-        ' warns whatever the new mode. The change is never cancelled here.
-        If (args.NewValue = ResponseFunction.EvaluationModeEnum.Internal AndAlso UseCumulativeResponses) OrElse UseSingleValueResponse Then
+        ' This reads as Internal and (cumulative or single value), so only a change to the
+        ' internal mode warns. The change is never cancelled here.
+        If args.NewValue = ResponseFunction.EvaluationModeEnum.Internal AndAlso (UseCumulativeResponses OrElse UseSingleValueResponse) Then
             args.Log.AddEntry(LogCategories.ERROR, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Annual Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.")
         End If
     End Sub
