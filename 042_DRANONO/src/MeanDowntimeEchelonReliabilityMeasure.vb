@@ -130,9 +130,9 @@ Public Class MeanDowntimeEchelonReliabilityMeasure
     End Function
 
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction, args As ModifyingValueEventArgs(Of ResponseFunction.EvaluationModeEnum)) Handles Me.ChangingEvaluationMode
-        ' The condition groups as (Internal and cumulative) or single value. A set single
-        ' value flag warns for any target mode. It only logs and never cancels.
-        If (args.NewValue = ResponseFunction.EvaluationModeEnum.Internal AndAlso UseCumulativeResponses) OrElse UseSingleValueResponse Then
+        ' The condition requires Internal with either the cumulative or the single value
+        ' flag set. It only logs and never cancels.
+        If args.NewValue = ResponseFunction.EvaluationModeEnum.Internal AndAlso (UseCumulativeResponses OrElse UseSingleValueResponse) Then
             args.Log.AddEntry(LogCategories.ERROR, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.")
         End If
     End Sub
