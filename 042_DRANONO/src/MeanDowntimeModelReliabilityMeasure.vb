@@ -148,7 +148,7 @@ Public Class MeanDowntimeModelReliabilityMeasure
 
         'Change Non-Scalable second value errors into 1 warning message
         'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
-        If (args.NewValue = EvaluationModeEnum.Internal AndAlso Me.UseCumulativeResponses) OrElse (Me.UseSingleValueResponse <> Nothing) Then
+        If args.NewValue = EvaluationModeEnum.Internal AndAlso (Me.UseCumulativeResponses OrElse Me.UseSingleValueResponse <> Nothing) Then
             args.Log.AddEntry(Common.Logging.LogCategories.warning, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
             Exit Sub
         End If
@@ -371,7 +371,7 @@ Public Class MeanAnnualDowntimeModelReliabilityMeasure
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction, args As Common.Events.ModifyingValueEventArgs(Of EvaluationModeEnum)) Handles MyBase.ChangingEvaluationMode
         'Change Non-Scalable second value errors into 1 warning message
         'Bad Cumulative / Single Value Responses should be warnings not errors, generate warning when changed to internal
-        If (args.NewValue = EvaluationModeEnum.Internal AndAlso Me.UseCumulativeResponses) OrElse (Me.UseSingleValueResponse <> Nothing) Then
+        If args.NewValue = EvaluationModeEnum.Internal AndAlso (Me.UseCumulativeResponses OrElse Me.UseSingleValueResponse <> Nothing) Then
             args.Log.AddEntry(Common.Logging.LogCategories.warning, "Use of cumulative and single value responses is not supported for an internally evaluated Mean Annual Downtime reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
             Exit Sub
         End If
