@@ -109,7 +109,7 @@ Partial Public Class Model
             If value = IsSelected Then Return
             Dim oldVal As Boolean = IsSelected
             UndoManager.ExecuteUndoablePropertyChange(Me, StringID, "IsSelected", oldVal, value, Sub(e) ResetIsSelected(e), ChangingIsSelectedEvent, AfterChangingIsSelectedEvent, ChangedIsSelectedEvent, ChangeIsSelectedCanceledEvent, Sub(s) RaisePropertyChanged(s), SELECTED_PROP, "Is selected", String.Empty, undos)
-            IsSelected = oldVal
+            _bools(7) = oldVal
         End Set
     End Property
 
@@ -195,7 +195,7 @@ Partial Public Class Model
         'Check if date after timeframe end:
         If potential > timeframeEnd Then
             ' Entry 1 is the date falling after the window end.
-            LOGENTMGR.AddEntryIf(Of String)(1, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeStart.ToShortDateString)
+            LOGENTMGR.AddEntryIf(Of String)(1, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeEnd.ToShortDateString)
             Return errLog
         End If
 
