@@ -567,7 +567,7 @@ Partial Public Class Model
     ''' from the necessitation check is returned.
     ''' </summary>
     Public Overridable Function CheckAllSuboptionDependencies(Optional ByVal errLog As Log = Nothing) As Log
-        CheckObviationSuboptionDependencies(errLog)
+        errLog = CheckObviationSuboptionDependencies(errLog)
         Return CheckNecessitationSuboptionDependencies(errLog)
     End Function
 
