@@ -364,7 +364,7 @@ Partial Public Class Model
         myCompOpts.SuspendEvents()
 
         ' Detach all entities that are going to be cleared.
-        Common.Entities.UtilFuncs.DetachEntities(myCons, myEffCons, myNonEffCons, myPreDefCons, myUserDefCons, myLocalTecOpts, myTecAreas, myCompOpts)
+        Common.Entities.UtilFuncs.DetachEntities(myCons, myEffCons, myNonEffCons, myPreDefCons, myUserDefCons, myLocalTecOpts, mySharedTecOpts, myTecAreas, myCompOpts)
 
         ' Clear all Collections.
         _localSelOpts.Clear()
