@@ -456,7 +456,7 @@ Partial Public Class Model
     End Sub
 
     Private Sub myPreDefCons_MoveItemCanceled(sender As Object, args As Common.Databinding.MoveListItemCanceledEventArgs(Of ModelConstraint)) Handles myPreDefCons.MoveItemCanceled
-        RaiseEvent MoveConstraintCanceled(Me, args)
+        RaiseEvent MovePreDefinedConstraintCanceled(Me, args)
     End Sub
 
     Private Sub myPreDefCons_CreateNewItem(forList As Object, ByRef item As ModelConstraint) Handles myPreDefCons.CreateNewItem
