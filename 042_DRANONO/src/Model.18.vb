@@ -112,7 +112,9 @@ Partial Public Class Model
         If args.Item.IsSelected Then
             _sharedSelOpts.Remove(args.Item)
         End If
-        _sos2Shared.Remove(args.Item.Parent)
+        If args.Item.Parent IsNot Nothing Then
+            _sos2Shared.Remove(args.Item.Parent)
+        End If
         RemoveHandler args.Item.ChangedIsSelected, AddressOf sharedTecOpt_IsSelectedChanged
     End Sub
     Private Sub mySharedTecOpts_CreateNewItem(forList As Object, ByRef item As SharedModelTechnologyOption) Handles mySharedTecOpts.CreateNewItem
@@ -126,7 +128,7 @@ Partial Public Class Model
         If Not args.NewValue Then
             _sharedSelOpts.Remove(CType(sender, BasicStringAndUniquelyIdentified).GUID)
         Else
-            _sharedSelOpts.Add(CType(sender, ModelTechnologyOption))
+            _sharedSelOpts.Add(CType(sender, SharedModelTechnologyOption))
         End If
     End Sub
 
