@@ -290,8 +290,8 @@ Partial Public NotInheritable Class ModelCostConstraint
     ''' method of the containing <c>Model</c>.</remarks>
     Public Sub New(ByVal proto As Model.ConstraintPrototype, ByVal forModel As Model)
 
-        ' All settings, the StringID included, are taken from the prototype as given.
-        MyBase.New(forModel, proto.StringID, proto.Units, _
+        ' All settings except the StringID are taken from the prototype as given; the name is fixed.
+        MyBase.New(forModel, ModelCostConstraint.NAME, proto.Units, _
                    proto.ImprovementType, proto.UsePeriodResponses, _
                    proto.UseCumulativeResponses, proto.UseSingleValueResponse, _
                    ResponseFunction.EvaluationModeEnum.Internal)
