@@ -167,7 +167,7 @@ Public MustInherit Class ModelEvaluator
 
         If Not myModel.HasDirectResponses Then Return errLog
 
-        Return MyBase.TestHasAssemblies(Nothing)
+        Return MyBase.TestHasAssemblies(errLog)
     End Function
 
     ''' <inheritdoc/>
