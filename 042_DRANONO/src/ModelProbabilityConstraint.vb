@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ModelProbabilityConstraint
     ''' <summary>
     ''' Shared by all instances. The shared constructor below fills its only prototype.
     ''' </summary>
-    Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(ModelCostConstraint), False)
+    Private Shared ReadOnly LOGENTMGR As New LogEntryManager(Of Integer)(GetType(ModelProbabilityConstraint), False)
     ''' <summary>
     ''' Runs once before any shared member is used. So the UNEFFECTED prototype exists before
     ''' RegisterAllLogEntries or GetEntryPrototypes reads the manager.
