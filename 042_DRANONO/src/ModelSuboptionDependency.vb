@@ -351,7 +351,6 @@ Public MustInherit Class ModelSuboptionDependency : Inherits SuboptionDependency
     Else
       Dim modTecOpt As ModelTechnologyOption = DirectCast(tecOpt, ModelTechnologyOption)
       AddHandler modTecOpt.RemovedSuboption, AddressOf modTecOpt_RemovedSuboption
-      If Not _listeningTo.Contains(modTecOpt.Model) Then AddHandler modTecOpt.Model.RemovedTechnologyOption, AddressOf model_RemovedTechnologyOption
       AddModelListeners(modTecOpt.Model)
     End If
     ' The option is recorded only after its handlers are attached, so the Contains check above
@@ -371,7 +370,6 @@ Public MustInherit Class ModelSuboptionDependency : Inherits SuboptionDependency
       Dim modTecOpt As ModelTechnologyOption = DirectCast(tecOpt, ModelTechnologyOption)
       Dim modelToRemove As Model = modTecOpt.Model
       RemoveHandler modTecOpt.RemovedSuboption, AddressOf modTecOpt_RemovedSuboption
-      RemoveHandler modTecOpt.Model.RemovedTechnologyOption, AddressOf model_RemovedTechnologyOption
       ' The model stays registered while any remaining term suboption belongs to it. Only the
       ' last link to that model drops it.
       For Each sdt As SuboptionDependencyTerm In Me.SuboptionTerms
