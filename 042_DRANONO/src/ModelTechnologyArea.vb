@@ -355,7 +355,7 @@ Public Class ModelTechnologyArea
         RaiseEvent AfterMovingOption(Me, args)
     End Sub
     Private Sub myTecOpts_MovedItem(sender As Object, args As MovedListItemEventArgs(Of ModelTechnologyOption)) Handles myTecOpts.MovedItem
-        MyBase.RaisePropertyChanged("ModelTechnologyOptions")
+        MyBase.RaisePropertyChanged(NameOf(Options))
         ' The move undo is built only when MovedOption has a listener.
         If MovedOptionEvent IsNot Nothing Then
             Dim undo As IUndoPack = Common.Entities.UtilFuncs.CreateComplementaryMethodUndoForMove(Of ModelTechnologyOption)(Me, myTecOpts, args)
