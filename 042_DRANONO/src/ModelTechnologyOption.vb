@@ -363,6 +363,10 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
     ' events, vetoes or undo packs are produced for a clear. The baseline ID is reset last, so
     ' it no longer refers to a removed item.
     mySubopts.SuspendEvents()
+    For Each subOpt As ModelTechnologySuboption In mySubopts
+      RemoveHandler subOpt.ChangingStringID, AddressOf subOpt_ChangingStringID
+      RemoveHandler subOpt.ChangedIsSelected, AddressOf subOpt_IsSelectedChanged
+    Next
     Call Common.Entities.UtilFuncs.DetachEntities(mySubopts)
     mySubopts.Clear()
     _selSubopts.Clear()
@@ -744,7 +748,7 @@ Public Class ModelTechnologyOption : Inherits TechnologyOption : Implements IMod
   Private Sub mySubopts_MovedItem(ByVal sender As Object, _
                                   ByVal args As MovedListItemEventArgs(Of ModelTechnologySuboption)) _
                                   Handles mySubopts.MovedItem
-    Me.RaisePropertyChanged("ModelTechnologySuboptions")
+    Me.RaisePropertyChanged("Suboptions")
     ' The move undo pack is built only when MovedSuboption has a listener. Without one, no undo
     ' pack exists for the move.
     If (MovedSuboptionEvent IsNot Nothing) Then
