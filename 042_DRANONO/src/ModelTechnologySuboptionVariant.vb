@@ -82,7 +82,7 @@ Imports Common.Util
     End Function
 
     Public Overridable Overloads Function Clone(forSubOpt As ModelTechnologySuboption, Optional copyUID As Boolean = False) As ModelTechnologySuboptionVariant
-        Return New ModelTechnologySuboptionVariant(Me, copyUID)
+        Return New ModelTechnologySuboptionVariant(Me, forSubOpt, copyUID)
     End Function
 
     Public Overrides Sub Detach()
@@ -232,6 +232,7 @@ Imports Common.Util
     Private Sub myParent_ChangedStringID(sender As IStringIdentified, args As ModifiedValueWithUndoEventArgs(Of String)) Handles myParent.ChangedStringID
         ' Every occurrence of the parent's old name in this name is replaced. For example, with
         ' the parent renamed from "Radar" to "Sonar", "Radar A" becomes "Sonar A".
+        If String.IsNullOrEmpty(args.OldValue) Then Exit Sub
         ResetStringID(StringID.Replace(args.OldValue, args.NewValue))
     End Sub
 
