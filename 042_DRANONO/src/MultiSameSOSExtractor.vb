@@ -46,9 +46,9 @@ Public Class MultiSameSOSExtractor
 
    '''<summary>Basic constructor; initializes <see cref="_soss" /> with the main SOS.</summary>
    Public Sub New(ByVal mainSOS As SystemOfSystems)
-      ' The set is seeded from mainSOS.SystemOfSystems rather than from mainSOS itself, and that
+      ' The set is seeded with mainSOS itself, and that
       ' entry is what MainSOS returns.
-      _soss.Add(mainSOS.SystemOfSystems)
+      _soss.Add(mainSOS)
    End Sub
 
 End Class 'MultiSameSOSExtractor
