@@ -436,13 +436,16 @@ Public Class ObviationModelSuboptionDependency
         If term.Suboptions.Count < 2 Then Return errLog
         'if there are 2 or more suboption then check them all
         Dim lastOpt As TechnologyOption = term.Suboptions(0).Option
-        For subIndex = 1 To term.Suboptions.Count - 1
-            Dim curOpt As TechnologyOption = term.Suboptions(subIndex).Option
-            ' Each later suboption is compared only with the option of the first one, by
-            ' reference. Example: options A, A, A give two entries, for indexes 1 and 2. The
-            ' arguments follow the {0}..{5} order of the USELESS_TERM prototype.
-            If lastOpt Is curOpt Then LOGENTMGR.AddEntryIf(ERRS.USELESS_TERM, errLog, Me, TMODriver.LogEntryRegistry, FirstCharUpper(term.GetTypeAndIDString()),
-                                                           GetTypeAndIDString(), Owner.GetTypeAndIDString(), term.Suboptions(0).GetTypeAndIDString(), term.Suboptions(subIndex).GetTypeAndIDString(), lastOpt.GetTypeAndIDString())
+        For firstIndex = 0 To term.Suboptions.Count - 2
+            lastOpt = term.Suboptions(firstIndex).Option
+            For subIndex = firstIndex + 1 To term.Suboptions.Count - 1
+                Dim curOpt As TechnologyOption = term.Suboptions(subIndex).Option
+                ' Each later suboption is compared with the option of every earlier one, by
+                ' reference. Example: options A, A, A give three entries, for index pairs 0-1,
+                ' 0-2 and 1-2. The arguments follow the {0}..{5} order of the USELESS_TERM prototype.
+                If lastOpt Is curOpt Then LOGENTMGR.AddEntryIf(ERRS.USELESS_TERM, errLog, Me, TMODriver.LogEntryRegistry, FirstCharUpper(term.GetTypeAndIDString()),
+                                                               GetTypeAndIDString(), Owner.GetTypeAndIDString(), term.Suboptions(firstIndex).GetTypeAndIDString(), term.Suboptions(subIndex).GetTypeAndIDString(), lastOpt.GetTypeAndIDString())
+            Next
         Next
         Return errLog
     End Function
@@ -494,7 +497,7 @@ Public Class ObviationModelSuboptionDependency
             Next
             'if the nullified term is all of the suboptions of the option, this is an issue
             If optionSubs.Count = nullifiedOption.Suboptions.Count Then LOGENTMGR.AddEntryIf(ERRS.ALL_SUBOPTS_OBVIATED, errLog, Me, TMODriver.LogEntryRegistry,
-                                                                                             FirstCharUpper(GetTypeAndIDString()), nullifiedOption.GetTypeAndIDString())
+                                                                                             FirstCharUpper(term.GetTypeAndIDString()), GetTypeAndIDString(), Owner.GetTypeAndIDString(), nullifiedOption.GetTypeAndIDString())
             'add the word dependeny to prevent this from being run twice if crossing is present
             dbdOptions.Add(nullifiedOption)
         Next
