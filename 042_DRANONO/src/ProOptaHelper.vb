@@ -313,7 +313,7 @@ Public Class ProOptaHelper
   ''' A pair containing a FaultTreeSolver (first) and the term/count dictionary (second).
   ''' The solver has been initialized with the cut sets and models but not compiled.
   ''' </returns>
-  Public Function InitializeSolver(trueCS As Common.Tuples.Tuple(Of Common.Collections.IReadOnlyCollection(Of SimpleCutset),
+  Public Shared Function InitializeSolver(trueCS As Common.Tuples.Tuple(Of Common.Collections.IReadOnlyCollection(Of SimpleCutset),
                                                                      Common.Collections.IReadOnlyCollection(Of ParallelCutset),
                                                                      Common.Collections.IReadOnlyCollection(Of MofNCutset)),
                                    Optional atDate As Date = Nothing,
@@ -361,8 +361,13 @@ Public Class ProOptaHelper
     ' This is what eventually must be returned
     Dim returnVal As Util.Pair(Of FaultTreeSolver.FaultTreeSolver, Common.Collections.IReadOnlyDictionary(Of IEquationTerm, Integer))
 
+    ' Cut sets are made first so that 'used' holds the simple and parallel instance counts,
+    ' which the M-of-N tree numbering continues from.
+    Dim used As New Databinding.UIDDictionary(Of IEquationTerm, Integer)(500)
+    Dim cutSetCol = MakeCutsets(trueCS, used, errLog)
+
     ' Initialize the solver - should always succeed
-    Dim solver As New FaultTreeSolver.FaultTreeSolver() With {.FTree = MakeFaultTree(trueCS.Third, errLog)}
+    Dim solver As New FaultTreeSolver.FaultTreeSolver() With {.FTree = MakeFaultTree(trueCS.Third, used, errLog)}
     ' The fault tree assigned just above is built from the M-of-N sets (Third) only. Simple and
     ' parallel sets reach the solver through MakeCutsets.
     Dim modelAndCount = MakePrimaryElementModel(trueCS, forUpgrades, atDate, errLog)
@@ -371,7 +376,7 @@ Public Class ProOptaHelper
     solver.PEModel = modelAndCount.First
     ' Assigned last, and the solver is left uncompiled. Callers must run CompileCutsets before
     ' querying contributions.
-    solver.CutSetCollection = MakeCutsets(trueCS, errLog)
+    solver.CutSetCollection = cutSetCol
 
     ' Now create the dictionary of terms
     Dim termCount = modelAndCount.Second
@@ -403,11 +408,24 @@ Public Class ProOptaHelper
                                        Optional errLog As Log = Nothing) _
   As SyFTC.FaultTree
 
+    Return MakeFaultTree(mOfNCS, New Databinding.UIDDictionary(Of IEquationTerm, Integer)(500), errLog)
+
+  End Function
+
+  ' *********************************************************************************************
+  ''' <summary>
+  ''' As MakeFaultTree above, numbering each term's instances on from its count in 'used', which
+  ''' is updated as the M-of-N sets are walked.
+  ''' </summary>
+  Private Shared Function MakeFaultTree(mOfNCS As Common.Collections.IReadOnlyCollection(Of MofNCutset),
+                                        used As Databinding.UIDDictionary(Of IEquationTerm, Integer),
+                                        errLog As Log) _
+  As SyFTC.FaultTree
+
     ValidateLog(errLog)
 
-    ' If the collection is empty, or any one set has M or N not above zero, this object is
-    ' returned with no TreeNodes assigned. The whole tree is left empty, not just that set's
-    ' node.
+    ' If no set has both M and N above zero, this object is returned with no TreeNodes
+    ' assigned. Otherwise only the usable sets get a node.
     Dim returnVal As New SyFTC.FaultTree() With {.Repairable = True, .Utilization = 1.0!}
 
     ' If the number of cut sets is zero, there's nothing to analyze
@@ -418,7 +436,7 @@ Public Class ProOptaHelper
     ' The AND node
     returnVal.TreeNodes = New SyFTC.TNodes()
 
-    ' One cutset node per M-of-N set, with the set's StringID upper-cased as both ID and key.
+    ' One cutset node per usable M-of-N set, with the set's StringID upper-cased as both ID and key.
     ' MakeMofNCutset puts the same upper-cased ID into SpecialListID, so the two must stay in
     ' step for the solver to tie them together.
     For Each cs In mOfNCS
@@ -429,12 +447,14 @@ Public Class ProOptaHelper
                                            .Children = New SyFTC.Children()}
 
       ' Each term adds one child per instance. A term with count 3 adds three children, numbered
-      ' 1 to 3.
+      ' on from the term's earlier instances.
       For Each term In cs.Terms
         Dim instanceCount As Integer = cs(term)
-        ' Numbering restarts at 1 for every set. It does not continue the running totals kept in
-        ' MakePrimaryElementModel.
-        For instanceNum As Integer = 1 To instanceCount
+        ' Numbering continues the running totals in 'used', as MakePrimaryElementModel does.
+        Dim instNum = 0
+        If used.ContainsKey(term) Then instNum = used(term)
+        used(term) = instNum + instanceCount
+        For instanceNum As Integer = instNum + 1 To instNum + instanceCount
           Dim child As New SyFTC.Child() With {.ID = MakeElementID(term, instanceNum)}
           ' The child ID is also its key. Distinct term and instance pairs give distinct keys
           ' within one node.
@@ -442,8 +462,9 @@ Public Class ProOptaHelper
         Next
       Next
 
-      ' Add the cut set to our tree.
-      returnVal.TreeNodes.Add(cutND, cutND.ID)
+      ' Add usable cut sets to our tree; the others only advance the counts.
+      If IsUsableMofNCutset(cs) _
+      Then returnVal.TreeNodes.Add(cutND, cutND.ID)
     Next
 
     Return returnVal
@@ -633,17 +654,33 @@ Public Class ProOptaHelper
                                      Optional errLog As Log = Nothing) _
   As FaultTreeSolver.CutSets
 
+    Return MakeCutsets(trueCS, New Databinding.UIDDictionary(Of IEquationTerm, Integer)(500), errLog)
+
+  End Function
+
+  ' *********************************************************************************************
+  ''' <summary>
+  ''' As MakeCutsets above, recording in 'used' the instance count of each term in the simple and
+  ''' parallel sets.
+  ''' </summary>
+  Private Shared Function MakeCutsets(trueCS As Common.Tuples.Tuple(Of Common.Collections.IReadOnlyCollection(Of SimpleCutset),
+                                                                      Common.Collections.IReadOnlyCollection(Of ParallelCutset),
+                                                                      Common.Collections.IReadOnlyCollection(Of MofNCutset)),
+                                      used As Databinding.UIDDictionary(Of IEquationTerm, Integer),
+                                      errLog As Log) _
+  As FaultTreeSolver.CutSets
+
     Dim returnVal As New FaultTreeSolver.CutSets()
 
     ' Each simple set adds one single-element cut set per instance of its term.
     For Each scs In trueCS.First
-      LoadCutsets(scs, returnVal)
+      LoadCutsets(scs, returnVal, used)
     Next
 
     ' Each parallel set with at least one instance adds one cut set holding every instance of
     ' every term.
     For Each pcs In trueCS.Second
-      LoadCutsets(pcs, returnVal)
+      LoadCutsets(pcs, returnVal, used)
     Next
 
     ' All usable M-of-N sets are folded into one designator that refers to the tree nodes by ID.
@@ -669,16 +706,31 @@ Public Class ProOptaHelper
   ''' </param>
   Public Shared Sub LoadCutsets(forCS As SimpleCutset, into As FaultTreeSolver.CutSets)
 
+    LoadCutsets(forCS, into, New Databinding.UIDDictionary(Of IEquationTerm, Integer)(1))
+
+  End Sub
+
+  ' *********************************************************************************************
+  ''' <summary>
+  ''' As LoadCutsets above, numbering the term's instances on from its count in 'used', which is
+  ''' then updated.
+  ''' </summary>
+  Private Shared Sub LoadCutsets(forCS As SimpleCutset, into As FaultTreeSolver.CutSets,
+                                 used As Databinding.UIDDictionary(Of IEquationTerm, Integer))
+
     ' A simple set without a term adds nothing.
     If forCS.Term Is Nothing Then Return
     Dim instanceCount As Integer = forCS.TermCount
+    Dim instNum = 0
+    If used.ContainsKey(forCS.Term) Then instNum = used(forCS.Term)
+    used(forCS.Term) = instNum + instanceCount
 
     ' Write records for each instance
-    For instanceNum As Integer = 1 To instanceCount
+    For instanceNum As Integer = instNum + 1 To instNum + instanceCount
       ' Make an element name for the instance and add a connector for basic event
       Dim de As New FaultTreeSolver.CutSet()
       ' Only slot 1 is used, so each instance is its own cut set. A term with count 3 gives
-      ' three separate one-element cut sets, numbered from 1 in every simple set.
+      ' three separate one-element cut sets, numbered on from the term's earlier instances.
       de.FailModeID(1S) = MakeElementID(forCS.Term, instanceNum)
       into.Add(de, "")
     Next
@@ -697,6 +749,18 @@ Public Class ProOptaHelper
   ''' </param>
   Public Shared Sub LoadCutsets(forCS As ParallelCutset, into As FaultTreeSolver.CutSets)
 
+    LoadCutsets(forCS, into, New Databinding.UIDDictionary(Of IEquationTerm, Integer)(1))
+
+  End Sub
+
+  ' *********************************************************************************************
+  ''' <summary>
+  ''' As LoadCutsets above, numbering each term's instances on from its count in 'used', which is
+  ''' then updated.
+  ''' </summary>
+  Private Shared Sub LoadCutsets(forCS As ParallelCutset, into As FaultTreeSolver.CutSets,
+                                 used As Databinding.UIDDictionary(Of IEquationTerm, Integer))
+
     ' A set with no terms adds nothing.
     If forCS.Terms.Count = 0 Then Return
 
@@ -712,12 +776,15 @@ Public Class ProOptaHelper
 
       ' Get the term's multiplicity
       Dim termCount As Integer = forCS(T)
+      Dim instNum = 0
+      If used.ContainsKey(T) Then instNum = used(T)
+      used(T) = instNum + termCount
 
       ' Write records for each instance of the term
-      For instanceNum As Integer = 1 To termCount
+      For instanceNum As Integer = instNum + 1 To instNum + termCount
         added = True
-        ' For example, term A with multiplicity 2 and term B with 1 fill slots 1, 2 and 3 as A
-        ' instance 1, A instance 2 and B instance 1.
+        ' For example, with no earlier instances, term A with multiplicity 2 and term B with 1
+        ' fill slots 1, 2 and 3 as A instance 1, A instance 2 and B instance 1.
         cs.FailModeID(idNum) = MakeElementID(T, instanceNum)
         idNum += 1S
       Next
@@ -856,14 +923,14 @@ Public Class ProOptaHelper
     Dim errNo As Short = 0
 
     ' Make the solver
-    Dim solverTermPair As Util.Pair(Of FaultTreeSolver.FaultTreeSolver, Common.Collections.IReadOnlyDictionary(Of IEquationTerm, Integer)) = InitializeSolver(trueCS, forUpgrades, atDate, Nothing)
+    ValidateLog(errLog)
+    Dim solverTermPair As Util.Pair(Of FaultTreeSolver.FaultTreeSolver, Common.Collections.IReadOnlyDictionary(Of IEquationTerm, Integer)) = InitializeSolver(trueCS, forUpgrades, atDate, errLog)
     ' The solver is built fresh on each call and dropped on return; nothing is cached.
     Dim solver As FaultTreeSolver.FaultTreeSolver = solverTermPair.First
 
     ' Compile the logic
     errNo = solver.CompileCutsets(0S, errMsg)
-    ' A compile failure is logged only when errLog was supplied, and gives Nothing instead of a
-    ' dictionary.
+    ' A compile failure is logged and gives Nothing instead of a dictionary.
     If errNo <> 0 Then
       If errLog IsNot Nothing _
       Then errLog.AddEntry(LogCategories.Error, errMsg, Nothing)
@@ -965,7 +1032,8 @@ Public Class ProOptaHelper
     Dim errNo As Short = 0
 
     ' Make the solver
-    Dim solverTermPair As Util.Pair(Of FaultTreeSolver.FaultTreeSolver, Common.Collections.IReadOnlyDictionary(Of IEquationTerm, Integer)) = InitializeSolver(trueCS, forUpgrades, atDate, Nothing)
+    ValidateLog(errLog)
+    Dim solverTermPair As Util.Pair(Of FaultTreeSolver.FaultTreeSolver, Common.Collections.IReadOnlyDictionary(Of IEquationTerm, Integer)) = InitializeSolver(trueCS, forUpgrades, atDate, errLog)
     Dim solver As FaultTreeSolver.FaultTreeSolver = solverTermPair.First
 
     ' Compile the logic
@@ -1132,16 +1200,15 @@ Public Class ProOptaHelper
     If col.Count = 0 _
     Then Return False
 
-    ' If any are not usable, return false
+    ' If any is usable, return true
     For Each mnc In col
-      ' One unusable set makes the whole collection unusable, and an empty collection is
-      ' unusable too.
-      If Not IsUsableMofNCutset(mnc) _
-      Then Return False
+      ' One usable set makes the collection usable; an empty collection is unusable.
+      If IsUsableMofNCutset(mnc) _
+      Then Return True
     Next
 
-    ' If we get here, then they're all valid and we have at least one
-    Return True
+    ' If we get here, then none is usable
+    Return False
 
   End Function
 
