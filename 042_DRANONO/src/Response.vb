@@ -376,13 +376,21 @@ Public Class Response
                 'Only one of these will actually execute, both conditions can't be
                 '  satisfied--even with the MARGIN, they aren't close enough to resolve/overlap--at the same time
                 Dim finalLastEnd As Date = map1.Last.Key.Upper
-                ' The map that runs longer fills the tail with its last value alone (map2's is
-                ' scaled, map1's is not); equal ends add nothing.
+                ' The map that runs longer fills the tail with its remaining values alone (map2's
+                ' are scaled, map1's are not); equal ends add nothing.
                 Dim otherFinalLastEnd As Date = map2.Last.Key.Upper
                 If (finalLastEnd < otherFinalLastEnd) Then
-                    resp3.AddLastNoConflict(New DateRange(finalLastEnd + DateRange.MARGIN, otherFinalLastEnd), multiplier * map2.Last.Value, True)
+                    While (otherJ < map2.Count)
+                        resp3.AddLastNoConflict(New DateRange(lastAddEnd, map2(otherJ).Key.Upper, True), multiplier * map2(otherJ).Value, True)
+                        lastAddEnd = map2(otherJ).Key.Upper + DateRange.MARGIN
+                        otherJ += 1
+                    End While
                 ElseIf (otherFinalLastEnd < finalLastEnd) Then
-                    resp3.AddLastNoConflict(New DateRange(otherFinalLastEnd + DateRange.MARGIN, finalLastEnd), map1.Last.Value, True)
+                    While (j < map1.Count)
+                        resp3.AddLastNoConflict(New DateRange(lastAddEnd, map1(j).Key.Upper, True), map1(j).Value, True)
+                        lastAddEnd = map1(j).Key.Upper + DateRange.MARGIN
+                        j += 1
+                    End While
                 End If
 
                 Return resp3
@@ -537,11 +545,19 @@ Public Class Response
                 Dim finalLastEnd As Date = map1.Last.Key.Upper
                 Dim otherFinalLastEnd As Date = map2.Last.Key.Upper
                 If (finalLastEnd < otherFinalLastEnd) Then
-                    ' The tail past the shorter map also keeps the longer map's lone value,
-                    ' not a product.
-                    multSeries.AddLastNoConflict(New DateRange(finalLastEnd + DateRange.MARGIN, otherFinalLastEnd), multiplier * map2.Last.Value, True)
+                    ' The tail past the shorter map also keeps the longer map's remaining values
+                    ' alone, not products.
+                    While (otherJ < resp2Len)
+                        multSeries.AddLastNoConflict(New DateRange(lastAddEnd, map2(otherJ).Key.Upper, True), multiplier * map2(otherJ).Value, True)
+                        lastAddEnd = map2(otherJ).Key.Upper + DateRange.MARGIN
+                        otherJ += 1
+                    End While
                 ElseIf (otherFinalLastEnd < finalLastEnd) Then
-                    multSeries.AddLastNoConflict(New DateRange(otherFinalLastEnd + DateRange.MARGIN, finalLastEnd), map1.Last.Value, True)
+                    While (j < resp1Len)
+                        multSeries.AddLastNoConflict(New DateRange(lastAddEnd, map1(j).Key.Upper, True), map1(j).Value, True)
+                        lastAddEnd = map1(j).Key.Upper + DateRange.MARGIN
+                        j += 1
+                    End While
                 End If
 
                 Return multSeries
@@ -591,7 +607,7 @@ Public Class Response
                 singVal = Double.NegativeInfinity
             Else
                 If (resp1.HasSingleValue) Then
-                    singVal *= multiplier * resp1.SingularValue
+                    singVal *= resp1.SingularValue
                 End If
                 If (resp2.HasSingleValue) Then
                     singVal *= multiplier * resp2.SingularValue
@@ -670,12 +686,12 @@ Public Class Response
             End If
         End If
 
-        'We always need to at least recreate these dictionaries since the prior
+        'We recreate these dictionaries when both sides have entries since the prior
         '  version's values did not take the more recent values into account.
-        If (resp1.HasPerPeriodValues OrElse resp2.HasPerPeriodValues) Then
+        If (resp1.HasPerPeriodValues AndAlso resp2.HasPerPeriodValues) Then
             resp1._periodValues = MergeByMultiply(resp1._periodValues, resp2._periodValues, tfp, multiplier)
         End If
-        If (resp1.HasCumulativeValues OrElse resp2.HasCumulativeValues) Then
+        If (resp1.HasCumulativeValues AndAlso resp2.HasCumulativeValues) Then
             resp1._cumValues = MergeByMultiply(resp1._cumValues, resp2._cumValues, tfp, multiplier)
         End If
     End Sub
