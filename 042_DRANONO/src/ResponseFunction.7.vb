@@ -585,7 +585,7 @@ Partial Public MustInherit Class ResponseFunction
         End If
 
         ' Check single-value response data
-        If UseSingleValueResponse Then
+        If UseSingleValueResponse AndAlso _singValRespData IsNot Nothing Then
             CheckLimitObjectiveRelationship(_singValRespData, "for the single value", errLog)
         End If
 
@@ -694,7 +694,7 @@ Partial Public MustInherit Class ResponseFunction
         End If
 
         ' Check single-value response data
-        If UseSingleValueResponse Then
+        If UseSingleValueResponse AndAlso _singValRespData IsNot Nothing Then
             CheckLimitObjectiveTypeRelationship(_singValRespData, " for the single value ", errLog)
         End If
 
@@ -1141,8 +1141,8 @@ Partial Public MustInherit Class ResponseFunction
         Dim cumVio As Double = 0D
         '' Compute cumulative limit values
         Dim calcHardsOnly As Nullable(Of Boolean)
-        calcHardsOnly = (hardCalc <> HardnessCalcEnum.Both AndAlso _
-                           hardCalc = HardnessCalcEnum.HardOnly)
+        If hardCalc <> HardnessCalcEnum.Both Then _
+            calcHardsOnly = (hardCalc = HardnessCalcEnum.HardOnly)
 
         '' Cumulative limit values
         If UseCumulativeResponses Then
@@ -1274,7 +1274,7 @@ Partial Public MustInherit Class ResponseFunction
         If UseCumulativeResponses Then DoAnalyze(resp.CumulativeValues, CumulativeResponseData, allInfes(CUM_IND))
 
         '' Check if we ended up with infeasibilities at all
-        If allInfes Is Nothing Then Return EMPTY_FEAS_ANALYSIS
+        If Array.TrueForAll(allInfes, Function(m) m Is Nothing OrElse m.Count = 0) Then Return EMPTY_FEAS_ANALYSIS
         Return New FeasibilityAnalysis(allInfes)
     End Function
 
