@@ -268,6 +268,7 @@ Public MustInherit Class ResponseSet
             ' Created on the first set. Setting an existing key replaces its response.
             If _conResps Is Nothing Then _conResps = New UIDDictionary(Of Constraint, Response)(10)
             _conResps.Item(con) = value
+            _hasViols = 0
         End Set
     End Property
 #End Region ' Constraint
@@ -291,6 +292,7 @@ Public MustInherit Class ResponseSet
             ' key replaces its response.
             If _sodResps Is Nothing Then _sodResps = New UIDDictionary(Of SuboptionDependency, Response)(5)
             _sodResps.Item(sod) = value
+            _hasViols = 0
         End Set
     End Property
 #End Region ' SuboptionDependency
@@ -527,7 +529,7 @@ Public MustInherit Class ResponseSet
         ' directly. Constraint and dependency responses are stored as (GUID, Response) pairs
         ' in _resData, because the entities they belong to are not available yet. They stay
         ' there until ResolveAllReferences matches them.
-        _transResps = ExtractObject(from, "TransformedResponses", CType(Nothing, IDictionary(Of String, Double)), errLog, "ResponseSet", "an empty dictionary")
+        _transResps = ExtractObject(from, "TransformedResponses", CType(Nothing, IDictionary(Of String, Double)), Nothing, "ResponseSet", "an empty dictionary")
 
         ResetUID(ExtractGuid(from, "GUID", from.Name))
 
@@ -890,6 +892,7 @@ Public MustInherit Class ResponseSet
         If _conResps IsNot Nothing Then _conResps.Clear()
         If _sodResps IsNot Nothing Then _sodResps.Clear()
         If _transResps IsNot Nothing Then _transResps.Clear()
+        _hasViols = 0
         ResetID(-1)
     End Sub
 
