@@ -240,7 +240,7 @@ Partial Public Class ResultViewManager
         RaiseEvent AfterMovingVisibilityFilter(Me, args)
     End Sub
     Private Sub myVisFilters_MovedItem(sender As Object, args As MovedListItemEventArgs(Of ISolutionFilter)) Handles myVisFilters.MovedItem
-        RaisePropertyChanged("ISolutionFilters")
+        RaisePropertyChanged("VisibilityFilters")
         Dim undoPack As IUndoPack = ResolveUndoPack(Of ISolutionFilter)(myVisFilters, MovedVisibilityFilterEvent)
         If undoPack Is Nothing Then Return
         ' GetMethod by name alone throws AmbiguousMatchException if the list type gets more than
@@ -317,7 +317,7 @@ Partial Public Class ResultViewManager
         RaiseEvent AfterMovingSelectionFilter(Me, args)
     End Sub
     Private Sub mySelFilters_MovedItem(sender As Object, args As MovedListItemEventArgs(Of ISolutionFilter)) Handles mySelFilters.MovedItem
-        RaisePropertyChanged("ISolutionFilters")
+        RaisePropertyChanged("SelectionFilters")
         Dim undoPack As IUndoPack = ResolveUndoPack(Of ISolutionFilter)(mySelFilters, MovedSelectionFilterEvent)
         If undoPack Is Nothing Then Return
         ' Same reflection lookup as for visibility filters; an extra Move overload would make it
