@@ -88,7 +88,7 @@ Partial Public Class ResultViewManager
 
 
   Private Sub myHilFilters_MovedItem(ByVal sender As Object, ByVal args As Common.Databinding.MovedListItemEventArgs(Of ISolutionFilter)) Handles myHilFilters.MovedItem
-    RaisePropertyChanged("ISolutionFilters")
+    RaisePropertyChanged("HighlightFilters")
     Dim pack As Undoing.IUndoPack = Common.Databinding.UtilFuncs.ResolveUndoPack(myHilFilters, MovedHighlightFilterEvent)
     If (pack Is Nothing) Then Return
     ' GetMethod finds Move by name on the list's runtime type. If that type has more than one
@@ -157,7 +157,7 @@ Partial Public Class ResultViewManager
   End Sub
 
   Private Sub myColorFilters_RemovedItem(ByVal sender As Object, ByVal args As Common.Events.ModifiedListEventArgs(Of IColorFilter)) Handles myColorFilters.RemovedItem
-    RaisePropertyChanged("Color")
+    RaisePropertyChanged("ColorFilters")
     RemoveColorFilterListeners(args.Item)
     ' The cache is cleared before the undo check, so it is dropped even when no undo step is
     ' recorded.
@@ -184,7 +184,7 @@ Partial Public Class ResultViewManager
   End Sub
 
   Private Sub myColorFilters_MovedItem(ByVal sender As Object, ByVal args As Common.Databinding.MovedListItemEventArgs(Of IColorFilter)) Handles myColorFilters.MovedItem
-    RaisePropertyChanged("IColorFilters")
+    RaisePropertyChanged("ColorFilters")
     Dim pack As Undoing.IUndoPack = Common.Databinding.UtilFuncs.ResolveUndoPack(myColorFilters, MovedColorFilterEvent)
     If (pack Is Nothing) Then Return
     Dim method As Reflection.MethodInfo = myColorFilters.GetType.GetMethod("Move")
