@@ -155,7 +155,7 @@ Partial Public Class ResultViewManager
                                                 Optional ByVal forRespFunc As ResponseFunction = Nothing) As ResponseSet
             Get
                 ' Gives Nothing when no extractor is set.
-                Return Me.ResponseSetExtractor?(fromConfig, Nothing)
+                Return Me.ResponseSetExtractor?(fromConfig, forRespFunc)
             End Get
         End Property
 
@@ -579,7 +579,7 @@ Partial Public Class ResultViewManager
         End Property
 
         Public Shared Operator =(ByVal m1 As Metadata, ByVal m2 As Metadata) As Boolean
-            Return m1.Equals(m2)
+            Return If(m1 Is Nothing, m2 Is Nothing, m1.Equals(m2))
         End Operator
 
         Public Shared Operator <>(ByVal m1 As Metadata, ByVal m2 As Metadata) As Boolean
