@@ -24,9 +24,9 @@ Public NotInheritable Class RuleSet
                 With toNode.ParentNode
                     .Item(.IndexOf(toNode)) = result
                 End With
-            End If
 
-            Return True
+                Return True
+            End If
         Next
 
         Return res
