@@ -127,7 +127,7 @@ Partial Public MustInherit Class SOLLENIXInterface
         COUTHIJ = New MCoutHijacker(COUTTXT)
         ManageOldLogFiles(30)
         Dim d As String = "SOLLENIX-" & c & ".log"
-        System.IO.File.Delete(d)
+        System.IO.File.Delete(System.IO.Path.Combine(APP_DATA_PATH, d))
         ' The engine is initialised here, before any instance can exist. Its fatal errors are set
         ' to throw.
         VBJEGADriver.InitializeSOLLENIX(System.IO.Path.Combine(APP_DATA_PATH, d), MAlgorithmConfig.Default, 0, MAlgorithmConfig.FatalBehavior.THROW, True)
