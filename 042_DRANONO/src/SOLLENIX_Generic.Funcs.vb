@@ -676,7 +676,7 @@ Partial Public MustInherit Class SOLLENIXInterface
 
       MyBase.UndoManager.ExecuteUndoablePropertyChange(Of SOLLENIXInterface, UInteger)( _
         Me, "MaxGenerations", _maxGens, value, _
-        ChangingMaxGenerationsEvent, ChangingMaxGenerationsEvent, _
+        ChangingMaxGenerationsEvent, AfterChangingMaxGenerationsEvent, _
         ChangedMaxGenerationsEvent, ChangeMaxGenerationsCanceledEvent, _
         New Common.Util.UtilFuncs.UnarySub(Of String)(Sub(s As String) MyBase.RaisePropertyChanged(s)), _
         MAX_GENS_PROP, "Max generations change", _
