@@ -570,12 +570,12 @@ Public Class DotBenefitData : Inherits SOSEntity
                     Continue For
                 Else
                     ' Falls through to complete the mapping...
-                    _ipVals.Add(comp, kvp.Value)
+                    _ipVals(comp) = kvp.Value
                 End If
 
             Else
                 ' Falls through to complete the mapping...
-                _ipVals.Add(sub1, kvp.Value)
+                _ipVals(sub1) = kvp.Value
             End If
 
         Next
