@@ -66,7 +66,7 @@ Public MustInherit Class SOSSuboptionDependency
       improveType = Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString(Me.TargetSuboption, inHTML))
     End If
 
-    description.Append(improveType).Append(""" requires the ")
+    description.Append(improveType).Append(" requires the ")
     If inHTML Then
       description.Append("<B><I>")
     End If
@@ -182,6 +182,7 @@ Public MustInherit Class SOSSuboptionDependency
   ''' Clearing the WithEvents field unhooks the Handles mySOS handlers before the base detaches.
   ''' </summary>
   Public Overrides Sub Detach()
+    Me.RemoveAllListeners()
     mySOS = Nothing
 
     MyBase.Detach()
@@ -255,7 +256,7 @@ Public MustInherit Class SOSSuboptionDependency
       ByVal sender As SystemOfSystems,
       ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) Handles mySOS.AddedTechnologyOption
 
-    AddHandler args.Item.RemovedSuboption, AddressOf sosTecOpt_RemovedSuboption
+    Me.AddOptionListeners(args.Item)
 
     'Don't need to consider TargetSuboption of suboption dependency here - just the terms.
   End Sub
@@ -301,7 +302,7 @@ Public MustInherit Class SOSSuboptionDependency
       ByVal sender As SystemOfSystems,
       ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) Handles mySOS.RemovedTechnologyOption
 
-    RemoveHandler args.Item.RemovedSuboption, AddressOf sosTecOpt_RemovedSuboption
+    Me.RemoveOptionListeners(args.Item)
 
     For Each subopt As TechnologySuboption In args.Item.Suboptions
       Me.OnSuboptionRemoved(subopt, args.UndoPack)
@@ -459,6 +460,7 @@ Public MustInherit Class SOSSuboptionDependency
   Protected Overridable Sub AddTermListeners(ByVal sdt As SuboptionDependencyTerm)
     If sdt Is Nothing Then Return
     AddHandler sdt.AddedSuboption, AddressOf term_AddedSuboption
+    AddHandler sdt.RemovedSuboption, AddressOf term_RemovedSuboption
     For Each subopt In sdt.Suboptions
       AddOptionListeners(subopt.Option)
     Next
@@ -467,6 +469,7 @@ Public MustInherit Class SOSSuboptionDependency
   Protected Overridable Sub RemoveTermListeners(ByVal sdt As SuboptionDependencyTerm)
     If sdt Is Nothing Then Return
     RemoveHandler sdt.RemovedSuboption, AddressOf term_RemovedSuboption
+    RemoveHandler sdt.AddedSuboption, AddressOf term_AddedSuboption
     For Each subopt In sdt.Suboptions
       RemoveOptionListeners(subopt.Option)
     Next
@@ -528,11 +531,23 @@ Public MustInherit Class SOSSuboptionDependency
     Else
       Dim asLocalOpt As ModelTechnologyOption = CType(tecOpt, ModelTechnologyOption)
       RemoveHandler asLocalOpt.RemovedSuboption, AddressOf modTecOpt_RemovedSuboption
-      RemoveHandler asLocalOpt.Model.RemovedTechnologyOption, AddressOf model_RemovedTechnologyOption
-      Me._listeningTo.Remove(asLocalOpt.Model)
+      If Not IsListeningToOtherOption(asLocalOpt.Model, tecOpt) Then
+        RemoveHandler asLocalOpt.Model.RemovedTechnologyOption, AddressOf model_RemovedTechnologyOption
+        Me._listeningTo.Remove(asLocalOpt.Model)
+      End If
     End If
     Me._listeningTo.Remove(tecOpt)
   End Sub
+
+  Private Function IsListeningToOtherOption(m As Model, exclude As TechnologyOption) As Boolean
+    For Each tec In m.LocalTechnologyOptions
+      If tec IsNot exclude AndAlso Me._listeningTo.Contains(tec) Then Return True
+    Next tec
+    For Each tec In m.SharedTechnologyOptions
+      If tec IsNot exclude AndAlso Me._listeningTo.Contains(tec) Then Return True
+    Next tec
+    Return False
+  End Function
 
 #End Region
 End Class
