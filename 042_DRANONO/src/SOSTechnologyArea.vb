@@ -414,9 +414,8 @@ Private Sub myTecOpts_MovedItem(sender As Object,
 							MovedListItemEventArgs(Of  _
 							SOSTechnologyOption)) _
 Handles myTecOpts.MovedItem
-' This property name differs from the Options name raised for adds and removes;
-' listeners must watch for it to see reorders.
-MyBase.RaisePropertyChanged("SOSTechnologyOptions")
+' The same Options name raised for adds and removes is raised for reorders.
+MyBase.RaisePropertyChanged(NameOf(Options))
 ' Without subscribers no undo pack is built for the move.
 If MovedOptionEvent Is Nothing Then Exit Sub
 
@@ -479,7 +478,7 @@ Public Sub New(sos As SystemOfSystems,
 	   name As String)
 
 ' The public constructors pass False as the base's third argument; the protected
-' overload calls the two-argument base constructor instead.
+' overload passes its noBaselineOpt flag instead.
 MyBase.New(sos,
 	   name,
 	   False)
@@ -492,7 +491,8 @@ Protected Sub New(sos As SystemOfSystems,
 		  noBaselineOpt As Boolean)
 
 MyBase.New(sos,
-	   name)
+	   name,
+	   noBaselineOpt)
 
 mySOS = sos
 
