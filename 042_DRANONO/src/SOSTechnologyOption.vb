@@ -236,6 +236,10 @@ Public Class SOSTechnologyOption
         ' guard that cancels removal of the baseline suboption, so this is the path by which the
         ' baseline can leave the list.
         mySubopts.SuspendEvents()
+        For Each sub1 In mySubopts
+            RemoveHandler sub1.ChangingStringID, AddressOf subOpt_ChangingStringID
+            RemoveHandler sub1.ChangedIsSelected, AddressOf subOpt_IsSelectedChanged
+        Next sub1
         Common.Entities.UtilFuncs.DetachEntities(mySubopts)
         mySubopts.Clear()
         ' The selected registry is cleared by hand because no RemovedSuboption event reaches
