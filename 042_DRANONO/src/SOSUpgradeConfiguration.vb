@@ -160,7 +160,6 @@ Partial Public Class SOSUpgradeConfiguration
             Me.LimitViolCacheVal(hardOnly, includeSubsets) = True
             Return True
         ElseIf Not includeSubsets Then
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         Else
             If _modelSols IsNot Nothing Then
@@ -179,7 +178,6 @@ Partial Public Class SOSUpgradeConfiguration
                     End If
                 Next
             End If
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         End If
     End Function
@@ -195,7 +193,6 @@ Partial Public Class SOSUpgradeConfiguration
             Me.LimitViolCacheVal(hardOnly, includeSubsets) = True
             Return True
         ElseIf Not includeSubsets Then
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         Else
             If _modelSols IsNot Nothing Then
@@ -214,7 +211,6 @@ Partial Public Class SOSUpgradeConfiguration
                     End If
                 Next
             End If
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         End If
     End Function
@@ -230,7 +226,6 @@ Partial Public Class SOSUpgradeConfiguration
             Me.LimitViolCacheVal(hardOnly, includeSubsets) = True
             Return True
         ElseIf Not includeSubsets Then
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         Else
             If _modelSols IsNot Nothing Then
@@ -249,7 +244,6 @@ Partial Public Class SOSUpgradeConfiguration
                     End If
                 Next
             End If
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         End If
     End Function
@@ -264,7 +258,6 @@ Partial Public Class SOSUpgradeConfiguration
             Me.LimitViolCacheVal(hardOnly, includeSubsets) = True
             Return True
         ElseIf Not includeSubsets Then
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         Else
             If _modelSols IsNot Nothing Then
@@ -283,7 +276,6 @@ Partial Public Class SOSUpgradeConfiguration
                     End If
                 Next
             End If
-            Me.LimitViolCacheVal(hardOnly, includeSubsets) = False
             Return False
         End If
     End Function
@@ -432,9 +424,9 @@ Partial Public Class SOSUpgradeConfiguration
         'Copy all the model upgrade solutions
         If fromSOS IsNot Nothing Then
             For Each fromModUpg In fromSOS.ModelUpgradeConfigs.Values
-                ' Each model copy is built on the source's shared config and then filled from the
+                ' Each model copy is built on this solution's shared config and then filled from the
                 ' source model config.
-                Dim newModUpg As New ModelUpgradeConfiguration(fromModUpg.Model, fromSOS.SharedUpgrades)
+                Dim newModUpg As New ModelUpgradeConfiguration(fromModUpg.Model, _sharedUpgs)
                 newModUpg.CopyAllData(fromModUpg)
                 ' Entries are set by key, so a model or echelon already present here but absent
                 ' from the source keeps its old entry.
@@ -536,7 +528,7 @@ Partial Public Class SOSUpgradeConfiguration
                Append(TypeNameUpper(imp.Key, "{0} ""{1}""")).
                AppendLine(":")
             For Each subPr In imp.Value
-                WriteLine(outTxt, leadTabs + 2, subPr.Key.ToString(), subPr.Value.StringID, " "c, 100)
+                WriteLine(outTxt, leadTabs + 2, subPr.Key.ToString(), subPr.Value.StringID, " "c, bufWdth)
             Next
         Next
 
@@ -681,10 +673,14 @@ Partial Public Class SOSUpgradeConfiguration
             Dim ezID As Guid = Common.Serialization.UtilFuncs.ExtractGuid(seRs, "EchelonID", "SOS Upgrade Configuration")
             ' The echelon is looked up among all subechelons of the system of systems, not only
             ' its direct children.
-            Dim ezSS As Echelon = Me.SystemOfSystems.FindSubechelon(ezID, True, True)
-            Dim newRes = seRs.Deserialize(Of EchelonResponseSet)(typeTag, errLog, ezSS)
-            If _echelonSols Is Nothing Then _echelonSols = New Common.Databinding.UIDDictionary(Of Echelon, EchelonResponseSet)(recEchSols.Count)
-            _echelonSols.Add(ezSS, newRes.First)
+            Dim ezSS As Echelon = Me.SystemOfSystems.FindSubechelon(ezID, False, True)
+            If ezSS Is Nothing Then
+                errLog.AddEntry(LogCategories.Information, "An echelon response node makes reference to an echelon with GUID = " & idRes(ezID).ToString() & " for which there is no record in the input.  This solution will be skipped.", Nothing)
+            Else
+                Dim newRes = seRs.Deserialize(Of EchelonResponseSet)(typeTag, errLog, ezSS)
+                If _echelonSols Is Nothing Then _echelonSols = New Common.Databinding.UIDDictionary(Of Echelon, EchelonResponseSet)(recEchSols.Count)
+                _echelonSols.Add(ezSS, newRes.First)
+            End If
         Next
 
         Return errLog
