@@ -188,6 +188,7 @@ Public Class SharedModelTechnologyOption
     ' AddSuboptionFor records a mapping only when the item was actually added, so a missing
     ' mapping means the add failed.
     If GetSharedTechnologySubption(args.Item) Is Nothing Then
+      ResumeModificationChecks()
       Throw New ApplicationError("Failed to add " & args.Item.GetTypeAndIDString() & " to " & Me.GetTypeAndIDString() & " after it was added to the parent " & myParent.GetTypeAndIDString())
     End If
     ResumeModificationChecks()
