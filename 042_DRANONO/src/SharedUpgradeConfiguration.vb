@@ -226,7 +226,7 @@ Public Class SharedUpgradeConfiguration
             Dim subOpt As SOSTechnologySuboption = Nothing
             ' A suboption ID with no match is skipped; that date range is left out of the map
             ' and the rest is kept.
-            If Not subOptList.TryGetItem(itemPair.Value, subOpt) Then Continue For
+            If Not subOptList.TryGetItem(resolveFunc.Invoke(itemPair.Value), subOpt) Then Continue For
             resolvedMap.Add(itemPair.Key, subOpt)
         Next
         Return resolvedMap
