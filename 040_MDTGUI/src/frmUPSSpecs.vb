@@ -493,6 +493,8 @@ Partial Public Class frmUPSSpecs
         If sel.c1 <= iFM AndAlso sel.c2 >= iFM Then
             CopyFailureModesDown(specs, deci, True, copyPack)
         End If
+
+        UndoStack.Push(copyPack)
     End Sub
 
     Private Sub tsbGenerateSpecs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbGenerateSpecs.Click
