@@ -641,6 +641,7 @@ Public Class frmThermalLoads
                    Sub(spec, val) spec.PeriodUnits(pack) = val)
         DoCopyDown(noteCol, li, Function(spec) spec.Notes,
                    Sub(spec, val) spec.Notes(pack) = val)
+        UndoStack.Push(pack)
     End Sub
 
 #End Region
