@@ -514,6 +514,7 @@ Public Class frmWindGens
             DoCopyDown(networkedCol, row, Function(spec) spec.Networked, Sub(spec As WindGenerator, val As Boolean) spec.Networked(up) = val)
             DoCopyDown(windResourceCol, row, Function(spec) spec.WindResource, Sub(spec As WindGenerator, val As WindResource) spec.WindResource(up) = val)
             DoCopyDown(notesCol, row, Function(spec) spec.Notes, Sub(spec As WindGenerator, val As String) spec.Notes(up) = val)
+            UndoStack.Push(up)
         End If
     End Sub
 
