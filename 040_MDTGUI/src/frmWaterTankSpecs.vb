@@ -515,6 +515,8 @@ Partial Public Class frmWaterTankSpecs
           CopyVolVsLevValuesDown(specs, myStartIndex, True, undoPack)
         End If
 
+        UndoStack.Push(undoPack)
+
       End With
     End If
   End Sub
