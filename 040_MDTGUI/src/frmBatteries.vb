@@ -498,6 +498,7 @@ Public Class frmBatteries
         ' range here. Their setters take up so the changes join the same pack.
         Call DoCopyDown(iRC, li, Function(spec) spec.RetrofitCost, (Sub(spec, val) spec.RetrofitCost(up) = val))
         Call DoCopyDown([iN], li, Function(spec) spec.Notes, (Sub(spec, val) spec.Notes(up) = val))
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsBats_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsBats.Opening
