@@ -556,6 +556,7 @@ Public Class frmBatterySpecs
         If sel.c1 <= failModes AndAlso sel.c2 >= failModes Then
             CopyFailureModesDown(specs, li, True, big)
         End If
+        UndoStack.Push(big)
 
     End Sub
 
