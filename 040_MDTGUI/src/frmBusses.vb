@@ -535,6 +535,7 @@ Partial Public Class frmBusses
 		DoCopyDown(notesCol, busIyx, Function(bus) bus.Notes, Sub(bus, val) bus.Notes(up) = val)
 		DoCopyDown(realVoltCol, busIyx, Function(bus) bus.RealVoltage, Sub(bus, val) bus.RealVoltage(up) = val)
 		DoCopyDown(reactVoltCol, busIyx, Function(bus) bus.ReactiveVoltage, Sub(bus, val) bus.ReactiveVoltage(up) = val)
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsBusses_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles cmsBusses.Opening
