@@ -646,6 +646,7 @@ Public Class frmDieselGenSpecs
         If sel.c1 <= failMode AndAlso sel.c2 >= failMode Then
             UtilFuncs.CopyFailureModesDown(specs, srcLi, True, down)
         End If
+        UndoStack.Push(down)
 
     End Sub
 
