@@ -613,6 +613,7 @@ Public Class frmDieselGens
 
             ' copy notes down
             DoCopyDown(Of String)(notesCol, li, (Function(spec) spec.Notes), (Sub(spec, val) spec.Notes(ur) = val))
+            UndoStack.Push(ur)
         End If
     End Sub
 
