@@ -352,6 +352,7 @@ Public Partial Class frmDieselTankSpecs
             DoCopyDown(volCol, b0ndx, Function(b) b.Volume, Sub(b, val) b.Volume(undo) = val)
 
             DoCopyDown(noteCol, b0ndx, Function(b) b.Notes, Sub(b, val) b.Notes(undo) = val)
+            UndoStack.Push(undo)
         End If
     End Sub
 
