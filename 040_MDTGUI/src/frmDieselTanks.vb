@@ -561,6 +561,7 @@ Partial Public Class frmDieselTanks
                    Sub(spec, val) spec.InitialQuantity(up) = val)
         DoCopyDown(iNotesCol, li, Function(spec) spec.Notes, _
                    Sub(spec, val) spec.Notes(up) = val)
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsTanks_Opening(sender As Object, e As CancelEventArgs) Handles cmsTanks.Opening
