@@ -403,6 +403,7 @@ Partial Public Class frmHydroGenSpecs
             ' DoCopyDown, and only when the selected columns include FailModes.
             CopyFailureModesDown(prov, le, True, undo)
         End If
+        UndoStack.Push(undo)
     End Sub
 
     Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
