@@ -651,6 +651,7 @@ Public Class frmHydroGens
 
             DoCopyDown(notesColIndex, genIndex, Function(spec As HydroGenerator) (spec.Notes),
                        Sub(spec As HydroGenerator, val As String) spec.Notes(undo) = val)
+            UndoStack.Push(undo)
         End If
     End Sub
 
