@@ -505,6 +505,7 @@ Public Class frmInverterSpecs
       If (sel.c1 <= craFMCol) AndAlso (sel.c2 >= craFMCol) Then
         CopyFailureModesDown(specs, specIdx, True, pack)
       End If
+      UndoStack.Push(pack)
     End If
   End Sub
 
