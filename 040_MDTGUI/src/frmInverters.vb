@@ -629,6 +629,7 @@ Public Class frmInverters
         ' Retrofit cost and notes use the same pack "up", so one undo reverses the whole
         ' copy-down.
         DoCopyDown(noteCol, nSpec, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(up) = val)
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsInverters_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsInverters.Opening
