@@ -639,6 +639,7 @@ Public Class frmLines
             DoCopyDown(nodeACol, afterSrc, Function(spec) spec.FirstNode, Sub(spec, val) spec.FirstNode(cdPack) = val)
             DoCopyDown(nodeBCol, afterSrc, Function(spec) spec.SecondNode, Sub(spec, val) spec.SecondNode(cdPack) = val)
             DoCopyDown(notesCol, afterSrc, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(cdPack) = val)
+            UndoStack.Push(cdPack)
         End If
     End Sub
 
