@@ -897,6 +897,7 @@ Partial Public Class frmMGListing
             DoCopyDown(Of UInteger)(minRunFossilCol, mgIndex, Function(spec) spec.MinRunningFossilGenerators, Sub(spec, val) spec.MinRunningFossilGenerators(mgUndos) = val)
             DoCopyDown(Of Double)(spinResCol, mgIndex, Function(spec) spec.SpinningReserve, Sub(spec, val) spec.SpinningReserve(mgUndos) = val)
             DoCopyDown(Of String)(notesCol, mgIndex, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(mgUndos) = val)
+            UndoStack.Push(mgUndos)
         End If
     End Sub
 
