@@ -536,6 +536,7 @@ Public Class frmNatGasGenSpecs
             If Not (cr.c1 > fmci OrElse cr.c2 < fmci) Then
                 CopyFailureModesDown(lst, si, True, undoP)
             End If
+            UndoStack.Push(undoP)
         End If
     End Sub
 
