@@ -556,6 +556,7 @@ Public Class frmNatGasGens
 
             'foreach selected genSpec, set it on all lines below if not already set like it
             DoCopyDown(notesCol, li, Function(spec As NaturalGasGenerator) spec.Notes, Sub(spec As NaturalGasGenerator, val As String) spec.Notes(up) = val)
+            UndoStack.Push(up)
 
         End If
     End Sub
