@@ -401,6 +401,7 @@ Public Class frmNodes
             DoCopyDown(nCol, clickedIndex, Function(n As Node) n.Notes, Sub(n As Node, val As String) n.Notes(undoPack) = val)
             DoCopyDown(voltRealCol, clickedIndex, Function(n As Node) n.RealVoltage, Sub(n As Node, val As Double) n.RealVoltage(undoPack) = val)
             DoCopyDown(voltRCol, clickedIndex, Function(n As Node) n.ReactiveVoltage, Sub(n As Node, val As Double) n.ReactiveVoltage(undoPack) = val)
+            UndoStack.Push(undoPack)
 
         End If
     End Sub
