@@ -778,6 +778,7 @@ Public Class frmPropaneGenSpecs
                         CopyFailureModesDown(lDGSpecs, li, True, cdPack)
 
                     End If
+                    UndoStack.Push(cdPack)
         End If
     End Sub
 
