@@ -664,6 +664,7 @@ Public Class frmPropaneGens
                    Sub(spec, val) spec.Networked(up) = val)
         DoCopyDown(notesTab, genIndex, Function(spec) spec.Notes,
                    Sub(spec, val) spec.Notes(up) = val)
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsGens_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles cmsGens.Opening
