@@ -386,6 +386,7 @@ Public Class frmPropaneTankSpecs
       DoCopyDown(weightCol, li, Function(pts) pts.Weight, Sub(pts, val) pts.Weight(upk) = val)
       DoCopyDown(volCol, li, Function(pts) pts.Volume, Sub(pts, val) pts.Volume(upk) = val)
       DoCopyDown(notesCol, li, Function(pts) pts.Notes, Sub(pts, val) pts.Notes(upk) = val)
+      UndoStack.Push(upk)
    End Sub
 
    Private Sub tsbGenerateSpecs_Click(sender As Object, e As EventArgs) Handles tsbGenerateSpecs.Click
