@@ -447,6 +447,7 @@ Public Class frmPropaneTanks
         DoCopyDown(Of Decimal)(repCol, li, Function(spec) spec.RetrofitCost, Sub(spec, val) spec.RetrofitCost(up) = val)
         DoCopyDown(Of Double)(qCol, li, Function(spec) spec.InitialQuantity, Sub(spec, val) spec.InitialQuantity(up) = val)
         DoCopyDown(Of String)(notesCol, li, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(up) = val)
+        UndoStack.Push(up)
     End Sub
 
     Private Sub cmsTanks_Opening(sender As Object, e As CancelEventArgs) Handles cmsTanks.Opening
