@@ -450,6 +450,7 @@ Public Class frmSolarGenSpecs
             If cr.c1 <= fmIndex AndAlso cr.c2 >= fmIndex Then
                 CopyFailureModesDown(Of SolarGeneratorSpec)(specs, li, True, dp)
             End If
+            UndoStack.Push(dp)
         End If
 
     End Sub
