@@ -672,6 +672,7 @@ Public Class frmSolarGens : Inherits MDTBusForm
                 DoCopyDown(networkedCol, li, Function(g) g.Networked, Sub(g, val) g.Networked(pack) = val)
                 DoCopyDown(solResourceCol, li, Function(g) g.SolarResource, Sub(g, val) g.SolarResource(pack) = val)
                 DoCopyDown(notesCol, li, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(pack) = val)
+                UndoStack.Push(pack)
             End With
         End If
     End Sub
