@@ -585,6 +585,7 @@ Partial Public Class frmSwitches
                            Sub(spec As Switch, val As String)
                                spec.Notes(undos) = val
                            End Sub)
+        UndoStack.Push(undos)
 
     End Sub
 
