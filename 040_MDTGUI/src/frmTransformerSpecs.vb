@@ -594,6 +594,7 @@ Partial Public Class frmTransformerSpecs
             If (r.c1 <= failCol AndAlso r.c2 >= failCol) Then
                 CopyFailureModesDown(Of TransformerSpec)(specs, curRow, True, pack)
             End If
+            UndoStack.Push(pack)
         End If
     End Sub  'cmsItemCopyDown_Click
 
