@@ -434,6 +434,7 @@ Public Class frmTransformers
                        Sub(spec, val) spec.RetrofitCost(up) = val)
             DoCopyDown(notesIndex, rowIndex, Function(spec) spec.Notes,
                        Sub(spec, val) spec.Notes(up) = val)
+            UndoStack.Push(up)
 
         End If
 
