@@ -780,6 +780,7 @@ Public Class frmUPSs
                                         Sub(spec As UninterruptiblePowerSupply, val As ILoadSection) spec.LoadSection(pack) = val)
             DoCopyDown(Of String)(descripCol, i, Function(spec As UninterruptiblePowerSupply) spec.Notes, _
                                   Sub(spec As UninterruptiblePowerSupply, val As String) spec.Notes(pack) = val)
+            UndoStack.Push(pack)
         End If
     End Sub
 
