@@ -701,6 +701,7 @@ Partial Public Class frmWaterPipes
             DoCopyDown(notesCol, li,
                            Function(spec As WaterPipe) spec.Notes,
                            Sub(spec As WaterPipe, val As String) spec.Notes(up) = val)
+            UndoStack.Push(up)
         End If
     End Sub
 
