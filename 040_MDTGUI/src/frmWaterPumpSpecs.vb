@@ -605,6 +605,7 @@ Public Class frmWaterPumpSpecs : Inherits MDTForm
         'Do any handled actions
         If sel.c1 <= fmc AndAlso sel.c2 >= fmc Then UtilFuncs.CopyFailureModesDown(sb, fromIndex, True, cam)
         If sel.c1 <= hvfc AndAlso sel.c2 >= hvfc Then CopyHeadVsFlowValuesDown(sb, fromIndex, True, cam)
+        UndoStack.Push(cam)
 
     End Sub
 
