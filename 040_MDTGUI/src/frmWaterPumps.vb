@@ -686,6 +686,7 @@ Public Class frmWaterPumps
 
         'dispose of the copy down voltage log
         _copyDownVoltageLog = Nothing
+        UndoStack.Push(undoPack)
 
     End Sub
 
