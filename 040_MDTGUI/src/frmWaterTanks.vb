@@ -502,6 +502,7 @@ Public Class frmWaterTanks
             Me.DoCopyDown(eCol, li, Function(spec) spec.Elevation, Sub(spec, val) spec.Elevation(pack) = val)
             Me.DoCopyDown(lCol, li, Function(spec) spec.InitialLevel, Sub(spec, val) spec.InitialLevel(pack) = val)
             Me.DoCopyDown(nCol, li, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(pack) = val)
+            UndoStack.Push(pack)
         End If
     End Sub
 
