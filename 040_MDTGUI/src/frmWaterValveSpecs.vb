@@ -550,6 +550,7 @@ Partial Public Class frmWaterValveSpecs
             If sel.c1 <= headLossCol AndAlso sel.c2 >= headLossCol Then
                 CopyHeadVsLossValuesDown(specList, fromItem, True, undos)
             End If
+            UndoStack.Push(undos)
         End If
     End Sub
 
