@@ -380,6 +380,7 @@ Public Class frmWaterValves
             DoCopyDown(iCost, l, Function(v As WaterValve) v.RetrofitCost, Sub(v As WaterValve, val As Decimal) v.RetrofitCost(u) = val)
             DoCopyDown(iElev, l, Function(v As WaterValve) v.Elevation, Sub(v As WaterValve, val As Double) v.Elevation(u) = val)
             DoCopyDown(iNotes, l, Function(v As WaterValve) v.Notes, Sub(v As WaterValve, val As String) v.Notes(u) = val)
+            UndoStack.Push(u)
         End If
     End Sub
 
