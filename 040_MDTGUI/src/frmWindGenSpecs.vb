@@ -383,6 +383,7 @@ Public Class frmWindGenSpecs
             ' copies them, but one over columns 3 to 6 does not.
             If sel.c1 <= failModesCol AndAlso sel.c2 >= failModesCol Then _
             CopyFailureModesDown(Of WindGeneratorSpec)(specs, invokeIndex, True, pack)
+            UndoStack.Push(pack)
         End If
     End Sub
 
