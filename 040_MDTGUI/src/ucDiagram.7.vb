@@ -8,6 +8,7 @@ Partial Public Class ucDiagram
     Inherits MDTUserControl
 #Region "Select and Configure Display Option"
     Private Sub tsbHighlightLines_DoubleClick(sender As System.Object, e As System.EventArgs) Handles tsbHighlightLines.DoubleClick
+        If myMicrogrid Is Nothing Then Return
         ' A set is used because lines share end nodes; a node joined to several lines is added
         ' once, so it is not looked up or measured twice.
         Dim nodeSet As New UIDHashSet(Of IUniquelyIdentified)(24)
@@ -216,7 +217,7 @@ Partial Public Class ucDiagram
     Private Sub tsbHighlightUPSs_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightUPSs.DoubleClick
         ' Scrolls to this kind of component in the microgrid and in the chosen design option
         ' realizations, in the same way as for lines and busses.
-        ScrollMGOnDoubleClick(myMicrogrid.UPSs, Function(mdor) mdor.UPSs)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.UPSs, Function(mdor) mdor.UPSs)
         tsbHighlightUPSs.Checked = False
     End Sub
 
@@ -226,7 +227,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightTransformers_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightTransformers.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.Transformers, Function(mdor) mdor.Transformers)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.Transformers, Function(mdor) mdor.Transformers)
         tsbHighlightTransformers.Checked = False
     End Sub
 
@@ -240,7 +241,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightBatteries_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightBatteries.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.Batteries, Function(mdor) mdor.Batteries)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.Batteries, Function(mdor) mdor.Batteries)
         ' If the button was checked, unchecking it fires CheckedChanged, which also clears the
         ' battery highlight.
         tsbHighlightBatteries.Checked = False
@@ -252,7 +253,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightDieselGens_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightDieselGens.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.DieselGenerators, Function(mdor) mdor.DieselGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.DieselGenerators, Function(mdor) mdor.DieselGenerators)
         tsbHighlightDieselGens.Checked = False
     End Sub
 
@@ -262,7 +263,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightPropaneGens_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightPropaneGens.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.PropaneGenerators, Function(mdor) mdor.PropaneGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.PropaneGenerators, Function(mdor) mdor.PropaneGenerators)
         tsbHighlightPropaneGens.Checked = False
     End Sub
 
@@ -272,7 +273,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightNatGasGens_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightNatGasGens.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.NaturalGasGenerators, Function(mdor) mdor.NaturalGasGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.NaturalGasGenerators, Function(mdor) mdor.NaturalGasGenerators)
         tsbHighlightNatGasGens.Checked = False
     End Sub
 
@@ -282,7 +283,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightSolar_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightSolar.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.SolarGenerators, Function(mdor) mdor.SolarGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.SolarGenerators, Function(mdor) mdor.SolarGenerators)
         tsbHighlightSolar.Checked = False
     End Sub
 
@@ -292,7 +293,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightWind_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightWind.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.WindGenerators, Function(mdor) mdor.WindGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.WindGenerators, Function(mdor) mdor.WindGenerators)
         tsbHighlightWind.Checked = False
     End Sub
 
@@ -302,7 +303,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightHydro_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightHydro.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.HydroGenerators, Function(mdor) mdor.HydroGenerators)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.HydroGenerators, Function(mdor) mdor.HydroGenerators)
         tsbHighlightHydro.Checked = False
     End Sub
 
@@ -312,7 +313,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightSwitches_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightSwitches.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.Switches, Function(mdor) mdor.Switches)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.Switches, Function(mdor) mdor.Switches)
         tsbHighlightSwitches.Checked = False
     End Sub
 
@@ -328,6 +329,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightBusses_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightBusses.DoubleClick
+        If myMicrogrid Is Nothing Then Return
         ' Starts from the microgrid's own busses; busses from each chosen realization are added as
         ' further collections.
         Dim allBusses As New MultiCollectionView(Of Bus)(myMicrogrid.Busses)
@@ -354,7 +356,7 @@ Partial Public Class ucDiagram
     End Sub
 
     Private Sub tsbHighlightNodes_DoubleClick(sender As Object, e As EventArgs) Handles tsbHighlightNodes.DoubleClick
-        ScrollMGOnDoubleClick(myMicrogrid.Nodes, Function(mdor) mdor.Nodes)
+        If myMicrogrid IsNot Nothing Then ScrollMGOnDoubleClick(myMicrogrid.Nodes, Function(mdor) mdor.Nodes)
         tsbHighlightNodes.Checked = False
     End Sub
 #End Region
