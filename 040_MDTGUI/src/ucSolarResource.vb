@@ -104,6 +104,7 @@ Partial Public Class ucSolarResource
         Set(value As SolarResource)
             ' Assigning the same instance again does nothing, so no reload is scheduled.
             If value IsNot mySolarResource Then
+                If mySolarResource IsNot Nothing Then RemoveHandler mySolarResource.ChangedStringID, AddressOf mySolarResource_ChangedStringID
                 mySolarResource = value
                 ' NULL_REC keeps the text and combo bindings attached to a SolarResource-typed
                 ' object when there is none.
@@ -311,6 +312,7 @@ Partial Public Class ucSolarResource
 
             '' Ensure we get notified on ID changes.
             '' 
+            RemoveHandler mySolarResource.ChangedStringID, AddressOf mySolarResource_ChangedStringID
             AddHandler mySolarResource.ChangedStringID, AddressOf mySolarResource_ChangedStringID
         Finally
             Me.gridData.DataSource = _dataSrc
@@ -383,6 +385,7 @@ Partial Public Class ucSolarResource
     Private Sub me_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         RemoveHandler System.Windows.Forms.Application.Idle, AddressOf application_Idle
         _dataGenDlg.Close()
+        If mySolarResource IsNot Nothing Then RemoveHandler mySolarResource.ChangedStringID, AddressOf mySolarResource_ChangedStringID
         mySolarResource = Nothing
     End Sub
 
@@ -401,7 +404,7 @@ Partial Public Class ucSolarResource
             Dim val As Double = 0
             ' Text that isn't a number, and negative numbers, are dropped without notice, leaving
             ' the stored value as it was.
-            If Double.TryParse(e.Value.ToString(), val) AndAlso val >= 0 Then
+            If e.Value IsNot Nothing AndAlso Double.TryParse(e.Value.ToString(), val) AndAlso val >= 0 Then
                 rowItem(resIdx, _datPasteUndos) = val
             End If
         End If
@@ -409,7 +412,7 @@ Partial Public Class ucSolarResource
 
     Private Sub mySolarResource_ChangedStringID(sender As Common.Identified.IStringIdentified, args As ModifiedValueWithUndoEventArgs(Of String))
         Dim colIdx As Integer = Me.gridData.Cols.Fixed + 1
-        Me.gridData.Cols(colIdx).Caption = Me.mySolarResource.StringID
+        Me.gridData.Cols(colIdx).Caption = Me.mySolarResource.StringID + DataUnitsLabel
     End Sub
 
     Private Sub btnSaveData_Click(sender As Object, e As EventArgs) Handles btnSaveData.Click
@@ -428,7 +431,7 @@ Partial Public Class ucSolarResource
         Dim profile As New StoredResourceProfile(profileFile, Me.SolarResource.Site)
         profile.DataResource = Me.SolarResource
 
-        Dim prStream As New System.IO.FileStream(profileFile, System.IO.FileMode.Create)
+        Using prStream As New System.IO.FileStream(profileFile, System.IO.FileMode.Create)
         Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
         ' The archive is stamped with the running application's version.
@@ -438,6 +441,7 @@ Partial Public Class ucSolarResource
         profile.SaveResourceData(profileNote, Nothing)
         prArch.WriteFormatted(formatter, prStream)
         prStream.Close()
+        End Using
 
         ' Apply the stored data to the resource
         Me.SolarResource.ApplyStoredProfile(profile, Nothing)
@@ -565,9 +569,7 @@ Partial Public Class ucSolarResource
                 lenHump = numPtsInHump * 7 * interval
             End If
 
-            ' In Visual Basic this array has lenHump + 1 elements; only the first lenHump are
-            ' copied, so the last element stays 0.
-            Dim tmpData(lenHump) As Double
+            Dim tmpData(lenHump - 1) As Double
             Array.Copy(data, 0, tmpData, 0, lenHump)
             data = tmpData
         End If
