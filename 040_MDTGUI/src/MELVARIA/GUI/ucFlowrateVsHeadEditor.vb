@@ -219,6 +219,7 @@ Partial Public Class ucFlowrateVsHeadEditor
             Return
         End If
         If Me.NeedsReload Then
+            ConvertAllNewEntries()
             ReloadValuesGrid()
             Me.NeedsReload = False
         End If
