@@ -483,7 +483,7 @@ Partial Public Class frmWaterPipes
                                                                                        up,
                                                                                        "SpecificationsCol",
                                                                                        "FailModes",
-                                                                                       "FragCurves") > 0
+                                                                                       "FragCurves") > 0 OrElse e.Handled
             End If
         End If
     End Sub
