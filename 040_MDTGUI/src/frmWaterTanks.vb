@@ -644,19 +644,20 @@ Public Class frmWaterTanks
 
     Private Sub gridTanks_SetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridTanks.SetUnboundValue
         Dim wt = GetBoundRowItem(Of WaterStorageTank)(Me.gridTanks, e.Row)
+        If wt Is Nothing Then Exit Sub
         Dim stringCol = Me.gridTanks.Cols("StringID").Index
 
         ' Only StringID and Notes are written back here. The other unbound columns change through
         ' their drop-down editors.
         If e.Col = stringCol Then
-            wt.StringID = e.Value.ToString()
+            wt.StringID = Convert.ToString(e.Value)
             Exit Sub
         End If
 
         Dim unitCol = Me.gridTanks.Cols("Notes").Index
 
         If e.Col = unitCol Then
-            wt.Notes = e.Value.ToString()
+            wt.Notes = Convert.ToString(e.Value)
         End If
     End Sub
 
