@@ -400,10 +400,10 @@ Partial Public Class ucEditWNDesignOptions
         Dim selectedPump As WaterPump = Global.C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of WaterPump)(gridPumps, e.Row)
         
         If (selectedPump Is Nothing) Then
-            ' A row without a bound pump cannot open the specification, failure-mode or
+            ' A row without a bound pump cannot open the specification, baseline, failure-mode or
             ' fragility-curve editors. This assignment is the last word on e.Cancel for such rows,
             ' since the helpers above may also have set it.
-            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
+            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = baselineSpecColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
             Return
         ElseIf (specColIndex = e.Col) Then
             ' One spec selector serves both specification columns, so the target pump and the
@@ -435,7 +435,7 @@ Partial Public Class ucEditWNDesignOptions
         Dim selectedValve As WaterValve = Global.C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of WaterValve)(gridValves, e.Row)
 
         If (selectedValve Is Nothing) Then
-            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
+            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = baselineSpecColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
             Return
         ElseIf (specColIndex = e.Col) Then
             _vSpecEditor.WaterValve = selectedValve
@@ -465,7 +465,7 @@ Partial Public Class ucEditWNDesignOptions
         Dim selectedTank As WaterStorageTank = Global.C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of WaterStorageTank)(gridTanks, e.Row)
 
         If (selectedTank Is Nothing) Then
-            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
+            e.Cancel = (e.Col = specColIndex) OrElse (e.Col = baselineSpecColIndex) OrElse (e.Col = failModesColIndex) OrElse (e.Col = fragCurvesColIndex)
             Return
         ElseIf (specColIndex = e.Col) Then
             _tSpecEditor.WaterStorageTank = selectedTank
