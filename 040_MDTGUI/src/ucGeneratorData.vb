@@ -96,6 +96,10 @@ Public Class ucGeneratorData
         AddHandler Application.Idle, AddressOf application_Idle
     End Sub
 
+    Private Sub me_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Application.Idle, AddressOf application_Idle
+    End Sub
+
 	''' <summary> Updates the x-axis zoom to show the full extent of data. </summary>
 	Private Sub ZoomFullX()
 		Dim cds = chartData.ChartGroups.Group0.ChartData
