@@ -328,13 +328,11 @@ Public Class MTBFEchelonReliabilityMeasure
     End Function
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction,
                                           args As ModifyingValueEventArgs(Of ResponseFunction.EvaluationModeEnum)) Handles Me.ChangingEvaluationMode
-        ' A warning is logged when the single value response is on, whatever the new mode is,
-        ' or when switching to Internal while cumulative responses are on. The handler only
-        ' warns and never cancels. The flags themselves are cleared afterwards by
-        ' me_ChangedEvaluationMode.
-        If (args.NewValue <> ResponseFunction.EvaluationModeEnum.Internal OrElse
-            UseCumulativeResponses = False) AndAlso
-            Not UseSingleValueResponse Then
+        ' A warning is logged when switching to Internal while cumulative or single value
+        ' responses are on. The handler only warns and never cancels. The flags themselves are
+        ' cleared afterwards by me_ChangedEvaluationMode.
+        If args.NewValue <> ResponseFunction.EvaluationModeEnum.Internal OrElse
+            (UseCumulativeResponses = False AndAlso Not UseSingleValueResponse) Then
             'nothing to check
         Else
             args.Log.AddEntry(LogCategories.WARNING, "Use of cumulative and single value responses is not supported for an internally evaluated MTBF reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
@@ -624,12 +622,10 @@ Public Class AvailabilityEchelonReliabilityMeasure
 #Region "ResponseFunction Overrides"
     Private Sub me_ChangingEvaluationMode(sender As ResponseFunction,
                                           args As ModifyingValueEventArgs(Of ResponseFunction.EvaluationModeEnum)) Handles Me.ChangingEvaluationMode
-        ' Same rule as for MTBF. The warning appears if the single value response is on in any
-        ' mode, or if cumulative responses are on when moving to Internal. The change is never
-        ' cancelled here.
-        If (args.NewValue <> ResponseFunction.EvaluationModeEnum.Internal OrElse
-            UseCumulativeResponses = False) AndAlso
-            Not UseSingleValueResponse Then
+        ' Same rule as for MTBF. The warning appears if cumulative or single value responses
+        ' are on when moving to Internal. The change is never cancelled here.
+        If args.NewValue <> ResponseFunction.EvaluationModeEnum.Internal OrElse
+            (UseCumulativeResponses = False AndAlso Not UseSingleValueResponse) Then
             'nothing to check
         Else
             args.Log.AddEntry(LogCategories.WARNING, "Use of cumulative and single value responses is not supported for an internally evaluated Availability reliability measure.  If you accept this change, cumulative and single value response data will be removed.", Nothing)
