@@ -435,7 +435,7 @@ Public Class SOSConstraint
         Dim constr As ModelConstraint = Nothing
         ' The constraint GUID is resolved within its own model's collection. That is why both
         ' GUIDs are stored as a pair.
-        ResolveReference(mdl.Constraints, mdl.ResolveID(idPair.Second), constr, Me)
+        If Not ResolveReference(mdl.Constraints, mdl.ResolveID(idPair.Second), constr, Me) Then Continue For
 
         ' Adding raises the list events, which attach the model listeners and update the
         ' reference count.
@@ -455,7 +455,7 @@ Public Class SOSConstraint
         ResolveReference(mySOS.Subechelons, mySOS.ResolveID(idPair.First), ech, Me)
 
         Dim con As EchelonConstraint = Nothing
-        ResolveReference(ech.Constraints, ech.ResolveID(idPair.Second), con, Me)
+        If Not ResolveReference(ech.Constraints, ech.ResolveID(idPair.Second), con, Me) Then Continue For
 
         myContribEchCons.Add(con)
       Next
