@@ -37,7 +37,16 @@ Public Class StackelbergEnumerativeModelSolver
         End Get
     End Property
 
-    Private Property ModelEvaluator As ModelEvaluator Implements IModelSolver.Evaluator
+    Private Property ModelEvaluator As ModelEvaluator
+
+    Private Property IModelSolver_Evaluator As ModelEvaluator Implements IModelSolver.Evaluator
+        Get
+            Return ModelEvaluator
+        End Get
+        Set(value As ModelEvaluator)
+            Evaluator = value
+        End Set
+    End Property
 
     Public Overrides ReadOnly Property TypeName As String
         Get
