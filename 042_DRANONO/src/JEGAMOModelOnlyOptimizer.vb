@@ -489,7 +489,16 @@ Public Class JEGAMOModelOnlyOptimizer
 #End Region
 
 
-       Private Property ModelEvaluator As ModelEvaluator Implements IModelSolver.Evaluator
+       Private Property ModelEvaluator As ModelEvaluator
+
+       Private Property IModelSolver_Evaluator As ModelEvaluator Implements IModelSolver.Evaluator
+           Get
+               Return ModelEvaluator
+           End Get
+           Set(value As ModelEvaluator)
+               Evaluator = value
+           End Set
+       End Property
 
        ''' <summary>
        '''     The model with which this objective has to deal.
