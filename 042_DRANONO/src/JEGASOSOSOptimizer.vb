@@ -139,10 +139,19 @@ Public MustInherit Class JEGASOSOSOptimizer
   Private _ftnsAssessor As SOSFitnessAssessor
 
   ''' <summary>
-  ''' Typed storage behind both Evaluator and ISOSSolver.Evaluator. Setting it directly skips
+  ''' Typed storage behind Evaluator. Setting it directly skips
   ''' OnChangedEvaluator.
   ''' </summary>
-  Private Property SOSEvaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+  Private Property SOSEvaluator As SOSEvaluator
+
+  Private Property ISOSSolver_Evaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+    Get
+      Return SOSEvaluator
+    End Get
+    Set(value As SOSEvaluator)
+      Evaluator = value
+    End Set
+  End Property
 
   Public Overrides Property FitnessAssessor() As FitnessAssessor
     Get
