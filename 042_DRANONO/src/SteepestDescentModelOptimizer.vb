@@ -19,7 +19,16 @@ Public Class SteepestDescentModelOptimizer
 
 	Protected WithEvents myModel As Model
 
-	Private Property ModelEvaluator As ModelEvaluator Implements IModelSolver.Evaluator
+	Private Property ModelEvaluator As ModelEvaluator
+
+	Private Property IModelSolver_Evaluator As ModelEvaluator Implements IModelSolver.Evaluator
+		Get
+			Return ModelEvaluator
+		End Get
+		Set(value As ModelEvaluator)
+			Evaluator = value
+		End Set
+	End Property
 
 	Private Property ModelFitnessAssessor As ModelFitnessAssessor Implements IModelSolver.FitnessAssessor
 
