@@ -17,7 +17,16 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 #Region "Properties"
 
     ''' <inheritdocs cref="ISOSSolver.Evaluator"/>
-    Private Property SOSEvaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+    Private Property SOSEvaluator As SOSEvaluator
+
+    Private Property ISOSSolver_Evaluator As SOSEvaluator Implements ISOSSolver.Evaluator
+        Get
+            Return SOSEvaluator
+        End Get
+        Set(value As SOSEvaluator)
+            Evaluator = value
+        End Set
+    End Property
 
     ''' <inheritdoc/>
     Public Overrides ReadOnly Property TypeName As String
