@@ -175,9 +175,8 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
     ''' <param name="errLog">The Log containing the error information to add to if an error is found.  If
     ''' omitted, error information will be added to the static ErrLog member variable.</param>
     Public Overridable Function CheckAllSuboptionDependencies(Optional ByVal errLog As Log = Nothing) As Log
-        ' The obviation check runs first, and both checks write to errLog; only the necessitation
-        ' check's result is returned.
-        CheckObviationSuboptionDependencies(errLog)
+        ' The obviation check runs first, and both checks write to the same log, which is returned.
+        errLog = CheckObviationSuboptionDependencies(errLog)
         Return CheckNecessitationSuboptionDependencies(errLog)
     End Function
 #End Region
