@@ -180,9 +180,9 @@ Public Class EchelonCostConstraint
     ''' <param name="proto">The prototype to use as the basis for this echelon constraint.</param>
     ''' <param name="forEchelon">The echelon for which this constraint is created.</param>
     Public Sub New(proto As Echelon.ConstraintPrototype, forEchelon As Echelon)
-        ' Name, units and flags all come from the prototype. Only the evaluation mode is fixed
+        ' Units and flags come from the prototype. The name and the evaluation mode are fixed
         ' here.
-        MyBase.New(forEchelon, proto.StringID, proto.Units, proto.ImprovementType, proto.UsePeriodResponses, proto.UseCumulativeResponses, proto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.Internal)
+        MyBase.New(forEchelon, NAME, proto.Units, proto.ImprovementType, proto.UsePeriodResponses, proto.UseCumulativeResponses, proto.UseSingleValueResponse, ResponseFunction.EvaluationModeEnum.Internal)
     End Sub
 
     ''' <summary>
