@@ -370,6 +370,7 @@ Public Class SOSTechnologySuboptionVariant
     Private Sub myParent_ChangedStringID(ByVal sender As Common.Identified.IStringIdentified, ByVal args As Common.Events.ModifiedValueWithUndoEventArgs(Of String)) Handles myParent.ChangedStringID
         ' Replaces every occurrence of the parent's old name inside this name. For example,
         ' renaming the parent from "Pump" to "Valve" turns "Pump high" into "Valve high".
+        If String.IsNullOrEmpty(args.OldValue) Then Exit Sub
         Me.ResetStringID(Me.StringID.Replace(args.OldValue, args.NewValue))
     End Sub
 
