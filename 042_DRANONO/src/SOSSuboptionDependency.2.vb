@@ -440,20 +440,21 @@ Public Class ObviationSOSSuboptionDependency
     ' This can only happen if the term is composed of more than one suboption.
     If term.Suboptions.Count < 2 Then Return errLog
 
-    ' Check each suboption against the first for the same option.
-    Dim firstOpt As TechnologyOption = term.Suboptions.Item(0).Option
-    ' Starts at 1 because item 0 is the reference every other suboption is compared with.
-    For j As Integer = 1 To term.Suboptions.Count - 1
-      Dim nxtOpt As TechnologyOption = term.Suboptions.Item(j).Option
-      ' Options are compared by reference here, and each later suboption only against item 0. A
-      ' term {x, y, z} whose y and z both share x's option logs two warnings.
-      If firstOpt Is nxtOpt Then
-        errLog.AddEntry(LogCategories.Warning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & GetTypeAndIDString() & " contains " _
-                        & term.Suboptions.Item(0).GetTypeAndIDString() & " and " _
-                        & term.Suboptions.Item(j).GetTypeAndIDString() & " which are both from " _
-                        & firstOpt.GetTypeAndIDString() & ".  Because the suboptions of a technology option are mutually exclusive, this term will always be satisfied because one or the other will always be absent.")
-      End If
-    Next j
+    ' Check each suboption against every earlier one for the same option.
+    For i As Integer = 0 To term.Suboptions.Count - 2
+      Dim firstOpt As TechnologyOption = term.Suboptions.Item(i).Option
+      For j As Integer = i + 1 To term.Suboptions.Count - 1
+        Dim nxtOpt As TechnologyOption = term.Suboptions.Item(j).Option
+        ' Options are compared by reference here. A term {x, y, z} whose three suboptions share
+        ' one option logs three warnings, one per pair.
+        If firstOpt Is nxtOpt Then
+          errLog.AddEntry(LogCategories.Warning, FirstCharUpper(term.GetTypeAndIDString()) & " of " & GetTypeAndIDString() & " contains " _
+                          & term.Suboptions.Item(i).GetTypeAndIDString() & " and " _
+                          & term.Suboptions.Item(j).GetTypeAndIDString() & " which are both from " _
+                          & firstOpt.GetTypeAndIDString() & ".  Because the suboptions of a technology option are mutually exclusive, this term will always be satisfied because one or the other will always be absent.")
+        End If
+      Next j
+    Next i
     Return errLog
   End Function
 
