@@ -81,4 +81,46 @@ Public Class MdtSpecAndDropTests
         Assert.True(node.IsDropEffectAllowed(New UPSDropRep("UPS"), copy).Second.HasErrors)
         Assert.True(node.IsDropEffectAllowed(New InverterDropRep("Inverter"), copy).Second.HasErrors)
     End Sub
+
+    ' Copy Down from a spec's row gives every selected column's value to the specs below; one Undo takes each copy back.
+    <Fact> Public Sub SpecCopyDownCopiesEachColumnAndUndoes()
+        SpecDbServer.InitializeModelDB()
+        Dim d = Driver.INSTANCE, us As New Common.Undoing.UndoStack(), id = Guid.NewGuid().ToString("N")
+        Dim ua As New UPSSpec("UA" & id) With {.MaxChargeRate = 7, .Notes = "copied"}, ub As New UPSSpec("UB" & id)
+        Dim sa As New SwitchSpec("SA" & id) With {.Notes = "copied"}, sb As New SwitchSpec("SB" & id)
+        d.UninterruptiblePowerSupplySpecifications.Add(ua) : d.UninterruptiblePowerSupplySpecifications.Add(ub)
+        d.SwitchSpecifications.Add(sa) : d.SwitchSpecifications.Add(sb)
+        Dim copyDown = Sub(frm As Form, row As Integer)
+                           frm.Show() : Application.DoEvents()
+                           Dim grid = DirectCast(T.M(frm, "gridSpecs"), C1.Win.C1FlexGrid.C1FlexGrid)
+                           grid.Select(grid.Rows.Fixed + row, grid.Cols.Fixed, grid.Rows.Fixed + row + 1, grid.Cols.Count - 1)
+                           T.Handle(frm, "cmsItemCopyDown_Click", Nothing, EventArgs.Empty)
+                           frm.Dispose()
+                       End Sub
+        copyDown(New frmUPSSpecs(Nothing, New SubformUtilities(us)), d.UninterruptiblePowerSupplySpecifications.IndexOf(ua))
+        Assert.Equal(7.0, ub.MaxChargeRate) : Assert.Equal("copied", ub.Notes)
+        copyDown(New frmSwitchSpecs(Nothing, New SubformUtilities(us)), d.SwitchSpecifications.IndexOf(sa))
+        Assert.Equal("copied", sb.Notes)
+        Assert.True(us.Undo()) : Assert.Equal("", sb.Notes)
+        Assert.True(us.Undo()) : Assert.Equal("", ub.Notes)
+    End Sub
+
+    ' Delete on a wind generator's cells from its wind resource to its specifications clears both.
+    <Fact> Public Sub WindGenDeleteClearsResourceAndSpecs()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite() : Dim site As Site = Driver.INSTANCE.Site
+        Dim mg As New Microgrid(site, "MG1") : site.Microgrids.Add(mg)
+        Dim bus As New Bus(mg, "Bus1") : mg.Busses.Add(bus)
+        Dim wr As New WindResource("WR1") : site.WindResources.Add(wr)
+        Dim spec As New WindGeneratorSpec("WS" & Guid.NewGuid().ToString("N")) : Driver.INSTANCE.WindGeneratorSpecifications.Add(spec)
+        Dim g As New WindGenerator(bus, "WG1") With {.WindResource = wr} : bus.WindGenerators.Add(g) : g.Specifications.Add(spec)
+        Using frm As New frmWindGens(bus)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(T.M(frm, "gridGens"), C1.Win.C1FlexGrid.C1FlexGrid)
+            Dim c1 = grid.Cols("WindResource").Index, c2 = grid.Cols("SpecificationsCol").Index
+            grid.Select(grid.Rows.Fixed, Math.Min(c1, c2), grid.Rows.Fixed, Math.Max(c1, c2))
+            T.Handle(frm, "gridGens_KeyDown", grid, New KeyEventArgs(Keys.Delete))
+            Assert.Null(g.WindResource) : Assert.Empty(g.Specifications)
+        End Using
+    End Sub
 End Class
