@@ -207,6 +207,44 @@ Public Class MdtGuiTests
         End Sub)
     End Sub
 
+    ' Design options: a UPS copy-down of the Notes column alone leaves the load sections below, and the editor empties when no microgrid is chosen.
+    <Fact> Public Sub DesignOptionUPSCopyDownAndClearedEditor()
+        SpecDbServer.InitializeModelDB()
+        OnMainWindow(Sub(main)
+            NewListingGrid(main)
+            Dim mg As Microgrid = Driver.INSTANCE.Site.Microgrids(0), wg = DirectCast(M(main, "wgInput"), WizardGrid)
+            Dim opt As New MicrogridDesignOption(mg, "A"), bus As New Bus(mg, "B1"), bdo As New BusDesignOption(bus)
+            Dim u1 As New UninterruptiblePowerSupply(bus, "U1"), u2 As New UninterruptiblePowerSupply(bus, "U2"), ls2 As New LoadSection(bus, "L2")
+            u1.LoadSection = New LoadSection(bus, "L1") : u2.LoadSection = ls2 : u1.Notes = "checked"
+            bdo.UninterruptiblePowerSupplies.Add(u1) : bdo.UninterruptiblePowerSupplies.Add(u2)
+            opt.BusOptions.Add(bdo) : mg.DesignOptions.Add(opt)
+            wg.CurrentEntry = Entry(wg, "frmMGDesignOptions") : Application.DoEvents()
+            Dim uc = DirectCast(M(Application.OpenForms.OfType(Of frmMGDesignOptions)().Single(), "ucEditDesOpts"), ucEditMGDesignOptions)
+            For Each g In {"gridDesOpts", "gridBusOpts"} : Dim gr = DirectCast(M(uc, g), C1FlexGrid) : gr.Select(gr.Rows.Fixed, 1) : Next
+            Dim ups = DirectCast(M(uc, "gridUPSs"), C1FlexGrid)
+            ups.Select(ups.Rows.Fixed, ups.Cols("Notes").Index)
+            Handle(uc, "cmsItemCopyDownUPSs_Click", Nothing, EventArgs.Empty)
+            Assert.Equal("checked", u2.Notes) : Assert.Same(ls2, u2.LoadSection)
+            Dim dg = DirectCast(M(uc, "gridDesOpts"), C1FlexGrid)
+            uc.Microgrid = Nothing ' as when no single microgrid is selected
+            Assert.Null(C1Common.FlexGrid.UtilFuncs.GetBoundRowItem(Of MicrogridDesignOption)(dg, dg.Rows.Fixed))
+        End Sub)
+    End Sub
+
+    ' Two design options added before the next idle pass each get a selector.
+    <Fact> Public Sub OptionSelectorShowsEveryOptionAddedBeforeIdle()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Using panel As New ucDesignOptionSelectorPanel()
+            panel.Microgrid = mg
+            mg.DesignOptions.Add(New MicrogridDesignOption(mg, "A")) : mg.DesignOptions.Add(New MicrogridDesignOption(mg, "B"))
+            Handle(panel, "OnApplicationIdle")
+            Assert.Equal(2, panel.Controls.OfType(Of ucDesignOptionSelectorControl)().Count())
+        End Using
+    End Sub
+
     ' The bus picker of a design option lists that option's busses only, and keeps its header row when none is left.
     <Fact> Public Sub BusPickerListsTheIncludedOptionOnly()
         SpecDbServer.InitializeModelDB()
