@@ -62,6 +62,20 @@ Public Class MdtSpecAndDropTests
         Assert.Equal(before, spec.Impedance)
     End Sub
 
+    ' A tank spec's level vs. volume pairs hold level first: an edited row and a new row keep that order.
+    <Fact> Public Sub LevelVsVolumeEditorKeepsLevelFirst()
+        Dim spec As New WaterStorageTankSpec("T1")
+        spec.LevelVsVolumeValues.Add(Common.Util.UtilFuncs.MakePair(1.0, 10.0))
+        Dim ed = GetType(ucLevelVsVolumeEditor), f = Reflection.BindingFlags.NonPublic
+        Dim row = Activator.CreateInstance(ed.GetNestedType("LVEntry", f), spec, 0)
+        row.GetType().GetProperty("Volume").SetValue(row, 20.0)
+        Dim newRow = Activator.CreateInstance(ed.GetNestedType("NewLVEntry", f), spec, 1)
+        newRow.GetType().GetProperty("Level").SetValue(newRow, 2.0)
+        newRow.GetType().GetProperty("Volume").SetValue(newRow, 30.0)
+        newRow.GetType().GetMethod("Install").Invoke(newRow, Nothing)
+        Assert.Equal({1.0, 20.0, 2.0, 30.0}, spec.LevelVsVolumeValues.SelectMany(Function(p) {p.First, p.Second}))
+    End Sub
+
     ' A generated specification is named from the cost generated for it, as its name pattern's <Cost> asks.
     <Fact> Public Sub GeneratedSpecIsNamedFromItsGeneratedCost()
         SpecDbServer.InitializeModelDB()
