@@ -288,4 +288,18 @@ Public Class MdtGuiTests
             Assert.Equal(1, main.Text.Split("["c).Length - 1)
         End Sub)
     End Sub
+
+    ' The data grids keep one row per time period; a row past a shorter data list (the period just
+    ' lengthened, the data not yet filled) reads 0 as the grid paints it, and a write to it is dropped.
+    <Fact> Public Sub LoadDataRowsPastTheirDataReadZero()
+        SpecDbServer.InitializeModelDB()
+        Dim tl As New ThermalLoad(DirectCast(Nothing, Microgrid)), wr As New WindResource()
+        For i As Integer = 1 To 3 : tl.LoadDataList.Add(1.0) : wr.LoadDataList.Add(1.0) : Next
+        Dim row As New ucSingleLoadContainer.LoadDataRow(tl, TimeSpan.Zero, 100000)
+        Assert.Equal(0.0, row(0)) : row(0) = 5.0
+        Dim tRow As New ucThermalLoad.LoadDataRow(tl, TimeSpan.Zero, 100000)
+        Assert.Equal(0.0, tRow(0)) : tRow(0) = 5.0
+        Dim wRow As New ucWindResource.WindDataRow(wr, TimeSpan.Zero, 100000)
+        Assert.Equal(0.0, wRow(0)) : wRow(0) = 5.0
+    End Sub
 End Class
