@@ -178,4 +178,21 @@ Public Class DranonoTests
         Dim shOpt = m.GetSharedTechnologyOption(wheels), cfg = solver.AllData.HighestIterationData(0).Configurations.First().ModelUpgradeConfig(m)
         Assert.Equal({shOpt.MaintainBaselineSuboption}, cfg.GetUpgradeMap(shOpt).Select(Function(x) x.Value).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub DateRangeMapRemovesOnlyTheGivenDatesAndMergesEqualNeighbours()
+        Dim d = Function(day As Integer) New Date(2020, 1, day), r = Function(a As Date, b As Date) New DateRange(a, b, True)
+        Dim m As New DateRangeMap(Of Double)(True) : m.Add(r(d(1), d(10)), 0) : m.Add(r(d(11), d(20)), 5)
+        Assert.True(m.Remove(r(d(8), d(12)))) ' trims both entries; the zeros before the 8th stay
+        Assert.Equal({d(8) - DateRange.MARGIN, d(20)}, m.Select(Function(x) x.Key.Upper))
+        m.Remove(r(d(3), d(5)))
+        Assert.Equal(3, m.Count)
+        m.AddNoConflict(r(d(10), d(12)), 5) ' ends one margin before the 5s, so it joins them
+        Assert.Equal(3, m.Count)
+        Dim src As New DateRangeMap(Of Double)(False) : src.Add(r(d(1), d(5)), 1) : src.Add(r(d(5) + DateRange.MARGIN, d(9)), 1)
+        Dim reduced As New DateRangeMap(Of Double)(DirectCast(src, IReadOnlyDateRangeMap(Of Double)), True), copy As New DateRangeMap(Of Double)(reduced)
+        copy.AddLastNoConflict(r(d(9) + DateRange.MARGIN, d(12)), 1)
+        Assert.Equal({d(5), d(9)}, src.Select(Function(x) x.Key.Upper))
+        Assert.Equal({d(9)}, reduced.Select(Function(x) x.Key.Upper))
+    End Sub
 End Class
