@@ -195,4 +195,13 @@ Public Class DranonoTests
         Assert.Equal({d(5), d(9)}, src.Select(Function(x) x.Key.Upper))
         Assert.Equal({d(9)}, reduced.Select(Function(x) x.Key.Upper))
     End Sub
+
+    <Fact>
+    Public Sub ADesiredPresenceChangeIsMadeAndUndone()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim term As New CompoundOptionTerm(New SOSCompoundOption(m.SystemOfSystems, "Combo")), upA = m.LocalTechnologyOptions(0).ModelSuboptions(1)
+        Dim undos As New Common.Undoing.UndoPack("")
+        term(upA, undos) = False
+        Assert.True(undos.Undo() AndAlso term(upA))
+    End Sub
 End Class
