@@ -33,4 +33,18 @@ Public Class DranonoChecksTests
             f.Close()
         End Using
     End Sub
+
+    <Fact> Public Sub GammaOfShapeOneSamplesAgreeWithItsProbabilitiesAndKeepsItsName()
+        Dim d As New Distribution() With {.DistType = Distribution.eDistType.seGamma}
+        d(1) = 1 : d(2) = 2 ' shape 1 is the exponential of rate 2
+        Dim msg As String = "", x As Single = d.DistVal(msg, 0.5F)
+        Assert.Equal(0.5, CDbl(d.ProbVal(msg, x)), 3)
+        Assert.Equal(Distribution.eDistType.seGamma, Distribution.DistributionType(Distribution.DistributionType(Distribution.eDistType.seGamma)))
+    End Sub
+
+    <Fact> Public Sub TwoOfThreeNodeIsTrueWhenTwoOfItsChildrenAre()
+        Dim n As New MofNNode(2)
+        For Each v In {True, False, True} : n.AddChild(New ExpressionLiteral(v)) : Next
+        Assert.Equal(1.0, n.ComputeProbabilityOfTrue(Nothing))
+    End Sub
 End Class
