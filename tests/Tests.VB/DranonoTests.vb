@@ -204,4 +204,18 @@ Public Class DranonoTests
         term(upA, undos) = False
         Assert.True(undos.Undo() AndAlso term(upA))
     End Sub
+
+    <Fact>
+    Public Sub ResponsesMergeEveryEntryPastTheShorterMap()
+        Dim sos As New SystemOfSystems(), rs = sos.EnumerateTimeframeRanges().Take(3).ToArray()
+        Dim one As New DateRangeMap(Of Double)(True), three As New DateRangeMap(Of Double)(True)
+        one.AddLastNoConflict(rs(0), 10, False)
+        For i = 0 To 2 : three.AddLastNoConflict(rs(i), i + 1, False) : Next
+        Assert.Equal({11.0, 2, 3}, Response.MergeByAdd(one, three, sos).Select(Function(x) x.Value).ToArray())
+        Assert.Equal({10.0, 2, 3}, Response.MergeByMultiply(one, three, sos).Select(Function(x) x.Value).ToArray())
+        Assert.Equal(-6.0, Response.MergeByMultiply(New Response(2.0), New Response(3.0), sos, -1).SingularValue)
+        Dim perPeriod As New Response(Nothing, three)
+        Response.MergeInPlaceByMultiply(perPeriod, New Response(3.0), sos)
+        Assert.Equal(3.0, perPeriod.SingularValue)
+    End Sub
 End Class
