@@ -47,4 +47,11 @@ Public Class DranonoChecksTests
         For Each v In {True, False, True} : n.AddChild(New ExpressionLiteral(v)) : Next
         Assert.Equal(1.0, n.ComputeProbabilityOfTrue(Nothing))
     End Sub
+
+    <Fact> Public Sub ASingleValueClearedWhileInUseIsChecked()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim con = mdl.CostConstraint : con.UseCumulativeResponses = False : con.UseSingleValueResponse = True
+        con.ClearSingleValueResponseData()
+        Assert.NotNull(con.CheckAllResponseData(Nothing))
+    End Sub
 End Class
