@@ -54,4 +54,15 @@ Public Class DranonoChecksTests
         con.ClearSingleValueResponseData()
         Assert.NotNull(con.CheckAllResponseData(Nothing))
     End Sub
+
+    <Fact> Public Sub ObviatingEverySuboptionOfAnOptionIsReported()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim opt As New ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt)
+        opt.ModelSuboptions.Add(New ModelTechnologySuboption(opt, mdl, "A"))
+        Dim dep As New ObviationModelSuboptionDependency(mdl, "No Radar")
+        For Each so In opt.ModelSuboptions.ToList()
+            Dim term As New SuboptionDependencyTerm(dep) : term.Suboptions.Add(so) : dep.SuboptionTerms.Add(term)
+        Next
+        Assert.Contains(dep.CheckNotObviatingAllOfAnOption(Nothing).Entries(LogCategories.Error), Function(en) en.Message.Contains("""No Radar"" of model ""Site"" obviates all suboptions of"))
+    End Sub
 End Class
