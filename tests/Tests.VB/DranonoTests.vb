@@ -218,4 +218,18 @@ Public Class DranonoTests
         Response.MergeInPlaceByMultiply(perPeriod, New Response(3.0), sos)
         Assert.Equal(3.0, perPeriod.SingularValue)
     End Sub
+
+    <Fact>
+    Public Sub LimitQueriesFollowTheResponsesSetLater()
+        Dim m As Model = Nothing, sos = Build(False, m).SystemOfSystems, dep As New NecessitationModelSuboptionDependency(m, "Dep")
+        Dim resp = Function(v As Double) New Response(Nothing, New DateRangeMap(Of Double)(1, True) From {{sos.DateRange, v}})
+        Dim sosCfg As New SOSUpgradeConfiguration(sos), mc As New ModelUpgradeConfiguration(m, sosCfg.SharedUpgrades)
+        sosCfg.ModelUpgradeConfig(m) = mc
+        ' A cost within its limit of 100, then one beyond it.
+        mc.Response(m.CostConstraint) = resp(50) : Assert.False(mc.HasAnyLimitViolations())
+        mc.Response(m.CostConstraint) = resp(500) : Assert.True(mc.HasAnyLimitViolations())
+        ' A check of constraints alone, none broken, says nothing of the broken dependency.
+        mc.Response(m.CostConstraint) = resp(50) : mc.Response(dep) = resp(1)
+        Assert.False(sosCfg.HasConstraintLimitViolations()) : Assert.True(sosCfg.HasAnyLimitViolations())
+    End Sub
 End Class
