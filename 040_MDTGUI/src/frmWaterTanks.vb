@@ -502,6 +502,7 @@ Public Class frmWaterTanks
             Me.DoCopyDown(eCol, li, Function(spec) spec.Elevation, Sub(spec, val) spec.Elevation(pack) = val)
             Me.DoCopyDown(lCol, li, Function(spec) spec.InitialLevel, Sub(spec, val) spec.InitialLevel(pack) = val)
             Me.DoCopyDown(nCol, li, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(pack) = val)
+            UndoStack.Push(pack)
         End If
     End Sub
 
@@ -643,19 +644,20 @@ Public Class frmWaterTanks
 
     Private Sub gridTanks_SetUnboundValue(sender As Object, e As UnboundValueEventArgs) Handles gridTanks.SetUnboundValue
         Dim wt = GetBoundRowItem(Of WaterStorageTank)(Me.gridTanks, e.Row)
+        If wt Is Nothing Then Exit Sub
         Dim stringCol = Me.gridTanks.Cols("StringID").Index
 
         ' Only StringID and Notes are written back here. The other unbound columns change through
         ' their drop-down editors.
         If e.Col = stringCol Then
-            wt.StringID = e.Value.ToString()
+            wt.StringID = Convert.ToString(e.Value)
             Exit Sub
         End If
 
         Dim unitCol = Me.gridTanks.Cols("Notes").Index
 
         If e.Col = unitCol Then
-            wt.Notes = e.Value.ToString()
+            wt.Notes = Convert.ToString(e.Value)
         End If
     End Sub
 

@@ -314,16 +314,16 @@ Public Class frmWindGens
                     Else
                         ut = New UndoPack(If(selGens.Count > 1, "Clear multiple properties from multiple wind generators.", String.Empty))
                     End If
-                    For Each g In selGens : g.WindResource = Nothing : Next
+                    For Each g In selGens : g.WindResource(ut) = Nothing : Next
                     e.Handled = True
                 End If
 
                 ' Clears the specification, failure mode and fragility curve cells in the
                 ' selection. OrElse keeps the key handled when a wind resource was already
                 ' cleared.
-                e.Handled = e.Handled OrElse OnDeleteFromSpecifiedUnreliableGrid(Of WindGeneratorSpec, WindGenerator)(
+                e.Handled = OnDeleteFromSpecifiedUnreliableGrid(Of WindGeneratorSpec, WindGenerator)(
                         gridGens, myBus.WindGenerators, "Wind Generator", myBus.GetTypeAndIDString(),
-                        ut, "SpecificationsCol", "FailModes", "FragCurves") > 0
+                        ut, "SpecificationsCol", "FailModes", "FragCurves") > 0 OrElse e.Handled
             End If
         End If
     End Sub
@@ -514,6 +514,7 @@ Public Class frmWindGens
             DoCopyDown(networkedCol, row, Function(spec) spec.Networked, Sub(spec As WindGenerator, val As Boolean) spec.Networked(up) = val)
             DoCopyDown(windResourceCol, row, Function(spec) spec.WindResource, Sub(spec As WindGenerator, val As WindResource) spec.WindResource(up) = val)
             DoCopyDown(notesCol, row, Function(spec) spec.Notes, Sub(spec As WindGenerator, val As String) spec.Notes(up) = val)
+            UndoStack.Push(up)
         End If
     End Sub
 

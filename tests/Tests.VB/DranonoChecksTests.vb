@@ -33,4 +33,36 @@ Public Class DranonoChecksTests
             f.Close()
         End Using
     End Sub
+
+    <Fact> Public Sub GammaOfShapeOneSamplesAgreeWithItsProbabilitiesAndKeepsItsName()
+        Dim d As New Distribution() With {.DistType = Distribution.eDistType.seGamma}
+        d(1) = 1 : d(2) = 2 ' shape 1 is the exponential of rate 2
+        Dim msg As String = "", x As Single = d.DistVal(msg, 0.5F)
+        Assert.Equal(0.5, CDbl(d.ProbVal(msg, x)), 3)
+        Assert.Equal(Distribution.eDistType.seGamma, Distribution.DistributionType(Distribution.DistributionType(Distribution.eDistType.seGamma)))
+    End Sub
+
+    <Fact> Public Sub TwoOfThreeNodeIsTrueWhenTwoOfItsChildrenAre()
+        Dim n As New MofNNode(2)
+        For Each v In {True, False, True} : n.AddChild(New ExpressionLiteral(v)) : Next
+        Assert.Equal(1.0, n.ComputeProbabilityOfTrue(Nothing))
+    End Sub
+
+    <Fact> Public Sub ASingleValueClearedWhileInUseIsChecked()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim con = mdl.CostConstraint : con.UseCumulativeResponses = False : con.UseSingleValueResponse = True
+        con.ClearSingleValueResponseData()
+        Assert.NotNull(con.CheckAllResponseData(Nothing))
+    End Sub
+
+    <Fact> Public Sub ObviatingEverySuboptionOfAnOptionIsReported()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim opt As New ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt)
+        opt.ModelSuboptions.Add(New ModelTechnologySuboption(opt, mdl, "A"))
+        Dim dep As New ObviationModelSuboptionDependency(mdl, "No Radar")
+        For Each so In opt.ModelSuboptions.ToList()
+            Dim term As New SuboptionDependencyTerm(dep) : term.Suboptions.Add(so) : dep.SuboptionTerms.Add(term)
+        Next
+        Assert.Contains(dep.CheckNotObviatingAllOfAnOption(Nothing).Entries(LogCategories.Error), Function(en) en.Message.Contains("""No Radar"" of model ""Site"" obviates all suboptions of"))
+    End Sub
 End Class

@@ -178,4 +178,58 @@ Public Class DranonoTests
         Dim shOpt = m.GetSharedTechnologyOption(wheels), cfg = solver.AllData.HighestIterationData(0).Configurations.First().ModelUpgradeConfig(m)
         Assert.Equal({shOpt.MaintainBaselineSuboption}, cfg.GetUpgradeMap(shOpt).Select(Function(x) x.Value).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub DateRangeMapRemovesOnlyTheGivenDatesAndMergesEqualNeighbours()
+        Dim d = Function(day As Integer) New Date(2020, 1, day), r = Function(a As Date, b As Date) New DateRange(a, b, True)
+        Dim m As New DateRangeMap(Of Double)(True) : m.Add(r(d(1), d(10)), 0) : m.Add(r(d(11), d(20)), 5)
+        Assert.True(m.Remove(r(d(8), d(12)))) ' trims both entries; the zeros before the 8th stay
+        Assert.Equal({d(8) - DateRange.MARGIN, d(20)}, m.Select(Function(x) x.Key.Upper))
+        m.Remove(r(d(3), d(5)))
+        Assert.Equal(3, m.Count)
+        m.AddNoConflict(r(d(10), d(12)), 5) ' ends one margin before the 5s, so it joins them
+        Assert.Equal(3, m.Count)
+        Dim src As New DateRangeMap(Of Double)(False) : src.Add(r(d(1), d(5)), 1) : src.Add(r(d(5) + DateRange.MARGIN, d(9)), 1)
+        Dim reduced As New DateRangeMap(Of Double)(DirectCast(src, IReadOnlyDateRangeMap(Of Double)), True), copy As New DateRangeMap(Of Double)(reduced)
+        copy.AddLastNoConflict(r(d(9) + DateRange.MARGIN, d(12)), 1)
+        Assert.Equal({d(5), d(9)}, src.Select(Function(x) x.Key.Upper))
+        Assert.Equal({d(9)}, reduced.Select(Function(x) x.Key.Upper))
+    End Sub
+
+    <Fact>
+    Public Sub ADesiredPresenceChangeIsMadeAndUndone()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim term As New CompoundOptionTerm(New SOSCompoundOption(m.SystemOfSystems, "Combo")), upA = m.LocalTechnologyOptions(0).ModelSuboptions(1)
+        Dim undos As New Common.Undoing.UndoPack("")
+        term(upA, undos) = False
+        Assert.True(undos.Undo() AndAlso term(upA))
+    End Sub
+
+    <Fact>
+    Public Sub ResponsesMergeEveryEntryPastTheShorterMap()
+        Dim sos As New SystemOfSystems(), rs = sos.EnumerateTimeframeRanges().Take(3).ToArray()
+        Dim one As New DateRangeMap(Of Double)(True), three As New DateRangeMap(Of Double)(True)
+        one.AddLastNoConflict(rs(0), 10, False)
+        For i = 0 To 2 : three.AddLastNoConflict(rs(i), i + 1, False) : Next
+        Assert.Equal({11.0, 2, 3}, Response.MergeByAdd(one, three, sos).Select(Function(x) x.Value).ToArray())
+        Assert.Equal({10.0, 2, 3}, Response.MergeByMultiply(one, three, sos).Select(Function(x) x.Value).ToArray())
+        Assert.Equal(-6.0, Response.MergeByMultiply(New Response(2.0), New Response(3.0), sos, -1).SingularValue)
+        Dim perPeriod As New Response(Nothing, three)
+        Response.MergeInPlaceByMultiply(perPeriod, New Response(3.0), sos)
+        Assert.Equal(3.0, perPeriod.SingularValue)
+    End Sub
+
+    <Fact>
+    Public Sub LimitQueriesFollowTheResponsesSetLater()
+        Dim m As Model = Nothing, sos = Build(False, m).SystemOfSystems, dep As New NecessitationModelSuboptionDependency(m, "Dep")
+        Dim resp = Function(v As Double) New Response(Nothing, New DateRangeMap(Of Double)(1, True) From {{sos.DateRange, v}})
+        Dim sosCfg As New SOSUpgradeConfiguration(sos), mc As New ModelUpgradeConfiguration(m, sosCfg.SharedUpgrades)
+        sosCfg.ModelUpgradeConfig(m) = mc
+        ' A cost within its limit of 100, then one beyond it.
+        mc.Response(m.CostConstraint) = resp(50) : Assert.False(mc.HasAnyLimitViolations())
+        mc.Response(m.CostConstraint) = resp(500) : Assert.True(mc.HasAnyLimitViolations())
+        ' A check of constraints alone, none broken, says nothing of the broken dependency.
+        mc.Response(m.CostConstraint) = resp(50) : mc.Response(dep) = resp(1)
+        Assert.False(sosCfg.HasConstraintLimitViolations()) : Assert.True(sosCfg.HasAnyLimitViolations())
+    End Sub
 End Class
