@@ -213,13 +213,13 @@ Public Class MdtGuiTests
         OnMainWindow(Sub(main)
             NewListingGrid(main)
             Dim mg As Microgrid = Driver.INSTANCE.Site.Microgrids(0), wg = DirectCast(M(main, "wgInput"), WizardGrid)
+            wg.CurrentEntry = Entry(wg, "frmMGDesignOptions") : Application.DoEvents()
+            Dim uc = DirectCast(M(Application.OpenForms.OfType(Of frmMGDesignOptions)().Single(), "ucEditDesOpts"), ucEditMGDesignOptions)
             Dim opt As New MicrogridDesignOption(mg, "A"), bus As New Bus(mg, "B1"), bdo As New BusDesignOption(bus)
             Dim u1 As New UninterruptiblePowerSupply(bus, "U1"), u2 As New UninterruptiblePowerSupply(bus, "U2"), ls2 As New LoadSection(bus, "L2")
             u1.LoadSection = New LoadSection(bus, "L1") : u2.LoadSection = ls2 : u1.Notes = "checked"
             bdo.UninterruptiblePowerSupplies.Add(u1) : bdo.UninterruptiblePowerSupplies.Add(u2)
             opt.BusOptions.Add(bdo) : mg.DesignOptions.Add(opt)
-            wg.CurrentEntry = Entry(wg, "frmMGDesignOptions") : Application.DoEvents()
-            Dim uc = DirectCast(M(Application.OpenForms.OfType(Of frmMGDesignOptions)().Single(), "ucEditDesOpts"), ucEditMGDesignOptions)
             For Each g In {"gridDesOpts", "gridBusOpts"} : Dim gr = DirectCast(M(uc, g), C1FlexGrid) : gr.Select(gr.Rows.Fixed, 1) : Next
             Dim ups = DirectCast(M(uc, "gridUPSs"), C1FlexGrid)
             ups.Select(ups.Rows.Fixed, ups.Cols("Notes").Index)
