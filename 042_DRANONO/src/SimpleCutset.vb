@@ -346,7 +346,7 @@ Public Class SimpleCutset
     Dim otherID As New System.Guid()
     If ofTerm IsNot Nothing Then otherID = ofTerm.GUID
     If myID <> otherID Then Throw New ApplicationError("Attempt to " & op & " the term count of a term with ID """ &
-                                                       ofTerm.GUID.ToString() & """ that is not the term known to " &
+                                                       otherID.ToString() & """ that is not the term known to " &
                                                        GetTypeAndIDString() & ".")
   End Sub
 
