@@ -104,7 +104,7 @@ Public Class SingleOptionDesignSpaceMap
 		implDate = Date.MaxValue
 		If cIndex < 0 Then Return False
 		Dim choiceHeap As Deque(Of Pair(Of TechnologySuboption, Date)) = Nothing
-		If Not Me._optVarVals.TryGetValue(tecOpt, choiceHeap) Then Return False
+		If Not Me._optVarVals.TryGetValue(tecOpt, choiceHeap) OrElse cIndex >= choiceHeap.Count Then Return False
 		Dim choice As Pair(Of TechnologySuboption, Date) = choiceHeap(cIndex)
 		subOpt = choice.First
 		implDate = choice.Second
