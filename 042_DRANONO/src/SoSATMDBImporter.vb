@@ -136,6 +136,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          recSet.Open(query, reader, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
          If recSet.RecordCount <= 0 Then
+            recSet.Close()
             Return errLog
          End If
 
@@ -332,6 +333,8 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
                                                               Optional errLog As Log = Nothing) As Log
          Common.Logging.UtilFuncs.ValidateLog(errLog)
 
+         Dim nodeIDSets As New Dictionary(Of IOutputArchiveNode, HashSet(Of Guid))
+         Dim nodeQtySets As New Dictionary(Of IOutputArchiveNode, Dictionary(Of Guid, Integer))
          For Each kvp As KeyValuePair(Of Integer, Guid) In _stNodeIDMap
             Dim sysIDs As New HashSet(Of Guid)
             Dim sysQtys As New Dictionary(Of Guid, Integer)
@@ -339,11 +342,19 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
             ' more than once.
             Dim node As IOutputArchiveNode = _stNodeMap(kvp.Key)
 
-            '  add system IDs collection to node
-            node.AddObject("ModelIDs", sysIDs)
-            ' Every node gets ModelIDs and ModelQuantities, even one with no systems; the
-            ' Continue For below leaves them empty.
-            node.AddObject("ModelQuantities", sysQtys)
+            If nodeIDSets.ContainsKey(node) Then
+               sysIDs = nodeIDSets(node)
+               sysQtys = nodeQtySets(node)
+            Else
+               nodeIDSets.Add(node, sysIDs)
+               nodeQtySets.Add(node, sysQtys)
+
+               '  add system IDs collection to node
+               node.AddObject("ModelIDs", sysIDs)
+               ' Every node gets ModelIDs and ModelQuantities, even one with no systems; the
+               ' Continue For below leaves them empty.
+               node.AddObject("ModelQuantities", sysQtys)
+            End If
 
             '  retrieve all systems in the node from the database
             Dim query As String = "SELECT SystemTypeID,ParentNodeID FROM iSystems " & 
@@ -353,6 +364,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
 
             '  skip the rest of this pass if no systems in the node
             If recSet.RecordCount <= 0 Then
+               recSet.Close()
                Continue For
             End If
 
@@ -383,6 +395,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
 
                recSet.MoveNext()
             End While
+            recSet.Close()
          Next
 
          Return errLog
@@ -498,6 +511,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
                                                    "with ID = " + sysID.ToString(), Nothing)
             ' Returning here skips the rebuild of _compIDMap, so the previous system type's map
             ' stays in place.
+            recSet.Close()
             Return errLog
          End If
 
@@ -555,6 +569,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          End While
 
          '  return
+         recSet.Close()
          Return errLog
       End Function
 
@@ -579,6 +594,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          If recSet.RecordCount <= 0 Then
             errLog.AddEntry(LogCategories.Error, _
                             "No model functions found in supplied SoSAT database for system with ID = " & sysID.ToString(), Nothing)
+            recSet.Close()
             Return Common.Util.UtilFuncs.MakePair(outGuid, errLog)
          End If
 
@@ -639,6 +655,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
             query = "SELECT ElementID,CutsetLevel FROM iSystemTypeFunctionCutSets WHERE Type = 2 AND ElementType = 0 AND " & _
                     "FunctionalAreaID = " & eID.ToString()
 
+            recSet2.Close()
             recSet2 = New ADODB.Recordset()
             recSet2.Open(query, reader, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
 
@@ -661,6 +678,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
 
                recSet2.MoveNext()
             End While
+            recSet2.Close()
 
             '  for each pcutset associated with the model function, create a pcutset node
             '  and write in all of the data
@@ -691,6 +709,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          End While
 
          '  return
+         recSet.Close()
          Return Common.Util.UtilFuncs.MakePair(outGuid, errLog)
       End Function
 
@@ -882,7 +901,9 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
          Return result
       Finally
          '  close connection
-         reader.Close()
+         If reader.State <> CInt(ADODB.ObjectStateEnum.adStateClosed) Then
+            reader.Close()
+         End If
       End Try
    End Function
 
