@@ -97,6 +97,8 @@ Public Class SolutionDisplayProperties : Implements IEquatable(Of SolutionDispla
     If Not KNOWN_PROPS.TryGetValue(key, props) Then
       props = New SolutionDisplayProperties(c, w)
       KNOWN_PROPS.Add(key, props)
+    ElseIf props.Color <> c OrElse props.Weight <> w Then
+      props = New SolutionDisplayProperties(c, w)
     End If
     Return props
   End Function
