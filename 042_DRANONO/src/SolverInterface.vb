@@ -591,6 +591,7 @@ Public MustInherit Class SolverInterface
     Public Overrides Sub Detach()
         ' Setting the WithEvents field to Nothing detaches every Handles mySOS handler. After
         ' this, the parameterless ResolveAllReferences has no system to resolve against.
+        RemoveAllHandlers(mySOS)
         mySOS = Nothing
         MyBase.Detach()
     End Sub
@@ -1048,6 +1049,7 @@ Public MustInherit Class SolverInterface
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overridable Function CheckEvaluatorNotesForToDos(Optional ByVal toDoLog As Log = Nothing, Optional ByVal ignoreCase As Boolean = True) As Log
+        If Me.Evaluator Is Nothing Then Return ValidateLog(toDoLog)
         Return Me.Evaluator.CheckNotesForToDos(toDoLog, ignoreCase)
     End Function
 
@@ -1059,6 +1061,7 @@ Public MustInherit Class SolverInterface
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overridable Function CheckFtnsAssessorNotesForToDos(Optional ByVal toDoLog As Log = Nothing, Optional ByVal ignoreCase As Boolean = True) As Log
+        If Me.FitnessAssessor Is Nothing Then Return ValidateLog(toDoLog)
         Return Me.FitnessAssessor.CheckNotesForToDos(toDoLog, ignoreCase)
     End Function
 
@@ -1169,6 +1172,7 @@ Public MustInherit Class SolverInterface
     Public Shared Operator =(ByVal o1 As SolverInterface, ByVal o2 As SolverInterface) As Boolean
         ' Two Nothing operands are reference-equal and therefore equal.
         If o1 Is o2 Then Return True
+        If o1 Is Nothing OrElse o2 Is Nothing Then Return False
 
         ' Assessor, evaluator and the group list are compared first; the Entity base equality
         ' decides last.
