@@ -409,7 +409,7 @@ Public Class StackelbergEnumerativeModelSolver
                     Dim solTxt As String = stReader.ReadLine()
                     solCfg = ParseSolution(solTxt)
                 Loop
-                Return solCfg
+                If Not solCfg Is Nothing Then Return solCfg
             End Using
         End If
         Dim numVars As Integer = GetDesignSpaceMap().NumOptionVariables
