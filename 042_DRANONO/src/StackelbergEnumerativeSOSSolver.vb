@@ -193,6 +193,7 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
         _dSpace = SOSConfigurationFormulator.MapCompleteDesignSpace(mySOS)
         ' _solutions is replaced, so results from an earlier run are not kept.
         _solutions = New NewIterationDataSet(mySOS, "Results of " & Me.StringID & " @ " & Date.Now.ToString)
+        _currStep = 0
         Me.Reset()
         Me.Start()
         RaiseBeforeSetupEvent()
@@ -285,8 +286,8 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 
         ' The unchanged configuration is the baseline every candidate must beat.
         sltn = BuildUpgradeConfiguration(newVars)
-        Me.Evaluator.ComputeAllResponses(sltn, _runLog)
-        Me.FitnessAssessor.AssessFitness(sltn, ResponseFunctionGroups, _runLog)
+        Me.Evaluator.ComputeAllResponses(sltn, errLog)
+        Me.FitnessAssessor.AssessFitness(sltn, ResponseFunctionGroups, errLog)
         fitness = sltn("Overall Fitness")
         bestFitness = fitness
         bestSltn = sltn
@@ -303,7 +304,7 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 
                 newVars(varIdx) = choice
                 sltn = BuildUpgradeConfiguration(newVars)
-                Me.Evaluator.ComputeAllResponses(sltn, _runLog)
+                Me.Evaluator.ComputeAllResponses(sltn, errLog)
                 ' Without hard limits the violation stays 0 and every candidate reaches the
                 ' fitness test.
                 Dim violation As Double = 0
@@ -316,7 +317,7 @@ Public Class StackelbergEnumerativeSOSSolver : Inherits StackelbergEnumerativeSo
 
                 End If
 
-                Me.FitnessAssessor.AssessFitness(sltn, ResponseFunctionGroups, _runLog)
+                Me.FitnessAssessor.AssessFitness(sltn, ResponseFunctionGroups, errLog)
                 fitness = sltn("Overall Fitness")
                 ' Strictly greater, so higher Overall Fitness is better and ties keep the
                 ' earlier choice. Example: from a baseline of 0.5, choices scoring 0.4, 0.7
