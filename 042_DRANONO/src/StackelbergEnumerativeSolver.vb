@@ -154,6 +154,7 @@ Public MustInherit Class StackelbergEnumerativeSolver : Inherits SolverInterface
     End Sub
     Public Sub New(ByVal copy As StackelbergEnumerativeSolver, ByVal forSOS As SystemOfSystems, Optional ByVal copyUID As Boolean = True)
         MyBase.New(copy, forSOS, copyUID)
+        _randSeed = copy._randSeed
     End Sub
     Public Sub New(ByVal copy As StackelbergEnumerativeSolver, Optional ByVal copyUID As Boolean = False)
         ' The copy stays in the source's system of systems and gets a new UID by default. A
