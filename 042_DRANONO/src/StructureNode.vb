@@ -150,9 +150,9 @@ Public MustInherit Class StructureNode
   ''' <param name="copyUID"></param>
   ''' <remarks></remarks>
   Protected Sub New(copy As StructureNode, Optional copyUID As Boolean = True)
-    ' The source's system of systems is passed as the forParent argument, so the copy's parent
-    ' node is that system of systems.
-    Me.New(copy, copy.mySOS, copyUID)
+    ' The source's parent node is passed as the forParent argument, so the copy keeps the same
+    ' parent node as the source.
+    Me.New(copy, copy.myParentNode, copyUID)
   End Sub
 
   ''' <summary>
@@ -938,7 +938,8 @@ Public MustInherit Class StructureNode
         End If
       Next mod2
       If (matchUID = Guid.Empty) Then Return False
-      If (entry.Value <> tmp._modelQtys(matchUID)) Then Return False
+      Dim qty2 As Integer = 0
+      If ((Not tmp._modelQtys.TryGetValue(matchUID, qty2)) OrElse (entry.Value <> qty2)) Then Return False
     Next entry
 
     Return True
