@@ -783,7 +783,7 @@ Public MustInherit Class SuboptionDependency
             ' With equal counts, finding every suboption of v1 in v2 proves the two sets are
             ' the same.
             If v1._terms.Count <> v2._terms.Count Then Return False
-            If v1.DateRange <> v1.DateRange Then Return False
+            If v1.DateRange <> v2.DateRange Then Return False
             For Each subOpt As TechnologySuboption In v1._terms
                 If Not v2._terms.Contains(subOpt) Then Return False
             Next
@@ -854,8 +854,10 @@ Public MustInherit Class SuboptionDependency
                     intoSB.Append(If(inHTML, "<br>", Environment.NewLine))
                 End If
                 If includeDates Then intoSB.Append(kvp.Key.ToString())
+                Dim isFirstViol As Boolean = True
                 For Each viol As Violation In kvp.Value
-                    If includeDates Then intoSB.Append(If(inHTML, "<br>", Environment.NewLine))
+                    If includeDates OrElse Not isFirstViol Then intoSB.Append(If(inHTML, "<br>", Environment.NewLine))
+                    isFirstViol = False
                     CreateViolationString(viol, intoSB, lineLead, inHTML)
                 Next
                 isFirst = False
