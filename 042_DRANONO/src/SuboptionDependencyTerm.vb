@@ -400,6 +400,5 @@ Public Class SuboptionDependencyTerm
 
     Public Sub New(copy As SuboptionDependencyTerm, Optional copyUID As Boolean = False)
         Me.New(copy, copy.mySuboptDep, copyUID)
-        TieAllCollections()
     End Sub
 End Class
