@@ -52,7 +52,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
         If terms.Count = 0 Then Return errLog
 
         ' Other selected, hard necessitation dependencies on the same target suboption are
-        ' compared term by term. A pair whose single suboptions belong to the same option is
+        ' compared term by term. A pair whose single suboptions differ but belong to one option is
         ' logged from necDep's side, so each pair is reported again when the other dependency is
         ' checked.
         For Each necDep2 As NecessitationSOSSuboptionDependency In myNecSuboptDeps
@@ -65,7 +65,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
                 For Each term2 As SuboptionDependencyTerm In terms
                     ' Every matching pair of terms adds its own entry, so one dependency can
                     ' produce several entries.
-                    If term2.Suboptions(0).Option Is sub2.Option Then _
+                    If term2.Suboptions(0).Option Is sub2.Option AndAlso Not (term2.Suboptions(0) Is sub2) Then _
                           LOGENTMGR.AddEntryIf(1, errLog, TMODriver.LogEntryRegistry, _
                                                FirstCharUpper(necDep.GetTypeAndIDString()), necDep2.GetTypeAndIDString(), sub2.Option.GetTypeAndIDString())
                 Next term2
@@ -597,6 +597,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
         CheckObvSuboptDepNotesForToDos(toDoLog, ignoreCase)
         CheckTecOptNotesForToDos(toDoLog, ignoreCase)
         CheckTechnologyAreaNotesForToDos(toDoLog, ignoreCase)
+        ChecCompoundOptionNotesForToDos(toDoLog, ignoreCase)
 
         Return toDoLog
 
