@@ -130,7 +130,6 @@ Partial Public Class SystemOfSystems
         into.AddBoolean("UseTechnologyOptions", Me.UseTechnologyOptions)
         into.AddBoolean("UseTechnologyAreas", Me.UseTechnologyAreas)
 
-        Common.Entities.UtilFuncs.SerializeEntities(into, myCompOpts, typeTag, errLog)
         Common.Entities.UtilFuncs.SerializeEntities(into, myModels, typeTag, errLog)
         Common.Entities.UtilFuncs.SerializeEntities(into, myCons, typeTag, errLog)
         Common.Entities.UtilFuncs.SerializeEntities(into, myNecSuboptDeps, typeTag, errLog)
