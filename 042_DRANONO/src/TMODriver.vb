@@ -594,6 +594,7 @@ Partial Public Class TMODriver
     ' De-serialize all the solver, then resolve them in context of SOS
     If asAppVersion >= springOutVersion Then _
       myRunInfos.SuspendEvents()
+    Try
     For Each runInfoNode In runinfos
       ' Deserialize the solver run info and place into the list  - children along with it
       Dim runInfoPair = runInfoNode.Deserialize(Of SolverRunInfo)("OUTPUT", errLog)
@@ -620,8 +621,10 @@ Partial Public Class TMODriver
         myRunInfos.Add(runInfoPair.First)
       End If
     Next
+    Finally
     If asAppVersion >= springOutVersion Then _
       myRunInfos.ResumeEvents()
+    End Try
 
     ' get all the children of run information type
     Dim viewnodes = from.ChildrenOfType(GetType(ResultViewManager), False)
@@ -1152,8 +1155,12 @@ Partial Public Class TMODriver
       ' The serializer's progress is reported through this dispatcher while it reads, and the
       ' binding is released afterwards.
       Dim binding As SubMonitorableBinder = BindSubMonitorable(serializer, 60, True)
-      Dim result As Pair(Of Object, Log) = serializer.ExposeExtractNativeRepresentation(typeTag, errLog)
-      binding.Detach()
+      Dim result As Pair(Of Object, Log)
+      Try
+        result = serializer.ExposeExtractNativeRepresentation(typeTag, errLog)
+      Finally
+        binding.Detach()
+      End Try
       Return result
     End Function
 
@@ -1242,8 +1249,12 @@ Partial Public Class TMODriver
       ' XML is always read from the file name. This dispatcher does not accept a stream.
       Dim serializer As New MyXMLSer(Filename)
       Dim binding As SubMonitorableBinder = BindSubMonitorable(serializer, 60, True)
-      Dim result As Pair(Of Object, Log) = serializer.ExposeExtractNativeRepresentation(typeTag, errLog)
-      binding.Detach()
+      Dim result As Pair(Of Object, Log)
+      Try
+        result = serializer.ExposeExtractNativeRepresentation(typeTag, errLog)
+      Finally
+        binding.Detach()
+      End Try
       Return result
     End Function
 
