@@ -331,7 +331,7 @@ Public Class ChangedEffectMapEventArgs(Of EntityT, EffectT)
    End Sub
 
    Public Sub New(ent As EntityT, implDt As DateTime, tmBk As DateRange, newEff As EffectT, undos As IUndoPack, undoDesc As String)
-      MyBase.New(undoDesc)
+      MyBase.New(undos)
       Me.Entity = ent
       Me.ImplementationDate = implDt
       Me.TimeBlock = tmBk
