@@ -765,6 +765,8 @@ Public MustInherit Class TechnologyOption
 		'by default, assume no change is possible
 
 		Dim baseline = Me.BaselineSuboption
+		' A missing baseline is reported by CheckHasBaselineSuboption.
+		If (baseline Is Nothing) Then Return errLog
 		' The single-change analysis assumes the baseline is among the selected suboptions;
 		' the loop below skips it by reference.
 		If (Not baseline.IsSelected) Then
