@@ -105,7 +105,7 @@ Partial Public MustInherit Class TechnologySuboption
         Next KVP
 
         ' Log messages for suboptions that can never be implemented.
-        If Not NonZeroProbAtAnyDate Then NonZeroProbAtAnyDate = (_implProbs.Count < myOuterTimeProvider.NumTimeIntervals)
+        If Not NonZeroProbAtAnyDate Then NonZeroProbAtAnyDate = (_implProbs.Count < NumTimeIntervals)
 
         ' Dates without an entry keep the default probability of 1, so fewer stored entries than
         ' time intervals means some date is still implementable. Example: 5 intervals with 4
@@ -551,7 +551,7 @@ Partial Public MustInherit Class TechnologySuboption
         Get
             ' If there exists any constraint modifiers or any custom probabilities 
             ' then this does have effects.
-            Return (_conMods.Count > 0) OrElse (_implProbs.Count > 0)
+            Return (_conMods.Count > 0) OrElse (_implProbs.Count > 0) OrElse (_useProbs.Count > 0)
         End Get
     End Property
 
