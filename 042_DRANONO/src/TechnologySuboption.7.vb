@@ -629,7 +629,7 @@ Partial Public MustInherit Class TechnologySuboption
             emi.SetEffects(kvpMa.Key, drmNew)
 
             ' Add an undo to the pack.
-            undos.Add(New UndoablePropertyChange(who, effDataProp, drmOld, drmNew, emi.Entity, kvpMa.Key))
+            If undos IsNot Nothing Then undos.Add(New UndoablePropertyChange(who, effDataProp, drmOld, drmNew, emi.Entity, kvpMa.Key))
 
          Next
 
