@@ -982,12 +982,12 @@ Partial Public MustInherit Class TechnologyVariable
       End If
     End If
 
-    ' The precision test truncates with Int (floor) to Precision decimals and compares. Example:
-    ' Precision 2 and a bound of 1.234 gives Int(123.4) / 100 = 1.23, a remainder of 0.004, and
+    ' The precision test rounds to Precision decimals and compares. Example:
+    ' Precision 2 and a bound of 1.234 gives Math.Round(123.4) / 100 = 1.23, a remainder of 0.004, and
     ' a warning. This check only warns; it never rejects.
     Dim factor As Double = Math.Pow(10, Precision)
 
-    Dim lowerRemainder As Double = vr.First - Int(vr.First * factor) / factor
+    Dim lowerRemainder As Double = vr.First - Math.Round(vr.First * factor) / factor
 
     If lowerRemainder <> 0 Then
       errLog.AddEntry(LogCategories.Warning, "The lower bound value (" & CStr(vr.First) & ") for " & GetTypeAndIDString() &
@@ -995,7 +995,7 @@ Partial Public MustInherit Class TechnologyVariable
                       CStr(Precision) & ".  This is not necessarily a problem as the algorithm may generate numbers that do not respect the input precision depending on the chosen operators.", Nothing)
     End If
 
-    Dim upperRemainder As Double = vr.Second - Int(vr.Second * factor) / factor
+    Dim upperRemainder As Double = vr.Second - Math.Round(vr.Second * factor) / factor
 
     If upperRemainder <> 0 Then
       errLog.AddEntry(LogCategories.Warning, "The upper bound value (" & CStr(vr.Second) & ") for " & GetTypeAndIDString() &
@@ -1165,6 +1165,7 @@ Partial Public MustInherit Class TechnologyVariable
   ''' relationship and selection, and the base entity last.
   ''' </summary>
   Public Overrides Function VerifyUsability(Optional errLog As Log = Nothing) As Log
+    ValidateLog(errLog)
     Me.CheckHasRangeLimits(errLog)
     Me.CheckAllRangeLimits(errLog)
     Me.CheckManageableAtAllTimes(errLog)
@@ -1664,8 +1665,8 @@ Partial Public MustInherit Class TechnologyVariable
   Private Sub myInnerTimeProvider_ChangedTimeUnits(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Handles myInnerTimeProvider.ChangedTimeUnits
     Dim outerTF As ITimeframeProvider = myOuterTimeProvider
 
-    UpdateUsabilityProbs(outerTF.StartDate, args.OldValue, args.UndoPack)
-    UpdateImplementabilityProbs(outerTF.StartDate, args.OldValue, args.UndoPack)
+    UpdateUsabilityProbs(outerTF.StartDate, outerTF.TimeUnits, args.UndoPack)
+    UpdateImplementabilityProbs(outerTF.StartDate, outerTF.TimeUnits, args.UndoPack)
   End Sub
 
   Private Sub me_ChangingUsabilityProbability(who As TechnologyVariable, args As ModifyingDependentValueEventArgs(Of DateTime, Double)) Handles Me.ChangingUsabilityProbability
