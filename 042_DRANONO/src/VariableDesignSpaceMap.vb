@@ -112,6 +112,7 @@ Public Class VariableDesignSpaceMap
             If startNet > kvp.Value + yearRange Then Continue For
             ' The index is the run start plus how far d lies past the run's first date.
             Dim netOffset = startNet - kvp.Value
+            If netOffset < 0 Then Return -1
             Return kvp.Key.First + netOffset
         Next
         Return -1
@@ -324,8 +325,15 @@ Public Class VariableDesignSpaceMap
 
         For Each d In dates
             Dim varRange = var.Range(d)
-            ' A date with no range is skipped without closing the open run.
-            If varRange Is Nothing Then Continue For
+            ' A date with no range closes the open run and is skipped.
+            If varRange Is Nothing Then
+                If actualVarIndexStart > -1 Then _
+                    tecIndexMap.Add(New Pair(Of Integer, Integer)(actualVarIndexStart,
+                                                                  actualVarIndexEndExcl),
+                                    TimeframeProvider.NumTimeIntervals(dates(0), actualDateStart, True))
+                actualVarIndexStart = -1
+                Continue For
+            End If
             ' A zero-width range counts as a constant whatever its usability. A positive width
             ' with zero usability is neither variable nor constant.
             Dim isVariable = varRange.Second > varRange.First AndAlso var.UsabilityProbability(d) > 0
@@ -337,7 +345,7 @@ Public Class VariableDesignSpaceMap
                     _tecVarConsts.Add(var, constMap)
                 End If
 
-                constMap.Add(d, varRange.Second)
+                constMap(d) = varRange.Second
             End If
 
             If isVariable Then
