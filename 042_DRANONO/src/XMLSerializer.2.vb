@@ -203,10 +203,13 @@ Partial Public Class XMLSerializer
             ' A parsed quantity of Integer.MinValue is treated as "no quantity", and that
             ' entry is left out of the dictionary.
             If qty <> Integer.MinValue Then
-                ' Dictionary.Add throws ArgumentException on a duplicate key. Two
-                ' ComponentQuantity nodes with the same ComponentID therefore abort the whole
-                ' model read instead of being logged.
-                qtys.Add(id, qty)
+                ' Only the first ComponentQuantity for a given ComponentID is kept; a later
+                ' one with the same ComponentID is logged and skipped.
+                If qtys.ContainsKey(id) Then
+                    errLog.AddEntry(LogCategories.Error, "Duplicate ComponentQuantity for ComponentID """ & id.ToString() & """ in Model.  Keeping only the first listed quantity.")
+                Else
+                    qtys.Add(id, qty)
+                End If
             End If
         Next
         ' Written even when empty, so the ComponentQuantities entry is always present in the
