@@ -538,7 +538,7 @@ Partial Public Class XMLSerializer
 		For Each entry As LogEntry In l
 
 			' Get the log entry.
-			Dim entryTag As XmlNode = AddElement(under, "LogEntry")
+			Dim entryTag As XmlNode = AddElement(logNode, "LogEntry")
 			AddAttribute(entryTag, "Category", entry.Category)
 			AddElement(entryTag, "Message", entry.Message)
 			AddElement(entryTag, "Tag", entry.Tag)
