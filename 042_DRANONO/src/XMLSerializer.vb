@@ -462,7 +462,7 @@ Partial Public Class XMLSerializer
         Dim useResources As Boolean = True
         Dim useResourcesNode = Common.XML.UtilFuncs.FindNode(elNode, "UseResources", errLog, FileStructure.TMO, useResources)
         If useResourcesNode IsNot Nothing Then
-            useResources = Common.XML.UtilFuncs.ParseBoolean(useResourcesNode.InnerText, "UseResources of StructureNode", errLog, FileStructure.TMO, useReliability)
+            useResources = Common.XML.UtilFuncs.ParseBoolean(useResourcesNode.InnerText, "UseResources of StructureNode", errLog, FileStructure.TMO, useResources)
         End If
         writer.AddBoolean("UseResources", useResources)
 
