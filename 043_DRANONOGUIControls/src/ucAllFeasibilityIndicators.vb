@@ -87,6 +87,7 @@ Public Class ucAllFeasibilityIndicators
 					End If
 				End If
 
+				kvp.Value.Dispose()
 			End If
 		Next kvp
 
@@ -198,6 +199,15 @@ Public Class ucAllFeasibilityIndicators
 
 	End Sub
 	Private Sub ClearContents()
+		For Each page As C1DockingTabPage In Me._allPages
+			Dim parentTab As C1DockingTab = TryCast(page.Parent, C1DockingTab)
+			If (parentTab IsNot Nothing) AndAlso (parentTab IsNot Me.cdtMain) Then
+				parentTab.TabPages.Remove(page)
+				If (parentTab.TabPages.Count = 0) AndAlso (parentTab.Parent IsNot Nothing) Then
+					parentTab.Parent.Controls.Remove(parentTab)
+				End If
+			End If
+		Next page
 		Me.cdtMain.TabPages.Clear()
 
 		Me._allPages.Clear()
