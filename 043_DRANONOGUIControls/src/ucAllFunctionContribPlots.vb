@@ -54,19 +54,19 @@ Public Class ucAllFunctionContribPlots
 
     Public Sub New(ByVal tp As ITimeframeProvider)
         Me.New()
-        Me.myTimeProvider = Nothing
+        Me.TimeframeProvider = tp
     End Sub
 
     Public Sub New(ByVal funcSrc As System.ComponentModel.IBindingList)
         Me.New()
-        myFuncSource = funcSrc
+        Me.FunctionSource = funcSrc
     End Sub
 
     Public Sub New(ByVal tp As ITimeframeProvider _
         , ByVal funcSrc As ComponentModel.IBindingList)
         Me.New()
-        myFuncSource = funcSrc
-        Me.myTimeProvider = Nothing
+        Me.FunctionSource = funcSrc
+        Me.TimeframeProvider = tp
     End Sub
 #End Region
 
