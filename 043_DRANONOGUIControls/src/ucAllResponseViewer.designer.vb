@@ -26,8 +26,8 @@ Partial Class ucAllResponseViewer
         Me.rbDOF = New System.Windows.Forms.RadioButton()
         Me.rbRaw = New System.Windows.Forms.RadioButton()
         Me.ccdControls = New C1.Win.C1Command.C1CommandDock()
-        Me.ckbShowLimObj = New System.Windows.Forms.RadioButton()
-        Me.ckbAllowMultiple = New System.Windows.Forms.RadioButton()
+        Me.ckbShowLimObj = New System.Windows.Forms.CheckBox()
+        Me.ckbAllowMultiple = New System.Windows.Forms.CheckBox()
         CType(Me.ccdMain, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ccdMain.SuspendLayout()
         CType(Me.cdtMain, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -172,7 +172,7 @@ Partial Class ucAllResponseViewer
     Protected Friend WithEvents rbDOF As System.Windows.Forms.RadioButton
     Protected Friend WithEvents rbRaw As System.Windows.Forms.RadioButton
     Protected Friend WithEvents ccdControls As C1.Win.C1Command.C1CommandDock
-    Protected Friend WithEvents ckbShowLimObj As System.Windows.Forms.RadioButton
-    Protected Friend WithEvents ckbAllowMultiple As System.Windows.Forms.RadioButton
+    Protected Friend WithEvents ckbShowLimObj As System.Windows.Forms.CheckBox
+    Protected Friend WithEvents ckbAllowMultiple As System.Windows.Forms.CheckBox
 
 End Class
