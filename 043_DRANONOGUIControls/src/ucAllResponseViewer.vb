@@ -58,6 +58,7 @@ Public Class ucAllResponseViewer
                         End If
                     End If
                 End If
+                kvp.Value.Dispose()
             End If
         Next
 
@@ -128,6 +129,15 @@ Public Class ucAllResponseViewer
     End Sub
 
     Private Sub ClearContents()
+        For Each page As C1DockingTabPage In _allPages
+            Dim parTab As C1DockingTab = TryCast(page.Parent, C1DockingTab)
+            If parTab IsNot Nothing AndAlso parTab IsNot cdtMain Then
+                parTab.TabPages.Remove(page)
+                If parTab.TabPages.Count = 0 AndAlso parTab.Parent IsNot Nothing Then
+                    parTab.Parent.Controls.Remove(parTab)
+                End If
+            End If
+        Next
         cdtMain.TabPages.Clear()
         _allPages.Clear()
         _structPageMap.Clear()
@@ -296,9 +306,9 @@ Public Class ucAllResponseViewer
         AddHandler ucResp.SelectedResponseFunctionRemoved, AddressOf ucResponseViewer_SelectedResponseFunctionRemoved
 
         Dim ss As SOSUpgradeConfiguration = MyViewMgr.CurrentSolution
-        ' A tab that loads later picks up the most recent response function passed to either
-        ' handler. The match is by StringID, so each tab selects its own function with the same
-        ' name.
+        ' A tab that loads later picks up the most recently added response function, unless it
+        ' has since been removed. The match is by StringID, so each tab selects its own function
+        ' with the same name.
         If _lastSetRF Is Nothing Then
             Return
         End If
@@ -316,7 +326,7 @@ Public Class ucAllResponseViewer
 
         Dim respName As String = respFunc.StringID
 
-        For Each respTab As C1DockingTabPage In Me.cdtMain.TabPages
+        For Each respTab As C1DockingTabPage In _allPages
             Dim tabResp As ucResponseViewer = Me.FindResponseViewer(respTab)
             If tabResp Is Nothing OrElse tabResp Is sender Then
                 Continue For
@@ -327,14 +337,16 @@ Public Class ucAllResponseViewer
     End Sub
 
     Private Sub ucResponseViewer_SelectedResponseFunctionRemoved(ByVal sender As ucResponseViewer, ByVal respFunc As ResponseFunction)
-        _lastSetRF = respFunc
         If respFunc Is Nothing Then
             Return
+        End If
+        If _lastSetRF IsNot Nothing AndAlso _lastSetRF.StringID = respFunc.StringID Then
+            _lastSetRF = Nothing
         End If
 
         Dim respName As String = respFunc.StringID
 
-        For Each respTab As C1DockingTabPage In Me.cdtMain.TabPages
+        For Each respTab As C1DockingTabPage In _allPages
             Dim tabResp As ucResponseViewer = Me.FindResponseViewer(respTab)
             If tabResp Is Nothing OrElse tabResp Is sender Then
                 Continue For
@@ -378,7 +390,9 @@ Public Class ucAllResponseViewer
             RemoveHandler respView.SelectedResponseFunctionAdded, AddressOf ucResponseViewer_SelectedResponseFunctionAdded
             respView.ResponseFunctions.Add(rf)
             AddHandler respView.SelectedResponseFunctionAdded, AddressOf ucResponseViewer_SelectedResponseFunctionAdded
+            Return True
         End If
+        Return False
     End Function
 
     Private Function TryRemoveRF(ByVal respView As ucResponseViewer, ByVal r As Integer, ByVal rfName As String) As Boolean
