@@ -572,6 +572,7 @@ Partial Public Class ucAllScheduleEditor
     Private Sub btnCreateRS_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCreateRS.Click
         ' Shuts down the current session (name dialog and recording), then starts a new one whose
         ' baseline is the edited solution.
+        If Not Me.CanShutDown Then Return
         Me.OriginalSolution = Me.CurrentSolutionInfo
     End Sub
 
