@@ -62,6 +62,7 @@ Public Class ucAllScheduleGantts
                             End If
                         End If
                     End If
+                    kvp.Value.Dispose()
                 End If
             Next
 
@@ -115,6 +116,17 @@ Public Class ucAllScheduleGantts
 
     Private Sub ClearContents()
         cdtSchedules.TabPages.Clear()
+        For Each page As C1.Win.C1Command.C1DockingTabPage In _allPages
+            Dim tabGrp As C1.Win.C1Command.C1DockingTab =
+                TryCast(page.Parent, C1.Win.C1Command.C1DockingTab)
+            If tabGrp IsNot Nothing AndAlso tabGrp IsNot cdtSchedules Then
+                tabGrp.TabPages.Remove(page)
+                If tabGrp.TabPages.Count = 0 AndAlso
+                    tabGrp.Parent IsNot Nothing Then
+                    tabGrp.Parent.Controls.Remove(tabGrp)
+                End If
+            End If
+        Next
         _allPages.Clear()
         _structPageMap.Clear()
     End Sub
@@ -166,6 +178,7 @@ Public Class ucAllScheduleGantts
 
         _structPageMap.Remove(args.Item)
         _allPages.Remove(page)
+        page.Dispose()
 
         If parent Is Nothing OrElse Not wasFloating Then
             Return
