@@ -121,6 +121,13 @@ Partial Public Class ucAreaScheduleGantt
             If Not newStructMap.ContainsKey(kvp.Key) Then
                 ' remove this page
                 _allPages.Remove(kvp.Value)
+                Dim oldGrid = If(kvp.Value.Controls.Count > 0, TryCast(kvp.Value.Controls(0), C1FlexGrid), Nothing)
+                If oldGrid IsNot Nothing Then
+                    _customWidth.Remove(oldGrid)
+                    _fixedExpanded.Remove(oldGrid)
+                    _lastCol0Wdth.Remove(oldGrid)
+                    If _currGrid Is oldGrid Then _currGrid = Nothing
+                End If
                 ' The page may have been floated into another docking tab, so it is removed from
                 ' whatever tab now holds it.
                 Dim par = TryCast(kvp.Value.Parent, C1DockingTab)
@@ -131,6 +138,7 @@ Partial Public Class ucAreaScheduleGantt
                         par.Parent.Controls.Remove(par)
                     End If
                 End If
+                kvp.Value.Dispose()
             End If
         Next kvp
 
@@ -240,9 +248,8 @@ Partial Public Class ucAreaScheduleGantt
 
         End If
 
-        ' A grid with no time columns yet counts as expanded. This is read before the column count
-        ' is reset further down.
-        Dim expND = schedGrid.Cols.Count < 2 OrElse schedGrid.Cols(1).Visible
+        ' The state of column 0 that the user last chose; a new grid starts expanded.
+        Dim expND = _fixedExpanded(schedGrid)
 
         ' Default heights for a fresh grid. For example, a DefaultSize of 17 gives option rows of
         ' 34 and area rows of 51.
@@ -251,11 +258,16 @@ Partial Public Class ucAreaScheduleGantt
 
         Dim revertToSaved As Boolean = True
         With schedGrid.Rows
-            ' On a rebuild, the current heights of the first area row and the following row are
+            ' On a rebuild, the current heights of the first area row and the first option row are
             ' reused, so a zoom survives the rebuild.
             If .Count > .Fixed Then areaRowHgt = .Item(.Fixed).Height
             If .Count > .Fixed + 1 Then
-                optionRowHgt = .Item(.Fixed + 1).Height
+                For ri = .Fixed + 1 To .Count - 1
+                    If TypeOf .Item(ri).Item(0) Is TechnologyOption Then
+                        optionRowHgt = .Item(ri).Height
+                        Exit For
+                    End If
+                Next
                 ' Saved expansion states are restored only when the grid already had body rows; a
                 ' fresh grid takes the initial tree expansion instead.
                 revertToSaved = False
@@ -348,6 +360,7 @@ Partial Public Class ucAreaScheduleGantt
                         For Each tOpt In tArea.Options
                             'Exclude the eliminated options
                             If Not tOpt.IsSelected Then
+                                If Not optsInAreas.Contains(tOpt) Then optsInAreas.Add(tOpt)
                                 Continue For
                             End If
 
@@ -484,6 +497,15 @@ Partial Public Class ucAreaScheduleGantt
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub ClearContents()
+        For Each pg In _allPages
+            Dim par = TryCast(pg.Parent, C1DockingTab)
+            If par IsNot Nothing AndAlso Not par Is cdtSchedules Then
+                par.TabPages.Remove(pg)
+                If par.TabPages.Count = 0 AndAlso par.Parent IsNot Nothing Then
+                    par.Parent.Controls.Remove(par)
+                End If
+            End If
+        Next
         cdtSchedules.TabPages.Clear()
         _allPages.Clear()
         _structPageMap.Clear()
@@ -768,7 +790,7 @@ Partial Public Class ucAreaScheduleGantt
         ' A press on the expand image keeps the current selection so MouseUp can restore it. The
         ' image cell would otherwise become the selection.
         Dim hitPlus = HitExpandImage(schedGrid, e.X, e.Y)
-        _prevSel = If(hitPlus, schedGrid.Selection, Nothing)
+        _prevSel = If(hitPlus, CObj(schedGrid.Selection), Nothing)
         If hitPlus Then Return
 
         With schedGrid
@@ -1267,6 +1289,8 @@ Partial Public Class ucAreaScheduleGantt
                         constRegion = Rectangle.Union(nextConstRgn, constRegion)
                         constRegion = Rectangle.Intersect(constRegion, dCellBnds)
                     ElseIf Not donIsConst AndAlso constFound Then
+                        ' The region is already in view coordinates; HatchArea adds the scroll offset.
+                        constRegion.Offset(-grid.ScrollPosition.X, 0)
                         HatchArea(grid, e.Graphics, Color.MistyRose, Color.Transparent, constRegion)
                         constRegion = Nothing
                     End If
@@ -1275,6 +1299,7 @@ Partial Public Class ucAreaScheduleGantt
 
                 ' Paint the trailing eliminated area, if any
                 If constFound Then
+                    constRegion.Offset(-grid.ScrollPosition.X, 0)
                     HatchArea(grid, e.Graphics, Color.MistyRose, Color.Transparent, constRegion)
                 End If
             End If
@@ -1285,6 +1310,7 @@ Partial Public Class ucAreaScheduleGantt
 
         ' The border and content are drawn after the fill and the hatching, so they stay on top.
         e.Graphics.DrawPath(BORDER_PEN, dCellGrPath)
+        dCellGrPath.Dispose()
         e.DrawCell(DrawCellFlags.Content)
 
         ' Handled is required, or the grid paints its default cell over this drawing.
@@ -1331,6 +1357,7 @@ Partial Public Class ucAreaScheduleGantt
         Dim radius As Single = 0.25F * Math.Min(dCellBnds.Width, dCellBnds.Height)
         Dim dCellGrPath = UtilFuncs.DrawRoundedRectangle(dCellBnds, radius, roundCorners)
         e.Graphics.FillPath(lgBrush, dCellGrPath)
+        lgBrush.Dispose()
 
         Return Global.Common.Util.UtilFuncs.MakePair(dCellBnds, dCellGrPath)
     End Function
@@ -1347,6 +1374,7 @@ Partial Public Class ucAreaScheduleGantt
         ' Drawn on a transparent background so the gradient fill shows through the brick pattern.
         Dim hatchBrush As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.HorizontalBrick, c1, c2)
         g.FillRectangle(hatchBrush, bnds)
+        hatchBrush.Dispose()
     End Sub
 
     Private Sub tsbExpandAll_Click(sender As Object, e As System.EventArgs) Handles tsbExpandAll.Click
