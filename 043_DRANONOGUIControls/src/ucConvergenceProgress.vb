@@ -327,9 +327,10 @@ Public Class ucConvergenceProgress
         ' If the control is disposed, don't bother with anything.
         If DisposedCalled OrElse IsDisposed Then Return
 
-        ' This runs on the message board's thread. Double.Parse uses the current culture and
-        ' throws if the text is not a number.
-        Dim val As Double = Double.Parse(msg.Text)
+        ' This runs on the message board's thread. The text is read with the current culture,
+        ' as the engine writes it, and a message whose text is not a number is ignored.
+        Dim val As Double
+        If Not Double.TryParse(msg.Text, val) Then Return
         ' Only the tag is checked because the filter has already limited messages to these five
         ' tags under their two sender types.
         Select Case msg.Identifier.Tag()
