@@ -265,8 +265,8 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
                         i += 1
                     Next
                 Next
-                RedrawChart()
             End If
+            RedrawChart()
         End Set
     End Property
 
@@ -279,9 +279,9 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
         ' chart.
         Me.chrtPareto.Data.Series = 1
         Me.chrtPareto.Data.Points = 0
+        Me._visSols.Clear()
 
         If Me._allSols IsNot Nothing AndAlso Me._allSols.Count Then
-            Me._visSols.Clear()
 #Region "Figure out bounds for Chart and loop through our SimulationConfigurations and assign to points on the chart"
             Dim maxOverallCost As Double = Double.MinValue
             Dim minOverallCost As Double = Double.MaxValue
@@ -392,7 +392,7 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
         Me.chrtPareto.AxisY.Notify = True
         Me.chrtPareto.Series(0).PointLabels.Visible = True
         Me.chrtPareto.LegendBox.Visible = False
-        Me.chrtPareto.Data.Points = Me._allSols.Count
+        Me.chrtPareto.Data.Points = Me._visSols.Count
     End Sub
 
     ''' <summary>
@@ -423,8 +423,7 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
 
     Private Sub chrtPareto_GetPointLabel(sender As Object, e As ChartFX.WinForms.PointLabelEventArgs) Handles chrtPareto.GetPointLabel
         Dim ptIndex As Integer = e.Point
-        ' The chart can ask for labels beyond the visible points, for example after OnLoad
-        ' sets Points to the count of all solutions, so those get no text.
+        ' The chart can ask for labels beyond the visible points, so those get no text.
         If ptIndex < Me._visSols.Count Then
             Dim uc As SOSUpgradeConfiguration = Me._visSols.Item(ptIndex)
             Dim idx As Integer = Me._allSols.Item(uc)
@@ -450,12 +449,15 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
                 Dim respSet As ResponseSet = Me.ResponseSetExtractor.ResponseSet(uc, Nothing)
                 Dim transformedResponses As IReadOnlyDictionary(Of String, Double) = respSet.TransformedResponses
 
-                ' Item throws when a key is missing, so every plotted solution's response set
-                ' must carry all three fitness values for its tooltip.
+                ' Every plotted solution carries cost and performance fitness. Overall fitness
+                ' is added to the tooltip only when present.
                 e.Text = "Configuration " & CStr(idx + 1) & ":" + vbCrLf + _
                             "  Cost Fitness: " & transformedResponses.Item("Cost Fitness") & vbCrLf + _
-                            "  Performance Fitness: " & transformedResponses.Item("Performance Fitness") & vbCrLf + _
-                            "  Overall Fitness: " & transformedResponses.Item("Overall Fitness")
+                            "  Performance Fitness: " & transformedResponses.Item("Performance Fitness")
+                Dim overallFitness As Double = 0
+                If transformedResponses.TryGetValue("Overall Fitness", overallFitness) Then
+                    e.Text &= vbCrLf & "  Overall Fitness: " & overallFitness
+                End If
 
                 Dim costConstraint As Constraint = Nothing
                 ' Only the first constraint with StringID "Cost" is used. The cost line is
@@ -482,7 +484,7 @@ Partial Class ucCostVsFitnessParetoPlot : Inherits UserControl
         ' carries the visible solution under the cursor.
         Dim idx As Integer = e.Point
         'Don't allow conversion from y-axis to SimulationConfiguration for pareto plot
-        If idx >= 0 Then RaiseEvent PointSelected(Me, New SingleValueEventArgs(Of SOSUpgradeConfiguration)(Me._visSols(idx)))
+        If idx >= 0 AndAlso idx < Me._visSols.Count Then RaiseEvent PointSelected(Me, New SingleValueEventArgs(Of SOSUpgradeConfiguration)(Me._visSols(idx)))
     End Sub
 
     Private Sub ResetRadios()
