@@ -36,6 +36,7 @@ Partial Public Class ucEnterpriseSchedule
         ' designer's layout, apart from PropBag.
         If (numOpts < chartData.Count) Then
             Me.Controls.Remove(gntSchedule)
+            gntSchedule.Dispose()
             gntSchedule = New ExtendedGanttChart()
 
             gntSchedule.BackColor = System.Drawing.SystemColors.Control
@@ -116,6 +117,7 @@ Partial Public Class ucEnterpriseSchedule
                 series.Y1.CopyDataIn(pointX1)
                 i += 1
             Next
+            TrimSeries(chartData, i)
         Finally
             gntSchedule.EndUpdate()
         End Try
