@@ -176,6 +176,7 @@ Partial Public Class ucEnterpriseSuboptFreqChart
 
             Dim bars = chrtData.ChartArea.PlotArea.AlarmZones
             bars.Clear()
+            _zoneLabelMap.Clear()
 
             Dim datLabels = chrtData.ChartLabels.LabelsCollection
             datLabels.Clear()
