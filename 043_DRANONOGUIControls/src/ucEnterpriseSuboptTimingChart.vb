@@ -193,7 +193,7 @@ Public Class ucEnterpriseSuboptTimingChart
                     .X = sx
                     .Y = sy
                 End With
-                lbl.Visible = ptArea.Contains(sx, sy)
+                lbl.Visible = Me.ShowSuboptionLabels AndAlso ptArea.Contains(sx, sy)
                 lbl.Compass = LabelCompassEnum.East
             Next
         Next
@@ -476,7 +476,7 @@ Public Class ucEnterpriseSuboptTimingChart
         End If
         Dim value As Double = ptInfo.Value
         Dim subOpt As TechnologySuboption = ptInfo.Suboption
-        Dim drs As Collections.IReadOnlySortedIndexSet(Of DateRange) = myViewMgr.SystemOfSystems.EnumerateTimeframeRanges
+        Dim drs As Databinding.IListWithUndo(Of DateRange) = myViewMgr.SelectedTimePeriods
         Dim ttDr = drs(series)
 
         Dim noteContent As String = Common.Util.UtilFuncs.PlainTextify(subOpt.Notes)
@@ -745,7 +745,7 @@ Public Class ucEnterpriseSuboptTimingChart
         End If
         Dim ptMeta = pts(data.Item2)
         Dim subOpt = ptMeta.Suboption
-        Dim drToFind = GetDateRange(subOpt, data.Item1)
+        Dim drToFind = myViewMgr.SelectedTimePeriods(data.Item1)
 
         ' If the same suboption and range are already highlighted, this returns early, so mouse
         ' moves over one point do not re-add the filter each time.
@@ -776,7 +776,7 @@ Public Class ucEnterpriseSuboptTimingChart
 
         Dim ptMeta = Me._ptMetaData(series)(pt)
         Dim subOpt = ptMeta.Suboption
-        Dim drToFind = GetDateRange(subOpt, series)
+        Dim drToFind = myViewMgr.SelectedTimePeriods(series)
 
         RemoveHighlightFilter()
         Me._hilFilter = New SpecificSuboptionFilter("Solutions that use " + subOpt.GetTypeAndIDString + " in any selected time period.", _
