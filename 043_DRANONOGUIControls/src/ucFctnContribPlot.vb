@@ -471,6 +471,7 @@ Public Class ucFctnContribPlot
             _upgConfig = Nothing
             baselineContribOfEachTerm = GetContributions(atDate, errLog)
             _upgConfig = temp
+            showBaseline = Not baselineContribOfEachTerm Is Nothing
         End If
 
         'Sort by value
@@ -515,9 +516,17 @@ Public Class ucFctnContribPlot
             End If
 
             'Resize all series as necessary
-            Dim numToShow As Integer = Math.Min(_maxShownTerms, contribOfEachTerm.Count)
+            Dim totalTerms As Integer = contribOfEachTerm.Count
+            If (Not baselineContribOfEachTerm Is Nothing) Then
+                For Each kvp As KeyValuePair(Of IEquationTerm, Double) In baselineContribOfEachTerm
+                    If (Not contribOfEachTerm.ContainsKey(kvp.Key)) Then
+                        totalTerms += 1
+                    End If
+                Next
+            End If
+            Dim numToShow As Integer = Math.Min(_maxShownTerms, totalTerms)
             If (numToShow < 0) Then
-                numToShow = contribOfEachTerm.Count
+                numToShow = totalTerms
             End If
 
             ' Every series gets the same length before any index is written, so indexes 0 to
@@ -599,6 +608,10 @@ Public Class ucFctnContribPlot
                 Return
             End If
             For Each kvp As KeyValuePair(Of IEquationTerm, Double) In baselineContribOfEachTerm
+                If (contribOfEachTerm.ContainsKey(kvp.Key)) Then
+                    Continue For
+                End If
+
                 'Create label
                 Dim lab As ValueLabel = labs.AddNewLabel()
                 lab.Text = kvp.Key.StringID
