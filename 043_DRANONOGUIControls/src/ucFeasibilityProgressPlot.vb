@@ -277,7 +277,7 @@ Partial Public Class ucFeasibilityProgressPlot
                        ' If nothing was plotted, firstPlottedIter is -1 and the minimum falls
                        ' back to firstShown. Step is a tenth of the span: 10 to 60 gives 5.
                        .Min = Math.Max(firstPlottedIter, firstShown)
-                       .Max = Math.Min(lastShown, lastPlottedIter)
+                       .Max = If(lastPlottedIter = -1, lastShown, Math.Min(lastShown, lastPlottedIter))
                        .Step = (.Max - .Min) * 0.1
                    End With
                    With Me.chrtNonHard.AxisX
