@@ -714,11 +714,13 @@ Partial Public Class ucModelScheduleEditor
 
         Dim actBarPos As Rectangle = New Rectangle(startx, barPos.Y, endx - startx, barPos.Height)
 
-        Dim br As SolidBrush = New SolidBrush(Color.FromArgb(128, Color.Yellow))
-        e.Graphics.FillRectangle(br, actBarPos)
-        Dim p As Pen = New Pen(Color.Black)
-        p.DashStyle = DashStyle.Dash
-        e.Graphics.DrawRectangle(p, actBarPos)
+        Using br As SolidBrush = New SolidBrush(Color.FromArgb(128, Color.Yellow))
+            e.Graphics.FillRectangle(br, actBarPos)
+        End Using
+        Using p As Pen = New Pen(Color.Black)
+            p.DashStyle = DashStyle.Dash
+            e.Graphics.DrawRectangle(p, actBarPos)
+        End Using
 
     End Sub
 
