@@ -73,6 +73,7 @@ Partial Public Class ucOverlaidSchedules
           End If
         End If
       End If
+      kvpExistingEntry.Value.Dispose()
     Next
     ' The enterprise page is rebuilt and moved to the front on every rebuild.
     Me.ManageEnterpriseView()
@@ -119,7 +120,12 @@ Partial Public Class ucOverlaidSchedules
       AddHandler Me._entSchedPage.Disposed, AddressOf tabPage_Disposed
     Else
       ' Old content is cleared so a fresh enterprise schedule replaces it rather than stacking.
+      Dim oldCtrls(Me._entSchedPage.Controls.Count - 1) As Control
+      Me._entSchedPage.Controls.CopyTo(oldCtrls, 0)
       Me._entSchedPage.Controls.Clear()
+      For Each oldCtrl As Control In oldCtrls
+        oldCtrl.Dispose()
+      Next
     End If
     Dim uc As New ucEnterpriseSchedule(Me.myViewMgr)
     If Not Me._allPages.Contains(Me._entSchedPage) Then Me._allPages.Add(Me._entSchedPage)
@@ -152,6 +158,9 @@ Partial Public Class ucOverlaidSchedules
 
   Private Sub ClearContents()
     Me.cdtMain.TabPages.Clear()
+    For Each tp As C1DockingTabPage In Me._allPages.ToArray()
+      tp.Dispose()
+    Next
     Me._allPages.Clear()
     Me._structPageMap.Clear()
     Me._entSchedPage = Nothing
