@@ -18,14 +18,14 @@ Partial Public Class ucParetoPlot3D
         Get
             ' Only the X axis is read here. The setter always writes the same format to X, Y and
             ' Z, so X stands for all three.
-            Return chrtPareto.ChartArea.AxisX.AnnoFormat = C1.Win.C1Chart3D.FormatEnum.User0
+            Return chrtPareto.ChartArea.AxisX.AnnoFormat <> C1.Win.C1Chart3D.FormatEnum.User0
         End Get
 
         Set(ByVal value As Boolean)
-            Dim format As C1.Win.C1Chart3D.FormatEnum = If(value, C1.Win.C1Chart3D.FormatEnum.User0, _
-                                                           C1.Win.C1Chart3D.FormatEnum.General)
-            ' An empty format string goes with User0 (values shown). The "+ ;- " string goes with
-            ' General (values hidden).
+            Dim format As C1.Win.C1Chart3D.FormatEnum = If(value, C1.Win.C1Chart3D.FormatEnum.General, _
+                                                           C1.Win.C1Chart3D.FormatEnum.User0)
+            ' An empty format string goes with General (values shown). The "+ ;- " string goes with
+            ' User0 (values hidden).
             Dim formatString As String = If(value, String.Empty, "+ ;- ")
             With chrtPareto.ChartArea
                 .AxisX.AnnoFormat = format
