@@ -517,9 +517,9 @@ Partial Public Class ucParetoPlot3D
         Dim shift As Boolean = Control.ModifierKeys And Keys.Shift
         Dim ctrl As Boolean = Control.ModifierKeys And Keys.Control
 
-        ' Despite its name this is true whenever Shift, Alt or Ctrl is held; only a press with no
-        ' modifier leaves it false.
-        Dim isSelectAction As Boolean = Not (Not shift AndAlso Not alt) OrElse ctrl
+        ' Despite its name this is true whenever Shift or Alt is held; a press with no modifier
+        ' or with Ctrl alone leaves it false.
+        Dim isSelectAction As Boolean = Not (Not shift AndAlso Not alt)
 
         ' ctrl & alt is select for visibility
         Dim startDragSelect As Boolean = (ctrl AndAlso alt) OrElse Not isSelectAction
@@ -527,7 +527,7 @@ Partial Public Class ucParetoPlot3D
         ' chosen pt of -1 means nothing was found close
         If chosenPt.First = -1 AndAlso startDragSelect AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             ' A drag box starts only when no point lies within the 4-pixel pick distance and
-            ' either no modifier or Ctrl+Alt is held. A press on a point is left to MouseUp for
+            ' no modifier, Ctrl alone or Ctrl+Alt is held. A press on a point is left to MouseUp for
             ' single-point picking.
             _dragSelecting = True
             _dragSelInitPt = e.Location
