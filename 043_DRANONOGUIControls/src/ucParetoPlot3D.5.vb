@@ -207,7 +207,7 @@ Partial Public Class ucParetoPlot3D
         End If
     End Sub
 
-    Private Sub myViewMgr_VisibilityFilterUpdated(ByVal sender As ResultViewManager, ByVal args As Common.Events.SingleValueEventArgs(Of ResultViewManager.ISolutionFilter)) Handles myViewMgr.SelectionFilterUpdated
+    Private Sub myViewMgr_VisibilityFilterUpdated(ByVal sender As ResultViewManager, ByVal args As Common.Events.SingleValueEventArgs(Of ResultViewManager.ISolutionFilter)) Handles myViewMgr.VisibilityFilterUpdated
         ' If the only (visibility) filter was removed, then remove the filter from the visibility filters in the ViewManager
         If ((args.Value Is Me.mySelVisFilter) AndAlso (Me.mySelVisFilter.Configurations.Count = 0)) Then
             Me.myViewMgr.VisibilityFilters.Remove(Me.mySelVisFilter)
