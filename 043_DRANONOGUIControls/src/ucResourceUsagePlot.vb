@@ -178,6 +178,8 @@ Public Class ucResourceUsagePlot
 
       _upgConfig = value
       ReloadChart()
+      RefreshChartTitle()
+      ResetSeriesColors()
     End Set
   End Property
   <Browsable(False)> Public ReadOnly Property Chart() As ChartFX.WinForms.Chart
@@ -592,7 +594,7 @@ Public Class ucResourceUsagePlot
     chrtResLevels.LegendBox.CustomItems.Clear()
 
     With chrtResLevels
-      .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_usgSeries)) = VIS_ATTRS
+      If _usgSeries IsNot Nothing Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_usgSeries)) = VIS_ATTRS
       If _limSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_limSeries.First.Value)) = VIS_ATTRS
       If _objSeries.Count > 0 Then .LegendBox.ItemAttributes(.Series, .Series.IndexOf(_objSeries.First.Value)) = VIS_ATTRS
       .LegendBox.SizeToFit()
