@@ -193,7 +193,7 @@ Partial Public Class ucResponseFuncPCC
             End If
 
         Catch ex As Exception
-            Dim j As Int32 = 12
+            Throw
         Finally
             Me.pccRespFuncs.Redraw(prevRedraw) = prevRedraw
         End Try
@@ -395,7 +395,7 @@ Partial Public Class ucResponseFuncPCC
     Private Sub MaximizeRangesRespectFilters()
         For Each ax As Axis In Me.pccRespFuncs.Axes
             Dim contFilt As AxisFilter = Nothing
-            If Not _axFilters.TryGetValue(ax, contFilt) Then
+            If Not _axFilters.TryGetValue(ax, contFilt) OrElse Me.myViewMgr Is Nothing OrElse Not Me.myViewMgr.VisibilityFilters.Contains(contFilt) Then
                 Me.pccRespFuncs.MaximizeAxisRange(ax)
             Else
                 ' An axis with a filter keeps the filter's bounds instead of the full data range.
@@ -415,6 +415,9 @@ Partial Public Class ucResponseFuncPCC
 
         Dim cnt As Int32 = 0
         For Each rf As ResponseFunction In rfGp.ResponseFunctions
+            If Not rf.IsSelected OrElse Not Me.myViewMgr.IsSelected(Me.myViewMgr.FindStructure(rf)) Then
+                Continue For
+            End If
             If Me.ckbShowCumulative.Checked AndAlso rf.UseCumulativeResponses Then
                 cnt += selTimePers.Count
             End If
@@ -989,10 +992,11 @@ Partial Public Class ucResponseFuncPCC
             ' Bands wholly left of the scrolled view or starting past the right edge are skipped.
             ' The rest are clipped to [0, Width].
             If (curXMax > 0) AndAlso (prevXMax < Me.pccRespFuncs.Width) Then
-                Dim rgBrush As New SolidBrush(COLORS(colorCounter))
-                Dim x1 As Int32 = Math.Max(prevXMax, 0)
-                Dim x2 As Int32 = Math.Min(curXMax, Me.pccRespFuncs.Width)
-                args.Graphics.FillRectangle(rgBrush, New Rectangle(x1, ymin, x2 - x1, ymax - ymin))
+                Using rgBrush As New SolidBrush(COLORS(colorCounter))
+                    Dim x1 As Int32 = Math.Max(prevXMax, 0)
+                    Dim x2 As Int32 = Math.Min(curXMax, Me.pccRespFuncs.Width)
+                    args.Graphics.FillRectangle(rgBrush, New Rectangle(x1, ymin, x2 - x1, ymax - ymin))
+                End Using
             End If
 
             prevXMax += rgWidth
