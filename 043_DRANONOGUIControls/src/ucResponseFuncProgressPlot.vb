@@ -42,7 +42,7 @@ Partial Public Class ucResponseFuncProgressPlot
             Return _dtRng
         End Get
         Set(ByVal value As DateRange)
-            If value Is myRespFunc Then Return
+            If value Is _dtRng Then Return
             _dtRng = value
             ' Only selects the matching combo item. The chart refresh comes from
             ' NeedImmediateRefresh, not from the combo event.
@@ -250,6 +250,7 @@ Partial Public Class ucResponseFuncProgressPlot
                 Next
                 ' Responses 2, 4 and 9 give max 9, min 2 and mean 15 / 3 = 5.
                 avgResp /= iter.Configurations.Count
+                If minResp = Double.MinValue Then avgResp = Double.MinValue
 
                 maxValue = Math.Max(0, maxValue)
                 minValue = Math.Min(minResp, minValue)
@@ -265,9 +266,11 @@ Partial Public Class ucResponseFuncProgressPlot
                 Dim isLegit As Boolean = True
                 ' Points are addressed by index, not by iteration number, so skipped
                 ' iterations leave no gap. X holds the real iteration number.
-                arrMaxX(index) = iterNo
-                arrMaxY(index) = maxResp
-                dataWritten = True
+                If maxResp > Double.MinValue Then
+                    arrMaxX(index) = iterNo
+                    arrMaxY(index) = maxResp
+                    dataWritten = True
+                End If
                 ' Double.MinValue is the "no value" result of Response. Mean and Min points
                 ' that carry it are not written.
                 If avgResp > Double.MinValue Then
@@ -293,7 +296,7 @@ Partial Public Class ucResponseFuncProgressPlot
                     objSer.X(index) = iterNo
                     objSer.Y(index) = objective
                 End If
-                ' The max point is always written above, so this always advances.
+                ' Advances only when at least one statistic point was written.
                 If dataWritten Then index += 1
             Next
         Finally
@@ -383,9 +386,11 @@ Partial Public Class ucResponseFuncProgressPlot
             Dim tfp As ITimeframeProvider = myRespFunc.TimeframeProvider
 
             Dim dtRngs As New BindingList(Of DateRange)
+            Dim prevRng As DateRange = _dtRng
             ' The combo is bound to a fresh copy of the provider's ranges each time, replacing
             ' any earlier list.
             Me.comboDateRange.DataSource = Common.Collections.UtilFuncs.CopyTo(tfp.EnumerateTimeframeRanges(), dtRngs)
+            If prevRng IsNot Nothing AndAlso dtRngs.Contains(prevRng) Then _dtRng = prevRng
             ManageDateRangeCombo()
             ' Reselects the current range if the new list contains it.
             Me.comboDateRange.SelectedItem = _dtRng
