@@ -439,12 +439,28 @@ Partial Public Class ucResponseGroupPCC
     End Sub
 
     Private Sub myViewMgr_AddedVisibilityFilter(ByVal sender As ResultViewManager, ByVal args As ModifiedListWithUndoEventArgs(Of ResultViewManager.ISolutionFilter)) Handles myViewMgr.AddedVisibilityFilter
-        ' Only filters already held are re-attached. The loop stops at the first axis that accepts
-        ' the filter.
-        If Not Me(args.Item) Then Exit Sub
-        For Each ax As ParallelCoordinates.Axis In pccRFGroups.Axes
-            If TryAttachFilterToAxis(args.Item, ax) Then Exit For
-        Next
+        ' A filter already held gets its range back on its axis. Any other axis filter is attached
+        ' to the first axis that accepts it.
+        Dim addFilt As AxisFilter = TryCast(args.Item, AxisFilter)
+        If addFilt Is Nothing Then Exit Sub
+        If Me(args.Item) Then
+            For Each kvp As KeyValuePair(Of ParallelCoordinates.Axis, AxisFilter) In Me._axFilters
+                If kvp.Value Is addFilt Then
+                    pccRFGroups.SuspendFiltering()
+                    Try
+                        kvp.Key.SetBottomTop(addFilt.Bottom, addFilt.Top)
+                    Finally
+                        pccRFGroups.ResumeFiltering(False)
+                    End Try
+                    Exit For
+                End If
+            Next
+        Else
+            For Each ax As ParallelCoordinates.Axis In pccRFGroups.Axes
+                If TryAttachFilterToAxis(args.Item, ax) Then Exit For
+            Next
+        End If
+        ResetLineVisibilities()
     End Sub
 
 #End Region
