@@ -65,7 +65,7 @@ Public Class ucResponseMOFPlot
         End Get
     End Property
     ''' <summary>
-    ''' Maps each chart to its point index and the formatted raw value. This is filled only while
+    ''' Maps each chart to a key built from series and point index, and the formatted raw value. This is filled only while
     ''' raw values are shown.
     ''' </summary>
     Private ReadOnly _ptLabels As Dictionary(Of Chart, Dictionary(Of Integer, String)) = New Dictionary(Of Chart, Dictionary(Of Integer, String))(2)
@@ -282,7 +282,7 @@ Public Class ucResponseMOFPlot
             If (_showRawValues) Then
                 ' Remember the display string of the raw value for the current data point.
                 ' This will get used as a data label for the bar/segment.
-                _ptLabels(chart).Add(nextPt, respValue.ToString(_rawValueFormat))
+                _ptLabels(chart).Add(nextSeries * chart.Data.Points + nextPt, respValue.ToString(_rawValueFormat))
             End If
 
             ' Left-most data point.
@@ -330,7 +330,7 @@ Public Class ucResponseMOFPlot
 
         Dim label As String = Nothing
 
-        If (labels.TryGetValue(e.Point, label)) Then
+        If (labels.TryGetValue(e.Series * CType(sender, Chart).Data.Points + e.Point, label)) Then
             e.Text = label
         End If
 
