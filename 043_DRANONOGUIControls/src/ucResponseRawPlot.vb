@@ -556,7 +556,8 @@ Public Class ucResponseRawPlot
     Dim resp As Response = _currRespSet.Response(respFunc)
     Dim timeRanges As IReadOnlySortedIndexSet(Of DateRange) = respFunc.TimeframeProvider.EnumerateTimeframeRanges()
     ' Point index t maps to timeRanges(t) because PlotChartData fills X and Y in that same order.
-    Dim dtRange As DateRange = timeRanges(e.PointIndex)
+    ' The single value point is keyed by the whole timeframe range instead.
+    Dim dtRange As DateRange = If(respType = ResponseFunction.ResponseTypeEnum.SingleValue, respFunc.TimeframeProvider.DateRange, timeRanges(e.PointIndex))
     Dim respDataMap As IReadOnlyDateRangeMap(Of ResponseData) = GetResponseData(respFunc, respType)
     ' The color comes from the plotted Y value, so it always matches what the chart shows.
     point.SymbolStyle.Color = PointColor(respFunc, respDataMap(dtRange), Convert.ToDouble(series.Y(e.PointIndex)))
