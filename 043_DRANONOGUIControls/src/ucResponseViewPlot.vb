@@ -165,6 +165,10 @@ Public Class ucResponseViewPlot
     Protected Overrides Sub OnDisposed(ByVal e As System.EventArgs)
 
         MyBase.OnDisposed(e)
+        For Each respFunc As ResponseFunction In myRespFuncs
+            RemoveHandler respFunc.ChangedStringID, AddressOf respFunc_ChangedStringID
+            RemoveHandler respFunc.ChangedUnits, AddressOf respFunc_ChangedUnits
+        Next respFunc
         ' Setting the WithEvents field to Nothing also detaches its Handles handlers, so the list
         ' raises nothing into a disposed control.
         myRespFuncs = Nothing
@@ -204,6 +208,10 @@ Public Class ucResponseViewPlot
         Dim undo As IUndoPack = myRespFuncs.LastUndoPack
         If undo Is Nothing Then undo = New UndoPack("Add " & args.Item.GetTypeAndIDString() & " to response viewer plot.")
 
+        ' The insert is recorded before any removals, so the pack replays in the order the changes
+        ' happened.
+        undo.Add(New UndoableListInsert(Of ResponseFunction)(myRespFuncs, args.Item, args.Index, "Add " & args.Item.GetTypeAndIDString() & " to response viewer plot."))
+
         ' A plot that allows only one function keeps just the newly added one. The others are
         ' removed into the same undo pack, so a single undo brings back the whole swap.
         If Not SupportsMultipleResponseFunctions Then
@@ -220,10 +228,6 @@ Public Class ucResponseViewPlot
                 Next respFunc
             End If
         End If
-
-        ' The insert is recorded after any removals, so the pack replays in the order the changes
-        ' happened.
-        undo.Add(New UndoableListInsert(Of ResponseFunction)(myRespFuncs, args.Item, args.Index, "Add " & args.Item.GetTypeAndIDString() & " to response viewer plot."))
 
         RaiseEvent AddedResponseFunction(Me, New ModifiedListWithUndoEventArgs(Of ResponseFunction)(args, undo))
     End Sub
