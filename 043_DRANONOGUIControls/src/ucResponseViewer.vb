@@ -92,11 +92,11 @@ Partial Public Class ucResponseViewer
             ' row.
             Dim gridFocusRow As Integer = gridRFSResps.Row
             LoadResponseLevelGrid()
-            Dim soln As SOSUpgradeConfiguration = myViewMgr.CurrentSolution
+            Dim soln As SOSUpgradeConfiguration = If(myViewMgr Is Nothing, Nothing, myViewMgr.CurrentSolution)
             If _rsExtractor Is Nothing OrElse soln Is Nothing Then Exit Property
             ' The plot only gets the new response set if a data row had focus before the
             ' reload.
-            If gridFocusRow >= gridRFSResps.Rows.Fixed Then
+            If gridFocusRow >= gridRFSResps.Rows.Fixed AndAlso myPlot IsNot Nothing Then
                 Dim rs As ResponseSet = _rsExtractor.ResponseSet(soln, Nothing) ' all responses
                 myPlot.ResponseSet = rs
             End If
@@ -115,8 +115,9 @@ Partial Public Class ucResponseViewer
         End Get
         Set(ByVal value As ucResponseViewPlot)
             If value Is myPlot Then Exit Property
-            If value Is Nothing Then
+            If myPlot IsNot Nothing Then
                 Me.Controls.Remove(myPlot)
+                myPlot.Dispose()
             End If
             ' While myPlot is Nothing the CellChecked handler and ManageRFRowChecks exit
             ' early, so trimming checks below never touches the old plot.
@@ -246,7 +247,7 @@ Partial Public Class ucResponseViewer
         gridRFSResps.Rows.Count = gridRFSResps.Rows.Fixed
         If Me.myViewMgr Is Nothing Then Exit Sub
         Dim soln As SOSUpgradeConfiguration = Me.myViewMgr.CurrentSolution
-        If soln Is Nothing Then Exit Sub
+        If soln Is Nothing OrElse Me._rsExtractor Is Nothing Then Exit Sub
 
         ' get a response extractor for responses
         Dim rsExtractor As ResponseSet = Me._rsExtractor.ResponseSet(soln, Nothing) ' passing Nothing will allow it to include all responses (not constrained to one)
