@@ -521,7 +521,7 @@ Partial Public Class ucScheduleEditor
          ' because the same suboption can have a different index on different dates.
          Dim varIndex As Integer = _dsMap.GetMultiOptionVariableIndex(tecOpt, atDate)
          Dim uListIndex As Integer = mcMap.GetOptionChoiceIndex(tecOpt, subOpt, atDate)
-         uList(varIndex) = CDbl(uListIndex)
+         uList(uListRange.First + varIndex) = CDbl(uListIndex)
       Next
       myMgr.EndUpgradeListEdit()
    End Sub
@@ -907,10 +907,12 @@ Partial Public Class ucScheduleEditor
       ' An alpha of 128 keeps the bar and its label visible beneath the highlight.
       Dim myFillBrush As New SolidBrush(Color.FromArgb(128, Yellow))
       e.Graphics.FillRectangle(myFillBrush, partialBar)
+      myFillBrush.Dispose()
 
       Dim myPen As New Pen(Color.Black)
       myPen.DashStyle = Drawing2D.DashStyle.Dash
       e.Graphics.DrawRectangle(myPen, partialBar)
+      myPen.Dispose()
 
    End Sub
 
