@@ -29,7 +29,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
     ''' <summary>
     ''' While True, the next BeforeScroll is cancelled and the flag is cleared.
     ''' </summary>
-    Private _cancelScroll As Boolean = True
+    Private _cancelScroll As Boolean = False
     Private _lastMousePt As Point = New Point(-1, -1)
     ''' <summary>
     ''' Set by zooming, this stops resize events from spreading widths evenly. DistributeGridColumns
@@ -163,7 +163,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
             ' A new grid uses twice the default size (19 gives 38). Otherwise the first data row's
             ' height is reused, so zoomed heights survive a rebuild.
             Dim rowHeight = 2 * gridBreakdown.Rows.DefaultSize
-            Dim keepRowStates = False
+            Dim keepRowStates = True
             With gridBreakdown.Rows
                 If .Count > .Fixed Then
                     rowHeight = .Item(.Fixed).Height
@@ -419,7 +419,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
                 gridBreakdown(totRow, 0) = _overlaidCon.StringID
                 With gridBreakdown.Rows(totRow)
                     .TextAlign = TextAlignEnum.CenterCenter
-                    .Style.BackColor = Color.Cyan
+                    .StyleNew.BackColor = Color.Cyan
                     .IsNode = True
                     .Node.Level = 0
                 End With
@@ -429,7 +429,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
                     gridBreakdown(totRow, 1) = "Implementation Total"
                     With gridBreakdown.Rows(totRow)
                         .TextAlign = TextAlignEnum.CenterCenter
-                        .Style.BackColor = Color.LightCyan
+                        .StyleNew.BackColor = Color.LightCyan
                     End With
                     totRow += 1
                 End If
@@ -438,7 +438,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
                     gridBreakdown(totRow, 1) = "Sustainment Total"
                     With gridBreakdown.Rows(totRow)
                         .TextAlign = TextAlignEnum.CenterCenter
-                        .Style.BackColor = Color.LightCyan
+                        .StyleNew.BackColor = Color.LightCyan
                     End With
                     totRow += 1
                 End If
@@ -447,7 +447,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
                     gridBreakdown(totRow, 1) = "Salvage Total"
                     With gridBreakdown.Rows(totRow)
                         .TextAlign = TextAlignEnum.CenterCenter
-                        .Style.BackColor = Color.LightCyan
+                        .StyleNew.BackColor = Color.LightCyan
                     End With
                     totRow += 1
                 End If
@@ -1099,6 +1099,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
         ' The outline is drawn after the hatching so the border stays on top, and the content is
         ' drawn last so the text is not covered.
         e.Graphics.DrawPath(BORDER_PEN, gph)
+        gph.Dispose()
 
         e.DrawCell(DrawCellFlags.Content)
         ' This stops the grid from painting its default cell over the custom drawing.
@@ -1149,6 +1150,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
         Dim roundFactor As Single = 0.25F * Math.Min(r.Width, r.Height)
         Dim path = UtilFuncs.DrawRoundedRectangle(r, roundFactor, roundCorners)
         e.Graphics.FillPath(lgb, path)
+        lgb.Dispose()
 
         ' The shape is returned so the caller hatches and outlines the same shape.
         Return Common.Util.UtilFuncs.MakePair(r, path)
@@ -1164,6 +1166,7 @@ Public Class ucScheduleGanttWithConstraintOverlay
         ' A transparent background lets the gradient show through the bricks.
         Dim hbr As New HatchBrush(HatchStyle.HorizontalBrick, c1, c2)
         g.FillRectangle(hbr, bnds)
+        hbr.Dispose()
     End Sub
 
     ''' <summary>
