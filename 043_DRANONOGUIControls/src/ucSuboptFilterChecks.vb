@@ -188,6 +188,7 @@ Public Class ucSuboptFilterChecks
             ctp.Controls.Add(p)
         Else
             p = TryCast(ctp.Controls(0), Panel)
+            RemoveChildControlHandlers(ctp)
         End If
 
         ' Controls.Clear does not dispose the removed controls, so their focus handlers are
@@ -646,7 +647,7 @@ Public Class ucSuboptFilterChecks
     ''' </summary>
     Private Sub UpdateAllCheckboxText()
         Dim numSols As Integer = myViewMgr.NumVisibleSolutions
-        For Each ctp As C1DockingTabPage In cdtMain.TabPages
+        For Each ctp As C1DockingTabPage In _allPages
             Dim extractor As IUpgradeMapProviderExtractor = GetMapExtractor(ctp)
             For Each ctrl As Control In ctp.Controls(0).Controls
                 Dim gb As GroupBox = TryCast(ctrl, GroupBox)
@@ -672,7 +673,7 @@ Public Class ucSuboptFilterChecks
     End Sub
     Private Sub UpdateAllCheckboxBackColors()
         Dim numSols As Integer = myViewMgr.NumVisibleSolutions
-        For Each ctp As C1DockingTabPage In cdtMain.TabPages
+        For Each ctp As C1DockingTabPage In _allPages
             Dim extractor As IUpgradeMapProviderExtractor = GetMapExtractor(ctp)
             For Each ctrl As Control In ctp.Controls(0).Controls
                 Dim gb As GroupBox = TryCast(ctrl, GroupBox)
