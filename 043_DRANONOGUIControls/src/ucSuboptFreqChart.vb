@@ -139,9 +139,9 @@ Partial Public Class ucSuboptFreqChart
         sosDim.Clear()
         sosData.Clear()
 
-        ' One point per usable suboption, plus one gap per shown section, minus one. Example:
-        ' sections with 3 and 2 usable suboptions give 5 + 2 - 1 = 6.
-        Dim pDataSize As Integer = If(myViewMgr Is Nothing, 0, nonSiUseCount + nonSiSOListCount - 1)
+        ' One point per usable suboption, plus one gap per shown section. Example:
+        ' sections with 3 and 2 usable suboptions give 5 + 2 = 7.
+        Dim pDataSize As Integer = If(myViewMgr Is Nothing, 0, nonSiUseCount + nonSiSOListCount)
         subOptSeries.PointData.Length = pDataSize
         ' Room for every point label plus one zone label per shown section.
         labels.Capacity = subOptSeries.PointData.Length + nonSiSOListCount
@@ -670,7 +670,7 @@ Partial Public Class ucSuboptFreqChart
         If subOpt Is Nothing Then
             SetTooltip("")
         Else
-            Dim useCt As Integer = CInt(ComputeUseDataValue(subOpt))
+            Dim useCt As Integer = CInt(ComputeUseDataValue(subOpt, ucSuboptFreqCharts.ViewTypeEnum.Unweighted))
             Dim cText As String = Common.Util.UtilFuncs.PlainTextify(subOpt.Notes)
 
             Dim cPhrase As String = String.Empty
