@@ -373,7 +373,9 @@ Public Class ucSuboptFreqCharts
         'remov in order to put it back in the right position
         .RemoveAt(i)
       End If
-      .Insert(0, _entHistPage)
+      If i <> 0 Then
+        .Insert(0, _entHistPage)
+      End If
     End With
     entHist.ShowSuboptionLabels = ckbShowSuboptLabs.Checked
     Me.cdtMain.Visible = True
