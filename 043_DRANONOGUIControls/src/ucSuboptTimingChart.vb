@@ -951,12 +951,11 @@ Public Class ucSuboptTimingChart
     End Sub
 
     ''' <summary>
-    ''' The series index is used directly as an index into the suboption's own timeframe list, so
-    ''' series order must match that list.
+    ''' Returns the date range stored on the chart series at the given index, which is the selected
+    ''' period that series shows.
     ''' </summary>
-    Private Shared Function GetDateRange(forSubOpt As TechnologySuboption, forSeries As Integer) As DateRange
-        Dim drs = forSubOpt.InnerTimeProvider.EnumerateTimeframeRanges()
-        Return drs.Item(forSeries)
+    Private Function GetDateRange(forSubOpt As TechnologySuboption, forSeries As Integer) As DateRange
+        Return CType(chrtData.ChartGroups.Group0.ChartData.SeriesList(forSeries).Tag, DateRange)
     End Function
 
     Private Sub InstallHighlightFilter(series As Integer, pt As Integer)
