@@ -72,9 +72,13 @@ Partial Public Class ucViewManaged
         Set(ByVal value As Boolean)
             If Me.IsDisposed = True Then Return
             Me._needPeriodicRefresh = value
-            ' Invoke runs the timer change on the UI thread, and it needs the control's handle to
-            ' exist.
-            Me.Invoke(New Action(Of Boolean)(AddressOf SetTimerEnabled), value)
+            ' Invoke runs the timer change on the UI thread once the control's handle exists;
+            ' before that the timer is set directly.
+            If Me.IsHandleCreated = True Then
+                Me.Invoke(New Action(Of Boolean)(AddressOf SetTimerEnabled), value)
+            Else
+                SetTimerEnabled(value)
+            End If
         End Set
     End Property
 
