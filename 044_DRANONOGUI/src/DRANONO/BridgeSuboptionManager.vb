@@ -359,8 +359,8 @@ Namespace Global.DRANONO
     End Property
 
     ''' <summary>
-    ''' Expects nincs to be no larger than the number of periods from the unsupportability date to
-    ''' the end, so that the index used for the end date stays within period.
+    ''' A nincs larger than the number of periods from the unsupportability date to the end, such as
+    ''' a buy being removed after the date moved later, ends at the timeframe's EndDate.
     ''' </summary>
     Public Function GetBridgeBuyDescription(ByVal nincs As Integer) As String
       Dim transf As ITimeframeProvider = mySubopt.InnerTimeProvider
@@ -374,7 +374,7 @@ Namespace Global.DRANONO
       ' periods and the date at index 6, a buy of 4 gives Lifetime, and a buy of 2 ends at
       ' period(8).
       Dim lifeTimeSuffix As String = If(nincs + unsupDateIndex = period.Count, " (Lifetime)", String.Empty)
-      Dim endDate As Date = If(nincs + unsupDateIndex = period.Count, transf.EndDate,
+      Dim endDate As Date = If(nincs + unsupDateIndex >= period.Count, transf.EndDate,
                                period(nincs + unsupDateIndex))
       Return nincs & " " & pdesc & " Buy" & lifeTimeSuffix & ": Bridge From " & unsupDate.ToShortDateString & " to " & endDate.ToShortDateString
     End Function
@@ -849,7 +849,7 @@ Namespace Global.DRANONO
     Private Sub allBridgeSubopts_AddedItem(ByVal sender As Object, _
                                             ByVal args As ModifiedListEventArgs(Of TechnologySuboption)) _
       Handles allBridgeSubopts.AddedItem
-      RaisePropertyChanged("SuboptionVariants")
+      RaisePropertyChanged("AllBridgeSuboptions")
       Dim undo As IUndoPack = allBridgeSubopts.LastUndoPack
       ' This follows the same pack rule as the buy list: a fresh pack only when a listener exists.
       If undo Is Nothing AndAlso AddedSuboptionVariantEvent IsNot Nothing Then undo = New UndoPack(String.Empty)
@@ -1080,6 +1080,9 @@ Namespace Global.DRANONO
       ' no date-change events fire and no discovery runs. The buys are copied into a new list of
       ' their own.
       mySubopt = copy.mySubopt
+      myCostCon = copy.myCostCon
+      _origImpProbs = New Dictionary(Of Date, Double)(copy._origImpProbs)
+      _origUseProbs = New Dictionary(Of Date, Double)(copy._origUseProbs)
       _unsupDate = copy._unsupDate
       myBuys = New ObservableBindingListWithUndo(Of Integer)(copy.myBuys, SortType.Default)
     End Sub
