@@ -111,6 +111,11 @@ Public Class EvaluatorFileWatcher
   Protected Overridable Sub Dispose(disposing As Boolean)
     If Not Me._disposedValue Then
       If disposing Then
+        For Each w In _fsWatchers
+          w.EnableRaisingEvents = False
+          RemoveHandler w.ExistenceChanged, AddressOf watcher_ExistenceChanged
+          w.Dispose()
+        Next
         ' Setting the WithEvents field to Nothing detaches the Handles-clause handlers of the
         ' evaluator.
         Me.myEvaluator = Nothing
