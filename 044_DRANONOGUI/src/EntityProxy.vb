@@ -90,9 +90,11 @@ Public Class EntityProxy(Of EntityT As IEntity)
   ''' </summary>
   Public Function AreStringIDsVaried() As Boolean
     Dim firstSID As String = Nothing
+    Dim haveFirstSID As Boolean = False
     For Each ent As EntityT In myEntities
-      If firstSID Is Nothing Then
+      If Not haveFirstSID Then
         firstSID = ent.StringID
+        haveFirstSID = True
       ElseIf firstSID <> ent.StringID Then
         Return True
       End If
@@ -102,9 +104,11 @@ Public Class EntityProxy(Of EntityT As IEntity)
 
   Public Function AreNotesVaried() As Boolean
     Dim firstNotes As String = Nothing
+    Dim haveFirstNotes As Boolean = False
     For Each ent As EntityT In myEntities
-      If firstNotes Is Nothing Then
+      If Not haveFirstNotes Then
         firstNotes = ent.Notes
+        haveFirstNotes = True
       ElseIf firstNotes <> ent.Notes Then
         Return True
       End If
@@ -172,10 +176,10 @@ Public Class EntityProxy(Of EntityT As IEntity)
     ' Read only after the loop, so every failure counted during it is included.
     Dim result = chngInfo.CopyReset()
     'get the current value for logging
-    Dim oldDispValue = If(currIsVaried, "<Varied>", currVal.ToString)
+    Dim oldDispValue = If(currIsVaried, "<Varied>", If(currVal Is Nothing, "", currVal.ToString))
 
     'set the undo description
-    undos.Description = "Change of " & propDescName & " of " & CStr(proxy.myEntities.Count - result.FailCount) & " entities from """ & oldDispValue & """ to """ & newVal.ToString & """"
+    undos.Description = "Change of " & propDescName & " of " & CStr(proxy.myEntities.Count - result.FailCount) & " entities from """ & oldDispValue & """ to """ & If(newVal Is Nothing, "", newVal.ToString) & """"
 
     'return if nothing changed
     If result.FailCount >= proxy.myEntities.Count Then
