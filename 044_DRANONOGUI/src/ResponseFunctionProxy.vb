@@ -58,9 +58,9 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
     Public Enum EvaluationModeEnum
         <Display(Name:="Internal")>
         Internal = 0
-        <Display(Name:="Indirect")>
-        Direct = 2
         <Display(Name:="Direct")>
+        Direct = 2
+        <Display(Name:="Indirect")>
         Indirect = 1
         <Display(Name:="Varied")>
         Varied = 3
@@ -240,7 +240,7 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
             Dim vlu As Boolean = value
             Dim currUseSingleValueResponse As Object = UseSingleValueResponse
             Dim selected = Not DBNull.Value.Equals(currUseSingleValueResponse) AndAlso CBool(currUseSingleValueResponse)
-            ExecuteSet(Me, selected, AreUseSingleValueResponsesVaried(), vlu, "UseSingleValueRespone", "Use Single Value Response", AddressOf SetUseSingleValueResponse, _chngInfo, ChangedUseSingleValueResponseEvent, PartialUseSingleValueResponseChangeEvent, ChangeUseSingleValueResponseCanceledEvent)
+            ExecuteSet(Me, selected, AreUseSingleValueResponsesVaried(), vlu, NameOf(UseSingleValueResponse), "Use Single Value Response", AddressOf SetUseSingleValueResponse, _chngInfo, ChangedUseSingleValueResponseEvent, PartialUseSingleValueResponseChangeEvent, ChangeUseSingleValueResponseCanceledEvent)
         End Set
     End Property
     ''' <summary>
@@ -261,7 +261,7 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
             Dim vlu As Boolean = value
             Dim currUsePerPeriodResponse As Object = UsePerPeriodResponse
             Dim selected = Not DBNull.Value.Equals(currUsePerPeriodResponse) AndAlso CBool(currUsePerPeriodResponse)
-            ExecuteSet(Me, selected, AreUsePerPeriodResponsesVaried(), vlu, "UsePerPeriodRespone", "Use Per Period Responses", AddressOf SetUsePeriodResponse, _chngInfo, ChangedUsePerPeriodResponsesEvent, PartialUsePerPeriodResponsesChangeEvent, ChangeUsePerPeriodResponsesCanceledEvent)
+            ExecuteSet(Me, selected, AreUsePerPeriodResponsesVaried(), vlu, NameOf(UsePerPeriodResponse), "Use Per Period Responses", AddressOf SetUsePeriodResponse, _chngInfo, ChangedUsePerPeriodResponsesEvent, PartialUsePerPeriodResponsesChangeEvent, ChangeUsePerPeriodResponsesCanceledEvent)
         End Set
     End Property
 
@@ -283,7 +283,7 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
             Dim vlu As Boolean = value
             Dim currUseCumulativeResponse As Object = UseCumulativeResponse
             Dim selected = Not DBNull.Value.Equals(currUseCumulativeResponse) AndAlso CBool(currUseCumulativeResponse)
-            ExecuteSet(Me, selected, AreUseCumulativeResponsesVaried(), vlu, "UseCumulativeRespone", "Use Cumulative Responses", AddressOf SetUseCumulativeResponse, _chngInfo, ChangedUseCumulativeResponsesEvent, PartialUseCumulativeResponsesChangeEvent, ChangeUseCumulativeResponsesCanceledEvent)
+            ExecuteSet(Me, selected, AreUseCumulativeResponsesVaried(), vlu, NameOf(UseCumulativeResponse), "Use Cumulative Responses", AddressOf SetUseCumulativeResponse, _chngInfo, ChangedUseCumulativeResponsesEvent, PartialUseCumulativeResponsesChangeEvent, ChangeUseCumulativeResponsesCanceledEvent)
         End Set
     End Property
 
@@ -554,7 +554,7 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
     End Sub
 
     Private Sub entity_ChangedUsePeriodResponses(sender As ResponseFunction, args As ModifiedValueWithUndoEventArgs(Of Boolean))
-        If Not _chngInfo.EventsSuspended Then RaisePropertyChanged("UsePeriodResponses")
+        If Not _chngInfo.EventsSuspended Then RaisePropertyChanged(NameOf(UsePerPeriodResponse))
     End Sub
 
     Private Sub entity_ChangeUsePeriodResponsesCanceled(sender As ResponseFunction, args As ModifyValueCanceledEventArgs(Of Boolean))
@@ -563,7 +563,7 @@ Public Class ResponseFunctionProxy(Of RespFuncT As ResponseFunction)
     End Sub
 
     Private Sub entity_ChangedUseCumulativeResponses(sender As ResponseFunction, args As ModifiedValueWithUndoEventArgs(Of Boolean))
-        If Not _chngInfo.EventsSuspended Then RaisePropertyChanged("UseCumulativeResponses")
+        If Not _chngInfo.EventsSuspended Then RaisePropertyChanged(NameOf(UseCumulativeResponse))
     End Sub
 
     Private Sub entity_ChangeUseCumulativeResponsesCanceled(sender As ResponseFunction, args As ModifyValueCanceledEventArgs(Of Boolean))
