@@ -57,8 +57,8 @@ Public Class SuboptionDependencyTermProxy
 	End Sub
 	Private Sub term_AddedRemovedSuboption(sender As SuboptionDependencyTerm, args As ModifiedListWithUndoEventArgs(Of TechnologySuboption))
 		' No notification while the change info has events suspended.
-		If Not _chngInfo.EventsSuspended Then RaisePropertyChanged("Elements")
 		RebuildElements()
+		If Not _chngInfo.EventsSuspended Then RaisePropertyChanged("Elements")
 	End Sub
 	Private Sub term_AddRemoveSuboptionCanceled(sender As SuboptionDependencyTerm, args As ModifyListCanceledEventArgs(Of TechnologySuboption))
 		' A canceled change counts as a failure, and its log is kept only if a current log
