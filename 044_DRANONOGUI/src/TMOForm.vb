@@ -675,9 +675,10 @@ Public Class NullChangeDetector
                                          Optional ByVal makeVisible As Boolean = True, _
                                          Optional ByVal visibilityDelay As Integer = 0, _
                                          Optional ByVal statLabelTxt As String = "")
-        ' Maximum is set before Value so that current is checked against the new range. The
-        ' defaults, max 0 and current 0, always fit.
+        ' Minimum and Maximum are set before Value so that current is checked against the new
+        ' range. The defaults, min 0, max 0 and current 0, always fit.
         With Me.sspbProgress
+            .Minimum = min
             .Maximum = max
             .Value = current
             'Only turn on the progress bar if more than one item is being updated and 
