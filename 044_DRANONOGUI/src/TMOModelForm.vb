@@ -50,7 +50,8 @@ Public Class TMOModelForm
         MyBase.OnLoad(e)
 
         ' The constructor sets myModel without attaching listeners, so they are attached here on
-        ' load.
+        ' load. Any listeners already attached through the Model property are detached first.
+        RemoveModelListeners()
         AddModelListeners()
 
     End Sub
