@@ -48,6 +48,8 @@ Partial Public Class frmBridgeBuyWizard
 		MyBase.OnFormClosed(e)
 
 		' Release
+		RemoveHandler TMODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
+		RemoveHandler TMODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
 		Me.myGenerator = Nothing
 	End Sub
 
