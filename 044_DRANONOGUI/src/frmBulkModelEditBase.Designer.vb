@@ -127,8 +127,8 @@ Partial Class frmBulkModelEditBase
         '
         'cspContent
         '
-        Me.cspContent.Dock = C1.Win.C1SplitContainer.PanelDockStyle.Bottom
-        Me.cspContent.Height = 40
+        Me.cspContent.Dock = C1.Win.C1SplitContainer.PanelDockStyle.Left
+        Me.cspContent.Height = 507
         Me.cspContent.Location = New System.Drawing.Point(264, 0)
         Me.cspContent.Name = "cspContent"
         Me.cspContent.Size = New System.Drawing.Size(821, 507)
