@@ -636,6 +636,7 @@ Partial Public Class frmBulkModelEditBase
             For i As Int32 = .Fixed To .Count - 1 Step 1
                 gridModels.SetCellStyle(i, stringIDCol, normalStyle)
                 gridModels.SetCellStyle(i, selCol, normalStyle)
+                ManageModelRow(i)
             Next i
         End With
     End Sub
@@ -820,6 +821,7 @@ Partial Public Class frmBulkModelEditBase
         ' starts checked, as at load.
         Dim newRow As Int32 = gridModels.Rows.Fixed + args.Index
         gridModels.SetCellCheck(newRow, gridModels.Cols("Selection").Index, CheckEnum.Checked)
+        ManageModelRow(newRow)
         NeedsProxyReload(AllProxyTags) = True
     End Sub
 
