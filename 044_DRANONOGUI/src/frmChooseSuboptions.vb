@@ -84,8 +84,9 @@ Public Class frmChooseSuboptions : Inherits TMOForm
       Return _includeCompOpts
     End Get
     Set(value As Boolean)
-      ' The value is only stored here and is read by ResetPanels.
+      ' The value is stored here and applied to the panels by ResetPanels.
       _includeCompOpts = value
+      ResetPanels()
     End Set
   End Property
 
@@ -221,6 +222,7 @@ Public Class frmChooseSuboptions : Inherits TMOForm
     End With
     i += 1
     With Me.gridChosenCompounds.Cols(i)
+      .Name = "Owner"
       .Caption = "Owner"
       .Width = 175
       .AllowEditing = False
@@ -708,7 +710,7 @@ Public Class frmChooseSuboptions : Inherits TMOForm
     ElseIf Me._selectionType = Windows.Forms.SelectionMode.One Then
       Dim selState As CheckEnum = Me.gridCompOpts.GetCellCheck(e.Row, e.Col)
       If selState <> CheckEnum.TSChecked AndAlso selState <> CheckEnum.Checked Then
-        If TypeOf ent Is CompoundOption Then ' There should be no sub-entitity directly below a compound option.
+        If Not TypeOf ent Is CompoundOption Then ' There should be no sub-entitity directly below a compound option.
           e.Cancel = True
           MMSelChangeCanceled.Show()
         End If
