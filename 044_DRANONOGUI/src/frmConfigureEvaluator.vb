@@ -421,6 +421,7 @@ Partial Public Class frmConfigureEvaluator
         ' Sets default folder for it.
         Using dlgOpen As New OpenFileDialog()
             Dim defaultDirectory As String = myEvaluator.IndirectEvaluationDriver
+            If Not String.IsNullOrEmpty(defaultDirectory) Then defaultDirectory = Path.GetDirectoryName(defaultDirectory)
 
             ' With no driver set, the dialog starts in My Documents.
             If String.IsNullOrEmpty(defaultDirectory) Then
@@ -582,6 +583,7 @@ Partial Public Class frmConfigureEvaluator
 
         If newAssemblies IsNot Nothing _
             AndAlso newAssemblies.Length <> 0 _
+            AndAlso iList < Assemblies().Count _
             AndAlso Assemblies().Item(iList) <> newAssemblies(0) Then
             Dim undoPack As New UndoPack(
                 "Replace Direct Assembly """ & Assemblies().Item(iList) & """ with """ & newAssemblies(0) & """.",
