@@ -157,8 +157,8 @@ Partial Public Class frmConfigureLSCModelEvaluator
 #End Region
 #Region "Setting Job Folder and Copy Back Folder"
 
-    Private Sub gridAssemblies_SetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles _
-        gridAssemblies.SetUnboundValue
+    Private Sub gridCopyFiles_SetUnboundValue(ByVal sender As System.Object, ByVal e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles _
+        gridCopyFiles.SetUnboundValue
         Dim idx = e.Row - gridCopyFiles.Rows.Fixed
         Dim fName As String = String.Empty
         If e.Value IsNot Nothing Then fName = e.Value.ToString()
