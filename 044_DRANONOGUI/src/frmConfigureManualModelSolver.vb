@@ -62,6 +62,7 @@ Public Class frmConfigureManualModelSolver
         Me.InitializeComponent()
 
         Me.myManSolver = manSolver
+        Me.myManModelSolver = manSolver
         Me.myModel = m
 
     End Sub
