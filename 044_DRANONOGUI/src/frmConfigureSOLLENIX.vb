@@ -856,8 +856,12 @@ Public Class frmConfigureSOLLENIX
             ' This runs only after txtTimeout_Validating accepted the text, because Validated is
             ' not raised when Validating cancels. Both use the current culture, so the two parses
             ' agree. For example, "1.5" becomes a TimeSpan of 90 seconds.
-            Dim min As Double = Double.Parse(Me.txtTimeout.Text)
-            Me.mySOLLENIXInterface.EnumerativeTimeout = TimeSpan.FromMinutes(min)
+            ' Text equal to the shown, rounded value is left alone so the stored value is kept.
+            If Me.txtTimeout.Text <> _
+                Me.mySOLLENIXInterface.EnumerativeTimeout.TotalMinutes.ToString("0.###") Then
+                Dim min As Double = Double.Parse(Me.txtTimeout.Text)
+                Me.mySOLLENIXInterface.EnumerativeTimeout = TimeSpan.FromMinutes(min)
+            End If
         End If
     End Sub
 
@@ -876,9 +880,11 @@ Public Class frmConfigureSOLLENIX
         Dim input As String = Me.txtTimeout.Text
         Dim min As Double = 0.0
         ' An empty box fails here as well, so the timeout cannot be left blank while the box is
-        ' enabled. Any number that parses, including a negative one, is passed on to the
-        ' interface.
-        If Not Double.TryParse(input, min) Then
+        ' enabled. Any number that parses and fits in a TimeSpan, including a negative one, is
+        ' passed on to the interface.
+        If Not Double.TryParse(input, min) OrElse Double.IsNaN(min) _
+           OrElse min >= TimeSpan.MaxValue.TotalMinutes _
+           OrElse min <= TimeSpan.MinValue.TotalMinutes Then
             MMPropChangeCanceled.Show( _
                 New Log( _
                     LogCategories.Error, _
@@ -901,8 +907,8 @@ Public Class frmConfigureSOLLENIX
     ''' want to revert the value itself.
     ''' </remarks>
     Private Sub txtTimeout_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtTimeout.KeyPress
-        ' Only the text is restored. Because txtTimeout_Validated re-parses the text, the
-        ' interface then receives the value it already held.
+        ' Only the text is restored. Because txtTimeout_Validated skips text that matches the
+        ' shown value, the interface keeps the value it already held.
         If e.KeyChar = ChrW(Keys.Escape) Then
             Me.ResetTimeoutField()
         End If
@@ -1041,9 +1047,10 @@ Public Class frmConfigureSOLLENIX
     ''' <param name="e">Arguments for handling the event.</param>
     Private Sub btnBrowseInitFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseInitFile.Click
         Using openInitFile As New OpenFileDialog()
-            ' This holds the current initialization file path. When none is set, My Documents is
-            ' used instead.
+            ' This starts as the current initialization file path and becomes that file's folder
+            ' when the file exists. When none is set, My Documents is used instead.
             Dim currOpenDir As String = Me.mySOLLENIXInterface.InitializationFile
+            If IO.File.Exists(currOpenDir) Then currOpenDir = Path.GetDirectoryName(currOpenDir)
 
             If String.IsNullOrEmpty(currOpenDir) Then
                 currOpenDir = My.Computer.FileSystem.SpecialDirectories.MyDocuments
