@@ -872,7 +872,7 @@ Public Class frmConfigureSolver
     Private Sub gridGroupFuncs_GetUnboundValue(ByVal sender As Object, _
                                                ByVal e As UnboundValueEventArgs) _
         Handles gridGroupFuncs.GetUnboundValue
-        With gridUnusedRespFuncs
+        With gridGroupFuncs
             If e.Col = .Cols("ResponseFunction").Index Then
                 Dim rfGp As ResponseFunctionGroup = GetSelectedRFGroup()
                 If rfGp IsNot Nothing Then
