@@ -79,6 +79,9 @@ Public Class frmEchelonWizardMain
         mySOS = Nothing
         myParentNode = Nothing
 
+        RemoveHandler TMODriver.LogEntryRegistry.AddedTaboo, New LogEntryRegistry(Of Integer, String).AddedTabooEventHandler(AddressOf registry_TabooChanged)
+        RemoveHandler TMODriver.LogEntryRegistry.RemovedTaboo, New LogEntryRegistry(Of Integer, String).RemovedTabooEventHandler(AddressOf registry_TabooChanged)
+
         MyBase.OnFormClosed(e)
     End Sub
 
