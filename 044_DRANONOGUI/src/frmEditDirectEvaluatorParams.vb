@@ -93,7 +93,8 @@ Public Class frmEditDirectEvaluatorParams
 
         Me.ReloadParameterGrid()
 
-        Me.gbParams.Text = "Parameters of " & """" & Me.GetEvaluator.Name & """"
+        Dim evaler As System.Type = Me.GetEvaluator()
+        Me.gbParams.Text = "Parameters of " & """" & If(evaler Is Nothing, String.Empty, evaler.Name) & """"
     End Sub
 
     Private Sub ReloadParameterGrid()
