@@ -49,6 +49,7 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
             ManagePreviousButton()
             gridRespFunc.AutoSizeCols()
             ManageResponseDataPanes()
+            If myRespFunc IsNot Nothing Then ManageUseCheckColumns()
             ' Raised only after the grids, panes and buttons show the new function.
             RaiseEvent SelectedResponseFunctionChanged(Me, New ModifiedValueEventArgs(Of ResponseFunction)(oldVal, myRespFunc))
             Me.NeedsChecks(False, True, False, False) = True
@@ -767,7 +768,10 @@ Public Class frmEditDiscreteResponseData : Inherits TMOForm
         ''' </summary>
         Public Function Test(ByVal rdw As RespDataWrapper) As Common.Logging.Log
             Dim result As ResponseData = rdw.ResponseData
-            If result Is Nothing Then Return New Common.Logging.Log
+            If result Is Nothing Then
+                _row += 1
+                Return New Common.Logging.Log
+            End If
             Dim dr As DateRange = _frm.GetDateRangeOf(_grid, _row)
 
             Dim log = Test(result, dr)
