@@ -301,9 +301,9 @@ Partial Public Class frmEditEchelonFunctionEquations
             If cs IsNot Nothing Then
                 Dim modFunc = GetModFunc(e.Row)
                 If modFunc IsNot Nothing Then
-                    Dim pattern = "\" + "/"
+                    Dim pattern = "/"c
                     Dim selectedText = e.Value.ToString.Split(pattern)
-                    Dim validatedTermCount = CInt(selectedText(0))
+                    Dim validatedTermCount = CInt(selectedText(0).Trim())
                     cs.TermCount(modFunc) = validatedTermCount
                 End If
             End If
@@ -787,7 +787,10 @@ Partial Public Class frmEditEchelonFunctionEquations
     Private Sub myEchelon_ChangedModelQuantity(who As StructureNode, args As Common.Events.ModifiedDependentValueWithUndoEventArgs(Of Model, Integer)) Handles myEchelon.ChangedOwnedModelQuantity
         With gridModFuncs.Rows()
             'update the cutset function quantity in the mod-funcs grid
-            .Item(who.OwnedModels.IndexOf(args.Dependent) + .Fixed).Invalidate()
+            For r = .Fixed To .Count - 1
+                Dim mf = GetModFunc(r)
+                If mf IsNot Nothing AndAlso mf.Model Is args.Dependent Then .Item(r).Invalidate()
+            Next
         End With
     End Sub
 
