@@ -94,6 +94,7 @@ Public Class frmEditEchelonFunctionRelMeasures
             ' Order matters here. Listeners come off the old measure list while it is still the
             ' grid's data source. Both grids are then bound to empty lists before the echelon
             ' changes, so no row of the old echelon is visible while the new one is being set.
+            RemoveAllEchelonFunctionListeners()
             RemoveAllReliabilityMeasureListeners()
             RebindGrid(gridRelMeas, EMPTY_RELMEAS_SRC, EMPTY_RELMEAS_SRC,
                        Sub(s, evt) relMeasList_SortApplied(s, evt))
@@ -104,6 +105,7 @@ Public Class frmEditEchelonFunctionRelMeasures
             ' Rebinding comes before AddAllReliabilityMeasureListeners, which attaches to the list
             ' that is bound at that moment.
             RebindEchFuncGrid()
+            AddAllEchelonFunctionListeners()
             RebindRelMeasGrid()
             AddAllReliabilityMeasureListeners()
             ManageAddRelMeasButton()
