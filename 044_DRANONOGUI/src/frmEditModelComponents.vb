@@ -332,7 +332,7 @@ Partial Public Class frmEditModelComponents
 
 
         ' Test for model data errors
-        UpdateRowErrorIndicators()
+        errLog = UpdateRowErrorIndicators(errLog)
 
         ' Call the base resize on the grid so that they fit the size of
         ' the sub-tabs
