@@ -421,10 +421,7 @@ Partial Public Class frmEditModelCompoundOptions
             ' The undo entry is created before the sort so it can hold the order as it was; its
             ' description uses the column caption and the sort order.
             Me._compOptSortUndo = New UndoableSort(Of ModelCompoundOption)(sortableGridData, "Sort compound Option list by """ + Me.gridCompOpts.Cols(e.Col).Caption + """ (" + e.Order.ToString() + ")")
-            ' Marks the sort as handled and completes the undo entry at once by calling AfterSort
-            ' directly.
-            e.Handled = True
-            gridCompOpts_AfterSort(sender, e)
+            ' The grid then sorts, and AfterSort completes the undo entry.
         End If
     End Sub
 
@@ -920,7 +917,7 @@ Partial Public Class frmEditModelCompoundOptions
             Dim hti As HitTestInfo = Me.gridCompTerms.HitTest(e.X, e.Y)
             ' Finds element columns by the caption given in RebuildOptTermsGridCols; changing one
             ' caption means changing both.
-            If Me.gridCompTerms.Cols(hti.Column).Caption = "Elements (or'ed)" Then
+            If hti.Column >= 0 AndAlso Me.gridCompTerms.Cols(hti.Column).Caption = "Elements (or'ed)" Then
                 Me.EditCompTerms()
             End If
         End If
