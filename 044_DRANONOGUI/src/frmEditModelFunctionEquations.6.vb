@@ -235,7 +235,7 @@ Partial Public Class frmEditModelFunctionEquations
 
     Private Sub gridPotSimpleTerms_KeyDown(sender As Object, e As KeyEventArgs) Handles gridPotSimpleTerms.KeyDown
         If (e.KeyCode = Keys.ControlKey) Then
-            EnterDragMode(gridCurrSimpleTerms)
+            EnterDragMode(gridPotSimpleTerms)
         ElseIf (e.KeyCode = Keys.Delete) Then
             ' Counts the selected rows of this grid before any are removed.
             Dim deleteCount As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(gridPotSimpleTerms, True)
@@ -246,7 +246,7 @@ Partial Public Class frmEditModelFunctionEquations
 
     Private Sub gridPotSimpleTerms_KeyUp(sender As Object, e As KeyEventArgs) Handles gridPotSimpleTerms.KeyUp
         If (e.KeyCode = Keys.ControlKey) Then
-            ExitDragMode(gridCurrSimpleTerms)
+            ExitDragMode(gridPotSimpleTerms)
         End If
     End Sub
 
