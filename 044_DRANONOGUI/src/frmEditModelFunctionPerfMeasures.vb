@@ -609,6 +609,15 @@ Public Class frmEditModelFunctionPerfMeasures
 
 	Private Sub gridFuncs_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles gridFuncs.KeyUp
 		If e.KeyCode = Keys.ControlKey Then ExitDragMode()
+		If e.KeyCode = Keys.Delete Then
+			RemoveHandler gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+			AddHandler gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+			If Not _opProg.IsDone Then
+				_opProg.Reset(0, 0)
+				ResetGeneralProgressBar(0, 0, 0, True, 0, "")
+				gridFuncs_SelChange()
+			End If
+		End If
     End Sub
 
 	Private Sub gridFuncs_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridFuncs.MouseDown
