@@ -630,6 +630,16 @@ Public Class frmEditModelFunctionRelMeasures
     Private Sub gridFuncs_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles gridFuncs.KeyUp
         'Disable dragging mode when the user releases control
         If e.KeyCode = Keys.ControlKey Then Me.ExitDragMode()
+        'Make sure the SelChange callback is attached once and the progress is cleared after a delete key press
+        If e.KeyCode = Keys.Delete Then
+            RemoveHandler Me.gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+            AddHandler Me.gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+            If Not Me._opProg.IsDone Then
+                Me._opProg.Reset(0, 0)
+                ResetGeneralProgressBar(0, 0, 0, True, 0, "")
+                gridFuncs_SelChange()
+            End If
+        End If
     End Sub
 
     Private Sub gridFuncs_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridFuncs.MouseDown
