@@ -96,14 +96,14 @@ Partial Class frmEditModelSuboptionDependencies
                 AddressOf list_SortApplied_ForChecks)
             ' This must run before MyBase.Model is replaced, so the comparer is removed from the
             ' lists of the model being left.
-            Dim bndlst As UIDObservableKeyedBindingList(Of NecessitationModelSuboptionDependency) = TryCast(MyModel.NecessitationSuboptionDependencies, UIDObservableKeyedBindingList(Of NecessitationModelSuboptionDependency))
+            Dim bndlst As UIDObservableKeyedBindingList(Of NecessitationModelSuboptionDependency) = If(MyModel Is Nothing, Nothing, TryCast(MyModel.NecessitationSuboptionDependencies, UIDObservableKeyedBindingList(Of NecessitationModelSuboptionDependency)))
             ' Only this list type takes comparers; other list types get no target comparer and
             ' sort by their default.
             If bndlst IsNot Nothing Then
                 bndlst.UnregisterComparer(TARGET_SUBOPT_PROP)
             End If
 
-            Dim bndlst2 As UIDObservableKeyedBindingList(Of ObviationModelSuboptionDependency) = TryCast(MyModel.ObviationSuboptionDependencies, UIDObservableKeyedBindingList(Of ObviationModelSuboptionDependency))
+            Dim bndlst2 As UIDObservableKeyedBindingList(Of ObviationModelSuboptionDependency) = If(MyModel Is Nothing, Nothing, TryCast(MyModel.ObviationSuboptionDependencies, UIDObservableKeyedBindingList(Of ObviationModelSuboptionDependency)))
             If bndlst2 IsNot Nothing Then
                 bndlst2.UnregisterComparer(TARGET_SUBOPT_PROP)
             End If
