@@ -421,6 +421,7 @@ Partial Public Class frmEditModelSuboptionDependencies
                         For Each subopt As TechnologySuboption In selSubopts
                             selTerm.Suboptions.Add(subopt, newSubopts)
                         Next ' subopt
+                        UndoStack.Push(newSubopts)
                         ' The terms grid shows one column per suboption, so the widths must be
                         ' refreshed after the contents change.
                         termGrid.AutoSizeCols()
