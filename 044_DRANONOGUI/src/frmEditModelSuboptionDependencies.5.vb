@@ -742,6 +742,7 @@ Partial Public Class frmEditModelSuboptionDependencies
             ' The column is identified by its Name, not its caption, so renaming the column breaks
             ' this test.
             Dim hti As HitTestInfo = gridView.HitTest(e.X, e.Y)
+            If hti.Column < 0 Then Exit Sub
             Dim colName As String = gridView.Cols(hti.Column).Name
 
             ' Only the column whose Name is TargetSuboption opens the editor. Double-clicks
