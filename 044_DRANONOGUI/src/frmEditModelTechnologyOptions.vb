@@ -620,6 +620,10 @@ Public Class frmEditModelTechnologyOptions
         Handles myModel.RemovedTechnologyOption
         RemoveTecOptListeners(args.Item)
 
+        For Each sop As ModelTechnologySuboption In args.Item.Suboptions
+            RemoveSuboptListeners(sop)
+        Next
+
         'This was a significant change, so cause needed GUI updates
         'NOTE: the updates of row ordering and deleted rows are both dealt with elsewhere
         NeedsErrorCheck = True
