@@ -884,7 +884,7 @@ Partial Public Class frmEditModelTechnologySuboption
         Dim sdIdx As Integer = timeframe.IndexOf(useDate)
 
         For i As Integer = sdIdx + 1 To timeframe.Count - 1
-            If usableFunc(r, c) Then effSub(con, implDate, timeframe(i), undos, val)
+            If usableFunc(r, i + fromGrid.Cols.Fixed) Then effSub(con, implDate, timeframe(i), undos, val)
             c += 1
         Next
     End Sub
