@@ -338,7 +338,7 @@ Partial Public Class frmEditModelTechnologySuboption
         ' The second group covers a right-click on the date column of a data row, which
         ' FillConEffDownStraight turns into a whole-row fill.
         cmsItemConFillDownStraight.Enabled = effCnst AndAlso
-                                 (
+                                 ((
                                      (isTimeCol OrElse Not hasMultiRows) AndAlso
                                      cellCanBeEdited AndAlso
                                      cellBelowIsUsable
@@ -347,7 +347,7 @@ Partial Public Class frmEditModelTechnologySuboption
                                     isTimeCol AndAlso
                                     Not onLastRow AndAlso
                                     tmpRow >= gFixedRows
-                                )
+                                ))
         ' The offset fill needs room both below and to the right, so the last row and last column
         ' disable it.
         cmsItemConFillDownOffset.Enabled = effCnst AndAlso
@@ -356,12 +356,12 @@ Partial Public Class frmEditModelTechnologySuboption
                                    Not onLastCol AndAlso
                                    Not onLastRow
         cmsItemConFillRightThenDownOffset.Enabled = cmsItemConFillRight.Enabled AndAlso
-                                                    cmsItemResCopyDownOffset.Enabled
+                                                    cmsItemConFillDownOffset.Enabled
         cmsItemConFillRightThenDownStraight.Enabled = cmsItemConFillRight.Enabled AndAlso
-                                                      cmsItemResCopyDownStraight.Enabled
+                                                      cmsItemConFillDownStraight.Enabled
 
         '#### Clear ####
-        cmsItemResRngClear.Enabled = effCnst
+        cmsItemConFillClear.Enabled = effCnst
 
         '#### Copy to Clipboard ####
         Dim invalidSelection As Boolean = (sel.c1 < 0 OrElse sel.c2 < 0 OrElse sel.r1 < 0 OrElse sel.r2 < 0)
@@ -643,6 +643,7 @@ Partial Public Class frmEditModelTechnologySuboption
         Dim optionIndex As Integer = mytcs.IndexOf(myOption, ReferenceEqualityComparer(Of ModelTechnologyOption).Instance)
         ' Does nothing on the first option of the list.
         If optionIndex <= 0 Then Return
+        If mytcs(optionIndex - 1).Suboptions.Count = 0 Then Return
 
         ' myOption is replaced before the suboption lookup, so myases and the clamp below refer to
         ' the previous option, not the one being left.
@@ -661,8 +662,7 @@ Partial Public Class frmEditModelTechnologySuboption
         Next
 
         ' With no name match, keep the old position clamped into the new option's range. For
-        ' example, old index 3 with a new option of 2 suboptions gives 1. A new option with no
-        ' suboptions gives 0.
+        ' example, old index 3 with a new option of 2 suboptions gives 1.
         If i = myases.Count Then
             siblingIndexOfAse = Math.Min(myOption.Suboptions.Count - 1, siblingIndexOfAse)
             siblingIndexOfAse = Math.Max(siblingIndexOfAse, 0)
