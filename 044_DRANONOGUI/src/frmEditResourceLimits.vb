@@ -706,7 +706,10 @@ Public Class frmEditResourceLimits
 
     Private Sub OnBarCreated(ByVal newRng As DateRange)
         ' Ranges shorter than one day are not offered for definition.
-        If newRng.Duration.TotalDays < 1 Then Exit Sub
+        If newRng.Duration.TotalDays < 1 Then
+            RebuildGantt()
+            Exit Sub
+        End If
         Using defDRF As New frmDefineDateRangeWithResponseData(newRng.Lower, newRng.Upper, MyUtilities)
             If defDRF.ShowDialog = DialogResult.OK Then
                 newRng = defDRF.Range
