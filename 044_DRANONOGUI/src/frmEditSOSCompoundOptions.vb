@@ -314,9 +314,8 @@ Public Class frmEditSOSCompoundOptions
 #Region " GridC1 Event Handlers "
 
     ''' <summary>
-    ''' Grabs the list before it is sorted so the sort can be undone. Setting Handled stops the grid
-    ''' from sorting the rows itself. AfterSort is then called directly so the undo entry is always
-    ''' finished and pushed.
+    ''' Grabs the list before it is sorted so the sort can be undone. The grid then sorts the rows
+    ''' itself, and AfterSort finishes and pushes the undo entry.
     ''' </summary>
     Private Sub gridCompOpts_BeforeSort(sender As Object, e As SortColEventArgs) Handles gridCompOpts.BeforeSort
         Dim list As ISortable(Of SOSCompoundOption) = TryCast(gridCompOpts.DataSource, ISortable(Of SOSCompoundOption))
@@ -324,8 +323,6 @@ Public Class frmEditSOSCompoundOptions
             _compOptSortUndo = New UndoableSort(Of SOSCompoundOption)(list,
              "Sort compound Option list by """ + gridCompOpts.Cols(e.Col).Caption _
              + """ (" + e.Order.ToString() + ")")
-            e.Handled = True
-            gridCompOpts_AfterSort(sender, e)
         End If
     End Sub
 
@@ -352,6 +349,7 @@ Public Class frmEditSOSCompoundOptions
 #Region "  Compound Terms "
 
     Private Sub gridCompTerms_CellButtonClick(sender As Object, e As RowColEventArgs) Handles gridCompTerms.CellButtonClick
+        If gridCompTerms.Cols(e.Col).Name = "Notes" Then Return
         EditCompTerms()
     End Sub
 
@@ -664,10 +662,10 @@ Public Class frmEditSOSCompoundOptions
         ' DragOver refuses drops unless exactly one option is selected, so reaching this point
         ' means the drop bypassed that check.
         If compOpt Is Nothing Then Throw New Common.Exceptions.ApplicationError("An attempt to drop " & dropped.GetTypeAndIDString() & " on the grid was made while no single compound option is selected.")
-        ' Only an effect equal to Copy clones; any other effect adds the dropped term object
+        ' Only an effect that includes Copy clones; any other effect adds the dropped term object
         ' itself. The clone belongs to compOpt and has its references re-resolved against this
         ' model's technology suboptions.
-        If effect = DragDropEffects.Copy Then
+        If (effect And DragDropEffects.Copy) = DragDropEffects.Copy Then
             dropped = DirectCast(dropped.Clone(compOpt, False), CompoundOptionTerm)
             dropped.ResolveAllReferences()
             For Each y In mySOS.TechnologyOptions
@@ -755,7 +753,7 @@ Public Class frmEditSOSCompoundOptions
     Private Sub gridCompTerms_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles gridCompTerms.MouseDoubleClick
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim info As HitTestInfo = gridCompTerms.HitTest(e.X, e.Y)
-            If gridCompTerms.Cols(info.Column).Caption = "Elements (or'ed)" Then
+            If info.Column >= 0 AndAlso gridCompTerms.Cols(info.Column).Caption = "Elements (or'ed)" Then
                 EditCompTerms()
             End If
         End If
