@@ -279,6 +279,7 @@ Public Class frmEditSOSConstraintContributions
 	End Function
 
 	Private Sub mySOS_AddedOwnedModel(ByVal who As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedOwnedModel
+		AddModelListeners(args.Item)
 		Dim gridSrc = GetModConGridDataSource()
 		' Add the new model constraints to the grid's data source list:
 		For Each modCon In args.Item.Constraints
@@ -290,6 +291,7 @@ Public Class frmEditSOSConstraintContributions
 		UpdateModConChecks()
 	End Sub
 	Private Sub mySOS_RemovedOwnedModel(ByVal who As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedOwnedModel
+		RemoveModelListeners(args.Item)
 		Dim gridSrc As Common.Collections.IList(Of ModelConstraint) = GetModConGridDataSource()
 		' Remove the new model constraints to the grid's data source list:
 		For Each modCon In args.Item.Constraints
@@ -297,6 +299,7 @@ Public Class frmEditSOSConstraintContributions
 		Next
 	End Sub
 	Private Sub mySOS_AddedSubechelon(ByVal who As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Echelon)) Handles mySOS.AddedSubechelon
+		AddEchelonListeners(args.Item)
 		Dim gridSrc = GetEchConGridDataSource()
 		' Add the new echelon constraints to the grid's data source list:
 		For Each echCon In args.Item.Constraints
@@ -308,6 +311,7 @@ Public Class frmEditSOSConstraintContributions
 		UpdateEchConChecks()
 	End Sub
 	Private Sub mySOS_RemovedSubechelon(ByVal who As StructureNode, ByVal args As ModifiedListWithUndoEventArgs(Of Echelon)) Handles mySOS.RemovedSubechelon
+		RemoveEchelonListeners(args.Item)
 		Dim gridSrc As Common.Collections.IList(Of EchelonConstraint) = GetEchConGridDataSource()
 		' Remove the new echelon constraints to the grid's data source list:
 		For Each echCon In args.Item.Constraints
