@@ -197,7 +197,14 @@ Partial Public Class frmEditSOSEchelons
     ''' </remarks>
     Private Sub gridEchelons_AfterEdit(sender As Object, e As RowColEventArgs) Handles gridEchelons.AfterEdit
         '
-        If e.Row <= gridEchelons.Rows.Fixed Then Return
+        If e.Row < gridEchelons.Rows.Fixed Then Return
+
+        If e.Row = gridEchelons.Rows.Fixed Then
+            If e.Col = gridEchelons.Cols("Notes").Index Then
+                mySOS.Notes = gridEchelons.Item(e.Row, e.Col).ToString
+            End If
+            Return
+        End If
 
         '
         Dim ech As Echelon = GetEchelonDataSource()(e.Row - (gridEchelons.Rows.Fixed + 1))
