@@ -370,10 +370,10 @@ Public Class frmEditSOSEchelonsAssignModels
             Dim startRow = gridEchelons.Row
             Dim startCol = gridEchelons.Col
 
-            ' Trim drops the trailing line break that spreadsheet copies end with, which would
+            ' TrimEnd drops the trailing line break that spreadsheet copies end with, which would
             ' otherwise become an extra empty row. vbCrLf is listed before vbCr and vbLf so a CRLF
             ' pair counts as one break, not two.
-            Dim rows = My.Computer.Clipboard.GetText.Trim.Split(NEWLINE_SEPS, StringSplitOptions.None)
+            Dim rows = My.Computer.Clipboard.GetText.TrimEnd(ControlChars.Cr, ControlChars.Lf).Split(NEWLINE_SEPS, StringSplitOptions.None)
 
             ' Pasted lines and cells beyond the last grid row or column are dropped.
             Dim endRow = Math.Min(startRow + rows.Length - 1, gridEchelons.Rows.Count - 1)
