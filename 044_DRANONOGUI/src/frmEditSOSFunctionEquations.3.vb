@@ -493,9 +493,12 @@ Partial Public Class frmEditSOSFunctionEquations
     ' Update the Quantity UnboundGridColumn when an Owned Model's Quanity has Changed
     Private Sub mySOS_ChangedModelQuantity(who As StructureNode, args As ModifiedDependentValueWithUndoEventArgs(Of Model, Integer)) Handles mySOS.ChangedOwnedModelQuantity
         With gridModFuncs.Rows
-            ' Redrawing the row makes the Quantity cell fetch its value again, so the coefficient
-            ' after the slash follows the new model quantity.
-            .Item(who.OwnedModels.IndexOf(args.Dependent) + .Fixed).Invalidate()
+            ' Redrawing the rows of that model's functions makes their Quantity cells fetch their
+            ' values again, so the coefficient after the slash follows the new model quantity.
+            For row = .Fixed To .Count - 1
+                Dim modFunc = GetModFunc(row)
+                If modFunc IsNot Nothing AndAlso modFunc.Model Is args.Dependent Then .Item(row).Invalidate()
+            Next
         End With
     End Sub
 #End Region
