@@ -450,7 +450,7 @@ Partial Public Class frmEditSOSFunctionEquations
     Private Sub gridPotSimpleTerms_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles gridPotSimpleTerms.KeyDown
 
         If e.KeyCode = Keys.ControlKey Then
-            EnterDragMode(gridCurrSimpleTerms)
+            EnterDragMode(gridPotSimpleTerms)
         End If
 
         ' The progress count is taken from this grid's selection at the time the key is
@@ -466,7 +466,7 @@ Partial Public Class frmEditSOSFunctionEquations
     Private Sub gridPotSimpleTerms_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles gridPotSimpleTerms.KeyUp
 
         If e.KeyCode = Keys.ControlKey Then
-            ExitDragMode(gridCurrSimpleTerms)
+            ExitDragMode(gridPotSimpleTerms)
         End If
 
     End Sub
