@@ -686,6 +686,8 @@ Public Class frmEditSOSModelConstraints
     Protected Overridable Sub RemoveConProxyListeners(ByVal proxy As ModelConstraintProxy)
         If (proxy Is Nothing) Then Return
 
+        MyBase.RemoveEntityProxyListeners(Of ModelConstraint)(proxy)
+
         'proxy handlers
         RemoveHandler proxy.PartialIsSelectedChange, AddressOf conProxy_PartialIsSelectedChange
         RemoveHandler proxy.ChangedIsSelected, AddressOf conProxy_ChangedIsSelected
