@@ -443,7 +443,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
             If (Me(termProxy.Tag).Contains(ckbNecDepTermElems.Tag.ToString())) Then
                 NeedsProxyReload(termProxy.Tag) = True
             End If
-            RebuildElementCols(gridNecDepTerms)
+            RebuildElementCols(If(termProxy.Tag Is OBV_DEP_TERMS_TAG, gridObvDepTerms, gridNecDepTerms))
         End If
     End Sub
 
@@ -701,6 +701,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
             Dim proxy As ModelSuboptionDependencyProxy
             For depR = .Fixed To depRowCount - 1
                 proxy = GetBoundRowItem(Of ModelSuboptionDependencyProxy)(depGrid, depR)
+                depGrid.SetCellStyle(depR, nameCol, If(containingDeps.Contains(proxy), containedStyle, normalStyle))
             Next
         End With
     End Sub
@@ -833,7 +834,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
                 End If
             End While
             left -= depExtract(selModels(m)).Count
-            sspbProgress.Maximum -= left * (rows.Count - rowCount)
+            sspbProgress.Maximum -= left * (rowCount - rows.Count)
         Next
 
         ResetGeneralProgressBar(0, 0, 0, True, 0, "")
@@ -972,7 +973,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
         Next
 
         Dim left As Integer = iniCount - sameTerms
-        ResetGeneralProgressBar(left, 0, 0, True, 1500, "Rebuilding Suboption Dependency Term Rows")
+        ResetGeneralProgressBar(rows.Count * left, 0, 0, True, 1500, "Rebuilding Suboption Dependency Term Rows")
         For p As Integer = 1 To proxyCount - 1
             p0 = selProxies(p)
             For Each dep As ModelSuboptionDependency In p0.Entities
@@ -1001,7 +1002,7 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
                     End If
                 End While
                 left -= dep.SuboptionTerms.Count
-                sspbProgress.Maximum -= left * (rows.Count - rowCount)
+                sspbProgress.Maximum -= left * (rowCount - rows.Count)
             Next
         Next
 
@@ -1300,16 +1301,16 @@ Public Class frmEditSOSModelSuboptionDependencies : Inherits frmBulkModelEditBas
         For Each termProxy As SuboptionDependencyTermProxy In termProxies
             For Each t As SuboptionDependencyTerm In termProxy.Entities
                 ' These counts feed only the undo description and go by StringID. For example,
-                ' "Term 1" in dependency "D" across 3 models counts as 1 term in 1 dependency.
-                ' top_terms counts all 3, and that sets the progress maximum.
+                ' "Term 1" in dependency "D" across 3 models counts as 1 term in 1 dependency across 3
+                ' models. top_terms counts all 3, and that sets the progress maximum.
                 If (Not seen_sbstns.Contains(t.SuboptionDependency.StringID)) Then
                     seen_sbstns.Add(t.SuboptionDependency.StringID)
                     deps += 1
-                    Dim mdl_d As ModelSuboptionDependency = TryCast(t.SuboptionDependency, ModelSuboptionDependency)
-                    If (mdl_d IsNot Nothing AndAlso seen_dep_sbstns.Contains(mdl_d.StringID)) Then
-                        seen_dep_sbstns.Add(mdl_d.StringID)
-                        dep_tgts += 1
-                    End If
+                End If
+                Dim mdl_d As ModelSuboptionDependency = TryCast(t.SuboptionDependency, ModelSuboptionDependency)
+                If (mdl_d IsNot Nothing AndAlso Not seen_dep_sbstns.Contains(mdl_d.Model.StringID)) Then
+                    seen_dep_sbstns.Add(mdl_d.Model.StringID)
+                    dep_tgts += 1
                 End If
 
                 If (Not seen_terms.Contains(t.StringID)) Then
