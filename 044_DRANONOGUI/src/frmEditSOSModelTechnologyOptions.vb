@@ -973,7 +973,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
                         Dim toAdd As ModelTechnologySuboptionProxy = Nothing
 
                         For Each proxy2 As ModelTechnologySuboptionProxy In unionSubOpts
-                            If SpecificPropertyEquals(proxy2.Entities(0), subOpt, properties, Nothing) Then
+                            If SpecificPropertyEquals(proxy2.Entities(0), subOpt, properties, CUSTOM_SUBOPT_COMPS) Then
                                 toAdd = proxy2
                                 Exit For
                             End If
@@ -1030,7 +1030,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
             Dim toAdd As ModelTechnologySuboptionProxy = Nothing
 
             For Each proxy As ModelTechnologySuboptionProxy In sharedSubOpts
-                If SpecificPropertyEquals(proxy.Entities(0), subOpt, properties, Nothing) Then
+                If SpecificPropertyEquals(proxy.Entities(0), subOpt, properties, CUSTOM_SUBOPT_COMPS) Then
                     toAdd = proxy
                     Exit For
                 End If
@@ -1080,7 +1080,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
 
                         'add the suboptions in the options till we find a condition that is not met
                         For Each subOpt As ModelTechnologySuboption In selOpts(i).Entities(opInd).ModelSuboptions
-                            If SpecificPropertyEquals(subOptProxy.Entities(0), subOpt, properties, Nothing) Then
+                            If SpecificPropertyEquals(subOptProxy.Entities(0), subOpt, properties, CUSTOM_SUBOPT_COMPS) Then
                                 subOptProxy.Entities.Add(subOpt)
                                 found = True
                             End If
@@ -1155,6 +1155,9 @@ Partial Public Class frmEditSOSModelTechnologyOptions
             propKeys.Remove("CustomUsabilityProbabilities")
             propKeys.Remove("CustomImplementabilityProbabilities")
         End If
+
+        'reload suboptions
+        Me.NeedsProxyReload(SUBOPTION_TAG) = True
     End Sub
 
     Private Sub rbOpts_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) _
