@@ -102,10 +102,11 @@ Partial Public Class frmEditSOSSuboptionDependencies
 
         Dim variants1Choices As New List(Of Guid)(1)
         ' The list starts with the GUID of the target's own option and then holds variants of
-        ' every other option. Variants of the target's own option are never added.
-        variants1Choices.Add(sod.TargetSuboption.Option.GUID)
+        ' every other option. Variants of the target's own option are never added. With no
+        ' target, no option is left out.
+        If sod.TargetSuboption IsNot Nothing Then variants1Choices.Add(sod.TargetSuboption.Option.GUID)
         For Each opt As SOSTechnologyOption In mySOS.TechnologyOptions
-            If Not opt.GUIDEquals(sod.TargetSuboption.Option) Then
+            If sod.TargetSuboption Is Nothing OrElse Not opt.GUIDEquals(sod.TargetSuboption.Option) Then
                 For Each subopt As TechnologySuboption In opt.Suboptions
                     For Each opt2 As TechnologySuboption In subopt.Variants
                         variants1Choices.Add(opt2.GUID)
@@ -142,6 +143,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
             For Each s In sList
                 term.Suboptions.Add(s, upack)
             Next
+            UndoStack.Push(upack)
             ' Refit the columns, because the number or width of elements may have changed.
             termGrid.AutoSizeCols()
 
