@@ -1038,8 +1038,8 @@ Partial Public Class frmEditSOSSuboptionDependencies
     Dim obv As ObviationSOSSuboptionDependency = GetSelectedObvDep()
 
     If (Not obv Is Nothing) Then
-      Dim curIndex As Integer = (e.Row - gridNecTerms.Rows.Fixed)
-      Dim newIndex As Integer = (e.Position - gridNecTerms.Rows.Fixed)
+      Dim curIndex As Integer = (e.Row - gridObvTerms.Rows.Fixed)
+      Dim newIndex As Integer = (e.Position - gridObvTerms.Rows.Fixed)
       obv.SuboptionTerms.Move(curIndex, newIndex)
     End If
   End Sub
