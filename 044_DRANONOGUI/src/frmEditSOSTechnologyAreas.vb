@@ -249,7 +249,7 @@ Partial Public Class frmEditSOSTechnologyAreas
         'We do this because, HOPEFULLY, it will also unregister the frmEditTecAreas from getting the 
         ' sub changed notifications about being added/removed from the lists in SOS.
         C1Common.FlexGrid.UtilFuncs.RebindGrid(Of SOSTechnologyOption)(gridTecOpts, EMPTY_TECH_OPT_SRC, EMPTY_TECH_OPT_SRC, AddressOf tecOptList_SortApplied)
-        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of SOSTechnologyVariable)(gridTecOpts, EMPTY_TECH_VAR_SRC, EMPTY_TECH_VAR_SRC, AddressOf tecVarList_SortApplied)
+        C1Common.FlexGrid.UtilFuncs.RebindGrid(Of SOSTechnologyVariable)(gridTecVars, EMPTY_TECH_VAR_SRC, EMPTY_TECH_VAR_SRC, AddressOf tecVarList_SortApplied)
         C1Common.FlexGrid.UtilFuncs.RebindGrid(Of SOSTechnologyArea)(gridTecAreas, EMPTY_TECH_AREA_SRC, EMPTY_TECH_AREA_SRC, AddressOf areaList_SortApplied)
         '!5 Just in case, make sure to remove all technology area listeners.
         RemoveAllTecAreaListeners()
@@ -437,7 +437,7 @@ Partial Public Class frmEditSOSTechnologyAreas
         'Just in case, re-add the tecAreas to the options grid.
         RebindTecAreasGrid()
         'Put any error highlighting that result from it.
-        C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of SOSTechnologyArea)(gridTecOpts, AddressOf MySOSDataTester.Test)
+        C1Common.FlexGrid.UtilFuncs.UpdateRowErrors(Of SOSTechnologyArea)(gridTecAreas, AddressOf MySOSDataTester.Test)
     End Sub
 
     ''' <summary>
@@ -842,7 +842,7 @@ Partial Public Class frmEditSOSTechnologyAreas
         End If
         ' Before the grid deletes rows, progress is sized to the selection, so
         ' grid_BeforeDeleteRow can count each row down.
-        If e.KeyCode = Keys.Delete Then
+        If e.KeyCode = Keys.Delete AndAlso grid Is gridTecAreas Then
             Dim selRows As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(grid, True)
             _opProg.Reset(selRows, 0)
             ResetGeneralProgressBar(selRows, 0, 0, True, 0, "Deleting")
