@@ -122,15 +122,18 @@ Partial Public Class frmEditSOSTechnologyOptionAssignments
                                                ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) Handles mySOS.RemovedTechnologyOption
         Me.RemoveTecOptListeners(args.Item)
         Me.RebuildTecOptCols()
+        Me.SetAllCellStyles()
         Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_AddedModel(ByVal who As SystemOfSystems, ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.AddedModel
+        Me.AddModelListeners(args.Item)
         Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
     Private Sub mySOS_RemovedModel(ByVal who As SystemOfSystems,
                                    ByVal args As ModifiedListWithUndoEventArgs(Of Model)) Handles mySOS.RemovedModel
+        Me.RemoveModelListeners(args.Item)
         Me.NeedsChecks(False, True, True, True) = True
     End Sub
 
