@@ -435,7 +435,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         ' An index of -1 clears the tab icon; otherwise the tab shows the icon for the most
         ' serious logged category.
         cdtpConEffs.ImageIndex = If(validityLog.IsEmpty, -1, validityLog.MostSeriousEntryCategory)
-        Return errLog.Merge(validityLog)
+        Return ValidateLog(errLog).Merge(validityLog)
     End Function
 
     ''' <summary>tests the catalog entry then updates the indicators and tooltips</summary>
@@ -443,7 +443,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         Dim dataTester As Func(Of Resource, Log) = AddressOf New MySOSDataTester(mySuboption).Test
         Dim validityLog As Log = UpdateRowErrors(Of Resource)(gridRess, dataTester, True, False)
         cdtpResEffs.ImageIndex = If(validityLog.IsEmpty, -1, validityLog.MostSeriousEntryCategory)
-        Return errLog.Merge(validityLog)
+        Return ValidateLog(errLog).Merge(validityLog)
     End Function
 
     ''' <summary>tests the catalog entry then updates the indicators and tooltips</summary>
