@@ -78,7 +78,7 @@ Partial Public Class frmEditSOSTechnologySuboption
            ' Every date after the source use date gets the source value, and all writes go into
            ' the same undo pack.
            For i As Integer = dates.IndexOf(useDt) + 1 To dates.Count - 1
-               If usableFunc(currRow, currCol) Then
+               If usableFunc(currRow, i + fromGrid.Cols.Fixed) Then
                    effSub(con, implDt, dates(i), undos, val)
                End If
 
@@ -169,7 +169,7 @@ Partial Public Class frmEditSOSTechnologySuboption
                    Dim val As Double = DirectCast(fromGrid(tf + rf, row + cf), Double)
 
                    Dim idx As Integer = tf + 1
-                   Dim col As Integer = row + cf
+                   Dim col As Integer = row + 1
                    While col < tc AndAlso idx < tc
                        If usableFunc(idx + rf, col + cf) Then
                            effSub(con, dates(idx), dates(col), undos, val)
