@@ -510,7 +510,7 @@ Partial Public Class frmEditSOSTechnologyVariables
     End Sub
 
     Private Sub cmsItemVarCopyClip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemVarCopyClip.Click
-        UtilFuncs.CopyItemsToClipboard(Of ModelTechnologyVariable)(GetSelectedBoundRowItems(Of ModelTechnologyVariable)(gridTecVars, False), "Archive", Nothing, Nothing)
+        UtilFuncs.CopyItemsToClipboard(Of SOSTechnologyVariable)(GetSelectedBoundRowItems(Of SOSTechnologyVariable)(gridTecVars, False), "Archive", Nothing, Nothing)
     End Sub
 
     Private Sub cmsItemVarPasteClip_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmsItemVarPasteClip.Click
