@@ -94,6 +94,9 @@ Public Class frmEditSchedules : Inherits TMOForm
 
         ' Reached only when closing was not cancelled, that is, after CanShutDown allowed it.
         Me.ucSchedEditor.ShutDownCurrentSession()
+
+        ' Releasing the WithEvents field detaches the ChangedStringID handler from the shared view manager.
+        Me.myViewMgr = Nothing
     End Sub
 
 
