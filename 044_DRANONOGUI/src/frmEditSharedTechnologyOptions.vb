@@ -87,6 +87,12 @@ Public Class frmEditSharedTechnologyOptions
             Return MyBase.Model
         End Get
         Set(ByVal value As Model)
+            ' Listeners are only moved once OnLoad has attached them.
+            Dim loaded As Boolean = _disabledStyle IsNot Nothing
+            If loaded Then
+                RemoveAllSuboptListeners()
+                RemoveAllTecOptListeners()
+            End If
             ' Both grids are bound to the empty lists before the base model changes, so they stop
             ' showing the old model's lists first.
             RebindGrid(Of SharedModelTechnologyOption)(gridTecOpts, EMPTY_TECH_OPT_SRC, EMPTY_TECH_OPT_SRC, AddressOf tecOptList_SortApplied)
@@ -97,6 +103,10 @@ Public Class frmEditSharedTechnologyOptions
             ' option selection changes.
             RebindSuboptGrid()
             RebindTecOptsGrid()
+            If loaded Then
+                AddAllTecOptListeners()
+                AddAllSuboptListeners()
+            End If
             UpdateSOSTecOptList()
             ManageEditSuboptionButton()
             ManageMoveChosenButton()
@@ -391,9 +401,16 @@ Public Class frmEditSharedTechnologyOptions
 
         newOpt = args.newValue
         [option] = newOpt.ModelOption
-        ' A reference comparer is used so the exact instance from the dialog is found, not merely
-        ' an equal option.
-        optionIndex = myModel.LocalTechnologyOptions.IndexOf([option], Common.Util.ReferenceEqualityComparer(Of ModelTechnologyOption).INSTANCE)
+        ' A reference comparison against the option grid's list is used so the exact instance
+        ' from the dialog is found, not merely an equal option.
+        optionIndex = -1
+        Dim tecOptSrc As System.ComponentModel.IBindingList = GetTecOptGridDataSource()
+        For i As Integer = 0 To tecOptSrc.Count - 1
+            If tecOptSrc(i) Is [option] Then
+                optionIndex = i
+                Exit For
+            End If
+        Next 'i
 
         ' Row -1 clears the selection when the option is not found. Otherwise the list index is
         ' shifted past the fixed rows, so index 0 with one fixed row selects grid row 1.
@@ -655,8 +672,8 @@ Public Class frmEditSharedTechnologyOptions
         Dim grid As C1FlexGrid
         grid = DirectCast(sender, C1FlexGrid)
 
-        'If the user pressed a delete key, start the progress bar.
-        If e.KeyCode = Keys.Delete Then
+        'If the user pressed a delete key in the option grid, start the progress bar.
+        If e.KeyCode = Keys.Delete AndAlso grid Is gridTecOpts Then
             ' The progress total is the number of selected rows. gridTecOpts_BeforeDeleteRow then
             ' advances it by one per deleted row.
             Dim count As Integer = C1Common.FlexGrid.UtilFuncs.SelectedRowCount(grid, True)
