@@ -16,7 +16,7 @@ Public Class frmEditSuboptionProbabilities
         Public Shared Function Test(ByVal techOpt As TechnologyOption) As Common.Logging.Log
             Dim log = New Common.Logging.Log
             For Each subOpt In techOpt.Suboptions
-                MyDataTester.Test(subOpt)
+                MyDataTester.Test(subOpt, log)
             Next
             Return techOpt.CheckManageableAtAllTimes(log)
         End Function
