@@ -343,7 +343,7 @@ Partial Public Class frmGetBridgeCostEffects
         If Not subOpt.EffectsConstraint(constr) Then Return
 
         Dim implDate As Date = GetConSustEffectRowDate(e.Row)
-        If e.Col <= gridConSustEffs.Cols.Fixed Then Return
+        If e.Col < gridConSustEffs.Cols.Fixed Then Return
         If Not IsUsableSustEffectCell(e.Row, e.Col) Then Return
         Dim sustDate As Date = GetConSustEffectColDate(e.Col)
         Dim oVal As Double = subOpt.ConstraintSustainmentValueModifier(constr, implDate, sustDate)
