@@ -56,6 +56,9 @@ Public Class frmGetDesiredBridges
     End Sub
 
     Private Sub ReloadBuyOptionChecks()
+        While flpBuys.Controls.Count > 0
+            flpBuys.Controls(0).Dispose()
+        End While
         flpBuys.Controls.Clear()
         Dim unsupportabilityDate As Date = myGenerator.UnsupportabilityDate
         ' With no unsupportability date set, the panel is left empty and no offsets are offered.
