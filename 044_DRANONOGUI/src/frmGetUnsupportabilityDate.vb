@@ -66,7 +66,16 @@ Public Class frmGetUnsupportabilityDate
 
 #Region "Me. Form Functions"
   Private Sub RecreateRadios()
+    Dim oldCtrls(flpDates.Controls.Count - 1) As Control
+    flpDates.Controls.CopyTo(oldCtrls, 0)
     flpDates.Controls.Clear()
+    For Each oldCtrl As Control In oldCtrls
+      Dim oldRb As RadioButton = TryCast(oldCtrl, RadioButton)
+      If oldRb IsNot Nothing Then
+        RemoveHandler oldRb.CheckedChanged, AddressOf rbDate_CheckedChanged
+      End If
+      oldCtrl.Dispose()
+    Next
     For Each tInterval In myTimeProvider.EnumerateTimeframe()
       Dim r As New RadioButton
       r.Text = tInterval.ToShortDateString()
