@@ -64,8 +64,15 @@ Public Class frmLabeledProgressBar
                 ' Unhook first so that later progress events cannot queue a second close.
                 RemoveHandler monitorable.ProgressChanged, AddressOf monitorable_ProgressChanged
                 ' The event may be raised off the UI thread. BeginInvoke marshals Close onto it
-                ' and runs it after this handler returns. The form's handle must already exist.
-                Me.BeginInvoke(Sub() Me.Close())
+                ' and runs it after this handler returns. If the form is already closed, there
+                ' is nothing left to close.
+                If Not Me.IsDisposed AndAlso Me.IsHandleCreated Then
+                    Try
+                        Me.BeginInvoke(Sub() Me.Close())
+                    Catch ex As InvalidOperationException
+                        ' The form was closed in the meantime.
+                    End Try
+                End If
             End If
         End If
     End Sub
