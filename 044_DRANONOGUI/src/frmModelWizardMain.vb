@@ -88,6 +88,8 @@ Partial Public Class frmModelWizardMain
         ' Clearing the WithEvents fields detaches the Handles handlers from the model and its SOS.
         Me.myModel = Nothing
         Me.mySOS = Nothing
+        RemoveHandler TMODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
+        RemoveHandler TMODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
         MyBase.OnFormClosed(e)
     End Sub
 
