@@ -152,6 +152,9 @@ Partial Public Class frmSOSWizardMain
         'Removes Reference to SOS
         mySOS = Nothing 'Removes Possible Memory Leak
 
+        RemoveHandler TMODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
+        RemoveHandler TMODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
+
         'Base Method Call
         MyBase.OnFormClosed(e)
     End Sub
