@@ -451,11 +451,10 @@ Partial Public Class frmTMOBase
         errParams(3) = "The solver cannot continue because of these errors."
         errParams(4) = "The solver may not continue to run properly in it's current state."
         errParams(5) = "The solver should continue to run correctly in it's current state."
-        ' The answer is not used here. An abort follows only when the solver reports that stepping
-        ' is finished.
-        Invoke(New frmTMOBase.DisplayLog(AddressOf ShowErrorReport), errParams)
-        If solver.IsFinishedStepping Then
-          Invoke(New Action(Of SolverInterface)(AddressOf AbortSolver), solver)
+        ' False means stop. TakeDown has already run, so only the solver is aborted here and the
+        ' finished and taken-down notifications are not raised again.
+        If Not CBool(Invoke(New frmTMOBase.DisplayLog(AddressOf ShowErrorReport), errParams)) Then
+          Invoke(New Action(Of SolverInterface)(Sub(s As SolverInterface) s.Abort()), solver)
         End If
       End If
 
