@@ -36,13 +36,13 @@ Partial Public Class frmTMOBase
     Private Sub ExecuteExport(ByVal fOpData As FileOperationData, e As System.ComponentModel.DoWorkEventArgs)
         Dim dataType As Object = fOpData.DataType
         Try
-            Dim exp As IExporter = ExporterUtils.GetExporter(dataType, fOpData.FileFormat)
             Select Case dataType.ToString
                 Case "SAVE INPUT", "OPEN INPUT"
                     dataType = "INPUT"
                 Case "SAVE OUTPUT", "OPEN OUTPUT"
                     dataType = "OUTPUT"
             End Select
+            Dim exp As IExporter = ExporterUtils.GetExporter(dataType, fOpData.FileFormat)
             e.Result = Common.Util.UtilFuncs.MakePair(fOpData, exp.Export(fOpData.FileName))
         Catch ex As Exception
             Dim msg As String = "An exception of type " & ex.GetType.FullName & " reading " & """" & Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False) & """" & " was caught while exporting file " & """" & fOpData.FileName & """" & ".  The exported data may be incomplete or no data may have been exported at all. "
