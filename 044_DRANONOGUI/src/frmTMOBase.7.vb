@@ -497,7 +497,7 @@ Partial Public Class frmTMOBase
         ' WE WANT TO COPY SOLVER RUN INFOS TO A RESULT SET OR DRAG THEM TO OTHER RESULT SETS
         ' FIRST DETERMINE THE ROW WE ARE DROPPING ON
         If rowIndex < 0 Then
-            e.Effect = If(ctrlPressed, DragDropEffects.Copy, DragDropEffects.Move)
+            e.Effect = If(Not e.Data.GetDataPresent(GetType(SRIDragDropData)), DragDropEffects.None, If(ctrlPressed, DragDropEffects.Copy, DragDropEffects.Move))
             Return
         ElseIf rowIndex < gridResultView.Rows.Fixed Then
             e.Effect = DragDropEffects.None
