@@ -332,6 +332,7 @@ Partial Public Class frmTMOBase
 		Protected Sub RefreshSolverRunInfoRows()
 			' The "Result Sets" node is found by its exact text in the info rows. If it is
 			' missing, nothing is refreshed.
+			If Me.Grid Is Nothing Then Return
 			Dim rng As Pair(Of Row, Integer) = InfoRowRange
 			Dim nodeRow As Integer = -1
 			For offset As Integer = 0 To rng.Second - 1
