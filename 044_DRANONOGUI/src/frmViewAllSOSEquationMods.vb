@@ -246,11 +246,16 @@ Public Class frmViewAllSOSEquationMods : Inherits TMOSOSForm
     End Sub
 
     ''' <summary>
-    ''' Only the root nodes are visited, not their children.
+    ''' The root nodes and all of their children are visited.
     ''' </summary>
     Private Sub DetachAllTreeNodes()
+        Me.DetachTreeNodes(Me.tvSubopts.Nodes)
+    End Sub
+
+    Private Sub DetachTreeNodes(ByVal nodes As System.Windows.Forms.TreeNodeCollection)
         Dim node As TreeNode
-        For Each node In Me.tvSubopts.Nodes
+        For Each node In nodes
+            Me.DetachTreeNodes(node.Nodes)
             node.Detach()
         Next node
     End Sub
