@@ -268,7 +268,7 @@ Public Class frmViewManager
                 topModels = DirectCast(mainSOS, StructureNode).OwnedModels
             End If
 
-            For Each eMod As Model In mainSOS.SelectedModels
+            For Each eMod As Model In topModels
                 Me.gridStructures.Rows.Add()
                 r = Me.gridStructures.Rows(nextRow)
                 r(1) = eMod
@@ -795,7 +795,7 @@ Public Class frmViewManager
     End Sub
 
     Private Sub ManageManualEditingButton()
-        Me.btnEditManual.Enabled = Me.myViewMgr.CurrentSolution IsNot Nothing
+        Me.btnEditManual.Enabled = Me.myViewMgr.CurrentSolution IsNot Nothing AndAlso Me._manualProxy IsNot Nothing
         Me.tsBtnEditManually.Enabled = Me.btnEditManual.Enabled
     End Sub
     Private Sub ManageClearCurrentSolButton()
@@ -1028,7 +1028,9 @@ Public Class frmViewManager
                 Dim props As SolutionDisplayProperties = SolutionDisplayProperties.ExtractDisplayProperties(Me.myViewMgr, sri)
                 ' The color is painted first. Then only the border and content are drawn over it,
                 ' and Handled stops the default background from covering it.
-                e.Graphics.FillRectangle(New SolidBrush(props.Color), e.Bounds)
+                Using brush As New SolidBrush(props.Color)
+                    e.Graphics.FillRectangle(brush, e.Bounds)
+                End Using
                 e.DrawCell(C1.Win.C1FlexGrid.DrawCellFlags.Border Or C1.Win.C1FlexGrid.DrawCellFlags.Content)
                 e.Handled = True
             End If
