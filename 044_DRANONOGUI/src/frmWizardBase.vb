@@ -156,6 +156,9 @@ Public Class frmWizardBase
         ' Removes the handler added in OnLoad. Otherwise the ChangeSaver would keep referencing
         ' this closed form and keep raising events into it.
         RemoveHandler Utilities.ChangeSaver.ChangesSaved, AddressOf changeSaver_ChangesSaved
+        ' The registry taboo handlers added in OnLoad are removed for the same reason.
+        RemoveHandler TMODriver.LogEntryRegistry.AddedTaboo, AddressOf registry_TabooChanged
+        RemoveHandler TMODriver.LogEntryRegistry.RemovedTaboo, AddressOf registry_TabooChanged
     End Sub
 
     Protected Sub ManageTaskLog()
