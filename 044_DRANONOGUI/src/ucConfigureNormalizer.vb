@@ -352,6 +352,7 @@ Public Class ucConfigureNormalizer
                 ' Dropping back to the fixed rows discards every earlier instance row before the
                 ' tree is rebuilt.
                 .Count = .Fixed
+                _rfMap.Clear()
                 ' Add one for the target model
                 r = .Count - 1
                 .Count += 1
@@ -557,6 +558,7 @@ Public Class ucConfigureNormalizer
 
                 ' Discards earlier instance rows, as in the model overload.
                 .Count = .Fixed
+                _rfMap.Clear()
                 ' Add one for the target SOS
                 r = .Count - 1
                 .Count += 1
