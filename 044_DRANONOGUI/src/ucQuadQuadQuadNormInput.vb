@@ -118,13 +118,13 @@ Public Class ucQuadQuadQuadNormInput
             .Item(c0 + 1 + 27).Name = "HL_G"
 
             .Item(c0 + 1 + 28)(r0 - 1) = "A"
-            .Item(c0 + 1 + 28).Name = "HH_A"
+            .Item(c0 + 1 + 28).Name = "HM_A"
             .Item(c0 + 1 + 29)(r0 - 1) = "B"
-            .Item(c0 + 1 + 29).Name = "HH_B"
+            .Item(c0 + 1 + 29).Name = "HM_B"
             .Item(c0 + 1 + 30)(r0 - 1) = "C"
-            .Item(c0 + 1 + 30).Name = "HH_C"
+            .Item(c0 + 1 + 30).Name = "HM_C"
             .Item(c0 + 1 + 31)(r0 - 1) = "G"
-            .Item(c0 + 1 + 31).Name = "HH_G"
+            .Item(c0 + 1 + 31).Name = "HM_G"
 
             .Item(c0 + 1 + 32)(r0 - 1) = "A"
             .Item(c0 + 1 + 32).Name = "HH_A"
