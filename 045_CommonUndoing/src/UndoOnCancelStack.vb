@@ -115,9 +115,12 @@ Public Class UndoOnCancelStack
   ''' </summary>
   Public Overrides ReadOnly Property Max As Double
     Get
+      If _rollbackMax >= 0 Then Return _rollbackMax
       Return _guts.Count
     End Get
   End Property
+
+  Private _rollbackMax As Integer = -1
 
   ''' <summary>
   ''' Setting a WithEvents field to Nothing also unhooks its Handles methods, so no further
@@ -137,9 +140,12 @@ Public Class UndoOnCancelStack
     Dim retVal As New Collections.LinkedList(Of IUndoable)
     ' Progress starts at 0 and rises by one per popped entry. With 5 entries, after 2 pops it is
     ' 5 - 3 = 2.
+    _rollbackMax = _guts.Count
+    OnMaxChanged()
     SetCurrent(0, Nothing, True)
     Dim stack As UndoStack = myUndoStack
     Dim initCount As Integer = _guts.Count
+    Try
     ' Entries replay newest first, so the most recent change is reversed before the older ones.
     While _guts.Count > 0
       Dim e As Entry = _guts.Pop()
@@ -187,6 +193,10 @@ Public Class UndoOnCancelStack
       If Not succ Then retVal.AddLast(undoble)
       SetCurrent(initCount - _guts.Count, Nothing, True) 'using a subtraction of initial-final useful for nested progress
     End While
+    Finally
+      _rollbackMax = -1
+      OnMaxChanged()
+    End Try
 
     Return retVal
   End Function
