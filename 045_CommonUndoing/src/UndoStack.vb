@@ -104,6 +104,7 @@ Public Class UndoStack
         ' Redos go straight onto the stack because Push would clear the redo stack each time.
         For i = otherRedos.Count - 1 To 0 Step -1
             _redos.Push(otherRedos(i))
+            otherRedos(i).IsStacked = True
         Next
         RaiseEvent Changed(Me, EventArgs.Empty)
     End Sub
