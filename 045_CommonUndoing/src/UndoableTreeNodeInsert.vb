@@ -21,8 +21,8 @@ Public Class UndoableTreeNodeInsert(Of T)
       verifyFunc()
       Dim prevCount As Integer = ParentNode.Count
       doSub()
-      ' Success is judged only by the parent's child count having grown after doSub.
-      Return prevCount < ParentNode.Count AndAlso succFunc()
+      ' Success is judged only by the parent's child count having changed after doSub.
+      Return prevCount <> ParentNode.Count AndAlso succFunc()
     End If
   End Function
 
