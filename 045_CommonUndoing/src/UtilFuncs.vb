@@ -98,6 +98,7 @@ Public NotInheritable Class UtilFuncs
         Dim newLen As Integer = tsi.Second + 1
 
         If needsLine Then
+            If numSubUndos >= maxSubUndos Then Return into
             Dim udbl As String = fromUndoable.Description
             udbl = Common.Util.UtilFuncs.HTMLify(udbl, True)
             into.Append("<tr>")
