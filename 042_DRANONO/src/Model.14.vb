@@ -428,8 +428,7 @@ Partial Public Class Model
         Dim tHomoTerm As SuboptionDependencyTerm
         ' Each other selected hard necessitation of the same target is compared term by term.
         ' Entry 22 is logged whenever one of its single-suboption terms shares an option with
-        ' one of necDep's single-suboption terms, including the case where both name the same
-        ' suboption.
+        ' one of necDep's single-suboption terms, unless both name the same suboption.
         For Each tNecDep In myNecSuboptDeps
             If tNecDep Is necDep OrElse Not tNecDep.IsSelected Then Continue For
             If tNecDep.TargetSuboption IsNot tSourceSelected Then Continue For
@@ -441,7 +440,7 @@ Partial Public Class Model
                     ' The outer check calls this method for every selected dependency, so a
                     ' conflicting pair A/B is logged twice, once as A against B and once as B
                     ' against A. More than one matching term logs more than one entry.
-                    If tHomoTerm.Suboptions(0).Option Is tSubTerm.Option Then LOGENTMGR.AddEntryIf(22,
+                    If tHomoTerm.Suboptions(0).Option Is tSubTerm.Option AndAlso tHomoTerm.Suboptions(0) IsNot tSubTerm Then LOGENTMGR.AddEntryIf(22,
                                                                                                    errLog, TMODriver.LogEntryRegistry,
                                                                                                    Common.Util.UtilFuncs.FirstCharUpper(necDep.GetTypeAndIDString), tNecDep.GetTypeAndIDString,
                                                                                                    tSubTerm.Option.GetTypeAndIDString)
