@@ -190,6 +190,7 @@ Public Class StackelbergEnumerativeModelSolver
         ' BuildUpgradeConfiguration run, or each call would map it again.
         _dSpace = ModelConfigurationFormulator.MapCompleteDesignSpace(myModel)
         _solutions = New NewIterationDataSet(mySOS, $"Results of {StringID} @ {Date.Now.ToString()}")
+        _currStep = 0
         Reset()
         Start()
         RaiseBeforeSetupEvent()
