@@ -536,7 +536,6 @@ Public Class CompoundOptionTerm
   ''' <remarks>This constructor is used in the event that the term is being deep copied to a new eset.</remarks>
   Public Sub New(copy As CompoundOptionTerm, Optional copyUID As Boolean = False)
     Me.New(copy, copy.myCompOpt, copyUID)
-    TieAllCollections()
   End Sub
 
 #End Region
