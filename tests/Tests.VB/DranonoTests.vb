@@ -232,4 +232,16 @@ Public Class DranonoTests
         mc.Response(m.CostConstraint) = resp(50) : mc.Response(dep) = resp(1)
         Assert.False(sosCfg.HasConstraintLimitViolations()) : Assert.True(sosCfg.HasAnyLimitViolations())
     End Sub
+
+    <Fact>
+    Public Sub StackelbergSetupAgainRecordsTheNewStartAsStepZero()
+        Dim m As Model = Nothing, sos = Build(True, m).SystemOfSystems
+        For Each stk As StackelbergEnumerativeSolver In {New StackelbergEnumerativeSOSSolver(sos), New StackelbergEnumerativeModelSolver(m)}
+            Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : stk.ResponseFunctionGroups.Add(g)
+            Dim log As Log = stk.Setup(Nothing) : stk.Run(log) : stk.TakeDown(log)
+            stk.Setup(log)
+            Assert.Equal({0}, stk.AllData.Iterations.ToArray())
+        Next
+    End Sub
+
 End Class
