@@ -244,4 +244,15 @@ Public Class DranonoTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub AnEmptyWarmStartFileFallsBackToARandomStart()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim dir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        IO.File.WriteAllText(IO.Path.Combine(dir, "warm_start_stackelberg.dat"), "")
+        Dim solver As New StackelbergEnumerativeModelSolver(m) With {.RandomSeed = 3, .DataDirectory = dir}
+        Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : solver.ResponseFunctionGroups.Add(g)
+        Dim log As Log = solver.Setup(Nothing)
+        IO.Directory.Delete(dir, True)
+        Assert.False(log.HasErrors OrElse solver.IsCanceled, log.ToString())
+    End Sub
 End Class
