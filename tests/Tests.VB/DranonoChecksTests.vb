@@ -65,4 +65,24 @@ Public Class DranonoChecksTests
         Next
         Assert.Contains(dep.CheckNotObviatingAllOfAnOption(Nothing).Entries(LogCategories.Error), Function(en) en.Message.Contains("""No Radar"" of model ""Site"" obviates all suboptions of"))
     End Sub
+
+    <Fact> Public Sub TwoHardNecessitationsOfOneSuboptionAreNoConflict()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim radar As New ModelTechnologyOption(mdl, "Radar"), power As New ModelTechnologyOption(mdl, "Power")
+        mdl.LocalTechnologyOptions.Add(radar) : mdl.LocalTechnologyOptions.Add(power)
+        Dim wheels As New SOSTechnologyOption(sos, "Wheels"), motor As New SOSTechnologyOption(sos, "Motor")
+        sos.TechnologyOptions.Add(wheels) : sos.TechnologyOptions.Add(motor)
+        Dim need = Sub(d As SuboptionDependency, target As TechnologySuboption, term As TechnologySuboption)
+                       d.TargetSuboption = target : d.Stiffness = ResponseFunction.StiffnessLevel.Hard
+                       Dim t As New SuboptionDependencyTerm(d) : t.Suboptions.Add(term) : d.SuboptionTerms.Add(t)
+                   End Sub
+        For i = 1 To 2 ' both say: the first suboption of one option needs the first of the other
+            Dim md As New NecessitationModelSuboptionDependency(mdl, "M" & i) : mdl.NecessitationSuboptionDependencies.Add(md)
+            need(md, power.ModelSuboptions(0), radar.ModelSuboptions(0))
+            Dim sd As New NecessitationSOSSuboptionDependency(sos, "S" & i) : sos.NecessitationSuboptionDependencies.Add(sd)
+            need(sd, motor.SOSSuboptions(0), wheels.SOSSuboptions(0))
+        Next
+        Assert.Empty(mdl.CheckNotNecessitatingMultipleSuboptionsOfOption(New Log()).Entries(LogCategories.Error))
+        Assert.Empty(sos.CheckNotNecessitatingMultipleSuboptionsOfOption(New Log()).Entries(LogCategories.Error))
+    End Sub
 End Class
