@@ -374,10 +374,13 @@ End Class
               ' of 60.
               Dim binder As Common.Progress.SubMonitorableBinder = BindSubMonitorable(ser1, 60.0, True)
 
-              Dim retVal As Common.Util.Pair(Of Object, Common.Logging.Log) = ser1.ExposeExtractNativeRepresentation(typeTag, errLog)
-
-              ' Unhooks the inner reader from progress reporting once its read has returned.
-              binder.Detach()
+              Dim retVal As Common.Util.Pair(Of Object, Common.Logging.Log)
+              Try
+                  retVal = ser1.ExposeExtractNativeRepresentation(typeTag, errLog)
+              Finally
+                  ' Unhooks the inner reader from progress reporting once its read has returned or thrown.
+                  binder.Detach()
+              End Try
 
               Return retVal
 
@@ -423,9 +426,12 @@ End Class
 
               Dim binder As Common.Progress.SubMonitorableBinder = BindSubMonitorable(ser1, 60.0, True)
 
-              Dim retVal As Common.Util.Pair(Of Object, Common.Logging.Log) = ser1.ExposeExtractNativeRepresentation(typeTag, errLog)
-
-              binder.Detach()
+              Dim retVal As Common.Util.Pair(Of Object, Common.Logging.Log)
+              Try
+                  retVal = ser1.ExposeExtractNativeRepresentation(typeTag, errLog)
+              Finally
+                  binder.Detach()
+              End Try
 
               Return retVal
 
