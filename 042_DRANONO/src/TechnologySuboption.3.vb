@@ -320,10 +320,10 @@ Partial Public MustInherit Class TechnologySuboption
 
 		If Not foundPositive Then 'Found no positive probability, need to check whether definition of custom usability is fine
 			' No stored value was positive, but dates without an entry read as 1. So usability
-			' is still possible whenever fewer dates are stored than the outer provider has
+			' is still possible whenever fewer dates are stored than the suboption has
 			' intervals. For example, with 4 intervals and 3 stored zeros, one interval keeps
 			' probability 1.
-			foundPositive = (_useProbs.Count < Me.myOuterTimeProvider.NumTimeIntervals)
+			foundPositive = (_useProbs.Count < Me.NumTimeIntervals)
 		End If
 
 		If Not foundPositive Then 'Found no positive probability, is really an error
