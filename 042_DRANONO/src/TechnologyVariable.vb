@@ -654,12 +654,12 @@ Partial Public MustInherit Class TechnologyVariable
     Next
 
     ' If every stored value is 0, the variable is still usable when some interval has no entry,
-    ' since a missing entry means 1. Example: 10 outer intervals with 9 entries, all 0, leaves
+    ' since a missing entry means 1. Example: 10 intervals with 9 entries, all 0, leaves
     ' one interval at probability 1.
     If Not hasNonZero Then
       ' if all probabilities were equal to 0, we check whether the container has a count less than the number of time intervals
       ' this is allowed if all there is just one interval and that interval is named "zero" or we set a curve at 0 over all times
-      hasNonZero = _useProbs.Count < Me.myOuterTimeProvider.NumTimeIntervals
+      hasNonZero = _useProbs.Count < Me.NumTimeIntervals
     End If
 
     If Not hasNonZero Then
@@ -805,7 +805,7 @@ Partial Public MustInherit Class TechnologyVariable
     If Not hasNonZero Then
       ' if all probabilities were equal to 0, we check whether the container has a count less than the number of time intervals
       ' this is allowed if all there is just one interval and that interval is named "zero" or we set a curve at 0 over all times
-      hasNonZero = _implProbs.Count < Me.myOuterTimeProvider.NumTimeIntervals
+      hasNonZero = _implProbs.Count < Me.NumTimeIntervals
     End If
 
     ' The all-zero implementability report is raised only when the baseline is 0. A variable
