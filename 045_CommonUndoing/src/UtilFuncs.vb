@@ -147,6 +147,7 @@ Public NotInheritable Class UtilFuncs
         Dim needsLine As Boolean = UtilFuncs.IsOfInterest(fromUndoable)
 
         If needsLine Then
+            If numSubUndos >= maxSubUndos Then Return into
             If nTabs > 0 Then
                 ' One tab per nesting level; indentation is the only structure in the plain-text
                 ' form.
