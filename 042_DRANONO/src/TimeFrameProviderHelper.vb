@@ -213,9 +213,9 @@ Public Class TimeframeProviderHelper
     Dim currDate As Date = startDate
     For i As Integer = 1 To numIncs
       retVal.Add(currDate)
-      ' Each date steps from the previous one, not from startDate, so a day clamped at month end
-      ' stays clamped in later months.
-      currDate = IncrementDate(currDate, units)
+      ' Each date steps from startDate, not from the previous one, so a day clamped at month end
+      ' does not stay clamped in later months.
+      currDate = IncrementDate(startDate, units, i)
     Next
     Return retVal
   End Function
@@ -244,7 +244,7 @@ Public Class TimeframeProviderHelper
     Dim currDate As Date = startDate
     Dim retVal As New Common.Collections.SortedIndexSet(Of DateRange)(numIncs, Common.Collections.RangeComparer(Of Date, DateRange).INSTANCE)
     For i As Integer = 1 To numIncs
-      Dim nextDate As Date = IncrementDate(currDate, units)
+      Dim nextDate As Date = IncrementDate(startDate, units, i)
       ' Each range ends MARGIN before the next range starts, so adjacent ranges do not share
       ' their boundary instant.
       retVal.Add(New DateRange(currDate, nextDate - DRANONO.DateRange.MARGIN, True))
