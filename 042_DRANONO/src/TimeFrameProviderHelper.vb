@@ -418,6 +418,8 @@ Public Class TimeframeProviderHelper
     ' Floor picks the boundary at or before the date. Before the start date this gives a
     ' boundary earlier than the start: -0.5 units floors to -1.
     Dim numIncs As Integer = CInt(Math.Floor(New Common.Time.TimeAccumulation(beforeOrAt - givenStart, givenUnits).InPrimaryUnits()))
+    ' The unit length is approximate, so a boundary after short months can floor one too low.
+    If IncrementDate(givenStart, givenUnits, numIncs + 1) <= beforeOrAt Then numIncs += 1
     Return IncrementDate(givenStart, givenUnits, numIncs)
   End Function
 
