@@ -88,9 +88,9 @@ Public Class TimeframeInformation
             _ranges = New DatePair(NumIncrements - 1) {}
             Dim currentDate As Date = StartDate
             For i As Integer = 0 To NumIncrements - 1
-                ' Each period starts where the previous one ended, so month-end clamping carries
-                ' forward: 31 Jan, 28 Feb, 28 Mar in a non-leap year.
-                Dim incrementedDate As Date = IncrementDate(currentDate, 1)
+                ' Each period starts where the previous one ended, and each end steps from StartDate,
+                ' so month-end clamping does not carry forward: 31 Jan, 28 Feb, 31 Mar in a non-leap year.
+                Dim incrementedDate As Date = IncrementDate(StartDate, i + 1)
                 _ranges(i) = New DatePair(currentDate, incrementedDate - MARGIN)
                 currentDate = incrementedDate
             Next
