@@ -280,7 +280,8 @@ Partial Public MustInherit Class TechnologySuboption
         ' is not after the start.
         While D1 < EndD
             S.Add(D1)
-            D1 = p.IncrementDate(D1, 1)
+            ' Stepped from the start, so a month-end start day does not drift.
+            D1 = p.IncrementDate(p.StartDate, S.Count)
         End While
         Return S
     End Function
@@ -299,7 +300,7 @@ Partial Public MustInherit Class TechnologySuboption
         Dim EndD As Date = If(D3 < D2, D3, D2)
         Dim S As New SortedIndexSet(Of DateRange)(p.NumTimeIntervals(D1, EndD, False), RangeComparer(Of Date, DateRange).INSTANCE)
         Do While D1 < EndD
-            Dim D4 As Date = p.IncrementDate(D1, 1)
+            Dim D4 As Date = p.IncrementDate(p.StartDate, S.Count + 1)
             ' Each range ends MARGIN before the next start, so neighbouring ranges do not overlap.
             S.Add(New DateRange(D1, D4 - DateRange.MARGIN, True))
             D1 = D4
