@@ -403,7 +403,8 @@ Partial Public MustInherit Class TechnologyVariable
     While t1 < t2
       res.Add(t1)
 
-      t1 = outer.IncrementDate(t1, 1)
+      ' Stepped from the start, so a month-end start day does not drift.
+      t1 = outer.IncrementDate(outer.StartDate, res.Count)
     End While
 
     Return res
@@ -434,7 +435,7 @@ Partial Public MustInherit Class TechnologyVariable
 
     ' then add any remaining times incrementally
     While t1 < t2
-      Dim t3 As DateTime = outer.IncrementDate(t1, 1)
+      Dim t3 As DateTime = outer.IncrementDate(outer.StartDate, res.Count + 1)
 
       ' Each range runs from t1 to the next outer increment minus MARGIN. The last range can
       ' extend past t2 when t2 falls inside an interval.
