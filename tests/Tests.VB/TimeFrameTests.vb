@@ -10,4 +10,17 @@ Public Class TimeFrameTests
         Assert.True(counts.Wait(10000), "the count does not end")
         Assert.Equal({0, 0}, counts.Result)
     End Sub
+
+    <Fact>
+    Public Sub AMonthlyFrameFromThe31stKeepsItsDay() ' dates and ranges agree with the end date, 30 Apr
+        Dim start As New Date(2021, 1, 31), months = Common.Time.TimeAccumulation.Units.Months
+        Assert.Equal({start, New Date(2021, 2, 28), New Date(2021, 3, 31)}, DRANONO.TimeframeProviderHelper.EnumerateTimeframe(start, New Date(2021, 4, 30), months, 3))
+        Assert.Equal(New Date(2021, 3, 31), DRANONO.TimeframeProviderHelper.EnumerateTimeframeRanges(start, New Date(2021, 4, 30), months, 3)(2).Lower)
+    End Sub
+
+    <Fact>
+    Public Sub AMonthlyBoundaryAfterFebruaryIsItsOwnLastValidDate()
+        Dim start As New Date(2021, 1, 31), d As New Date(2021, 3, 31)
+        Assert.Equal(d, DRANONO.TimeframeProviderHelper.LastValidDate(d, start, Common.Time.TimeAccumulation.Units.Months))
+    End Sub
 End Class
