@@ -409,7 +409,9 @@ Public Class ucAllResponseViewer
             RemoveHandler respView.SelectedResponseFunctionRemoved, AddressOf ucResponseViewer_SelectedResponseFunctionRemoved
             respView.ResponseFunctions.Remove(rf)
             AddHandler respView.SelectedResponseFunctionRemoved, AddressOf ucResponseViewer_SelectedResponseFunctionRemoved
+            Return True
         End If
+        Return False
     End Function
 #End Region
 
