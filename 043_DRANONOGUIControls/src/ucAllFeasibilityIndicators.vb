@@ -266,6 +266,7 @@ Public Class ucAllFeasibilityIndicators
 
 		Me._structPageMap.Remove(args.Item)
 		Me._allPages.Remove(aTab)
+		aTab.Dispose()
 
 		If (theForm IsNot Nothing AndAlso aTabIsFloating = True) Then
 			' If the floating form holds only cdtMain, move cdtMain back into ccdMain so the main
