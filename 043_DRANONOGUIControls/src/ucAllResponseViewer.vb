@@ -206,6 +206,7 @@ Public Class ucAllResponseViewer
 
         '' Remove from the total page set
         _allPages.Remove(respTab)
+        respTab.Dispose()
 
         '' Redock floating windows if necessary
         If parTabForm Is Nothing OrElse Not tabFloating Then
