@@ -596,6 +596,8 @@ Partial Public Class ucAreaScheduleGantt
         End If
         _structPageMap.Remove(args.Item)
         _allPages.Remove(tab)
+        If _currGrid IsNot Nothing AndAlso _currGrid.Parent Is tab Then _currGrid = Nothing
+        tab.Dispose()
 
 
         If frm Is Nothing Then Exit Sub
