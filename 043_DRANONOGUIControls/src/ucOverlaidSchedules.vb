@@ -215,6 +215,7 @@ Partial Public Class ucOverlaidSchedules
     End If
     Me._structPageMap.Remove(args.Item)
     Me._allPages.Remove(tpForStruct)
+    tpForStruct.Dispose()
 
     Me.ManageEnterpriseView()
     If (frmCtrler Is Nothing) OrElse (Not dtparentFloating) Then Exit Sub
