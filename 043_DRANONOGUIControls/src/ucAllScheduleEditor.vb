@@ -483,6 +483,7 @@ Partial Public Class ucAllScheduleEditor
 
         _structPageMap.Remove(args.Item)
         _allPages.Remove(delTab)
+        delTab.Dispose()
 
 
         ' Pages docked in this control need no form handling.
