@@ -249,6 +249,7 @@ Partial Public Class ucAllScheduleEditor
                         End If
                     End If
                 End If
+                entry.Value.Dispose()
             End If
         Next
 
