@@ -442,6 +442,13 @@ Partial Public Class ucAllScheduleEditor
 
 
     Private Sub ClearContents()
+        For Each page As C1.Win.C1Command.C1DockingTabPage In _allPages
+            Dim tab As C1.Win.C1Command.C1DockingTab = TryCast(page.Parent, C1.Win.C1Command.C1DockingTab)
+            If tab IsNot Nothing AndAlso tab IsNot cdtSchedules Then
+                tab.TabPages.Remove(page)
+                If tab.TabPages.Count = 0 AndAlso tab.Parent IsNot Nothing Then tab.Parent.Controls.Remove(tab)
+            End If
+        Next
         cdtSchedules.TabPages.Clear()
         _allPages.Clear()
         _structPageMap.Clear()
