@@ -20,6 +20,21 @@ Public Class DranonoGuiTests
         th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
         If failure IsNot Nothing Then Throw failure
     End Sub
+    ' Response views, Controls tab: Show Limits and Allow Multiple toggle on their own and leave Raw Values chosen.
+    <Fact> Public Sub ResponseViewOptionsToggleBesideTheDisplayMode()
+        OnStaThread(Sub()
+            Using f As New Form(), uc As New DRANONO.GUI.Controls.ucAllResponseViewer()
+                f.Controls.Add(uc) : f.Show()
+                Dim raw = DirectCast(M(uc, "rbRaw"), RadioButton), opt = DirectCast(M(uc, "ckbShowLimObj"), Control)
+                Dim click = opt.GetType().GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+                Dim isChecked = Function() CBool(opt.GetType().GetProperty("Checked").GetValue(opt))
+                click.Invoke(opt, {EventArgs.Empty})
+                Assert.True(isChecked()) : Assert.True(raw.Checked)
+                click.Invoke(opt, {EventArgs.Empty})
+                Assert.False(isChecked()) : Assert.True(raw.Checked)
+            End Using
+        End Sub)
+    End Sub
     <Fact> Public Sub CancelledSolverSettingsRollBackAndLeaveTheSolver()
         OnStaThread(Sub()
             Dim sos As New SystemOfSystems() : sos.Models.Add(New Model(sos, "Alpha"))
