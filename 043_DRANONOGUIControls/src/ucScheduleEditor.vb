@@ -748,11 +748,10 @@ Partial Public Class ucScheduleEditor
 
          Dim uList As IList(Of Double) = myMgr.CurrentUpgradeList
          ' Multi-change variables follow the single-change variables inside this entity's slice of
-         ' the upgrade list, so the offset is the slice start plus the single-change variable
-         ' count. For example, a slice starting at 10 with 3 single-change variables puts
-         ' multi-change variable 1 at element 14.
-         Dim uOffset As Integer = DesignSpace.Bounds(_entity).First + _
-            _dsMap.SingleChoiceOptionDesignSpaceMap.NumVariables
+         ' the upgrade list. varIndex already counts the single-change variables, so only the slice
+         ' start is added. For example, a slice starting at 10 with 3 single-change variables puts
+         ' multi-change variable 1 (varIndex 4) at element 14.
+         Dim uOffset As Integer = DesignSpace.Bounds(_entity).First
          Dim uDouble As Double = uList(uOffset + varIndex)
          Dim uInt As Integer = CInt(uDouble)
 
