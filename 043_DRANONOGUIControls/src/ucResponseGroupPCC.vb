@@ -397,13 +397,13 @@ Partial Public Class ucResponseGroupPCC
 #Region "Axis Filters"
 
     ''' <summary>
-    ''' Axes with a filter keep the filter's range. The others are widened to fit the data just
-    ''' loaded.
+    ''' Axes with a filter in the manager keep the filter's range. The others are widened to fit
+    ''' the data just loaded.
     ''' </summary>
     Private Sub MaximizeRangesRespectFilters()
         For Each myAx As ParallelCoordinates.Axis In pccRFGroups.Axes
             Dim axFilter As AxisFilter = Nothing
-            If Not _axFilters.TryGetValue(myAx, axFilter) Then
+            If Not _axFilters.TryGetValue(myAx, axFilter) OrElse myViewMgr Is Nothing OrElse Not myViewMgr.VisibilityFilters.Contains(axFilter) Then
                 pccRFGroups.MaximizeAxisRange(myAx)
             Else
                 myAx.SetBottomTop(axFilter.Bottom, axFilter.Top)
