@@ -467,6 +467,14 @@ Partial Public Class ucResponseFuncPCC
         End If
         For Each ax As Axis In Me.pccRespFuncs.Axes
             If TryAttachFilterToAxis(myFilt, ax) Then
+                ' A filter this control already held (re-added, e.g. by undo) gets its range back.
+                Me.pccRespFuncs.SuspendFiltering()
+                Try
+                    ax.SetBottomTop(myFilt.Bottom, myFilt.Top)
+                Finally
+                    Me.pccRespFuncs.ResumeFiltering(False)
+                End Try
+                Me.ResetLineVisibilities()
                 Exit For
             End If
         Next ax
