@@ -231,4 +231,15 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+
+    ' A view-managed control made with a manager but not yet shown: a change of the viewed iteration schedules its
+    ' refresh (it called Invoke, which needs a window handle, and threw).
+    <Fact> Public Sub UnshownViewManagedControlTakesAViewedIterationChange()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Alpha") : sos.Models.Add(mdl)
+        Dim vm As New ResultViewManager(), ri As New SolverRunInfo(New SteepestDescentModelOptimizer(mdl)) : vm.SolverRunInfos.Add(ri)
+        Using uc As New DRANONO.GUI.Controls.ucSuboptFilterChecks(vm)
+            vm.ViewedIterationIndex(ri) = 1
+            Assert.False(uc.IsHandleCreated)
+        End Using
+    End Sub
 End Class
