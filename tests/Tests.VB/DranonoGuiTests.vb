@@ -242,4 +242,14 @@ Public Class DranonoGuiTests
             Assert.False(uc.IsHandleCreated)
         End Using
     End Sub
+
+    ' Raw/DOF on the responses view gives each viewer a new plot: the old one leaves the viewer and is disposed.
+    <Fact> Public Sub ResponseViewerSwapsItsPlot()
+        Using v As New DRANONO.GUI.Controls.ucResponseViewer()
+            Dim raw As New DRANONO.GUI.Controls.ucResponseRawPlot() : v.ViewerPlot = raw
+            v.ViewerPlot = New DRANONO.GUI.Controls.ucResponseMOFPlot()
+            Assert.Single(v.Controls.OfType(Of DRANONO.GUI.Controls.ucResponseViewPlot)())
+            Assert.True(raw.IsDisposed)
+        End Using
+    End Sub
 End Class
