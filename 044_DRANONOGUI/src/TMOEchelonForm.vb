@@ -30,7 +30,9 @@ Public Class TMOEchelonForm : Inherits TMOSOSForm
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
-        ' add listeners to newly loaded ech
+        ' add listeners to newly loaded ech; any already added through the Echelon property are
+        ' removed first
+        RemoveEchelonListeners()
         AddEchelonListeners()
     End Sub
 
