@@ -579,7 +579,7 @@ Partial Public Class frmConfigureEvaluator
         End If
 
         ' handle user input on file selection
-        Dim newAssemblies As String() = ChooseAssemblies(currentAssembly, False)
+        Dim newAssemblies As String() = ChooseAssemblies(If(String.IsNullOrEmpty(currentAssembly), "", Path.GetDirectoryName(currentAssembly)), False)
 
         If newAssemblies IsNot Nothing _
             AndAlso newAssemblies.Length <> 0 _
