@@ -252,4 +252,29 @@ Public Class DranonoGuiTests
             Assert.True(raw.IsDisposed)
         End Using
     End Sub
+
+    ' Clearing the notes of a bulk selection: every item is cleared and the change is raised once (it threw on Nothing).
+    <Fact> Public Sub ProxyClearsTheNotesOfItsItems()
+        Dim sos As New SystemOfSystems(), a As New Model(sos, "A"), b As New Model(sos, "B"), changed As Integer = 0
+        a.Notes = "old" : b.Notes = "old"
+        Dim p As New EntityProxy(Of Model)("Models") : p.Entities.Add(a) : p.Entities.Add(b)
+        AddHandler p.ChangedNotes, Sub(s, args) changed += 1
+        p.Notes = Nothing
+        Assert.Equal(1, changed) : Assert.Equal("", a.Notes & b.Notes)
+    End Sub
+
+    ' Moving the unsupportability date later drops a buy that no longer fits, as one undoable step.
+    <Fact> Public Sub BridgeDateMovedLaterDropsTheOverlongBuyAndACopyKeepsItsSnapshots()
+        Dim sos As New SystemOfSystems(), m As New Model(sos, "Site") : sos.Models.Add(m)
+        Dim opt As New ModelTechnologyOption(m, "Radar") : m.LocalTechnologyOptions.Add(opt)
+        Dim up As New ModelTechnologySuboption(opt, m, "A") : opt.ModelSuboptions.Add(up)
+        Dim dates = up.InnerTimeProvider.EnumerateTimeframe(), removed As String = Nothing
+        Dim mgr As New BridgeSuboptionManager(up, m.CostConstraint) With {.UnsupportabilityDate = dates(0)}
+        mgr.BuyOptions.Add(mgr.MaxBridgePeriods)
+        AddHandler mgr.RemovedDesiredBridgeBuy, Sub(s, args) removed = args.UndoPack.Description
+        mgr.UnsupportabilityDate = dates(1)
+        Assert.Equal(dates(1), mgr.UnsupportabilityDate) : Assert.Empty(mgr.BuyOptions) : Assert.NotNull(removed)
+        Dim copy = DirectCast(mgr.Clone(), BridgeSuboptionManager) ' a copy keeps the cost constraint and the original probabilities
+        Assert.Same(m.CostConstraint, copy.CostConstraint) : Assert.Equal(mgr(dates(0)), copy(dates(0)))
+    End Sub
 End Class
