@@ -175,6 +175,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
             ' RemoveAllPerformanceMeasureListeners reads the grid's current data source. Both
             ' grids are then bound to the empty placeholders so nothing from the old echelon stays
             ' bound while the base property changes.
+            RemoveAllEchelonFunctionListeners()
             RemoveAllPerformanceMeasureListeners()
             C1Common.FlexGrid.UtilFuncs.RebindGrid(gridPerfMeas, EMPTY_PERFMEAS_SRC, EMPTY_PERFMEAS_SRC,
                                  Sub(s, evt) Call perfMeasList_SortApplied(s, evt))
@@ -184,6 +185,7 @@ Public Class frmEditEchelonFunctionPerfMeasures
             ' added only after RebindPerfMeasGrid, so they attach to the measures now shown.
             MyBase.Echelon = value
             RebindEchFuncGrid()
+            AddAllEchelonFunctionListeners()
             RebindPerfMeasGrid()
             AddAllPerformanceMeasureListeners()
             ManageAddPerfMeasButton()
