@@ -293,14 +293,14 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
             Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridNecTerms.HitTest(e.X, e.Y)
             ' Only a double-click on the column with exactly this caption opens the term editor.
             ' If the caption is renamed, this check must change with it.
-            If (gridNecTerms.Cols(ht.Column).Caption = "Elements (or'ed)") Then EditSuboptDepTerms(gridNecSuboptDep, gridNecTerms)
+            If (ht.Column >= 0 AndAlso gridNecTerms.Cols(ht.Column).Caption = "Elements (or'ed)") Then EditSuboptDepTerms(gridNecSuboptDep, gridNecTerms)
         End If
     End Sub
 
     Private Sub gridObvDepTerm_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles gridObvTerms.MouseDoubleClick
         If (e.Button = System.Windows.Forms.MouseButtons.Left) Then
             Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridObvTerms.HitTest(e.X, e.Y)
-            If (gridObvTerms.Cols(ht.Column).Caption = "Elements (or'ed)") Then EditSuboptDepTerms(gridObvSuboptDep, gridObvTerms)
+            If (ht.Column >= 0 AndAlso gridObvTerms.Cols(ht.Column).Caption = "Elements (or'ed)") Then EditSuboptDepTerms(gridObvSuboptDep, gridObvTerms)
         End If
     End Sub
 
