@@ -828,7 +828,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
     Dim ht As C1.Win.C1FlexGrid.HitTestInfo = grid.HitTest(e.X, e.Y)
     ' This column is matched by Name, which is the bound property name. The term grids below match
     ' by Caption instead.
-    If grid.Cols(ht.Column).Name = "TargetSuboption" Then
+    If ht.Column >= 0 AndAlso grid.Cols(ht.Column).Name = "TargetSuboption" Then
       EditTargetSuboption(GetSuboptDep(grid, ht.Row))
     End If
   End Sub
@@ -842,7 +842,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
 
     Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridNecTerms.HitTest(e.X, e.Y)
     ' The caption must match exactly. Renaming the column caption turns off this double click.
-    If gridNecTerms.Cols(ht.Column).Caption = "Elements (or'ed)" Then
+    If ht.Column >= 0 AndAlso gridNecTerms.Cols(ht.Column).Caption = "Elements (or'ed)" Then
       EditSuboptDepTerms(gridNecSuboptDep, gridNecTerms)
     End If
   End Sub
@@ -856,7 +856,7 @@ Partial Public Class frmEditSOSSuboptionDependencies
 
     Dim ht As C1.Win.C1FlexGrid.HitTestInfo = gridObvTerms.HitTest(e.X, e.Y)
     ' Same exact caption match as the necessitation term grid.
-    If gridObvTerms.Cols(ht.Column).Caption = "Elements (or'ed)" Then
+    If ht.Column >= 0 AndAlso gridObvTerms.Cols(ht.Column).Caption = "Elements (or'ed)" Then
       EditSuboptDepTerms(gridObvSuboptDep, gridObvTerms)
     End If
   End Sub
