@@ -164,6 +164,20 @@ Partial Public Class frmEditModelFunctionEquations
 
         End If
 
+        ' A Delete that removed no row never reached BeforeDeleteRow, so SelChange is attached
+        ' again here, once.
+        If e.KeyCode = Keys.Delete Then
+
+            RemoveHandler Me.gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+            AddHandler Me.gridFuncs.SelChange, AddressOf gridFuncs_SelChange
+            If Not _opProg.IsDone Then
+                _opProg.Reset(0, 0)
+                ResetGeneralProgressBar(0, 0, 0, True, 0, "")
+                gridFuncs_SelChange(Me.gridFuncs, EventArgs.Empty)
+            End If
+
+        End If
+
     End Sub
 
     Private Sub gridFuncs_MouseDown(sender As Object, e As MouseEventArgs) Handles gridFuncs.MouseDown
