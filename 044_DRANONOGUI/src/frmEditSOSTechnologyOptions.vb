@@ -476,6 +476,9 @@ Public Class frmEditSOSTechnologyOptions
                                               ByVal args As ModifiedListWithUndoEventArgs(Of SOSTechnologyOption)) _
          Handles mySOS.RemovedTechnologyOption
         RemoveTecOptListeners(args.Item)
+        For Each subOpt As SOSTechnologySuboption In args.Item.Suboptions
+            RemoveSuboptListeners(subOpt)
+        Next
         NeedsChecks(False, True, True, True) = True
         UndoStack.Push(args.UndoPack)
     End Sub
