@@ -398,7 +398,7 @@ Partial Public Class frmEditSOSTechnologySuboption
 
         Dim opts As IReadOnlyList(Of SOSTechnologyOption) = mySOS.TechnologyOptions
         Dim optIndex As Integer = opts.IndexOf(myOption, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE)
-        If optIndex > 0 Then
+        If optIndex > 0 AndAlso opts(optIndex - 1).Suboptions.Count > 0 Then
             myOption = opts(optIndex - 1)
             subopts = myOption.Suboptions
             Dim i As Integer = 0
@@ -436,7 +436,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         Dim opts As IReadOnlyList(Of SOSTechnologyOption) = mySOS.TechnologyOptions
         Dim optIndex As Integer = opts.IndexOf(myOption, UniquelyIdentifiedComparer(Of SOSTechnologyOption).INSTANCE)
 
-        If optIndex < opts.Count - 1 Then
+        If optIndex < opts.Count - 1 AndAlso opts(optIndex + 1).Suboptions.Count > 0 Then
             myOption = opts(optIndex + 1)
             subopts = myOption.Suboptions
             Dim i As Integer = 0
