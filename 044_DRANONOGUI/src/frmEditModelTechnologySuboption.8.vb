@@ -311,7 +311,7 @@ Partial Public Class frmEditModelTechnologySuboption
     'btnNextSubOpt list_bound to the end of its list;
     'or ctrl-N and not finding a match in the next, new option
     '=> meaning currentOptIndex < allOptions.Count - 1
-    If currentOptIndex < options.Count - 1 Then
+    If currentOptIndex < options.Count - 1 AndAlso options(currentOptIndex + 1).Suboptions.Count > 0 Then
       Me.myOption = options(currentOptIndex + 1)
       subopts = Me.myOption.Suboptions
       Dim newIndex As Integer = 0
