@@ -277,4 +277,20 @@ Public Class DranonoGuiTests
         Dim copy = DirectCast(mgr.Clone(), BridgeSuboptionManager) ' a copy keeps the cost constraint and the original probabilities
         Assert.Same(m.CostConstraint, copy.CostConstraint) : Assert.Equal(mgr(dates(0)), copy(dates(0)))
     End Sub
+    End Sub
+
+    <Fact> Public Sub CompoundOptionsSortByTheClickedColumnAsOneUndoStep()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        mdl.CompoundOptions.Add(New ModelCompoundOption(mdl, "B")) : mdl.CompoundOptions.Add(New ModelCompoundOption(mdl, "A"))
+        Dim undos As New Common.Undoing.UndoStack()
+        Using f As New frmEditModelCompoundOptions(mdl, Nothing, New TMOForm.Utilities(undos, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(f, "gridCompOpts"), C1.Win.C1FlexGrid.C1FlexGrid)
+            grid.Sort(C1.Win.C1FlexGrid.SortFlags.Ascending, grid.Cols("StringID").Index) ' as a header click does; it was suppressed
+            Assert.Equal("A", mdl.CompoundOptions.First().StringID)
+            Assert.True(undos.Undo())
+            Assert.Equal("B", mdl.CompoundOptions.First().StringID)
+            f.Close()
+        End Using
+    End Sub
 End Class
