@@ -776,10 +776,10 @@ Partial Public Class frmEditSOSEchelons
             Dim firstCompRow As Int32 = gridEchelons.Row
             Dim firstCompCol As Int32 = gridEchelons.Col
 
-            ' Trim drops the trailing newline that copied grid text usually ends with, which would
+            ' TrimEnd drops the trailing newline that copied grid text usually ends with, which would
             ' otherwise add an empty last line.
             Dim pastedLines As String() = _
-                My.Computer.Clipboard.GetText.Trim.Split(NEWLINE_SEPS, StringSplitOptions.None)
+                My.Computer.Clipboard.GetText.TrimEnd(ControlChars.Cr, ControlChars.Lf).Split(NEWLINE_SEPS, StringSplitOptions.None)
 
             ' Lines beyond the last grid row are dropped. Starting at row 3 with 5 lines and Count
             ' = 6, only rows 3 to 5 are filled.
