@@ -411,7 +411,7 @@ Partial Public Class frmEditModelSuboptionDependencies : Inherits TMOModelForm
         Dim dep As ObviationModelSuboptionDependency = GetSelectedObvDep()
         If (dep Is Nothing) Then Return
 
-        Dim hdr As Integer = gridNecTerms.Rows.Fixed
+        Dim hdr As Integer = gridObvTerms.Rows.Fixed
         Dim fromIdx As Integer = e.Row - hdr
         Dim toIdx As Integer = e.Position - hdr
 
