@@ -290,6 +290,18 @@ Public Class DranonoGuiTests
             Assert.Equal("A", mdl.CompoundOptions.First().StringID)
             Assert.True(undos.Undo())
             Assert.Equal("B", mdl.CompoundOptions.First().StringID)
+    End Sub
+
+    ' Compound options page: a click on a column header sorts the options, as one undo step (it pushed a sort that sorted nothing).
+    <Fact> Public Sub CompoundOptionHeaderClickSortsTheOptionsAsOneUndoStep()
+        Dim sos As New SystemOfSystems(), us As New Common.Undoing.UndoStack()
+        sos.CompoundOptions.Add(New SOSCompoundOption(sos, "Beta")) : sos.CompoundOptions.Add(New SOSCompoundOption(sos, "Alpha"))
+        Using f As New frmEditSOSCompoundOptions(sos, Nothing, New TMOForm.Utilities(us, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(f, "gridCompOpts"), C1.Win.C1FlexGrid.C1FlexGrid)
+            grid.Sort(C1.Win.C1FlexGrid.SortFlags.Ascending, grid.Cols("StringID").Index)
+            Assert.Equal("Alpha", sos.CompoundOptions(0).StringID)
+            Assert.Equal(1, us.Undos.Count)
             f.Close()
         End Using
     End Sub
