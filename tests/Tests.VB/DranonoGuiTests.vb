@@ -305,4 +305,17 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+    ' Option assignments page: a model added while the page is open has its option ticks recorded for undo.
+    <Fact> Public Sub OptionTickOfAModelAddedWhileOpenIsOneUndoStep()
+        Dim sos As New SystemOfSystems(), us As New Common.Undoing.UndoStack(), wheels As New SOSTechnologyOption(sos, "Wheels")
+        sos.TechnologyOptions.Add(wheels)
+        Using f As New frmEditSOSTechnologyOptionAssignments(sos, Nothing, New TMOForm.Utilities(us, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim mdl As New Model(sos, "Jeep") : sos.Models.Add(mdl)
+            Dim before As Integer = us.Undos.Count
+            mdl.AddSharedTechnologyOption(wheels)
+            Assert.Equal(before + 1, us.Undos.Count)
+            f.Close()
+        End Using
+    End Sub
 End Class
