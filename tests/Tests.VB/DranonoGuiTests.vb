@@ -318,4 +318,25 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+    ' Dependencies page: the Elements button of a term opens the suboption chooser also while its dependency has no target.
+    <Fact> Public Sub TermElementsOfADependencyWithoutTargetOpenTheChooser()
+        Dim sos As New SystemOfSystems(), dep As New NecessitationSOSSuboptionDependency(sos, "Needs")
+        sos.NecessitationSuboptionDependencies.Add(dep) : dep.SuboptionTerms.Add(New SuboptionDependencyTerm(dep, "T1"))
+        Using f As New frmEditSOSSuboptionDependencies(sos, Nothing, New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim deps = M(f, "gridNecSuboptDep"), terms = DirectCast(M(f, "gridNecTerms"), C1.Win.C1FlexGrid.C1FlexGrid), shown As Boolean
+            terms.Select(terms.Rows.Fixed, terms.Cols("StringID").Index)
+            Dim tmr As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler tmr.Tick, Sub()
+                                     Dim ch = Application.OpenForms.OfType(Of frmChooseSuboptions)().FirstOrDefault()
+                                     If ch Is Nothing Then Return
+                                     tmr.Stop() : shown = True : ch.Close()
+                                 End Sub
+            tmr.Start()
+            f.GetType().GetMethod("EditSuboptDepTerms", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {deps, terms})
+            tmr.Stop()
+            Assert.True(shown)
+            f.Close()
+        End Using
+    End Sub
 End Class
