@@ -552,8 +552,9 @@ Partial Public Class frmMDT
                 Me.Invoke(New DisplayLog(AddressOf ShowErrorReport), parts)
 
                 ' Only reached when take-down reported entries. The report above is shown, but its
-                ' answer does not stop this call.
-                If solver.IsFinishedStepping Then Me.Invoke(Sub() OnSolverFinished(solver))
+                ' answer does not stop this call. The run's finish already moved its record to the
+                ' results, so it is finished here only if it is still in progress.
+                If solver.IsFinishedStepping Then Me.Invoke(Sub() If FindInProgressRunRecord(solver) IsNot Nothing Then OnSolverFinished(solver))
 
             End If
 
