@@ -277,7 +277,6 @@ Public Class DranonoGuiTests
         Dim copy = DirectCast(mgr.Clone(), BridgeSuboptionManager) ' a copy keeps the cost constraint and the original probabilities
         Assert.Same(m.CostConstraint, copy.CostConstraint) : Assert.Equal(mgr(dates(0)), copy(dates(0)))
     End Sub
-    End Sub
 
     <Fact> Public Sub CompoundOptionsSortByTheClickedColumnAsOneUndoStep()
         Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
@@ -290,6 +289,8 @@ Public Class DranonoGuiTests
             Assert.Equal("A", mdl.CompoundOptions.First().StringID)
             Assert.True(undos.Undo())
             Assert.Equal("B", mdl.CompoundOptions.First().StringID)
+            f.Close()
+        End Using
     End Sub
 
     ' Compound options page: a click on a column header sorts the options, as one undo step (it pushed a sort that sorted nothing).
@@ -305,6 +306,7 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+
     ' Option assignments page: a model added while the page is open has its option ticks recorded for undo.
     <Fact> Public Sub OptionTickOfAModelAddedWhileOpenIsOneUndoStep()
         Dim sos As New SystemOfSystems(), us As New Common.Undoing.UndoStack(), wheels As New SOSTechnologyOption(sos, "Wheels")
@@ -318,6 +320,7 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+
     ' Dependencies page: the Elements button of a term opens the suboption chooser also while its dependency has no target.
     <Fact> Public Sub TermElementsOfADependencyWithoutTargetOpenTheChooser()
         Dim sos As New SystemOfSystems(), dep As New NecessitationSOSSuboptionDependency(sos, "Needs")
@@ -339,4 +342,20 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+
+    ' The progress window of a rollback is closed before the rollback reports that it is done: that report reaches no
+    ' closed window.
+    <Fact> Public Sub ProgressWindowClosedBeforeTheWorkEndsLetsItEnd()
+        OnStaThread(Sub()
+            Dim work As New Work(), f As New frmLabeledProgressBar("Reverting All Changes", 1, 0, 0)
+            f.Show() : f.BindMonitorable(work) : f.Close()
+            work.Done()
+            Assert.True(f.IsDisposed)
+        End Sub)
+    End Sub
+    Private Class Work : Inherits Common.Progress.BasicProgressMonitorable
+        Public Sub Done()
+            SetCurrent(Max)
+        End Sub
+    End Class
 End Class
