@@ -190,6 +190,7 @@ Public Class StackelbergEnumerativeModelSolver
         ' BuildUpgradeConfiguration run, or each call would map it again.
         _dSpace = ModelConfigurationFormulator.MapCompleteDesignSpace(myModel)
         _solutions = New NewIterationDataSet(mySOS, $"Results of {StringID} @ {Date.Now.ToString()}")
+        _currStep = 0
         Reset()
         Start()
         RaiseBeforeSetupEvent()
@@ -409,7 +410,7 @@ Public Class StackelbergEnumerativeModelSolver
                     Dim solTxt As String = stReader.ReadLine()
                     solCfg = ParseSolution(solTxt)
                 Loop
-                Return solCfg
+                If Not solCfg Is Nothing Then Return solCfg
             End Using
         End If
         Dim numVars As Integer = GetDesignSpaceMap().NumOptionVariables

@@ -105,7 +105,7 @@ Partial Public MustInherit Class TechnologySuboption
         Next KVP
 
         ' Log messages for suboptions that can never be implemented.
-        If Not NonZeroProbAtAnyDate Then NonZeroProbAtAnyDate = (_implProbs.Count < myOuterTimeProvider.NumTimeIntervals)
+        If Not NonZeroProbAtAnyDate Then NonZeroProbAtAnyDate = (_implProbs.Count < NumTimeIntervals)
 
         ' Dates without an entry keep the default probability of 1, so fewer stored entries than
         ' time intervals means some date is still implementable. Example: 5 intervals with 4
@@ -280,7 +280,8 @@ Partial Public MustInherit Class TechnologySuboption
         ' is not after the start.
         While D1 < EndD
             S.Add(D1)
-            D1 = p.IncrementDate(D1, 1)
+            ' Stepped from the start, so a month-end start day does not drift.
+            D1 = p.IncrementDate(p.StartDate, S.Count)
         End While
         Return S
     End Function
@@ -299,7 +300,7 @@ Partial Public MustInherit Class TechnologySuboption
         Dim EndD As Date = If(D3 < D2, D3, D2)
         Dim S As New SortedIndexSet(Of DateRange)(p.NumTimeIntervals(D1, EndD, False), RangeComparer(Of Date, DateRange).INSTANCE)
         Do While D1 < EndD
-            Dim D4 As Date = p.IncrementDate(D1, 1)
+            Dim D4 As Date = p.IncrementDate(p.StartDate, S.Count + 1)
             ' Each range ends MARGIN before the next start, so neighbouring ranges do not overlap.
             S.Add(New DateRange(D1, D4 - DateRange.MARGIN, True))
             D1 = D4
@@ -551,7 +552,7 @@ Partial Public MustInherit Class TechnologySuboption
         Get
             ' If there exists any constraint modifiers or any custom probabilities 
             ' then this does have effects.
-            Return (_conMods.Count > 0) OrElse (_implProbs.Count > 0)
+            Return (_conMods.Count > 0) OrElse (_implProbs.Count > 0) OrElse (_useProbs.Count > 0)
         End Get
     End Property
 

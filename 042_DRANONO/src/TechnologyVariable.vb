@@ -403,7 +403,8 @@ Partial Public MustInherit Class TechnologyVariable
     While t1 < t2
       res.Add(t1)
 
-      t1 = outer.IncrementDate(t1, 1)
+      ' Stepped from the start, so a month-end start day does not drift.
+      t1 = outer.IncrementDate(outer.StartDate, res.Count)
     End While
 
     Return res
@@ -434,7 +435,7 @@ Partial Public MustInherit Class TechnologyVariable
 
     ' then add any remaining times incrementally
     While t1 < t2
-      Dim t3 As DateTime = outer.IncrementDate(t1, 1)
+      Dim t3 As DateTime = outer.IncrementDate(outer.StartDate, res.Count + 1)
 
       ' Each range runs from t1 to the next outer increment minus MARGIN. The last range can
       ' extend past t2 when t2 falls inside an interval.
@@ -654,12 +655,12 @@ Partial Public MustInherit Class TechnologyVariable
     Next
 
     ' If every stored value is 0, the variable is still usable when some interval has no entry,
-    ' since a missing entry means 1. Example: 10 outer intervals with 9 entries, all 0, leaves
+    ' since a missing entry means 1. Example: 10 intervals with 9 entries, all 0, leaves
     ' one interval at probability 1.
     If Not hasNonZero Then
       ' if all probabilities were equal to 0, we check whether the container has a count less than the number of time intervals
       ' this is allowed if all there is just one interval and that interval is named "zero" or we set a curve at 0 over all times
-      hasNonZero = _useProbs.Count < Me.myOuterTimeProvider.NumTimeIntervals
+      hasNonZero = _useProbs.Count < Me.NumTimeIntervals
     End If
 
     If Not hasNonZero Then
@@ -805,7 +806,7 @@ Partial Public MustInherit Class TechnologyVariable
     If Not hasNonZero Then
       ' if all probabilities were equal to 0, we check whether the container has a count less than the number of time intervals
       ' this is allowed if all there is just one interval and that interval is named "zero" or we set a curve at 0 over all times
-      hasNonZero = _implProbs.Count < Me.myOuterTimeProvider.NumTimeIntervals
+      hasNonZero = _implProbs.Count < Me.NumTimeIntervals
     End If
 
     ' The all-zero implementability report is raised only when the baseline is 0. A variable
@@ -982,12 +983,12 @@ Partial Public MustInherit Class TechnologyVariable
       End If
     End If
 
-    ' The precision test truncates with Int (floor) to Precision decimals and compares. Example:
-    ' Precision 2 and a bound of 1.234 gives Int(123.4) / 100 = 1.23, a remainder of 0.004, and
+    ' The precision test rounds to Precision decimals and compares. Example:
+    ' Precision 2 and a bound of 1.234 gives Math.Round(123.4) / 100 = 1.23, a remainder of 0.004, and
     ' a warning. This check only warns; it never rejects.
     Dim factor As Double = Math.Pow(10, Precision)
 
-    Dim lowerRemainder As Double = vr.First - Int(vr.First * factor) / factor
+    Dim lowerRemainder As Double = vr.First - Math.Round(vr.First * factor) / factor
 
     If lowerRemainder <> 0 Then
       errLog.AddEntry(LogCategories.Warning, "The lower bound value (" & CStr(vr.First) & ") for " & GetTypeAndIDString() &
@@ -995,7 +996,7 @@ Partial Public MustInherit Class TechnologyVariable
                       CStr(Precision) & ".  This is not necessarily a problem as the algorithm may generate numbers that do not respect the input precision depending on the chosen operators.", Nothing)
     End If
 
-    Dim upperRemainder As Double = vr.Second - Int(vr.Second * factor) / factor
+    Dim upperRemainder As Double = vr.Second - Math.Round(vr.Second * factor) / factor
 
     If upperRemainder <> 0 Then
       errLog.AddEntry(LogCategories.Warning, "The upper bound value (" & CStr(vr.Second) & ") for " & GetTypeAndIDString() &
@@ -1165,6 +1166,7 @@ Partial Public MustInherit Class TechnologyVariable
   ''' relationship and selection, and the base entity last.
   ''' </summary>
   Public Overrides Function VerifyUsability(Optional errLog As Log = Nothing) As Log
+    ValidateLog(errLog)
     Me.CheckHasRangeLimits(errLog)
     Me.CheckAllRangeLimits(errLog)
     Me.CheckManageableAtAllTimes(errLog)
@@ -1664,8 +1666,8 @@ Partial Public MustInherit Class TechnologyVariable
   Private Sub myInnerTimeProvider_ChangedTimeUnits(who As ITimeframeProvider, args As ModifiedValueWithUndoEventArgs(Of TimeAccumulation.Units)) Handles myInnerTimeProvider.ChangedTimeUnits
     Dim outerTF As ITimeframeProvider = myOuterTimeProvider
 
-    UpdateUsabilityProbs(outerTF.StartDate, args.OldValue, args.UndoPack)
-    UpdateImplementabilityProbs(outerTF.StartDate, args.OldValue, args.UndoPack)
+    UpdateUsabilityProbs(outerTF.StartDate, outerTF.TimeUnits, args.UndoPack)
+    UpdateImplementabilityProbs(outerTF.StartDate, outerTF.TimeUnits, args.UndoPack)
   End Sub
 
   Private Sub me_ChangingUsabilityProbability(who As TechnologyVariable, args As ModifyingDependentValueEventArgs(Of DateTime, Double)) Handles Me.ChangingUsabilityProbability

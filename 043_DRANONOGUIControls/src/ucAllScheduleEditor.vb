@@ -249,6 +249,7 @@ Partial Public Class ucAllScheduleEditor
                         End If
                     End If
                 End If
+                entry.Value.Dispose()
             End If
         Next
 
@@ -441,6 +442,13 @@ Partial Public Class ucAllScheduleEditor
 
 
     Private Sub ClearContents()
+        For Each page As C1.Win.C1Command.C1DockingTabPage In _allPages
+            Dim tab As C1.Win.C1Command.C1DockingTab = TryCast(page.Parent, C1.Win.C1Command.C1DockingTab)
+            If tab IsNot Nothing AndAlso tab IsNot cdtSchedules Then
+                tab.TabPages.Remove(page)
+                If tab.TabPages.Count = 0 AndAlso tab.Parent IsNot Nothing Then tab.Parent.Controls.Remove(tab)
+            End If
+        Next
         cdtSchedules.TabPages.Clear()
         _allPages.Clear()
         _structPageMap.Clear()
@@ -483,6 +491,7 @@ Partial Public Class ucAllScheduleEditor
 
         _structPageMap.Remove(args.Item)
         _allPages.Remove(delTab)
+        delTab.Dispose()
 
 
         ' Pages docked in this control need no form handling.
@@ -572,6 +581,7 @@ Partial Public Class ucAllScheduleEditor
     Private Sub btnCreateRS_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCreateRS.Click
         ' Shuts down the current session (name dialog and recording), then starts a new one whose
         ' baseline is the edited solution.
+        If Not Me.CanShutDown Then Return
         Me.OriginalSolution = Me.CurrentSolutionInfo
     End Sub
 

@@ -421,6 +421,7 @@ Partial Public Class frmConfigureEvaluator
         ' Sets default folder for it.
         Using dlgOpen As New OpenFileDialog()
             Dim defaultDirectory As String = myEvaluator.IndirectEvaluationDriver
+            If Not String.IsNullOrEmpty(defaultDirectory) Then defaultDirectory = Path.GetDirectoryName(defaultDirectory)
 
             ' With no driver set, the dialog starts in My Documents.
             If String.IsNullOrEmpty(defaultDirectory) Then
@@ -578,10 +579,11 @@ Partial Public Class frmConfigureEvaluator
         End If
 
         ' handle user input on file selection
-        Dim newAssemblies As String() = ChooseAssemblies(currentAssembly, False)
+        Dim newAssemblies As String() = ChooseAssemblies(If(String.IsNullOrEmpty(currentAssembly), "", Path.GetDirectoryName(currentAssembly)), False)
 
         If newAssemblies IsNot Nothing _
             AndAlso newAssemblies.Length <> 0 _
+            AndAlso iList < Assemblies().Count _
             AndAlso Assemblies().Item(iList) <> newAssemblies(0) Then
             Dim undoPack As New UndoPack(
                 "Replace Direct Assembly """ & Assemblies().Item(iList) & """ with """ & newAssemblies(0) & """.",

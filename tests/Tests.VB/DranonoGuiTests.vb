@@ -20,6 +20,21 @@ Public Class DranonoGuiTests
         th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
         If failure IsNot Nothing Then Throw failure
     End Sub
+    ' Response views, Controls tab: Show Limits and Allow Multiple toggle on their own and leave Raw Values chosen.
+    <Fact> Public Sub ResponseViewOptionsToggleBesideTheDisplayMode()
+        OnStaThread(Sub()
+            Using f As New Form(), uc As New DRANONO.GUI.Controls.ucAllResponseViewer()
+                f.Controls.Add(uc) : f.Show()
+                Dim raw = DirectCast(M(uc, "rbRaw"), RadioButton), opt = DirectCast(M(uc, "ckbShowLimObj"), Control)
+                Dim click = opt.GetType().GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic)
+                Dim isChecked = Function() CBool(opt.GetType().GetProperty("Checked").GetValue(opt))
+                click.Invoke(opt, {EventArgs.Empty})
+                Assert.True(isChecked()) : Assert.True(raw.Checked)
+                click.Invoke(opt, {EventArgs.Empty})
+                Assert.False(isChecked()) : Assert.True(raw.Checked)
+            End Using
+        End Sub)
+    End Sub
     <Fact> Public Sub CancelledSolverSettingsRollBackAndLeaveTheSolver()
         OnStaThread(Sub()
             Dim sos As New SystemOfSystems() : sos.Models.Add(New Model(sos, "Alpha"))
@@ -216,4 +231,131 @@ Public Class DranonoGuiTests
             f.Close()
         End Using
     End Sub
+
+    ' A view-managed control made with a manager but not yet shown: a change of the viewed iteration schedules its
+    ' refresh (it called Invoke, which needs a window handle, and threw).
+    <Fact> Public Sub UnshownViewManagedControlTakesAViewedIterationChange()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Alpha") : sos.Models.Add(mdl)
+        Dim vm As New ResultViewManager(), ri As New SolverRunInfo(New SteepestDescentModelOptimizer(mdl)) : vm.SolverRunInfos.Add(ri)
+        Using uc As New DRANONO.GUI.Controls.ucSuboptFilterChecks(vm)
+            vm.ViewedIterationIndex(ri) = 1
+            Assert.False(uc.IsHandleCreated)
+        End Using
+    End Sub
+
+    ' Raw/DOF on the responses view gives each viewer a new plot: the old one leaves the viewer and is disposed.
+    <Fact> Public Sub ResponseViewerSwapsItsPlot()
+        Using v As New DRANONO.GUI.Controls.ucResponseViewer()
+            Dim raw As New DRANONO.GUI.Controls.ucResponseRawPlot() : v.ViewerPlot = raw
+            v.ViewerPlot = New DRANONO.GUI.Controls.ucResponseMOFPlot()
+            Assert.Single(v.Controls.OfType(Of DRANONO.GUI.Controls.ucResponseViewPlot)())
+            Assert.True(raw.IsDisposed)
+        End Using
+    End Sub
+
+    ' Clearing the notes of a bulk selection: every item is cleared and the change is raised once (it threw on Nothing).
+    <Fact> Public Sub ProxyClearsTheNotesOfItsItems()
+        Dim sos As New SystemOfSystems(), a As New Model(sos, "A"), b As New Model(sos, "B"), changed As Integer = 0
+        a.Notes = "old" : b.Notes = "old"
+        Dim p As New EntityProxy(Of Model)("Models") : p.Entities.Add(a) : p.Entities.Add(b)
+        AddHandler p.ChangedNotes, Sub(s, args) changed += 1
+        p.Notes = Nothing
+        Assert.Equal(1, changed) : Assert.Equal("", a.Notes & b.Notes)
+    End Sub
+
+    ' Moving the unsupportability date later drops a buy that no longer fits, as one undoable step.
+    <Fact> Public Sub BridgeDateMovedLaterDropsTheOverlongBuyAndACopyKeepsItsSnapshots()
+        Dim sos As New SystemOfSystems(), m As New Model(sos, "Site") : sos.Models.Add(m)
+        Dim opt As New ModelTechnologyOption(m, "Radar") : m.LocalTechnologyOptions.Add(opt)
+        Dim up As New ModelTechnologySuboption(opt, m, "A") : opt.ModelSuboptions.Add(up)
+        Dim dates = up.InnerTimeProvider.EnumerateTimeframe(), removed As String = Nothing
+        Dim mgr As New BridgeSuboptionManager(up, m.CostConstraint) With {.UnsupportabilityDate = dates(0)}
+        mgr.BuyOptions.Add(mgr.MaxBridgePeriods)
+        AddHandler mgr.RemovedDesiredBridgeBuy, Sub(s, args) removed = args.UndoPack.Description
+        mgr.UnsupportabilityDate = dates(1)
+        Assert.Equal(dates(1), mgr.UnsupportabilityDate) : Assert.Empty(mgr.BuyOptions) : Assert.NotNull(removed)
+        Dim copy = DirectCast(mgr.Clone(), BridgeSuboptionManager) ' a copy keeps the cost constraint and the original probabilities
+        Assert.Same(m.CostConstraint, copy.CostConstraint) : Assert.Equal(mgr(dates(0)), copy(dates(0)))
+    End Sub
+
+    <Fact> Public Sub CompoundOptionsSortByTheClickedColumnAsOneUndoStep()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        mdl.CompoundOptions.Add(New ModelCompoundOption(mdl, "B")) : mdl.CompoundOptions.Add(New ModelCompoundOption(mdl, "A"))
+        Dim undos As New Common.Undoing.UndoStack()
+        Using f As New frmEditModelCompoundOptions(mdl, Nothing, New TMOForm.Utilities(undos, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(f, "gridCompOpts"), C1.Win.C1FlexGrid.C1FlexGrid)
+            grid.Sort(C1.Win.C1FlexGrid.SortFlags.Ascending, grid.Cols("StringID").Index) ' as a header click does; it was suppressed
+            Assert.Equal("A", mdl.CompoundOptions.First().StringID)
+            Assert.True(undos.Undo())
+            Assert.Equal("B", mdl.CompoundOptions.First().StringID)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Compound options page: a click on a column header sorts the options, as one undo step (it pushed a sort that sorted nothing).
+    <Fact> Public Sub CompoundOptionHeaderClickSortsTheOptionsAsOneUndoStep()
+        Dim sos As New SystemOfSystems(), us As New Common.Undoing.UndoStack()
+        sos.CompoundOptions.Add(New SOSCompoundOption(sos, "Beta")) : sos.CompoundOptions.Add(New SOSCompoundOption(sos, "Alpha"))
+        Using f As New frmEditSOSCompoundOptions(sos, Nothing, New TMOForm.Utilities(us, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(f, "gridCompOpts"), C1.Win.C1FlexGrid.C1FlexGrid)
+            grid.Sort(C1.Win.C1FlexGrid.SortFlags.Ascending, grid.Cols("StringID").Index)
+            Assert.Equal("Alpha", sos.CompoundOptions(0).StringID)
+            Assert.Equal(1, us.Undos.Count)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Option assignments page: a model added while the page is open has its option ticks recorded for undo.
+    <Fact> Public Sub OptionTickOfAModelAddedWhileOpenIsOneUndoStep()
+        Dim sos As New SystemOfSystems(), us As New Common.Undoing.UndoStack(), wheels As New SOSTechnologyOption(sos, "Wheels")
+        sos.TechnologyOptions.Add(wheels)
+        Using f As New frmEditSOSTechnologyOptionAssignments(sos, Nothing, New TMOForm.Utilities(us, New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim mdl As New Model(sos, "Jeep") : sos.Models.Add(mdl)
+            Dim before As Integer = us.Undos.Count
+            mdl.AddSharedTechnologyOption(wheels)
+            Assert.Equal(before + 1, us.Undos.Count)
+            f.Close()
+        End Using
+    End Sub
+
+    ' Dependencies page: the Elements button of a term opens the suboption chooser also while its dependency has no target.
+    <Fact> Public Sub TermElementsOfADependencyWithoutTargetOpenTheChooser()
+        Dim sos As New SystemOfSystems(), dep As New NecessitationSOSSuboptionDependency(sos, "Needs")
+        sos.NecessitationSuboptionDependencies.Add(dep) : dep.SuboptionTerms.Add(New SuboptionDependencyTerm(dep, "T1"))
+        Using f As New frmEditSOSSuboptionDependencies(sos, Nothing, New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim deps = M(f, "gridNecSuboptDep"), terms = DirectCast(M(f, "gridNecTerms"), C1.Win.C1FlexGrid.C1FlexGrid), shown As Boolean
+            terms.Select(terms.Rows.Fixed, terms.Cols("StringID").Index)
+            Dim tmr As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler tmr.Tick, Sub()
+                                     Dim ch = Application.OpenForms.OfType(Of frmChooseSuboptions)().FirstOrDefault()
+                                     If ch Is Nothing Then Return
+                                     tmr.Stop() : shown = True : ch.Close()
+                                 End Sub
+            tmr.Start()
+            f.GetType().GetMethod("EditSuboptDepTerms", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {deps, terms})
+            tmr.Stop()
+            Assert.True(shown)
+            f.Close()
+        End Using
+    End Sub
+
+    ' The progress window of a rollback is closed before the rollback reports that it is done: that report reaches no
+    ' closed window.
+    <Fact> Public Sub ProgressWindowClosedBeforeTheWorkEndsLetsItEnd()
+        OnStaThread(Sub()
+            Dim work As New Work(), f As New frmLabeledProgressBar("Reverting All Changes", 1, 0, 0)
+            f.Show() : f.BindMonitorable(work) : f.Close()
+            work.Done()
+            Assert.True(f.IsDisposed)
+        End Sub)
+    End Sub
+    Private Class Work : Inherits Common.Progress.BasicProgressMonitorable
+        Public Sub Done()
+            SetCurrent(Max)
+        End Sub
+    End Class
 End Class

@@ -232,4 +232,27 @@ Public Class DranonoTests
         mc.Response(m.CostConstraint) = resp(50) : mc.Response(dep) = resp(1)
         Assert.False(sosCfg.HasConstraintLimitViolations()) : Assert.True(sosCfg.HasAnyLimitViolations())
     End Sub
+
+    <Fact>
+    Public Sub StackelbergSetupAgainRecordsTheNewStartAsStepZero()
+        Dim m As Model = Nothing, sos = Build(True, m).SystemOfSystems
+        For Each stk As StackelbergEnumerativeSolver In {New StackelbergEnumerativeSOSSolver(sos), New StackelbergEnumerativeModelSolver(m)}
+            Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : stk.ResponseFunctionGroups.Add(g)
+            Dim log As Log = stk.Setup(Nothing) : stk.Run(log) : stk.TakeDown(log)
+            stk.Setup(log)
+            Assert.Equal({0}, stk.AllData.Iterations.ToArray())
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyWarmStartFileFallsBackToARandomStart()
+        Dim m As Model = Nothing : Build(True, m)
+        Dim dir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        IO.File.WriteAllText(IO.Path.Combine(dir, "warm_start_stackelberg.dat"), "")
+        Dim solver As New StackelbergEnumerativeModelSolver(m) With {.RandomSeed = 3, .DataDirectory = dir}
+        Dim g As New ResponseFunctionGroup("Cost") : g.ResponseFunctions.Add(m.CostConstraint) : solver.ResponseFunctionGroups.Add(g)
+        Dim log As Log = solver.Setup(Nothing)
+        IO.Directory.Delete(dir, True)
+        Assert.False(log.HasErrors OrElse solver.IsCanceled, log.ToString())
+    End Sub
 End Class
