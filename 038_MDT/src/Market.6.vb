@@ -1,4 +1,0 @@
-Partial Public Class Market
-    Inherits MSCEntity
-
-End Class
