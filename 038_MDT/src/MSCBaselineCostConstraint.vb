@@ -130,8 +130,7 @@ Public Class MSCBaselineCostConstraint
     ''' it before using the number.
     ''' </summary>
     Public Function GetTotalEnergyCost() As Double
-        Dim cost As Double = Me.GetTokenValue("TotalEnergyCost")
-        Return cost
+        Return Me.GetTokenValue("TotalEnergyCost")
     End Function
 
     Public Overrides Function GetExecutionOutput() As String

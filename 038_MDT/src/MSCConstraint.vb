@@ -170,8 +170,7 @@ Public MustInherit Class MSCConstraint
     Private Function GetVariableToken() As JsonElement
         Try
             Dim root As JsonElement = _resultDoc.RootElement
-            Dim vtoken As JsonElement = root.GetProperty("Solution")(1).GetProperty("Variable")
-            Return vtoken
+            Return root.GetProperty("Solution")(1).GetProperty("Variable")
         Catch ex As Exception
             Return New JsonElement
         End Try

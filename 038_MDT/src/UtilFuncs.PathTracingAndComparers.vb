@@ -292,9 +292,7 @@ Partial Public Module UtilFuncs
 			Dim m2 = TryCast(y, MissionFunction)
 
 			' _checkGUID picks EqualsMaybeNull or NonGUIDEqualsMaybeNull. The hash ignores it.
-			Dim retval = If(_checkGUID, Common.Util.UtilFuncs.EqualsMaybeNull(m1, m2), Common.Identified.UtilFuncs.NonGUIDEqualsMaybeNull(m1, m2))
-
-			Return retval
+			Return If(_checkGUID, Common.Util.UtilFuncs.EqualsMaybeNull(m1, m2), Common.Identified.UtilFuncs.NonGUIDEqualsMaybeNull(m1, m2))
 		End Function
 	End Class
 	Public Class MissionFunctionNodeComparer
