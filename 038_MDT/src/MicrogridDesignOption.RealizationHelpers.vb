@@ -361,7 +361,7 @@ Partial Public Class MicrogridDesignOption
   Private Sub me_AddingNodeInsertion(ByVal sender As IEntity, ByVal args As ModifyingListEventArgs(Of MicrogridDesignOptionNodeInsertion))
     WarnAboutItemAdd(args.Item, args)
   End Sub
-  Private Sub me_AddingNodeInsertion(ByVal sender As IEntity, ByVal args As ModifyingListEventArgs(Of Transformer))
+  Private Sub me_AddingTransformer(ByVal sender As IEntity, ByVal args As ModifyingListEventArgs(Of Transformer))
     WarnAboutItemAdd(args.Item, args)
   End Sub
   ''' <summary>
