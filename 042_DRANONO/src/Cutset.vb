@@ -198,7 +198,7 @@ Public MustInherit Class Cutset
 
 
    Public Overrides Function Equals(obj As Object) As Boolean
-      If obj Is CType(Me, Object) Then
+      If obj Is Me Then
          Return True
       End If
 
@@ -210,7 +210,7 @@ Public MustInherit Class Cutset
 
 
    Public Overrides Function Equals(other As IEntity, idMap As GUIDMapManager) As Boolean
-      If other Is CType(Me, IEntity) Then
+      If other Is Me Then
          Return True
       End If
 
@@ -220,7 +220,7 @@ Public MustInherit Class Cutset
       Return (c IsNot Nothing AndAlso MyBase.Equals(other, idMap))
    End Function
    Public Overrides Function NonGUIDEquals(other As IUniquelyIdentified) As Boolean
-      If other Is CType(Me, IUniquelyIdentified) Then
+      If other Is Me Then
          Return True
       End If
 
