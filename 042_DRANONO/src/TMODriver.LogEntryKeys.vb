@@ -1,4 +1,4 @@
-' Written for this build from its callers (DirectEvaluationHelper.4.vb): the keys name the
+' Written for this build from its callers (DirectEvaluationHelper.MappingsAndEvaluation.vb): the keys name the
 ' prototype numbers that DirectEvaluationHelper registers in its shared constructor.
 Partial Public Class TMODriver
 
