@@ -298,8 +298,7 @@ Public MustInherit Class [Function]
         Dim other As [Function] = TryCast(obj, [Function])
         ' Anything that is not a Function, including Nothing, is unequal. Otherwise the overloaded
         ' = operator below decides.
-        Dim eq As Boolean = ((Not other Is Nothing) AndAlso Me = other)
-        Return eq
+        Return ((Not other Is Nothing) AndAlso Me = other)
     End Function
 
     Public Overloads Overrides Function Equals(ByVal other As Common.Entities.IEntity, ByVal idMap As Common.Entities.GUIDMapManager) As Boolean
