@@ -286,11 +286,9 @@ Public Class BinarySerializer
 		' file-name overload uses.
 		MyBase.New(String.Empty, 4000, IO.FileAccess.Read, IO.FileShare.Read)
 
-		Dim binder = New UtilFuncs.CustomSerializationBinder
-
 		' Every constructor installs its own CustomSerializationBinder; one that skips this
 		' keeps whatever binder the base constructor left.
-		MyBase.Binder = binder
+		MyBase.Binder = New UtilFuncs.CustomSerializationBinder
 	End Sub
 
 	''' <summary>
@@ -300,9 +298,7 @@ Public Class BinarySerializer
 		Optional accessFlags As IO.FileAccess = IO.FileAccess.Read, Optional shareFlags As IO.FileShare = IO.FileShare.Read)
 		MyBase.New(fileName, reportFreq, accessFlags, shareFlags)
 
-		Dim binder = New UtilFuncs.CustomSerializationBinder
-
-		MyBase.Binder = binder
+		MyBase.Binder = New UtilFuncs.CustomSerializationBinder
 	End Sub
 
 	Public Sub New(fileName As String)
@@ -317,9 +313,7 @@ Public Class BinarySerializer
 	Public Sub New(fStream As IO.Stream, Optional reportFreq As Integer = 4000)
 		MyBase.New(fStream, reportFreq)
 
-		Dim binder = New UtilFuncs.CustomSerializationBinder
-
-		MyBase.Binder = binder
+		MyBase.Binder = New UtilFuncs.CustomSerializationBinder
 	End Sub
 
 End Class
@@ -336,9 +330,7 @@ Public Class BinarySerializer1218500
 	Public Sub New()
 		' VB first calls the parameterless BinarySerializer constructor, which already sets a
 		' binder; this replaces it with a fresh CustomSerializationBinder.
-		Dim binder = New UtilFuncs.CustomSerializationBinder
-
-		MyBase.Binder = binder
+		MyBase.Binder = New UtilFuncs.CustomSerializationBinder
 	End Sub
 
 	Public Sub New(fileName As String)
@@ -352,9 +344,7 @@ Public Class BinarySerializer1218500
 		' Access is always read and sharing is always read, whatever the caller intends.
 		MyBase.New(fileName, reportFreq, IO.FileAccess.Read, IO.FileShare.Read)
 
-		Dim binder = New UtilFuncs.CustomSerializationBinder
-
-		MyBase.Binder = binder
+		MyBase.Binder = New UtilFuncs.CustomSerializationBinder
 	End Sub
 
 End Class
