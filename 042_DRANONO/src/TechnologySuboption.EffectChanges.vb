@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Common.Collections
 
-' Written for this build from the callers in TechnologySuboption.6.vb: the Set*Effect helpers
+' Written for this build from the callers in TechnologySuboption.EffectSetting.vb: the Set*Effect helpers
 ' there add an effect structure for an entity when it has none and otherwise hand the change to
 ' these, which follow ChangeDefaultDynamicEffect and ChangeDynamicEffect (changing event with
 ' veto, the change, an undo step and the changed event, a cancel event on failure).
