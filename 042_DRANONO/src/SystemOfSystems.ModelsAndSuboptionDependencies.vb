@@ -158,7 +158,7 @@ Partial Public Class SystemOfSystems
             ' Each Use* flag owns a fixed slot in _bools. This one is slot 0, technology
             ' options use slot 1, and technology areas use slot 3. Sharing a slot would tie
             ' two settings together.
-            Return _bools(0)
+            Return _bools(Bools.USE_SUBOPTION_DEPENDENCIES)
         End Get
         Set(value As Boolean)
             ' Leaving early on an unchanged value keeps an empty change out of the undo
@@ -181,7 +181,7 @@ Partial Public Class SystemOfSystems
                 Me,
                 StringID,
                 NameOf(UseSuboptionDependencies),
-                _bools(0),
+                _bools(Bools.USE_SUBOPTION_DEPENDENCIES),
                 value,
                 AddressOf ResetUseSuboptionDependencies,
                 ChangingUseSuboptionDependenciesEvent,
@@ -296,7 +296,7 @@ Partial Public Class SystemOfSystems
 #Region "Technology Options, Areas, and Clusters"
     Public Property UseTechnologyOptions As Boolean
         Get
-            Return _bools(1)
+            Return _bools(Bools.USE_TECHNOLOGY_OPTIONS)
         End Get
         Set(value As Boolean)
             ' The same rule as the other flags applies: an unchanged value records nothing in
@@ -314,7 +314,7 @@ Partial Public Class SystemOfSystems
                 Me,
                 StringID,
                 NameOf(UseTechnologyOptions),
-                _bools(1),
+                _bools(Bools.USE_TECHNOLOGY_OPTIONS),
                 value,
                 AddressOf ResetUseTechnologyOptions,
                 ChangingUseTechnologyOptionsEvent,
@@ -344,7 +344,7 @@ Partial Public Class SystemOfSystems
 
     Public Property UseTechnologyAreas As Boolean
         Get
-            Return _bools(3)
+            Return _bools(Bools.USE_TECHNOLOGY_AREAS)
         End Get
         Set(value As Boolean)
             ' The same rule applies to the technology-areas flag in slot 3.
@@ -361,7 +361,7 @@ Partial Public Class SystemOfSystems
                 Me,
                 StringID,
                 NameOf(UseTechnologyAreas),
-                _bools(3),
+                _bools(Bools.USE_TECHNOLOGY_AREAS),
                 value,
                 AddressOf ResetUseTechnologyAreas,
                 ChangingUseTechnologyAreasEvent,
@@ -793,7 +793,7 @@ Partial Public Class SystemOfSystems
 
         ' Reached only when nothing above qualified. The entry is looked up by its registry
         ' number and is tagged with this SOS's type and ID string.
-        LOGENTMGR.AddEntryIf(Of String)(3, errLog, TMODriver.LogEntryRegistry, GetTypeAndIDString())
+        LOGENTMGR.AddEntryIf(Of String)(ERRS.NO_RESP_FUNCS, errLog, TMODriver.LogEntryRegistry, GetTypeAndIDString())
         Return errLog
     End Function
 #End Region 'Constraint, Suboption Dependency, and Response Function Utilities

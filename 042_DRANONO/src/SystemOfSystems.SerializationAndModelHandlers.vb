@@ -172,12 +172,12 @@ Partial Public Class SystemOfSystems
         ' log is passed, and an empty dictionary is used instead.
         _modelMults = Common.Serialization.UtilFuncs.ExtractObject(Of Common.Collections.IDictionary(Of Guid, Integer))(from, "Multiplicities", New Common.Collections.Dictionary(Of Guid, Integer)(), Nothing, StringID, String.Empty)
 
-        _bools(0) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseSuboptionDependencies", True, errLog, StringID, String.Empty)
-        _bools(1) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseTechnologyOptions", True, errLog, StringID, String.Empty)
+        _bools(Bools.USE_SUBOPTION_DEPENDENCIES) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseSuboptionDependencies", True, errLog, StringID, String.Empty)
+        _bools(Bools.USE_TECHNOLOGY_OPTIONS) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseTechnologyOptions", True, errLog, StringID, String.Empty)
         ' The technology-variables flag is never stored. Loading always resets it to False,
         ' while the other three flags default to True when absent.
-        _bools(2) = False
-        _bools(3) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseTechnologyAreas", True, errLog, StringID, String.Empty)
+        _bools(Bools.USE_TECHNOLOGY_VARIABLES) = False
+        _bools(Bools.USE_TECHNOLOGY_AREAS) = Common.Serialization.UtilFuncs.ExtractBoolean(from, "UseTechnologyAreas", True, errLog, StringID, String.Empty)
 
         Dim sl As SerializationListener = New SystemOfSystems.SerializationListener(Me, errLog)
 
@@ -240,16 +240,16 @@ Partial Public Class SystemOfSystems
     ''' variables, 3 is technology areas.
     ''' </summary>
     Protected Sub ResetUseSuboptionDependencies(toVal As Boolean)
-        _bools(0) = toVal
+        _bools(Bools.USE_SUBOPTION_DEPENDENCIES) = toVal
     End Sub
     Protected Sub ResetUseTechnologyOptions(toVal As Boolean)
-        _bools(1) = toVal
+        _bools(Bools.USE_TECHNOLOGY_OPTIONS) = toVal
     End Sub
     Protected Sub ResetUseTechnologyAreas(toVal As Boolean)
-        _bools(3) = toVal
+        _bools(Bools.USE_TECHNOLOGY_AREAS) = toVal
     End Sub
     Protected Sub ResetUseTechnologyVariables(toVal As Boolean)
-        _bools(2) = toVal
+        _bools(Bools.USE_TECHNOLOGY_VARIABLES) = toVal
     End Sub
 
 #End Region 'Database Interaction Properties

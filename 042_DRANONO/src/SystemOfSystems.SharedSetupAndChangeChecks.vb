@@ -61,21 +61,21 @@ Partial Public Class SystemOfSystems
    Shared Sub New()
       ' {0} and {1} are the two conflicting dependencies, and {2} is the option whose suboptions
       ' they both require. The conflict only applies with hard limit stiffnesses.
-      LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
+      LOGENTMGR.Prototype(ERRS.NEC_MANY_SUBOPTS_OF_OPT) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
          "{0} has the same target suboption as {1} and both have terms that necessitate suboptions of {2}.  Because suboptions of an option are mutually exclusive, this is an impossible requirement.", _
          "When two necessitation suboption dependencies target the same suboption and each has terms that require different suboptions of the same option, the dependency cannot be satisfied.  This is because the suboptions of an option are mutually exclusive.  Consider the following scenario: Option 1 has suboption A and Option 2 has suboptions B and C.  You have created 2 necessitation dependencies as follows.  1) A requires B. 2) A requires C.  Because B and C can never be on the roadmap at the same time, the dependencies cannot both be satisfied.  This only applies to dependencies with hard limit stiffnesses.", _
          New String() {"The type and name of the 1st suboption dependency.", _
                        "The type and name of the 2nd suboption dependency.", _
                        "The type and name of the option from which multiple suboptions are required."})
       ' {0} is the option and {1} is the period in which every usable suboption is obviated.
-      LOGENTMGR.Prototype(2) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
+      LOGENTMGR.Prototype(ERRS.OBV_ALL_SUBOPTS_OF_OPT) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
          "All usable suboptions of {0} are obviated in the period {1} by hard dependencies.  A suboption must be chosen for each option in all periods.  Therefore, this is an impossible requirement.", _
          "A usable suboption is one that is selected, whose parent option is selected, and whose usability probability is greater than 0 in the period in question.  A set of obviation dependencies exist that require the absence of all usable suboptions of an option.  Since a suboption must be chosen for all options at all times, these requirements cannot be satisfied.", _
          New String() {"The type and name of the option for which all usable suboptions are obviated.", _
                        "The period of time in which the violation occurs."})
       ' Logged when no response function of any kind is selected, because the optimizer then has
       ' no goal.
-      LOGENTMGR.Prototype(3) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
+      LOGENTMGR.Prototype(ERRS.NO_RESP_FUNCS) = Common.Logging.UtilFuncs.MakePrototype(Common.Logging.LogCategories.Error, _
          "There must be at least 1 response function defined in {0}.", _
          "There are no selected response functions of any kind currently in the system of systems.  Response functions include constraints, resources, suboption dependencies, function performance measures, and function reliability measures.  Without any of these, there are no goals for the optimizer to seek and thus no optimization can be done.", _
          New String() {"The type and name of the system of systems."})

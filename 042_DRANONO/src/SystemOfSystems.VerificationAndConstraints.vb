@@ -66,7 +66,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
                     ' Every matching pair of terms adds its own entry, so one dependency can
                     ' produce several entries.
                     If term2.Suboptions(0).Option Is sub2.Option AndAlso Not (term2.Suboptions(0) Is sub2) Then _
-                          LOGENTMGR.AddEntryIf(1, errLog, TMODriver.LogEntryRegistry, _
+                          LOGENTMGR.AddEntryIf(ERRS.NEC_MANY_SUBOPTS_OF_OPT, errLog, TMODriver.LogEntryRegistry, _
                                                FirstCharUpper(necDep.GetTypeAndIDString()), necDep2.GetTypeAndIDString(), sub2.Option.GetTypeAndIDString())
                 Next term2
             Next term
@@ -163,7 +163,7 @@ Partial Public Class SystemOfSystems : Inherits StructureNode : Implements ITime
             ' One warning per recorded range and per distinct term suboption, so an option reached
             ' through several term suboptions is reported once for each of them.
             For Each lastmap As DateRange In isOBV.Keys
-                LOGENTMGR.AddEntryIf(2, errLog, TMODriver.LogEntryRegistry, _
+                LOGENTMGR.AddEntryIf(ERRS.OBV_ALL_SUBOPTS_OF_OPT, errLog, TMODriver.LogEntryRegistry, _
                                            targetOption.GetTypeAndIDString(), lastmap.ToString)
             Next lastmap
         Next subopt
