@@ -96,7 +96,7 @@ Partial Public MustInherit Class TechnologySuboption
                 ' Registry entry 0 takes the kind of probability, the identifier and the date.
                 ' TestImplementabilityProbability uses the same entry for a single candidate
                 ' value.
-                LOGENTMGR.AddEntryIf(0, errLog, TMODriver.LogEntryRegistry, _
+                LOGENTMGR.AddEntryIf(ERRS.PROBABILITY_OUT_OF_RANGE, errLog, TMODriver.LogEntryRegistry, _
                     New Object() {"implementability", GetTypeAndIDString(True), KVP.Key.ToShortDateString()})
             End If
             ' This only tracks stored values. Dates left at the default are accounted for after
@@ -126,7 +126,7 @@ Partial Public MustInherit Class TechnologySuboption
                 Else
                     Detail &= "  Because this is not the baseline technology and is therefore not initially in use, it cannot ever be used.  If this is the intent, the you should also make sure that all usability probabilities are 0 so that the application can reduce the size of the search space."
                 End If
-                LOGENTMGR.AddEntryIf(If(IsBaselineSuboption, 1, 2), errLog, TMODriver.LogEntryRegistry, _
+                LOGENTMGR.AddEntryIf(If(IsBaselineSuboption, ERRS.NO_USABLE_TIMES_BASELINE, ERRS.NO_USABLE_TIMES_NON_BASELINE), errLog, TMODriver.LogEntryRegistry, _
                     New Object() {FirstCharUpper(GetTypeAndIDString(True)), Detail})
             End If
         End If
@@ -146,7 +146,7 @@ Partial Public MustInherit Class TechnologySuboption
         ' Checks one candidate value without storing it, using the same log entry as the
         ' stored-value check.
         If prob < 0 OrElse prob > 1 Then _
-            LOGENTMGR.AddEntryIf(0, errLog, TMODriver.LogEntryRegistry, _
+            LOGENTMGR.AddEntryIf(ERRS.PROBABILITY_OUT_OF_RANGE, errLog, TMODriver.LogEntryRegistry, _
                 New Object() {"implementability", GetTypeAndIDString(True), d.ToShortDateString()})
         Return errLog
     End Function
@@ -184,7 +184,7 @@ Partial Public MustInherit Class TechnologySuboption
             Dim ip As Double = ImplementabilityProbability(d)
             Dim up As Double = UsabilityProbability(d)
             If ip > up Then
-                LOGENTMGR.AddEntryIf(3, errLog, TMODriver.LogEntryRegistry, _
+                LOGENTMGR.AddEntryIf(ERRS.IMPL_PROB_GT_USE_PROB, errLog, TMODriver.LogEntryRegistry, _
                         New Object() {GetTypeAndIDString(True), d.ToShortDateString()})
             End If
         Next d
@@ -206,7 +206,7 @@ Partial Public MustInherit Class TechnologySuboption
             Next d
             ' Date.MaxValue is the marker for "no such date found".
             If NoUseProbDate < Date.MaxValue Then
-                LOGENTMGR.AddEntryIf(4, errLog, TMODriver.LogEntryRegistry, _
+                LOGENTMGR.AddEntryIf(ERRS.USE_PROBS_NOT_0_IN_UNUSABLE_TIME, errLog, TMODriver.LogEntryRegistry, _
                     New Object() {NoUseProbDate.ToShortDateString(), GetTypeAndIDString(True)})
             End If
         End If

@@ -312,7 +312,7 @@ Partial Public MustInherit Class TechnologySuboption
         If respFunc.EvaluationMode = ResponseFunction.EvaluationModeEnum.Internal OrElse
             Not hasEffects Then Return errLog
 
-        LOGENTMGR.AddEntryIf(5, errLog, TMODriver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), respFunc.GetTypeAndIDString)
+        LOGENTMGR.AddEntryIf(ERRS.EFFECTS_IGNORED_EXTERNAL_EVAL, errLog, TMODriver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString), respFunc.GetTypeAndIDString)
 
         Return errLog
 
