@@ -280,8 +280,7 @@ Public Class WCConstraint
     End Function
 
     Private Function ComputeWCValues(ByVal maxs As Dictionary(Of Venue, Double)) As (Double, Double)
-        Dim res As (Double, Double) = (0, 0)
-        Return res
+        Return (0, 0)
     End Function
 
     ''' <summary>
