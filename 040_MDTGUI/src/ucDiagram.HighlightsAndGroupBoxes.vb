@@ -76,7 +76,7 @@ Partial Public Class ucDiagram
 
     Private Sub ScrollRectIntoView(rect As RectangleF, Optional padding As SizeF = Nothing,
                                    Optional speed As UtilFuncs.ViewSizeAndScroller.SpeedEnum = UtilFuncs.ViewSizeAndScroller.SpeedEnum.Medium)
-        ' The manager is made when the control is initialised (ucDiagram.3.vb).
+        ' The manager is made when the control is initialised (ucDiagram.Setup.vb).
         _viewScrollMgr?.ScrollRectIntoView(rect, padding, speed)
     End Sub
 
