@@ -39,17 +39,17 @@ Partial Public Class ucEditWNDesignOptions
     Private WithEvents myWaterNet As WaterNetwork
 
     ' undoable sorting
-    ' The element grids' sort-undo slots are declared in ucEditWNDesignOptions.5.vb.
+    ' The element grids' sort-undo slots are declared in ucEditWNDesignOptions.ComponentGrids.vb.
     Private _optSortUndo As UndoableSort(Of WaterNetworkDesignOption)
 
-' The edit-button editors and the note binders are declared (and created) in ucEditWNDesignOptions.7.vb.
+' The edit-button editors and the note binders are declared (and created) in ucEditWNDesignOptions.FieldsAndDataTester.vb.
 
 
 #End Region
 
 #Region "Properties"
 
-    ' SubformUtilities is declared in ucEditWNDesignOptions.2.vb.
+    ' SubformUtilities is declared in ucEditWNDesignOptions.Setup.vb.
 
 #End Region
 
