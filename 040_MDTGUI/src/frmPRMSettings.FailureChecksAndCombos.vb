@@ -31,7 +31,7 @@ Partial Public Class frmPRMSettings
     Private ReadOnly _mgSettings As New BindingList(Of SettingRowWrapper)
     Private ReadOnly _propDescs As New Dictionary(Of C1FlexGrid, IReadOnlyDictionary(Of String, String))(4)
 
-    'Underlying entity objects: myPowerUtility (WithEvents) is declared in frmPRMSettings.3.vb.
+    'Underlying entity objects: myPowerUtility (WithEvents) is declared in frmPRMSettings.ErrorsAndHandlers.vb.
 
     ''' <summary>
     ''' Derives the summary box state from eight tracking flags: all set gives Checked, none set
