@@ -5,14 +5,12 @@ namespace MDT.PRM {
             // Retired type names in older saved files are matched exactly, ignoring the assembly
             // name, so files written before the rename still deserialize.
             if (typeName == "MELVARIA.MagOfLNSConstraint") {
-                var __typeHandle = typeof(global::MDT.PRM.MagOfLNSConstraint);
                 System.GC.KeepAlive(this);
-                return __typeHandle;
+                return typeof(global::MDT.PRM.MagOfLNSConstraint);
             }
             if (typeName == "MELVARIA.PRM.OperationalCostConstraint") {
-                var __typeHandle = typeof(global::MDT.PRM.MicrogridOperationalCostConstraint);
                 System.GC.KeepAlive(this);
-                return __typeHandle;
+                return typeof(global::MDT.PRM.MicrogridOperationalCostConstraint);
             }
             // Any other name falls back to the base resolver.
             return base.BindToType(assmName, typeName);
