@@ -287,21 +287,21 @@ Public Class frmChoosePrevDB
         Dim newMDFPth = newFiles.Key
         Dim newLDFPth = newFiles.Value
 
-        Dim ver1_0740 As New Version(1, 0, 740, 0)
-        Dim ver1_1856 As New Version(1, 1, 856, 0) 'weight added
-        Dim ver1_1860 As New Version(1, 1, 860, 0) 'charge/discharge corrected
-        Dim ver1_1015 As New Version(1, 1, 1015, 0) 'OpsCost added
-        Dim ver1_1103 As New Version(1, 2, 1103, 0) 'heat recovery
-        Dim ver1_1377 As New Version(1, 2, 1377, 0) 'hydro
-        Dim ver1_1419 As New Version(1, 2, 1419, 0) 'line/xfmr/switch sp changes plus bat/gen vg changes.
-        Dim ver1_1450 As New Version(1, 2, 1450, 0)
-        Dim ver1_1790 As New Version(1, 4, 1790, 0) 'water components table and pump head info
-        Dim ver1_1835 As New Version(1, 4, 1835, 0) 'pump head vs flow info
-        Dim ver1_1842 As New Version(1, 4, 1842, 0) 'tank volume vs level info and shape column
+        Dim ver1_0_740 As New Version(1, 0, 740, 0)
+        Dim ver1_1_856 As New Version(1, 1, 856, 0) 'weight added
+        Dim ver1_1_860 As New Version(1, 1, 860, 0) 'charge/discharge corrected
+        Dim ver1_1_1015 As New Version(1, 1, 1015, 0) 'OpsCost added
+        Dim ver1_2_1103 As New Version(1, 2, 1103, 0) 'heat recovery
+        Dim ver1_2_1377 As New Version(1, 2, 1377, 0) 'hydro
+        Dim ver1_2_1419 As New Version(1, 2, 1419, 0) 'line/xfmr/switch sp changes plus bat/gen vg changes.
+        Dim ver1_2_1450 As New Version(1, 2, 1450, 0)
+        Dim ver1_4_1790 As New Version(1, 4, 1790, 0) 'water components table and pump head info
+        Dim ver1_4_1835 As New Version(1, 4, 1835, 0) 'pump head vs flow info
+        Dim ver1_4_1842 As New Version(1, 4, 1842, 0) 'tank volume vs level info and shape column
         Dim ver1_4_1860 As New Version(1, 4, 1860, 0) 'Valves - diameter, pressure, tcvloss
-        Dim ver1_1929 As New Version(1, 4, 1929, 0) 'Add UnitSystem
-        Dim ver1_2149 As New Version(1, 4, 2149, 0) 'Add propane fuel type
-        Dim ver1_2799 As New Version(1, 4, 2799, 0) 'Combustion Efficiency Model
+        Dim ver1_4_1929 As New Version(1, 4, 1929, 0) 'Add UnitSystem
+        Dim ver1_4_2149 As New Version(1, 4, 2149, 0) 'Add propane fuel type
+        Dim ver1_4_2799 As New Version(1, 4, 2799, 0) 'Combustion Efficiency Model
 
         Dim mngrVer = My.Application.Info.Version
         Try
@@ -339,7 +339,7 @@ Public Class frmChoosePrevDB
                     ' at exactly that version runs the step again. AddColumnIfNotExits and
                     ' ContainsTable turn repeated schema changes into no-ops. The 1.1.860 data step
                     ' uses < instead, so a database already at that version keeps its values.
-                    If (curVer <= ver1_0740) Then
+                    If (curVer <= ver1_0_740) Then
                         'Then apply the Battery/UPS effeciency value updates
                         AddStatusLine(vbCrLf & "    Updating Battery/UPS Tables...")
                         ExpandBatterySpecEffValues(conn, "BatterySpecs")
@@ -353,36 +353,36 @@ Public Class frmChoosePrevDB
                     ' PropaneGeneratorSpecs and FUse0 from earlier steps. Version compares Major,
                     ' then Minor, Build and Revision, so 1.1.1015 sorts after 1.1.860 and before
                     ' 1.2.1103.
-                    If (curVer <= ver1_1856) Then 'weight added
+                    If (curVer <= ver1_1_856) Then 'weight added
                         AddStatusLine(vbCrLf & "    Adding Weight Columns...")
                         AddAllSpecWeightColumns(conn)
                         AddStatusLine("done")
                     End If
 
-                    If (curVer < ver1_1860) Then 'charge/discharge corrected
+                    If (curVer < ver1_1_860) Then 'charge/discharge corrected
                         AddStatusLine(vbCrLf & "    Updating Performance Tables...")
                         Add5thPerformanceValues(conn)
                     End If
 
-                    If (curVer <= ver1_1015) Then 'OpsCost added
+                    If (curVer <= ver1_1_1015) Then 'OpsCost added
                         AddStatusLine(vbCrLf & "    Adding Operational Cost Tables...")
                         AddAllOpCostColumns(conn)
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1103) Then 'heat recovery
+                    If (curVer <= ver1_2_1103) Then 'heat recovery
                         AddStatusLine(vbCrLf & "    Adding Heat Recovery Columns...")
                         AddAllHeatRecoveryColumns(conn)
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1377) Then 'hydro
+                    If (curVer <= ver1_2_1377) Then 'hydro
                         AddStatusLine(vbCrLf & "    Adding Hydro Specifications Table...")
                         AddHydroSpecsTable(conn)
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1419) Then 'line sp changes plus bat/gen vg changes.
+                    If (curVer <= ver1_2_1419) Then 'line sp changes plus bat/gen vg changes.
                         ' A sp_rename failure, for example when Impedance no longer exists, comes
                         ' back as a return value that is not checked, and the step continues.
                         RenameColumn(conn, "LineSpecs", "Impedance", "Resistance") 'impedance removed
@@ -411,11 +411,11 @@ Public Class frmChoosePrevDB
                         AddColumnIfNotExits(conn, "WindGeneratorSpecs", "VoltageReactive", "float", False, 0.0)
                     End If
 
-                    If (curVer <= ver1_1450) Then
+                    If (curVer <= ver1_2_1450) Then
                         AddColumnIfNotExits(conn, "LineSpecs", "Capacity", "float", False, 0.0)
                     End If
 
-                    If (curVer <= ver1_1790) Then 'water components
+                    If (curVer <= ver1_4_1790) Then 'water components
                         AddStatusLine(vbCrLf & "    Adding Water Component Specifications Tables...")
                         AddWaterValveSpecsTable(conn)
                         AddWaterPipeSpecsTable(conn)
@@ -424,13 +424,13 @@ Public Class frmChoosePrevDB
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1835) Then 'pump head vs flow info
+                    If (curVer <= ver1_4_1835) Then 'pump head vs flow info
                         AddStatusLine(vbCrLf & "    Adding Flow Rate vs. Head Table for Pumps...")
                         AddHeadVsFlowTable(conn)
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1842) Then 'tank vol vs level info and shape column
+                    If (curVer <= ver1_4_1842) Then 'tank vol vs level info and shape column
                         AddStatusLine(vbCrLf & "    Adding Volume vs. Level Table for Tanks...")
                         AddVolumeVsLevelTable(conn)
                         AddStatusLine("done")
@@ -452,7 +452,7 @@ Public Class frmChoosePrevDB
                         AddStatusLine("done")
                     End If
 
-                    If (curVer <= ver1_1929) Then 'Add UnitSystem
+                    If (curVer <= ver1_4_1929) Then 'Add UnitSystem
                         AddColumnIfNotExits(conn, "BatterySpecs", "UnitSystem", "text", False, "SI")
                         AddColumnIfNotExits(conn, "DieselGeneratorSpecs", "UnitSystem", "text", False, "SI")
                         AddColumnIfNotExits(conn, "DieselTankSpecs", "UnitSystem", "text", False, "SI")
@@ -470,14 +470,14 @@ Public Class frmChoosePrevDB
                         AddColumnIfNotExits(conn, "WaterValveSpecs", "UnitSystem", "text", False, "SI")
                         AddColumnIfNotExits(conn, "WindGeneratorSpecs", "UnitSystem", "text", False, "SI")
                     End If
-                    If (curVer <= ver1_2149) Then
+                    If (curVer <= ver1_4_2149) Then
                         AddStatusLine(vbCrLf & "    Adding propane generator and specification tables...")
                         AddPropaneSpecsTable(conn)
                         AddPropaneTankSpecsTable(conn)
                         AddStatusLine("done" & vbCrLf)
                     End If
 
-                    If (curVer <= ver1_2799) Then
+                    If (curVer <= ver1_4_2799) Then
                         AddStatusLine(vbCrLf & "    Updating Fossil Idle Values...")
 
                         ' The message only informs; the user has no way to skip this step.
