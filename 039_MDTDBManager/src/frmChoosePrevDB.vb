@@ -244,10 +244,10 @@ Public Class frmChoosePrevDB
             IO.Directory.CreateDirectory(newPth)
         End If
 
-        Dim prevMDFPth = IO.Path.Combine(fromPth, "SpecificationDB.mdf")
-        Dim prevLDFPth = IO.Path.Combine(fromPth, "SpecificationDB_log.ldf")
-        Dim newMDFPth = IO.Path.Combine(newPth, "SpecificationDB.mdf")
-        Dim newLDFPth = IO.Path.Combine(newPth, "SpecificationDB_log.ldf")
+        Dim prevMDFPth = IO.Path.Combine(fromPth, UtilFuncs.DBFNAME)
+        Dim prevLDFPth = IO.Path.Combine(fromPth, UtilFuncs.DBLOGFNAME)
+        Dim newMDFPth = IO.Path.Combine(newPth, UtilFuncs.DBFNAME)
+        Dim newLDFPth = IO.Path.Combine(newPth, UtilFuncs.DBLOGFNAME)
 
         ' The comparison is case-sensitive, so paths that differ only in case or by a trailing
         ' separator are not treated as the same. For identical paths, File.Copy would throw on
@@ -312,7 +312,7 @@ Public Class frmChoosePrevDB
                 Dim hasVerTab = ContainsTable(conn, "VersionInfo")
                 Dim hasVerEnts = False
 
-                Dim curVer = New Version(1, 0, 740, 0)
+                Dim curVer = ver1_0_740
                 If hasVerTab Then
                     Dim fileVer = ReadVersion(conn)
                     If fileVer IsNot Nothing Then
