@@ -4,7 +4,7 @@ using Common.Entities;
 using Common.Identified;
 using Common.Logging;
 using DRANONO;
-using DiatheticUtil = global::Common.Logging.UtilFuncs;
+using Util = global::Common.Logging.UtilFuncs;
 using INumStat = global::DRANONO.INumericStatistic;
 using IStat = global::DRANONO.IStatistic;
 using LogCats = global::Common.Logging.LogCategories;
@@ -305,7 +305,7 @@ namespace MDT.PRM
 
 			// The doubled braces in the interpolated string leave literal {0}, {1} and {2}
 			// placeholders. The three trailing descriptions name them in that order.
-			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Error,
+			LogEntryPrototype proto = Util.MakePrototype(LogCats.Error,
 				$"{{0}} of {{1}} duplicates {{2}}.", "The average renewable energy spilled metric can only be " +
 				"expressed once.  Putting another metric of the exact same type could create a conflict and would " +
 				"result in double counting the value.",

@@ -5,7 +5,7 @@ using Common.Entities;
 using Common.Identified;
 using Common.Logging;
 using DRANONO;
-using DiatheticUtil = global::Common.Logging.UtilFuncs;
+using Util = global::Common.Logging.UtilFuncs;
 using INumStat = global::DRANONO.INumericStatistic;
 using ISerialGUIArchivable = Common.GUI.ISerialGUIArchivable;
 using IStat = global::DRANONO.IStatistic;
@@ -515,7 +515,7 @@ namespace MDT.PRM
 
 			// The doubled braces leave literal {0}, {1} and {2} placeholders, which the three
 			// trailing descriptions name in order.
-			LogEntryPrototype proto = DiatheticUtil.MakePrototype(LogCats.Error,
+			LogEntryPrototype proto = Util.MakePrototype(LogCats.Error,
 				$"{{0}} of {{1}} duplicates {{2}}.", "The heating fuel deferred metric can only be expressed " +
 				"once.  Putting another metric of the exact same type could create a conflict and would result in " +
 				"double counting the value.",
@@ -525,7 +525,7 @@ namespace MDT.PRM
 			LOGENTMGR.set_Prototype((int) ERRS.DUPLICATE_CONS, proto);
 
 			// This entry is filed as a warning, while the duplicate entry is filed as ambiguous.
-			proto = DiatheticUtil.MakePrototype(LogCats.Warning,
+			proto = Util.MakePrototype(LogCats.Warning,
 				$"{{0}} of {{1}} has the unusual improvement type of {{2}}.", "The heating fuel deferred " +
 				"metric is expected to be a minimization or seek value metric.  A desire to minimize deferred " +
 				"heating fuel is unusual.  If this is the intent, then this warning can be safely ignored.",
