@@ -55,14 +55,14 @@ Partial Public Class ucSuboptFreqChart
     ''' </summary>
     Default Public Property SectionColor(forTecOpt As TechnologyOption) As Color
         Get
-            Dim r As AlarmZone = CType(Nothing, AlarmZone)
+            Dim r As AlarmZone = Nothing
             If (_sectionCache.TryGetValue(forTecOpt, r)) Then
                 Return r.BackColor
             End If
             Return Color.Empty
         End Get
         Set(value As Color)
-            Dim r As AlarmZone = CType(Nothing, AlarmZone)
+            Dim r As AlarmZone = Nothing
             If (_sectionCache.TryGetValue(forTecOpt, r)) Then
                 r.BackColor = value
             End If

@@ -290,7 +290,7 @@ Partial Public Class frmEditModelTechnologySuboption
 		If CutsetDataMap.Count > 0 Then
 			gridFuncEqMods.Cols("Cutset").DataMap = CutsetDataMap
 		Else
-			gridFuncEqMods.Cols("Cutset").DataMap = CType(Nothing, IDictionary)
+			gridFuncEqMods.Cols("Cutset").DataMap = Nothing
 		End If
 	End Sub
 

@@ -522,8 +522,7 @@ Partial Public Class frmEditSOSTechnologySuboption
         UpdateAllModFuncEffectCellStyles()
         ManageDelEqModButton()
 
-        ' The cast picks the overload of UpdateAllErrorIndicators that takes a Log.
-        UpdateAllErrorIndicators(CType(Nothing, Log))
+        UpdateAllErrorIndicators(Nothing)
 
         ManagePrevSuboptButton()
         ManageNextSuboptButton()
