@@ -186,7 +186,7 @@ Public Class frmEditEchelonModels
             ElseIf (e.Col = cs("Committed").Index) Then
                 ' Shown as text, for example "3 of 5" when 3 are committed across the system of
                 ' systems out of a multiplicity of 5.
-                e.Value = DirectCast(mySOS, StructureNode).TotalCommitment(m) & " of " & mySOS.Multiplicity(m)
+                e.Value = mySOS.TotalCommitment(m) & " of " & mySOS.Multiplicity(m)
             End If
 
             ' Dispose of Columns
@@ -200,8 +200,7 @@ Public Class frmEditEchelonModels
         Else
             ' Multiplicity minus total commitment, for example 5 - 3 = 2. The result is negative
             ' when more are committed than exist.
-            Dim x As Integer = mySOS.Multiplicity(m) - DirectCast(mySOS, StructureNode).TotalCommitment(m)
-            Return x
+            Return mySOS.Multiplicity(m) - mySOS.TotalCommitment(m)
         End If
     End Function
 
