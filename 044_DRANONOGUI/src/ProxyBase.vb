@@ -38,8 +38,7 @@ Public MustInherit Class ProxyBase
       EventsSuspended = False
     End Sub
     Public Function Copy() As ChangeInfo
-      Dim chgInfo As New ChangeInfo With {.Log = Log, .FailCount = FailCount, .EventsSuspended = EventsSuspended}
-      Return chgInfo
+      Return New ChangeInfo With {.Log = Log, .FailCount = FailCount, .EventsSuspended = EventsSuspended}
     End Function
     ''' <summary>
     ''' Returns the old state and clears this instance; call it on the field itself, since a

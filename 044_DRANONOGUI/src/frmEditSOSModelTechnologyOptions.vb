@@ -658,13 +658,11 @@ Partial Public Class frmEditSOSModelTechnologyOptions
     End Function
 
     Private Function GetSelectedOptions() As IReadOnlyCollection(Of ModelTechnologyOptionProxy)
-        Dim toRet As IReadOnlyCollection(Of ModelTechnologyOptionProxy) = GetSelectedBoundRowItems(Of ModelTechnologyOptionProxy)(Me.gridOptions, Nothing, False)
-        Return toRet
+        Return GetSelectedBoundRowItems(Of ModelTechnologyOptionProxy)(Me.gridOptions, Nothing, False)
     End Function
 
     Private Function GetSelectedSubopts() As IReadOnlyCollection(Of ModelTechnologySuboptionProxy)
-        Dim toRet As IReadOnlyCollection(Of ModelTechnologySuboptionProxy) = GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
-        Return toRet
+        Return GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
     End Function
 
     Private Sub txtNumOpt2Add_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
