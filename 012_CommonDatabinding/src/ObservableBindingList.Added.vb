@@ -3,7 +3,7 @@ Imports Common.Exceptions
 
 ' The members of ObservableBindingList that ObservableBindingList.vb uses and does not hold:
 ' the flag set, the CreateNewItem delegate and, taken over from the other version of the class
-' (ObservableBindingList.2.vb), the item PropertyChanged handler.
+' (ObservableBindingList.OtherVersionCopy.vb), the item PropertyChanged handler.
 Partial Public Class ObservableBindingList(Of T)
 
     ''' <summary>

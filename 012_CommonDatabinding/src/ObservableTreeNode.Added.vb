@@ -4,7 +4,7 @@ Imports Common.Exceptions
 
 ' The members of ObservableTreeNode that ObservableTreeNode.vb uses or its ITreeNode interface asks
 ' for and the file does not hold: the flag set and the CreateNewItem delegate, and, taken over
-' from the other version of the class (ObservableTreeNode.2.vb), TopNode, the equality members
+' from the other version of the class (ObservableTreeNode.OtherVersionCopy.vb), TopNode, the equality members
 ' and the item PropertyChanged handler.
 Partial Public Class ObservableTreeNode(Of T)
 
