@@ -227,7 +227,7 @@ namespace Common
             {
                 // Two nulls are equal, and a null left side against a non-null right side is
                 // unequal. Otherwise the check falls to Equals(Bernoulli).
-                return ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : (global::System.Boolean)(lhs.Equals(rhs));
+                return ReferenceEquals(lhs, null) ? ReferenceEquals(rhs, null) : lhs.Equals(rhs);
             }
             [return: global::System.Runtime.InteropServices.MarshalAsAttribute(global::System.Runtime.InteropServices.UnmanagedType.U1)]
             public static global::System.Boolean operator !=(global::Common.Distributions.Bernoulli lhs, global::Common.Distributions.Bernoulli rhs)
