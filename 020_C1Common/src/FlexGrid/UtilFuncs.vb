@@ -2341,7 +2341,7 @@ Partial Public Module UtilFuncs
 
       ' Header rows and out-of-range indices give Nothing here, so the normal delete runs for
       ' them.
-      Dim item = DirectCast(GetBoundRowItem(Of ItemT)(myGrid, e.Row), ItemT)
+      Dim item = GetBoundRowItem(Of ItemT)(myGrid, e.Row)
       If item Is Nothing Then Return  ' Then just allow the standard delete and forget
 
       ' The grid's own delete is cancelled before the item is removed from the bound collection,
