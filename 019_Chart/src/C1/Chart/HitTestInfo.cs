@@ -325,7 +325,7 @@ namespace C1.Chart
 					else if (dataIndex == 1)
 					{
 						var labels = chart.GetXItems();
-						int idx = (Series is IBoxWhisker) ? PointIndex / 9 : PointIndex;
+						int idx = (Series is IBoxWhisker) ? PointIndex / BoxData.ValueCount : PointIndex;
 						if (labels != null && idx < labels.Count)
 							dx = labels[idx];
 					}

@@ -257,7 +257,7 @@ namespace C1.Chart.Plotters
 
             _Style altStyle = ((IStyleProvider)series).GetStyle("AltStyle");
             int selectedIndex = Chart.SelectedSeries == series
-                ? Chart.SelectedIndex / 9
+                ? Chart.SelectedIndex / BoxData.ValueCount
                 : -1;
 
             object strokeColor = baseStyle.Stroke;
@@ -318,7 +318,7 @@ namespace C1.Chart.Plotters
                         continue;
                     }
 
-                    int p = i * 9;
+                    int p = i * BoxData.ValueCount;
 
                     axisY.Convert(pos);
                     engine.SetFill(fillColor);
@@ -475,7 +475,7 @@ namespace C1.Chart.Plotters
                         continue;
                     }
 
-                    int p = i * 9;
+                    int p = i * BoxData.ValueCount;
 
                     // In the rotated layout the box positions are computed on the Y axis and the
                     // values are converted on the X axis.
