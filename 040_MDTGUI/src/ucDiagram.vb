@@ -29,7 +29,7 @@ Partial Public Class ucDiagram
 #Region "Fields"
 
     ' mySite (WithEvents, the buildout configuration being evaluated) is declared with
-    ' myMicrogrid in ucDiagram.6.Designer.vb.
+    ' myMicrogrid in ucDiagram.ConstructionHandlersAndHelperTypes.Designer.vb.
 
     ''' <summary>
     ''' Flag indicating something in error checking/warning for paths has changed.
