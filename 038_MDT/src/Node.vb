@@ -245,7 +245,7 @@ Public Class Node
 #Region "IGridComponent Implementation"
     Public Overridable ReadOnly Property IsEmpty As Boolean
         Get
-            Return True  'include to addrress PLUS-350; this may change under PLUS-362
+            Return True
         End Get
     End Property
 #End Region

@@ -286,7 +286,7 @@ Partial Public Class ucEditMGConstraints
 				Dim curCon As ResponseFunction = GetBoundRowItem(Of ResponseFunction)(conGrid, i)
 				If curCon IsNot Nothing Then
 					Dim lf As String = curCon.PreferredFormat
-					'RWG-89, fix previous C1 auto escaping bug.
+					'fix previous C1 auto escaping bug.
 					lf = lf.Replace("\%", "%")
 
 					Dim cFormat As CellStyle = conGrid.Styles.Add(String.Empty)

@@ -9,11 +9,11 @@ Imports Common.Events
 Partial Public Class ResultViewManager
     Inherits Common.Entities.Entity
 
-#Region "Color Filters (GLOS-482)"
+#Region "Color Filters"
 
 #End Region
 
-#Region "Added Comparison Solution (GTMO-29)"
+#Region "Added Comparison Solution"
 #Region "AddingComparisonSolution?"
 
 #End Region
@@ -28,7 +28,7 @@ Partial Public Class ResultViewManager
 #End Region
 #End Region
 
-#Region "Removed Comparison Solution (GTMO-29)"
+#Region "Removed Comparison Solution"
 #Region "RemovingComparisonSolution?"
 
 #End Region

@@ -720,7 +720,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
         Dim cnt As Integer = 0
         Dim good As Boolean = Integer.TryParse(sender.Text, cnt)
 
-        'validate options, CAA-108
+        'validate options
         e.Cancel = Not good OrElse cnt < 1 OrElse cnt > 500
 
         If Not e.Cancel Then
