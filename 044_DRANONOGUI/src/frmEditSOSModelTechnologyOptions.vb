@@ -658,13 +658,11 @@ Partial Public Class frmEditSOSModelTechnologyOptions
     End Function
 
     Private Function GetSelectedOptions() As IReadOnlyCollection(Of ModelTechnologyOptionProxy)
-        Dim toRet As IReadOnlyCollection(Of ModelTechnologyOptionProxy) = GetSelectedBoundRowItems(Of ModelTechnologyOptionProxy)(Me.gridOptions, Nothing, False)
-        Return toRet
+        Return GetSelectedBoundRowItems(Of ModelTechnologyOptionProxy)(Me.gridOptions, Nothing, False)
     End Function
 
     Private Function GetSelectedSubopts() As IReadOnlyCollection(Of ModelTechnologySuboptionProxy)
-        Dim toRet As IReadOnlyCollection(Of ModelTechnologySuboptionProxy) = GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
-        Return toRet
+        Return GetSelectedBoundRowItems(Of ModelTechnologySuboptionProxy)(Me.gridSuboptions, Nothing, False)
     End Function
 
     Private Sub txtNumOpt2Add_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) _
@@ -722,7 +720,7 @@ Partial Public Class frmEditSOSModelTechnologyOptions
         Dim cnt As Integer = 0
         Dim good As Boolean = Integer.TryParse(sender.Text, cnt)
 
-        'validate options, CAA-108
+        'validate options
         e.Cancel = Not good OrElse cnt < 1 OrElse cnt > 500
 
         If Not e.Cancel Then
