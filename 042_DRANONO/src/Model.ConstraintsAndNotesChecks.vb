@@ -58,7 +58,7 @@ Partial Public Class Model
                             ' Entry 15 gets the exclusive area, the shared option and the other
                             ' area. There is one entry per shared option per overlapping area, so
                             ' two shared options with one other area give two entries.
-                            LOGENTMGR.AddEntryIf(15, errLog, Me, TMODriver.LogEntryRegistry,
+                            LOGENTMGR.AddEntryIf(ERRS.TEC_AREA_EXCLUSIVE_VIOL, errLog, Me, TMODriver.LogEntryRegistry,
                                                  tecArea.GetTypeAndIDString(), tecOpt.GetTypeAndIDString(), otherArea.GetTypeAndIDString())
                         End If
                     Next
@@ -139,7 +139,7 @@ Partial Public Class Model
         ' A cost constraint must always exist and be selected. A missing or unselected one logs
         ' entry 17.
         If CostConstraint Is Nothing OrElse Not CostConstraint.IsSelected Then
-            LOGENTMGR.AddEntryIf(17, errLog, Me, TMODriver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+            LOGENTMGR.AddEntryIf(ERRS.NO_COST_CONSTRAINT, errLog, Me, TMODriver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         End If
         Return errLog
     End Function
@@ -150,7 +150,7 @@ Partial Public Class Model
         ' That check runs only if the constraint is missing or unselected, so a selected
         ' constraint skips it entirely.
         If (ProbabilityConstraint Is Nothing OrElse Not ProbabilityConstraint.IsSelected) AndAlso HasImperfectSuboptionProbabilities(True) Then
-            LOGENTMGR.AddEntryIf(18, errLog, Me, TMODriver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+            LOGENTMGR.AddEntryIf(ERRS.NO_PROB_CONSTRAINT, errLog, Me, TMODriver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         End If
         Return errLog
     End Function

@@ -188,14 +188,14 @@ Partial Public Class Model
         'Check if date before timeframe start:
         If potential < timeframeStart Then
             ' Entry 0 is the date falling before the window start.
-            LOGENTMGR.AddEntryIf(Of String)(0, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeStart.ToShortDateString)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.STRT_DT_BEFORE_SOS, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeStart.ToShortDateString)
             Return errLog
         End If
 
         'Check if date after timeframe end:
         If potential > timeframeEnd Then
             ' Entry 1 is the date falling after the window end.
-            LOGENTMGR.AddEntryIf(Of String)(1, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeEnd.ToShortDateString)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.STRT_DT_AFTER_SOS, errLog, Me, TMODriver.LogEntryRegistry, GetTypeAndIDString, mySOS.GetTypeAndIDString, timeframeEnd.ToShortDateString)
             Return errLog
         End If
 
@@ -206,7 +206,7 @@ Partial Public Class Model
 
         'Check interval of new date:
         If intervalOfNewDate = Integer.MinValue Then _
-            LOGENTMGR.AddEntryIf(Of String)(2, errLog, Me, TMODriver.LogEntryRegistry,
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.STRT_DT_BAD_INCS, errLog, Me, TMODriver.LogEntryRegistry,
                                                                     GetTypeAndIDString, mySOS.TimeUnits.ToString, mySOS.GetTypeAndIDString, timeframeStart.ToShortDateString)
 
         ' The same log is returned whether or not the interval entry was added, so callers
@@ -333,7 +333,7 @@ Partial Public Class Model
 
         'If we are not using options and not using variables....:
         If Not UseTechnologyOptions AndAlso Not usingVars Then _
-            LOGENTMGR.AddEntryIf(Of String)(5, errLog, Me, TMODriver.LogEntryRegistry)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.NOT_USING_OPTS_OR_VARS, errLog, Me, TMODriver.LogEntryRegistry)
 
         Return errLog
     End Function

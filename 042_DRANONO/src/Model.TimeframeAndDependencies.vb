@@ -76,7 +76,7 @@ Partial Public Class Model
             If tObvSelected Then Return errLog
         Next
 
-        LOGENTMGR.AddEntryIf(16, errLog, TMODriver.LogEntryRegistry, GetTypeAndIDString)
+        LOGENTMGR.AddEntryIf(ERRS.NO_RESP_FUNCS, errLog, TMODriver.LogEntryRegistry, GetTypeAndIDString)
         Return errLog
     End Function
 
@@ -156,7 +156,7 @@ Partial Public Class Model
         ' Units outside the allowed set log entry 6 and return straight away, so the
         ' precedence test below never adds a second entry for the same value.
         If Not DRANONO.SystemOfSystems.ALLOWED_DURATION_UNITS.Contains(potential) Then
-            LOGENTMGR.AddEntryIf(6,
+            LOGENTMGR.AddEntryIf(ERRS.BAD_UNITS,
                                  errLog, Me, TMODriver.LogEntryRegistry,
                                  potential.ToString)
             Return errLog
@@ -169,7 +169,7 @@ Partial Public Class Model
         ' and logs entry 3.
         Dim tSysPrec As Boolean = potential <= mySOS.TimeUnits AndAlso (potential = mySOS.TimeUnits OrElse potential <> TimeAccumulation.Units.Years)
         If Not tSysPrec Then
-            LOGENTMGR.AddEntryIf(3,
+            LOGENTMGR.AddEntryIf(ERRS.INCOMPAT_TM_UNITS,
                                  errLog, Me, TMODriver.LogEntryRegistry,
                                  GetTypeAndIDString, potential.ToString, mySOS.GetTypeAndIDString, mySOS.TimeUnits.ToString)
             Return errLog
@@ -257,8 +257,8 @@ Partial Public Class Model
         ' The two limits are tested separately, so a value is compared against both bounds.
         ' Zero or a negative value logs entry 7, and a value above the system-of-systems
         ' maximum logs entry 8.
-        If potential <= 0 Then LOGENTMGR.AddEntryIf(7, errLog, Me, TMODriver.LogEntryRegistry)
-        If potential > mySOS.MaxNumTimeIncrements Then LOGENTMGR.AddEntryIf(8, errLog, Me, TMODriver.LogEntryRegistry,
+        If potential <= 0 Then LOGENTMGR.AddEntryIf(ERRS.NUM_INTERVALS_LE_0, errLog, Me, TMODriver.LogEntryRegistry)
+        If potential > mySOS.MaxNumTimeIncrements Then LOGENTMGR.AddEntryIf(ERRS.NUM_INTERVALS_GT_MAX, errLog, Me, TMODriver.LogEntryRegistry,
                                                 mySOS.MaxNumTimeIncrements)
 
         Return errLog
@@ -276,7 +276,7 @@ Partial Public Class Model
         ' Only an end date strictly later than the system-of-systems end date logs entry 9.
         ' Equal end dates pass.
         If EndDate > mySOS.EndDate Then
-            LOGENTMGR.AddEntryIf(9,
+            LOGENTMGR.AddEntryIf(ERRS.TIMEFRAME_OVERRUNS_SOS,
                                  errLog, Me, TMODriver.LogEntryRegistry,
                                  GetTypeAndIDString, mySOS.GetTypeAndIDString, TypeName, EndDate.ToShortDateString(), mySOS.TypeName, mySOS.EndDate.ToShortDateString())
         End If
@@ -315,7 +315,7 @@ Partial Public Class Model
 
         ' Utilization must lie in (0, 1]. A value of 0 is rejected and 1 is accepted, so 0.75
         ' passes while 1.2 or 0 logs entry 10.
-        If potential <= 0 OrElse potential > 1 Then LOGENTMGR.AddEntryIf(10, errLog, Me, TMODriver.LogEntryRegistry)
+        If potential <= 0 OrElse potential > 1 Then LOGENTMGR.AddEntryIf(ERRS.UTIL_OUT_OF_RANGE, errLog, Me, TMODriver.LogEntryRegistry)
 
         Return errLog
     End Function
@@ -440,7 +440,7 @@ Partial Public Class Model
                     ' The outer check calls this method for every selected dependency, so a
                     ' conflicting pair A/B is logged twice, once as A against B and once as B
                     ' against A. More than one matching term logs more than one entry.
-                    If tHomoTerm.Suboptions(0).Option Is tSubTerm.Option AndAlso tHomoTerm.Suboptions(0) IsNot tSubTerm Then LOGENTMGR.AddEntryIf(22,
+                    If tHomoTerm.Suboptions(0).Option Is tSubTerm.Option AndAlso tHomoTerm.Suboptions(0) IsNot tSubTerm Then LOGENTMGR.AddEntryIf(ERRS.NEC_MANY_SUBOPTS_OF_OPT,
                                                                                                    errLog, TMODriver.LogEntryRegistry,
                                                                                                    Common.Util.UtilFuncs.FirstCharUpper(necDep.GetTypeAndIDString), tNecDep.GetTypeAndIDString,
                                                                                                    tSubTerm.Option.GetTypeAndIDString)
@@ -544,7 +544,7 @@ Partial Public Class Model
 
             'Now report every interval in which no other suboption of the option remains available
             For Each tRange As DateRange In tPermitsByIval.Keys
-                LOGENTMGR.AddEntryIf(23,
+                LOGENTMGR.AddEntryIf(ERRS.OBV_ALL_SUBOPTS_OF_OPT,
                  errLog, TMODriver.LogEntryRegistry,
                  tTechOption.GetTypeAndIDString, tRange.ToString)
             Next tRange
@@ -649,10 +649,10 @@ Partial Public Class Model
         ' The branches are exclusive. When the no-options case applies, the
         ' no-selected-options case is not reported as well.
         If mySharedTecOpts.Count = 0 AndAlso myLocalTecOpts.Count = 0 AndAlso tReportNoOpts Then
-            LOGENTMGR.AddEntryIf(13, errLog, Me, TMODriver.LogEntryRegistry,
+            LOGENTMGR.AddEntryIf(ERRS.NO_OPTS_OR_VARS_DEF, errLog, Me, TMODriver.LogEntryRegistry,
                                  Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString))
         ElseIf _sharedSelOpts.Count = 0 AndAlso _localSelOpts.Count = 0 AndAlso tReportNoSelOpts Then
-            LOGENTMGR.AddEntryIf(14,
+            LOGENTMGR.AddEntryIf(ERRS.NO_SEL_OPTS_OR_VARS,
                                  errLog, Me, TMODriver.LogEntryRegistry,
                                 Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString))
         End If
