@@ -92,7 +92,7 @@ Partial Public Class DirectEvaluationHelper
 		Dim path As String = Common.Util.UtilFuncs.ResolveEnvironmentVariables(assm)
 		' A missing file logs entry 1 and stops before any load is tried.
 		If Not IO.File.Exists(path) Then
-			LOGENTMGR.AddEntryIf(1, errLog, DRANONODriver.LogEntryRegistry, path)
+			LOGENTMGR.AddEntryIf(ERRS.ASSM_NO_EXIST, errLog, DRANONODriver.LogEntryRegistry, path)
 			Return errLog
 		End If
 		' The cache is keyed by the path as given, while the existence check uses the path
@@ -102,11 +102,11 @@ Partial Public Class DirectEvaluationHelper
 			' An empty or missing cache entry causes one reload from the file. Entry 2 is
 			' logged only if the reload also finds no evaluators.
 			If types Is Nothing OrElse types.Count = 0 Then types = ReloadEvaluatorClasses(assm)
-			If types Is Nothing OrElse types.Count = 0 Then LOGENTMGR.AddEntryIf(2, errLog, DRANONODriver.LogEntryRegistry, path)
+			If types Is Nothing OrElse types.Count = 0 Then LOGENTMGR.AddEntryIf(ERRS.ASSM_NO_CLASSES, errLog, DRANONODriver.LogEntryRegistry, path)
 		Catch ex As Exception
 			' Load failures are logged as entry 3 with the exception type and full message,
 			' and are not rethrown.
-			LOGENTMGR.AddEntryIf(3, errLog, DRANONODriver.LogEntryRegistry, path, ex.GetType().FullName, _
+			LOGENTMGR.AddEntryIf(ERRS.ASSM_LOAD_ERROR, errLog, DRANONODriver.LogEntryRegistry, path, ex.GetType().FullName, _
 			 ex.ExtractFullMessage)
 		End Try
 		Return errLog
@@ -120,7 +120,7 @@ Partial Public Class DirectEvaluationHelper
 	Public Overridable Function TestHasAssemblies(Optional ByVal errLog As Log = Nothing) As Log
 		ValidateLog(errLog)
 		' An empty list is logged as entry 0. Paths are not checked here.
-		If Me.myAssemblies.Count = 0 Then LOGENTMGR.AddEntryIf(0, errLog, DRANONODriver.LogEntryRegistry)
+		If Me.myAssemblies.Count = 0 Then LOGENTMGR.AddEntryIf(ERRS.NO_ASSMS, errLog, DRANONODriver.LogEntryRegistry)
 		Return errLog
 	End Function
 

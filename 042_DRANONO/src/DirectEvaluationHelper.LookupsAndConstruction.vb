@@ -222,55 +222,55 @@ Partial Public Class DirectEvaluationHelper
   Shared Sub New()
     ' The prototype numbers 0 to 12 are the message codes used when logging. The count of {n}
     ' placeholders in each message must match the length of its argument description array.
-    LOGENTMGR.Prototype(0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NO_ASSMS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Direct evaluator has no evaluation assemblies on record.",
       "At least one response function is marked for direct evaluation and there are no assemblies from which to extract suitable evaluation classes.  You must specify at least 1 suitable .NET assembly (typically a DLL or EXE).",
       New String() {})
-    LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.ASSM_NO_EXIST) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "The assembly file ""{0}"" does not exist.",
       "An assembly file path and name have been supplied that cannot be found.  Make sure that the specified path and file exist.  Note that if there are any environment variables in the displayed path, then they failed to resolve.  At the point where this message is created, all environment variables that could be replaced have been.",
       New String() {"The path and name of the assembly."})
-    LOGENTMGR.Prototype(2) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.ASSM_NO_CLASSES) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "The assembly file ""{0}"" does not contain any classes that can be used as Evaluators.  i.e. those that implement the RENDAVAN.ITMODirectEvaluator interface.",
       "The specified assembly file has been found but does not export any types that implement the indicated interface.  Only class types that implement that interface may be considered for use as TMO direct evaluators." & Environment.NewLine & "Exported types are those that are visible outside of the supplied assembly.",
       New String() {"The path and name of the assembly."})
-    LOGENTMGR.Prototype(3) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.ASSM_LOAD_ERROR) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "An attempt to load evaluator classes from assembly ""{0}"" failed with exception of type {1} reading ""{2}"".  Is the supplied assembly a .NET assembly?",
       "An exception was thrown while trying to load the code from the supplied assembly.  Only code from assemblies targeting the .NET frameworks 2.0-3.5 can be used by TMO.",
       New String() {"The path and name of the assembly.", "The type of the thrown exception.", "The full message, including inner exception message text, of the thrown exception."})
-    LOGENTMGR.Prototype(4) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.INVALID_RF_ASSM_MAPPING) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Cannot map {0} to ""{1}"" because it is not in the master list of evaluation assemblies.",
       "An attempt was made to map the supplied response function to an unrecognized assembly.  The indicated assembly is not in the master list of assemblies for the evaluator. First add the indicated assembly and then try the operation again.",
       New String() {"The type and name of the response function.", "The path and name of the assembly."})
-    LOGENTMGR.Prototype(5) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NO_RF_ASSM_MAPPING) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "There is no direct evaluation assembly mapped to {0}.",
       "The indicated response function is marked for direct evaluation but has not yet been assigned a direct evaluation assembly.  Supply one from the master list." & Environment.NewLine & "If you receive this message, you will also have to assign an evaluation class after you assign the assembly.",
       New String() {"The type and name of the response function."})
-    LOGENTMGR.Prototype(6) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NO_RF_CLS_MAPPING) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "There is no direct evaluation class mapped to {0}.",
       "The indicated response function is marked for direct evaluation but has not yet been assigned a direct evaluation class.  Supply one from the list of classes for the chosen assembly.",
       New String() {"The type and name of the response function."})
-    LOGENTMGR.Prototype(7) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NON_DIRECT_EVAL_CLS_TYPE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Type ""{0}"" does not implement the RENDAVAN.ITMODirectEvaluator interface and thus cannot be used to perform direct evaluations.",
       "The type in question does not implement the required interface as stated.  Only those classes that properly implement the ITMODirectEvaluator interface can be used as direct evaluator classes.  You must either specify an alternate class or modify the code of the chosen class to implement the required interface.",
       New String() {"The assembly qualified name of the type."})
-    LOGENTMGR.Prototype(8) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NO_SUITABLE_CLS_CTOR) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Type ""{0}"" does not have a public default constructor nor one that accepts a dictionary of string-string pairs and thus cannot be used to perform direct evaluations.",
       "Every direct evaluator class type must be instantiated by TMO. As such, TMO searches for suitable constructors on the type.  First it tries to find one that takes a dictionary of strings mapped to strings ([string, string]).  If it finds such a constructor, it uses it no matter what.  Otherwise, it looks for a default (""argument-less"") constructor.  If it can't find one such constructor, then this error occurs.",
       New String() {"The assembly qualified name of the type."})
-    LOGENTMGR.Prototype(9) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.ABSTRACT_EVAL_CLS_TYPE) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Type ""{0}"" is abstract and thus cannot be instantiated. Therefore it cannot be used to perform direct evaluations.",
       "Every direct evaluator class type must be instantiated by TMO. As such, they cannot be abstract.  They must be instantiable.  Either make the supplied class type instantiable or specify a different, instantiable class.",
       New String() {"The assembly qualified name of the type."})
-    LOGENTMGR.Prototype(10) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.INCORRECT_PARAM_CT) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
       "There are {0} parameters specified to be supplied to the constructor of the direct evaluator class of type {1} but that class does not have a publicly available constructor taking a dictionary of strings to accept the parameters.  The parameters will be ignored.",
       "Parameters have been defined for a direct evaluator class that does not seem to have a constructor capable of accepting them.  This is only a warning.  You may choose to ignore it.  Otherwise, either remove the parameters or modify the class code to include a suitable constructor.",
       New String() {"The number of parameters supplied.", "The assembly qualified name of the type."})
-    LOGENTMGR.Prototype(11) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.MISSING_ASSM_FOR_MAPPING) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Cannot map {0} to evaluator class ""{1}"" because no assembly has yet been assigned to it.",
       "An attempt was made to map the supplied response function to a class prior to the specification of an assembly.  The assembly mapping must be performed first.  That is how the list of suitable classes can be known.  Please first assign an assembly and then assign a class type.",
       New String() {"The type and name of the response function.", "The assembly qualified name of the class type."})
-    LOGENTMGR.Prototype(12) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.INVALID_EVAL_CLS_FOR_ASSM) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "Cannot map {0} to ""{1}"" because it is not in the list of evaluators for assembly ""{2}"".",
       "An attempt was made to map the supplied response function to a class that is not in the list of suitable classes exported by the mapped assembly.  Only classes in the can be used.  Please choose another class or change the assembly mapping to the correct one.",
       New String() {"The type and name of the response function.", "The assembly qualified name of the class type.", "The path and name of the assembly."})
