@@ -148,11 +148,11 @@ Partial Public MustInherit Class ResponseFunction
         ' tests exclude each other. A NaN importance fails both comparisons and logs nothing.
         ' Owner must be set here, because its description is read without a fallback.
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(0, errLog, Me, TMODriver.LogEntryRegistry, _
+            LOGENTMGR.AddEntryIf(ERRS.REL_IMP_LT_0, errLog, Me, TMODriver.LogEntryRegistry, _
                                  GetTypeAndIDString(), Owner.GetTypeAndIDString(), context)
         End If
         If potential = 0 Then
-            LOGENTMGR.AddEntryIf(1, errLog, Me, TMODriver.LogEntryRegistry, _
+            LOGENTMGR.AddEntryIf(ERRS.REL_IMP_EQ_0, errLog, Me, TMODriver.LogEntryRegistry, _
                                  GetTypeAndIDString(), Owner.GetTypeAndIDString(), context)
         End If
 
@@ -448,7 +448,7 @@ Partial Public MustInherit Class ResponseFunction
         ' Verify the necessary conditions for the responses data
         If Not (_useCumulativeResponses OrElse _usePeriodResponses OrElse _useSingleValueResponse) Then
             ' Entry 2 means none of the three response kinds is enabled.
-            LOGENTMGR.AddEntryIf(2, errLog, _
+            LOGENTMGR.AddEntryIf(ERRS.NO_RESPS, errLog, _
                                  Me, TMODriver.LogEntryRegistry, _
                                  Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), _
                                  Owner.GetTypeAndIDString())
@@ -456,7 +456,7 @@ Partial Public MustInherit Class ResponseFunction
         ' Entry 3 means single value use is enabled but no data is set. Empty period or
         ' cumulative maps are not caught here. They go to the continuity tests below.
         If _useSingleValueResponse AndAlso _singValRespData Is Nothing Then
-            LOGENTMGR.AddEntryIf(3, errLog, _
+            LOGENTMGR.AddEntryIf(ERRS.MISSING_ALL_RESP_DAT, errLog, _
                                  Me, TMODriver.LogEntryRegistry, _
                                  Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()), _
                                  Owner.GetTypeAndIDString(), _
@@ -619,7 +619,7 @@ Partial Public MustInherit Class ResponseFunction
         ' This is an exact Double comparison. Entry 4 is logged only when limit and objective
         ' are identical, and values that differ only by rounding pass.
         If rData.Limit = rData.Objective Then
-            LOGENTMGR.AddEntryIf(4, errLog, _
+            LOGENTMGR.AddEntryIf(ERRS.EQ_LIM_OBJ, errLog, _
                                  Me, TMODriver.LogEntryRegistry, GetTypeAndIDString(), ownerDesc, context)
         End If
 
@@ -738,7 +738,7 @@ Partial Public MustInherit Class ResponseFunction
         ' CheckLimitObjectiveRelationship as entry 4. The "less" or "greater" text says where
         ' the limit sits relative to the objective.
         If _improvementType <> desType Then
-            LOGENTMGR.AddEntryIf(5, errLog, _
+            LOGENTMGR.AddEntryIf(ERRS.BAD_LIM_OBJ_ORDER, errLog, _
                                  Me, TMODriver.LogEntryRegistry, GetTypeAndIDString(), ownerDesc, _
                                  Common.Util.UtilFuncs.GetEnumDisplayValue(Of ImprovementType)(_improvementType, "Name"), _
                                  Common.Util.UtilFuncs.GetEnumDisplayValue(Of ImprovementType)(desType, "Name"), _

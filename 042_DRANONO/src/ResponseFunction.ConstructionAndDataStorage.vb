@@ -103,27 +103,27 @@ Partial Public MustInherit Class ResponseFunction
 
         ' The numbers are those the checks log with; the arguments follow each check's call.
         LOGENTMGR = New LogEntryManager(Of Integer)(GetType(ResponseFunction), False)
-        LOGENTMGR.Prototype(0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.REL_IMP_LT_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} of {1} has a relative importance less than zero {2}.",
             "Relative importances weigh a response against the others.  A negative weight turns an objective into its opposite and is not allowed.",
             New String() {"The type and name of the response function.", "The type and name of its owner.", "Where the importance is set."})
-        LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
+        LOGENTMGR.Prototype(ERRS.REL_IMP_EQ_0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
             "{0} of {1} has a relative importance of zero {2}.",
             "A response with zero relative importance takes no part in the optimization.  If that is intended, this warning can be ignored.",
             New String() {"The type and name of the response function.", "The type and name of its owner.", "Where the importance is set."})
-        LOGENTMGR.Prototype(2) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.NO_RESPS) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} of {1} uses none of the period, cumulative or single value responses.",
             "A selected response function must use at least one kind of response, or it contributes nothing.",
             New String() {"The type and name of the response function.", "The type and name of its owner."})
-        LOGENTMGR.Prototype(3) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.MISSING_ALL_RESP_DAT) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
             "{0} of {1} uses {2} responses but has no {2} response data.",
             "Every kind of response in use needs its limits and objectives.",
             New String() {"The type and name of the response function.", "The type and name of its owner.", "The kind of response."})
-        LOGENTMGR.Prototype(4) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
+        LOGENTMGR.Prototype(ERRS.EQ_LIM_OBJ) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
             "The limit of {0} of {1} equals its objective {2}.",
             "With the limit equal to the objective there is no range between acceptable and desired, so no improvement can be credited.",
             New String() {"The type and name of the response function.", "The type and name of its owner.", "Where the data is set."})
-        LOGENTMGR.Prototype(5) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
+        LOGENTMGR.Prototype(ERRS.BAD_LIM_OBJ_ORDER) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
             "{0} of {1} is set to {2} but its data {4} suggest {3}, the limit being {5} than the objective.",
             "The relative order of limit and objective tells which way the response should improve.  An improvement type that disagrees with it is likely a mistake.",
             New String() {"The type and name of the response function.", "The type and name of its owner.", "The improvement type set.",
