@@ -475,12 +475,12 @@ Partial Class Microgrid
         ValidateLog(errLog)
 
         'test for validity and log entries as necessary
-        If potential < 0 Then LOGENTMGR.AddEntryIf(6, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
+        If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.SPIN_RESERVE_LT_0, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
         ' A reserve of exactly 1 gets its own entry, separate from values above 1. Any value
         ' from 0 up to but not including 1 adds nothing. For example, 0.15 adds nothing, -0.1
         ' adds entry 6, 1.0 adds entry 7 and 1.2 adds entry 8.
-        If potential = 1 Then LOGENTMGR.AddEntryIf(7, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
-        If potential > 1 Then LOGENTMGR.AddEntryIf(8, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
+        If potential = 1 Then LOGENTMGR.AddEntryIf(ERRS.SPIN_RESERVE_EQ_1, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
+        If potential > 1 Then LOGENTMGR.AddEntryIf(ERRS.SPIN_RESERVE_GT_1, errLog, Me, Driver.LogEntryRegistry, GetTypeAndIDString())
 
         'return the log
         Return errLog
@@ -509,7 +509,7 @@ Partial Class Microgrid
 
         'check for issues
         If fosGenCount < _minRunningFossilGens Then _
-            LOGENTMGR.AddEntryIf(9, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), fosGenCount, _minRunningFossilGens)
+            LOGENTMGR.AddEntryIf(ERRS.TOO_FEW_FOSSIL_GENS, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), fosGenCount, _minRunningFossilGens)
 
         'check if there are fewer aggressive constraints than assets that were added
         Dim offTime = FindFossilOffTimeMetric()
@@ -519,7 +519,7 @@ Partial Class Microgrid
         ' FindFossilOffTimeMetric returns a metric whose improvement type is MAXIMIZE while a
         ' minimum above 0 is set. No metric means no entry.
         If offTime IsNot Nothing AndAlso offTime.ImprovementType = ImprovementType.MAXIMIZE AndAlso MinRunningFossilGenerators > 0 Then _
-            LOGENTMGR.AddEntryIf(10, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), _minRunningFossilGens)
+            LOGENTMGR.AddEntryIf(ERRS.MIN_GENS_NON_ZERO_WITH_FOSSIL_OFF_METRIC, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()), _minRunningFossilGens)
 
         'return the log
         Return errLog

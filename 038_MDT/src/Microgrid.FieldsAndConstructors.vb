@@ -74,7 +74,7 @@ Partial Public Class Microgrid
 
     ' These five arguments fill placeholders {0} to {4} of prototype 4. The message uses {2},
     ' the defining bus, twice.
-    LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry,
+    LOGENTMGR.AddEntryIf(ERRS.BUS_ENTITY_CONNECTIVITY, errLog, Me, Driver.LogEntryRegistry,
                          Common.Entities.UtilFuncs.GetTypeAndIDString(busEntity),
                          Me.GetTypeAndIDString(),
                          Common.Entities.UtilFuncs.GetTypeAndIDString(busEntity.Bus),
@@ -99,7 +99,7 @@ Partial Public Class Microgrid
         Dim lineNames As String = String.Join(", ", badGroup.Select(Function(a) Common.Entities.UtilFuncs.GetTypeAndIDString(a)))
         ' Prototype 5 expects exactly these four arguments, in order: microgrid, start node, end
         ' node, line list.
-        LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString(), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).FirstNode), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).SecondNode), lineNames)
+        LOGENTMGR.AddEntryIf(ERRS.DUPLICATE_LINES, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString(), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).FirstNode), Common.Entities.UtilFuncs.GetTypeAndIDString(badGroup(0).SecondNode), lineNames)
       End If
     Next
     Return errLog
@@ -116,13 +116,13 @@ Partial Public Class Microgrid
   ''' Assignment is by index, so registration order does not matter.
   ''' </summary>
   Shared Sub New()
-    LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.NODE_NO_EDGES) = MakePrototype(LogCategories.Warning,
                                            "{0}, of {1}{2} is not connected to any lines that have non-null specifications assigned.",
                                            "The node is not connected to any lines that have non-null specifications assigned and therefore is not in any path. If the node is not in any path, performance or reliability of solutions will not be affected, but would cost would be affected.",
                                            "The type and name of the node.",
                                            "The type and name of this microgrid.",
                                            "The type and name of the bus this node is defined by, if applicable.")
-    LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.NODE_TOO_FEW_EDGES) = MakePrototype(LogCategories.Warning,
                                            "{0}, of {1}{2} is connected to fewer lines than expected. {3} usually have at least {4} connections.",
                                            "Different nodes have different connection requirements.  If a node has too few connections (a switch that is only connected to one other node for example) then this message is generated.",
                                            "The type and name of the node.",
@@ -130,20 +130,20 @@ Partial Public Class Microgrid
                                            "The type and name of the bus this node belongs to, if applicable.",
                                            "The type of node.",
                                            "The expected minimum number of connections for nodes of this type.")
-    LOGENTMGR.Prototype(2) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.NULL_NODE) = MakePrototype(LogCategories.Warning,
                                            "{0}, of {1}{2} has only the null specification assigned.",
                                            "Nodes that only have the null specification assigned will not be included in any path. Having them will not affect performance or reliability of solutions, but would affect cost.",
                                            "The type and name of the node.",
                                            "The type and name of this microgrid.",
                                            "The type and name of the bus this node is defined by, if applicable.")
-    LOGENTMGR.Prototype(3) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.NODE_NOT_IN_PATH) = MakePrototype(LogCategories.Warning,
                                            "{0}, of {1}{2} is not part of any path. {3}",
                                            "Nodes that are not part of a path will not affect performance or reliability of solutions, but would affect cost.",
                                            "The type and name of the node.",
                                            "The type and name of this microgrid.",
                                            "The type and name of the bus this node is defined by, if applicable.",
                                            "The possible reasons.")
-    LOGENTMGR.Prototype(4) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.BUS_ENTITY_CONNECTIVITY) = MakePrototype(LogCategories.Warning,
                                            "Bus Entity {0} of {1}/{2} can only exist within the bus that defined it. It was defined by {2} but exists in the path with terminal {3} {4}.",
                                            "Loads, Generators, Batteries, Inverters and Uninterruptible Power Supplies are all bus entities, they are defined as part of a bus. When a bus entity is connected to a bus, the bus should be the one that defined the entity.",
                                            "The type and name of the bus entity.",
@@ -151,7 +151,7 @@ Partial Public Class Microgrid
                                            "The type and name of the bus that defined the bus entity.",
                                            "The type and name of the path start node. The path on which the bus entity is actually on.",
                                            "The type and name of the path end node. The path on which the bus entity is actually on.")
-    LOGENTMGR.Prototype(5) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.DUPLICATE_LINES) = MakePrototype(LogCategories.Warning,
                                            "The following lines in {0} start at {1} and end at {2}: {3}.",
                                            "Multiple lines which have the same start node and the same end node were probably added unintentionally.",
                                            "The type and name of this microgrid.",
@@ -159,45 +159,45 @@ Partial Public Class Microgrid
                                            "The type and name of the end node.",
                                            "The list of lines which have the same start and end nodes."
                                            )
-    LOGENTMGR.Prototype(7) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.SPIN_RESERVE_EQ_1) = MakePrototype(LogCategories.Warning,
                                            "The required generation spinning reserve for {0} should not be equal to 1 (100%).",
                                            "A spinning reserve requirement of 100% would cause the simulation to believe that it's spinning reserve requirement is violated at all times.",
                                            "The type and name of this microgrid.")
-    LOGENTMGR.Prototype(8) = MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.SPIN_RESERVE_GT_1) = MakePrototype(LogCategories.Error,
                                            "The required generation spinning reserve for {0} cannot be greater than 1 (100%).",
                                            "A spinning reserve requirement greater than 100% would cause the simulation to believe that it's spinning reserve requirement is violated at all times and is not usable by this application.",
                                            "The type and name of this microgrid.")
 
     ' This is registered after 7 and 8, which is harmless because entries are stored by index.
-    LOGENTMGR.Prototype(6) = MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.SPIN_RESERVE_LT_0) = MakePrototype(LogCategories.Error,
                                            "The target spinning reserve for {0} cannot be less than 0 (0%).",
                                            "A negative spinning reserve requirement is not usable by this application.  If you do not require spinning reserve, use the value 0 (0%).",
                                            "The type and name of this microgrid.")
 
-    LOGENTMGR.Prototype(9) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.TOO_FEW_FOSSIL_GENS) = MakePrototype(LogCategories.Warning,
                                            "{0} has {1} non-null fossil generators which is too few to meet the specified minimum running generators of {2}.",
                                            "The input that stipulates the minimum allowable number of fossil generators that must be running at any time is a value that is larger than the total number of non-null generators that could exist.  The effect of this will be that the islanded simulator will run all available fossil generators at all times.  This will not cause an error so if this is the desired behavior, then this error can be safely ignored.",
                                            "The type and name of this microgrid.",
                                            "The number of fossil generators available.",
                                            "The current minimum allowable number of running fossil generators.")
-    LOGENTMGR.Prototype(10) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.MIN_GENS_NON_ZERO_WITH_FOSSIL_OFF_METRIC) = MakePrototype(LogCategories.Warning,
                                             "{0} has a fossil-off-time metric and a minimum number of running fossil generators that is greater than 0.",
                                             "These inputs may be opposed to one anther.  The desire to run without any fossil generators may be subverted by the requirement that 1 or more be running at all times.",
                                             "The type and name of this microgrid.",
                                             "The current minimum allowable number of running fossil generators.")
-    LOGENTMGR.Prototype(11) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.NO_LOADS) = MakePrototype(LogCategories.Warning,
                                             "{0} has no loads defined.",
                                             "There are no loads defined within the microgrid or any complex design options for the microgrid.  As such, it may be impossible for the optimizer to make sensible design recommendations",
                                             "The type and name of this microgrid.")
 
 
-    LOGENTMGR.Prototype(13) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.UNDERSIZE_TRANSFORMER) = MakePrototype(LogCategories.Warning,
                                             "{0} attached to {1} has one or more allowable specifications that are too small.",
                                             "The transformer capacity is not sufficient to pass the amount of power required for the load or generator (for at least 1 specification) to which it is attached.",
                                             "The type and name of the transformer.",
                                             "The type and name of this load or generator to which the transformer is attached.")
 
-    LOGENTMGR.Prototype(14) = MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.UNDERSIZE_LINE) = MakePrototype(LogCategories.Warning,
                                             "{0} attached to {1} has one or more allowable specifications that could be too small.",
                                             "The line capacity is not sufficient to pass the amount of power required for the load or generator (for at least 1 specification) to which it is attached.",
                                             "The type and name of the line.",

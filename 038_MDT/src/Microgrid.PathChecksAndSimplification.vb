@@ -51,7 +51,7 @@ Partial Public Class Microgrid
         Next
 
         'Log error
-        LOGENTMGR.AddEntryIf(Of String)(11, errLog, Me, Driver.LogEntryRegistry,
+        LOGENTMGR.AddEntryIf(Of String)(ERRS.NO_LOADS, errLog, Me, Driver.LogEntryRegistry,
                                   FirstCharUpper(Me.GetTypeAndIDString()))
         Return errLog
 
@@ -230,7 +230,7 @@ Partial Public Class Microgrid
             End If
 
             bs = TryCast(badNd, IBusEntity)?.Bus
-            LOGENTMGR.AddEntryIf(Of String)(3, errLog, Me, Driver.LogEntryRegistry,
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.NODE_NOT_IN_PATH, errLog, Me, Driver.LogEntryRegistry,
                                     FirstCharUpper(Common.Entities.UtilFuncs.GetTypeAndIDString(DirectCast(rsnObj, IEntity))),
                                     Me.GetTypeAndIDString(),
                                     If(bs Is Nothing, "", "/" & bs.GetTypeAndIDString()),
@@ -325,7 +325,7 @@ Partial Public Class Microgrid
                     ' of 500 and specifications of 300 and 800, only the 300 specification is
                     ' logged.
                     If lsp.Capacity < defLoad Then _
-                        LOGENTMGR.AddEntryIf(Of String)(14, errLog, Me, Driver.LogEntryRegistry,
+                        LOGENTMGR.AddEntryIf(Of String)(ERRS.UNDERSIZE_LINE, errLog, Me, Driver.LogEntryRegistry,
                                               FirstCharUpper(pthLine.GetTypeAndIDString()),
                                               "bus " & FirstCharUpper(bs.StringID))
                 Next
@@ -335,7 +335,7 @@ Partial Public Class Microgrid
                 'Only report potential transformer capacity issues.
                 For Each tspc In pthTrans.Specifications
                     If tspc.Capacity < defLoad Then _
-                        LOGENTMGR.AddEntryIf(Of String)(13, errLog, Me, Driver.LogEntryRegistry,
+                        LOGENTMGR.AddEntryIf(Of String)(ERRS.UNDERSIZE_TRANSFORMER, errLog, Me, Driver.LogEntryRegistry,
                                               FirstCharUpper(pthTrans.GetTypeAndIDString()),
                                               "bus " & FirstCharUpper(bs.StringID))
                 Next
