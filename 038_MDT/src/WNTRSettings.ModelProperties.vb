@@ -83,7 +83,7 @@ Partial Public Class WNTRSettings
             ' The number selects which registered entry is added. Each property in this class
             ' uses a different number, so reusing one would make two properties report the
             ' same entry.
-            LOGENTMGR.AddEntryIf(Of String)(3, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.EMIT_EXP_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -239,7 +239,7 @@ Partial Public Class WNTRSettings
         If potential < 0 Then
             ' The multiplier scales baseline demands, so only negative multipliers are logged.
             ' Zero is accepted.
-            LOGENTMGR.AddEntryIf(Of String)(8, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.DEMAND_MULT_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -288,7 +288,7 @@ Partial Public Class WNTRSettings
     Public Overridable Function TestPressureExponent(potential As Double, Optional errLog As Log = Nothing) As Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(9, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.PRESS_EXP_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -337,7 +337,7 @@ Partial Public Class WNTRSettings
     Public Overridable Function TestFlowChange(potential As Double, Optional errLog As Log = Nothing) As Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(10, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.FLOW_CHANGE_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -386,7 +386,7 @@ Partial Public Class WNTRSettings
     Public Overridable Function TestHeadError(potential As Double, Optional errLog As Log = Nothing) As Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(11, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.HEAD_ERROR_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -484,7 +484,7 @@ Partial Public Class WNTRSettings
         ' only reject negatives. Any value below 0.1 is logged. For example, 0 and 0.05 are
         ' both flagged, while 0.1 and above pass.
         If potential < 0.1 Then
-            LOGENTMGR.AddEntryIf(Of String)(12, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.REQ_PRESS_LT_0_PT_1, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -533,7 +533,7 @@ Partial Public Class WNTRSettings
     Public Overridable Function TestMinimumPressure(potential As Double, Optional errLog As Log = Nothing) As Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(13, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.MIN_PRESS_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -582,7 +582,7 @@ Partial Public Class WNTRSettings
     Public Overridable Function TestDampingLimit(potential As Double, Optional errLog As Log = Nothing) As Log
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(14, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.DAMP_LIMIT_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -634,7 +634,7 @@ Partial Public Class WNTRSettings
         ' Zero is accepted and only negative counts are logged. The comparison is exact
         ' because the value is an Integer.
         If potential < 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(15, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.MAX_CHECKS_LT_EQ_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function

@@ -107,7 +107,7 @@ Partial Public Class WNTRSettings
         ' Zero is rejected along with negative values, unlike viscosity and accuracy, where zero
         ' passes.
         If potential <= 0.0 Then
-            LOGENTMGR.AddEntryIf(Of String)(5, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.SPEC_GRAV_LT_EQ_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -151,7 +151,7 @@ Partial Public Class WNTRSettings
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Only negative values are logged. A zero viscosity passes this check.
         If potential < 0.0 Then
-            LOGENTMGR.AddEntryIf(Of String)(2, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.VISCOSITY_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -195,7 +195,7 @@ Partial Public Class WNTRSettings
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' At least one trial is required, so zero and negative counts are logged.
         If potential <= 0 Then
-            LOGENTMGR.AddEntryIf(Of String)(4, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.TRIALS_LT_EQ_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -239,7 +239,7 @@ Partial Public Class WNTRSettings
         Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Zero accuracy passes. Only negative values are logged.
         If potential < 0.0 Then
-            LOGENTMGR.AddEntryIf(Of String)(6, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.ACCURACY_LT_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
@@ -283,7 +283,7 @@ Partial Public Class WNTRSettings
         ' Only negative values are logged. The value is a Double, so fractional frequencies pass
         ' this check.
         If potential < 0.0 Then
-            LOGENTMGR.AddEntryIf(Of String)(7, errLog, Me, Driver.LogEntryRegistry, TypeName)
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.CHECK_FREQ_LT_EQ_0, errLog, Me, Driver.LogEntryRegistry, TypeName)
         End If
         Return errLog
     End Function
