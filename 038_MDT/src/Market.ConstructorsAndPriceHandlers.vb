@@ -42,15 +42,15 @@ Partial Public Class Market
 
         ' Prototype 10 is only a warning, while 9 and 8 reject the input. Each takes two
         ' arguments: this market, then its owner.
-        LOGENTMGR.Prototype(10) = MakePrototype(LogCategories.Warning,
+        LOGENTMGR.Prototype(ERRS.EXCESS_SALES_PRICE_EQ_REG) = MakePrototype(LogCategories.Warning,
             "{0} of {1} has an excess sales price that equals the regular sales price.",
             "This is no different than not stipulating that the excess sales price is different from the regular price.  The excess price will be ignored.  If this is the desired input, then this warning can be safely ignored.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})
-        LOGENTMGR.Prototype(9) = MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.NO_DEMAND_RATES) = MakePrototype(LogCategories.Error,
             "{0} of {1} must have at least 1 demand rate defined.",
             "Without at least 1 demand rate defined, the solver cannot solve.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})
-        LOGENTMGR.Prototype(8) = MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.NO_ELEC_RATES) = MakePrototype(LogCategories.Error,
             "{0} of {1} must have at least 1 electricity rate defined.",
             "Without at least 1 electricity rate defined, the solver cannot solve.",
             New String() {"The type and name of this market.", "The type and name of the owner of this market."})

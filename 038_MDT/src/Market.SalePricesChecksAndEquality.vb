@@ -390,7 +390,7 @@ Partial Public Class Market
         ' Only an empty collection is reported here. Rates that exist but are unusable are
         ' reported by CheckElectricityRates.
         If Me.myElectricityRates.Count = 0 Then
-            LOGENTMGR.AddEntryIf(8, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.NO_ELEC_RATES, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -444,7 +444,7 @@ Partial Public Class Market
         ' is always reported.
         If Me.myDemandRates.Count = 0 Then
             ' Entry 9 is reserved for this check.
-            LOGENTMGR.AddEntryIf(9, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.NO_DEMAND_RATES, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -513,7 +513,7 @@ Partial Public Class Market
         ' The comparison is exact. An excess price of 0.12 against a simple price of 0.12 is
         ' reported, but 0.12 against 0.1200001 is not.
         If Me._excessSalePrice = Me.SimplePurchasePrice Then
-            LOGENTMGR.AddEntryIf(10, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.EXCESS_SALES_PRICE_EQ_REG, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
