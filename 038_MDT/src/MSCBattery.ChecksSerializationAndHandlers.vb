@@ -40,9 +40,9 @@ Partial Public Class MSCBattery
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'value should be nonnegative
-        If (potential < 0.0) Then Call LOGENTMGR.AddEntryIf(Of String)(10, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential < 0.0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERMINPURCHASE_LT_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         'must be consistent with whether it has to be purchased
-        If (potential = 0.0 AndAlso MustPurchase) Then Call LOGENTMGR.AddEntryIf(Of String)(22, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential = 0.0 AndAlso MustPurchase) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.MUST_PURCHASE_0_MIN, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         Return errLog
     End Function
 
@@ -53,7 +53,7 @@ Partial Public Class MSCBattery
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'max should not be below min
-        If (PowerMaxCapacity < PowerMinCapacity) Then Call LOGENTMGR.AddEntryIf(Of String)(11, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (PowerMaxCapacity < PowerMinCapacity) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERMIN_GT_POWERMAX, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         Return errLog
     End Function
 
@@ -71,10 +71,10 @@ Partial Public Class MSCBattery
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         'value should be nonnegative    
-        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(12, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.CHARGINGEFF_LT_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         'value should be at most one   
-        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(16, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.CHARGINGEFF_GT_1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -88,10 +88,10 @@ Partial Public Class MSCBattery
     Public Overridable Function TestDischargingEfficiency(ByVal potential As Double, Optional ByVal errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         'value should be nonnegative
-        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(13, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.DISCHARGINGEFF_LT_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         'value should be at most one   
-        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(17, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.DISCHARGINGEFF_GT_1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -105,10 +105,10 @@ Partial Public Class MSCBattery
         ' Same closed 0 to 1 range as the efficiencies, with separate codes per bound.
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         'value should be nonnegative
-        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(14, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.CHARGELOST_LT_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         'value should be at most one   
-        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(18, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.CHARGELOST_GT_1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -122,10 +122,10 @@ Partial Public Class MSCBattery
         ' Same closed 0 to 1 range; 0 passes.
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         'value should be nonnegative
-        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(15, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential < 0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.MINSTATEOFCHARGE_LT_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         'value should be at most one   
-        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(19, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential > 1) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.MINSTATEOFCHARGE_GT_1, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
 
         Return errLog
     End Function
@@ -139,7 +139,7 @@ Partial Public Class MSCBattery
         ' Zero fails here, so 0 cannot stand for an unset ratio.
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         'value should be positive
-        If (potential <= 0) Then Call LOGENTMGR.AddEntryIf(Of String)(20, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+        If (potential <= 0) Then Call LOGENTMGR.AddEntryIf(Of String)(ERRS.POWERENERGYRATIO_LTE_0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         Return errLog
     End Function
 
@@ -153,7 +153,7 @@ Partial Public Class MSCBattery
         ' therefore needs AllowPurchase set first. A False value always passes.
         Call Common.Logging.UtilFuncs.ValidateLog(errLog)
         If (potential AndAlso Not _allowPurchase) Then
-            Call LOGENTMGR.AddEntryIf(Of String)(21, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+            Call LOGENTMGR.AddEntryIf(Of String)(ERRS.MUST_PURCHASE_NO_ALLOW, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
         End If
         Return errLog
     End Function
