@@ -285,7 +285,7 @@ Partial Public Class MicrogridDesignOption
 
         Dim size As Numerics.BigInteger = EnumeratedSize
         If size = 0 Then
-            LOGENTMGR.AddEntryIf(0,
+            LOGENTMGR.AddEntryIf(ERRS.NO_REALIZATIONS,
                                  errLog,
                                  Me,
                                  Driver.LogEntryRegistry,
@@ -293,7 +293,7 @@ Partial Public Class MicrogridDesignOption
                                  FirstCharUpper(myMicrogrid.GetTypeAndIDString()))
         End If
         If size = 1 Then
-            LOGENTMGR.AddEntryIf(1,
+            LOGENTMGR.AddEntryIf(ERRS.ONLY_1_REALIZATION,
                                  errLog,
                                  Me,
                                  Driver.LogEntryRegistry,
@@ -496,7 +496,7 @@ Partial Public Class MicrogridDesignOption
     Public Overridable Function CheckForEmptyOption(Optional ByVal errLog As Log = Nothing) As Log Implements IComplexOption.CheckForEmptyOption
         ValidateLog(errLog)
         If IsEmpty Then
-            LOGENTMGR.AddEntryIf(2,
+            LOGENTMGR.AddEntryIf(ERRS.EMPTY_OPTION,
                                  errLog,
                                  Me,
                                  Driver.LogEntryRegistry,

@@ -187,7 +187,7 @@ Partial Public Class MicrogridDesignOption
         ' with.
         If (errLog.Count <> startCount) _
         AndAlso (Me.myTabooReals.Count > 0) Then
-            LOGENTMGR.AddEntryIf(Of String)(3, errLog, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.RESOLVE_FAIL_CLEARING_REALS, errLog, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                        Common.Util.UtilFuncs.FirstCharUpper(DirectCast(Me.myMicrogrid, Entity).GetTypeAndIDString))
             Me.myTabooReals.Clear()
         End If
