@@ -485,7 +485,7 @@ Partial Public Class Bus
     ValidateLog(errLog)
 
     'Start checks
-    If potential < 0 Then LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry,
+    If potential < 0 Then LOGENTMGR.AddEntryIf(ERRS.PRIORITY_LT_0, errLog, Me, Driver.LogEntryRegistry,
                                                {FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(myMicrogrid.GetTypeAndIDString())})
 
     ' Only a negative value adds an entry, so zero is accepted. The message arguments are the
