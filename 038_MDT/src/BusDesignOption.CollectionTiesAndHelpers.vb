@@ -399,7 +399,7 @@ Partial Public Class BusDesignOption
         If Not myMicrogrid.Busses.ContainsKey(myBus.GUID) Then
             If Not CheckIDUniqueness(Of Bus)(args.NewValue, myMicrogrid.Busses) Then
                 Dim args_reason As New Common.Logging.Log()
-                LOGENTMGR.AddEntryIf(Of String)(0, args_reason, Driver.LogEntryRegistry, args.NewValue, myBus.GetTypeAndIDString(),
+                LOGENTMGR.AddEntryIf(Of String)(ERRS.DUPLICATE_BUS_NAME, args_reason, Driver.LogEntryRegistry, args.NewValue, myBus.GetTypeAndIDString(),
                                                 myMicrogrid.GetTypeAndIDString())
                 args.CancelWithReason(args_reason)
             Else
@@ -413,7 +413,7 @@ Partial Public Class BusDesignOption
                                 Not myMicrogrid.Busses.ContainsKey(bdo2.Bus.GUID) AndAlso _
                                 bdo2.Bus.StringID = args.NewValue Then
                             Dim args_reason As New Common.Logging.Log()
-                            LOGENTMGR.AddEntryIf(Of String)(0, args_reason, Driver.LogEntryRegistry, args.NewValue, myBus.GetTypeAndIDString(),
+                            LOGENTMGR.AddEntryIf(Of String)(ERRS.DUPLICATE_BUS_NAME, args_reason, Driver.LogEntryRegistry, args.NewValue, myBus.GetTypeAndIDString(),
                                                         bdo2.GetTypeAndIDString & " of " & mdo.GetTypeAndIDString)
                             args.CancelWithReason(args_reason)
                             Return

@@ -20,8 +20,8 @@ Partial Public Class BusDesignOption
     Shared Sub New()
         ' Placeholders {0} to {2} match, in order, the three argument descriptions, so a
         ' caller logging this entry must supply all three values.
-        LOGENTMGR.Prototype(0) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot be used as the name for {1} because it duplicates the name of a bus defined in {2}.", "Busses, including those defined in design options, must have names that are unique to all other busses or potential busses.  The provided name duplicates an existing name already defined.", New String() {"The provided, unacceptable name.", "The type and name of the bus being renamed.", "The type and name of the entity owning a bus that is already using the supplied name."})
-        LOGENTMGR.Prototype(1) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} is not part of a microgrid design option.", "This can happen when a bus design option is created but not explicitly added to a microgrid design option.", New String() {"The type and name of the this bus design option."})
+        LOGENTMGR.Prototype(ERRS.DUPLICATE_BUS_NAME) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} cannot be used as the name for {1} because it duplicates the name of a bus defined in {2}.", "Busses, including those defined in design options, must have names that are unique to all other busses or potential busses.  The provided name duplicates an existing name already defined.", New String() {"The provided, unacceptable name.", "The type and name of the bus being renamed.", "The type and name of the entity owning a bus that is already using the supplied name."})
+        LOGENTMGR.Prototype(ERRS.UNOWNED) = Common.Logging.UtilFuncs.MakePrototype(LogCategories.Error, "{0} is not part of a microgrid design option.", "This can happen when a bus design option is created but not explicitly added to a microgrid design option.", New String() {"The type and name of the this bus design option."})
         LOGENTMGR.AssertEntityType(GetType(BusDesignOption))
     End Sub
 

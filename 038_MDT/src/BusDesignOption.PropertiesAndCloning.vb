@@ -407,7 +407,7 @@ Partial Public Class BusDesignOption
         If MicrogridDesignOption Is Nothing Then
             ' Log entry 1 is added only when the option is not attached to a
             ' MicrogridDesignOption. The returned log is the one checked by ValidateLog.
-            LOGENTMGR.AddEntryIf(Of String)(1, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+            LOGENTMGR.AddEntryIf(Of String)(ERRS.UNOWNED, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
         End If
 
         Return errLog
