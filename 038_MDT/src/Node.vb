@@ -329,7 +329,7 @@ Public Class Node
 
         ' Entry 0 is ERRS.UNOWNED. Its {0} placeholder takes the capitalised type and ID
         ' string.
-        LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
+        LOGENTMGR.AddEntryIf(ERRS.UNOWNED, errLog, Me, Driver.LogEntryRegistry, FirstCharUpper(GetTypeAndIDString()))
         Return errLog
 
     End Function
