@@ -384,7 +384,7 @@ Partial Public Class Site
     ''' </summary>
     Public Overrides Function CheckHasModels(Optional errLog As Log = Nothing) As Log
         ValidateLog(errLog)
-        If MyBase.Models.Count = 0 Then LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
+        If MyBase.Models.Count = 0 Then LOGENTMGR.AddEntryIf(ERRS.NO_MGS, errLog, Me, Driver.LogEntryRegistry, Me.GetTypeAndIDString.FirstCharUpper())
         Return errLog
     End Function
 
