@@ -180,7 +180,7 @@ Partial Public Class WaterNetwork
     Next
 
     ' Entry 0 is added only when neither a junction nor a design option returned early above.
-    LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
+    LOGENTMGR.AddEntryIf(ERRS.NO_DEMANDS, errLog, Me, Driver.LogEntryRegistry, Common.Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString()))
     Return errLog
   End Function
 

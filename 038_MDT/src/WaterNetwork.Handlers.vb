@@ -337,7 +337,7 @@ Partial Public Class WaterNetwork
         ' Prototype 1 enforces the rule that every period must divide evenly into every larger
         ' one. For example, periods of 15 and 60 minutes are compatible because 60 / 15 = 4.
         ' Periods of 15 and 40 minutes are not, because 40 / 15 is not whole.
-        LOGENTMGR.Prototype(1) = MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.INCOMPATIBLE_PERIOD_UNITS) = MakePrototype(LogCategories.Error,
                           "{0} has incompatible junction demands And/Or reservoir head patterns (ex. {1} And {2}).",
                           "WNTR requires that the period Of all time series data be the same.  " +
                           "This can be achieved only If all periods are the same Or evenly divisible by one another " +
@@ -347,7 +347,7 @@ Partial Public Class WaterNetwork
                           "The type And name Of another entity With incompatible period data.")
 
         ' Prototype 0 reports a network whose demands are missing or all effectively zero.
-        LOGENTMGR.Prototype(0) = MakePrototype(LogCategories.Error,
+        LOGENTMGR.Prototype(ERRS.NO_DEMANDS) = MakePrototype(LogCategories.Error,
                           "{0} has no water demands defined.",
                           "There are no water demands defined within the water network or any complex design options for the water network.  " +
                           "If there are any demands defined, they are all effectively zero.  " +
