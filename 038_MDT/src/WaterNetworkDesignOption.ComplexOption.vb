@@ -636,13 +636,13 @@ Partial Public Class WaterNetworkDesignOption
         ' Zero realizations logs entry 0 and exactly one logs entry 1. Two or more log
         ' nothing.
         If (size = CType(0, BigInteger)) Then _
-            LOGENTMGR.AddEntryIf(0, errLog,
+            LOGENTMGR.AddEntryIf(ERRS.NO_REALIZATIONS, errLog,
                                  Me, Driver.LogEntryRegistry,
                                  Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(myWaterNet.GetTypeAndIDString))
 
         If (size = CType(1, BigInteger)) Then _
-            LOGENTMGR.AddEntryIf(1, errLog,
+            LOGENTMGR.AddEntryIf(ERRS.ONLY_1_REALIZATION, errLog,
                                  Me, Driver.LogEntryRegistry,
                                  Util.UtilFuncs.FirstCharUpper(GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(myWaterNet.GetTypeAndIDString))

@@ -206,7 +206,7 @@ Partial Public Class WaterNetworkDesignOption
             Implements IComplexOption.CheckForEmptyOption
         ValidateLog(errLog)
         If Me.IsEmpty Then
-            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, _
+            LOGENTMGR.AddEntryIf(ERRS.EMPTY_OPTION, errLog, Me, Driver.LogEntryRegistry, _
                 FirstCharUpper(GetTypeAndIDString()), FirstCharUpper(Me.myWaterNet.GetTypeAndIDString()))
         End If
         Return errLog
@@ -485,7 +485,7 @@ Partial Public Class WaterNetworkDesignOption
         ' When any part failed to resolve, the index-based taboo names may no longer match the
         ' same realizations. The saved taboo entries are dropped and the loss is logged.
         If errLog.Count <> numErrsOnEnter AndAlso myTabooReals.Count > 0 Then
-            LOGENTMGR.AddEntryIf(3, errLog, Driver.LogEntryRegistry, _
+            LOGENTMGR.AddEntryIf(ERRS.RESOLVE_FAIL_CLEARING_REALS, errLog, Driver.LogEntryRegistry, _
                     FirstCharUpper(Me.GetTypeAndIDString()), FirstCharUpper(Me.myWaterNet.GetTypeAndIDString()))
             myTabooReals.Clear()
         End If

@@ -40,21 +40,21 @@ Partial Public Class WaterNetworkDesignOption
   Shared Sub New()
     ' Prototypes are keyed by message ID, so the order 0, 2, 1, 3 in which they are assigned
     ' does not matter.
-    LOGENTMGR.Prototype(0) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.NO_REALIZATIONS) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} does not have any allowed realizations.",
       "There must be a minimum of 1 realization allowed for a microgrid design option.  Without at least 1, there is no way for the solver to account it.  Generally, there should be at least 2 in order that the option really does represent a search ""option"".",
       New String() {"The type and name of this microgrid option.", "The type and name of the owner of this microgrid option."})
-    LOGENTMGR.Prototype(2) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
+    LOGENTMGR.Prototype(ERRS.EMPTY_OPTION) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Error,
       "{0} of {1} does not have any components.",
       "There must be a minimum of 1 component defined within a microgrid design option.  Without at least 1, no realizations can be formulated and there is nothing to do.",
       New String() {"The type and name of this microgrid option.", "The type and name of the owner of this microgrid option."})
-    LOGENTMGR.Prototype(1) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Information,
+    LOGENTMGR.Prototype(ERRS.ONLY_1_REALIZATION) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Information,
       "{0} of {1} has only 1 allowed realization.",
       "Generally, there should be at least 2 realizations in a design option in order that it really does represent a search ""option"".  With only 1, the option is treated as a constant in the search." &
       Environment.NewLine & Environment.NewLine &
       "If this is the intent, you can safely ignore this message.  Otherwise, consider making the features of the allowed realization part of the fixed components of the microgrid.",
       New String() {"The type and name of this microgrid option.", "The type and name of the owner of this microgrid option."})
-    LOGENTMGR.Prototype(3) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
+    LOGENTMGR.Prototype(ERRS.RESOLVE_FAIL_CLEARING_REALS) = C.Logging.UtilFuncs.MakePrototype(LogCategories.Warning,
       "{0} of {1} is clearing all taboo realizations due to the failure to resolve all references.",
       "The taboo realizations are no longer sensible if a failure to resolve references occurred b/c they are references to names within the enumeration.  The enumeration will proceed differently if the details of the option assets are different.",
       New String() {"The type and name of this microgrid option.", "The type and name of the owner of this microgrid option."})
