@@ -203,7 +203,7 @@ Partial Public Class MicrogridSizingCapability
     Common.Logging.UtilFuncs.ValidateLog(errLog)
     ' Only negative values are logged; zero is accepted and there is no upper limit.
     If (potential < 0) Then _
-      LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.MAXPAYBACK_LT_0, errLog, Me, Driver.LogEntryRegistry)
     Return errLog
   End Function
 
@@ -218,9 +218,9 @@ Partial Public Class MicrogridSizingCapability
     ' The rate is a fraction in the inclusive range 0 to 1, e.g. 0.075 for 7.5 percent. NaN fails
     ' both comparisons and logs nothing.
     If (potential < 0) Then _
-      LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.INTERESTRATE_LT_0, errLog, Me, Driver.LogEntryRegistry)
     If (potential > 1) Then _
-      LOGENTMGR.AddEntryIf(3, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.INTERESTRATE_GT_1, errLog, Me, Driver.LogEntryRegistry)
     Return errLog
   End Function
 
@@ -235,9 +235,9 @@ Partial Public Class MicrogridSizingCapability
     ' Only CPLEX and GUROBI add an entry, each with its own registry number; other solvers leave
     ' the log unchanged.
     If (_solver = Solvers.CPLEX) Then
-      LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.SOLVER_CPLEX, errLog, Me, Driver.LogEntryRegistry)
     ElseIf (_solver = Solvers.GUROBI) Then
-      LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.SOLVER_GUROBI, errLog, Me, Driver.LogEntryRegistry)
     End If
     Return errLog
   End Function
@@ -248,7 +248,7 @@ Partial Public Class MicrogridSizingCapability
     Dim theBus As Bus = Me.Bus
     ' A missing bus is logged the same way as a bus without loads.
     If (theBus Is Nothing) OrElse (Not theBus.HasLoads) Then _
-      LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry)
+      LOGENTMGR.AddEntryIf(ERRS.NO_LOADS, errLog, Me, Driver.LogEntryRegistry)
     Return errLog
   End Function
 
