@@ -127,7 +127,7 @@ Public Class IslandedSingularSearchSpaceSolver
         Logging.UtilFuncs.ValidateLog(errLog)
         'Confirm we have a singular search space:
         Dim ssSize As Numerics.BigInteger = Site.ComputeSizeOfSearchSpace
-        If (ssSize <> 1) Then LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, ssSize)
+        If (ssSize <> 1) Then LOGENTMGR.AddEntryIf(ERRS.SPACE_NOT_SINGULAR, errLog, Me, Driver.LogEntryRegistry, ssSize)
         Return errLog
     End Function
 
@@ -157,7 +157,7 @@ Public Class IslandedSingularSearchSpaceSolver
     ''' on first use of the class.
     ''' </summary>
     Shared Sub New()
-        LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Critical, "The islanded singular search space solver cannot be used on a search space size of {0}.", "The islanded singular search space solver can only be used when the size of the search space is 1.", New String() {"The invalid search space size."})
+        LOGENTMGR.Prototype(ERRS.SPACE_NOT_SINGULAR) = Logging.UtilFuncs.MakePrototype(LogCategories.Critical, "The islanded singular search space solver cannot be used on a search space size of {0}.", "The islanded singular search space solver can only be used when the size of the search space is 1.", New String() {"The invalid search space size."})
         LOGENTMGR.AssertEntityType(GetType(IslandedSingularSearchSpaceSolver))
     End Sub
 
