@@ -107,7 +107,7 @@ Public Class MicrogridSizingSolver
 
   Shared Sub New()
     ' Entry 0 reports a search space size other than 1. The size fills the {0} placeholder.
-    LOGENTMGR.Prototype(0) = Logging.UtilFuncs.MakePrototype(LogCategories.Information, _
+    LOGENTMGR.Prototype(ERRS.SPACE_NOT_SINGULAR) = Logging.UtilFuncs.MakePrototype(LogCategories.Information, _
       "The microgrid sizing solver cannot be used on a search space size of {0}.", _
       "The microgrid sizing search space solver can only be used when the size of the search space is 1.", _
       "The invalid search space size.")
