@@ -273,7 +273,7 @@ Partial Public Class Market
             ' Entry 0 is this check's key in LOGENTMGR. The checks in this class use 0 through 10,
             ' one number each, so a new check needs an unused number. The MSC's name is only read
             ' when the value is negative.
-            LOGENTMGR.AddEntryIf(0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.CARBONEMISSIONRATE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -287,7 +287,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule as TestCarbonEmissionRate, logged under entry 1.
-            LOGENTMGR.AddEntryIf(1, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.NGCARBONEMISSIONRATE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -301,7 +301,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 2.
-            LOGENTMGR.AddEntryIf(2, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.MONTHLYELECTRICFEE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -315,7 +315,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 3.
-            LOGENTMGR.AddEntryIf(3, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.MONTHLYNGBASICFEE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -329,7 +329,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 4.
-            LOGENTMGR.AddEntryIf(4, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.MONTHLYNGDIESELFEE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -343,7 +343,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 5.
-            LOGENTMGR.AddEntryIf(5, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.CONTRACTDEMANDCHARGE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -357,7 +357,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 6.
-            LOGENTMGR.AddEntryIf(6, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.STANDBYCHARGE_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
@@ -371,7 +371,7 @@ Partial Public Class Market
         errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         If potential < 0 Then
             ' Same rule, entry 7.
-            LOGENTMGR.AddEntryIf(7, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
+            LOGENTMGR.AddEntryIf(ERRS.CARBONTAX_LT_0, errLog, Me, Driver.LogEntryRegistry, Util.UtilFuncs.FirstCharUpper(Me.GetTypeAndIDString),
                                  Util.UtilFuncs.FirstCharUpper(Me.MicrogridSizingCapability.GetTypeAndIDString))
         End If
         Return errLog
