@@ -513,7 +513,7 @@ Partial Public Class MicrogridDesignOption
         If Microgrid.DesignOptions.Contains(Me) Then
             Return errLog
         Else
-            LOGENTMGR.AddEntryIf(4,
+            LOGENTMGR.AddEntryIf(ERRS.UNOWNED,
                              errLog,
                              Me,
                              Driver.LogEntryRegistry,
