@@ -630,6 +630,7 @@ Public Class TreeNode(Of T)
     Public Function AddSelf(toPrnt As ITreeNode(Of T)) As Boolean Implements ITree(Of T).AddSelf
         _parent = toPrnt
         toPrnt?.AddChild(Me)
+        Return toPrnt IsNot Nothing AndAlso _parent Is toPrnt
     End Function
 
 
@@ -657,9 +658,9 @@ Public Class TreeNode(Of T)
     Public Function Contains(item As ITreeNode(Of T)) As Boolean Implements ICollection(Of ITreeNode(Of T)).Contains,
         IReadOnlyCollection(Of ITreeNode(Of T)).Contains,
         System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Contains
-        ' Membership is decided by the child's parent link, not by scanning the list. This
-        ' relies on ParentNode being kept in step with _children.
-        Return item.ParentNode Is Me
+        ' Scans the child list by identity, so a child taken out through RemoveChild, which
+        ' leaves its parent link, is no longer reported.
+        Return IndexOf(item) >= 0
     End Function
 
     Public Function Contains(item As ITreeNode(Of T), comparer As IEqualityComparer(Of ITreeNode(Of T))) As Boolean
@@ -885,8 +886,11 @@ Public Class TreeNode(Of T)
         _children = New List(Of ITreeNode(Of T))(copy._children.Count)
         For Each child In copy._children
             ' Each child is copied through its overridable Clone, so the copy is deep and Tree
-            ' nodes stay Tree nodes. The list is presized to the source's count.
-            _children.Add(child.Clone)
+            ' nodes stay Tree nodes. The list is presized to the source's count. Each copied
+            ' child points at this copy as its parent.
+            Dim childCopy = child.Clone
+            childCopy.ParentNode = Me
+            _children.Add(childCopy)
         Next
     End Sub
 End Class
