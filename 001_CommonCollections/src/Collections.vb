@@ -166,10 +166,9 @@ Public Class Sublist(Of T)
     Public Function IndexOf(item As T) As Integer Implements System.Collections.Generic.IList(Of T).IndexOf
 
         '
-        '   Given that the indices of _guts do not start with 0,
-        '   as a whole (the subrange may, but all the elements of guts
-        '   do not), we have to remember to subtract our _loIndex
-        Return _guts.IndexOf(item) - _loIndex
+        '   Only the slice is searched, so the index counts from _loIndex
+        '   and is -1 for an item that is not inside the slice
+        Return IndexOf(item, Nothing)
     End Function
 
     Private Function IndexOf2(item As T) As Integer Implements IReadOnlyList(Of T).IndexOf
@@ -268,9 +267,11 @@ Public Class Sublist(Of T)
     '
 
     Public Function Remove(item As T) As Boolean Implements ICollection(Of T).Remove
-        Dim rv = _guts.Remove(item)
-        If rv Then _count -= 1
-        Return rv
+        ' Only an item inside the slice is removed; RemoveAt also shrinks _count.
+        Dim idx = IndexOf(item, Nothing)
+        If idx < 0 Then Return False
+        RemoveAt(idx)
+        Return True
     End Function
 
     Private Property IFItem(index As Integer) As Object Implements IList.Item
@@ -280,10 +281,10 @@ Public Class Sublist(Of T)
         Set(value As Object)
             ' The non-generic IList members check the type before they forward to the generic
             ' members.
-            If Not TypeOf (value) Is T Then
+            If Not (TypeOf (value) Is T OrElse (value Is Nothing AndAlso Not GetType(T).IsValueType)) Then
                 Throw New ArgumentException(
                     "An attempt was made to assign an item of type """ &
-                    value.GetType.Name & """ to a location in a list that " &
+                    If(value Is Nothing, "Nothing", value.GetType.Name) & """ to a location in a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
             End If
             Item(index) = CType(value, T)
@@ -291,30 +292,30 @@ Public Class Sublist(Of T)
     End Property
 
     Private Function IFContains(item As Object) As Boolean Implements IList.Contains
-        If Not TypeOf (item) Is T Then
+        If Not (TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType)) Then
             Throw New ArgumentException(
                     "An attempt was made to determine containment an item of " &
-                    """type " & item.GetType.Name & """ in a list that " &
+                    """type " & If(item Is Nothing, "Nothing", item.GetType.Name) & """ in a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
         End If
         Return Me.Contains(CType(item, T))
     End Function
 
     Private Sub IFRemove(item As Object) Implements IList.Remove
-        If Not TypeOf (item) Is T Then
+        If Not (TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType)) Then
             Throw New ArgumentException(
                     "An attempt was made to remove an item of type """ &
-                    item.GetType.Name & """ from a list that " &
+                    If(item Is Nothing, "Nothing", item.GetType.Name) & """ from a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
         End If
         Me.Remove(CType(item, T))
     End Sub
 
     Private Function IFAdd(item As Object) As Integer Implements IList.Add
-        If Not TypeOf (item) Is T Then
+        If Not (TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType)) Then
             Throw New ArgumentException(
                     "An attempt was made to add an item of type """ &
-                    item.GetType.Name & """ to a list that " &
+                    If(item Is Nothing, "Nothing", item.GetType.Name) & """ to a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
         End If
         Me.Add(CType(item, T))
@@ -324,20 +325,20 @@ Public Class Sublist(Of T)
     End Function
 
     Private Sub IFInsert(index As Integer, item As Object) Implements IList.Insert
-        If Not TypeOf (item) Is T Then
+        If Not (TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType)) Then
             Throw New ArgumentException(
                     "An attempt was made to add an item of type """ &
-                    item.GetType.Name & """ to a list that " &
+                    If(item Is Nothing, "Nothing", item.GetType.Name) & """ to a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
         End If
         Me.Insert(index, CType(item, T))
     End Sub
 
     Private Function IFIndexOf(item As Object) As Integer Implements IList.IndexOf
-        If Not TypeOf (item) Is T Then
+        If Not (TypeOf (item) Is T OrElse (item Is Nothing AndAlso Not GetType(T).IsValueType)) Then
             Throw New ArgumentException(
                     "An attempt was made to determine the index of an item of " &
-                    """type " & item.GetType.Name & """ in a list that " &
+                    """type " & If(item Is Nothing, "Nothing", item.GetType.Name) & """ in a list that " &
                     "holds items of type """ & GetType(T).Name & """.")
         End If
         Return Me.IndexOf(CType(item, T))
