@@ -45,4 +45,17 @@ Public Class ParallelCoordinatesTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AxisKeepsCheckingTheOrderOfItsBoundsOnceShown()
+        Using f As New Form With {.Size = New Size(400, 300)}
+            Dim pcc As New ParallelCoordinateControl With {.Dock = DockStyle.Fill}
+            f.Controls.Add(pcc) : f.Show()
+            Dim ax As Axis = pcc.Axes.Add() : Application.DoEvents()
+            Assert.Throws(Of ArgumentException)(Sub() ax.LowerBound = 5)
+            Assert.Throws(Of ArgumentException)(Sub() ax.Top = 5)
+            Assert.Equal(0.0, ax.LowerBound) : Assert.Equal(1.0, ax.Top)
+            f.Close()
+        End Using
+    End Sub
 End Class
