@@ -1,4 +1,5 @@
 Imports Common.Entities
+Imports Common.Identified
 Imports Common.Serialization
 
 <Serializable()> Public Class TestEntity
@@ -51,5 +52,12 @@ Public Class EntityTests
         ent.Notes = "Check seals. TODO replace gasket_2"
         Assert.True(ent.RemoveToDo("replace gasket_2"))
         Assert.DoesNotContain("TODO", ent.Notes)
+    End Sub
+
+    <Fact> Public Sub GUIDOnlyComparerMatchesByGUIDAlone()
+        Dim a As New TestEntity("Pump A"), b As New TestEntity("Pump B")
+        b.ResetUID(a.GUID)
+        Assert.True(IUniquelyIdentified.GUIDOnlyComparer(Of TestEntity).INSTANCE.Equals(a, b))
+        Assert.False(IUniquelyIdentified.GUIDOnlyComparer(Of TestEntity).INSTANCE.Equals(a, New TestEntity("Pump A")))
     End Sub
 End Class
