@@ -87,6 +87,7 @@ Public Class WaterValveSpec : Inherits Specification
         LOGENTMGR.Prototype(ERRS.NO_HEAD_LOSS_VALUES) = MakePrototype(LogCategories.Error, "{0} is a GPV and has no flow vs. head loss data.", "GPVs must have a flow vs. head loss curve.")
         LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_FLOWRATE_VALUE) = MakePrototype(LogCategories.Error, "{0} has a negative flow rate value in the flow vs. head loss data ({1}).", "All flow rate values must be non-negative for GPVs.")
         LOGENTMGR.Prototype(ERRS.NEGATIVE_GPV_HEADLOSS_VALUE) = MakePrototype(LogCategories.Error, "{0} has a negative head loss value in the flow vs. head loss data ({1}).", "All head loss values must be non-negative for GPVs.")
+        LOGENTMGR.Prototype(ERRS.DUPLICATE_GPV_FLOWRATE_VALUES) = MakePrototype(LogCategories.Error, "{0} has duplicate flow rate values in the flow vs. head loss data.", "All flow rate values must be unique for GPVs.")
         ' Runs after all prototypes are set.
         LOGENTMGR.AssertEntityType(GetType(WaterValveSpec))
     End Sub

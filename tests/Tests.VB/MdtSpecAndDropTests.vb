@@ -137,4 +137,12 @@ Public Class MdtSpecAndDropTests
             Assert.Null(g.WindResource) : Assert.Empty(g.Specifications)
         End Using
     End Sub
+
+    ' A general purpose valve whose curve gives one flow twice is reported for it.
+    <Fact> Public Sub GPVWithARepeatedFlowIsReported()
+        Dim spec As New WaterValveSpec("V1") With {.ValveType = WaterValveSpec.Types.GPV}
+        spec.HeadLossValues.Add(Common.Util.UtilFuncs.MakePair(1.0, 2.0))
+        spec.HeadLossValues.Add(Common.Util.UtilFuncs.MakePair(1.0, 3.0))
+        Assert.Contains("duplicate flow rate values", spec.CheckHeadLossValues().ToString())
+    End Sub
 End Class
