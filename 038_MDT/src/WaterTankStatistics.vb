@@ -233,13 +233,12 @@ Public Class WMean
             ' change.
             If (fromWeightUnits IsNot toWeightUnits) Then ConvertSumOfWeightsValue(fromWeightUnits, toWeightUnits, wghtDecPrec)
 
-            ' WeightedSum and WeightedMean are both treated as weight × value. A level mean is
-            ' therefore stored as length·time, which matches the level × hour style used for
-            ' "Weighted Mean" in the property grid.
+            ' WeightedSum is weight × value; WeightedMean (WeightedSum / SumOfWeights) carries
+            ' value units only.
             Dim fromValueProductUnit = fromWeightUnits * fromValueUnits
             Dim toValueProductUnit = toWeightUnits * toValueUnits
             ConvertWeightedSumValue(fromValueProductUnit, toValueProductUnit, prodDecPrec)
-            ConvertWeightedMeanValue(fromValueProductUnit, toValueProductUnit, prodDecPrec)
+            ConvertWeightedMeanValue(fromValueUnits, toValueUnits, valDecPrec)
         End If
     End Sub
 
