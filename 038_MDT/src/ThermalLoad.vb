@@ -140,11 +140,11 @@ Public Class ThermalLoad
 
   Protected WithEvents mySite As Site 'ISiteEntity
   Protected WithEvents myMicrogrid As Microgrid 'IMicrogridEntity
-  '''<summary>Sample time interval.  Time between samples, (2 sec, 30 min, etc.)</summary>
+  '''<summary>Data interval. How long the data lasts before repeating</summary>
   Private _interval As Integer = 1
-  '''<summary>Sample time interval units.  Time units (minutes, years, etc.)</summary>
-  Private _intervalUnits As Time.TimeAccumulation.Units = Units.MINUTES
-  '''<summary>Sample period Length. How long the data lasts before repeating</summary>
+  '''<summary>Data interval units.  Time units (minutes, years, etc.)</summary>
+  Private _intervalUnits As Time.TimeAccumulation.Units = Units.YEARS
+  '''<summary>Sample period.  Time between samples, (2 sec, 30 min, etc.)</summary>
   Private _period As Integer = 1
   '''<summary>Sample period units.  Time units (minutes, years, etc.)</summary>
   Private _periodUnits As Time.TimeAccumulation.Units = Units.HOURS
@@ -994,7 +994,7 @@ Public Class ThermalLoad
     ResetOwner(Me)
     Me.myMicrogrid = forMG
     Me.mySite = forMG?.Site
-    ' Sizes the data list from the default settings of a 1-minute interval and a 1-hour period.
+    ' Sizes the data list from the default settings of a 1-year interval and a 1-hour period.
     ResizeDataList(Me.NumTimePeriods(), 0.0)
   End Sub
   Public Sub New(copy As ThermalLoad, Optional copyUID As Boolean = False)
