@@ -339,4 +339,24 @@ Public Class MdtModelTests
         ts.SetLevelStatistics(1, 1, 1, 1, 1, 1, 1)
         Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ts.TankReport(sr, Nothing, True), "DBT Occurrence").Count)
     End Sub
+
+    ' A new thermal load holds one value per period of its default interval: a year of hourly data.
+    <Fact>
+    Public Sub NewThermalLoadHoldsAYearOfHourlyData()
+        SpecDbServer.InitializeModelDB()
+        Dim tl As New ThermalLoad(DirectCast(Nothing, Microgrid))
+        Assert.Equal(8760, tl.NumTimePeriods())
+        Assert.Equal(8760, tl.LoadDataList.Count)
+    End Sub
+
+    ' A time-weighted mean has its values' units: feet become metres, hours as weights change nothing.
+    <Fact>
+    Public Sub WeightedMeanConvertsByItsValueUnitsOnly()
+        SpecDbServer.InitializeModelDB()
+        Dim us = Driver.Units.US, si = Driver.Units.WNTR
+        Dim w As New WMean(2, 2.0, 10.0, 5.0)
+        w.ConvertAllUnits(us.Length, si.Length, us.Time, si.Time)
+        Assert.Equal(1.524, w.Mean, 6)
+        Assert.Equal(7200.0, w.SumOfWeights, 6)
+    End Sub
 End Class
