@@ -346,9 +346,8 @@ Public Class Hazard : Inherits Entity
    ''' </summary>
    Public Sub New(copy As Hazard, Optional copyUID As Boolean = False)
       MyBase.New(copy, copyUID)
-      ' This copies the reference, so the copy and the source share one distribution object. A
-      ' units change on either hazard also changes the units the other one sees.
-      _intensityGen = copy._intensityGen
+      ' The copy gets its own distribution, so a change on either hazard leaves the other's alone.
+      _intensityGen = copy._intensityGen?.Clone()
       _units = copy._units
    End Sub
 
