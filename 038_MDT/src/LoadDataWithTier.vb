@@ -118,7 +118,7 @@ Public Class LoadDataWithTier
         LOGENTMGR.Prototype(ERRS.NO_TIER) = MakePrototype(LogCategories.Error, "{0} does not have an assigned tier.",
                                                           "A load configuration must have a tier assigned for the purposes of accounting power reliability.",
                                                           New String() {"The type and name of this load configuration."})
-        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.Information, "{0} was unable to resolve its load tier. The ID not found is {2}",
+        LOGENTMGR.Prototype(ERRS.UNRESOLVED_TIER) = MakePrototype(LogCategories.Information, "{0} was unable to resolve its load tier. The ID not found is {1}",
                                                                   "This issue can only be the result of a bug in the application.  Unfortunately, beyond the unique identifier, no other information about the unresolved load tier is available.  Please contact the developers with this issue.  In the meantime, you will have to reassign the resource to this generator.",
                                                                   New String() {"The type and name of this load configuration.", "The unique identifier of the load tier that cannot be found."})
         LOGENTMGR.AssertEntityType(GetType(LoadDataWithTier))
