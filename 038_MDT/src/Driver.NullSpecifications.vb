@@ -75,6 +75,8 @@ Partial Public NotInheritable Class Driver
 				' Exceptions are not rethrown; callers learn of failures only through the
 				' returned log.
 				errLog.AddEntry(LogCategories.Error, $"Error encountered while synchronizing Failure Modes of {Common.Entities.UtilFuncs.GetTypeAndIDString(r)} with the database reading: ""{Common.Exceptions.UtilFuncs.ExtractFullMessage(ex, True, False)}"".", Nothing)
+				' The item's unsaved rows are dropped, so the next item's Update does not fail on them.
+				Me.sdbDataSet.FailureModes.RejectChanges()
 			End Try
 
 		Next

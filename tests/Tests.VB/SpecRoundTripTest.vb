@@ -31,4 +31,29 @@ Public Class SpecRoundTripTest
         d.DieselGeneratorSpecifications.Remove(dg) : d.UninterruptiblePowerSupplySpecifications.Remove(ups)
         d.SynchronizeSpecificationsDB(Nothing)
     End Sub
+
+    ' A failure mode row deleted from the database behind the model (as the database manager may) fails its
+    ' owner's update; the next specification's new failure mode is written all the same.
+    <Fact>
+    Public Sub FailedFailureModeUpdateLeavesTheNextSpecsSaved()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        Dim a As New DieselGeneratorSpec("FM A"), b As New DieselGeneratorSpec("FM B")
+        Dim fa As New FailureMode("A failure") With {.MTBF = New Exponential(0.001, 0.0), .MTTR = New Exponential(0.5, 0.0)}
+        a.FailureModes.Add(fa)
+        d.DieselGeneratorSpecifications.Add(a) : d.DieselGeneratorSpecifications.Add(b)
+        Assert.False(d.SynchronizeSpecificationsDB(Nothing).HasErrors)
+        Dim fmAdapter As New SpecificationDBDataSetTableAdapters.FailureModesTableAdapter()
+        Dim rows = fmAdapter.GetData()
+        rows.Single(Function(r) r.GUID = fa.GUID).Delete()
+        fmAdapter.Update(rows)
+
+        fa.MTBF = New Exponential(0.002, 0.0)
+        b.FailureModes.Add(New FailureMode("B failure") With {.MTBF = New Exponential(0.001, 0.0), .MTTR = New Exponential(0.5, 0.0)})
+        Assert.True(d.SynchronizeSpecificationsDB(Nothing).HasErrors)
+        Assert.Single(fmAdapter.GetData().Where(Function(r) r.OwnerGUID = b.GUID))
+
+        d.DieselGeneratorSpecifications.Remove(a) : d.DieselGeneratorSpecifications.Remove(b)
+        d.SynchronizeSpecificationsDB(Nothing)
+    End Sub
 End Class
