@@ -339,4 +339,34 @@ Public Class MdtModelTests
         ts.SetLevelStatistics(1, 1, 1, 1, 1, 1, 1)
         Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ts.TankReport(sr, Nothing, True), "DBT Occurrence").Count)
     End Sub
+
+    ' Flows convert between minutes and hours by sixty: 1 gal/min is 60 gal/h.
+    <Fact>
+    Public Sub GallonsPerMinuteAreSixtyGallonsPerHour()
+        Assert.Equal(60.0, MDT.UtilFuncs.ConvertValue(1.0, Driver.Units.GallonPerMinute, Driver.Units.GallonPerHour), 9)
+    End Sub
+
+    ' A copied hazard has its own intensity distribution: the copy's units leave the source's alone.
+    <Fact>
+    Public Sub CopiedHazardKeepsItsOwnIntensityDistribution()
+        Dim h As New Hazard("Wind") With {.Units = "m/s", .IntensityGenerator = New Common.Distributions.Fixed(10.0)}
+        Dim c = DirectCast(h.Clone(), Hazard)
+        c.Units = "mph"
+        Assert.Equal("m/s", h.IntensityGenerator.Units)
+    End Sub
+
+    ' A load set whose tier the model does not have: its unresolved reference is reported with the tier's id.
+    <Fact>
+    Public Sub UnresolvedLoadTierIsReportedWithItsID()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim tier As New LoadTier("Gone")
+        Dim ld As New LoadDataWithTier("Load data") With {.LoadTier = tier}
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(LoadDataWithTier), ld.GUID.ToString())
+        ld.Serialize(GetType(LoadDataWithTier), node, New Version(1, 0))
+        Dim back As New LoadDataWithTier()
+        back.Deserialize(GetType(LoadDataWithTier), DirectCast(node, IInputArchiveNode), New Version(1, 0))
+        back.ResolveAllReferences()
+        Assert.Contains(tier.GUID.ToString(), back.VerifyAllReferencesResolved(Nothing).ToString())
+    End Sub
 End Class
