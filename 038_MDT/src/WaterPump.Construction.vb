@@ -188,7 +188,7 @@ Partial Public Class WaterPump
 			intUnitsList = intUnitsList & ", " & ALLOWED_INTERVAL_UNITS(idx).ToString()
 		Next idx
 		LOGENTMGR.Prototype(7) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
-		 "{0} has invalid interval units assigned {2}.",
+		 "{0} has invalid interval units assigned {1}.",
 		 "The data interval time units must be chosen from the list of allowable units.  They are: " & intUnitsList & ".",
 		 New String() {"The type and name of this pump specification."})
 		perUnitsList = ALLOWED_PERIOD_UNITS(0).ToString()
@@ -196,7 +196,7 @@ Partial Public Class WaterPump
 			perUnitsList = perUnitsList & ", " & ALLOWED_PERIOD_UNITS(idx).ToString()
 		Next idx
 		LOGENTMGR.Prototype(8) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
-		 "{0} has invalid period units assigned {2}.",
+		 "{0} has invalid period units assigned {1}.",
 		 "The data period time units must be chosen from the list of allowable units.  They are: " & perUnitsList & ".",
 		 New String() {"The type and name of this pump specification.", "The invalid units that are currently assigned."})
 		LOGENTMGR.Prototype(9) = Logging.UtilFuncs.MakePrototype(LogCategories.Error,
