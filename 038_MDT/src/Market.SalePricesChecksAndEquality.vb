@@ -412,6 +412,7 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function CheckNaturalGasPrices(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         ' Every item is verified in turn, and all of them write into errLog.
         For Each item In Me.myNaturalGasPrices
             item.VerifyUsability(errLog)
@@ -420,6 +421,7 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function CheckElectricityMarketPrices(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         For Each item In Me.myElectricityMarketPrices
             item.VerifyUsability(errLog)
         Next item
@@ -427,6 +429,7 @@ Partial Public Class Market
     End Function
 
     Public Overridable Function CheckFuelPrices(Optional errLog As Common.Logging.Log = Nothing) As Common.Logging.Log
+        errLog = Common.Logging.UtilFuncs.ValidateLog(errLog)
         For Each item In Me.myFuelTypes
             item.VerifyUsability(errLog)
         Next item
