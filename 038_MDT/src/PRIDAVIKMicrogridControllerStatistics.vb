@@ -7,6 +7,8 @@ Public Class PRIDAVIKMicrogridControllerStatistics
     End Sub
     Sub New(copy As PRIDAVIKMicrogridControllerStatistics)
         MyBase.New(copy)
+        _silentWatchTime = New MinMaxSumVariance(copy._silentWatchTime)
+        _SilentWatchStartTimeOfDayHist = New HistogramStat(copy._SilentWatchStartTimeOfDayHist)
     End Sub
 
     ''' <summary>
