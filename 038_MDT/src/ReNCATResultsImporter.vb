@@ -869,10 +869,9 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                 lines.Add(lineData.Name, lineData.Value)
             Next
         Catch ex As Exception
-            ' A missing service model is logged and Nothing is returned instead of an empty
-            ' dictionary.
+            ' A missing service model is logged and an empty dictionary is returned.
             errLog.AddEntry(LogCategories.Warning, $"Unable to find ""/serviceModel/serviceLevels"" in the provided JSON file {_filePath}")
-            Return Nothing
+            Return New Dictionary(Of String, JsonElement)
         End Try
 
         Return lines
@@ -890,9 +889,8 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
             Next
         Catch ex As Exception
             errLog.AddEntry(LogCategories.Warning, $"Unable to find ""/infrastructures/{itemTag}"" in the provided JSON file {_filePath}")
-            ' A missing section is logged and Nothing is returned instead of an empty
-            ' dictionary.
-            Return Nothing
+            ' A missing section is logged and an empty dictionary is returned.
+            Return New Dictionary(Of String, JsonElement)
         End Try
 
         Return lines
