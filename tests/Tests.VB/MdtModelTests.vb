@@ -272,6 +272,56 @@ Public Class MdtModelTests
         Assert.Equal("B1", DirectCast(ln.SecondNode, Bus).StringID)
     End Sub
 
+    ' A ReNCAT result file without a service model section, or without a power source section, imports its
+    ' subgrid's bus and facility, with only the missing section warned of.
+    <Theory>
+    <InlineData("serviceModel")>
+    <InlineData("powerSources")>
+    Public Sub ReNCATFileWithoutASectionImports(missing As String)
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllText(file, ("{""fileMetadata"":{""schemaVersion"":""1.0""},""infrastructure"":{""lines"":[{""id"":""L1"",""name"":""Line1""}]," &
+            """switches"":[],""powerSources"":[],""facilities"":[{""id"":""F1"",""name"":""Fac1"",""line"":""L1"",""load_kW"":10}]," &
+            """generatorPurchaseOptions"":{""discrete"":[]}},""serviceModel"":{""serviceLevels"":{}}," &
+            """gridConfigurations"":[{""name"":""S1"",""switches"":[],""poweredSubgrids"":[{""powerLines"":[""L1""],""facilities"":{""powered"":[""F1""]}}]}]}").Replace($"""{missing}"":", """unused"":"))
+        Dim log As Common.Logging.Log
+        Try
+            log = New ReNCATResultsImporter().Import(file)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.DoesNotContain("Failed to import", log.ToString())
+        Assert.Contains(missing, log.ToString())
+        Assert.Equal("Fac1", Driver.INSTANCE.Site.Microgrids.Single().Busses.Single().LoadSections.Single().StringID)
+    End Sub
+
+    ' The market's price checks, called with no log, return a log that holds an unnamed price's error.
+    <Fact>
+    Public Sub MarketPriceChecksWithNoLogReportTheirItems()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim m = Driver.INSTANCE.MicrogridSizingCapability.Market
+        m.NaturalGasPrices.Add(New NaturalGasPrice(m))
+        m.ElectricityMarketPrices.Add(New ElectricityMarketPrice(m))
+        m.FuelTypes.Add(New FuelType(m))
+        Assert.True(m.CheckNaturalGasPrices().HasErrors)
+        Assert.True(m.CheckElectricityMarketPrices().HasErrors)
+        Assert.True(m.CheckFuelPrices().HasErrors)
+    End Sub
+
+    ' A copy of controller statistics carries their silent-watch time and start-time histogram.
+    <Fact>
+    Public Sub ControllerStatisticsCopyKeepsSilentWatchData()
+        Dim st As New PRIDAVIKMicrogridControllerStatistics()
+        st.SetSilentWatchTimeStatistics(1, 5, 6, 2, 3, 0.5)
+        st.SilentWatchStartTimeOfDayHist.AddDataPoint(8, 2)
+        Dim cp As New PRIDAVIKMicrogridControllerStatistics(st)
+        Assert.Equal(2UL, cp.SilentWatchTime.Count)
+        Assert.Equal(0.5, cp.SilentWatchTime.Variance)
+        Assert.Equal(2.0, cp.SilentWatchStartTimeOfDayHist.ComputeValueSum())
+    End Sub
+
     ' A generator made for the microgrid, with no bus yet: its references verify and it saves (an empty bus id).
     <Fact>
     Public Sub GeneratorWithoutABusVerifiesAndSaves()
