@@ -600,13 +600,13 @@ Partial Public Class frmMDT
 
     ' Ask the user for the type of generator that corresponds to each ReNCAT generator ' for
     ' the chosen Solution.
-    If args.Message = "Please choose a ReNCAT solution to read." Then
+    If args.Message = "Please select the type for each generator." Then
       Invoke(Sub() GetReNCATGeneratorTypes(args))
       Return
     End If
 
     ' Get the chosen solution from a list of solutions.
-    If args.Message = "Please select the type for each generator." Then
+    If args.Message = "Please choose a ReNCAT solution to read." Then
       Invoke(Sub() ExtractChosenReNCATSolution(args))
       Return
     End If
