@@ -41,11 +41,11 @@ Public Class BinarySerializer
     Public Property WarnOfDifferentInnerFilename As Boolean = True
 
     ''' <summary>
-    ''' Gets or sets the serialization binder to use to read files.  Initialized to <see langword="Nothing"/>,
-    ''' which uses the default binder (probably fine).
+    ''' Gets or sets the serialization binder to use to read files.  Initialized to a <see cref="RestrictedSerializationBinder"/>,
+    ''' which binds only the types that the program's files hold.
     ''' </summary>
     ''' <returns></returns>
-    Public Property Binder As SerializationBinder = Nothing
+    Public Property Binder As SerializationBinder = New RestrictedSerializationBinder
 
 #Region "Properties"
 
