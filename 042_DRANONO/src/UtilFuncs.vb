@@ -405,11 +405,11 @@ Public NotInheritable Class UtilFuncs
   ''' parameters such as AllowedUpgradesMap isn't used at all (so failing to resolve types inside of it isn't an issue).
   ''' </summary>
   Public Class CustomSerializationBinder
-    Inherits System.Runtime.Serialization.SerializationBinder
+    Inherits Common.Serialization.RestrictedSerializationBinder
 
     ''' <summary>
     ''' One legacy type name is redirected to DateRangeMap(Of Double). Every other name is
-    ''' resolved by its assembly-qualified name.
+    ''' resolved by its assembly-qualified name, and bound only where a file may hold that type.
     ''' </summary>
     Public Overrides Function BindToType(ByVal assmName As String, ByVal typeName As String) As Type
       ' The match is exact and case-sensitive. In CLR type names, "+" separates a nested type
@@ -423,7 +423,7 @@ Public NotInheritable Class UtilFuncs
         If (retVal Is Nothing) Then
           Throw New TypeLoadException("Unable to load type with name """ & typeName & """ and assembly name """ & assmName & """.")
         Else
-          Return retVal
+          Return Allowed(retVal)
         End If
       End If
     End Function
