@@ -269,7 +269,7 @@ Partial Public Class LSCModelEvaluator
          As IterationData
       Dim fStream As FileStream = File.OpenRead(fName)
       Dim inflStr As DeflateStream = New DeflateStream(fStream, CompressionMode.Decompress, True)
-      Dim bf As New BinaryFormatter()
+      Dim bf As New BinaryFormatter() With {.Binder = New UtilFuncs.CustomSerializationBinder}
       Dim ar As New Archive
       Try
          ar.ReadFormatted(bf, inflStr)
