@@ -169,7 +169,7 @@ Public Class StoredResourceProfile : Inherits SiteEntity
         ''Load the data
         'Creates a FileStream and binary formatter
         Dim fs As New FileStream(FilePath, FileMode.Open, FileAccess.Read)
-        Dim binF As New BinaryFormatter()
+        Dim binF As New BinaryFormatter() With {.Binder = New Driver.CustomSerializationBinder}
         Dim in_archive As New Archive()
         Try
             in_archive.ReadFormatted(binF, fs)

@@ -234,6 +234,37 @@ Public Class MdtModelTests
         End Try
     End Sub
 
+    ' Binary files bind only the types the program's files hold: an example model still opens, and a file
+    ' holding another type (a StringBuilder) is refused by the profile readers and the plain binary serializer.
+    <Fact>
+    Public Sub BinaryFilesBindOnlyTheTypesTheyHold()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N")) : IO.Directory.CreateDirectory(dir)
+        Try
+            Dim model = IO.Path.Combine(dir, "islanded.mbf")
+            IO.File.Copy(IO.Path.Combine(SpecDbServer.Root, "024_MDT/examples/islanded.mbf"), model)
+            Dim log = SerializerUtils.GetSerializer("OPEN INPUT", SerializerUtils.FindFileFormat("OPEN INPUT", ".mbf", True), model).Load("INPUT", d, Nothing)
+            Assert.False(log.HasErrors, log.ToString())
+            Assert.Single(d.Site.Microgrids)
+
+            Dim other = IO.Path.Combine(dir, "other.msrd")
+            Dim ar As New Archive()
+            For Each t In {GetType(StoredResourceProfile), GetType(StoredTierLoadConfiguration), GetType(TestEntity)}
+                ar.AddEmptyNode(t).AddObject("Text", New System.Text.StringBuilder("text"))
+            Next
+            Using s As New IO.FileStream(other, IO.FileMode.Create)
+                ar.WriteFormatted(New Runtime.Serialization.Formatters.Binary.BinaryFormatter(), s)
+            End Using
+            Assert.Throws(Of TypeLoadException)(Function() New StoredResourceProfile(other, d.Site).LoadResourceData())
+            Assert.Contains("System.Text.StringBuilder", New StoredTierLoadConfiguration(other).LoadNotesOnly().ToString())
+            Assert.Contains("System.Text.StringBuilder", New BinarySerializer(other, False).Load("TEST", New TestEntity()).ToString())
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ' Generated data for a load of two years in daily steps has one step a day.
     <Fact>
     Public Sub GeneratedDataOfTwoYearsInDaysHasOneStepADay()
