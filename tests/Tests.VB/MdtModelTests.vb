@@ -234,6 +234,37 @@ Public Class MdtModelTests
         End Try
     End Sub
 
+    ' Binary files bind only the types the program's files hold: an example model still opens, and a file
+    ' holding another type (a StringBuilder) is refused by the profile readers and the plain binary serializer.
+    <Fact>
+    Public Sub BinaryFilesBindOnlyTheTypesTheyHold()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N")) : IO.Directory.CreateDirectory(dir)
+        Try
+            Dim model = IO.Path.Combine(dir, "islanded.mbf")
+            IO.File.Copy(IO.Path.Combine(SpecDbServer.Root, "024_MDT/examples/islanded.mbf"), model)
+            Dim log = SerializerUtils.GetSerializer("OPEN INPUT", SerializerUtils.FindFileFormat("OPEN INPUT", ".mbf", True), model).Load("INPUT", d, Nothing)
+            Assert.False(log.HasErrors, log.ToString())
+            Assert.Single(d.Site.Microgrids)
+
+            Dim other = IO.Path.Combine(dir, "other.msrd")
+            Dim ar As New Archive()
+            For Each t In {GetType(StoredResourceProfile), GetType(StoredTierLoadConfiguration), GetType(TestEntity)}
+                ar.AddEmptyNode(t).AddObject("Text", New System.Text.StringBuilder("text"))
+            Next
+            Using s As New IO.FileStream(other, IO.FileMode.Create)
+                ar.WriteFormatted(New Runtime.Serialization.Formatters.Binary.BinaryFormatter(), s)
+            End Using
+            Assert.Throws(Of TypeLoadException)(Function() New StoredResourceProfile(other, d.Site).LoadResourceData())
+            Assert.Contains("System.Text.StringBuilder", New StoredTierLoadConfiguration(other).LoadNotesOnly().ToString())
+            Assert.Contains("System.Text.StringBuilder", New BinarySerializer(other, False).Load("TEST", New TestEntity()).ToString())
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     ' Generated data for a load of two years in daily steps has one step a day.
     <Fact>
     Public Sub GeneratedDataOfTwoYearsInDaysHasOneStepADay()
@@ -270,6 +301,56 @@ Public Class MdtModelTests
         Dim ln = Driver.INSTANCE.Site.Microgrids.Single().Lines.Single()
         Assert.Equal("B11", DirectCast(ln.FirstNode, Bus).StringID)
         Assert.Equal("B1", DirectCast(ln.SecondNode, Bus).StringID)
+    End Sub
+
+    ' A ReNCAT result file without a service model section, or without a power source section, imports its
+    ' subgrid's bus and facility, with only the missing section warned of.
+    <Theory>
+    <InlineData("serviceModel")>
+    <InlineData("powerSources")>
+    Public Sub ReNCATFileWithoutASectionImports(missing As String)
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllText(file, ("{""fileMetadata"":{""schemaVersion"":""1.0""},""infrastructure"":{""lines"":[{""id"":""L1"",""name"":""Line1""}]," &
+            """switches"":[],""powerSources"":[],""facilities"":[{""id"":""F1"",""name"":""Fac1"",""line"":""L1"",""load_kW"":10}]," &
+            """generatorPurchaseOptions"":{""discrete"":[]}},""serviceModel"":{""serviceLevels"":{}}," &
+            """gridConfigurations"":[{""name"":""S1"",""switches"":[],""poweredSubgrids"":[{""powerLines"":[""L1""],""facilities"":{""powered"":[""F1""]}}]}]}").Replace($"""{missing}"":", """unused"":"))
+        Dim log As Common.Logging.Log
+        Try
+            log = New ReNCATResultsImporter().Import(file)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Assert.DoesNotContain("Failed to import", log.ToString())
+        Assert.Contains(missing, log.ToString())
+        Assert.Equal("Fac1", Driver.INSTANCE.Site.Microgrids.Single().Busses.Single().LoadSections.Single().StringID)
+    End Sub
+
+    ' The market's price checks, called with no log, return a log that holds an unnamed price's error.
+    <Fact>
+    Public Sub MarketPriceChecksWithNoLogReportTheirItems()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim m = Driver.INSTANCE.MicrogridSizingCapability.Market
+        m.NaturalGasPrices.Add(New NaturalGasPrice(m))
+        m.ElectricityMarketPrices.Add(New ElectricityMarketPrice(m))
+        m.FuelTypes.Add(New FuelType(m))
+        Assert.True(m.CheckNaturalGasPrices().HasErrors)
+        Assert.True(m.CheckElectricityMarketPrices().HasErrors)
+        Assert.True(m.CheckFuelPrices().HasErrors)
+    End Sub
+
+    ' A copy of controller statistics carries their silent-watch time and start-time histogram.
+    <Fact>
+    Public Sub ControllerStatisticsCopyKeepsSilentWatchData()
+        Dim st As New PRIDAVIKMicrogridControllerStatistics()
+        st.SetSilentWatchTimeStatistics(1, 5, 6, 2, 3, 0.5)
+        st.SilentWatchStartTimeOfDayHist.AddDataPoint(8, 2)
+        Dim cp As New PRIDAVIKMicrogridControllerStatistics(st)
+        Assert.Equal(2UL, cp.SilentWatchTime.Count)
+        Assert.Equal(0.5, cp.SilentWatchTime.Variance)
+        Assert.Equal(2.0, cp.SilentWatchStartTimeOfDayHist.ComputeValueSum())
     End Sub
 
     ' A generator made for the microgrid, with no bus yet: its references verify and it saves (an empty bus id).
@@ -338,5 +419,55 @@ Public Class MdtModelTests
         ts.SetDemandStatistics(1, 1, 1, 1, 1, 1, 1)
         ts.SetLevelStatistics(1, 1, 1, 1, 1, 1, 1)
         Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(ts.TankReport(sr, Nothing, True), "DBT Occurrence").Count)
+    End Sub
+
+    ' A new thermal load holds one value per period of its default interval: a year of hourly data.
+    <Fact>
+    Public Sub NewThermalLoadHoldsAYearOfHourlyData()
+        SpecDbServer.InitializeModelDB()
+        Dim tl As New ThermalLoad(DirectCast(Nothing, Microgrid))
+        Assert.Equal(8760, tl.NumTimePeriods())
+        Assert.Equal(8760, tl.LoadDataList.Count)
+    End Sub
+
+    ' A time-weighted mean has its values' units: feet become metres, hours as weights change nothing.
+    <Fact>
+    Public Sub WeightedMeanConvertsByItsValueUnitsOnly()
+        SpecDbServer.InitializeModelDB()
+        Dim us = Driver.Units.US, si = Driver.Units.WNTR
+        Dim w As New WMean(2, 2.0, 10.0, 5.0)
+        w.ConvertAllUnits(us.Length, si.Length, us.Time, si.Time)
+        Assert.Equal(1.524, w.Mean, 6)
+        Assert.Equal(7200.0, w.SumOfWeights, 6)
+    End Sub
+
+    ' Flows convert between minutes and hours by sixty: 1 gal/min is 60 gal/h.
+    <Fact>
+    Public Sub GallonsPerMinuteAreSixtyGallonsPerHour()
+        Assert.Equal(60.0, MDT.UtilFuncs.ConvertValue(1.0, Driver.Units.GallonPerMinute, Driver.Units.GallonPerHour), 9)
+    End Sub
+
+    ' A copied hazard has its own intensity distribution: the copy's units leave the source's alone.
+    <Fact>
+    Public Sub CopiedHazardKeepsItsOwnIntensityDistribution()
+        Dim h As New Hazard("Wind") With {.Units = "m/s", .IntensityGenerator = New Common.Distributions.Fixed(10.0)}
+        Dim c = DirectCast(h.Clone(), Hazard)
+        c.Units = "mph"
+        Assert.Equal("m/s", h.IntensityGenerator.Units)
+    End Sub
+
+    ' A load set whose tier the model does not have: its unresolved reference is reported with the tier's id.
+    <Fact>
+    Public Sub UnresolvedLoadTierIsReportedWithItsID()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim tier As New LoadTier("Gone")
+        Dim ld As New LoadDataWithTier("Load data") With {.LoadTier = tier}
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(LoadDataWithTier), ld.GUID.ToString())
+        ld.Serialize(GetType(LoadDataWithTier), node, New Version(1, 0))
+        Dim back As New LoadDataWithTier()
+        back.Deserialize(GetType(LoadDataWithTier), DirectCast(node, IInputArchiveNode), New Version(1, 0))
+        back.ResolveAllReferences()
+        Assert.Contains(tier.GUID.ToString(), back.VerifyAllReferencesResolved(Nothing).ToString())
     End Sub
 End Class
