@@ -45,6 +45,10 @@ Partial Public Class ucEditWNConstraints
         CON_PROP_DESC = conRowDesc
         ' Entity column descriptions are added with "metric" as the noun.
         UtilFuncs.AddEntityColumnDescriptions(CON_PROP_DESC, "metric")
+
+        RegisterMGCon(Of MDT.PRM.WaterAvailabilityConstraint)(DEMAND_CON_TYPES, "%", DRANONO.ImprovementType.Maximize)
+        RegisterMGCon(Of MDTWaterNetworkCostConstraint)(COST_CON_TYPES, Driver.Units.Dollar.ToUnitString(), DRANONO.ImprovementType.Minimize)
+        RegisterMGCon(Of MDT.PRM.WaterNetworkOperationalCostConstraint)(COST_CON_TYPES, "Dollars/Year", DRANONO.ImprovementType.Minimize)
     End Sub
 
     Public Sub New()

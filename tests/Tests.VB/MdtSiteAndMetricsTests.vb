@@ -39,4 +39,24 @@ Public Class MdtSiteAndMetricsTests
             Assert.Equal(before + 1, mg.Constraints.Count)
         End Sub)
     End Sub
+
+    ' Water network metrics: the editor offers the water metrics to pick, and a picked one joins the network.
+    <Fact> Public Sub WaterMetricsAreOfferedAndAPickedOneJoinsTheNetwork()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1"), before = wn.Constraints.Count
+        Using frm As New Global.Common.Application.GUI.frmBase(), ed As New ucEditWNConstraints()
+            frm.Controls.Add(ed) : frm.Show() : Application.DoEvents()
+            ed.WaterNetwork = wn
+            Dim load = DirectCast(M(ed, "gridAvailLoadMetrics"), C1FlexGrid), cost = DirectCast(M(ed, "gridAvailCostMetrics"), C1FlexGrid)
+            Assert.Equal(load.Rows.Fixed + 1, load.Rows.Count)
+            Assert.Equal(cost.Rows.Fixed + 2, cost.Rows.Count)
+            Handle(ed, "AddWaterNetMetricToChosen", load, load.Rows.Fixed)
+            Assert.IsType(Of MDT.PRM.WaterAvailabilityConstraint)(wn.Constraints.Last())
+            Assert.Equal(before + 1, wn.Constraints.Count)
+            frm.Close()
+        End Using
+    End Sub
+
 End Class
