@@ -262,7 +262,7 @@ Public Class ucHydroResource
         Dim drow As HydroDataRow = GetBoundRowItem(Of HydroDataRow)(Me.gridData, e.Row)
         If drow Is Nothing Then Return
 
-        ' The value comes from the row's own index, and the column only limits the range.
+        ' The value comes from the row's own index; the column is not used to pick it.
         e.Value = drow.Item(dataInd)
 
     End Sub
@@ -498,11 +498,11 @@ Public Class ucHydroResource
         Public Property TimePeriod() As TimeSpan
         Default Public Property Item(ByVal col As Integer) As Double
             Get
-                ' With no resource this returns -1. When col is not below the data count it
+                ' With no resource this returns -1. When the row lies past the end of the data it
                 ' returns 0. Otherwise it returns the element at _index, whichever col was given.
                 If HydroResource Is Nothing Then Return -1.0
                 Dim res As ObservableBindingListWithUndo(Of Double) = HydroResource.LoadDataList
-                If col >= res.Count Then Return 0.0
+                If _index >= res.Count Then Return 0.0
                 Return res(_index)
             End Get
             Set(value As Double)
@@ -512,7 +512,7 @@ Public Class ucHydroResource
         End Property
         Default Public WriteOnly Property Item(ByVal col As Integer, ByVal undos As IUndoPack) As Double
             Set(value As Double)
-                If HydroResource IsNot Nothing Then _
+                If HydroResource IsNot Nothing AndAlso _index < HydroResource.LoadDataList.Count Then _
                     HydroResource.LoadDataList.Item(_index, undos) = value
             End Set
         End Property

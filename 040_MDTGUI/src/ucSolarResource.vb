@@ -640,12 +640,11 @@ Partial Public Class ucSolarResource
                 Else
                     Dim dataBL As IListWithUndo(Of Double) = SolarResource.LoadDataList
 
-                    If dataBL Is Nothing OrElse col >= dataBL.Count Then
+                    If dataBL Is Nothing OrElse _index >= dataBL.Count Then
                         Return 0
                     Else
                         ' The value always comes from this row's own position in the resource
-                        ' data; col only decides whether the list counts as too short, in which
-                        ' case 0 is returned.
+                        ' data; a row past the end of a shorter list reads 0.
                         Return dataBL(_index)
                     End If
                 End If
@@ -659,11 +658,11 @@ Partial Public Class ucSolarResource
 
         ''' <summary>
         ''' Writes through the given undo pack; nothing happens if the resource or its data list is
-        ''' missing.
+        ''' missing, or the row lies past the end of the list.
         ''' </summary>
         Default Public WriteOnly Property Item(col As Integer, undos As IUndoPack) As Double
             Set(value As Double)
-                If SolarResource IsNot Nothing AndAlso SolarResource.LoadDataList IsNot Nothing Then
+                If SolarResource IsNot Nothing AndAlso SolarResource.LoadDataList IsNot Nothing AndAlso _index < SolarResource.LoadDataList.Count Then
                     SolarResource.LoadDataList.Item(_index, undos) = value
                 End If
             End Set

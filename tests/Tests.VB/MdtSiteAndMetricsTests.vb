@@ -59,4 +59,14 @@ Public Class MdtSiteAndMetricsTests
         End Using
     End Sub
 
+    ' The solar and hydro data grids keep one row per time period; a row past a shorter data list reads 0 as the
+    ' grid paints it, and a write to it is dropped.
+    <Fact> Public Sub SolarAndHydroRowsPastTheirDataReadZero()
+        SpecDbServer.InitializeModelDB()
+        Dim sr As New SolarResource(), hr As New HydroResource()
+        Dim sRow As New ucSolarResource.SolarDataRow(sr, TimeSpan.Zero, sr.LoadDataList.Count + 5)
+        Assert.Equal(0.0, sRow(0)) : sRow(0) = 5.0
+        Dim hRow As New ucHydroResource.HydroDataRow(hr, TimeSpan.Zero, hr.LoadDataList.Count + 5)
+        Assert.Equal(0.0, hRow(0)) : hRow(0) = 5.0
+    End Sub
 End Class
