@@ -418,12 +418,12 @@ internal partial class Module1 {
     }
 
     internal static unsafe void InitScopeGuard(boost.multi_index.detail.scope_guard_impl_base* a) {
-        *(sbyte*)a = 1;
+        *(sbyte*)a = 0;
     }
 
     /// <summary>
-    /// Copies the other guard's flag byte, then writes 1 into the source. That is the same value
-    /// InitScopeGuard stores, so the source is reset after the move.
+    /// Copies the other guard's flag byte, then writes 1 (dismissed) into the source, so only the
+    /// moved-to guard still runs its rollback.
     /// </summary>
     internal static unsafe boost.multi_index.detail.scope_guard_impl_base* MoveScopeGuard(boost.multi_index.detail.scope_guard_impl_base* a, boost.multi_index.detail.scope_guard_impl_base* other) {
         *(byte*)a = *(byte*)other;

@@ -48,5 +48,28 @@ namespace Tests.CS
             var config = new MDT.SiteUpgradeConfiguration(site) { RealizedSite = realized };
             Assert.Equal(0.0, metric.Evaluate(config, false).SingularValue);
         }
+
+        // A magnitude-of-LNS metric put to the phase it reports as its default (as loading one saved
+        // without a phase does) must pass the phase check.
+        [Fact]
+        public void MagnitudeOfLnsDefaultPhaseIsAnAllowedPhase()
+        {
+            InitializeModelDB();
+            MDT.Driver.INSTANCE.DiscardSite();
+            var metric = new MDT.PRM.MagOfLNSConstraint(new MDT.Microgrid(MDT.Driver.INSTANCE.Site, "MG1"));
+            metric.Phase = metric.DefaultPhase;
+            Assert.Equal(0, metric.CheckPhase().Count);
+        }
+
+        // A scope guard starts armed (not dismissed), so the rollback it guards runs if the update throws.
+        [Fact]
+        public unsafe void ScopeGuardStartsNotDismissed()
+        {
+            var init = typeof(MDT.PRM.MagOfLNSConstraint).Assembly.GetType("Module1")
+                .GetMethod("InitScopeGuard", System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic);
+            sbyte flag = 5;
+            init.Invoke(null, new object[] { (IntPtr)(&flag) });
+            Assert.Equal(0, flag);
+        }
     }
 }

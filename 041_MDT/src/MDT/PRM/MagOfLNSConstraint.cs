@@ -278,7 +278,7 @@ namespace MDT.PRM
         /// ### r The default phase value.
         public override PHASE_ENUM DefaultPhase
         {
-            get { return PHASE_ENUM.STARTUP; }
+            get { return PHASE_ENUM.OVERALL; }
         }
 
         /// <summary>
