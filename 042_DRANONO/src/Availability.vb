@@ -917,14 +917,14 @@ Public Class AvailabilityModelReliabilityMeasure
 #Region "Private Interface"
 
     ''' <summary>
-    ''' These defaults are fractions within the [0, 1] range that this class uses elsewhere: an
-    ''' objective and limit of 1 display as 100.00%, and a threshold of 0.9 as 90.00%.
+    ''' These defaults are fractions within the [0, 1] range that this class uses elsewhere: a
+    ''' limit of 0.9 displays as 90.00%, below an objective of 1 (100.00%), as for Maximize.
     ''' </summary>
     Protected Overrides ReadOnly Property DefaultSingleValueResponseData() As ResponseData
         Get
             '(The parameter list here is:
-            'Objective, Limit, Threshold, Stiffness, VBO)
-            Return New ResponseDataImpl(1, 1, 0.9, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
+            'Relative importance, Limit, Objective, Stiffness, VBO)
+            Return New ResponseDataImpl(1, 0.9, 1, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
         End Get
     End Property
 

@@ -157,7 +157,7 @@ Public Class AvailabilitySOSReliabilityMeasure
         Get
             ' Same argument order as the cumulative defaults below, where the second and third
             ' values are passed as the limit and objective.
-            Return New ResponseFunction.ResponseDataImpl(1.0, 1.0, 0.9, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
+            Return New ResponseFunction.ResponseDataImpl(1.0, 0.9, 1.0, StiffnessLevel.Hard, ValueBeyondObjective.Medium)
         End Get
     End Property
 

@@ -579,12 +579,12 @@ Public Class AvailabilityEchelonReliabilityMeasure
     ''' <summary>
     ''' Gets the default <see cref="ResponseData"/> that defines the single-valued response for this performance measure.
     ''' </summary>
-    ''' <returns>A <see cref="ResponseData"/> with limit 1 and objective 1</returns>
+    ''' <returns>A <see cref="ResponseData"/> with limit 0.9 and objective 1</returns>
     Protected Overrides ReadOnly Property DefaultSingleValueResponseData As ResponseData
         Get
-            ' The third argument is 0.9. The summary states limit 1 and objective 1 for this
-            ' data.
-            Return New ResponseFunction.ResponseDataImpl(1, 1, 0.9, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium)
+            ' The limit (second argument) sits below the objective (third), as this measure is
+            ' maximized by default.
+            Return New ResponseFunction.ResponseDataImpl(1, 0.9, 1, ResponseFunction.StiffnessLevel.Medium, ResponseFunction.ValueBeyondObjective.Medium)
         End Get
     End Property
 

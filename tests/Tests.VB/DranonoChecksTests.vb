@@ -85,4 +85,15 @@ Public Class DranonoChecksTests
         Assert.Empty(mdl.CheckNotNecessitatingMultipleSuboptionsOfOption(New Log()).Entries(LogCategories.Error))
         Assert.Empty(sos.CheckNotNecessitatingMultipleSuboptionsOfOption(New Log()).Entries(LogCategories.Error))
     End Sub
+
+    <Fact> Public Sub AvailabilitysDefaultSingleValueLimitSitsBelowItsObjective()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim sosMeas As New AvailabilitySOSReliabilityMeasure(New SOSFunction(sos, "Mission"))
+        Assert.Empty(sosMeas.CheckAllLimitObjectiveTypeRelationships(Nothing).Entries(LogCategories.Warning))
+        For Each m As ResponseFunction In {New AvailabilityEchelonReliabilityMeasure(New EchelonFunction(New Echelon(sos), "Mission")),
+                                           New AvailabilityModelReliabilityMeasure(New ModelFunction(mdl, "Mission"))}
+            m.EvaluationMode = ResponseFunction.EvaluationModeEnum.Indirect : m.UseSingleValueResponse = True
+            Assert.True(m.SingleValueResponseData.Limit < m.SingleValueResponseData.Objective, m.TypeName)
+        Next
+    End Sub
 End Class
