@@ -614,9 +614,8 @@ Partial Public MustInherit Class TechnologySuboption
     ''' <param name="args">The ModifyingValueEventArgs instance containing the event data.</param>
     Private Sub me_ChangingIsSelected(ByVal sender As TechnologySuboption,
                               ByVal args As ModifyingValueEventArgs(Of Boolean)) Handles Me.ChangingIsSelected
-        ' Cancels every IsSelected change on the baseline suboption, whatever the new value
-        ' is.
-        If Me.IsBaselineSuboption Then args.CancelWithReason("The baseline suboption cannot be deselected.", LogCategories.Information)
+        ' Cancels only the deselection of the baseline suboption; selecting it goes through.
+        If Me.IsBaselineSuboption AndAlso Not args.NewValue Then args.CancelWithReason("The baseline suboption cannot be deselected.", LogCategories.Information)
     End Sub
 
 #Region " Probability Testing "

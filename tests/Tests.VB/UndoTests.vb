@@ -1,4 +1,6 @@
 Imports Common.Undoing
+Imports Common.Serialization
+Imports DRANONO
 
 Public Class UndoTests
     ' Each step inserts "a" at the front of a list that already holds it.
@@ -38,5 +40,21 @@ Public Class UndoTests
         For Each asHTML In {True, False}
             Assert.Equal(1, Common.Undoing.UtilFuncs.LoadAllDescriptions(outer, asHTML, maxSubUndos:=1).Second)
         Next
+    End Sub
+
+    ' A file can hold a model option's baseline suboption unticked; ticking it takes, unticking it again does not.
+    <Fact>
+    Public Sub AnUnselectedBaselineSuboptionCanBeSelectedAgain()
+        Dim sos As New SystemOfSystems(), m As New Model(sos, "Site") : sos.Models.Add(m)
+        Dim opt As New ModelTechnologyOption(m, "Radar") : m.LocalTechnologyOptions.Add(opt)
+        Dim baseline = opt.MaintainBaselineSuboption, v As New Version(1, 0)
+        Dim node = New Archive(v).AddEmptyNode(GetType(ModelTechnologySuboption), baseline.GUID.ToString())
+        baseline.Serialize(GetType(ModelTechnologySuboption), node, v) : node.AddBoolean("IsSelected", False)
+        baseline.Deserialize(GetType(ModelTechnologySuboption), DirectCast(node, IInputArchiveNode), v)
+        Assert.False(baseline.IsSelected)
+        baseline.IsSelected = True
+        Assert.True(baseline.IsSelected)
+        baseline.IsSelected = False
+        Assert.True(baseline.IsSelected)
     End Sub
 End Class
