@@ -297,7 +297,7 @@ Public Class SoSATMDBImporter : Inherits BasicImporterImpl
             Dim probConNode As IOutputArchiveNode = modelNode.AddEmptyChildNode(GetType(ModelProbabilityConstraint),
                                                                  Guid.NewGuid().ToString())
             result = ReadConstraintBaseData(probConNode, Model.ProbabilityConstraintPrototype, errLog)
-            modelNode.AddObject("CostConID", result.First)
+            modelNode.AddObject("ProbConID", result.First)
             modelNode.AddObject("ComponentQuantities", New Dictionary(Of Guid, Integer))
 
             '  read all components
