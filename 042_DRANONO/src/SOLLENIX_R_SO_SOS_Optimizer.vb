@@ -1794,7 +1794,7 @@ Public Class SOLLENIXFlatSOSOSOptimizer
                    ByVal forSOS As SystemOfSystems, _
                    Optional ByVal copyUID As Boolean = True)
 
-        MyBase.New(copy, copyUID)
+        MyBase.New(copy, forSOS, copyUID)
 
         ' Set the number of hard constraints to 0.
         _hardConCt = 0

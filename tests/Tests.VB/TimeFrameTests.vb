@@ -23,4 +23,12 @@ Public Class TimeFrameTests
         Dim start As New Date(2021, 1, 31), d As New Date(2021, 3, 31)
         Assert.Equal(d, DRANONO.TimeframeProviderHelper.LastValidDate(d, start, Common.Time.TimeAccumulation.Units.Months))
     End Sub
+
+    <Fact>
+    Public Sub TheSingleObjectiveOptimizerClonesForTheGivenSystem() ' as a run clones it against the system's copy
+        Dim sos As New DRANONO.SystemOfSystems(), other As New DRANONO.SystemOfSystems()
+        Dim copy = DirectCast(New DRANONO.SOLLENIXFlatSOSOSOptimizer(sos).Clone(other, False), DRANONO.SOLLENIXFlatSOSOSOptimizer)
+        Assert.Same(other, copy.SystemOfSystems)
+        Assert.Same(other, copy.AllData.SystemOfSystems)
+    End Sub
 End Class
