@@ -302,4 +302,15 @@ Public Class MdtGuiTests
         Dim wRow As New ucWindResource.WindDataRow(wr, TimeSpan.Zero, 100000)
         Assert.Equal(0.0, wRow(0)) : wRow(0) = 5.0
     End Sub
+
+    ' The log viewer's Taboo set to False takes a tagged entry off the taboo list again.
+    <Fact> Public Sub LogEntryTabooSetFalseUnhidesTheEntry()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        Dim p As New LogEntryPrototypeProvider(), le As New Common.Logging.LogEntry(Common.Logging.LogCategories.Warning, "a warning", "TabooSetFalseTestTag")
+        p.Taboo(le) = True
+        Assert.True(p.Taboo(le))
+        p.Taboo(le) = False
+        Assert.False(p.Taboo(le))
+    End Sub
 End Class

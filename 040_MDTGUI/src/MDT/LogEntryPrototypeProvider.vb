@@ -42,7 +42,11 @@ Namespace Global.MDT
             Set(value As Boolean)
                 Dim entryTag As String = Me.Tag(le)
                 If entryTag IsNot Nothing Then
-                    Driver.LogEntryRegistry.AddTabooTag(entryTag)
+                    If value Then
+                        Driver.LogEntryRegistry.AddTabooTag(entryTag)
+                    Else
+                        Driver.LogEntryRegistry.RemoveTabooTag(entryTag)
+                    End If
                 End If
             End Set
         End Property
