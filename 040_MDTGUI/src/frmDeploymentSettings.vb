@@ -334,8 +334,8 @@ Partial Public Class frmDeploymentSettings
 
         ' The rate is one over the hours left in a 365-day year after the deployment. Example: a
         ' 120-day deployment leaves 8760 - 2880 = 5880 hours, giving a rate of 1/5880. A 365-day
-        ' deployment leaves zero hours here.
-        Dim exp As Common.Distributions.Exponential = New Common.Distributions.Exponential(1 / (8760 - mtbf), 0)
+        ' deployment leaves zero hours, and one hour stands in for them so the rate stays finite.
+        Dim exp As Common.Distributions.Exponential = New Common.Distributions.Exponential(1 / Math.Max(8760 - mtbf, 1), 0)
 
         ' With no earlier timing recorded, the distribution is set without an UndoPack, so that
         ' first change is not undoable.
@@ -528,11 +528,12 @@ Partial Public Class frmDeploymentSettings
         End If
 
         Dim pd As PlacementDistribution = CurrentPlacementDistribution
-        If (pd Is Nothing) Then
+        Dim ed As Common.Distributions.Exponential = CurrentExponentialDistribution
+        If (pd Is Nothing AndAlso ed Is Nothing) Then
             Return
         End If
 
-        Dim dist As IDistribution = pd.InitialDistribution
+        Dim dist As IDistribution = If(pd Is Nothing, ed, pd.InitialDistribution)
 
         If (dist Is Nothing) Then
             Return
@@ -550,7 +551,12 @@ Partial Public Class frmDeploymentSettings
 
         'the first distribution (before deployment) has the amount of time AFTER the deployment time up 
         '   until the end of the year
-        pd.SubsequentDistribution(up) = New Fixed(8760 - mean)
+        If (pd Is Nothing) Then
+            ' Random timing: the rate follows the new duration as InstallRandomMTBF sets it.
+            myPowerUtility.FailureModes(0).MTBF(up) = New Common.Distributions.Exponential(1 / Math.Max(8760 - mean, 1), 0)
+        Else
+            pd.SubsequentDistribution(up) = New Fixed(8760 - mean)
+        End If
     End Sub
 
     Private Sub ConditionPowerUtility()

@@ -313,4 +313,25 @@ Public Class MdtGuiTests
         p.Taboo(le) = False
         Assert.False(p.Taboo(le))
     End Sub
+
+    ' Random deployment timing: a 365-day deployment (the most the form allows) gives a usable timing model,
+    ' and a duration typed afterwards reaches the model.
+    <Fact> Public Sub DeploymentRandomTimingTakesEachAllowedDuration()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Using frm As New frmDeploymentSettings(d.Site)
+            frm.Show() : Application.DoEvents()
+            Dim dur = DirectCast(M(frm, "txtDepDur"), TextBox)
+            dur.Text = "365" : Handle(frm, "txtDepDur_Validated", Nothing, EventArgs.Empty)
+            DirectCast(M(frm, "rbRandomTiming"), RadioButton).Checked = True
+            Dim fm = d.Site.PowerUtility.FailureModes(0)
+            Assert.IsType(Of Common.Distributions.Exponential)(fm.MTBF)
+            Assert.False(fm.MTBF.CheckDistribution().HasErrors)
+            dur.Text = "200" : Handle(frm, "txtDepDur_Validated", Nothing, EventArgs.Empty)
+            Assert.Equal(200 * 24.0, d.Site.PowerUtility.MTTR, 9)
+            Assert.Equal(8760 - 200 * 24.0, fm.MTBF.Mean(), 6)
+            frm.Close()
+        End Using
+    End Sub
 End Class
