@@ -672,6 +672,8 @@ Public Class frmWaterPumps
 
         DoCopyDown(notesCol, rowI, Function(spec) spec.Notes, Sub(spec, val) spec.Notes(undoPack) = val)
 
+        DoCopyDown(elevationCol, rowI, Function(spec) spec.Elevation, Sub(spec, val) spec.Elevation(undoPack) = val)
+
         DoCopyDown(intervalCol, rowI, Function(spec) spec.Interval, Sub(spec, val) spec.Interval(undoPack) = val)
         DoCopyDown(intervalUnitsCol, rowI, Function(spec) spec.IntervalUnits,
                    Sub(spec, val) spec.IntervalUnits(undoPack) = val)

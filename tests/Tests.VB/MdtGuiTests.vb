@@ -334,4 +334,22 @@ Public Class MdtGuiTests
             frm.Close()
         End Using
     End Sub
+
+    ' Copy Down over the pumps grid's Elevation column gives the pumps below the chosen pump's elevation.
+    <Fact> Public Sub WaterPumpCopyDownCopiesElevation()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim p1 As New WaterPump(wn, "P1"), p2 As New WaterPump(wn, "P2")
+        wn.Pumps.Add(p1) : wn.Pumps.Add(p2) : p1.Elevation = 12.5
+        Using frm As New frmWaterPumps(wn)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(frm, "gridPumps"), C1FlexGrid)
+            grid.Select(grid.Rows.Fixed, grid.Cols("Elevation").Index)
+            Handle(frm, "cmsItemCopyDown_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(12.5, p2.Elevation, 9)
+            frm.Close()
+        End Using
+    End Sub
 End Class
