@@ -428,9 +428,6 @@ Public Class SOSConstraint
         ' The stored owner GUID is mapped through ResolveID before lookup, so pairs recorded
         ' against another system of systems or a file still resolve.
         ResolveReference(mySOS.Models, mySOS.ResolveID(idPair.First), mdl, Me)
-        ' A contributor whose model is not selected is not re-added here, so it is absent after
-        ' resolution.
-        If Not mdl.IsSelected Then Continue For
 
         Dim constr As ModelConstraint = Nothing
         ' The constraint GUID is resolved within its own model's collection. That is why both
@@ -450,8 +447,7 @@ Public Class SOSConstraint
       For Each idPair As Pair(Of System.Guid, System.Guid) In _echConToResolve
 
         Dim ech As Echelon = Nothing
-        ' Echelon contributors are resolved without any selection check, unlike model
-        ' contributors.
+        ' Echelon contributors, like model contributors, are resolved without any selection check.
         ResolveReference(mySOS.Subechelons, mySOS.ResolveID(idPair.First), ech, Me)
 
         Dim con As EchelonConstraint = Nothing

@@ -255,4 +255,14 @@ Public Class DranonoTests
         IO.Directory.Delete(dir, True)
         Assert.False(log.HasErrors OrElse solver.IsCanceled, log.ToString())
     End Sub
+
+    <Fact>
+    Public Sub ACopyKeepsTheSystemContributorsOfAnUnselectedModel()
+        Dim m As Model = Nothing, sos = Build(False, m).SystemOfSystems
+        sos.CostConstraint.ContributingModelConstraints.Add(m.CostConstraint)
+        m.IsSelected = False
+        ' A copy of the system, as a run makes, keeps the contributor that the unselected model still holds.
+        Dim copy As SystemOfSystems = DirectCast(sos.Clone(False), SystemOfSystems) : copy.ResolveAllReferences()
+        Assert.Same(copy.Models(0).CostConstraint, copy.CostConstraint.ContributingModelConstraints.Single())
+    End Sub
 End Class
