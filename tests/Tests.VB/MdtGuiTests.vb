@@ -302,4 +302,54 @@ Public Class MdtGuiTests
         Dim wRow As New ucWindResource.WindDataRow(wr, TimeSpan.Zero, 100000)
         Assert.Equal(0.0, wRow(0)) : wRow(0) = 5.0
     End Sub
+
+    ' The log viewer's Taboo set to False takes a tagged entry off the taboo list again.
+    <Fact> Public Sub LogEntryTabooSetFalseUnhidesTheEntry()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        Dim p As New LogEntryPrototypeProvider(), le As New Common.Logging.LogEntry(Common.Logging.LogCategories.Warning, "a warning", "TabooSetFalseTestTag")
+        p.Taboo(le) = True
+        Assert.True(p.Taboo(le))
+        p.Taboo(le) = False
+        Assert.False(p.Taboo(le))
+    End Sub
+
+    ' Random deployment timing: a 365-day deployment (the most the form allows) gives a usable timing model,
+    ' and a duration typed afterwards reaches the model.
+    <Fact> Public Sub DeploymentRandomTimingTakesEachAllowedDuration()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Using frm As New frmDeploymentSettings(d.Site)
+            frm.Show() : Application.DoEvents()
+            Dim dur = DirectCast(M(frm, "txtDepDur"), TextBox)
+            dur.Text = "365" : Handle(frm, "txtDepDur_Validated", Nothing, EventArgs.Empty)
+            DirectCast(M(frm, "rbRandomTiming"), RadioButton).Checked = True
+            Dim fm = d.Site.PowerUtility.FailureModes(0)
+            Assert.IsType(Of Common.Distributions.Exponential)(fm.MTBF)
+            Assert.False(fm.MTBF.CheckDistribution().HasErrors)
+            dur.Text = "200" : Handle(frm, "txtDepDur_Validated", Nothing, EventArgs.Empty)
+            Assert.Equal(200 * 24.0, d.Site.PowerUtility.MTTR, 9)
+            Assert.Equal(8760 - 200 * 24.0, fm.MTBF.Mean(), 6)
+            frm.Close()
+        End Using
+    End Sub
+
+    ' Copy Down over the pumps grid's Elevation column gives the pumps below the chosen pump's elevation.
+    <Fact> Public Sub WaterPumpCopyDownCopiesElevation()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Dim p1 As New WaterPump(wn, "P1"), p2 As New WaterPump(wn, "P2")
+        wn.Pumps.Add(p1) : wn.Pumps.Add(p2) : p1.Elevation = 12.5
+        Using frm As New frmWaterPumps(wn)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(frm, "gridPumps"), C1FlexGrid)
+            grid.Select(grid.Rows.Fixed, grid.Cols("Elevation").Index)
+            Handle(frm, "cmsItemCopyDown_Click", Nothing, EventArgs.Empty)
+            Assert.Equal(12.5, p2.Elevation, 9)
+            frm.Close()
+        End Using
+    End Sub
 End Class
