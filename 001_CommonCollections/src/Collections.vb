@@ -590,7 +590,10 @@ Public Class TreeNode(Of T)
     End Function
 
     Public Function RemoveChild(child As ITreeNode(Of T)) As Boolean Implements System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Remove, ITreeNode(Of T).RemoveChild
-        Return _children.Remove(child)
+        ' As in Remove(T), the removed child's ParentNode is cleared so it no longer points here.
+        Dim removed = _children.Remove(child)
+        If removed Then child.ParentNode = Nothing
+        Return removed
     End Function
 
     Public Function RemoveChildren(ParamArray children() As ITreeNode(Of T)) As Boolean Implements ITree(Of T).RemoveChildren
@@ -659,8 +662,8 @@ Public Class TreeNode(Of T)
     Public Function Contains(item As ITreeNode(Of T)) As Boolean Implements ICollection(Of ITreeNode(Of T)).Contains,
         IReadOnlyCollection(Of ITreeNode(Of T)).Contains,
         System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Contains
-        ' Scans the child list by identity, so a child taken out through RemoveChild, which
-        ' leaves its parent link, is no longer reported.
+        ' Scans the child list by identity, so a child taken out through RemoveChild is no
+        ' longer reported.
         Return IndexOf(item) >= 0
     End Function
 

@@ -188,8 +188,10 @@
     ''' <return>True if the child was found and removed, false if it wasn't.</return>
     Public Function RemoveChild(child As ITreeNode(Of T)) As Boolean Implements ITreeNode(Of T).RemoveChild, System.Collections.Generic.ICollection(Of ITreeNode(Of T)).Remove
 
-        ' The child's ParentNode is left untouched here. RemoveSelf clears it before calling this.
-        Return _children.Remove(child)
+        ' As in Remove(T), the removed child no longer points back at this node.
+        Dim removed As Boolean = _children.Remove(child)
+        If removed Then child.ParentNode = Nothing
+        Return removed
 
     End Function
 

@@ -22,6 +22,16 @@ Public Class CollectionsTests
     End Sub
 
     <Fact>
+    Public Sub RemovedChildNoLongerReachesItsOldParent()
+        Dim root As New Tree(Of String)("root")
+        Dim child = root.AddChild("child")
+        Dim other = root.AddChild("other")
+        Assert.True(root.RemoveChildren(child, other))
+        Assert.Null(child.ParentNode)
+        Assert.Same(other, other.TopNode)
+    End Sub
+
+    <Fact>
     Public Sub DictionaryBaseViewGivesBaseTypedPairsToNonGenericEnumeration()
         Dim inner As New Common.Collections.Dictionary(Of String, String)
         inner.Add("a", "x")
