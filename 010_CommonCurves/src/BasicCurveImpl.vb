@@ -105,9 +105,12 @@ Imports Common.Util
                 Events.UtilFuncs.SimpleSetWithCallbacks(Me, _lowerBound, value, ChangingLowerBoundEvent, AfterChangingLowerBoundEvent,
                                       ChangedLowerBoundEvent, ChangeLowerBoundCanceledEvent, "Lower bound change",
                                       undos)
-            ' Bindings hear of the change only when no listener cancelled it.
+            ' Bindings hear of the change only when no listener cancelled it. A cancelled
+            ' change takes its undo entry back out of the pack.
             If Not changeResult.Cancel Then
                 RaisePropertyChanged("LowerBound")
+            Else
+                undos.Rescind()
             End If
         End Set
     End Property
@@ -138,9 +141,12 @@ Imports Common.Util
                 Events.UtilFuncs.SimpleSetWithCallbacks(Me, _upperBound, value, ChangingUpperBoundEvent, AfterChangingUpperBoundEvent,
                                       ChangedUpperBoundEvent, ChangeUpperBoundCanceledEvent, "Upper bound change",
                                       undos)
-            ' Bindings hear of the change only when no listener cancelled it.
+            ' Bindings hear of the change only when no listener cancelled it. A cancelled
+            ' change takes its undo entry back out of the pack.
             If Not changeResult.Cancel Then
                 RaisePropertyChanged("UpperBound")
+            Else
+                undos.Rescind()
             End If
         End Set
     End Property

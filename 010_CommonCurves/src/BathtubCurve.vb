@@ -88,8 +88,9 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
             undos.Add(New UndoablePropertyChange(Me, C0_PROP, _c0, value))
             Dim args = Common.Events.UtilFuncs.SimpleSetWithCallbacks(Me, _c0, value, ChangingC0Event, AfterChangingC0Event, ChangedC0Event,
                                                            ChangeC0CanceledEvent, "C0 change", undos, Nothing)
-            ' Listeners are told of the change only when no handler cancelled it.
-            If Not args.Cancel Then RaisePropertyChanged("C0")
+            ' Listeners are told of the change only when no handler cancelled it. A cancelled
+            ' change takes its undo entry back out of the pack.
+            If args.Cancel Then undos.Rescind() Else RaisePropertyChanged("C0")
         End Set
     End Property
 
@@ -113,7 +114,7 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
             undos.Add(New UndoablePropertyChange(Me, C1_PROP, _c1, value))
             Dim args = Common.Events.UtilFuncs.SimpleSetWithCallbacks(Me, _c1, value, ChangingC1Event, AfterChangingC1Event, ChangedC1Event,
                                                            ChangeC1CanceledEvent, "C1 change", undos, Nothing)
-            If Not args.Cancel Then RaisePropertyChanged("C1")
+            If args.Cancel Then undos.Rescind() Else RaisePropertyChanged("C1")
         End Set
     End Property
 
@@ -135,7 +136,7 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
             undos.Add(New UndoablePropertyChange(Me, C2_PROP, _c2, value))
             Dim args = Common.Events.UtilFuncs.SimpleSetWithCallbacks(Me, _c2, value, ChangingC2Event, AfterChangingC2Event, ChangedC2Event,
                                                            ChangeC2CanceledEvent, "C2 change", undos, Nothing)
-            If Not args.Cancel Then RaisePropertyChanged("C2")
+            If args.Cancel Then undos.Rescind() Else RaisePropertyChanged("C2")
         End Set
     End Property
 
@@ -157,7 +158,7 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
             undos.Add(New UndoablePropertyChange(Me, T0_PROP, _t0, value))
             Dim args = Common.Events.UtilFuncs.SimpleSetWithCallbacks(Me, _t0, value, ChangingT0Event, AfterChangingT0Event, ChangedT0Event,
                                                            ChangeT0CanceledEvent, "T0 change", undos, Nothing)
-            If Not args.Cancel Then RaisePropertyChanged("T0")
+            If args.Cancel Then undos.Rescind() Else RaisePropertyChanged("T0")
         End Set
     End Property
 
@@ -179,7 +180,7 @@ Public Class BathtubCurve : Inherits BasicCurveImpl
             undos.Add(New UndoablePropertyChange(Me, LAMBDA_PROP, _lambda, value))
             Dim args = Common.Events.UtilFuncs.SimpleSetWithCallbacks(Me, _lambda, value, ChangingLambdaEvent, AfterChangingLambdaEvent, ChangedLambdaEvent,
                                                            ChangeLambdaCanceledEvent, "Lambda change", undos, Nothing)
-            If Not args.Cancel Then RaisePropertyChanged("Lambda")
+            If args.Cancel Then undos.Rescind() Else RaisePropertyChanged("Lambda")
         End Set
     End Property
 

@@ -79,9 +79,11 @@ Public Class LinearCurve
 
          Dim evtArgs As ReasonedCancelEventArgs = SimpleSetWithCallbacks(Me, _slope, value, ChangingSlopeEvent, AfterChangingSlopeEvent, ChangedSlopeEvent, ChangeSlopeCanceledEvent, "Slope change", undos, Nothing)
          ' PropertyChanged is raised only when no handler cancelled, so bound views never show
-         ' a refused value.
+         ' a refused value. A refused value's undo entry is taken back out of the pack.
          If Not evtArgs.Cancel Then
             RaisePropertyChanged("Slope")
+         Else
+            undos.Rescind()
          End If
       End Set
    End Property
@@ -104,6 +106,8 @@ Public Class LinearCurve
          Dim evtArgs As ReasonedCancelEventArgs = SimpleSetWithCallbacks(Me, _ptX, value, ChangingPointXEvent, AfterChangingPointXEvent, ChangedPointXEvent, ChangePointXCanceledEvent, "Point X change", undos, Nothing)
          If Not evtArgs.Cancel Then
             RaisePropertyChanged("PointX")
+         Else
+            undos.Rescind()
          End If
       End Set
    End Property
@@ -125,6 +129,8 @@ Public Class LinearCurve
          Dim evtArgs As ReasonedCancelEventArgs = SimpleSetWithCallbacks(Me, _ptY, value, ChangingPointYEvent, AfterChangingPointYEvent, ChangedPointYEvent, ChangePointYCanceledEvent, "Point Y change", undos, Nothing)
          If Not evtArgs.Cancel Then
             RaisePropertyChanged("PointY")
+         Else
+            undos.Rescind()
          End If
       End Set
    End Property
