@@ -608,9 +608,13 @@ Imports Common
     ' set.
     MyBase.New(copy)
 
-    ' The copy starts with its own empty histograms instead of sharing the source's instances.
-    _StateOfChargeHistogram = New HistogramStat
+    ' The copy gets its own histograms, filled from the source's, instead of sharing the source's
+    ' instances.
+    _StateOfChargeHistogram = New HistogramStat(copy.StateOfChargeHistogram)
     _TimeOfDayStateOfChargeHistogram = New SortedDictionary(Of Double, HistogramStat)
+    For Each kvp In copy.TimeOfDayStateOfChargeHistogram
+      _TimeOfDayStateOfChargeHistogram.Add(kvp.Key, New HistogramStat(kvp.Value))
+    Next
 
     ' A source still holding the shared EMPTY instance is not copied, so the copy also keeps
     ' EMPTY. ValidateUnrelStats then still recognises it by reference and creates a private
@@ -619,6 +623,14 @@ Imports Common
     ' A new MinMaxWMeanMoment is built from the source, so the copy does not hold the source's
     ' voltage object.
     Me._voltage = New MinMaxWMeanMoment(copy._voltage)
+    Me._stateOfCharge = New MinMaxWMeanMoment(copy._stateOfCharge)
+    Me._chargeRate = New MinMaxWMeanMoment(copy._chargeRate)
+    Me._dischargeRate = New MinMaxWMeanMoment(copy._dischargeRate)
+    Me._chargeEfficiency = New MinMaxSumVariance(copy._chargeEfficiency)
+    Me._dischargeEfficiency = New MinMaxSumVariance(copy._dischargeEfficiency)
+    For Each kvp In copy._chrgSrcAttribution
+      Me._chrgSrcAttribution.Add(kvp.Key, New MinMaxWMean(kvp.Value))
+    Next
 
   End Sub
 

@@ -470,4 +470,27 @@ Public Class MdtModelTests
         back.ResolveAllReferences()
         Assert.Contains(tier.GUID.ToString(), back.VerifyAllReferencesResolved(Nothing).ToString())
     End Sub
+    ' A copy of battery statistics carries their charge data: state of charge, rates, efficiencies, histograms
+    ' and where the charge came from.
+    <Fact>
+    Public Sub CopiedBatteryStatisticsKeepTheirChargeData()
+        Dim b As New BatteryStatistics()
+        b.SetStateOfChargeStatistics(0.2, 0.9, 5.5, 10UL, 10, 5.5, 0.55, 0.01)
+        b.SetChargeRateStatistics(1, 3, 20, 10UL, 10, 20, 2, 0.5)
+        b.SetDischargeRateStatistics(2, 4, 30, 10UL, 10, 30, 3, 0.5)
+        b.SetChargeEfficiencyStatistics(0.9, 0.9, 9, 10UL, 0.9, 0)
+        b.SetDischargeEfficiencyStatistics(0.8, 0.8, 8, 10UL, 0.8, 0)
+        b.StateOfChargeHistogram.AddDataPoint(0.5, 1.0)
+        Dim tod As New HistogramStat() : tod.AddDataPoint(0.5, 2.0) : b.TimeOfDayStateOfChargeHistogram.Add(6.0, tod)
+        b.SetChargeSourceAttributionStatistics(BatteryStatistics.ChargeSources.Renewable, 0.1, 0.7, 4, 10UL, 10, 4, 0.4)
+        Dim c As New BatteryStatistics(b)
+        Assert.Equal(0.55, c.StateOfCharge.WeightedMean)
+        Assert.Equal(2.0, c.ChargeRate.WeightedMean)
+        Assert.Equal(3.0, c.DischargeRate.WeightedMean)
+        Assert.Equal(9.0, c.ChargeEfficiency.Sum)
+        Assert.Equal(8.0, c.DischargeEfficiency.Sum)
+        Assert.Equal(1.0, c.StateOfChargeHistogram.Data.Single().Second)
+        Assert.Equal(2.0, c.TimeOfDayStateOfChargeHistogram(6.0).Data.Single().Second)
+        Assert.Equal(0.4, c.ChargeSourceAttributionStatistics(BatteryStatistics.ChargeSources.Renewable).WeightedMean)
+    End Sub
 End Class
