@@ -507,9 +507,10 @@ Public Class DemandRate
 
 #Region "Nested Rate & Energy charges"
 
-        ' Only the sign checks run here. The both-zero rule is in CheckDemandRate.
+        ' The sign checks run first, then the both-zero rule.
         CheckDailyRate(errLog)
         CheckMonthlyRate(errLog)
+        CheckDemandRate(errLog)
 
 #End Region 'Nested Rate & Energy charges
 

@@ -493,4 +493,13 @@ Public Class MdtModelTests
         Assert.Equal(2.0, c.TimeOfDayStateOfChargeHistogram(6.0).Data.Single().Second)
         Assert.Equal(0.4, c.ChargeSourceAttributionStatistics(BatteryStatistics.ChargeSources.Renewable).WeightedMean)
     End Sub
+
+    ' A new demand rate, whose daily and monthly rates are both 0, is not usable.
+    <Fact>
+    Public Sub NewDemandRateWithBothRatesZeroIsUnusable()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim r As New DemandRate(Driver.INSTANCE.MicrogridSizingCapability.Market, "Rate1")
+        Assert.Contains("Both daily and monthly peak demand rates", r.VerifyUsability().ToString())
+    End Sub
 End Class
