@@ -540,6 +540,9 @@ Partial Public Class Market
         CheckElectricityRates(errLog)
         CheckDemandRates(errLog)
         CheckHasDemandRates(errLog)
+        CheckNaturalGasPrices(errLog)
+        CheckElectricityMarketPrices(errLog)
+        CheckFuelPrices(errLog)
         CheckElectricityPrice(errLog)
         CheckExcessElectricityPrice(errLog)
         Return errLog

@@ -502,4 +502,18 @@ Public Class MdtModelTests
         Dim r As New DemandRate(Driver.INSTANCE.MicrogridSizingCapability.Market, "Rate1")
         Assert.Contains("Both daily and monthly peak demand rates", r.VerifyUsability().ToString())
     End Sub
+
+    ' A market reports the errors of its unusable natural gas prices, market prices and fuel types.
+    <Fact>
+    Public Sub MarketVerificationReportsItsUnusablePrices()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim m = Driver.INSTANCE.MicrogridSizingCapability.Market
+        Dim before = m.VerifyUsability().Count(Common.Logging.LogCategories.Error)
+        Dim ng As New NaturalGasPrice(m), mp As New ElectricityMarketPrice(m), ft As New FuelType(m)
+        m.NaturalGasPrices.Add(ng) : m.ElectricityMarketPrices.Add(mp) : m.FuelTypes.Add(ft)
+        Dim own = ng.VerifyUsability().Count(Common.Logging.LogCategories.Error) + mp.VerifyUsability().Count(Common.Logging.LogCategories.Error) + ft.VerifyUsability().Count(Common.Logging.LogCategories.Error)
+        Assert.True(own > 0)
+        Assert.Equal(before + own, m.VerifyUsability().Count(Common.Logging.LogCategories.Error))
+    End Sub
 End Class
