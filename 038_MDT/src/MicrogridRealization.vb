@@ -1628,6 +1628,8 @@ Public Class MicrogridRealization
         Common.Logging.UtilFuncs.ValidateLog(errLog)
 
         Dim resStore As DataStore(Of String) = Common.Serialization.UtilFuncs.ExtractObject(Of DataStore(Of String))(from, Microgrid.GUID.ToString(), Nothing, errLog, "Microgrid Realization", "No Statistics Recorded")
+        ' With no entry for this microgrid, nothing is loaded and every current statistic is kept.
+        If resStore Is Nothing Then Return errLog
         Dim genObj As Object = Nothing
 
         resStore.TryGetObject(GRID_STATS_TAG, genObj)

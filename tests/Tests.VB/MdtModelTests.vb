@@ -516,4 +516,18 @@ Public Class MdtModelTests
         Assert.True(own > 0)
         Assert.Equal(before + own, m.VerifyUsability().Count(Common.Logging.LogCategories.Error))
     End Sub
+
+    ' Results that hold no statistics for a microgrid load none for it, with a warning.
+    <Fact>
+    Public Sub LoadingResultsWithoutAMicrogridsStatisticsLoadsNone()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Build(d, pump, pumpLine)
+        Dim sr As New SiteRealization(d.Site)
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(SiteUpgradeConfiguration), "Results")
+        Dim log = sr.LoadStatistics(DirectCast(node, IInputArchiveNode))
+        Assert.Contains("No Statistics Recorded", log.ToString())
+    End Sub
 End Class
