@@ -650,7 +650,7 @@ Public Class OpenDSSImporter
         End If
         Continue For
       ElseIf tline.StartsWith("/*") Then
-        inCmtBlock = True
+        inCmtBlock = (tline.IndexOf("*/", 2) = -1)
         Continue For
       End If
 
