@@ -374,7 +374,7 @@ Public Class MSCInput
                 For Each m As MonthEnum In System.Enum.GetValues(GetType(MonthEnum))
                     Dim ds As DayTypeEnum = startDay
                     If m > MonthEnum.January Then
-                        ds = Me.GetStartDayForMonth(m)
+                        ds = Me.GetStartDayForMonth(m, startDay)
                     End If
                     'following lines are to increase efficiency. we create a dictionary of day,int
                     'all the keys are stored in cache. the ints are index of when each day begins, based on the current month.
@@ -433,10 +433,11 @@ Public Class MSCInput
     End Function
 
     ''' <summary>
-    ''' Day type of the first of month m, from the days in the months before it: (days mod 7) +
-    ''' 1. For March, 31 + 28 = 59, and 59 mod 7 = 3, so the result is 4.
+    ''' Day type of the first of month m, from janFirst, the day type of January 1, and the days
+    ''' in the months before it: ((days + janFirst - 1) mod 7) + 1. For March from a Monday (2),
+    ''' 31 + 28 = 59, and 60 mod 7 = 4, so the result is 5 (Thursday).
     ''' </summary>
-    Private Shared Function GetStartDayForMonth(ByVal m As MonthEnum) As DayTypeEnum
+    Private Shared Function GetStartDayForMonth(ByVal m As MonthEnum, ByVal janFirst As DayTypeEnum) As DayTypeEnum
         Dim numMonths As Integer = GetNumMonthsInRange(MonthEnum.January, m)
         Dim sum As Integer = 0
         Dim j As MonthEnum = MonthEnum.January
@@ -444,8 +445,8 @@ Public Class MSCInput
             sum = sum + Date.DaysInMonth(DIM_YEAR, j)
             j = GetNextMonth(j)
         Next
-        Dim result As Integer = (sum Mod ConstantsLibrary.NUM_DAYS_PER_WEEK) + 1
-        Return CType(result, DayTypeEnum) 'if sum is 364, result is 1 (sunday)
+        Dim result As Integer = ((sum + CInt(janFirst) - 1) Mod ConstantsLibrary.NUM_DAYS_PER_WEEK) + 1
+        Return CType(result, DayTypeEnum) 'if sum is 364, result is janFirst
     End Function
 
     ''' <summary>

@@ -17,4 +17,25 @@ Public Class MdtImportersTests
         Assert.Equal({"B1", "B2"}, mg.Busses.Select(Function(b) b.StringID).OrderBy(Function(n) n).ToArray())
         Assert.Equal(1, mg.Lines.Count)
     End Sub
+
+    ' A year of hourly load whose every value is the day type of its own day, the year starting on a Monday:
+    ' each month's average for a day type and hour is that day type, in every month.
+    <Fact>
+    Public Sub MSCLoadAveragesEachMonthByItsOwnDayTypes()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC()
+        Dim msc = d.MicrogridSizingCapability
+        Dim data = msc.Bus.LoadSections.Single().LoadDataSets.Single().LoadDataList
+        data.Clear()
+        For i As Integer = 0 To 8759
+            data.Add(((i \ 24 + 1) Mod 7) + 1)
+        Next
+        Dim rows = New MSCInput(msc, False).LoadDataTableAsString().Split({Environment.NewLine}, StringSplitOptions.None)
+        Assert.Equal(2016, rows.Length)
+        For Each r In rows
+            Dim f = r.Split(" "c) ' 1, month, day type, hour, load
+            Assert.True(f(2) = f(4), r)
+        Next
+    End Sub
 End Class
