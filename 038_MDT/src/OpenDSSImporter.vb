@@ -557,9 +557,9 @@ Public Class OpenDSSImporter
         Dim sY As String = lParts(2)
         Dim x As Double = 0.0
         Dim y As Double = 0.0
-        If Not Double.TryParse(sX, x) Then
+        If Not Double.TryParse(sX, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, x) Then
           errLog.AddEntry(LogCategories.ERROR, $"Unable to parse ""{sX}"" as a number for use as the x coordinate value for bus ""{busName}"".  Skipping.", Nothing)
-        ElseIf Not Double.TryParse(sY, y) Then
+        ElseIf Not Double.TryParse(sY, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, y) Then
           errLog.AddEntry(LogCategories.ERROR, $"Unable to parse ""{sY}"" as a number for use as the y coordinate value for bus ""{busName}"".  Skipping.", Nothing)
         Else
           Dim b As Bus = GetBus(busName, undos)
@@ -757,7 +757,7 @@ Public Class OpenDSSImporter
     Dim length As System.Double = 0.0
     If lenMatch.Success Then
       Dim sLen As System.String = lenMatch.Groups(lenMatch.Groups.Count - 1).Value
-      If Not System.Double.TryParse(sLen, length) Then
+      If Not System.Double.TryParse(sLen, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, length) Then
         errLog.AddEntry(LogCategories.ERROR, $"Unable to parse ""{sLen}"" as a number for use as the length value for line ""{lName}"".  Using default value of {length}.", Nothing)
       End If
     Else
@@ -930,7 +930,7 @@ Public Class OpenDSSImporter
         ' The last group is the second number in the bracket. Example: kvas=[500 300] gives KVA
         ' 300. If kvas is missing or does not parse, KVA stays 0.
         Dim kvaStr = gpLst(gpLst.Count - 1).Value
-        System.Double.TryParse(kvaStr, kvas)
+        System.Double.TryParse(kvaStr, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, kvas)
         xfCd.KVA = kvas
       End If
     End If
@@ -1054,7 +1054,7 @@ Public Class OpenDSSImporter
     Dim pReal As Double = 0.0
     If kW.Success Then
       Dim val As String = kW.Groups(kW.Groups.Count - 1).Value
-      If Not Double.TryParse(val, pReal) Then
+      If Not Double.TryParse(val, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, pReal) Then
         errLog.AddEntry(LogCategories.ERROR, $"Unable to parse ""{val}"" as a number for use as the real power value for load ""{lName}"".  Using default value of {pReal}.", Nothing)
       End If
     End If
@@ -1062,7 +1062,7 @@ Public Class OpenDSSImporter
     Dim pReact As Double = 0.0
     If kVAr.Success Then
       Dim val As String = kVAr.Groups(kVAr.Groups.Count - 1).Value
-      If Not Double.TryParse(val, pReact) Then
+      If Not Double.TryParse(val, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, pReact) Then
         errLog.AddEntry(LogCategories.ERROR, $"Unable to parse ""{val}"" as a number for use as the reactive power value for load ""{lName}"".  Using default value of {pReact}.", Nothing)
       End If
     End If

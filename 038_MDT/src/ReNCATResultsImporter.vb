@@ -426,9 +426,9 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
                 'Look up generator spec
                 Dim genSpecElem As JsonElement = pgoElems.Item(pGen)
                 Dim pCap As JsonElement = GetProperty(genSpecElem, "capacity_kW")
-                Dim cap As Double = Double.Parse(pCap.ToString())
+                Dim cap As Double = Double.Parse(pCap.ToString(), System.Globalization.CultureInfo.InvariantCulture)
                 Dim pCost As JsonElement = GetProperty(genSpecElem, "cost")
-                Dim cost As Double = Double.Parse(pCost.ToString())
+                Dim cost As Double = Double.Parse(pCost.ToString(), System.Globalization.CultureInfo.InvariantCulture)
                 ' One generator is created per unit. A quantity of 0 creates none.
                 For i = 1 To pGenQty
                     'Create the Generator
@@ -529,7 +529,7 @@ Public Class ReNCATResultsImporter : Inherits BasicImporterImpl
             Dim genName As JsonElement = GetProperty(kvp.Value, "name")
             Dim genNameStr As String = genName.ToString()
             Dim genCapJson As JsonElement = GetProperty(kvp.Value, "capacity_kW")
-            Dim genCap As Double = Double.Parse(genCapJson.ToString())
+            Dim genCap As Double = Double.Parse(genCapJson.ToString(), System.Globalization.CultureInfo.InvariantCulture)
 
             'Get the subgrid index for purchasing options
             Dim psgInd = FindSubgrid(psg, line)

@@ -38,4 +38,32 @@ Public Class MdtImportersTests
             Assert.True(f(2) = f(4), r)
         Next
     End Sub
+
+    ' On a machine whose regional settings write decimals with a comma, an OpenDSS line of length 1.5 and
+    ' a ReNCAT power source of 2.5 kW keep their values.
+    <Fact>
+    Public Sub ImportersReadPointDecimalsUnderACommaCulture()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim dss = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dss")
+        Dim json = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllLines(dss, {"New Line.L1 bus1=B1 bus2=B2 length=1.5 linecode=LC1"})
+        IO.File.WriteAllText(json, "{""fileMetadata"":{""schemaVersion"":""1.0""},""infrastructure"":{""lines"":[{""id"":""L1"",""name"":""Line1""}]," &
+            """switches"":[],""powerSources"":[{""id"":""P1"",""name"":""Gen1"",""line"":""L1"",""capacity_kW"":2.5}],""facilities"":[]," &
+            """generatorPurchaseOptions"":{""discrete"":[]}},""serviceModel"":{""serviceLevels"":{}}," &
+            """gridConfigurations"":[{""name"":""S1"",""switches"":[],""poweredSubgrids"":[{""powerLines"":[""L1""],""facilities"":{""powered"":[]}}]}]}")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Call New OpenDSSImporter().Import(dss)
+            Assert.Equal(1.5, Driver.INSTANCE.Site.Microgrids.Single().Lines.Single().Length)
+            Driver.INSTANCE.DiscardSite()
+            Call New ReNCATResultsImporter().Import(json)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+            IO.File.Delete(dss) : IO.File.Delete(json)
+        End Try
+        Dim gen = Driver.INSTANCE.Site.Microgrids.Single().Busses.Single().NaturalGasGenerators.Single()
+        Assert.Equal(2.5, gen.BaselineSpecification.Capacity)
+    End Sub
 End Class
