@@ -1291,6 +1291,8 @@ Public Class PRMMicrogridSettings
 		If mg IsNot Nothing Then
 			AddHandler mg.AddedDieselTank, AddressOf microgrid_AddedDieselTank
 			AddHandler mg.AddedPropaneTank, AddressOf microgrid_AddedPropaneTank
+			AddHandler mg.RemovedDieselTank, AddressOf microgrid_RemovedDieselTank
+			AddHandler mg.RemovedPropaneTank, AddressOf microgrid_RemovedPropaneTank
 		End If
 	End Sub
 
@@ -1301,6 +1303,8 @@ Public Class PRMMicrogridSettings
 	''' <param name="mg">The microgrid fromw hich to remove event handlers.</param>
 	Protected Overridable Sub RemoveMicrogridHandlers(ByVal mg As Microgrid)
 		If mg IsNot Nothing Then
+			RemoveHandler mg.AddedDieselTank, AddressOf microgrid_AddedDieselTank
+			RemoveHandler mg.AddedPropaneTank, AddressOf microgrid_AddedPropaneTank
 			RemoveHandler mg.RemovedDieselTank, AddressOf microgrid_RemovedDieselTank
 			RemoveHandler mg.RemovedPropaneTank, AddressOf microgrid_RemovedPropaneTank
 		End If
