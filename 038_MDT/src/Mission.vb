@@ -951,6 +951,9 @@ Public Class Mission
     'Copy the mission tree.
     If copy.Site Is mySite Then
       myMFTree = DirectCast(copy.myMFTree.Clone(), AndNode)
+      For Each cN As ITreeNode(Of Object) In myMFTree.ChildNodes
+        AddAllSubNodeHandlers(cN)
+      Next
     Else
       'Make the missing reference to the tree to be resolved.
       _resDat = New ResolveData With {.DataTree = copy.MakeResolveDataTree()}

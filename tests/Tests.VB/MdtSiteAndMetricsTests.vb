@@ -69,4 +69,20 @@ Public Class MdtSiteAndMetricsTests
         Dim hRow As New ucHydroResource.HydroDataRow(hr, TimeSpan.Zero, hr.LoadDataList.Count + 5)
         Assert.Equal(0.0, hRow(0)) : hRow(0) = 5.0
     End Sub
+
+    ' A mission copied within its site watches its nested operator nodes: a function added under one is
+    ' reported as a mission change.
+    <Fact> Public Sub CopiedMissionReportsAdditionsUnderNestedNodes()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mf1 As New MissionFunction(d.Site, "MF1"), mf2 As New MissionFunction(d.Site, "MF2")
+        d.Site.MissionFunctions.Add(mf1) : d.Site.MissionFunctions.Add(mf2)
+        Dim ms As New Mission(d.Site, "M1"), orNode As New DRANONO.OrNode()
+        ms.MissionFunctions.AddChild(orNode) : orNode.AddChild(mf1)
+        Dim copy As New Mission(ms), added = 0
+        AddHandler copy.AddedMissionFunctionNode, Sub(s, a) added += 1
+        DirectCast(copy.MissionFunctions.ChildNodes.Single(), DRANONO.OrNode).AddChild(mf2, New Global.Common.Undoing.UndoPack(""))
+        Assert.Equal(1, added)
+    End Sub
 End Class
