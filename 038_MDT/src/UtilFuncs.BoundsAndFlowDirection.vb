@@ -159,7 +159,7 @@ Partial Public Module UtilFuncs
     End Function
 
     Public Function GatherAllFragileElements(ByVal into As ICollection(Of IFragile), ByVal ParamArray fragSets() As IEnumerable(Of IFragile)) As Integer
-        If (Collections.UtilFuncs.IsNullOrEmpty(into)) Then Return 0
+        If (into Is Nothing) Then Return 0
         Dim inputCount As Integer = into.Count
         For Each fragSet As IEnumerable(Of IFragile) In fragSets
             For Each frag As IFragile In fragSet
@@ -192,7 +192,7 @@ Partial Public Module UtilFuncs
     End Function
 
     Public Function GatherAllFailureElements(Of AssetT As {IUnreliable(Of FailureMode), ISpecifiedBase})(ByVal into As ICollection(Of IUnreliable(Of FailureMode)), ByVal assets As IEnumerable(Of AssetT)) As Integer
-        If (Collections.UtilFuncs.IsNullOrEmpty(into)) Then Return 0
+        If (into Is Nothing) Then Return 0
 
         Dim inputCount As Integer = into.Count
         For Each asset As AssetT In assets

@@ -85,4 +85,17 @@ Public Class MdtSiteAndMetricsTests
         DirectCast(copy.MissionFunctions.ChildNodes.Single(), DRANONO.OrNode).AddChild(mf2, New Global.Common.Undoing.UndoPack(""))
         Assert.Equal(1, added)
     End Sub
+
+    ' A microgrid gathers its lines that have failure modes or fragility curves.
+    <Fact> Public Sub MicrogridGathersItsFailingAndFragileLines()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim ln As New Line(mg, "Line1") : mg.Lines.Add(ln)
+        ln.FailureModes.Add(New FailureMode("Line failure"))
+        ln.FragilityCurves.Add(New Hazard("Flood"), New FragilityCurve("Flood curve"))
+        Assert.Same(ln, Assert.Single(mg.GatherAllFailureElements()))
+        Assert.Same(ln, Assert.Single(mg.GatherAllFragileElements()))
+    End Sub
 End Class
