@@ -1002,7 +1002,7 @@ Public Class PRMMicrogridSettings
 		If _dieselRefuelStratSets IsNot Nothing Then into.AddChild(_dieselRefuelStratSets, typeTag, _dieselRefuelStratSets.GUID.ToString(), errLog)
 		If _propaneRefuelStratSets IsNot Nothing Then into.AddChild(_propaneRefuelStratSets, typeTag, _propaneRefuelStratSets.GUID.ToString(), errLog)
 
-		If Not IsNullOrEmpty(_dFuelSettings) Then
+		If Not IsNullOrEmpty(_dFuelSettings) OrElse Not IsNullOrEmpty(_pFuelSettings) Then
 			' The tanks themselves cannot be stored here. Diesel and propane flags are
 			' flattened into one map from tank UID to flag under a single tag. Deserialize
 			' keeps only these UIDs until ResolveAllReferences(Site) maps them back to tanks.

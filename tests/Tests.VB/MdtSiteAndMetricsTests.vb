@@ -1,6 +1,7 @@
 Imports System.Windows.Forms
 Imports C1.Win.C1FlexGrid
 Imports Common.Wizard.GUI
+Imports Common.Serialization
 Imports MDT
 Imports MDT.GUI
 Imports Tests.VB.MdtGuiTests
@@ -97,5 +98,24 @@ Public Class MdtSiteAndMetricsTests
         ln.FragilityCurves.Add(New Hazard("Flood"), New FragilityCurve("Flood curve"))
         Assert.Same(ln, Assert.Single(mg.GatherAllFailureElements()))
         Assert.Same(ln, Assert.Single(mg.GatherAllFragileElements()))
+    End Sub
+
+    ' The islanded settings of a microgrid with propane tanks alone keep a tank's infinite-fuel flag over a save.
+    <Fact> Public Sub InfinitePropaneOfAPropaneOnlyMicrogridIsSaved()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim tank As New PropaneTank(mg, "PT1") : mg.PropaneTanks.Add(tank)
+        d.PRMSettings.MicrogridSettings(mg).UseInfinitePropane(tank) = True
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".mbf")
+        Dim saveLog = SerializerUtils.GetSerializer("SAVE INPUT", SerializerUtils.FindFileFormat("SAVE INPUT", ".mbf", True), path).Save("INPUT", d)
+        Assert.False(saveLog.HasErrors, saveLog.ToString())
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim loadLog = SerializerUtils.GetSerializer("OPEN INPUT", SerializerUtils.FindFileFormat("OPEN INPUT", ".mbf", True), path).Load("INPUT", d, Nothing)
+        IO.File.Delete(path)
+        Assert.False(loadLog.HasErrors, loadLog.ToString())
+        Dim mg2 = d.Site.Microgrids.Single(Function(m) m.StringID = "MG1")
+        Assert.True(d.PRMSettings.MicrogridSettings(mg2).UseInfinitePropane(mg2.PropaneTanks.Single()))
     End Sub
 End Class
