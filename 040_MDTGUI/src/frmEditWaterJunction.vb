@@ -154,6 +154,7 @@ Public Class frmEditWaterJunction
 
     C1Common.FlexGrid.UtilFuncs.RebindGrid(Of WaterJunction)(gridJunctions, EMPTY_WJ_SRC, EMPTY_WJ_SRC, AddressOf list_SortApplied)
 
+    RemoveJunctionHandlers(myJunction)
     myJunction = Nothing
     _notesBinder.Close()
   End Sub

@@ -352,4 +352,20 @@ Public Class MdtGuiTests
             frm.Close()
         End Using
     End Sub
+
+    ' A junction editor, once closed, no longer hears its junction: a load data set added later goes on no closed form's undo stack.
+    <Fact> Public Sub ClosedJunctionEditorLeavesTheJunction()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1"), wj As New WaterJunction(wn, "J1")
+        wn.Junctions.Add(wj)
+        Dim undos As New Global.Common.Undoing.UndoStack
+        Using frm As New frmEditWaterJunction(wj, New SubformUtilities(undos))
+            frm.Show() : Application.DoEvents()
+            frm.Close()
+        End Using
+        wj.LoadDataSets.Add(New WaterDemand("D1", wj))
+        Assert.Equal(0, undos.Undos.Count)
+    End Sub
 End Class
