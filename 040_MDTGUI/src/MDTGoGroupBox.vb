@@ -41,7 +41,7 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
         Dim rect As New GoRoundedRectangle
         With rect
             .Selectable = False
-            .Pen = DEFAULT_PEN
+            .Pen = _pen
             .Visible = True
             .Resizable = Not [readOnly]
             .Reshapable = Not [readOnly]
@@ -79,6 +79,7 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
     End Sub
     Private WithEvents myGP As NodeGroup
     Private ReadOnly _rect As GoRoundedRectangle
+    Private _pen As Pen = CType(DEFAULT_PEN.Clone(), Pen)
     Private _highlightColor As Color = Color.Empty
     Public Property Label As GoText
     Public Property MDTView As MDTGoView
@@ -169,10 +170,10 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
     End Property
     Public Property OutlineDashStyle As Drawing2D.DashStyle
         Get
-            Return _rect.Pen.DashStyle
+            Return _pen.DashStyle
         End Get
         Set(value As Drawing2D.DashStyle)
-            _rect.Pen.DashStyle = value
+            _pen.DashStyle = value
 
             Me.InvalidateViews()
         End Set
@@ -262,10 +263,11 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
     End Function
     Public Property Pen As Pen
         Get
-            Return _rect.Pen
+            Return _pen
         End Get
         Set(value As Pen)
-            _rect.Pen = value
+            _pen = value
+            Me.InvalidateViews()
         End Set
     End Property
     Public Property BrushStyle As GoBrushStyle
@@ -332,9 +334,9 @@ Public Class MDTGoGroupBox : Inherits GoGroup : Implements IHighlightable, IHasE
         ' A box with zero width or height draws nothing, not even the site-level icon.
         If _rect.Width = 0 OrElse _rect.Height = 0 Then Return
 
-        ' A new 6-wide pen is built on every highlighted paint. Otherwise the shared 3-wide
-        ' default pen is used.
-        _rect.Pen = If(IsHighlighted, New Pen(HighlightColor, 6), DEFAULT_PEN)
+        ' A new 6-wide pen in the box's dash style is built on every highlighted paint. Otherwise
+        ' the box's own pen is used.
+        _rect.Pen = If(IsHighlighted, New Pen(HighlightColor, 6) With {.DashStyle = _pen.DashStyle}, _pen)
 
         MyBase.Paint(g, view)
 

@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports C1.Win.C1FlexGrid
 Imports Common.Wizard.GUI
@@ -367,5 +368,25 @@ Public Class MdtGuiTests
         End Using
         wj.LoadDataSets.Add(New WaterDemand("D1", wj))
         Assert.Equal(0, undos.Undos.Count)
+    End Sub
+
+    ' A group box keeps the dash style and pen it is given through each repaint, and the dash style stays its own.
+    <Fact> Public Sub GroupBoxKeepsItsOutlineThroughPaint()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim view As New MDTGoView()
+        Dim ga As New SiteNodeGroup(d.Site, "A") With {.Bounds = New RectangleF(0, 0, 40, 40)}, gb As New SiteNodeGroup(d.Site, "B") With {.Bounds = New RectangleF(0, 0, 40, 40)}
+        Dim a As New MDTGoGroupBox(ga, view, False), b As New MDTGoGroupBox(gb, view, False)
+        Dim drawn = Function(box As MDTGoGroupBox) DirectCast(GetType(MDTGoGroupBox).GetField("_rect", F).GetValue(box), Northwoods.Go.GoShape).Pen
+        Using bmp As New Bitmap(60, 60), g As Graphics = Graphics.FromImage(bmp)
+            a.HighlightColor = Color.Yellow : a.OutlineDashStyle = Drawing2D.DashStyle.Dash ' as the diagram highlights a box
+            a.Paint(g, view) : b.Paint(g, view)
+            Assert.Equal(Drawing2D.DashStyle.Dash, drawn(a).DashStyle)
+            Assert.Equal(Drawing2D.DashStyle.Solid, drawn(b).DashStyle)
+            Dim custom As New Pen(Color.Red, 2)
+            b.Pen = custom : b.Paint(g, view)
+            Assert.Same(custom, drawn(b))
+        End Using
     End Sub
 End Class
