@@ -142,15 +142,16 @@ Public Class MofNDiagramNode
 
     ''' <summary>
     ''' Cancel leaves M unchanged. Any other result parses the text, and text that is not an integer
-    ''' makes Int32.Parse throw before M is set. Returns True so the double-click counts as handled.
+    ''' leaves M unchanged as well. Returns True so the double-click counts as handled.
     ''' </summary>
     Public Overrides Function OnDoubleClick(ByVal evt As Northwoods.Go.GoInputEventArgs, ByVal view As Northwoods.Go.GoView) As Boolean
         Dim dlg As New Common.GUI.Util.BasicDialog(Of TextBox)("Edit ""M"" of ""M of N Node""", New TextBox, True, True)
         dlg.Content.Text = myNode.M.ToString()
-        If dlg.ShowDialog() <> DialogResult.Cancel Then
+        Dim newM As Integer
+        If dlg.ShowDialog() <> DialogResult.Cancel AndAlso Int32.TryParse(dlg.Content.Text(), newM) Then
             ' M is set through its undoable form; the pack goes on the view's undo stack.
             Dim undos As New Common.Undoing.UndoPack("Change M of " & Common.Entities.UtilFuncs.GetTypeAndIDString(myNode))
-            myNode.M(undos) = Int32.Parse(dlg.Content.Text())
+            myNode.M(undos) = newM
             UtilFuncs.GetParentSubformUtilites(view)?.UndoStack?.Push(undos)
         End If
         Return True

@@ -389,4 +389,30 @@ Public Class MdtGuiTests
             Assert.Same(custom, drawn(b))
         End Using
     End Sub
+
+    ' M typed as text that is no number leaves M as it was, and the double-click does not throw.
+    <Fact> Public Sub MofNNodeIgnoresTextThatIsNoNumber()
+        Dim failure As Exception = Nothing
+        Dim n As New DRANONO.MofNNode(2)
+        Dim th As New Threading.Thread(Sub()
+            Try
+                Dim view As New MDTGoView(), node As New MofNDiagramNode(n, view)
+                Dim tmr As New Timer With {.Interval = 200}
+                AddHandler tmr.Tick, Sub()
+                    Dim dlg = Application.OpenForms.OfType(Of Global.Common.GUI.Util.BasicDialog(Of TextBox))().FirstOrDefault()
+                    If dlg Is Nothing Then Return
+                    tmr.Stop()
+                    dlg.Content.Text = "two"
+                    dlg.DialogResult = DialogResult.OK
+                End Sub
+                tmr.Start()
+                Assert.True(node.OnDoubleClick(Nothing, view))
+                Assert.Equal(2, n.M)
+            Catch ex As Exception
+                failure = ex
+            End Try
+        End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
+        If failure IsNot Nothing Then Throw failure
+    End Sub
 End Class
