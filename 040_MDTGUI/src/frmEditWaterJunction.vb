@@ -442,8 +442,8 @@ Public Class frmEditWaterJunction
       With gridConfig
         Dim demandColIdx As Integer = .Cols("BaseDemand").Index
 
-        ' A cleared cell (Nothing) converts to 0. Text that is not numeric makes CDbl throw.
-        If e.Col = demandColIdx Then wd.BaseDemand = CDbl(e.Value)
+        ' A cleared cell (Nothing) converts to 0. Text that is not numeric leaves the demand unchanged.
+        If e.Col = demandColIdx AndAlso (e.Value Is Nothing OrElse IsNumeric(e.Value)) Then wd.BaseDemand = CDbl(e.Value)
       End With
     End If
 

@@ -415,4 +415,21 @@ Public Class MdtGuiTests
         th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
         If failure IsNot Nothing Then Throw failure
     End Sub
+
+    ' Text that is no number typed into a junction's Base Demand cell leaves the demand as it was.
+    <Fact> Public Sub JunctionBaseDemandIgnoresTextThatIsNoNumber()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1"), wj As New WaterJunction(wn, "J1"), wd As New WaterDemand("D1", wj)
+        wn.Junctions.Add(wj) : wj.LoadDataSets.Add(wd) : wd.BaseDemand = 3.0
+        Using frm As New frmEditWaterJunction(wj)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(M(frm, "ucLoadData"), "gridConfig"), C1FlexGrid)
+            Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(i) grid.Rows(i).DataSource Is wd)
+            grid(row, "BaseDemand") = "three"
+            Assert.Equal(3.0, wd.BaseDemand, 9)
+            frm.Close()
+        End Using
+    End Sub
 End Class
