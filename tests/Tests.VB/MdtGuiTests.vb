@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports C1.Win.C1FlexGrid
 Imports Common.Wizard.GUI
@@ -349,6 +350,85 @@ Public Class MdtGuiTests
             grid.Select(grid.Rows.Fixed, grid.Cols("Elevation").Index)
             Handle(frm, "cmsItemCopyDown_Click", Nothing, EventArgs.Empty)
             Assert.Equal(12.5, p2.Elevation, 9)
+            frm.Close()
+        End Using
+    End Sub
+
+    ' A junction editor, once closed, no longer hears its junction: a load data set added later goes on no closed form's undo stack.
+    <Fact> Public Sub ClosedJunctionEditorLeavesTheJunction()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1"), wj As New WaterJunction(wn, "J1")
+        wn.Junctions.Add(wj)
+        Dim undos As New Global.Common.Undoing.UndoStack
+        Using frm As New frmEditWaterJunction(wj, New SubformUtilities(undos))
+            frm.Show() : Application.DoEvents()
+            frm.Close()
+        End Using
+        wj.LoadDataSets.Add(New WaterDemand("D1", wj))
+        Assert.Equal(0, undos.Undos.Count)
+    End Sub
+
+    ' A group box keeps the dash style and pen it is given through each repaint, and the dash style stays its own.
+    <Fact> Public Sub GroupBoxKeepsItsOutlineThroughPaint()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim view As New MDTGoView()
+        Dim ga As New SiteNodeGroup(d.Site, "A") With {.Bounds = New RectangleF(0, 0, 40, 40)}, gb As New SiteNodeGroup(d.Site, "B") With {.Bounds = New RectangleF(0, 0, 40, 40)}
+        Dim a As New MDTGoGroupBox(ga, view, False), b As New MDTGoGroupBox(gb, view, False)
+        Dim drawn = Function(box As MDTGoGroupBox) DirectCast(GetType(MDTGoGroupBox).GetField("_rect", F).GetValue(box), Northwoods.Go.GoShape).Pen
+        Using bmp As New Bitmap(60, 60), g As Graphics = Graphics.FromImage(bmp)
+            a.HighlightColor = Color.Yellow : a.OutlineDashStyle = Drawing2D.DashStyle.Dash ' as the diagram highlights a box
+            a.Paint(g, view) : b.Paint(g, view)
+            Assert.Equal(Drawing2D.DashStyle.Dash, drawn(a).DashStyle)
+            Assert.Equal(Drawing2D.DashStyle.Solid, drawn(b).DashStyle)
+            Dim custom As New Pen(Color.Red, 2)
+            b.Pen = custom : b.Paint(g, view)
+            Assert.Same(custom, drawn(b))
+        End Using
+    End Sub
+
+    ' M typed as text that is no number leaves M as it was, and the double-click does not throw.
+    <Fact> Public Sub MofNNodeIgnoresTextThatIsNoNumber()
+        Dim failure As Exception = Nothing
+        Dim n As New DRANONO.MofNNode(2)
+        Dim th As New Threading.Thread(Sub()
+            Try
+                Dim view As New MDTGoView(), node As New MofNDiagramNode(n, view)
+                Dim tmr As New Timer With {.Interval = 200}
+                AddHandler tmr.Tick, Sub()
+                    Dim dlg = Application.OpenForms.OfType(Of Global.Common.GUI.Util.BasicDialog(Of TextBox))().FirstOrDefault()
+                    If dlg Is Nothing Then Return
+                    tmr.Stop()
+                    dlg.Content.Text = "two"
+                    dlg.DialogResult = DialogResult.OK
+                End Sub
+                tmr.Start()
+                Assert.True(node.OnDoubleClick(Nothing, view))
+                Assert.Equal(2, n.M)
+            Catch ex As Exception
+                failure = ex
+            End Try
+        End Sub)
+        th.SetApartmentState(Threading.ApartmentState.STA) : th.Start() : th.Join()
+        If failure IsNot Nothing Then Throw failure
+    End Sub
+
+    ' Text that is no number typed into a junction's Base Demand cell leaves the demand as it was.
+    <Fact> Public Sub JunctionBaseDemandIgnoresTextThatIsNoNumber()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim wn As New WaterNetwork(d.Site, "WN1"), wj As New WaterJunction(wn, "J1"), wd As New WaterDemand("D1", wj)
+        wn.Junctions.Add(wj) : wj.LoadDataSets.Add(wd) : wd.BaseDemand = 3.0
+        Using frm As New frmEditWaterJunction(wj)
+            frm.Show() : Application.DoEvents()
+            Dim grid = DirectCast(M(M(frm, "ucLoadData"), "gridConfig"), C1FlexGrid)
+            Dim row = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).First(Function(i) grid.Rows(i).DataSource Is wd)
+            grid(row, "BaseDemand") = "three"
+            Assert.Equal(3.0, wd.BaseDemand, 9)
             frm.Close()
         End Using
     End Sub
