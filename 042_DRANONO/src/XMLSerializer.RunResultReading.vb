@@ -211,7 +211,7 @@ Partial Public Class XMLSerializer
     writer.AddGuid("GUID", sucID)
     writer.Name = sucID.ToString
 
-    Dim sosIDNode = FindNode(reader, "SOSID", errLog, LogCategories.Error)
+    Dim sosIDNode = FindNode(sucNode, "SOSID", errLog, LogCategories.Error)
     If sosIDNode Is Nothing Then Return errLog
     Dim sosID = ParseGuid(sosIDNode.InnerText, "SOSID of SharedUpgradeConfiguration", errLog, LogCategories.Error)
     If sosID = Guid.Empty Then Return errLog

@@ -32,4 +32,20 @@ Public Class ResultsReloadTests
         Assert.True(log.IsEmpty, log.ToString())
         Assert.NotEmpty(d.SolverRunInfos.Single().AllData.HighestIterationData)
     End Sub
+
+    ' A DRANONO run's shared upgrade configuration, written to XML, reads back with its SOSID (it was looked for
+    ' beside the SharedUpgradeConfiguration element, not in it, and the reading stopped there).
+    <Fact>
+    Public Sub SharedUpgradeConfigurationReadsBackItsSOSID()
+        Dim sos As New DRANONO.SystemOfSystems(), ver As New Version(1, 0)
+        Dim saved As New ArchiveNodeImpl(GetType(DRANONO.SharedUpgradeConfiguration), "Shared", ver)
+        Call New DRANONO.SharedUpgradeConfiguration(sos).Serialize(Nothing, saved, ver)
+        Dim doc As New Xml.XmlDocument(), ser As New DRANONO.XMLSerializer()
+        Dim scNode = doc.AppendChild(doc.CreateElement("SOSUpgradeConfiguration"))
+        ser.WriteSharedUpgradeData(saved, doc, scNode)
+        Dim read As New ArchiveNodeImpl(GetType(DRANONO.SharedUpgradeConfiguration), "Shared", ver)
+        Dim log = ser.ReadSharedUpgradeData(scNode, read)
+        Assert.True(log.IsEmpty, log.ToString())
+        Assert.Equal(sos.GUID, read.GetGuid("SOSID"))
+    End Sub
 End Class
