@@ -56,9 +56,9 @@ Public Class frmGetPercentage
     End Property
     Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)
         MyBase.OnFormClosing(e)
-        ' FormClosingEventArgs is a CancelEventArgs, so text that is not a number cancels the
-        ' close. This runs after the base raises FormClosing, so its handlers see the event before
-        ' this check.
+        ' FormClosingEventArgs is a CancelEventArgs, so text that is not a number from 0 to 100
+        ' cancels the close. This runs after the base raises FormClosing, so its handlers see the
+        ' event before this check.
         txtPct_Validating(txtPct, e)
     End Sub
     ''' <summary>
@@ -77,6 +77,9 @@ Public Class frmGetPercentage
         ' blank.
         If Not Double.TryParse(txtPct.Text, x) Then
             If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, txtPct.Text & " cannot be interpreted as a number."))
+            e.Cancel = True
+        ElseIf x < 0 OrElse x > 100 Then
+            If MMInvalidInput.WillShow Then MMInvalidInput.Show(New Common.Logging.Log(Common.Logging.LogCategories.Error, txtPct.Text & " is not a percentage from 0 to 100."))
             e.Cancel = True
         End If
     End Sub

@@ -343,6 +343,27 @@ Public Class DranonoGuiTests
         End Using
     End Sub
 
+    ' Recover Percentage of a suboption's effects: a value above 100 (or below 0) is refused as the box is left, and the
+    ' last accepted percentage stays (it was taken, and recovered more than was spent).
+    <Fact> Public Sub PercentageOutsideZeroToHundredIsRefused()
+        Dim mm = DirectCast(GetType(frmGetPercentage).GetField("MMInvalidInput", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), Common.Logging.GUI.LogMessageManager)
+        mm.WillShow = False ' the refusal's message is modal
+        Try
+            Using f As New frmGetPercentage()
+                f.Show() : Application.DoEvents()
+                Dim txt = DirectCast(M(f, "txtPct"), TextBox)
+                txt.Text = "150" : Assert.False(f.ValidateChildren())
+                txt.Text = "-5" : Assert.False(f.ValidateChildren())
+                Assert.Equal(100.0, f.Percentage)
+                txt.Text = "40" : Assert.True(f.ValidateChildren())
+                Assert.Equal(40.0, f.Percentage)
+                f.Close()
+            End Using
+        Finally
+            mm.WillShow = True
+        End Try
+    End Sub
+
     ' The progress window of a rollback is closed before the rollback reports that it is done: that report reaches no
     ' closed window.
     <Fact> Public Sub ProgressWindowClosedBeforeTheWorkEndsLetsItEnd()
