@@ -89,8 +89,8 @@ Partial Public Class ucEditMGDesignOptions
         cddcInvSpecs.DropDownForm = _invSpecEditor
         cddcUPSSpecs.DropDownForm = _upsSpecEditor
 
-        ' The tank pickers get whatever microgrid is held when the control loads, so one assigned
-        ' later does not reach them from here.
+        ' The tank pickers get whatever microgrid is held when the control loads; one assigned
+        ' later reaches them through the Microgrid setter.
         _dTankEditor.Microgrid = myMicrogrid
         cddcDTanks.DropDownForm = _dTankEditor
         _pTankEditor.Microgrid = myMicrogrid
@@ -238,6 +238,8 @@ Partial Public Class ucEditMGDesignOptions
 
         _lineNodeEditor.Close()
         _breakNodeEditor.Close()
+        _dTankEditor.Close()
+        _pTankEditor.Close()
 
         _dgSpecEditor.Close()
         _ngSpecEditor.Close()

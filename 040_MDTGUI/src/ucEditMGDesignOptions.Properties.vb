@@ -93,10 +93,12 @@ Partial Public Class ucEditMGDesignOptions
 			LoadViewRealizationButtons()
 
 
-			' The node editors and line selector read from this setter only; they keep the old
-			' microgrid until it runs.
+			' The node editors, tank pickers and line selector read from this setter; they keep the
+			' old microgrid until it runs.
 			_lineNodeEditor.Microgrid = myMicrogrid
 			_breakNodeEditor.Microgrid = myMicrogrid
+			_dTankEditor.Microgrid = myMicrogrid
+			_pTankEditor.Microgrid = myMicrogrid
 			_lineSelector.Lines = myMicrogrid?.Lines
 		End Set
 	End Property

@@ -103,4 +103,25 @@ Public Class MdtResultsViewTests
         Assert.True(s.HasStatisticsForTier(0))
         Assert.False(s.HasStatisticsForTier(1))
     End Sub
+
+    ' A microgrid given to the design options editor after it has loaded reaches its diesel and propane tank
+    ' pickers too, so they list that microgrid's tanks.
+    <Fact> Public Sub DesignOptionTankPickersTakeAMicrogridSetAfterLoad()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim dt As New DieselTank(mg, "DT1") : mg.DieselTanks.Add(dt)
+        Dim pt As New PropaneTank(mg, "PT1") : mg.PropaneTanks.Add(pt)
+        Using host As New Form, uc As New ucEditMGDesignOptions With {.Dock = DockStyle.Fill}
+            host.Controls.Add(uc) : host.Show() : Application.DoEvents()
+            uc.Microgrid = mg
+            For Each n In {"_dTankEditor", "_pTankEditor"}
+                Dim picker = uc.GetType().GetField(n, F).GetValue(uc)
+                Dim grid = DirectCast(picker.GetType().GetProperty("Grid").GetValue(picker), C1FlexGrid)
+                Dim tanks = Enumerable.Range(grid.Rows.Fixed, grid.Rows.Count - grid.Rows.Fixed).Select(Function(r) grid(r, grid.Cols("Tanks").Index))
+                Assert.Contains(If(n = "_dTankEditor", CObj(dt), pt), tanks)
+            Next
+        End Using
+    End Sub
 End Class
