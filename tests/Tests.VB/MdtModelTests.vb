@@ -470,4 +470,64 @@ Public Class MdtModelTests
         back.ResolveAllReferences()
         Assert.Contains(tier.GUID.ToString(), back.VerifyAllReferencesResolved(Nothing).ToString())
     End Sub
+    ' A copy of battery statistics carries their charge data: state of charge, rates, efficiencies, histograms
+    ' and where the charge came from.
+    <Fact>
+    Public Sub CopiedBatteryStatisticsKeepTheirChargeData()
+        Dim b As New BatteryStatistics()
+        b.SetStateOfChargeStatistics(0.2, 0.9, 5.5, 10UL, 10, 5.5, 0.55, 0.01)
+        b.SetChargeRateStatistics(1, 3, 20, 10UL, 10, 20, 2, 0.5)
+        b.SetDischargeRateStatistics(2, 4, 30, 10UL, 10, 30, 3, 0.5)
+        b.SetChargeEfficiencyStatistics(0.9, 0.9, 9, 10UL, 0.9, 0)
+        b.SetDischargeEfficiencyStatistics(0.8, 0.8, 8, 10UL, 0.8, 0)
+        b.StateOfChargeHistogram.AddDataPoint(0.5, 1.0)
+        Dim tod As New HistogramStat() : tod.AddDataPoint(0.5, 2.0) : b.TimeOfDayStateOfChargeHistogram.Add(6.0, tod)
+        b.SetChargeSourceAttributionStatistics(BatteryStatistics.ChargeSources.Renewable, 0.1, 0.7, 4, 10UL, 10, 4, 0.4)
+        Dim c As New BatteryStatistics(b)
+        Assert.Equal(0.55, c.StateOfCharge.WeightedMean)
+        Assert.Equal(2.0, c.ChargeRate.WeightedMean)
+        Assert.Equal(3.0, c.DischargeRate.WeightedMean)
+        Assert.Equal(9.0, c.ChargeEfficiency.Sum)
+        Assert.Equal(8.0, c.DischargeEfficiency.Sum)
+        Assert.Equal(1.0, c.StateOfChargeHistogram.Data.Single().Second)
+        Assert.Equal(2.0, c.TimeOfDayStateOfChargeHistogram(6.0).Data.Single().Second)
+        Assert.Equal(0.4, c.ChargeSourceAttributionStatistics(BatteryStatistics.ChargeSources.Renewable).WeightedMean)
+    End Sub
+
+    ' A new demand rate, whose daily and monthly rates are both 0, is not usable.
+    <Fact>
+    Public Sub NewDemandRateWithBothRatesZeroIsUnusable()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim r As New DemandRate(Driver.INSTANCE.MicrogridSizingCapability.Market, "Rate1")
+        Assert.Contains("Both daily and monthly peak demand rates", r.VerifyUsability().ToString())
+    End Sub
+
+    ' A market reports the errors of its unusable natural gas prices, market prices and fuel types.
+    <Fact>
+    Public Sub MarketVerificationReportsItsUnusablePrices()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim m = Driver.INSTANCE.MicrogridSizingCapability.Market
+        Dim before = m.VerifyUsability().Count(Common.Logging.LogCategories.Error)
+        Dim ng As New NaturalGasPrice(m), mp As New ElectricityMarketPrice(m), ft As New FuelType(m)
+        m.NaturalGasPrices.Add(ng) : m.ElectricityMarketPrices.Add(mp) : m.FuelTypes.Add(ft)
+        Dim own = ng.VerifyUsability().Count(Common.Logging.LogCategories.Error) + mp.VerifyUsability().Count(Common.Logging.LogCategories.Error) + ft.VerifyUsability().Count(Common.Logging.LogCategories.Error)
+        Assert.True(own > 0)
+        Assert.Equal(before + own, m.VerifyUsability().Count(Common.Logging.LogCategories.Error))
+    End Sub
+
+    ' Results that hold no statistics for a microgrid load none for it, with a warning.
+    <Fact>
+    Public Sub LoadingResultsWithoutAMicrogridsStatisticsLoadsNone()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim pump As WaterPump = Nothing, pumpLine As Line = Nothing
+        Build(d, pump, pumpLine)
+        Dim sr As New SiteRealization(d.Site)
+        Dim node = New Archive(New Version(1, 0)).AddEmptyNode(GetType(SiteUpgradeConfiguration), "Results")
+        Dim log = sr.LoadStatistics(DirectCast(node, IInputArchiveNode))
+        Assert.Contains("No Statistics Recorded", log.ToString())
+    End Sub
 End Class

@@ -1,6 +1,7 @@
 Imports System.Windows.Forms
 Imports C1.Win.C1FlexGrid
 Imports Common.Wizard.GUI
+Imports Common.Serialization
 Imports MDT
 Imports MDT.GUI
 Imports Tests.VB.MdtGuiTests
@@ -68,5 +69,53 @@ Public Class MdtSiteAndMetricsTests
         Assert.Equal(0.0, sRow(0)) : sRow(0) = 5.0
         Dim hRow As New ucHydroResource.HydroDataRow(hr, TimeSpan.Zero, hr.LoadDataList.Count + 5)
         Assert.Equal(0.0, hRow(0)) : hRow(0) = 5.0
+    End Sub
+
+    ' A mission copied within its site watches its nested operator nodes: a function added under one is
+    ' reported as a mission change.
+    <Fact> Public Sub CopiedMissionReportsAdditionsUnderNestedNodes()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mf1 As New MissionFunction(d.Site, "MF1"), mf2 As New MissionFunction(d.Site, "MF2")
+        d.Site.MissionFunctions.Add(mf1) : d.Site.MissionFunctions.Add(mf2)
+        Dim ms As New Mission(d.Site, "M1"), orNode As New DRANONO.OrNode()
+        ms.MissionFunctions.AddChild(orNode) : orNode.AddChild(mf1)
+        Dim copy As New Mission(ms), added = 0
+        AddHandler copy.AddedMissionFunctionNode, Sub(s, a) added += 1
+        DirectCast(copy.MissionFunctions.ChildNodes.Single(), DRANONO.OrNode).AddChild(mf2, New Global.Common.Undoing.UndoPack(""))
+        Assert.Equal(1, added)
+    End Sub
+
+    ' A microgrid gathers its lines that have failure modes or fragility curves.
+    <Fact> Public Sub MicrogridGathersItsFailingAndFragileLines()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim ln As New Line(mg, "Line1") : mg.Lines.Add(ln)
+        ln.FailureModes.Add(New FailureMode("Line failure"))
+        ln.FragilityCurves.Add(New Hazard("Flood"), New FragilityCurve("Flood curve"))
+        Assert.Same(ln, Assert.Single(mg.GatherAllFailureElements()))
+        Assert.Same(ln, Assert.Single(mg.GatherAllFragileElements()))
+    End Sub
+
+    ' The islanded settings of a microgrid with propane tanks alone keep a tank's infinite-fuel flag over a save.
+    <Fact> Public Sub InfinitePropaneOfAPropaneOnlyMicrogridIsSaved()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim tank As New PropaneTank(mg, "PT1") : mg.PropaneTanks.Add(tank)
+        d.PRMSettings.MicrogridSettings(mg).UseInfinitePropane(tank) = True
+        Dim path = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".mbf")
+        Dim saveLog = SerializerUtils.GetSerializer("SAVE INPUT", SerializerUtils.FindFileFormat("SAVE INPUT", ".mbf", True), path).Save("INPUT", d)
+        Assert.False(saveLog.HasErrors, saveLog.ToString())
+        d.DiscardSite() : d.DiscardMSC() : d.DiscardSolvers() : d.DiscardPRMSettings()
+        Dim loadLog = SerializerUtils.GetSerializer("OPEN INPUT", SerializerUtils.FindFileFormat("OPEN INPUT", ".mbf", True), path).Load("INPUT", d, Nothing)
+        IO.File.Delete(path)
+        Assert.False(loadLog.HasErrors, loadLog.ToString())
+        Dim mg2 = d.Site.Microgrids.Single(Function(m) m.StringID = "MG1")
+        Assert.True(d.PRMSettings.MicrogridSettings(mg2).UseInfinitePropane(mg2.PropaneTanks.Single()))
     End Sub
 End Class
