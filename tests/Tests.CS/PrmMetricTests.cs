@@ -61,6 +61,16 @@ namespace Tests.CS
             Assert.Equal(0, metric.CheckPhase().Count);
         }
 
+        // A new maximum load drop duration metric starts at its default phase, which must pass the phase check.
+        [Fact]
+        public void NewMaximumLoadDropDurationMetricHasAnAllowedPhase()
+        {
+            InitializeModelDB();
+            MDT.Driver.INSTANCE.DiscardSite();
+            var metric = new MDT.PRM.MaximumLoadDropDurationConstraint(new MDT.Microgrid(MDT.Driver.INSTANCE.Site, "MG1"));
+            Assert.Equal(0, metric.CheckPhase().Count);
+        }
+
         // A scope guard starts armed (not dismissed), so the rollback it guards runs if the update throws.
         [Fact]
         public unsafe void ScopeGuardStartsNotDismissed()

@@ -447,6 +447,12 @@ Public Class MdtModelTests
         Assert.Equal(60.0, MDT.UtilFuncs.ConvertValue(1.0, Driver.Units.GallonPerMinute, Driver.Units.GallonPerHour), 9)
     End Sub
 
+    ' Natural gas converts by a million: 1,000,000 BTU is 1 MMBTU.
+    <Fact>
+    Public Sub AMillionBtuAreOneMmbtu()
+        Assert.Equal(1.0, MDT.UtilFuncs.ConvertValue(1000000.0, Driver.Units.BTU, Driver.Units.MMBTU), 9)
+    End Sub
+
     ' A copied hazard has its own intensity distribution: the copy's units leave the source's alone.
     <Fact>
     Public Sub CopiedHazardKeepsItsOwnIntensityDistribution()

@@ -87,7 +87,7 @@ namespace MDT.PRM
         public override IReadOnlyCollection<PHASE_ENUM> AllowedPhases { get { return PHASES; } }
 
         /// <summary>
-        /// The default phase setting when dealing with loads on new three-phase grids.
+        /// The phase a new metric starts at; it is one of the allowed phases.
         /// </summary>
         public override PHASE_ENUM DefaultPhase { get { return PHASE_ENUM.OVERALL; } }
 
