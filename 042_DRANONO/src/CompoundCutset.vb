@@ -662,7 +662,7 @@ Public MustInherit Class CompoundCutset
     ''' <param name="forFunc"></param>
     ''' <remarks></remarks>
     Protected Sub New(copy As CompoundCutset, forFunc As [Function], Optional copyUID As Boolean = False)
-        MyBase.New(copy, copyUID)
+        MyBase.New(copy, forFunc, copyUID)
 
         ' The copy gets its own list, and only the loop or _toResolve below fills it.
         myTerms = New UIDObservableKeyedBindingListWithUndo(Of IEquationTerm)(8, SortType.Default)

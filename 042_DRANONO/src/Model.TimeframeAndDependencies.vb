@@ -643,8 +643,10 @@ Partial Public Class Model
         Dim tSevereOnly As LogCategories = If(mySOS.Models.Count = 1,
                                               LogCategories.Error Or LogCategories.Critical,
                                               LogCategories.Error)
-        Dim tReportNoOpts As Boolean = False
-        Dim tReportNoSelOpts As Boolean = False
+        ' A model that uses technology options must define and select at least one of them;
+        ' one that uses none is reported by CheckUsingOptionsOrVariables instead.
+        Dim tReportNoOpts As Boolean = UseTechnologyOptions
+        Dim tReportNoSelOpts As Boolean = UseTechnologyOptions
 
         ' The branches are exclusive. When the no-options case applies, the
         ' no-selected-options case is not reported as well.

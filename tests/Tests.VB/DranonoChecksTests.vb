@@ -96,4 +96,18 @@ Public Class DranonoChecksTests
             Assert.True(m.SingleValueResponseData.Limit < m.SingleValueResponseData.Objective, m.TypeName)
         Next
     End Sub
+
+    <Fact> Public Sub AModelWithNoOptionOrNoneSelectedIsReported()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Assert.Contains(mdl.VerifyUsability(Nothing).Entries(LogCategories.Error), Function(en) en.Message.Contains("must have at least 1 local or shared technology option"))
+        Dim opt As New ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt) : opt.IsSelected = False
+        Assert.Contains(mdl.VerifyUsability(Nothing).Entries(LogCategories.Error), Function(en) en.Message.Contains("must have at least 1 technology option or variable selected"))
+    End Sub
+
+    <Fact> Public Sub ACompoundCutsetCopiedForAnotherFunctionBelongsToIt()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim mission As New ModelFunction(mdl, "Mission"), patrol As New ModelFunction(mdl, "Patrol")
+        Dim cs As New ParallelCutset(mission, "P") : cs.Terms.Add(New ModelComponent(mdl, "A")) : cs.Terms.Add(New ModelComponent(mdl, "B"))
+        Assert.Same(patrol, cs.Clone(patrol).Function)
+    End Sub
 End Class
