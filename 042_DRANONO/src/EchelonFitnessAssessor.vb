@@ -113,9 +113,9 @@ Public MustInherit Class EchelonFitnessAssessor
    ''' <param name="norm">The normalizer for this fitness assessor.</param>
    Protected Sub New(forEchelon As Echelon, name As String, Optional norm As Normalizer = Nothing)
       MyBase.New(name, norm)
-      ' Only the echelon is stored, and it is not dereferenced here. mySOS is not assigned by any
-      ' constructor in this class.
+      ' The system of systems is always taken from the echelon.
       Me.myEchelon = forEchelon
+      Me.mySOS = myEchelon.SystemOfSystems
    End Sub
 
    ''' <summary>
@@ -128,8 +128,9 @@ Public MustInherit Class EchelonFitnessAssessor
    ''' <param name="copyUID">Flag indicating whether the new constraint should have the same UID as the one being copied.</param>
    Protected Sub New(copy As EchelonFitnessAssessor, forEchelon As Echelon, Optional copyUID As Boolean = True)
       MyBase.New(copy, copyUID)
-      ' Only the echelon is replaced. mySOS is not copied from the original.
+      ' Only the echelon is replaced; the system of systems is the new echelon's.
       Me.myEchelon = forEchelon
+      Me.mySOS = myEchelon.SystemOfSystems
    End Sub
 
    Protected Sub New(copy As EchelonFitnessAssessor, Optional copyUID As Boolean = False)

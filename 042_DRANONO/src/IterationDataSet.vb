@@ -49,12 +49,17 @@ Public Class IterationDataSet : Inherits BasicStringAndUniquelyIdentified : Impl
     ''' </summary>
     Public ReadOnly Property Contains(upgConfig As SOSUpgradeConfiguration) As Boolean
         Get
-            For Each currList As List(Of IterationData) In AllData
-                For Each currData As IterationData In currList
-                    If currData.Configurations.Contains(upgConfig) Then Return True
+            m_dataLock.EnterReadLock()
+            Try
+                For Each currList As List(Of IterationData) In AllData
+                    For Each currData As IterationData In currList
+                        If currData.Configurations.Contains(upgConfig) Then Return True
+                    Next
                 Next
-            Next
-            Return False
+                Return False
+            Finally
+                m_dataLock.ExitReadLock()
+            End Try
         End Get
     End Property
 

@@ -552,23 +552,24 @@ Partial Public Class LSCModelEvaluator
 
     'add the new solver to the driver
     driver.Solver = tmpSolver
+    Try
+      'now serialize the driver and throw away the tmpSolver.
+      Dim simpleName As String = ResolveEnvironmentVariables(_altIFileName)
+      ' The alternative input file sits in the job folder; its name is resolved for environment
+      ' variables first.
+      Dim alternativeFile As String = Path.Combine(FullJobPath, simpleName)
 
-    'now serialize the driver and throw away the tmpSolver.
-    Dim simpleName As String = ResolveEnvironmentVariables(_altIFileName)
-    ' The alternative input file sits in the job folder; its name is resolved for environment
-    ' variables first.
-    Dim alternativeFile As String = Path.Combine(FullJobPath, simpleName)
+      ' The serializer is chosen from the file name's extension.
+      Dim serializer As ISerializer = SerializerUtils.FindSerializer("OPEN INPUT", Path.GetExtension(simpleName), alternativeFile)
 
-    ' The serializer is chosen from the file name.
-    Dim serializer As ISerializer = SerializerUtils.FindSerializer("OPEN INPUT", simpleName, alternativeFile)
-
-    ' The whole shared driver is saved while it holds the temporary solver, so the archive
-    ' describes the single temporary evaluator.
-    errLog.Merge({serializer.Save("INPUT", driver, appVersion)})
-
-    ' Must follow the save directly; until this line every user of the shared driver sees the
-    ' temporary solver.
-    driver.Solver = theSolver  'replace the old solver in the driver.
+      ' The whole shared driver is saved while it holds the temporary solver, so the archive
+      ' describes the single temporary evaluator.
+      errLog.Merge({serializer.Save("INPUT", driver, appVersion)})
+    Finally
+      ' Runs even when no serializer fits or the save throws; until this line every user of the
+      ' shared driver sees the temporary solver.
+      driver.Solver = theSolver  'replace the old solver in the driver.
+    End Try
     ' Marks the file as written for the check at the top of this method.
     _altInputFile = _altIFileName
     Return errLog

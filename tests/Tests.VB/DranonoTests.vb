@@ -265,4 +265,81 @@ Public Class DranonoTests
         Dim copy As SystemOfSystems = DirectCast(sos.Clone(False), SystemOfSystems) : copy.ResolveAllReferences()
         Assert.Same(copy.Models(0).CostConstraint, copy.CostConstraint.ContributingModelConstraints.Single())
     End Sub
+
+    Private Class HeldDataSet : Inherits IterationDataSet
+        Public Sub New(sos As SystemOfSystems)
+            MyBase.New(sos)
+        End Sub
+        Public Sub Hold()
+            LockForWriting()
+        End Sub
+        Public Sub Release()
+            ReleaseWritingLock()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub AResultLookupWaitsWhileTheRunWritesItsIterations()
+        Dim sos As New SystemOfSystems(), data As New HeldDataSet(sos)
+        ' The run's thread is adding or trimming iterations (it holds the write lock) when the results screen asks.
+        data.Hold()
+        Dim lookup = Threading.Tasks.Task.Run(Function() data.Contains(New SOSUpgradeConfiguration(sos)))
+        Try
+            Assert.False(lookup.Wait(1000))
+        Finally
+            data.Release()
+        End Try
+        Assert.False(lookup.Result)
+    End Sub
+
+    Private Class InputFileWriter : Inherits LSCModelEvaluator
+        Public Sub New(m As Model, jobFolder As String)
+            MyBase.New(m, "LSC", "design.txt", "input.xml", jobFolder, String.Empty)
+        End Sub
+        Public Function WriteInput() As Log
+            Return CreateAlternativeInputFile()
+        End Function
+    End Class
+
+    ' Registers the driver's XML serializer to open input files, or takes it out (as the MDT program's start leaves it); gives back the restore.
+    Private Shared Function OpenInputXml(registered As Boolean) As Action
+        Dim fmt = Common.Serialization.SerializerUtils.FindFileFormat("OPEN INPUT", ".xml"), was As Boolean = fmt IsNot Nothing
+        Dim t = If(was, Common.Serialization.SerializerUtils.GetRegisteredSerializer("OPEN INPUT", fmt), GetType(TMODriver).GetNestedType("XMLDispatcher", Reflection.BindingFlags.NonPublic))
+        If Not was Then fmt = New Common.Serialization.FileFormat("TMO XML File", ".xml")
+        If was AndAlso Not registered Then Common.Serialization.SerializerUtils.UnregisterSerializer("OPEN INPUT", fmt)
+        If registered AndAlso Not was Then Common.Serialization.SerializerUtils.RegisterSerializer("OPEN INPUT", fmt, t)
+        Return Sub()
+                   Common.Serialization.SerializerUtils.UnregisterSerializer("OPEN INPUT", fmt)
+                   If was Then Common.Serialization.SerializerUtils.RegisterSerializer("OPEN INPUT", fmt, t)
+               End Sub
+    End Function
+
+    ' An LSC evaluator, its solver the driver's, writes its input file (input.xml) into its job folder, as before its first evaluation.
+    Private Shared Sub WriteLSCInput(xmlRegistered As Boolean, check As Action(Of Func(Of Log), SolverInterface))
+        Dim app As TMODriver = TMODriver.INSTANCE, sos As SystemOfSystems = app.SystemOfSystems, m As New Model(sos, "LSC Site") : sos.Models.Add(m)
+        Dim dir As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim lsc As New InputFileWriter(m, dir), solver As New ManualModelSolver(m) With {.Evaluator = lsc}, before As SolverInterface = app.Solver
+        Dim restore = OpenInputXml(xmlRegistered) : app.Solver = solver
+        Try
+            check(AddressOf lsc.WriteInput, solver)
+        Finally
+            app.Solver = before : sos.Models.Remove(m) : restore() : IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnLSCInputFileWithNoSerializerLeavesTheDriversSolverInPlace()
+        WriteLSCInput(False, Sub(write, solver)
+                                 Assert.ThrowsAny(Of Exception)(Function() write())
+                                 Assert.Same(solver, TMODriver.INSTANCE.Solver)
+                             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnLSCInputFileGoesToTheSerializerOfItsExtension()
+        WriteLSCInput(True, Sub(write, solver)
+                                write()
+                                Assert.Same(solver, TMODriver.INSTANCE.Solver)
+                            End Sub)
+    End Sub
 End Class
