@@ -85,8 +85,7 @@ Partial Public MustInherit Class TechnologySuboption
             _susEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(numTimeIntervals)
             _salEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(numTimeIntervals)
             _implEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(numTimeIntervals)
-            ' The three defaults are stored as given. The copy constructor below does not
-            ' touch them.
+            ' The three defaults are stored as given. The copy constructor below copies them.
             _defImplEff = defImplEff
             _defSusEff = defSusEff
             _defSalEff = defSalEff
@@ -95,6 +94,9 @@ Partial Public MustInherit Class TechnologySuboption
 
         Protected Sub New(ByVal copy As EffectMatrix(Of EntityT, EffectT), Optional ByVal copyEntity As Boolean = True)
             MyBase.New(copy, copyEntity)
+            _defImplEff = copy._defImplEff
+            _defSusEff = copy._defSusEff
+            _defSalEff = copy._defSalEff
             'copy the sustainments
             _susEffs = New SortedList(Of Date, SortedList(Of Date, EffectT))(copy._susEffs.Count)
             For Each keyValPair In copy._susEffs
@@ -400,6 +402,7 @@ Partial Public MustInherit Class TechnologySuboption
 
         Protected Sub New(ByVal copy As EffectMap(Of EntityT, EffectT), Optional ByVal copyEntity As Boolean = True)
             MyBase.New(copy, copyEntity)
+            _defEff = copy._defEff
             _mods = New Common.Collections.Dictionary(Of Date, DateRangeMap(Of EffectT))(copy._mods.Count)
             For Each keyValPair In copy._mods
                 _mods.Add(keyValPair.Key, New DateRangeMap(Of EffectT)(keyValPair.Value))

@@ -518,12 +518,9 @@ Partial Public MustInherit Class TechnologySuboption
         Me.UpdateUsabilityProbs(who.StartDate, args.OldValue, args.UndoPack)
         Me.UpdateImplementabilityProbs(who.StartDate, args.OldValue, args.UndoPack)
         Me.UpdateAllDynamicEffects(who.StartDate, args.OldValue, args.UndoPack)
-        ' This calls the constraint matrix update directly, so an override of
-        ' UpdateAllMatrixEffectsForUnitChange is not reached from here, unlike the inner
-        ' handler.
-        Me.UpdateMatrixForUnitChange(Of TechnologySuboption, Constraint, Double)(Me,
-        Me._conMods, args.OldValue, Me.CON_IMPL_VAL_PROP_WITH_UNDO, Me.CON_SUST_VAL_PROP_WITH_UNDO, Me.CON_SALV_VAL_PROP_WITH_UNDO,
-        "Move constraint effects for unit change", args.UndoPack)
+        ' As in the inner handler, an override of UpdateAllMatrixEffectsForUnitChange moves its
+        ' own matrices too.
+        Me.UpdateAllMatrixEffectsForUnitChange(args.OldValue, args.UndoPack)
         Me.UpdateAllMapEffects(who.StartDate, args.OldValue, args.UndoPack)
 
         Me._outerProviderChangeInProgress = False

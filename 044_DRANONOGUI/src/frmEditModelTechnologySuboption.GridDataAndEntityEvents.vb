@@ -416,9 +416,10 @@ Partial Public Class frmEditModelTechnologySuboption
 
   Private Sub myModel_AddedConstraint( _
     ByVal who As Model, ByVal args As ModifiedListWithUndoEventArgs(Of ModelConstraint)) Handles myModel.AddedConstraint
-    ' IList.Add returns the new item's list index. Adding the fixed row count turns it into the
-    ' grid row, e.g. index 4 with 1 fixed row is grid row 5.
-    Dim i As Integer = DirectCast(GetConsGridDataSource(), System.Collections.IList).Add(args.Item)
+    ' The grid shows the model's own effected constraints, which already hold the new item. Adding
+    ' the fixed row count to its list index turns it into the grid row, e.g. index 4 with 1 fixed
+    ' row is grid row 5.
+    Dim i As Integer = DirectCast(GetConsGridDataSource(), System.Collections.IList).IndexOf(args.Item)
     UpdateConstraintCheck(i + gridCons.Rows.Fixed)
     Me.NeedsChecks(False, True, True, True) = True
   End Sub

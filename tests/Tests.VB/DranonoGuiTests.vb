@@ -379,4 +379,21 @@ Public Class DranonoGuiTests
             SetCurrent(Max)
         End Sub
     End Class
+
+    ' A constraint added to the model while its suboption editor is open gets one row, unchecked (the editor added it a
+    ' second time to the model's own list, which threw).
+    <Fact> Public Sub SuboptionEditorTakesAConstraintAddedToItsModel()
+        Dim sos As New SystemOfSystems(), mdl As New Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim opt As New ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt)
+        Dim upA As New ModelTechnologySuboption(opt, mdl, "A") : opt.ModelSuboptions.Add(upA)
+        Using f As New frmEditModelTechnologySuboption(upA, New TMOForm.Utilities(New Common.Undoing.UndoStack(), New TMOForm.NullChangeDetector(), Nothing))
+            f.Show() : Application.DoEvents()
+            Dim c As New ModelConstraint(mdl, "Range") : mdl.Constraints.Add(c) : Application.DoEvents()
+            Dim cons = DirectCast(M(f, "gridCons"), C1.Win.C1FlexGrid.C1FlexGrid), last As Integer = cons.Rows.Count - 1
+            Assert.Equal(cons.Rows.Fixed + 2, cons.Rows.Count)
+            Assert.Same(c, cons.Rows(last).DataSource)
+            Assert.Equal(C1.Win.C1FlexGrid.CheckEnum.Unchecked, cons.GetCellCheck(last, cons.Cols("StringID").Index))
+            f.Close()
+        End Using
+    End Sub
 End Class

@@ -31,4 +31,41 @@ Public Class TimeFrameTests
         Assert.Same(other, copy.SystemOfSystems)
         Assert.Same(other, copy.AllData.SystemOfSystems)
     End Sub
+
+    ' A suboption type with matrices of its own: a change of its model's time units reaches the update that moves them
+    ' (the outer timeframe's handler moved the constraint matrices alone).
+    <Fact>
+    Public Sub AModelUnitChangeReachesTheSuboptionsMatrixUpdate()
+        Dim sos As New DRANONO.SystemOfSystems(), mdl As New DRANONO.Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim opt As New DRANONO.ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt)
+        Dim up As New OwnMatrices(opt, mdl) : opt.ModelSuboptions.Add(up)
+        Dim months = Common.Time.TimeAccumulation.Units.Months
+        mdl.TimeUnits = If(mdl.TimeUnits = months, Common.Time.TimeAccumulation.Units.Years, months)
+        Assert.Equal(1, up.UnitChanges)
+    End Sub
+
+    ' A copied effect map or matrix keeps its defaults, the effects of every date without an entry.
+    <Fact>
+    Public Sub ACopiedEffectMapKeepsItsDefaultEffects()
+        Dim sos As New DRANONO.SystemOfSystems(), mdl As New DRANONO.Model(sos, "Site") : sos.Models.Add(mdl)
+        Dim opt As New DRANONO.ModelTechnologyOption(mdl, "Radar") : mdl.LocalTechnologyOptions.Add(opt)
+        Dim up As New OwnMatrices(opt, mdl) : opt.ModelSuboptions.Add(up)
+        Dim dates = up.InnerTimeProvider.EnumerateTimeframe()
+        Assert.Equal({5.0, 1.0, 2.0, 3.0}, up.CopiedDefaults(dates(0), dates(1)))
+    End Sub
+
+    Private Class OwnMatrices : Inherits DRANONO.ModelTechnologySuboption
+        Public UnitChanges As Integer
+        Public Sub New(opt As DRANONO.ModelTechnologyOption, mdl As DRANONO.Model)
+            MyBase.New(opt, mdl, "Own")
+        End Sub
+        Protected Overrides Sub UpdateAllMatrixEffectsForUnitChange(oldUnits As Common.Time.TimeAccumulation.Units, undos As Common.Undoing.IUndoPack)
+            UnitChanges += 1 : MyBase.UpdateAllMatrixEffectsForUnitChange(oldUnits, undos)
+        End Sub
+        Public Function CopiedDefaults(d0 As Date, d1 As Date) As Double() ' of a map made with default 5 and a matrix with 1, 2, 3
+            Dim map = New EffectMapImpl(Of DRANONO.Constraint, Double)(Nothing, Me, 5).Clone()
+            Dim mtx = New EffectMatrixImpl(Of DRANONO.Constraint, Double)(Nothing, Me, 1, 2, 3).Clone()
+            Return {map.Effect(d0, d0), mtx.ImplementationEffect(d0, d0), mtx.SustainmentEffect(d0, d0), mtx.SalvageEffect(d0, d1)}
+        End Function
+    End Class
 End Class
