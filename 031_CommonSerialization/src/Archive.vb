@@ -124,7 +124,7 @@ Public Class Archive
 
     ''' <summary>
     ''' Writes the archive as one JSON object holding "Version", "GlobalData" and "Nodes" (one
-    ''' member per top-level node, named by the node's type).
+    ''' member per top-level node, named by the node's name).
     ''' </summary>
     Public Sub WriteJSON(writer As Utf8JsonWriter, options As JsonSerializerOptions, Optional errLog As Log = Nothing)
         writer.WriteStartObject()

@@ -595,7 +595,8 @@ Partial Public Class ArchiveNodeImpl
     End Sub
     Public Sub WriteJSON(writer As Utf8JsonWriter, options As JsonSerializerOptions,
                          Optional errLog As Log = Nothing) Implements IOutputArchiveNode.WriteJSON
-        Call writer.WriteStartObject(_type.FullName)
+        Call writer.WriteStartObject(_name)
+        Call writer.WriteString("Type", _type.FullName)
         Call ValidDataStore().WriteJSON(writer, options, errLog)
         If _allChildren IsNot Nothing Then
             For Each child As IArchiveNode In _allChildren
