@@ -163,11 +163,13 @@ Public Class LinearInputControl : Inherits CurveInputControl
     ''' <summary>
     ''' Finds the foot of the perpendicular from the point to the curve's line. Slope 2 and
     ''' intercept 1 with from (3,2) give m1 -0.5, b1 3.5 and x (3.5-1)/(2+0.5) = 1, so the result is
-    ''' (1,3). A zero slope makes m1 infinite, so the result is not a finite point.
+    ''' (1,3). A zero slope would make m1 infinite; the perpendicular is then vertical, so the
+    ''' result is the point's X at the intercept.
     ''' </summary>
     Private Function NearestPointOnLine(from As Pair(Of Double, Double)) As Pair(Of Double, Double)
         Dim m0 As Double = myLinearCurve.Slope
         Dim b0 As Double = myLinearCurve.Intercept
+        If m0 = 0 Then Return Common.Util.UtilFuncs.MakePair(from.First, b0)
         Dim m1 As Double = (-1) / m0
         Dim b1 As Double = m1 * (-from.First) + from.Second
         'm0 x + b0 = m1 x + b1 =>
@@ -179,8 +181,8 @@ Public Class LinearInputControl : Inherits CurveInputControl
 
     ''' <summary>
     ''' A parsed X wins, and Y comes from the curve when it is missing. If only Y parses, X is found
-    ''' by inverting the line. If neither parses, X is defX or half the span of the curve's bounds
-    ''' (bounds 2 to 10 give 4).
+    ''' by inverting the line, unless the line is flat. Otherwise X is defX or half the span of the
+    ''' curve's bounds (bounds 2 to 10 give 4).
     ''' </summary>
     Private Function GetPointFor(txtX As TextBox, txtY As TextBox,
                                  Optional defX As Double = Double.NegativeInfinity) As Pair(Of Double, Double)
@@ -191,7 +193,7 @@ Public Class LinearInputControl : Inherits CurveInputControl
         If success Then
             If Not success2 Then ret.Second = myLinearCurve.Sample(ret.First)
         Else
-            If success2 Then
+            If success2 AndAlso myLinearCurve.Slope <> 0 Then
                 ret.First = (ret.Second - myLinearCurve.Intercept) / myLinearCurve.Slope
             Else
                 If Not Double.IsNegativeInfinity(defX) Then ret.First = defX Else _

@@ -148,7 +148,7 @@ Public Class ImageGroupBox
         ' The border starts half a caption height down so its top line runs through the caption.
         ' For example, text 13 high gives CInt(6.5) = 6 by banker's rounding, plus 1 = 7.
         Dim groupRect As Rectangle = ClientRectangle
-        Dim groupBoxRect As New Rectangle(groupRect.X, groupRect.Y + startingHeight, groupRect.Width, groupRect.Height - 6)
+        Dim groupBoxRect As New Rectangle(groupRect.X, groupRect.Y + startingHeight, groupRect.Width, groupRect.Height - startingHeight)
 
         PaintBorder(g, groupBoxRect)
 
@@ -179,7 +179,7 @@ Public Class ImageGroupBox
         ' The taller of text and image sets the line. For example, text 13 and image 16 give
         ' Int(8) + 1 = 9.
         Dim groupRect As Rectangle = ClientRectangle
-        Dim groupBoxRect As New Rectangle(groupRect.X, groupRect.Y + startingHeight, groupRect.Width, groupRect.Height - 6)
+        Dim groupBoxRect As New Rectangle(groupRect.X, groupRect.Y + startingHeight, groupRect.Width, groupRect.Height - startingHeight)
 
         PaintBorder(g, groupBoxRect)
 

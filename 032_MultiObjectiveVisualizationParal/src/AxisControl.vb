@@ -273,13 +273,14 @@ Friend Class AxisControl
 
     ''' <summary>
     ''' A raised top value widens the kept range (ExtendsTop) and a lowered one narrows it
-    ''' (DisjunctTop). An unmoved top handle returns without calling OnEndFilter.
+    ''' (DisjunctTop). An unmoved top handle still ends the filter, with None.
     ''' </summary>
     Private Sub tssData_TopSliderReleased(ByVal sender As Object, ByVal e As System.EventArgs) Handles tssData.TopSliderReleased
         Dim pos As Double = tssData.TopPosition
-        If pos = _topGrabPos Then Exit Sub
         Dim op As ParallelCoordinateControl.FilterOperation
-        If _topGrabPos < pos Then
+        If pos = _topGrabPos Then
+            op = ParallelCoordinateControl.FilterOperation.None
+        ElseIf _topGrabPos < pos Then
             op = ParallelCoordinateControl.FilterOperation.ExtendsTop
         Else
             op = ParallelCoordinateControl.FilterOperation.DisjunctTop

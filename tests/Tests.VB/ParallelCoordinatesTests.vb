@@ -58,4 +58,38 @@ Public Class ParallelCoordinatesTests
             f.Close()
         End Using
     End Sub
+
+    <Fact>
+    Public Sub UnmovedTopHandleLeavesLaterFiltersWorking()
+        Using f As New Form With {.Size = New Size(800, 600)}
+            Dim pcc As New ParallelCoordinateControl With {.Dock = DockStyle.Fill}
+            For i As Integer = 1 To 2 : pcc.Axes.Add() : Next
+            pcc.BeginLoadingData()
+            For Each row As Double() In {New Double() {1, 20}, New Double() {2, 10}, New Double() {3, 30}}
+                Dim l As Line = pcc.Lines.Add()
+                For i As Integer = 0 To row.Length - 1 : l.Vertices(i) = row(i) : Next
+            Next
+            pcc.EndLoadingData()
+            f.Controls.Add(pcc) : f.Show() : Application.DoEvents()
+            Assert.Equal(3, pcc.VisibleLines.Count)
+            ' A press on the first axis's top handle, released at once without a move.
+            Dim tss As Common.CustomControls.TwoSidedSlider = Nothing
+            Dim todo As New Queue(Of Control)({pcc})
+            While tss Is Nothing
+                For Each c As Control In todo.Dequeue().Controls
+                    If TypeOf c Is Common.CustomControls.TwoSidedSlider Then tss = DirectCast(c, Common.CustomControls.TwoSidedSlider) Else todo.Enqueue(c)
+                Next
+            End While
+            Dim press As New MouseEventArgs(MouseButtons.Left, 1, tss.StemLocationX(), tss.PositionToPixel(tss.TopPosition) - 2, 0)
+            Assert.Equal(Common.CustomControls.TwoSidedSlider.Parts.Top, tss.HitTest(press.X, press.Y).Part)
+            For Each name As String In {"OnMouseDown", "OnMouseUp"}
+                GetType(Common.CustomControls.TwoSidedSlider).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+                    .Invoke(tss, {press})
+            Next
+            pcc.Axes(1).SetBottomTop(15, 30)
+            Assert.Equal(2, pcc.VisibleLines.Count)
+            Assert.False(pcc.VisibleLines.Contains(pcc.Lines(1)))
+            f.Close()
+        End Using
+    End Sub
 End Class

@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports Common.Logging
 Imports Common.Wizard.GUI
@@ -28,6 +29,25 @@ Public Class WizardGridTests
             grid(net) = New WarnTester()
             Assert.Equal(1, grid.TestAllEntries().Count)
             Assert.Equal(1, grid.LastTestLog(grid.Entries(0)).Count)
+            f.Close()
+        End Using
+    End Sub
+
+    Private Class BorderRecorder : Inherits Common.CustomControls.ImageGroupBox
+        Public Border As Rectangle
+        Protected Overrides Sub PaintBorder(g As Graphics, rect As Rectangle)
+            Border = rect : MyBase.PaintBorder(g, rect)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ImageGroupBoxKeepsItsBorderInside()
+        Using f As New Form()
+            Dim box As New BorderRecorder With {.BoxText = "Options", .Size = New Size(200, 100)}
+            f.Controls.Add(box) : f.Show() : box.Refresh()
+            Assert.Equal(box.ClientSize.Height, box.Border.Bottom)
+            box.Image = New Bitmap(24, 24) : box.Refresh()
+            Assert.Equal(box.ClientSize.Height, box.Border.Bottom)
             f.Close()
         End Using
     End Sub
