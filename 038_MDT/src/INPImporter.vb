@@ -676,11 +676,11 @@ Public Class INPImporter
 
                 Dim patName As String = GetProperty(demElem, "pattern_name").GetString
 
-                Dim pattern = FindPattern(patName)
+                Dim pattern = If(String.IsNullOrEmpty(patName), Nothing, FindPattern(patName))
                 If pattern IsNot Nothing Then
                     ' Copies multipliers up to the shorter of the pattern and the junction's
-                    ' hourly period count. Extra multipliers are dropped, and an unknown pattern
-                    ' name leaves the list as created.
+                    ' hourly period count. Extra multipliers are dropped, and no pattern or an
+                    ' unknown pattern name leaves the list as created.
                     For idx As Integer = 0 To Math.Min(pattern.Count, intoJunct.NumTimePeriods(TimeAccumulation.Units.Hours)) - 1
                         wDem.LoadDataList()(idx) = pattern(idx)
                     Next

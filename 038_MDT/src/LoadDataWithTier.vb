@@ -665,7 +665,7 @@ Public Class LoadDataWithTier
         ' check if the period and interval are synchronized with the newProf data
         If Owner.LoadDataSets.Count <> 0 AndAlso Not Owner.TestSynchronicity(newProf) Then
             ' not synchro   , check if there is space for tiers
-            If Owner.LoadDataSets(0) IsNot Me Then
+            If Owner.LoadDataSets.Count > 1 OrElse Owner.LoadDataSets(0) IsNot Me Then
                 args.CancelWithReason("Failed to match stored load data in " & newProf.StringID & " to the interval and period of " & Common.Entities.UtilFuncs.GetTypeAndIDString(Owner) & " which has other load tiers defined.", LogCategories.Error)
             End If
         End If

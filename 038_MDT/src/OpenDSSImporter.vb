@@ -851,7 +851,7 @@ Public Class OpenDSSImporter
           busList.Add(b)
         End If
       End If
-      ' Back up two characters so the whitespace the previous match used as its trailing \s+ can
+      ' Back up two characters so the whitespace the previous match used as its trailing EOL_RX can
       ' serve as the leading \s+ of the next match; without this, adjacent bus fields would be
       ' skipped.
       tStartLoc = busRxMatch.Index + busRxMatch.Length - 2
@@ -1130,13 +1130,13 @@ Public Class OpenDSSImporter
   Private Const EOL_RX As String = "(?:\s|$)"
 
   ''' <summary>
-  ''' Whitespace is required both before and after the value.
+  ''' Whitespace is required before the value, and whitespace or the end of the line after it.
   ''' </summary>
-  Private Shared ReadOnly BUS_RX As New Regex("\s+bus(\d*)\s*=\s*([^\s]*)\s+", RegexOptions.IgnoreCase)
+  Private Shared ReadOnly BUS_RX As New Regex("\s+bus(\d*)\s*=\s*([^\s]*)" & EOL_RX, RegexOptions.IgnoreCase)
   ''' <summary>
   ''' Matches a bracketed list in [] or (). The list is split on commas and spaces.
   ''' </summary>
-  Private Shared ReadOnly BUS_TUP_RX As New Regex("\s+bus?es\s*=\s*[\(\[](.*?)[\]\)]\s+", RegexOptions.IgnoreCase)
+  Private Shared ReadOnly BUS_TUP_RX As New Regex("\s+bus?es\s*=\s*[\(\[](.*?)[\]\)]" & EOL_RX, RegexOptions.IgnoreCase)
   Private Shared ReadOnly LENGTH_RX As New Regex("\s+length\s*=\s*(\d*(?:\.\d*)?)" & EOL_RX, RegexOptions.IgnoreCase)
   Private Shared ReadOnly LINE_CODE_RX As New Regex("\s+linecode\s*=\s*(\S*)" & EOL_RX, RegexOptions.IgnoreCase)
   Private Shared ReadOnly XFMR_CODE_RX As New Regex("\s+xfmrcode\s*=\s*(\S*)" & EOL_RX, RegexOptions.IgnoreCase)

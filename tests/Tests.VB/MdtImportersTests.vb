@@ -1,4 +1,6 @@
+Imports Common.Logging
 Imports MDT
+Imports Tests.VB.MdtGuiTests
 
 Public Class MdtImportersTests
     ' An OpenDSS file whose block comment opens and closes on one line: the lines after it are read.
@@ -65,5 +67,45 @@ Public Class MdtImportersTests
         End Try
         Dim gen = Driver.INSTANCE.Site.Microgrids.Single().Busses.Single().NaturalGasGenerators.Single()
         Assert.Equal(2.5, gen.BaselineSpecification.Capacity)
+    End Sub
+
+    ' An OpenDSS line whose bus fields come last on the line: both its ends are found.
+    <Fact>
+    Public Sub OpenDSSBusAsTheLastFieldIsFound()
+        SpecDbServer.InitializeModelDB()
+        Driver.INSTANCE.DiscardSite()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".dss")
+        IO.File.WriteAllLines(file, {"New Line.L1 length=1 linecode=LC1 bus1=B1 bus2=B2"})
+        Try
+            Call New OpenDSSImporter().Import(file)
+        Finally
+            IO.File.Delete(file)
+        End Try
+        Dim ln = Driver.INSTANCE.Site.Microgrids.Single().Lines.Single()
+        Assert.Equal("B1", ln.FirstNode.StringID)
+        Assert.Equal("B2", ln.SecondNode.StringID)
+    End Sub
+
+    ' A water network junction whose demand has a base value and no pattern: the junction is read with that
+    ' demand, at a multiplier of 1.
+    <Fact>
+    Public Sub WaterJunctionDemandWithoutPatternIsRead()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim json = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".json")
+        IO.File.WriteAllText(json, "{""name"":""WN1"",""options"":{""time"":{""pattern_timestep"":3600}},""curves"":[],""patterns"":[]," &
+            """nodes"":[{""node_type"":""Junction"",""name"":""J1"",""elevation"":1.0,""coordinates"":[0.0,0.0]," &
+            """demand_timeseries_list"":[{""base_val"":0.5,""pattern_name"":null}]}],""links"":[]}")
+        Dim wn As New WaterNetwork(d.Site, "WN1")
+        Try
+            Handle(New INPImporter(), "ParseWaterInputs", json, wn, New Log(), New Log())
+        Finally
+            IO.File.Delete(json)
+        End Try
+        Dim dem = DirectCast(wn.Junctions.Single().LoadDataSets.Single(), WaterDemand)
+        Assert.Equal(0.5, dem.BaseDemand)
+        Assert.NotEmpty(dem.LoadDataList)
+        Assert.All(dem.LoadDataList, Sub(v) Assert.Equal(1.0, v))
     End Sub
 End Class

@@ -118,4 +118,19 @@ Public Class MdtSiteAndMetricsTests
         Dim mg2 = d.Site.Microgrids.Single(Function(m) m.StringID = "MG1")
         Assert.True(d.PRMSettings.MicrogridSettings(mg2).UseInfinitePropane(mg2.PropaneTanks.Single()))
     End Sub
+
+    ' A load of two load sets: a stored profile of another period given to the first set is refused and not kept.
+    <Fact> Public Sub UnsyncedProfileForTheFirstOfTwoLoadSetsIsRefused()
+        SpecDbServer.InitializeModelDB()
+        Dim d As Driver = Driver.INSTANCE
+        d.DiscardSite()
+        Dim mg As New Microgrid(d.Site, "MG1") : d.Site.Microgrids.Add(mg)
+        Dim b As New Bus(mg, "B1") : mg.Busses.Add(b)
+        Dim ls As New LoadSection(b, "L1") : b.LoadSections.Add(ls)
+        ls.LoadDataSets.Add(New LoadDataWithTier("D1", ls)) : ls.LoadDataSets.Add(New LoadDataWithTier("D2", ls))
+        Dim prof As New StoredTierLoadConfiguration() With {.Interval = ls.Interval, .IntervalUnits = ls.IntervalUnits,
+            .Period = ls.Period + 1, .PeriodUnits = ls.PeriodUnits}
+        ls.LoadDataSets(0).StoredConfiguration = prof
+        Assert.Null(ls.LoadDataSets(0).StoredConfiguration)
+    End Sub
 End Class
